@@ -1,0 +1,59 @@
+Partial Class ManageSymbol
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents ImageTab As System.Windows.Forms.ImageList
+    Friend WithEvents SplitContainerLibrary As System.Windows.Forms.SplitContainer
+    Friend WithEvents TextParameter1Com As System.Windows.Forms.ComboBox
+    Friend WithEvents PanelLibraryLabel As System.Windows.Forms.Panel
+    Friend WithEvents LblModelCode As System.Windows.Forms.Label
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton3 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents SplitContainerSearch As System.Windows.Forms.SplitContainer
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents PanelMain As System.Windows.Forms.Panel
+    Friend WithEvents SplitContainerSymbol As System.Windows.Forms.SplitContainer
+    Friend WithEvents PanelEditDelete As System.Windows.Forms.Panel
+    Friend WithEvents ToolStrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents Btn_DeleteSymbol As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Btn_EditSymbol As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ComboBoxCompType As System.Windows.Forms.ComboBox
+    Friend WithEvents PanelSearchSymbol As System.Windows.Forms.Panel
+    Friend WithEvents BtnCollapseSerach As System.Windows.Forms.Button
+    Friend WithEvents LabelSearchBy As System.Windows.Forms.Label
+    Friend WithEvents TreeViewComponent As System.Windows.Forms.TreeView
+    Friend WithEvents tbSymols As System.Windows.Forms.ToolStrip
+    Friend WithEvents LblHelpManage As System.Windows.Forms.Label
+    Friend WithEvents LblResultStatus As System.Windows.Forms.Label
+    Friend WithEvents Btn_AddNewFolder As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Btn_RenameFolder As System.Windows.Forms.ToolStripButton
+
+    Friend WithEvents PanelInsideComponentLibrary As System.Windows.Forms.Panel
+    Friend WithEvents tsbAddNewFolder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbRenameFolder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbDeleteFolderBut As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LblCompType As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents tsbAddNewSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbAddDWGSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbEditSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbDeleteSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Btn_DeleteFolder As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ImageList2 As System.Windows.Forms.ImageList
+    Friend WithEvents ImageList4 As System.Windows.Forms.ImageList
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents ComLibrary As System.Windows.Forms.ComboBox
+    Friend WithEvents BtnCollapse As System.Windows.Forms.Button
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents PanelHelp As System.Windows.Forms.Panel
+    Friend WithEvents PanelBottom As System.Windows.Forms.Panel
+    Friend WithEvents ContextMenuStripFolder As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents AddNewFolderToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RenameToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

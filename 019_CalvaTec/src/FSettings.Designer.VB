@@ -1,0 +1,71 @@
+Imports HyDrawControls
+
+Partial Class FSettings
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabSettings As System.Windows.Forms.TabControl
+    Friend WithEvents TabPort As System.Windows.Forms.TabPage
+    Friend WithEvents TabBalloon As System.Windows.Forms.TabPage
+    Friend WithEvents TabaDataPath As System.Windows.Forms.TabPage
+    Friend WithEvents ButtOK As System.Windows.Forms.Button
+    Friend WithEvents ButtCancel As System.Windows.Forms.Button
+    Friend WithEvents TabLine As System.Windows.Forms.TabPage
+    Friend WithEvents TabUnit As System.Windows.Forms.TabPage
+    Friend WithEvents ComCategory As System.Windows.Forms.ComboBox
+    Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents CombApplicationType As System.Windows.Forms.ComboBox
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents ColorDialog1 As System.Windows.Forms.ColorDialog
+    Friend WithEvents RadMetric As System.Windows.Forms.RadioButton
+    Friend WithEvents RadImperial As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupLine14 As GroupLine
+    Friend WithEvents PanelDwingUnit As System.Windows.Forms.Panel
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents TabApp As System.Windows.Forms.TabPage
+    Friend WithEvents RadElectrical As System.Windows.Forms.RadioButton
+    Friend WithEvents RadHydraulic As System.Windows.Forms.RadioButton
+    Friend WithEvents RadPneumatic As System.Windows.Forms.RadioButton
+    Friend WithEvents TabMisc As System.Windows.Forms.TabPage
+    Friend WithEvents TabConnSetting As System.Windows.Forms.TabPage
+    Friend WithEvents TxtPwd As System.Windows.Forms.TextBox
+    Friend WithEvents ChkAuth As System.Windows.Forms.CheckBox
+    Friend WithEvents LblISettingPassword As System.Windows.Forms.Label
+    Friend WithEvents LblISettingAddress As System.Windows.Forms.Label
+    Friend WithEvents TxtUserName As System.Windows.Forms.TextBox
+    Friend WithEvents TxtHost As System.Windows.Forms.TextBox
+    Friend WithEvents LblISettingUserName As System.Windows.Forms.Label
+    Friend WithEvents LblISettingsPort As System.Windows.Forms.Label
+    Friend WithEvents TxtPort As System.Windows.Forms.TextBox
+    Friend WithEvents RadProxy As System.Windows.Forms.RadioButton
+    Friend WithEvents RadDirectConn As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupLine8 As GroupLine
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents ToolTipSettings As System.Windows.Forms.ToolTip
+    Friend WithEvents ChkDualUnit As System.Windows.Forms.CheckBox
+    Friend WithEvents PanelUnit As System.Windows.Forms.Panel
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents ButtonResetUnit As System.Windows.Forms.Button
+    Friend WithEvents GroupLine4 As GroupLine
+    Friend WithEvents ChkAdvancedUnit As System.Windows.Forms.CheckBox
+    Friend WithEvents ERPSettings As System.Windows.Forms.TabPage
+    Friend WithEvents GaugePort As System.Windows.Forms.TabPage
+    Friend WithEvents Lists As System.Windows.Forms.TabPage
+    Friend WithEvents TabPropertyDisplay As System.Windows.Forms.TabPage
+    Friend WithEvents BtnReset As System.Windows.Forms.Button
+    Friend WithEvents PortDataGridView As System.Windows.Forms.DataGridView
+    Friend WithEvents ConnDataGridView As System.Windows.Forms.DataGridView
+    Friend WithEvents GroupLineConn As GroupLine
+    Friend WithEvents GroupLinePort As GroupLine
+    Friend WithEvents CompDataGridView As System.Windows.Forms.DataGridView
+    Friend WithEvents GroupLineComp As GroupLine
+    Friend WithEvents BtnSelectDispProp As System.Windows.Forms.Button
+    Friend WithEvents TitleBlock As System.Windows.Forms.TabPage
+    Friend WithEvents TxtBoderName As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents TxtPath As System.Windows.Forms.TextBox
+    Friend WithEvents TxtTitleName As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents GroupLine1 As GroupLine
+    Public WithEvents TitleBlockBrowse As System.Windows.Forms.Button
+End Class

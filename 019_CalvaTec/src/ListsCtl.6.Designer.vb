@@ -1,0 +1,59 @@
+Partial Class ListsCtl
+    Inherits System.Windows.Forms.UserControl
+
+    Public WithEvents LblMiscListItems As System.Windows.Forms.Label
+
+    Public WithEvents LblUnit1 As System.Windows.Forms.Label
+    Friend WithEvents GroupLine13 As HyDrawControls.GroupLine
+    Friend WithEvents PartListStartColTxt As TextBox
+    Friend WithEvents PartListStartRowTxt As TextBox
+    Friend WithEvents PartListExcelPathTxt As TextBox
+    Friend WithEvents GroupLine11 As HyDrawControls.GroupLine
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents PartListBrowseBtn As Button
+    Friend WithEvents Panel3 As Panel
+    Friend WithEvents PartListMoveUpBtn As Button
+    Friend WithEvents PartListMoveDownBtn As Button
+    Friend WithEvents PartListAddNewBtn As Button
+    Friend WithEvents PartListDeleteColumnBtn As Button
+    Friend WithEvents NetListGroup As GroupBox
+    Friend WithEvents rBtnNetListAscending As RadioButton
+    Friend WithEvents rBtnNetListDescending As RadioButton
+    Friend WithEvents GroupLine32 As HyDrawControls.GroupLine
+    Friend WithEvents GroupLine33 As HyDrawControls.GroupLine
+    Friend WithEvents NetListChkUpperCase As CheckBox
+    Friend WithEvents GroupLine34 As HyDrawControls.GroupLine
+    Friend WithEvents NetListTextSize As NumericUpDown
+    Public WithEvents Label3 As Label
+    Public WithEvents LblUnit6 As Label
+    Friend WithEvents NetListDataGridView As DataGridView
+    Friend WithEvents Panel6 As Panel
+    Friend WithEvents NetListMoveUpBtn As Button
+    Friend WithEvents NetListMoveDownBtn As Button
+    Friend WithEvents GroupLine16 As HyDrawControls.GroupLine
+    Friend WithEvents OpenFileDialog1 As OpenFileDialog
+    Friend WithEvents PartListDataGridColumnView As DataGridView
+    Friend WithEvents rBtnPartListPropertyUnit As RadioButton
+    Friend WithEvents rBtnPartListHeaderUnit As RadioButton
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents GroupLine18 As HyDrawControls.GroupLine
+    Friend WithEvents Panel9 As Panel
+    Friend WithEvents GroupLine4 As HyDrawControls.GroupLine
+    Friend WithEvents rBtnHoseAssemblyListPropertyUnit As RadioButton
+    Friend WithEvents rBtnHoseAssemblyListHeaderUnit As RadioButton
+    Friend WithEvents lblFormattext As Label
+    Friend WithEvents ToolTipSettings As ToolTip
+    Friend WithEvents rBtnPartListAscending As RadioButton
+    Friend WithEvents rbtnPartListDescending As RadioButton
+    Friend WithEvents rBtnHoseAssemblyListAscending As RadioButton
+    Friend WithEvents rBtnHoseAssemblyListDescending As RadioButton
+    Friend WithEvents Panel10 As Panel
+    Friend WithEvents rBtnDesignNoteAscending As RadioButton
+    Friend WithEvents rBtnDesignNoteDescending As RadioButton
+    Friend WithEvents GroupLine36 As HyDrawControls.GroupLine
+    Friend WithEvents HeadingCtlPart As HeadingControl
+    Friend WithEvents HeadingCtlHose As HeadingControl
+    Friend WithEvents HeadingCtlNet As HeadingControl
+    Friend WithEvents HeadingCtlActuation As HeadingControl
+End Class

@@ -1,0 +1,54 @@
+Partial Class LibraryExplorer
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents ImageTab As System.Windows.Forms.ImageList
+    Private WithEvents SplitButtonImages As System.Windows.Forms.ImageList
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ModelCodeToolStripMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ModelFamilyToolStripMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuListViewMenu As ContextMenuStrip
+    Friend WithEvents SearchCompModelCodeToolStripMenu As ToolStripMenuItem
+    Friend WithEvents ViewModelPropToolStripViewData As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewDataSheetToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents Panel7 As Panel
+    Friend WithEvents LblHelp As Label
+    Friend WithEvents TabControl1 As TabControl
+    Friend WithEvents TabInsert As TabPage
+    Friend WithEvents Panel4 As Panel
+    Friend WithEvents TxtTreePath As TextBox
+    Friend WithEvents PictureBox1 As PictureBox
+    Friend WithEvents TabPort As TabPage
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents ImageList2 As ImageList
+    Friend WithEvents ContextMenuStripFolder As ContextMenuStrip
+    Friend WithEvents AddNewFolderToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents RenameToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents DeleteToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents PanelPort As Panel
+    Friend WithEvents PanelConfigurePort As Panel
+    Friend WithEvents ComboPortSize As ComboBox
+    Friend WithEvents ComboPortType As ComboBox
+    Friend WithEvents Panel6 As Panel
+    Friend WithEvents RadReturnLine As RadioButton
+    Friend WithEvents RadPressureLine As RadioButton
+    Friend WithEvents PanelConfigPort As Panel
+    Friend WithEvents Label7 As Label
+    Friend WithEvents PictureBoxCollapse As PictureBox
+    Friend WithEvents PictureBoxExpand As PictureBox
+    Friend WithEvents ChkReplacePort As CheckBox
+    Friend WithEvents ChkMiddleAligned As CheckBox
+    Friend WithEvents ToolStripPort As ToolStrip
+    Friend WithEvents ListViewPort As HyDrawSymbolListView
+    Friend WithEvents Label11 As Label
+    Friend WithEvents PanelPortEdit As Panel
+    Friend WithEvents DataGridPort As DataGridView
+    Friend WithEvents TabSubstem As TabPage
+    Friend WithEvents ImageList1 As ImageList
+    Friend WithEvents SplitContainerSubSystemMain As SplitContainer
+    Friend WithEvents Panel10 As Panel
+    Friend WithEvents PanelSubSystemSearch As Panel
+    Friend WithEvents PanelSubSysSrchBtm As Panel
+    Friend WithEvents BtnSearchSubSystem As Button
+    Friend WithEvents BtnResetSubSystem As Button
+    Friend WithEvents Panel19 As Panel
+End Class

@@ -1,0 +1,49 @@
+Partial Class LibraryExplorer
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents PanelSubSystemLibrary As Panel
+    Friend WithEvents SplitContainerSubsysMainBottom As SplitContainer
+    Friend WithEvents SplitContainerSubSysLibrary As SplitContainer
+    Friend WithEvents TreeViewSubSystem As TreeView
+    Friend WithEvents ListViewSusSystem As HyDrawSymbolListView
+    Friend WithEvents ChkBxSubSysExplode As CheckBox
+    Friend WithEvents PanelSubSystemLibManager As Panel
+    Friend WithEvents Panel23 As Panel
+    Friend WithEvents SplitContainerSubsysSearch As SplitContainer
+    Friend WithEvents HyDrawSubSysListViewSearch As HyDrawSymbolListView
+    Friend WithEvents Panel25 As Panel
+    Friend WithEvents ChkSubSystemSearchExploded As CheckBox
+    Friend WithEvents Label21 As Label
+    Friend WithEvents GroupLineSubsystem As HyDrawControls.GroupLine
+    Friend WithEvents Panel26 As Panel
+    Friend WithEvents Label23 As Label
+    Friend WithEvents PicCloseSubSysResult As PictureBox
+    Friend WithEvents ExpandToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents CollapseToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents UpdateToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents SplitContainerMain As SplitContainer
+    Friend WithEvents PanelTop As Panel
+    Friend WithEvents PanelLibrary As Panel
+    Friend WithEvents PanelInsideComponentLibrary As Panel
+    Friend WithEvents SplitContainerInsertComponent As SplitContainer
+    Friend WithEvents SplitContainerLibrary As SplitContainer
+    Friend WithEvents PanelInfo As Panel
+    Friend WithEvents PictureBox3 As PictureBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents LSviewMenuSymbol As HyDrawSymbolListView
+    Friend WithEvents PanelLibraryManage As Panel
+    Friend WithEvents tbSymols As ToolStrip
+    Friend WithEvents AddNewFolderDrpDown As ToolStripDropDownButton
+    Friend WithEvents tsbAddNewFolder As ToolStripMenuItem
+    Friend WithEvents tsbRenameFolder As ToolStripMenuItem
+    Friend WithEvents tsbDeleteFolderBut As ToolStripMenuItem
+    Friend WithEvents PictBoxUp As Button
+    Friend WithEvents PanelSearchResult As Panel
+    Friend WithEvents SplitContainerSearch As SplitContainer
+    Friend WithEvents lblResultStatus As Label
+    Friend WithEvents PanelSearchClose As Panel
+    Friend WithEvents LabelSearchResult As Label
+    Friend WithEvents PictureBoxClose As PictureBox
+    Friend WithEvents PanelPortList As Panel
+    Friend WithEvents SerchresultMsg As Label
+End Class
