@@ -1,5 +1,5 @@
 #Region "Imports" 
-Imports RenneRo
+Imports VestLocalization
 Imports CALRATRO
 
 Imports VeldeRo

@@ -20,7 +20,7 @@ Imports MisaTo985
 Imports ZaltaTorGraphics985
 Imports VelviNex
 Imports IxviRoSettings985
-Imports RenneRo
+Imports VestLocalization
 Imports FENROZA985
 Imports RalvoDor
 Imports Cavity.UI

@@ -2,7 +2,7 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports RenneRo
+Imports VestLocalization
 Imports VeldeRo
 Imports BelnoRen
 Imports VelviNex

@@ -10,7 +10,7 @@ Imports IxmeMex.DataBaseClasses
 Imports VelviNex
 Imports System.Linq
 Imports RalvoDor
-Imports WelritoLocalization
+Imports VestLocalization
 Imports WELRITOCavityGraphics985.CavityGraphics
 Imports FenleVio
 Imports WELRITOCavityGraphics985

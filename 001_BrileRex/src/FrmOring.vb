@@ -1,5 +1,5 @@
 Imports IxmeMex
-Imports WelritoLocalization
+Imports VestLocalization
 Imports WELRITOReadCavityData985.Extensions.classes
 
 Public Class FrmOring

@@ -9,7 +9,7 @@ Imports WELRITOEmbossText985
 Imports WELRITOCavityBrowser985
 Imports VESTDRC985
 Imports WELRITOAssyEnvelope985
-Imports WelritoLocalization
+Imports VestLocalization
 
 Partial Public Class PositionEmbossCavity
     Dim EmbossInsertionPoint As MathPoint

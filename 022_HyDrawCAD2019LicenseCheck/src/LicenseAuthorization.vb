@@ -4,7 +4,7 @@ Imports System.Drawing.Imaging
 Imports System.IO
 Imports HyDrawCAD2019_LicenseCheck.FlexNet
 Imports HyDrawCAD2019_LicenseCheck.FlextNet
-Imports RenneRo
+Imports VestLocalization
 Imports HyDrawCAD2019_Utility
 
 ''' <summary>
@@ -54,7 +54,7 @@ Public Class LicenseAuthorization
     ''' calls UpdateFromResourceFile on it, so SetResourceManager must run before the first form is
     ''' created or construction fails on a null reference.
     ''' </summary>
-    Private Shared resManager As RenneRo.ResManager
+    Private Shared resManager As VestLocalization.ResManager
     ''' <summary>
     ''' Created lazily by BtnNextFrameServer_Click. BtnApply_Click and LicenseBorrow use its
     ''' JobHandle and isPermanentNetworkLicense, so those paths depend on the user having passed the

@@ -551,7 +551,7 @@ Public Class CUtility
     <Security.Permissions.FileIOPermission(Security.Permissions.SecurityAction.PermitOnly, _
         All:="C:\Documents and Settings\All Users\Application Data\Fabrikam\HyDraw CAD2020")> _
     Public Shared Sub PermitOnlyMethod()
-        Dim resString As New vest.ResManager
+        Dim resString As New VestLocalization.ResManager
         MsgBox(resString.GetString("PermitonlyTheWritePermissionFor") & "  " & vbLf & vbTab & _
             "C:\Documents and Settings\All Users\Application Data\Fabrikam.")
 
@@ -609,7 +609,7 @@ Public Class CUtility
                 End If
 
                 'Copy Lists Setting
-                Dim ResString As New vest.ResManager
+                Dim ResString As New VestLocalization.ResManager
                 If ResString.GetCurrentCulture.ToString = "it-IT" Then
                     If Not CopyFileToLocal("HyDrawUnits.xml", LocalSettingPath, CommonSettingPath) Then
                         IO.File.WriteAllText(LocalSettingPath & "\HyDrawUnits.xml", My.Resources.HyDrawUnits_IT)
@@ -1422,7 +1422,7 @@ Public Class CUtility
 
         If Not bolPermission Then
             If Not LoadSetting Then
-                Dim resString As New vest.ResManager
+                Dim resString As New VestLocalization.ResManager
                 MsgBox(resString.GetString("YouDoNotHavePermissionToModifyTheLibrary") & Environment.NewLine & resString.GetString("SelectEnableLibraryModificationInTheHydrawOptionsAndTryAgain"), MsgBoxStyle.Exclamation, "HyDraw CAD")
                 resString = Nothing
             End If
@@ -2384,7 +2384,7 @@ Public Class CUtility
         Return ISOPrefix
     End Function
     Public Shared Function GetBalloonTypeIndex(ByVal BalloonTypeString As String) As Settings.EnumBalloonType
-        Dim ISOTypeRes As New vest.ResManager
+        Dim ISOTypeRes As New VestLocalization.ResManager
 
         Dim fm As String = BalloonTypeString
 
@@ -2482,7 +2482,7 @@ Public Class CUtility
     End Function
 
     Public Sub SaveConfigFile(Optional ByVal UserSpecifiedPath As String = "")
-        Dim resString As New vest.ResManager
+        Dim resString As New VestLocalization.ResManager
 
         Dim SW As StreamWriter
         Try

@@ -1,7 +1,7 @@
 Option Explicit On
 
 Imports System.Windows.Forms.DataGridViewComboBoxColumn
-Imports RenneRo
+Imports VestLocalization
 Imports ZalveTra
 Imports FenleVio.Variables_functions
 Imports FenleVio.DoubleBufferForListView

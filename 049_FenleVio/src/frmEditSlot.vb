@@ -25,7 +25,7 @@ Partial Public Class frmEditSlot
     Dim DesignedDiffBtwnClientSizeAndFormHeight As Integer = 28
     Dim CurrentDiffBtwnClientSizeAndFormWidth As Integer
     Dim CurrentDiffBtwnClientSizeAndFormHeight As Integer
-    Private Shared resManager As WelritoLocalization.ResManager
+    Private Shared resManager As VestLocalization.ResManager
     Dim oFaceToInsert As SolidWorks.Interop.sldworks.Face2
     Dim oPointToInsert As SolidWorks.Interop.sldworks.MathPoint
     Private WithEvents objPopup As frmPopup
@@ -931,7 +931,7 @@ Partial Public Class frmEditSlot
         End If
     End Sub
 
-    Public Shared Sub SetResourceManager(ByVal oResourceManager As WelritoLocalization.ResManager)
+    Public Shared Sub SetResourceManager(ByVal oResourceManager As VestLocalization.ResManager)
         resManager = oResourceManager
     End Sub
 

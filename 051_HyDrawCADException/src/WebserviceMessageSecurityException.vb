@@ -1,4 +1,4 @@
-Imports RenneRo
+Imports VestLocalization
 Imports HyDrawCAD2024_Utility
 Imports System.Text
 
