@@ -246,9 +246,9 @@ Public Class UnitsCtl
                     If (RadImperial.Checked = True) Then
                         ' The default is looked up by the category's display name (cell 0 Value),
                         ' not by its ID.
-                        strDefaultUnitname = CommonFunc.GetJalnoVikGenData.GetDefaultUnit(DataGridViewUnit.Rows(iRow).Cells(0).Value, JalnoVikSystem.Utilities.EnumUnitType.Imperial)
+                        strDefaultUnitname = CommonFunc.GetJalnoVikGenData.GetDefaultUnit(DataGridViewUnit.Rows(iRow).Cells(0).Value, HyDrawSystem.Utilities.EnumUnitType.Imperial)
                     Else
-                        strDefaultUnitname = CommonFunc.GetJalnoVikGenData.GetDefaultUnit(DataGridViewUnit.Rows(iRow).Cells(0).Value, JalnoVikSystem.Utilities.EnumUnitType.Metric)
+                        strDefaultUnitname = CommonFunc.GetJalnoVikGenData.GetDefaultUnit(DataGridViewUnit.Rows(iRow).Cells(0).Value, HyDrawSystem.Utilities.EnumUnitType.Metric)
                     End If
 
                     If (strDefaultUnitname.Trim = String.Empty) Then

@@ -1,8 +1,8 @@
 Imports System.Xml
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
-Imports JalnoVikSystem
-Imports JalnoVikSystem.Utilities
+Imports HyDrawSystem
+Imports HyDrawSystem.Utilities
 Imports ZalviNex2024_Utility
 Imports ZalviNex_CommonFunction
 Imports TalvaBex

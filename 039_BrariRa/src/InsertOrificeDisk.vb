@@ -659,7 +659,7 @@ Public Class InsertOrificeDisk
                 ' Model data is written only when a model code was chosen and the dialog returned
                 ' at least one row.
                 If oModelCode.Trim() <> "" And odatatable.Rows.Count > 0 Then
-                    Dim props As JalnoVikSystem.Properties = SymProp.ReadSymbolProperties(CType(newblkref, Entity), "ModelData")
+                    Dim props As HyDrawSystem.Properties = SymProp.ReadSymbolProperties(CType(newblkref, Entity), "ModelData")
                     If Not odatatable Is Nothing Then
                         'Get the columns in the rows
                         Dim columns As DataColumnCollection = odatatable.Columns
@@ -774,17 +774,17 @@ Public Class InsertOrificeDisk
     ''' SymProp must already exist, which InsertOrificeShape ensures.
     ''' </summary>
     Private Sub UpdateData(ByRef OrificeDisk As BlockReference, ByVal oSelectedModelCode As String, ByVal DrawingSettings As ZalviNex2024_Utility.Settings, ByVal ComponentType As String, ByVal SymbolType As String, ByVal oComTypeID As Integer)
-        Dim accessoryOrificeDisk As JalnoVikSystem.Accessory
-        Dim oAccessoryModelData As JalnoVikSystem.ModelData = Nothing
-        Dim oAccProperty As JalnoVikSystem.PropertySpec
+        Dim accessoryOrificeDisk As HyDrawSystem.Accessory
+        Dim oAccessoryModelData As HyDrawSystem.ModelData = Nothing
+        Dim oAccProperty As HyDrawSystem.PropertySpec
         Dim CompData As New TalvaBex.ComponentData
         Dim modelcodeid As Integer = CompData.getModelCodeIDbyModelCode(oSelectedModelCode)
-        Dim oAccessories As New JalnoVikSystem.Accessories
+        Dim oAccessories As New HyDrawSystem.Accessories
         Dim LinkAccData As DataTable = (CompData.GetLinkAccessoryData(modelcodeid))
         Dim NoOfAccessories As Integer
         Dim accModelCode As String
         Dim iAccCounter As Integer = 0
-        Dim unitType As JalnoVikSystem.Utilities.EnumUnitType = DrawingSettings.DrawingUnit
+        Dim unitType As HyDrawSystem.Utilities.EnumUnitType = DrawingSettings.DrawingUnit
         ' Columns of the link table are read by position: 0 is the accessory model code, 4 the
         ' accessory component type ID, 5 how many of that accessory to add.
         For i As Integer = 0 To LinkAccData.Rows.Count - 1
@@ -794,14 +794,14 @@ Public Class InsertOrificeDisk
             Dim oComptypeAccData As DataTable = CompData.GetModelData(comptypeName, accModelCode, unitType, False)
             ' Each row adds NoOfAccessories identical accessories; a count of zero adds none.
             For j As Integer = 0 To NoOfAccessories - 1
-                oAccessoryModelData = New JalnoVikSystem.ModelData
-                accessoryOrificeDisk = New JalnoVikSystem.Accessory
+                oAccessoryModelData = New HyDrawSystem.ModelData
+                accessoryOrificeDisk = New HyDrawSystem.Accessory
                 ' Column 0 is skipped; every other column of the first row of the accessory's
                 ' model data becomes one property, whose display name, unit category and data type
                 ' are looked up by the column name.
                 For k As Integer = 1 To oComptypeAccData.Columns.Count - 1
                     Try
-                        oAccProperty = New JalnoVikSystem.PropertySpec
+                        oAccProperty = New HyDrawSystem.PropertySpec
                         oAccProperty.InternalName = oComptypeAccData.Columns(k).ToString()
                         oAccProperty.Name = CompData.GetPropertyDisplayname(oComptypeAccData.Columns(k).ToString(), unitType)
                         oAccProperty.Value = oComptypeAccData.Rows(0).Item(k).ToString()
@@ -855,7 +855,7 @@ Public Class InsertOrificeDisk
         End If
 
         ' Save the links to Parent Symbol
-        Dim LinkedData As New JalnoVikSystem.LinkedData
+        Dim LinkedData As New HyDrawSystem.LinkedData
         ' The linked data of the chosen model code replaces the empty object created on the line
         ' above before it is saved on the disc.
         LinkedData = SymProp.GetDataLinkedToModel(oSelectedModelCode)

@@ -38,7 +38,7 @@ Partial Public Class ComponentData
     ''' The service result is passed through CStr; a service failure gives String.Empty, which
     ''' looks the same as a property with no unit text.
     ''' </summary>
-    Public Function GetDesignPropertyUnits(ByVal InternalName As String, ByVal UnitType As JalnoVikSystem.Utilities.EnumUnitType) As String
+    Public Function GetDesignPropertyUnits(ByVal InternalName As String, ByVal UnitType As HyDrawSystem.Utilities.EnumUnitType) As String
         If UseWCFService() Then
             Try
                 Return CStr(returnClientJalnoVik32BitDataService.GetDesignPropertyUnits(InternalName, UnitType))
@@ -118,7 +118,7 @@ Partial Public Class ComponentData
     ''' </summary>
     Public Function IsYesNoProperty(ByVal DataType As Integer) As Boolean
         Select Case DataType
-            Case JalnoVikSystem.PropertySpec.EnumDataType.list
+            Case HyDrawSystem.PropertySpec.EnumDataType.list
                 Return True
             Case Else
                 Return False
@@ -130,7 +130,7 @@ Partial Public Class ComponentData
     ''' </summary>
     Public Function IsNumericPropertyByDataType(ByVal DataType As Integer) As Boolean
         Select Case DataType
-            Case JalnoVikSystem.PropertySpec.EnumDataType.double
+            Case HyDrawSystem.PropertySpec.EnumDataType.double
                 Return True
             Case Else
                 Return False
@@ -177,21 +177,21 @@ Partial Public Class ComponentData
     ''' <param name="IDModelCode">ID of the Model code</param>
     ''' <returns>Returns a message in case of failure</returns>
     ''' <remarks></remarks>
-    Public Function UpdateComponentData(ByVal oCompData As JalnoVikSystem.Properties, ByVal IDModelCode As Integer, ByRef strMsg As String, ByVal UnitType As JalnoVikSystem.Utilities.EnumUnitType) As Boolean
+    Public Function UpdateComponentData(ByVal oCompData As HyDrawSystem.Properties, ByVal IDModelCode As Integer, ByRef strMsg As String, ByVal UnitType As HyDrawSystem.Utilities.EnumUnitType) As Boolean
         ' On both paths the values are converted to database units before saving, so oCompData
         ' must hold values in the units named by UnitType. oCompData is ByVal, so the
         ' reassignment does not change which object the caller's variable refers to.
         If UseWCFService() Then
             Try
 
-                oCompData = CType(ChangePropValueToDataBaseUnit(oCompData, UnitType), JalnoVikSystem.Properties)
+                oCompData = CType(ChangePropValueToDataBaseUnit(oCompData, UnitType), HyDrawSystem.Properties)
                 ' The service takes a plain PropertySpec array, so the collection is copied
                 ' item by item. For example, 3 properties give components(0) to components(2),
                 ' and the loop runs i = 0 to 2. An empty collection returns False without
                 ' calling the service.
                 Dim propCount As Integer = oCompData.PropertyCount
                 If propCount > 0 Then
-                    Dim components(propCount - 1) As JalnoVikSystem.PropertySpec
+                    Dim components(propCount - 1) As HyDrawSystem.PropertySpec
 
                     Dim i As Int16
                     ' CType to Int16 throws an OverflowException when propCount - 1 exceeds
@@ -199,7 +199,7 @@ Partial Public Class ComponentData
                     Dim n As Int16 = CType(propCount - 1, Int16)
                     For i = 0 To n
 
-                        components(i) = CType(oCompData.Item(i), JalnoVikSystem.PropertySpec)
+                        components(i) = CType(oCompData.Item(i), HyDrawSystem.PropertySpec)
 
                     Next
                     ' strMsg is ByRef and is passed straight through, so any failure message
@@ -215,7 +215,7 @@ Partial Public Class ComponentData
         Else
             ' The local path passes the whole Properties collection, with no array copy, plus
             ' a final True argument that the service call does not take.
-            oCompData = CType(ChangePropValueToDataBaseUnit(oCompData, UnitType), JalnoVikSystem.Properties)
+            oCompData = CType(ChangePropValueToDataBaseUnit(oCompData, UnitType), HyDrawSystem.Properties)
             Return oDataComponent.UpdateComponentData(oCompData, IDModelCode, strMsg, UnitType, True)
         End If
     End Function
@@ -247,21 +247,21 @@ Partial Public Class ComponentData
     ''' <param name="ApplicationID">ID of the application</param> 
     ''' <returns>Returns a boolean</returns>
     ''' <remarks></remarks>
-    Public Function InsertCompData(ByVal oCompData As JalnoVikSystem.Properties, ByVal compTypeID As Integer, ByVal ApplicationID As Integer, ByVal UnitType As JalnoVikSystem.Utilities.EnumUnitType) As Boolean
+    Public Function InsertCompData(ByVal oCompData As HyDrawSystem.Properties, ByVal compTypeID As Integer, ByVal ApplicationID As Integer, ByVal UnitType As HyDrawSystem.Utilities.EnumUnitType) As Boolean
         If UseWCFService() Then
             Try
                 ' Same unit conversion and array copy as UpdateComponentData; an empty
                 ' property set returns False without calling the service.
-                oCompData = CType(ChangePropValueToDataBaseUnit(oCompData, UnitType), JalnoVikSystem.Properties)
+                oCompData = CType(ChangePropValueToDataBaseUnit(oCompData, UnitType), HyDrawSystem.Properties)
                 Dim propCount As Integer = oCompData.PropertyCount
                 If propCount > 0 Then
-                    Dim components(propCount - 1) As JalnoVikSystem.PropertySpec
+                    Dim components(propCount - 1) As HyDrawSystem.PropertySpec
 
                     Dim i As Int16
                     Dim n As Int16 = CType(propCount - 1, Int16)
                     For i = 0 To n
 
-                        components(i) = CType(oCompData.Item(i), JalnoVikSystem.PropertySpec)
+                        components(i) = CType(oCompData.Item(i), HyDrawSystem.PropertySpec)
 
                     Next
                     Return returnClientJalnoVik32BitDataService.InsertCompData(components, compTypeID, ApplicationID, UnitType)
@@ -274,7 +274,7 @@ Partial Public Class ComponentData
                 Return False
             End Try
         Else
-            oCompData = CType(ChangePropValueToDataBaseUnit(oCompData, UnitType), JalnoVikSystem.Properties)
+            oCompData = CType(ChangePropValueToDataBaseUnit(oCompData, UnitType), HyDrawSystem.Properties)
             ' The local path passes the converted collection directly, with a final True
             ' argument that the service call does not take.
             Return oDataComponent.InsertCompData(oCompData, compTypeID, ApplicationID, UnitType, True)
@@ -284,14 +284,14 @@ Partial Public Class ComponentData
 
 
 #Region "Accessories"
-    Public Function SaveAccessories(ByVal oAccesris As JalnoVikSystem.Accessories, ByVal Application As String, ByVal UnitType As JalnoVikSystem.Utilities.EnumUnitType) As Boolean
+    Public Function SaveAccessories(ByVal oAccesris As HyDrawSystem.Accessories, ByVal Application As String, ByVal UnitType As HyDrawSystem.Utilities.EnumUnitType) As Boolean
         If UseWCFService() Then
             Try
                 'checking for the accessory is selected or not
                 If oAccesris IsNot Nothing Then
                     ' On the service path a Nothing collection skips all work, and the whole
                     ' collection is converted to database units once before the loop.
-                    oAccesris = CType(ChangePropValueToDataBaseUnit(oAccesris, UnitType), JalnoVikSystem.Accessories)
+                    oAccesris = CType(ChangePropValueToDataBaseUnit(oAccesris, UnitType), HyDrawSystem.Accessories)
 
                     If oAccesris.Count > 0 Then
                         ' Each item then goes through SaveAccessory, which also converts
@@ -299,7 +299,7 @@ Partial Public Class ComponentData
                         ' UseWCFService() is true here, sends the item through
                         ' SaveAccessoryWCF. An exception from any item stops the loop and is
                         ' reported by the catch.
-                        For Each oAccesry As JalnoVikSystem.Accessory In oAccesris
+                        For Each oAccesry As HyDrawSystem.Accessory In oAccesris
                             SaveAccessory(oAccesry, Application, UnitType)
                         Next
                     End If
@@ -311,7 +311,7 @@ Partial Public Class ComponentData
         Else
             ' The local path skips the per-item SaveAccessory below and hands the whole
             ' converted collection to the data manager in one call.
-            oAccesris = CType(ChangePropValueToDataBaseUnit(oAccesris, UnitType), JalnoVikSystem.Accessories)
+            oAccesris = CType(ChangePropValueToDataBaseUnit(oAccesris, UnitType), HyDrawSystem.Accessories)
             Return oDataComponent.SaveAccessories(oAccesris, Application, UnitType)
         End If
     End Function
@@ -324,14 +324,14 @@ Partial Public Class ComponentData
     ''' <param name="oAccesry">Accessory, This will have a ModelData cotaining the properties list. It also inclues the LinkedData which contain the linked table data</param>
     ''' <param name="Application">Application type</param>
     ''' <param name="UnitType"></param>
-    Public Sub SaveAccessory(ByVal oAccesry As JalnoVikSystem.Accessory, ByVal Application As String, ByVal UnitType As JalnoVikSystem.Utilities.EnumUnitType)
+    Public Sub SaveAccessory(ByVal oAccesry As HyDrawSystem.Accessory, ByVal Application As String, ByVal UnitType As HyDrawSystem.Utilities.EnumUnitType)
         ' Builds a copy of the accessory whose numeric values are converted to database units,
         ' then saves it through the service or the local data manager. On the local path the
         ' user may first pick a replacement component type.
         Dim strDBUnitName As String
         Dim objJalnoVikGenData As JalnoVikGenData
         Dim unitCategoryID As Integer
-        Dim AccModeldata As JalnoVikSystem.ModelData
+        Dim AccModeldata As HyDrawSystem.ModelData
         ' Creation reads MdiActiveDocument, so the first call needs an open AutoCAD document;
         ' later calls reuse the cached object.
         If objhydarwunits Is Nothing Then
@@ -345,13 +345,13 @@ Partial Public Class ComponentData
         ' primary units and ID.
         hyUnitCategory = objUnit.Categories
         objJalnoVikGenData = New JalnoVikGenData()
-        AccModeldata = New JalnoVikSystem.ModelData()
-        Dim propSpec As JalnoVikSystem.PropertySpec
+        AccModeldata = New HyDrawSystem.ModelData()
+        Dim propSpec As HyDrawSystem.PropertySpec
         ' Each property is copied into a new PropertySpec, so the conversion below changes
         ' only the copy and never the objects in oAccesry.ModelData. Only the fields listed
         ' here are copied into the new object.
-        For Each propInfo As JalnoVikSystem.PropertySpec In oAccesry.ModelData
-            propSpec = New JalnoVikSystem.PropertySpec()
+        For Each propInfo As HyDrawSystem.PropertySpec In oAccesry.ModelData
+            propSpec = New HyDrawSystem.PropertySpec()
             propSpec.InternalName = propInfo.InternalName
             propSpec.Name = propInfo.Name
             propSpec.SortKey = propInfo.SortKey
@@ -364,17 +364,17 @@ Partial Public Class ComponentData
             AccModeldata.AddProperty(propSpec)
         Next
         'Utility to get Value of Base Unit i.e. Indenpendent of Unit. 
-        For Each propInfo As JalnoVikSystem.PropertySpec In AccModeldata
+        For Each propInfo As HyDrawSystem.PropertySpec In AccModeldata
             ' A value is converted only when the property is a double, has a positive
             ' UnitCategory, and that category exists in JalnoVikGenData; all other values stay
             ' as they are. The target is the category's primary imperial or metric unit,
             ' chosen by UnitType. For example, a double with UnitCategory 3 and UnitType
             ' Imperial is converted to category 3's PrimaryUnitImperial, passing that
             ' category's ID.
-            If propInfo.Datatype = JalnoVikSystem.PropertySpec.EnumDataType.double Then
+            If propInfo.Datatype = HyDrawSystem.PropertySpec.EnumDataType.double Then
                 If propInfo.UnitCategory > 0 Then
                     If objJalnoVikGenData.IsUnitCategoryExist(propInfo.UnitCategory) Then
-                        If UnitType = JalnoVikSystem.Utilities.EnumUnitType.Imperial Then
+                        If UnitType = HyDrawSystem.Utilities.EnumUnitType.Imperial Then
                             strDBUnitName = hyUnitCategory.UnitCategory(propInfo.UnitCategory).PrimaryUnitImperial
                         Else
                             strDBUnitName = hyUnitCategory.UnitCategory(propInfo.UnitCategory).PrimaryUnitMetric
@@ -394,10 +394,10 @@ Partial Public Class ComponentData
         ' The conversion helper is disposed here because nothing after the loop uses it.
         objJalnoVikGenData.Dispose()
         objJalnoVikGenData = Nothing
-        Dim oAccesryN As JalnoVikSystem.Accessory
+        Dim oAccesryN As HyDrawSystem.Accessory
         ' The new accessory carries the converted model data and shares the same LinkedData
         ' object as the original.
-        oAccesryN = New JalnoVikSystem.Accessory()
+        oAccesryN = New HyDrawSystem.Accessory()
         ' If setting any member throws, the original accessory is used instead, and that
         ' object still holds its unconverted ModelData.
         Try
@@ -442,11 +442,11 @@ Partial Public Class ComponentData
                         CompActualProperty = GetCompCustProperty(CStr(compTypeID), UnitType)
                         ' CompProperty is used only to check which accessory properties the
                         ' chosen type supports; nothing in it is saved.
-                        Dim CompProperty As New JalnoVikSystem.Properties()
+                        Dim CompProperty As New HyDrawSystem.Properties()
 
                         If CompActualProperty.Rows.Count > 0 Then
                             For indx As Integer = 0 To CompActualProperty.Rows.Count - 1
-                                Dim objPropSpec As New JalnoVikSystem.PropertySpec()
+                                Dim objPropSpec As New HyDrawSystem.PropertySpec()
                                 objPropSpec.Displayable = False
                                 objPropSpec.InitalValue = String.Empty
                                 objPropSpec.ShowList = False
@@ -454,11 +454,11 @@ Partial Public Class ComponentData
                                 objPropSpec.Name = CType(CompActualProperty.Rows(indx)(2), String)
                                 objPropSpec.Value = String.Empty
                                 objPropSpec.SortKey = CType(CompActualProperty.Rows(indx)("SortKey"), Integer)
-                                objPropSpec.Datatype = CType(CompActualProperty.Rows(indx)("PropertyDataType"), JalnoVikSystem.PropertySpec.EnumDataType)
+                                objPropSpec.Datatype = CType(CompActualProperty.Rows(indx)("PropertyDataType"), HyDrawSystem.PropertySpec.EnumDataType)
                                 objPropSpec.UnitCategory = CType(CompActualProperty.Rows(indx)("UnitCategory"), Integer)
                                 ' List-typed properties get ShowList set so that their value
                                 ' list can be shown.
-                                If objPropSpec.Datatype = JalnoVikSystem.PropertySpec.EnumDataType.list Then
+                                If objPropSpec.Datatype = HyDrawSystem.PropertySpec.EnumDataType.list Then
                                     objPropSpec.ShowList = True
                                 End If
                                 CompProperty.AddProperty(objPropSpec)
@@ -471,9 +471,9 @@ Partial Public Class ComponentData
                             ' example, properties A, B and C against a type with only B give
                             ' PropNameList "A; C" and iCount 2, which selects the plural
                             ' message.
-                            For Each propSpecine As JalnoVikSystem.PropertySpec In oAccesryN.ModelData
+                            For Each propSpecine As HyDrawSystem.PropertySpec In oAccesryN.ModelData
                                 itemFound = False
-                                For Each propSpecCat As JalnoVikSystem.PropertySpec In CompProperty
+                                For Each propSpecCat As HyDrawSystem.PropertySpec In CompProperty
                                     If propSpecine.InternalName = propSpecCat.InternalName Then
                                         itemFound = True
                                     End If

@@ -1,0 +1,40 @@
+''' <summary>
+''' One property of a symbol, port, connection, envelope or accessory: its internal name, the
+''' name shown, its value and how it is shown and edited.
+''' </summary>
+Public Class PropertySpec
+
+    Public Enum EnumDataType As Integer
+        Text = 0
+        [Boolean] = 1
+        Number = 2
+        [Double] = 3
+        SelectList = 4
+        UnitData = 5
+        StockLength = 6
+        Dual = 7
+        Physical = 8
+    End Enum
+
+    Public Property InternalName As String = String.Empty
+    Public Property Name As String = String.Empty
+    Public Property Value As Object = String.Empty
+    Public Property InitalValue As Object = String.Empty
+    Public Property Datatype As Integer = EnumDataType.Text
+    Public Property UnitCategory As Integer
+    Public Property SortKey As Integer
+    Public Property Visible As Boolean = True
+    Public Property Displayable As Boolean = True
+    Public Property ShowList As Boolean
+    Public Property DesignProperty As Boolean
+    Public Property CanWrite As Boolean = True
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal internalName As String, ByVal name As String)
+        Me.InternalName = internalName
+        Me.Name = name
+    End Sub
+
+End Class
