@@ -26,7 +26,7 @@ Public Class CavityAddOns
     ''' </summary>
     Public Sub New(ByVal DataBasePath As String, ByVal strUnit As String)
         dbPath = DataBasePath
-        Dim sq As New VelviNex.SqlDataConnection(dbPath, strUnit, False)
+        Dim sq As New IxmeMex.SqlDataConnection(dbPath, strUnit, False)
         Try
             ' UseSqlConnection is read after SqlDataConnection has been built, so this branch
             ' follows whatever state that constructor leaves.
@@ -68,9 +68,9 @@ Public Class CavityAddOns
         dbPath = DataBasePath
         ' Outside library mode SQL mode is forced off, so the Access file is always opened.
         If UseLibraryMode = True Then
-            Dim SqlData As New VelviNex.SqlDataConnection(dbPath, strUnit, False)
+            Dim SqlData As New IxmeMex.SqlDataConnection(dbPath, strUnit, False)
         Else
-            VelviNex.UseSqlConnection = False
+            IxmeMex.UseSqlConnection = False
         End If
 
         Try
@@ -105,9 +105,9 @@ Public Class CavityAddOns
     Public Sub New(ByVal DataBasePath As String, ByVal strUnit As String, ByVal UseLibraryMode As Boolean, ByVal UseDatabasePathFromParamter As Boolean)
         dbPath = DataBasePath
         If UseLibraryMode = True Then
-            Dim SqlData As New VelviNex.SqlDataConnection(dbPath, strUnit, UseDatabasePathFromParamter, False)
+            Dim SqlData As New IxmeMex.SqlDataConnection(dbPath, strUnit, UseDatabasePathFromParamter, False)
         Else
-            VelviNex.UseSqlConnection = False
+            IxmeMex.UseSqlConnection = False
         End If
         Try
             If Not UseSqlConnection Then

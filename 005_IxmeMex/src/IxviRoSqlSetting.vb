@@ -4,10 +4,10 @@ Imports System.Security.Cryptography
 Imports Microsoft.VisualBasic
 Imports System.Text
 Imports System.Math
-Imports IxmeMex.IxviRoSqlSetting
+Imports IxmeMex.VESTMDToolsSqlSetting
 
 <Serializable()> _
-Public Class IxviRoSqlSetting
+Public Class VESTMDToolsSqlSetting
 
     Private enc As New System.Text.UTF8Encoding
     Private encryptor, decryptor As ICryptoTransform

@@ -1,4 +1,4 @@
-Imports IxmeMex.IxviRoSqlSetting
+Imports IxmeMex.VESTMDToolsSqlSetting
 Imports System.Xml.XPath
 Imports System.Xml
 Public Class SelectLibrary
@@ -26,7 +26,7 @@ Public Class SelectLibrary
         End If
 
 
-        Dim SqlSetting As New IxviRoSqlSetting
+        Dim SqlSetting As New VESTMDToolsSqlSetting
         SqlSetting.DataSource = Trim(TxtServerName.Text)
         SqlSetting.UserName = SqlSetting.EncryptText(Trim(TxtLogin.Text))
         SqlSetting.Password = SqlSetting.EncryptText(Trim(TxtPassword.Text))
@@ -59,7 +59,7 @@ Public Class SelectLibrary
     End Sub
 
     Private Sub ConfigComponentNPort_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Dim SqlSetting As New IxviRoSqlSetting
+        Dim SqlSetting As New VESTMDToolsSqlSetting
         Dim settingsStore As SqlSettings
         settingsStore = New SqlSettings
         SqlSetting = settingsStore.GetSettings()

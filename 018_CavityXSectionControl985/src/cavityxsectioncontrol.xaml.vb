@@ -696,7 +696,7 @@ EndOfFunction:
 			fromVrtdimTop.Y = fromVrtdimTop.Y + geometryForRendering.ShiftDueToPlug
 			toVrtdimBottom.Y = toVrtdimBottom.Y + geometryForRendering.ShiftDueToPlug
 		End If
-		dimensionVrtdimBottom = New Dimension(UndercutAbsoluteDepth, Dimension.DimensionType.Vertical, fromVrtdimTop, toVrtdimBottom, boundingbox, Dimension.Side.Left, readOnlyDimension, IdentifyingNameVrtdimBottom, AddressOf UpdateUCDimension)
+		dimensionVrtdimBottom = New Dimension(UndercutAbsoluteDepth, Dimension.DimensionType.Vertical, fromVrtdimTop, toVrtdimBottom, boundingbox, Dimension.Side.Left, readOnlyDimension, IdentifyingNameVrtdimBottom, New System.Windows.Input.KeyboardFocusChangedEventHandler(AddressOf UpdateUCDimension))
 		dimensionVrtdimBottom.Stroke = Brushes.Black
 		dimensionVrtdimBottom.Location = New Point(_width / 2, topBottomMargin)
 		dimensionVrtdimBottom.ScaleFactor = scaleFactor
@@ -731,7 +731,7 @@ EndOfFunction:
 
 			End If
 		End If
-		dimensionVrtdimBottom = New Dimension(UndercutAbsoluteHeight, Dimension.DimensionType.Vertical, fromVrtdimTop, toVrtdimBottom, boundingbox, Dimension.Side.Right, readOnlyDimension, IdentifyingNameVrtdimBottom, AddressOf UpdateUCDimension)
+		dimensionVrtdimBottom = New Dimension(UndercutAbsoluteHeight, Dimension.DimensionType.Vertical, fromVrtdimTop, toVrtdimBottom, boundingbox, Dimension.Side.Right, readOnlyDimension, IdentifyingNameVrtdimBottom, New System.Windows.Input.KeyboardFocusChangedEventHandler(AddressOf UpdateUCDimension))
 		dimensionVrtdimBottom.Stroke = Brushes.Black
 		dimensionVrtdimBottom.Location = New Point(_width / 2, topBottomMargin)
 		dimensionVrtdimBottom.ScaleFactor = scaleFactor

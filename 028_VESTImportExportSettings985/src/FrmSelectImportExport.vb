@@ -4,7 +4,7 @@ Imports VESTBoreChart985
 Imports System.Xml
 Imports System.Environment
 Imports VestLocalization
-Friend Class FrmSelectImportExport
+Public Class FrmSelectImportExport
     Inherits System.Windows.Forms.Form
     Public Const MDToolsFolderPath64 As String = "\VEST\MDTools 985"
     ''' <summary>

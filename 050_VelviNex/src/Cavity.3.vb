@@ -1889,21 +1889,6 @@ Partial Public Class Cavity
         End Set
     End Property
 
-    ''' <summary>
-    ''' Stored as text, with no numeric check.
-    ''' </summary>
-    Public Property ORing9Width() As String
-        Get
-            'used when retrieving value of a property, on the right side of an assignment.
-            'Syntax: Debug.Print X.ORing9Width
-            ORing9Width = mvarORing9Width
-        End Get
-        Set(ByVal Value As String)
-            'used when assigning a value to the property, on the left side of an assignment.
-            'Syntax: X.ORing9Width = "Loadin App"
-            mvarORing9Width = Value
-        End Set
-    End Property
     '--------------------------------------------------------------------------------------------------------------------------------------
 #End Region
 

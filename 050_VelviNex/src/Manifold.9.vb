@@ -242,7 +242,7 @@ Partial Public Class Manifold
                 For Each vitem As Object In CutoutCollection
                     Dim oCutOutFeature As MDToolsCutoutFeature = vitem
                     ' Every feature that is not a rectangular cutout is treated as a chamfer.
-                    If oCutOutFeature.FeatureType = ManifoldCutoutType.RECTANGULAR_CUTOUT Then
+                    If oCutOutFeature.FeatureType = vmCutoutType.Rectangular Then
                         oRC = oCutOutFeature.Feature
                         Dim rcEl As XmlElement = xmlDoc.CreateElement("Rectangular_Cutout")
                         rcEl.SetAttribute("FaceName", oRC.FaceName)

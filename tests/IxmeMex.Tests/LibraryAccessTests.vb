@@ -1,0 +1,42 @@
+Imports System.IO
+Imports IxmeMex
+Imports Xunit
+
+Public Class LibraryAccessTests
+
+    ''' <summary>
+    ''' Without SQL settings the tooling library is the Access file in the given folder: a folder
+    ''' without it is refused. Settings in library mode 1 turn the library path into a SQL Server
+    ''' connection string naming the database of the unit.
+    ''' </summary>
+    <Fact>
+    Public Sub LibraryIsTheAccessFileUnlessSqlSettingsSayServer()
+        Dim configHome As String = Path.Combine(Path.GetTempPath(), "vest005-" & Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", configHome)
+        Dim libraryFolder As String = Path.Combine(configHome, "Library")
+        Directory.CreateDirectory(libraryFolder)
+        Dim settingsFile As String = Nothing
+        ' The per-user copy of the SQL settings is read when the common folder cannot be written.
+        Try
+            Dim ex As FileNotFoundException = Assert.Throws(Of FileNotFoundException)(Function() New CavityAddOns(libraryFolder, "Inch"))
+            Assert.Equal("Cavity Library does not exist on specified path.", ex.Message)
+
+            Dim userSettings As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "VEST", "MDTools 985")
+            Directory.CreateDirectory(userSettings)
+            settingsFile = Path.Combine(userSettings, "MDToolsSqlDBSettings.xml")
+            File.WriteAllText(settingsFile, "<VESTMDToolsSqlSetting><DataSource>srv</DataSource><InchDatabase>InchLib</InchDatabase><MMDatabase>MMLib</MMDatabase><LibraryMode>1</LibraryMode></VESTMDToolsSqlSetting>")
+            Dim inchPath As String = libraryFolder
+            Dim oConnection As New SqlDataConnection(inchPath, "INCH")
+            Assert.Equal("Provider=SQLOLEDB;Data Source=srv;Initial Catalog=InchLib;User id=;Password=;", inchPath)
+            Dim mmPath As String = libraryFolder
+            oConnection = New SqlDataConnection(mmPath, "MM")
+            Assert.Contains("Initial Catalog=MMLib;", mmPath)
+        Finally
+            If settingsFile IsNot Nothing Then
+                File.WriteAllText(settingsFile, "<VESTMDToolsSqlSetting><LibraryMode>0</LibraryMode></VESTMDToolsSqlSetting>")
+                Dim oReset As New SqlDataConnection(libraryFolder, "INCH")
+            End If
+            Directory.Delete(configHome, True)
+        End Try
+    End Sub
+End Class
