@@ -566,7 +566,7 @@ Partial Public Class AddSymbol
         Dim oAcApp As New CUtility
         Dim strSymbolLibraryPath As String = oAcApp.SymbolLibraryPath
         Dim strImageFolder As String
-        Dim oData As New TalvaBex.JalnoVikGenData()
+        Dim oData As New TalvaBex.HyDrawGenData()
         Dim rsLibraryData As System.Data.DataTable = oData.GetLibraryDetail(LibraryID)
         oData.Dispose()
         oData = Nothing
@@ -633,7 +633,7 @@ Partial Public Class AddSymbol
         Dim strImageFolder As String
         Dim strSymbolPath As String
         strSymbolPath = oAcApp.SubSystemDataPath
-        Dim oData As New TalvaBex.JalnoVikGenData()
+        Dim oData As New TalvaBex.HyDrawGenData()
 
         Dim SubsystemLibid As Integer = oData.GetLibraryID("Subsystems")
         Dim rsLibraryData As System.Data.DataTable = oData.GetLibraryDetail(SubsystemLibid)

@@ -257,9 +257,9 @@ Partial Public Class AddSymbol
     Private Sub AddSymbol_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim dtApplication As DataTable
-        Dim oJalnoVikGenData As JalnoVikGenData
+        Dim oJalnoVikGenData As HyDrawGenData
 
-        oJalnoVikGenData = New JalnoVikGenData
+        oJalnoVikGenData = New HyDrawGenData
         ' The table is fully read and the data object disposed before the combo is filled, so the
         ' loop below only uses the returned DataTable's first column.
         dtApplication = oJalnoVikGenData.GetApplications
@@ -305,14 +305,14 @@ Partial Public Class AddSymbol
 
         Dim oDt As DataTable
         Dim oComponent As ComponentData
-        Dim oJalnoVikGenData As JalnoVikGenData
+        Dim oJalnoVikGenData As HyDrawGenData
         Dim AppID As Integer
 
         oComponent = New ComponentData
         ' Clearing also drops the old selection, so ComboCompType.Text reads empty until one of
         ' the assignments below matches an item.
         ComboCompType.Items.Clear()
-        oJalnoVikGenData = New JalnoVikGenData
+        oJalnoVikGenData = New HyDrawGenData
         AppID = oJalnoVikGenData.GetApplicationID(ComboSymbolType.SelectedItem.ToString())
         oJalnoVikGenData.Dispose()
         oJalnoVikGenData = Nothing

@@ -65,7 +65,7 @@ Public Class InsertOrificeDisk
     Public Sub InsertOrificeDisk()
         ' Check the license
         Dim ErrString As String = String.Empty
-        Dim oLicenseCheck As New ZalviNex2024_LicenseCheck.CLicenseCheck
+        Dim oLicenseCheck As New HyDrawCAD2024_LicenseCheck.CLicenseCheck
 
         ' The command goes ahead only when the license check passes; on failure it returns before
         ' the drawing is touched.
@@ -471,7 +471,7 @@ Public Class InsertOrificeDisk
             Dim cmpData As New TalvaBex.ComponentData
 
             'Creating the JalnoVikGenData data layer object
-            Dim JalnoVikGenData As New TalvaBex.JalnoVikGenData
+            Dim JalnoVikGenData As New TalvaBex.HyDrawGenData
 
             'Getting the application ID
             Dim applicationID As Integer = JalnoVikGenData.GetApplicationID(AppType)
@@ -829,7 +829,7 @@ Public Class InsertOrificeDisk
 
         SymProp.SaveAccessories(OrificeDisk, oAccessories)
 
-        Dim objAppData As New TalvaBex.JalnoVikGenData  'Creating the symbolid and typeid for symbol
+        Dim objAppData As New TalvaBex.HyDrawGenData  'Creating the symbolid and typeid for symbol
         Dim AppID As Integer = objAppData.GetApplicationID(SymbolType)
         objAppData.Dispose()
         objAppData = Nothing

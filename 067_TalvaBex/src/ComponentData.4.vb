@@ -329,7 +329,7 @@ Partial Public Class ComponentData
         ' then saves it through the service or the local data manager. On the local path the
         ' user may first pick a replacement component type.
         Dim strDBUnitName As String
-        Dim objJalnoVikGenData As JalnoVikGenData
+        Dim objJalnoVikGenData As HyDrawGenData
         Dim unitCategoryID As Integer
         Dim AccModeldata As HyDrawSystem.ModelData
         ' Creation reads MdiActiveDocument, so the first call needs an open AutoCAD document;
@@ -344,7 +344,7 @@ Partial Public Class ComponentData
         ' Unit categories are later indexed by each property's UnitCategory number to find its
         ' primary units and ID.
         hyUnitCategory = objUnit.Categories
-        objJalnoVikGenData = New JalnoVikGenData()
+        objJalnoVikGenData = New HyDrawGenData()
         AccModeldata = New HyDrawSystem.ModelData()
         Dim propSpec As HyDrawSystem.PropertySpec
         ' Each property is copied into a new PropertySpec, so the conversion below changes

@@ -173,7 +173,7 @@ Public Class HyDrawDataServiceClientConfigurator
         defaultClientCredentialBehaviour.ServiceCertificate.Authentication.CustomCertificateValidator = Activator.CreateInstance(customClientValidatorType)
 
         'Remove Existing ServiceCredentials (If Found one)
-        For i As Integer = 0 To client.ChannelFactory.Endpoint.Behaviors.Count - 1
+        For i As Integer = client.ChannelFactory.Endpoint.Behaviors.Count - 1 To 0 Step -1
             '--- remove the existing finding
             If TypeOf client.ChannelFactory.Endpoint.Behaviors(i) Is ClientCredentials Then
 
@@ -289,7 +289,7 @@ Public Class HyDrawDataServiceClientConfigurator
         defaultClientCredentialBehaviour.ServiceCertificate.Authentication.CustomCertificateValidator = Activator.CreateInstance(customClientValidatorType)
 
         'Remove Existing ServiceCredentials (If Found one)
-        For i As Integer = 0 To client.ChannelFactory.Endpoint.Behaviors.Count - 1
+        For i As Integer = client.ChannelFactory.Endpoint.Behaviors.Count - 1 To 0 Step -1
             '--- remove the existing finding
             If TypeOf client.ChannelFactory.Endpoint.Behaviors(i) Is ClientCredentials Then
                 ' Because client is declared As Object, these ChannelFactory calls are resolved at

@@ -58,7 +58,7 @@ Public Class OEMDataServiceClientConfigurator
             Dim validatorType As Type = Type.GetType(serviceCertificate.Authentication.CustomCertificateValidatorType)
             clientCredentials.ServiceCertificate.Authentication.CustomCertificateValidator = CType(Activator.CreateInstance(validatorType), X509CertificateValidator)
 
-            For k As Integer = 0 To client.ChannelFactory.Endpoint.Behaviors.Count - 1
+            For k As Integer = client.ChannelFactory.Endpoint.Behaviors.Count - 1 To 0 Step -1
                 If (TypeOf ((CType(client.ChannelFactory.Endpoint.Behaviors, System.Collections.ObjectModel.Collection(Of System.ServiceModel.Description.IEndpointBehavior)))(k)) Is ClientCredentials) Then
                     client.ChannelFactory.Endpoint.Behaviors.RemoveAt(k)
                 End If

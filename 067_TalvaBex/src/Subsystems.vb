@@ -813,13 +813,11 @@ Public Class Subsystems
     End Function
 
     ''' <summary>
-    ''' Deletes a subsystem and, in local mode, passes a symbol folder to the local manager's
-    ''' DeleteSubSystemFolder. The SymbolLibrary argument is overwritten with the fixed name
-    ''' Subsystems before use, so only SymbolLibraryPath comes from the caller. In service mode only
-    ''' the plain DeleteSubSystem call is made, and neither path argument is used.
+    ''' Deletes a subsystem and, in local mode, passes the caller's symbol folder to the local
+    ''' manager's DeleteSubSystemFolder. In service mode only the plain DeleteSubSystem call is
+    ''' made, and neither path argument is used.
     ''' </summary>
     Public Function DeleteSubSystemNEW(ByVal subsystemID As Integer, ByVal SymbolLibraryPath As String, ByVal SymbolLibrary As String) As Boolean
-        SymbolLibrary = "Subsystems"
         If UseWCFService() Then
             Try
                 Return returnClientHyDraw32BitDataService.DeleteSubSystem(subsystemID)
