@@ -6,7 +6,7 @@ Imports HyDrawCAD_CommonFunction.CFunction
 Imports HyDrawCAD_CommonFunction.XDataAttributeFunction
 Imports ObvaRia
 Imports CalvaTec
-Imports HyDrawCAD2020_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 Imports HyDrawCAD2020_Utility
 Imports HyDrawSystem
 Imports VestLocalization.ResManager

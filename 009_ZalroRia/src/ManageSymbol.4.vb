@@ -14,7 +14,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports System.Linq
 Imports HydrawCAD_Common
 Imports ObvaRia
-Imports HyDrawCAD_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 Imports HyDraw_Common
 
 Partial Public Class ManageSymbol

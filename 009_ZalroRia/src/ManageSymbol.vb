@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
-Imports HyDrawCAD2020_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 Imports VestLocalization
 Imports System.Runtime.InteropServices
 

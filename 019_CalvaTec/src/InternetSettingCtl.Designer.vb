@@ -27,7 +27,7 @@ Partial Class InternetSettingCtl
         Me.TxtPwd = New System.Windows.Forms.TextBox()
         Me.ChkAuth = New System.Windows.Forms.CheckBox()
         Me.LblISettingPassword = New System.Windows.Forms.Label()
-        Me.GroupLine8 = New JalnoVikControls.GroupLine()
+        Me.GroupLine8 = New HyDrawControls.GroupLine()
         Me.TxtUserName = New System.Windows.Forms.TextBox()
         Me.LblISettingUserName = New System.Windows.Forms.Label()
         Me.LblISettingAddress = New System.Windows.Forms.Label()
@@ -187,7 +187,7 @@ Partial Class InternetSettingCtl
     Friend WithEvents TxtPwd As System.Windows.Forms.TextBox
     Friend WithEvents ChkAuth As System.Windows.Forms.CheckBox
     Friend WithEvents LblISettingPassword As System.Windows.Forms.Label
-    Friend WithEvents GroupLine8 As JalnoVikControls.GroupLine
+    Friend WithEvents GroupLine8 As HyDrawControls.GroupLine
     Friend WithEvents TxtUserName As System.Windows.Forms.TextBox
     Friend WithEvents LblISettingUserName As System.Windows.Forms.Label
     Friend WithEvents LblISettingAddress As System.Windows.Forms.Label

@@ -29,8 +29,8 @@ Partial Class SearchCriteriaCtl
         Dim DataGridViewCellStyle3 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim DataGridViewCellStyle4 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim DataGridViewCellStyle5 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
-        Me.GroupLineSearchCriteria = New JalnoVikControls.GroupLine()
-        Me.SearchUsing = New JalnoVikControls.GroupLine()
+        Me.GroupLineSearchCriteria = New HyDrawControls.GroupLine()
+        Me.SearchUsing = New HyDrawControls.GroupLine()
         Me.RadPartNo = New System.Windows.Forms.RadioButton()
         Me.RadModelCode = New System.Windows.Forms.RadioButton()
         Me.SearchCriteriaAddNewBtn = New System.Windows.Forms.Button()
@@ -221,8 +221,8 @@ Partial Class SearchCriteriaCtl
 
     End Sub
 
-    Friend WithEvents GroupLineSearchCriteria As JalnoVikControls.GroupLine
-    Friend WithEvents SearchUsing As JalnoVikControls.GroupLine
+    Friend WithEvents GroupLineSearchCriteria As HyDrawControls.GroupLine
+    Friend WithEvents SearchUsing As HyDrawControls.GroupLine
     Friend WithEvents RadPartNo As System.Windows.Forms.RadioButton
     Friend WithEvents RadModelCode As System.Windows.Forms.RadioButton
     Friend WithEvents SearchCriteriaAddNewBtn As System.Windows.Forms.Button

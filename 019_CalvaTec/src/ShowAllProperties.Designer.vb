@@ -26,7 +26,7 @@ Partial Class ShowAllProperties
         Me.Buttons_Panel = New System.Windows.Forms.TableLayoutPanel
         Me.Prop_OK_Button = New System.Windows.Forms.Button
         Me.Prop_Cancel_Button = New System.Windows.Forms.Button
-        Me.GroupLine1 = New JalnoVikControls.GroupLine
+        Me.GroupLine1 = New HyDrawControls.GroupLine
         Me.Buttons_Panel.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -115,5 +115,5 @@ Partial Class ShowAllProperties
     Friend WithEvents Buttons_Panel As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents Prop_OK_Button As System.Windows.Forms.Button
     Friend WithEvents Prop_Cancel_Button As System.Windows.Forms.Button
-    Friend WithEvents GroupLine1 As JalnoVikControls.GroupLine
+    Friend WithEvents GroupLine1 As HyDrawControls.GroupLine
 End Class

@@ -24,7 +24,7 @@ Partial Class UnitsCtl
     Private Sub InitializeComponent()
         Dim DataGridViewCellStyle4 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle
         Dim DataGridViewCellStyle5 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle
-        Me.GroupLine14 = New JalnoVikControls.GroupLine
+        Me.GroupLine14 = New HyDrawControls.GroupLine
         Me.RadMetric = New System.Windows.Forms.RadioButton
         Me.RadImperial = New System.Windows.Forms.RadioButton
         Me.ChkAdvancedUnit = New System.Windows.Forms.CheckBox
@@ -33,7 +33,7 @@ Partial Class UnitsCtl
         Me.oUnitCategory = New System.Windows.Forms.DataGridViewTextBoxColumn
         Me.DataGridViewComboBoxUnit = New System.Windows.Forms.DataGridViewComboBoxColumn
         Me.DataGridViewComboBoxAlternateUnit = New System.Windows.Forms.DataGridViewComboBoxColumn
-        Me.GroupLine4 = New JalnoVikControls.GroupLine
+        Me.GroupLine4 = New HyDrawControls.GroupLine
         Me.ChkDualUnit = New System.Windows.Forms.CheckBox
         Me.ButtonResetUnit = New System.Windows.Forms.Button
         Me.DataGridViewTextBoxColumn1 = New System.Windows.Forms.DataGridViewTextBoxColumn
@@ -211,7 +211,7 @@ Partial Class UnitsCtl
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents GroupLine14 As JalnoVikControls.GroupLine
+    Friend WithEvents GroupLine14 As HyDrawControls.GroupLine
     Friend WithEvents RadMetric As System.Windows.Forms.RadioButton
     Friend WithEvents RadImperial As System.Windows.Forms.RadioButton
     Friend WithEvents ChkAdvancedUnit As System.Windows.Forms.CheckBox
@@ -220,7 +220,7 @@ Partial Class UnitsCtl
     Friend WithEvents oUnitCategory As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewComboBoxUnit As System.Windows.Forms.DataGridViewComboBoxColumn
     Friend WithEvents DataGridViewComboBoxAlternateUnit As System.Windows.Forms.DataGridViewComboBoxColumn
-    Friend WithEvents GroupLine4 As JalnoVikControls.GroupLine
+    Friend WithEvents GroupLine4 As HyDrawControls.GroupLine
     Friend WithEvents ChkDualUnit As System.Windows.Forms.CheckBox
     Friend WithEvents ButtonResetUnit As System.Windows.Forms.Button
     Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn

@@ -1,5 +1,5 @@
 Imports VestLocalization
-Imports HyDrawCAD2019_LicenseCheck.FlexNet
+Imports HyDrawCAD2024_LicenseCheck.FlexNet
 Imports System.Runtime.InteropServices
 
 
@@ -136,12 +136,12 @@ Public Class CLicenseCheck
 
         Try
             Dim strlicense = IntPtr.Zero
-            lsError = HyDrawCAD2019_LicenseCheck.FlexNet.Feature.CheckOut(mvarJobHandle, My.Resources.ProductID, My.Resources.ProductLicenseVersion, LicenseQuantity, strlicense)
+            lsError = HyDrawCAD2024_LicenseCheck.FlexNet.Feature.CheckOut(mvarJobHandle, My.Resources.ProductID, My.Resources.ProductLicenseVersion, LicenseQuantity, strlicense)
             If lsError = FlexNet.Feature.ReturnValues.success Then
                 strMsg = My.Resources.ProductID & " " & oResManager.GetString("LicenseCheckedOut")
                 Return True
             Else
-                Dim ErrorMsg As String = HyDrawCAD2019_LicenseCheck.FlexNet.Feature.GetErrorString(mvarJobHandle)
+                Dim ErrorMsg As String = HyDrawCAD2024_LicenseCheck.FlexNet.Feature.GetErrorString(mvarJobHandle)
                 strMsg = My.Resources.ProductID & "  " & oResManager.GetString("LicenseCheckoutFailed")
                 If (ErrorMsg.Length > 0) Then
                     strMsg = strMsg & Environment.NewLine & oResManager.GetString("Errors") & ErrorMsg
@@ -158,14 +158,14 @@ Public Class CLicenseCheck
     Public Function LicenseCheckIn() As Boolean
         Try
             SetJobHandle()
-            HyDrawCAD2019_LicenseCheck.FlexNet.Feature.CheckIn(mvarJobHandle, My.Resources.ProductID)
+            HyDrawCAD2024_LicenseCheck.FlexNet.Feature.CheckIn(mvarJobHandle, My.Resources.ProductID)
         Catch ex As Exception
             Return False
         End Try
         Return True
     End Function
     Public Function LCheckIn()
-        HyDrawCAD2019_LicenseCheck.FlexNet.Feature.CheckIn(mvarJobHandle, My.Resources.ProductID)
+        HyDrawCAD2024_LicenseCheck.FlexNet.Feature.CheckIn(mvarJobHandle, My.Resources.ProductID)
     End Function
     Function LicenseSerialNumber() As String
         Dim IsNetwork As Boolean = Not MLicenseCheck.oUtility.LockIsStandAlone
@@ -174,7 +174,7 @@ Public Class CLicenseCheck
         Try
             If IsNetwork Then
                 Dim strlicense = IntPtr.Zero
-                Dim bl As Boolean = CBool(HyDrawCAD2019_LicenseCheck.FlexNet.Feature.CheckOut(mvarJobHandle, My.Resources.ProductID, My.Resources.ProductLicenseVersion, LicenseQuantity, strlicense))
+                Dim bl As Boolean = CBool(HyDrawCAD2024_LicenseCheck.FlexNet.Feature.CheckOut(mvarJobHandle, My.Resources.ProductID, My.Resources.ProductLicenseVersion, LicenseQuantity, strlicense))
                 Dim c As String = System.Runtime.InteropServices.Marshal.PtrToStringAnsi(strlicense)
                 If c <> "" Then
                     Dim data() As String = c.Split("|")
@@ -201,8 +201,8 @@ Public Class CLicenseCheck
         SetJobHandle()
         Try
             Dim strlicense = IntPtr.Zero
-            Dim bl As Boolean = CBool(HyDrawCAD2019_LicenseCheck.FlexNet.Feature.CheckOut(mvarJobHandle, My.Resources.ProductID, My.Resources.ProductLicenseVersion, LicenseQuantity, strlicense))
-            HyDrawCAD2019_LicenseCheck.FlexNet.Feature.CheckIn(mvarJobHandle, My.Resources.ProductID)
+            Dim bl As Boolean = CBool(HyDrawCAD2024_LicenseCheck.FlexNet.Feature.CheckOut(mvarJobHandle, My.Resources.ProductID, My.Resources.ProductLicenseVersion, LicenseQuantity, strlicense))
+            HyDrawCAD2024_LicenseCheck.FlexNet.Feature.CheckIn(mvarJobHandle, My.Resources.ProductID)
 
             Dim c As String = System.Runtime.InteropServices.Marshal.PtrToStringAnsi(strlicense)
             If c <> "" Then

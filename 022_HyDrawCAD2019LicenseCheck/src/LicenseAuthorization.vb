@@ -2,10 +2,10 @@ Imports System.ComponentModel
 Imports System.Drawing.Drawing2D
 Imports System.Drawing.Imaging
 Imports System.IO
-Imports HyDrawCAD2019_LicenseCheck.FlexNet
-Imports HyDrawCAD2019_LicenseCheck.FlextNet
+Imports HyDrawCAD2024_LicenseCheck.FlexNet
+Imports HyDrawCAD2024_LicenseCheck.FlextNet
 Imports VestLocalization
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 
 ''' <summary>
 ''' A wizard-style form built from five panels (FrameAuthorize, FrameSubmitAuthorize, FrameSerialNo,
@@ -48,7 +48,7 @@ Public Class LicenseAuthorization
     ''' Created in the constructor, before GetLicenseType needs it, and disposed in FormClosed, so
     ''' every handler may assume it exists while the form is open.
     ''' </summary>
-    Private ActivationUtilityInst As HyDrawCAD2019_LicenseCheck.FlexNet.ActivationUtility
+    Private ActivationUtilityInst As HyDrawCAD2024_LicenseCheck.FlexNet.ActivationUtility
     ''' <summary>
     ''' Shared by all instances and only set through SetResourceManager. The constructor already
     ''' calls UpdateFromResourceFile on it, so SetResourceManager must run before the first form is
@@ -60,7 +60,7 @@ Public Class LicenseAuthorization
     ''' JobHandle and isPermanentNetworkLicense, so those paths depend on the user having passed the
     ''' first panel with Next. CommandNextSerialNo_Click releases it and sets it back to Nothing.
     ''' </summary>
-    Dim oLicenseCheck As HyDrawCAD2019_LicenseCheck.CLicenseCheck
+    Dim oLicenseCheck As HyDrawCAD2024_LicenseCheck.CLicenseCheck
 
 #Region "Functions"
 
@@ -936,7 +936,7 @@ Public Class LicenseAuthorization
         Application.EnableVisualStyles()
         ' The utility must exist before GetLicenseType, which queries it, and before Load, which
         ' registers the callback on it.
-        ActivationUtilityInst = New HyDrawCAD2019_LicenseCheck.FlexNet.ActivationUtility()
+        ActivationUtilityInst = New HyDrawCAD2024_LicenseCheck.FlexNet.ActivationUtility()
         ' Fills licType and IsTrusted before Load, which relies on both.
         GetLicenseType(licType, IsTrusted)
         ' The title goes through a local variable so the localization call can hand back a
@@ -997,7 +997,7 @@ Public Class LicenseAuthorization
 
         ' Points both the utility and the license job at the same server address, in the form
         ' port@host, for example "8085@server1".
-        ActivationUtilityInst.CommunicationType = HyDrawCAD2019_LicenseCheck.FlexNet.CommunicationTypes.licenseServer
+        ActivationUtilityInst.CommunicationType = HyDrawCAD2024_LicenseCheck.FlexNet.CommunicationTypes.licenseServer
         FlexNet.Feature.SetAttribute(oLicenseCheck.JobHandle, TextBoxServerPort.Text.Trim() + "@" + TextBoxServerIPAddress.Text.Trim())
         ActivationUtilityInst.ActivationServer = TextBoxServerPort.Text.Trim() + "@" + TextBoxServerIPAddress.Text.Trim()
 
@@ -1026,7 +1026,7 @@ Public Class LicenseAuthorization
             If ErrorString.Length > 0 Then
                 msg += Environment.NewLine + resManager.GetString("Errors") + ErrorString
             Else
-                msg += Environment.NewLine + resManager.GetString("Errors") + HyDrawCAD2019_LicenseCheck.FlexNet.CommonLibrary.GetDescriptionForEnum(ret)
+                msg += Environment.NewLine + resManager.GetString("Errors") + HyDrawCAD2024_LicenseCheck.FlexNet.CommonLibrary.GetDescriptionForEnum(ret)
             End If
             MsgBox(msg, , Me.Text)
         Else

@@ -117,7 +117,7 @@ Public Class HoseList
     Public Sub CreateHoseList()
         ' The licence check runs before anything touches the drawing, and a failed check ends the
         ' command silently.
-        Dim oLicChk As New HyDrawCAD2026_LicenseCheck.CLicenseCheck
+        Dim oLicChk As New HyDrawCAD2024_LicenseCheck.CLicenseCheck
         Dim sPr As String = System.String.Empty
         If oLicChk.CheckLicenseOnCommandRun(sPr) = False Then
             oLicChk = Nothing

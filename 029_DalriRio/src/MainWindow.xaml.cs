@@ -345,10 +345,10 @@ namespace DalriRio
             {
                 getProductXML();
             }
-            ReadWELRITOProducts.ReadWELRITOProducts voutils = new ReadWELRITOProducts.ReadWELRITOProducts(ProductSetting);
-            WELRITOProducts = voutils.GetWELRITOProducts();
-            WELRITOProductVersions = voutils.GetWELRITOProductVersions();
-            WELRITOProductUpdates = voutils.GetWELRITOProductUpdates();
+            ReadVESTProducts.ReadVESTProducts voutils = new ReadVESTProducts.ReadVESTProducts(ProductSetting);
+            WELRITOProducts = voutils.GetVESTProducts();
+            WELRITOProductVersions = voutils.GetVESTProductVersions();
+            WELRITOProductUpdates = voutils.GetVESTProductUpdates();
             for (int i = 0; i < WELRITOProducts.Count; i++)
             {
                 WELRITOProducts[i] = WELRITOProducts[i].ToLowerInvariant();
@@ -977,7 +977,7 @@ namespace DalriRio
                     }
                 }
             }
-            return true;
+            return false;
         }
         /// <summary>
         /// Download the update
@@ -1383,7 +1383,7 @@ namespace DalriRio
                         if (!(sp1 is null))
                         {
                             sp1.Children.Clear();
-                            Button btninstall = GetUpdateBtn("Install", topath + UpdateName[str] + ".exe", str, Color.FromRgb(46, 184, 123));
+                            Button btninstall = GetUpdateBtn("Install", topath + "\\" + UpdateName[str] + ".exe", str, Color.FromRgb(46, 184, 123));
                             btninstall.Click += InsatllUpdate;
                             sp1.Children.Add(btninstall);
                         }
@@ -1410,7 +1410,7 @@ namespace DalriRio
                         if (!(sp1 is null))
                         {
                             sp1.Children.Clear();
-                            Button btninstall = GetUpdateBtn("Install", topath + UpdateName[str] + ".exe", str, Color.FromRgb(46, 184, 123));
+                            Button btninstall = GetUpdateBtn("Install", topath + "\\" + UpdateName[str] + ".exe", str, Color.FromRgb(46, 184, 123));
                             btninstall.Click += InsatllUpdate;
                             sp1.Children.Add(btninstall);
                             Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, new Action(delegate { }));
@@ -1425,7 +1425,7 @@ namespace DalriRio
                 if (!(sp is null))
                 {
                     sp.Children.Clear();
-                    Button btninstall = GetUpdateBtn("Install", topath + UpdateName[curupdateid] + ".exe", curupdateid, Color.FromRgb(46, 184, 123));
+                    Button btninstall = GetUpdateBtn("Install", topath + "\\" + UpdateName[curupdateid] + ".exe", curupdateid, Color.FromRgb(46, 184, 123));
                     btninstall.Click += InsatllUpdate;
                     sp.Children.Add(btninstall);
                 }

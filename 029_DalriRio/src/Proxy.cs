@@ -53,11 +53,11 @@ namespace DalriRio
             if (IsProxyParametersValid == true)
             {
 
-                VESTUpdateManagerServiceReference.VESTUpdateManagerServiceRefrenceSoapClient objSub = null;
+                WELRITOUpdateManagerServiceReference.WELRITOUpdateManagerServiceRefrenceSoapClient objSub = null;
 
                     try
                     {
-                        objSub  = new VESTUpdateManagerServiceReference.VESTUpdateManagerServiceRefrenceSoapClient();
+                        objSub  = new WELRITOUpdateManagerServiceReference.WELRITOUpdateManagerServiceRefrenceSoapClient();
                     }
                     catch (Exception ex1)
                     {
@@ -146,11 +146,11 @@ namespace DalriRio
         {
             ProxyChecking();
 
-            VESTUpdateManagerServiceReference.VESTUpdateManagerServiceRefrenceSoapClient objSub = null;
+            WELRITOUpdateManagerServiceReference.WELRITOUpdateManagerServiceRefrenceSoapClient objSub = null;
 
             try
             {
-                objSub = new VESTUpdateManagerServiceReference.VESTUpdateManagerServiceRefrenceSoapClient();
+                objSub = new WELRITOUpdateManagerServiceReference.WELRITOUpdateManagerServiceRefrenceSoapClient();
                 objSub.Open();
             }
             catch (Exception ex)

@@ -124,7 +124,7 @@ namespace DalriRio
         {
             try
             {
-                VESTUpdateManagerServiceReference.VESTUpdateManagerServiceRefrenceSoapClient proxy = new DalriRio.VESTUpdateManagerServiceReference.VESTUpdateManagerServiceRefrenceSoapClient();
+                WELRITOUpdateManagerServiceReference.WELRITOUpdateManagerServiceRefrenceSoapClient proxy = new DalriRio.WELRITOUpdateManagerServiceReference.WELRITOUpdateManagerServiceRefrenceSoapClient();
 
                 wc = new WebClient();
                 wc.DownloadProgressChanged += worker_ProgressChanged;

@@ -686,15 +686,15 @@ namespace DalriRio
 
         }
         /// <summary>
-        /// The folder under CommonApplicationData is used only if WELRITOConfig.xml can be opened
+        /// The folder under CommonApplicationData is used only if VESTConfig.xml can be opened
         /// there. Otherwise the per-user ApplicationData folder is used, and it is created if
         /// missing. The common folder is never created here.
         /// </summary>
         private string GetSharedFilePath()
         {
-            string Vendor = "WELRITO";
-            string AppName = "WELRITO Desktop App Update Manager";
-            string ConfigFilename = "WELRITOConfig.xml";
+            string Vendor = "VEST";
+            string AppName = "VEST Desktop App Update Manager";
+            string ConfigFilename = "VESTConfig.xml";
             string filepath = string.Empty;
             string path1 = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + @"\" + Vendor.Trim() + @"\" + AppName.Trim();
             try

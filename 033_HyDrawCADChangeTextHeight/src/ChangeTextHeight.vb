@@ -7,7 +7,7 @@ Imports HyDrawCAD_Connections
 Imports HyDrawSystem
 Imports HyDrawCAD2020_Utility
 Imports VestLocalization
-Imports HyDrawCAD2020_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 
 Public Class ChangeTextHeight
 

@@ -8,7 +8,7 @@ Imports System.Text
 Imports HyDrawCAD2026_Utility.CUtility
 Imports JalmeLia.CUtility
 Imports HyDrawSystem.CommonModule
-Imports HyDrawCAD2026_LicenseCheck.LicenseReader
+Imports HyDrawCAD2024_LicenseCheck.LicenseReader
 Imports Autodesk.AutoCAD.Windows
 Imports Autodesk.AutoCAD.Internal
 

@@ -5,7 +5,7 @@ Imports System.Text.RegularExpressions
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports TalvaBex
-Imports HyDrawCAD2026_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 Imports HyDrawCAD_CommonFunction
 Imports HyDrawCAD_CommonFunction.CCommand
 Imports VestLocalization

@@ -514,7 +514,7 @@ Partial Public Class LibraryExplorer
     Private Sub HyDrawPropManager_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             oUtility = New HyDrawCAD2026_Utility.CUtility
-            Dim oLicenseCheck As New HyDrawCAD2026_LicenseCheck.CLicenseCheck
+            Dim oLicenseCheck As New HyDrawCAD2024_LicenseCheck.CLicenseCheck
             Dim ErrMsg As String = String.Empty
             If Not oLicenseCheck.CheckLicenseOnCommandRun(ErrMsg) Then
                 oLicenseCheck = Nothing

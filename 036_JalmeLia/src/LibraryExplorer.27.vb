@@ -4,7 +4,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports HyDrawCAD_CommonFunction
 Imports TalvaBex
 Imports ObvaRia
-Imports HyDrawCAD2026_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 Imports HyDrawCAD2026_Utility
 Imports HyDrawSystem
 Imports VestLocalization

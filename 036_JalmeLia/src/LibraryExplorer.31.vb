@@ -11,7 +11,7 @@ Imports HyDrawCAD_CommonFunction
 
 Imports System.Data.SqlTypes
 Imports System.Security.Cryptography
-Imports HyDrawCAD_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 Imports HyDrawControls
 Imports ZalbeVan
 Imports HyDrawCAD_Connections

@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports HyDrawCAD2026_DataEdit
 Imports HyDrawCAD2026_DataInterface
-Imports HyDrawCAD2026_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 Imports HyDrawCAD2026_LocalLibStruct
 Imports HyDrawCAD2026_Settings
 Imports HyDrawCAD2026_UnitConverter

@@ -42,7 +42,7 @@ Partial Public Class LibraryExplorer
         ' transaction is started.
         If SelectedSymbolName = String.Empty Then Exit Sub
         '8.11.1.13 start 
-        Dim CLicCheck As New HyDrawCAD2026_LicenseCheck.CLicenseCheck
+        Dim CLicCheck As New HyDrawCAD2024_LicenseCheck.CLicenseCheck
         Dim bRet As Boolean = False
         Dim CmdName As String = ""
         ' A failed license check ends the command here, before a transaction is started, so

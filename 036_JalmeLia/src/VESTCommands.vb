@@ -37,7 +37,7 @@ Public Class VESTCommands
             ' and the settings dialog, so they all use the same language.
             Dim oResManager As New VestLocalization.ResManager
             'License Check
-            Dim oLicenseCheck As New HyDrawCAD2026_LicenseCheck.CLicenseCheck
+            Dim oLicenseCheck As New HyDrawCAD2024_LicenseCheck.CLicenseCheck
             Dim ErrorString As String = String.Empty
             ' A failed licence check ends the command before any configuration or palette work;
             ' ErrorString receives text from the check but is not shown here.

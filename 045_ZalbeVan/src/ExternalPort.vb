@@ -8,7 +8,7 @@ Imports VestLocalization
 Imports ObvaRia
 Imports System.IO
 Imports System.Drawing
-Imports HyDrawCAD2019_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 ''' <summary>
 ''' Turns a user's selection in the active drawing into a custom port symbol file with a GIF
 ''' preview, and opens the editor for existing port symbols. All drawing work for new symbols

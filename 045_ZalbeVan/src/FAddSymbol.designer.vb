@@ -31,7 +31,7 @@ Partial Class FAddSymbol
         Me.LblMessage = New System.Windows.Forms.Label()
         Me.cmdCancel = New System.Windows.Forms.Button()
         Me.cmdOk = New System.Windows.Forms.Button()
-        Me.GroupLine2 = New JalnoVikControls.GroupLine()
+        Me.GroupLine2 = New HyDrawControls.GroupLine()
         Me.SuspendLayout()
         '
         'ComboCompType
@@ -241,5 +241,5 @@ Partial Class FAddSymbol
     Friend WithEvents LblMessage As System.Windows.Forms.Label
     Public WithEvents cmdCancel As System.Windows.Forms.Button
     Public WithEvents cmdOk As System.Windows.Forms.Button
-    Friend WithEvents GroupLine2 As JalnoVikControls.GroupLine
+    Friend WithEvents GroupLine2 As HyDrawControls.GroupLine
 End Class

@@ -119,9 +119,9 @@ namespace VDAInitiator
         private static string GetSharedFilePath()
         {            
             // specified & static paths
-            string CompanyName = "Kestrelon";
-            string ApplicationName = "Kestrelon Desktop App Update Manager";
-            string ConfigFilename = "KestrelonConfig.xml";
+            string CompanyName = "VEST";
+            string ApplicationName = "VEST Desktop App Update Manager";
+            string ConfigFilename = "VESTConfig.xml";
             string result = string.Empty;
 
             // let's try the original program data folder

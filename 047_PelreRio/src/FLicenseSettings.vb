@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports PelreRio.FlexNet
+Imports HyDrawCAD2024_LicenseCheck.FlexNet
 Imports VestLocalization
 ''' <summary>
 ''' Windows Forms dialog that edits licence settings. The Load handler reads the current lock
@@ -696,7 +696,7 @@ Public Class FLicenseSettings
 
     Private Sub FLicenseSettings_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         ' Positions the dialog only once it is shown, after Load has already fixed its size.
-        LanneTo_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
     Private Sub PanelBottom_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PanelBottom.MouseDown

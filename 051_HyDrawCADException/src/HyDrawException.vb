@@ -166,8 +166,7 @@ Public Class HyDrawException
     End Function
 
     ''' <summary>
-    ''' Shows the information dialog with only its localized content; ShowUserOnlineMessage below
-    ''' does exactly the same.
+    ''' Shows the information dialog with only its localized content.
     ''' </summary>
     Public Sub ShowHyDrawInformation()
         HyDrawInformation.SetResourceManager(oresManager)
@@ -177,8 +176,8 @@ Public Class HyDrawException
     End Sub
 
     Public Sub ShowUserOnlineMessage()
-        HyDrawInformation.SetResourceManager(oresManager)
-        Dim SericeErrorMsgBox As New HyDrawInformation
+        UserOnlineMsgBox.SetResourceManager(oresManager)
+        Dim SericeErrorMsgBox As New UserOnlineMsgBox(String.Empty)
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(SericeErrorMsgBox)
         SericeErrorMsgBox = Nothing
     End Sub

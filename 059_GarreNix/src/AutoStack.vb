@@ -87,7 +87,7 @@ Public Class AutoStack
     ''' </summary>
     <CommandMethod("HyDrawCreateStack")>
     Public Sub StackSymbols()
-        Dim oLicense As New HyDrawCAD2021_LicenseCheck.CLicenseCheck
+        Dim oLicense As New HyDrawCAD2024_LicenseCheck.CLicenseCheck
         Dim ErrMrg As String = String.Empty
         ' The license object is dropped on both paths. Only a failed check stops the command.
         If Not oLicense.CheckLicenseOnCommandRun(ErrMrg) Then

@@ -22,7 +22,7 @@ Partial Class FStack
         Me.components = New System.ComponentModel.Container
         Me.BtnOK = New System.Windows.Forms.Button
         Me.BtnCancel = New System.Windows.Forms.Button
-        Me.GroupLine1 = New JalnoVikControls.GroupLine
+        Me.GroupLine1 = New HyDrawControls.GroupLine
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
         Me.optDown = New System.Windows.Forms.RadioButton
         Me.optUp = New System.Windows.Forms.RadioButton
@@ -166,6 +166,6 @@ Partial Class FStack
     Friend WithEvents optRight As System.Windows.Forms.RadioButton
     Friend WithEvents optDown As System.Windows.Forms.RadioButton
     Friend WithEvents optLeft As System.Windows.Forms.RadioButton
-    Friend WithEvents GroupLine1 As JalnoVikControls.GroupLine
+    Friend WithEvents GroupLine1 As HyDrawControls.GroupLine
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
 End Class

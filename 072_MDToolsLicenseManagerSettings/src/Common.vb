@@ -58,6 +58,7 @@ Public Module Common
     Private Const vCloudLicenseSecondValidationTimeInDays As Short = 3
     Private Const vCloudLicenseThirdValidationTimeInDays As Short = 1
     Private Const vDisplayExpiryDate As String = "Permanent"
+    Private oUtill As VESTReadCavityData985.Extensions.classes.LayoutVariables
     Sub Main()
 
     End Sub

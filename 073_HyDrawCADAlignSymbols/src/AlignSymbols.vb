@@ -9,7 +9,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports VestLocalization
 ' Include namespace from dll files
 Imports HyDrawCAD2018_Utility
-Imports HyDrawCAD2018_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 Imports HyDrawCAD_CommonFunction
 Imports HyDrawCAD2018_Utility.Settings
 Imports ObvaRia

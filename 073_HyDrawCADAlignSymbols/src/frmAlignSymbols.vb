@@ -2,7 +2,7 @@ Imports ObvaRia
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports HyDrawCAD2018_Utility
-Imports HyDrawCAD2018_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 Imports VestLocalization
 
 ''' <summary>

@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.Globalization
 Imports System.Threading
 
-Imports JalnoVikCAD_CompositeTranscation
+Imports HyDrawCAD_CompositeTranscation
 
 Namespace FlexNet
 ''' <summary>
@@ -547,7 +547,7 @@ Public Class ActivationUtility : Implements IDisposable
     Public Function GenerateRepairRequest(oVendorDict As Dictionary(Of String, String)) As String
         Dim sFRId As String = GetProductFulfilmentID(False)
         Dim CompTransUtil = New compTranUtil(oVendorDict, AppLibrary.Handle, False)
-        Dim compTranActionInt32 As JalnoVikCAD_CompositeTranscation.Action = JalnoVikCAD_CompositeTranscation.Action.Repair
+        Dim compTranActionInt32 As HyDrawCAD_CompositeTranscation.Action = HyDrawCAD_CompositeTranscation.Action.Repair
         Dim response As String = CompTransUtil.GenerateRequest(compTranActionInt32, sFRId, String.Empty, String.Empty)
         Return response
     End Function
@@ -559,7 +559,7 @@ Public Class ActivationUtility : Implements IDisposable
     Public Function GenerateActivationRequest(oVendorDict As Dictionary(Of String, String)) As String
         Dim sFRId As String = GetProductFulfilmentID(True)
         Dim CompTransUtil = New compTranUtil(oVendorDict, AppLibrary.Handle, False)
-        Dim compTranActionInt32 As JalnoVikCAD_CompositeTranscation.Action = JalnoVikCAD_CompositeTranscation.Action.Fulfill
+        Dim compTranActionInt32 As HyDrawCAD_CompositeTranscation.Action = HyDrawCAD_CompositeTranscation.Action.Fulfill
         Dim _response As String = CompTransUtil.GenerateRequest(compTranActionInt32, sFRId, String.Empty, String.Empty)
         CompTransUtil = Nothing
         Return _response
@@ -572,7 +572,7 @@ Public Class ActivationUtility : Implements IDisposable
     Public Function GenerateReturnRequest(oVendorDict As Dictionary(Of String, String)) As String
         Dim sFRId As String = GetProductFulfilmentID(True)
         Dim CompTransUtil = New compTranUtil(oVendorDict, AppLibrary.Handle, False)
-        Dim compTranActionInt32 As JalnoVikCAD_CompositeTranscation.Action = JalnoVikCAD_CompositeTranscation.Action.CureonTrustedDevice
+        Dim compTranActionInt32 As HyDrawCAD_CompositeTranscation.Action = HyDrawCAD_CompositeTranscation.Action.CureonTrustedDevice
         Dim sRequest As String = CompTransUtil.GenerateRequest(compTranActionInt32, sFRId, String.Empty, String.Empty)
         Return sRequest
     End Function

@@ -1,5 +1,5 @@
 Imports System.Runtime.InteropServices
-Imports PelreRio.FlexNet
+Imports HyDrawCAD2024_LicenseCheck.FlexNet
 
 Namespace FlextNet
     ''' <summary>
@@ -66,7 +66,7 @@ Namespace FlextNet
         ''' <summary>
         ''' The base class receives Nothing as its second argument.
         ''' </summary>
-        Public Sub New(appLibrary As PelreRio.FlexNet.CommonLibrary)
+        Public Sub New(appLibrary As HyDrawCAD2024_LicenseCheck.FlexNet.CommonLibrary)
             MyBase.New(appLibrary, Nothing)
             ' Reuses the CommonLibrary's handle instead of opening a separate one, so borrow calls
             ' run in the same library session.

@@ -16,14 +16,14 @@ Namespace FlextNet
         ''' Shared activation library passed in by the derived class; it is only referenced here and
         ''' never disposed by this object.
         ''' </summary>
-        Protected AppLibrary As PelreRio.FlexNet.CommonLibrary ' Intialized commonly for every class inheriting class (Set at the constructor) 
+        Protected AppLibrary As HyDrawCAD2024_LicenseCheck.FlexNet.CommonLibrary ' Intialized commonly for every class inheriting class (Set at the constructor) 
         ''' <summary>
         ''' Set once Dispose has run, so later calls return immediately.
         ''' </summary>
         Protected Disposed As Boolean
 
         ' Initialize the common variables within the class constructor
-        Public Sub New(ByVal oappLibrary As PelreRio.FlexNet.CommonLibrary, ByVal ocleanup As CleanupDelegate)
+        Public Sub New(ByVal oappLibrary As HyDrawCAD2024_LicenseCheck.FlexNet.CommonLibrary, ByVal ocleanup As CleanupDelegate)
             AppLibrary = oappLibrary
             ' May be Nothing, in which case Dispose releases nothing native.
             HandleDelete = ocleanup
