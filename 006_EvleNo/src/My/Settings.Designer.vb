@@ -55,6 +55,66 @@ Namespace My
                 Me("SWPath") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("False")>  _
+        Public Property IsUserManualOnline() As Boolean
+            Get
+                Return CType(Me("IsUserManualOnline"),Boolean)
+            End Get
+            Set
+                Me("IsUserManualOnline") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property OnlineWhatsNewPath() As String
+            Get
+                Return CType(Me("OnlineWhatsNewPath"),String)
+            End Get
+            Set
+                Me("OnlineWhatsNewPath") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property OnlineUserManualPath() As String
+            Get
+                Return CType(Me("OnlineUserManualPath"),String)
+            End Get
+            Set
+                Me("OnlineUserManualPath") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property OnlineLibraryManagerUserManualPath() As String
+            Get
+                Return CType(Me("OnlineLibraryManagerUserManualPath"),String)
+            End Get
+            Set
+                Me("OnlineLibraryManagerUserManualPath") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property OnlineDalriRioHelp() As String
+            Get
+                Return CType(Me("OnlineDalriRioHelp"),String)
+            End Get
+            Set
+                Me("OnlineDalriRioHelp") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
