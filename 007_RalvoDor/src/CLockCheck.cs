@@ -22,6 +22,8 @@ namespace RalvoDor
             NoAccess = 2,
             CavityLimit = 3,
             CavityLimitLessThanOnly = 4,
+            AccType_CREATE = CavityLimit,
+            ctCreateSlot = CavityLimit,
         }
 
         private const short MaxCavityCount = 10;

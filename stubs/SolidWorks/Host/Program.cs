@@ -1,0 +1,153 @@
+// Host example for the VEST libraries: it does the part of the SolidWorks add-in that is not in
+// the repo. It makes the stand-in SolidWorks application with a part (new, or opened from a file
+// in the stand-in's text format), loads the given assemblies, makes the project's classes by their
+// ProgIds as the add-in's CreateObject did, and runs typed lines:
+//   new NAME PROGID            make the class with that ProgId (or full name) as NAME
+//   call NAME METHOD ARGS...   call a public method; ARGS are $app, $doc, $NAME, "text", numbers
+//   part | open FILE | save FILE | tree     new part, open, save, print the feature tree
+// Message boxes the code shows are printed and answered with their default button.
+// Start: mono VestHost.exe --load A.dll [--load B.dll] [part.txt] < session.txt
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Text.RegularExpressions;
+using System.Windows.Forms;
+using SolidWorks.Interop.sldworks;
+
+namespace VestHost
+{
+    public static class Program
+    {
+        [STAThread]
+        public static int Main(string[] args) => Run(args, Console.In, Console.Out);
+
+        public static int Run(string[] args, TextReader input, TextWriter output)
+        {
+            var app = new SldWorks();
+            var objects = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase) { ["app"] = app };
+            string partPath = null;
+            for (int i = 0; i < args.Length; i++)
+            {
+                if (args[i] == "--load") Assembly.LoadFrom(args[++i]);
+                else partPath = args[i];
+            }
+            Open(app, partPath, output);
+            using (var timer = new Timer { Interval = 50 })
+            {
+                timer.Tick += (s, e) => AnswerMessageBoxes(output);
+                timer.Start();
+                string line;
+                while ((line = input.ReadLine()) != null)
+                {
+                    var words = Regex.Matches(line, "\"[^\"]*\"|\\S+").Cast<Match>().Select(m => m.Value).ToList();
+                    if (words.Count == 0 || words[0].StartsWith("#")) continue;
+                    try
+                    {
+                        objects["doc"] = app.ActiveDoc;
+                        Execute(app, objects, words, output);
+                    }
+                    catch (Exception ex)
+                    {
+                        if (ex is TargetInvocationException) ex = ex.InnerException;
+                        output.WriteLine("error: " + ex.GetType().Name + ": " + ex.Message);
+                    }
+                }
+            }
+            return 0;
+        }
+
+        static void Execute(SldWorks app, Dictionary<string, object> objects, List<string> words, TextWriter output)
+        {
+            switch (words[0].ToLowerInvariant())
+            {
+                case "part": Open(app, null, output); break;
+                case "open": Open(app, words[1], output); break;
+                case "save":
+                    ((ModelDoc2)app.ActiveDoc).SaveAs3(words[1], 0, 0);
+                    output.WriteLine("saved " + words[1]);
+                    break;
+                case "tree":
+                    for (var f = (Feature)((ModelDoc2)app.ActiveDoc).FirstFeature(); f != null; f = (Feature)f.GetNextFeature())
+                        PrintFeature(f, 0, output);
+                    break;
+                case "new":
+                    objects[words[1]] = CreateObject(words[2]);
+                    output.WriteLine(words[1] + " = " + words[2]);
+                    break;
+                case "call": Call(objects, objects[words[1]], words[2], words.Skip(3).ToList(), output); break;
+                default: output.WriteLine("unknown command: " + words[0]); break;
+            }
+        }
+
+        static void Open(SldWorks app, string path, TextWriter output)
+        {
+            int errors = 0, warnings = 0;
+            var doc = path == null ? (ModelDoc2)app.NewPart() : app.OpenDoc6(path, 1, 0, "", ref errors, ref warnings);
+            output.WriteLine(doc == null ? "cannot open " + path : "part " + doc.GetTitle());
+        }
+
+        static void PrintFeature(Feature feature, int depth, TextWriter output)
+        {
+            output.WriteLine(new string(' ', depth * 2) + feature.GetTypeName() + " " + feature.Name);
+            for (var sub = (Feature)feature.GetFirstSubFeature(); sub != null; sub = (Feature)sub.GetNextSubFeature())
+                PrintFeature(sub, depth + 1, output);
+        }
+
+        /// <summary>What CreateObject does with a ProgId: the loaded class whose ProgId attribute or full name it is.</summary>
+        public static object CreateObject(string progId)
+        {
+            var type = AppDomain.CurrentDomain.GetAssemblies().SelectMany(LoadableTypes).FirstOrDefault(t =>
+                t.FullName == progId || t.GetCustomAttributes(typeof(System.Runtime.InteropServices.ProgIdAttribute), false)
+                    .Cast<System.Runtime.InteropServices.ProgIdAttribute>().Any(a => a.Value == progId));
+            if (type == null) throw new TypeLoadException("Cannot create ActiveX component " + progId);
+            return Activator.CreateInstance(type);
+        }
+
+        static IEnumerable<Type> LoadableTypes(Assembly assembly)
+        {
+            try { return assembly.GetTypes(); }
+            catch (ReflectionTypeLoadException ex) { return ex.Types.Where(t => t != null); }
+        }
+
+        static void Call(Dictionary<string, object> objects, object target, string name, List<string> words, TextWriter output)
+        {
+            var method = target.GetType().GetMethods().First(m => m.Name.Equals(name, StringComparison.OrdinalIgnoreCase) && m.GetParameters().Length == words.Count);
+            var parameters = method.GetParameters();
+            var values = new object[words.Count];
+            for (int i = 0; i < words.Count; i++)
+                values[i] = Argument(objects, words[i], parameters[i].ParameterType.IsByRef ? parameters[i].ParameterType.GetElementType() : parameters[i].ParameterType);
+            var result = method.Invoke(target, values);
+            output.WriteLine(method.Name + " -> " + Show(result));
+            for (int i = 0; i < parameters.Length; i++)
+                if (parameters[i].ParameterType.IsByRef && !(values[i] is SldWorks) && !(values[i] is ModelDoc2))
+                    output.WriteLine("  " + parameters[i].Name + " = " + Show(values[i]));
+        }
+
+        static object Argument(Dictionary<string, object> objects, string word, Type type)
+        {
+            if (word.StartsWith("$")) return objects[word.Substring(1)];
+            if (word.StartsWith("\"")) word = word.Trim('"');
+            if (type.IsEnum) return Enum.Parse(type, word, true);
+            if (type == typeof(object)) return word;
+            return Convert.ChangeType(word, type, CultureInfo.InvariantCulture);
+        }
+
+        static string Show(object value) => value == null ? "(nothing)" : Convert.ToString(value, CultureInfo.InvariantCulture);
+
+        /// <summary>Prints each open message box and presses its default button.</summary>
+        static void AnswerMessageBoxes(TextWriter output)
+        {
+            foreach (var form in Application.OpenForms.Cast<Form>().ToList())
+            {
+                if (!form.GetType().FullName.Contains("MessageBox")) continue;
+                var text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance)?.GetValue(form);
+                output.WriteLine("message: " + form.Text + ": " + text);
+                var button = form.AcceptButton as Button;
+                if (button != null) button.PerformClick(); else form.Close();
+            }
+        }
+    }
+}

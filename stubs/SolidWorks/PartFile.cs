@@ -1,0 +1,100 @@
+// Stand-in's own plain text format for a part document: one line a feature, indented one space a
+// level; fields are tab-separated: type, name, then key=value pairs (an attribute's definition and
+// parameters, a sketch's points, a suppressed flag).
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+
+namespace SolidWorks.Interop.sldworks
+{
+    internal static class PartFile
+    {
+        static readonly CultureInfo Invariant = CultureInfo.InvariantCulture;
+
+        public static void Write(ModelDoc2 doc, string path)
+        {
+            var lines = new List<string> { "; SolidWorks stand-in part " + doc.Title };
+            foreach (var feature in doc.Features) WriteFeature(feature, 0, lines);
+            File.WriteAllLines(path, lines);
+        }
+
+        static void WriteFeature(Feature feature, int depth, List<string> lines)
+        {
+            var fields = new List<string> { new string(' ', depth) + feature.TypeName, Escape(feature.Name) };
+            if (feature.Suppressed) fields.Add("suppressed=1");
+            var attribute = feature.Specific as Attribute;
+            if (attribute != null)
+            {
+                fields.Add("definition=" + Escape(attribute.Definition.Name));
+                fields.AddRange(attribute.Parameters.Select(p => "param." + Escape(p.Key) + "=" + p.Value.Type + ":" + Escape(p.Value.Value)));
+            }
+            var sketch = feature.Specific as Sketch;
+            if (sketch != null)
+                fields.AddRange(sketch.Points.Select(p => string.Format(Invariant, "point={0:R},{1:R},{2:R}", p.X, p.Y, p.Z)));
+            lines.Add(string.Join("\t", fields));
+            foreach (var child in feature.Children) WriteFeature(child, depth + 1, lines);
+        }
+
+        public static void Read(ModelDoc2 doc, string path)
+        {
+            doc.PathName = path;
+            doc.Title = Path.GetFileNameWithoutExtension(path);
+            var owners = new List<Feature>();
+            foreach (var line in File.ReadAllLines(path))
+            {
+                if (line.Trim() == "" || line.StartsWith(";")) continue;
+                var fields = line.TrimStart(' ').Split('\t');
+                int depth = line.Length - line.TrimStart(' ').Length;
+                var pairs = fields.Skip(2).Select(f => f.Split(new[] { '=' }, 2)).ToList();
+                var feature = doc.AddFeature(depth > 0 ? owners[depth - 1] : null, fields[0], Unescape(fields[1]), null);
+                feature.Suppressed = pairs.Any(p => p[0] == "suppressed");
+                var definitionName = pairs.Where(p => p[0] == "definition").Select(p => Unescape(p[1])).FirstOrDefault();
+                if (definitionName != null) feature.Specific = ReadAttribute(doc, feature, definitionName, pairs);
+                var points = pairs.Where(p => p[0] == "point").ToList();
+                if (points.Count > 0 || fields[0].Contains("Profile"))
+                {
+                    var sketch = new Sketch();
+                    foreach (var p in points)
+                    {
+                        var xyz = p[1].Split(',').Select(v => double.Parse(v, Invariant)).ToArray();
+                        sketch.Points.Add(new SketchPoint { X = xyz[0], Y = xyz[1], Z = xyz[2] });
+                    }
+                    feature.Specific = sketch;
+                }
+                if (owners.Count > depth) owners.RemoveRange(depth, owners.Count - depth);
+                owners.Add(feature);
+            }
+        }
+
+        static Attribute ReadAttribute(ModelDoc2 doc, Feature feature, string definitionName, List<string[]> pairs)
+        {
+            var parameters = pairs.Where(p => p[0].StartsWith("param.")).Select(p => new { Name = Unescape(p[0].Substring(6)), Type = int.Parse(p[1].Split(':')[0]), Value = Unescape(p[1].Substring(p[1].IndexOf(':') + 1)) }).ToList();
+            var definition = (AttributeDef)doc.App.DefineAttribute(definitionName);
+            if (!definition.Registered)
+            {
+                foreach (var p in parameters) definition.AddParameter(p.Name, p.Type, 0, 0);
+                definition.Register();
+            }
+            var attribute = new Attribute(definition, feature.Owner) { Feature = feature };
+            foreach (var p in parameters)
+                if (attribute.Parameters.ContainsKey(p.Name)) attribute.Parameters[p.Name].Value = p.Value;
+            return attribute;
+        }
+
+        static string Escape(string value) => (value ?? "").Replace("\\", "\\\\").Replace("\t", "\\t").Replace("\r", "\\r").Replace("\n", "\\n").Replace("=", "\\e");
+
+        static string Unescape(string value)
+        {
+            var text = new System.Text.StringBuilder();
+            for (int i = 0; i < value.Length; i++)
+            {
+                if (value[i] != '\\' || i + 1 == value.Length) { text.Append(value[i]); continue; }
+                char c = value[++i];
+                text.Append(c == 't' ? '\t' : c == 'r' ? '\r' : c == 'n' ? '\n' : c == 'e' ? '=' : c);
+            }
+            return text.ToString();
+        }
+    }
+}
