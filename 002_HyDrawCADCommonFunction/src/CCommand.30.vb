@@ -206,7 +206,7 @@ Partial Public Class CCommand
             End Using
         End If
         If Not ReturnObject.IsNull Then
-            Dim ConnectionData As Connection = ConnectionsManager.GetConnection(acDoc, ReturnObject)
+            Dim ConnectionData As HyDrawCAD_Connections.Connection = ConnectionsManager.GetConnection(acDoc, ReturnObject)
             ' A line already attached to this symbol at its start or its end is not returned, so
             ' it is not split again.
             If ConnectionData.StartConnectedToSymbolID = SymbolID Or ConnectionData.EndConnectedToSymbolID = SymbolID Then

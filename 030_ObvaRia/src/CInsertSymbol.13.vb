@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 
 Imports HyDrawSystem
-Imports HyDrawCAD_ObjectManager
+Imports HyDrawCAD_ObjectsManager
 Imports UtilityHyDrawCAD
 Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction

@@ -12,7 +12,7 @@ Imports System.Xml.Linq
 
 Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction
-Imports HyDrawCAD_ObjectManager
+Imports HyDrawCAD_ObjectsManager
 Imports HyDrawCAD_Connections
 Imports HyDrawCAD_DesignNote
 Imports CalvaTec

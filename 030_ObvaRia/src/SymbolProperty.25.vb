@@ -10,7 +10,7 @@ Imports Autodesk.AutoCAD.Colors
 Imports HyDrawCADObjectsManager.ObjectsManager
 Imports System.IO.File
 Imports System.Linq
-Imports HyDrawCADObjectsManager
+Imports HyDrawCAD_ObjectsManager
 Imports DalriRio
 Imports HyDrawCADCommonFunctions.CommonFunctions
 Imports HyDrawCADSQLite.SQLDBFunctions

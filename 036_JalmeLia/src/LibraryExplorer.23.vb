@@ -7,7 +7,7 @@ Imports JalmeLia.LibrariesCollection
 Imports JalmeLia.PortEdit
 Imports JalmeLia.SubSystem
 Imports HyDrawCAD_NewSymbolGroupControl
-Imports HyDrawCADObjectsManager
+Imports HyDrawCAD_ObjectsManager
 Imports HyDrawControls
 Imports HyDrawSystem
 Imports VestLocalization

@@ -28,15 +28,30 @@ Public Class DisplayProperties
         RemoveAll(Function(s) String.Equals(s.InternalName, oSpec.InternalName, StringComparison.OrdinalIgnoreCase))
         Add(oSpec)
     End Sub
+
+    Public Overloads Sub Add(ByVal internalName As String, ByVal dispalyName As String, ByVal visible As Boolean)
+        AddDisplayProperties(New DisplayPropertySpec(internalName, dispalyName, visible))
+    End Sub
+
+    Public Function PropertyVisible(ByVal internalName As String) As Boolean
+        Dim oSpec As DisplayPropertySpec = Find(Function(s) String.Equals(s.InternalName, internalName, StringComparison.OrdinalIgnoreCase))
+        Return oSpec IsNot Nothing AndAlso oSpec.Visible
+    End Function
 End Class
 
 ''' <summary>The drawing side of an item: the block (shape) it is drawn with and its labels.</summary>
 Public Class SymbolInstance
     Public Property ItemID As New PropertySpec("ItemID", "Item ID")
+    ''' <summary>The handle value (decimal text) of the drawing entity that shows the item.</summary>
     Public Property ShapeID As String = String.Empty
-    Public Property AssemblyID As String = String.Empty
-    Public Property SymbolType As String = String.Empty
-    Public Property BalloonType As Integer
+    Public Property AssemblyID As New PropertySpec("AssemblyID", "Assembly ID")
+    Public Property SymbolType As New PropertySpec("SymbolType", "Symbol Type")
+    Public Property PhysicalConnection As New PropertySpec("PhysicalConnection", "Physical Connection")
+    Public Property BalloonType As New PropertySpec("BalloonType", "Balloon Type")
+    Public Property FerruleID As New PropertySpec("FerruleID", "Ferrule ID")
+    Public Property Label As String = String.Empty
+    ''' <summary>The net a connection line belongs to.</summary>
+    Public Property ConnectionNet As String = String.Empty
     Public Property DisplayProperties As New DisplayProperties
 End Class
 
@@ -64,21 +79,42 @@ Public Class Envelope
     Inherits ComponentBase
 End Class
 
-''' <summary>A connection line: which symbol and port (or line) each of its ends meets.</summary>
+''' <summary>A connection line between symbol ports, with the properties stored on it.</summary>
 Public Class Connection
     Inherits ComponentBase
-    Public Property StartConnectedToSymbolID As String = String.Empty
-    Public Property StartConnectedToPortID As String = String.Empty
-    Public Property EndConnectedToSymbolID As String = String.Empty
-    Public Property EndConnectedToPortID As String = String.Empty
+End Class
+
+''' <summary>A list of items looked up by the handle of the entity that shows them.</summary>
+Public Class ItemList(Of T As ComponentBase)
+    Inherits List(Of T)
+
+    Public Function GetItembyID(ByVal shapeID As String) As T
+        Return Find(Function(o) o.Symbol.ShapeID = shapeID)
+    End Function
+
+    Public Function RemoveItembyID(ByVal shapeID As String) As Boolean
+        Return RemoveAll(Function(o) o.Symbol.ShapeID = shapeID) > 0
+    End Function
 End Class
 
 Public Class Components
-    Inherits List(Of ComponentBase)
+    Inherits ItemList(Of ComponentBase)
 End Class
 
 Public Class Ports
-    Inherits List(Of Port)
+    Inherits ItemList(Of Port)
+End Class
+
+Public Class Connections
+    Inherits ItemList(Of Connection)
+End Class
+
+Public Class Envelopes
+    Inherits ItemList(Of Envelope)
+
+    Public Sub RemoveItembyNameID(ByVal shapeID As String)
+        RemoveItembyID(shapeID)
+    End Sub
 End Class
 
 ''' <summary>An orifice placed in a connection or port.</summary>

@@ -37,4 +37,9 @@ Public Class PropertySpec
         Me.Name = name
     End Sub
 
+    Public Sub New(ByVal internalName As String, ByVal name As String, ByVal value As Object)
+        Me.New(internalName, name)
+        Me.Value = value
+    End Sub
+
 End Class
