@@ -4,6 +4,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports System.Math
 Imports Autodesk.AutoCAD.ApplicationServices
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -479,3 +480,4 @@ Partial Public Class CCommand
 
 #End Region
 End Class
+End Namespace

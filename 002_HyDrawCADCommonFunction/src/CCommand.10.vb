@@ -10,6 +10,7 @@ Imports Autodesk.AutoCAD.Colors
 
 Imports System.Diagnostics.SymbolStore
 Imports System.Runtime.InteropServices
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -584,3 +585,4 @@ Partial Public Class CCommand
 
 
 End Class
+End Namespace

@@ -24,6 +24,7 @@ Imports HyDrawCAD_CommonFunction.MiscMethods
 Imports HyDrawCAD_CommonFunction.CCreateTable
 Imports System.Runtime.CompilerServices
 Imports System.Collections.Generic
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 #Region "GLOBAL DECLARATIONS"
@@ -638,3 +639,4 @@ Partial Public Class CCommand
 #End Region
 
 End Class
+End Namespace

@@ -3,6 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports ObvaRia
 Imports HyDrawCAD2024_Utility
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -621,3 +622,4 @@ Partial Public Class CCommand
     End Sub
 
 End Class
+End Namespace

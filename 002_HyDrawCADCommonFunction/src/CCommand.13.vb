@@ -10,10 +10,12 @@ Imports Exception = System.Exception
 Imports HydrawlicSymbolLib
 Imports agn.gGlobal
 Imports System.ComponentModel
+Imports AttributeCollection = Autodesk.AutoCAD.DatabaseServices.AttributeCollection
 Imports System.Linq
 Imports CADHelper.CAD_Helper
 Imports HydrawCAD_PropertyManager
 Imports HyDrawSystem
+Namespace Global.HyDrawCAD_CommonFunction
 
 
 Partial Public Class CCommand
@@ -455,3 +457,4 @@ Partial Public Class CCommand
     End Sub
 
 End Class
+End Namespace

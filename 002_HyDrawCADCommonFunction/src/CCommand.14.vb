@@ -20,6 +20,7 @@ Imports HyDrawCAD_PropertyManager
 Imports TalvaBex
 Imports HyDrawCAD_UnitConverter
 Imports HyDrawCAD_DesignNote
+Namespace Global.HyDrawCAD_CommonFunction
 
 
 Partial Public Class CCommand
@@ -363,3 +364,4 @@ Partial Public Class CCommand
     End Sub
 
 End Class
+End Namespace

@@ -13,6 +13,7 @@ Imports HyDrawCAD_ObjectsManager
 Imports HyDrawCAD_PropertyManager
 Imports HyDrawSystem
 Imports VestLocalization
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
     'AcadDoc
@@ -240,3 +241,4 @@ Partial Public Class CCommand
     End Function
 
 End Class
+End Namespace

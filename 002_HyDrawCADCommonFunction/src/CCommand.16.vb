@@ -19,6 +19,7 @@ Imports System.Linq
 Imports HyDrawSystem
 Imports System.Data
 Imports VestLocalization
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -705,3 +706,4 @@ Partial Public Class CCommand
 #End Region
 
 End Class
+End Namespace

@@ -7,6 +7,7 @@ Imports Autodesk.AutoCAD.Windows
 Imports Autodesk.AutoCAD.Windows.Data
 
 Imports VestLocalization
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -547,3 +548,4 @@ Partial Public Class CCommand
         Return SelectSymbols(acDoc, ObjIdCollection, msg, IncludePorts, True)
     End Function
 End Class
+End Namespace

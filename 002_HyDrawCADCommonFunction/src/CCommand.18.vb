@@ -3,6 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports ObvaRia
 Imports VestLocalization
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -670,3 +671,4 @@ Partial Public Class CCommand
 
 
 End Class
+End Namespace

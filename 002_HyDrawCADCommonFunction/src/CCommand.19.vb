@@ -9,6 +9,7 @@ Imports Autodesk.AutoCAD.Colors
 Imports Autodesk.AutoCAD.Runtime
 Imports ObvaRia
 Imports Exception = System.Exception
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 #Region "Symbol Terminator Connectivity"
@@ -516,3 +517,4 @@ Partial Public Class CCommand
 
 
 End Class
+End Namespace

@@ -15,6 +15,7 @@ Imports HyDrawCAD_ObjectsManager
 Imports VestPropertyManager
 Imports HyDrawTypeSystem
 Imports System.Math
+Namespace Global.HyDrawCAD_CommonFunction
 Partial Public Class CCommand
     ''' <summary>
     ''' Returns an angle in degrees (0, 180, 90 or -90) for a terminator at Posistion. For port
@@ -572,3 +573,4 @@ Partial Public Class CCommand
         End Using
     End Sub
 End Class
+End Namespace

@@ -15,6 +15,7 @@ Imports System.Data.OleDb
 Imports VestLocalization
 Imports HyDrawCAD_PropertyManager
 Imports HyDrawCAD_ObjectsManager
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -620,3 +621,4 @@ Partial Public Class CCommand
     End Function
 #End Region
 End Class
+End Namespace

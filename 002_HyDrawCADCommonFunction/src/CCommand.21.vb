@@ -16,6 +16,7 @@ Imports ObvaRia
 Imports HyDrawSystem
 
 Imports VestLocalization.ResourceLoader
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
     ''' <summary>
@@ -685,3 +686,4 @@ Partial Public Class CCommand
     End Function
 
 End Class
+End Namespace

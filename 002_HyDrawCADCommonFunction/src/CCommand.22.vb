@@ -9,6 +9,7 @@ Imports TalvaBex
 Imports HyDrawCAD2024_Utility
 Imports HyDrawSystem
 Imports HyDraw_UnitConverter
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -254,3 +255,4 @@ Partial Public Class CCommand
     End Sub
 
 End Class
+End Namespace

@@ -26,6 +26,7 @@ Imports HyDrawCAD_Connections.clsFormulaEvaluation
 Imports System.Windows.Interop
 Imports Autodesk.AutoCAD.GraphicsInterface
 Imports Autodesk.AutoCAD.DatabaseServices.Symbol
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -564,3 +565,4 @@ Partial Public Class CCommand
     End Sub
 
 End Class
+End Namespace

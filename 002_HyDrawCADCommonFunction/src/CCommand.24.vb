@@ -12,6 +12,7 @@ Imports ObvaRia
 Imports HyDrawCAD2024_Utility
 Imports HyDrawSystem
 Imports VestLocalization
+Namespace Global.HyDrawCAD_CommonFunction
 Partial Public Class CCommand
     ''' <summary>
     ''' Writes portType into every attribute whose tag is PORT_TYPE in any letter case; a port with
@@ -480,3 +481,4 @@ Partial Public Class CCommand
         End Try
     End Sub
 End Class
+End Namespace

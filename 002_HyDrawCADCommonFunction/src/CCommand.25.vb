@@ -8,6 +8,7 @@ Imports ObvaRia
 Imports VestLocalization
 Imports System.Collections.Generic
 Imports System.Runtime.InteropServices
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -943,3 +944,4 @@ Partial Public Class CCommand
 #End Region '  " Private Functions "
 
 End Class
+End Namespace

@@ -10,7 +10,9 @@ Imports System.Text
 Imports System.Linq
 Imports System.ComponentModel
 Imports System.Xml.Linq
+Imports AttributeCollection = Autodesk.AutoCAD.DatabaseServices.AttributeCollection
 #End Region
+Namespace Global.HyDrawCAD_CommonFunction
 Partial Public Class CCommand
 
 #Region "Constant"
@@ -566,3 +568,4 @@ Partial Public Class CCommand
 
 #End Region
 End Class
+End Namespace

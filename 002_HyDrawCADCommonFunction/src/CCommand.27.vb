@@ -14,6 +14,7 @@ Imports HyDrawDC_DataInterface_PL
 Imports System.Xml.XPath
 Imports System.Xml.Serialization
 Imports System.IO.Path
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -618,3 +619,4 @@ Partial Public Class CCommand
         Return bRet
     End Function
 End Class
+End Namespace

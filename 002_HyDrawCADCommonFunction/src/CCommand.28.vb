@@ -7,6 +7,7 @@ Imports AcadApp = Autodesk.AutoCAD.ApplicationServices.Application
 Imports HyDrawCAD_CreateConnections
 Imports HyDrawCAD_SysUtilities
 Imports HyDrawCAD_DrawingManagement
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -384,3 +385,4 @@ Partial Public Class CCommand
         End If
     End Sub
 End Class
+End Namespace

@@ -20,6 +20,8 @@ Imports System.Security.Cryptography
 Imports HyDrawCAD_SubD
 Imports VEST.Framework.UI.Controls
 Imports VEST.Framework.Base
+Imports OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -526,3 +528,4 @@ Partial Public Class CCommand
 
 
 End Class
+End Namespace

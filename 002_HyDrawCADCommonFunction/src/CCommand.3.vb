@@ -19,6 +19,7 @@ Imports HyDrawCAD_Utility
 Imports System.Xml.Linq
 Imports HyDrawCAD_PropertyManager
 Imports HyDrawCAD_ObjectsManager
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -641,3 +642,4 @@ Partial Public Class CCommand
 #End Region
 
 End Class
+End Namespace

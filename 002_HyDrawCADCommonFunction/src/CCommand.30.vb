@@ -6,6 +6,7 @@ Imports Acd = Autodesk.AutoCAD.DatabaseServices
 Imports HyDrawSystem
 Imports HyDrawCAD_Connections
 Imports HyDrawCAD_ObjectsManager
+Namespace Global.HyDrawCAD_CommonFunction
 
 
 Partial Public Class CCommand
@@ -592,3 +593,4 @@ Partial Public Class CCommand
     End Function
 
 End Class
+End Namespace

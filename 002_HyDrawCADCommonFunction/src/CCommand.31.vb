@@ -3,6 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.EditorInput
 Imports HyDrawCAD2024_Utility
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -526,3 +527,4 @@ Partial Public Class CCommand
 
     End Class
 End Class
+End Namespace

@@ -10,6 +10,7 @@ Imports ObvaRia
 Imports HyDrawCAD_CommonFunction.COperationEvent
 Imports ACApp = Autodesk.AutoCAD.ApplicationServices.Application
 Imports Autodesk.AutoCAD.Windows
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -447,3 +448,4 @@ Partial Public Class CCommand
 
 
 End Class
+End Namespace

@@ -10,6 +10,7 @@ Imports ObvaRia
 Imports HyDrawSystem.Constants
 Imports HyDrawSystem.Utilities
 Imports Vestris.ResourceLocalization
+Namespace Global.HyDrawCAD_CommonFunction
 Partial Public Class CCommand
     ''' <summary>
     ''' Finds the first polyline in the symbol's block definition that carries envelope xdata and
@@ -458,3 +459,4 @@ Partial Public Class CCommand
 
     End Sub
 End Class
+End Namespace

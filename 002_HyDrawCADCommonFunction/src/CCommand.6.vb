@@ -9,6 +9,7 @@ Imports ObvaRia
 Imports HyDrawSystem
 Imports HyDrawCAD_PropertyManager
 Imports TalvaBex.Ufunctions
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 #Region "Set Port Name Visibility"
@@ -425,3 +426,4 @@ Partial Public Class CCommand
     End Function
 
 End Class
+End Namespace

@@ -3,6 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports HyDrawSystem
 Imports ObvaRia
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -480,3 +481,4 @@ Partial Public Class CCommand
         Next
     End Sub
 End Class
+End Namespace

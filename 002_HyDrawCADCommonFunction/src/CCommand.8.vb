@@ -13,6 +13,7 @@ Imports HyDrawCAD_Connections
 Imports HyDrawCAD_DesignNote
 Imports VestLocalization
 Imports ObvaRia
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -417,3 +418,4 @@ Partial Public Class CCommand
 #End Region
 
 End Class
+End Namespace

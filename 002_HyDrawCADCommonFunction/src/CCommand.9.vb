@@ -10,6 +10,7 @@ Imports HyDrawCAD_PropertyManager
 Imports VestLocalization.StringExtension
 Imports HyDrawCAD_CommonFunction.MarshalByte
 Imports HyDrawCAD_ObjectsManager
+Namespace Global.HyDrawCAD_CommonFunction
 
 Partial Public Class CCommand
 
@@ -474,3 +475,4 @@ Partial Public Class CCommand
 
 
 End Class
+End Namespace

@@ -16,6 +16,7 @@ Imports System.Object
 Imports Autodesk.AutoCAD.ApplicationServices
 
 #End Region
+Namespace Global.HyDrawCAD_CommonFunction
 Partial Public Class CCommand
     ''' <summary>
     ''' Registered application name used for stack extended data; each stored name must exist in the
@@ -553,3 +554,4 @@ Partial Public Class CCommand
 #End Region
 
 End Class
+End Namespace

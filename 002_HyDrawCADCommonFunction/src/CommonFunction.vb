@@ -7,6 +7,7 @@ Imports Autodesk.AutoCAD.Geometry
 
 Imports Autodesk.AutoCAD.Runtime
 Imports HyDrawCAD_CommonFunction.MiscMethods
+Namespace Global.HyDrawCAD_CommonFunction
 
 ''' <summary>
 ''' Shared geometry and drawing-table helpers: corner and centre points of boxes, the combined box
@@ -14,6 +15,10 @@ Imports HyDrawCAD_CommonFunction.MiscMethods
 ''' text styles.
 ''' </summary>
 Module CommonFunction
+    ''' <summary>The unit category a property carries; NoCategory (0) for a property without units.</summary>
+    Public Enum UnitCategory
+        NoCategory = 0
+    End Enum
     ''' <summary>
     ''' Compared with = against attribute tags, so a match is exact and case-sensitive;
     ''' GroupProperties uses it to find the group that receives accessory texts.
@@ -389,3 +394,4 @@ Public Class GroupProperties
     End Sub
 
 End Class
+End Namespace

@@ -6,13 +6,17 @@ Imports Autodesk.AutoCAD.Runtime
 Imports VestLocalization
 Imports HyDrawCAD2024_Utility
 Imports acApp = Autodesk.AutoCAD.ApplicationServices.Core.Application
+Namespace Global.HyDrawCAD_CommonFunction
 
 Public Class MiscMethods
 
 #Region "Common Functions"
 
     Private oResManager As New ResManager
+    ''' <summary>Shows the command prompt again after a dialog or message (the editor's PostCommandPrompt).</summary>
     Public Shared Sub acedPostCommandPrompt()
+        Dim oDoc As Document = acApp.DocumentManager.MdiActiveDocument
+        If oDoc IsNot Nothing Then oDoc.Editor.PostCommandPrompt()
     End Sub
 
     Public Shared Function AttributeBounds(attribute As AttributeReference) As Extents3d
@@ -311,3 +315,4 @@ Public Class MiscMethods
 #End Region
 
 End Class
+End Namespace

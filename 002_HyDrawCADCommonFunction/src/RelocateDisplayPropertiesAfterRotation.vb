@@ -3,6 +3,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports acApp = Autodesk.AutoCAD.ApplicationServices.Core.Application
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
+Namespace Global.HyDrawCAD_CommonFunction
 ''' <summary>
 ''' Order matches the corner array built in GetDispMatrixForOutsideDP: top-left, MaxPoint as
 ''' top-right, bottom-right, MinPoint as bottom-left. The corner-mapping functions work on these
@@ -235,3 +236,4 @@ Public Class RelocateDisplayPropertiesAfterRotation
     End Sub
 
 End Class
+End Namespace

@@ -3,6 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.GraphicsInterface
+Namespace Global.HyDrawCAD_CommonFunction
 
 Public Class SymbolPreview
     Inherits DrawJig
@@ -152,3 +153,4 @@ Public Class SymbolPreview
         End Try
     End Function
 End Class
+End Namespace

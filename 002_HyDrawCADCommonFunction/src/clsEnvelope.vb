@@ -14,6 +14,7 @@ Imports ObvaRia.ModifySymbol
 Imports ObvaRia
 Imports ObvaRia.HvIsometricSymbolCollection
 Imports VestLocalization
+Namespace Global.HyDrawCAD_CommonFunction
 
 ''' <summary>
 ''' Loads with the add-in: registers a draw overrule and a grip overrule on polylines that carry
@@ -1016,3 +1017,4 @@ Public Class ClsEnvelope : Implements Autodesk.AutoCAD.Runtime.IExtensionApplica
         End Sub
     End Class
 End Class
+End Namespace

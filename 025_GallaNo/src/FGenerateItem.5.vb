@@ -11,9 +11,9 @@ Imports System.Drawing.SystemIcons
 Imports Autodesk.AutoCAD.Colors
 Imports Autodesk.AutoCAD.GraphicsInterface
 Imports Autodesk.AutoCAD.GraphicsSystem
-Imports JalnoVikSystem
+Imports HyDrawSystem
 Imports ZalviNex_ObjectsManager
-Imports ZalviNex_Utility
+Imports HyDrawCAD2024_Utility
 Imports ObvaRia
 Imports ZalviNex_CommonFunction
 Imports TalvaBex
@@ -93,7 +93,7 @@ Partial Public Class FGenerateItem
                         If (ComponentType.ToUpperInvariant.Trim <> "NONE") Then
                             ' Port symbols and connectors get no component record even when they
                             ' have a type.
-                            If ((oSymbolProperty.IsPortSymbol(oEnt) = False) And (oSymbolProperty.IsJalnoVikConnector(oEnt) = False)) Then
+                            If ((oSymbolProperty.IsPortSymbol(oEnt) = False) And (oSymbolProperty.IsHyDrawConnector(oEnt) = False)) Then
                                 totalSymbol = totalSymbol + 1
                                 ReDim Preserve ArrComponents(totalSymbol)
                                 ArrComponents(totalSymbol).ModelCode = oSymbolProperty.GetPropertyStoredInXRecord(acBlkRef, "ModelCode")

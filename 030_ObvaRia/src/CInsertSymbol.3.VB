@@ -23,6 +23,7 @@ Imports Autodesk.AutoCAD.Colors
 Imports Autodesk.AutoCAD.Windows
 Imports System.Xml.Linq
 Imports Autodesk.AutoCAD.GraphicsInterface
+Imports OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode
 
 
 Partial Public Class CInsertSymbol

@@ -13,8 +13,8 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 Imports System.Collections.Generic
 Imports System.Linq
-Imports ZalviNex2024_Utility
-Imports NOTIFYICONDATA = ZalviNex2024_Utility.Utils.NOTIFYICONDATA
+Imports HyDrawCAD2024_Utility
+Imports NOTIFYICONDATA = HyDrawCAD2024_Utility.Utils.NOTIFYICONDATA
 Imports System.Security.AccessControl
 Imports ObvaRia.CInsertSymbol
 
@@ -193,7 +193,7 @@ Partial Public Class CInsertSymbol
         ' Normalises Nothing to an empty string before the alignment is passed on.
         If TextAlignmentPosition Is Nothing Then TextAlignmentPosition = String.Empty
 
-        Dim objSettings As ZalviNex2024_Utility.Settings = ObjSettingsutility
+        Dim objSettings As HyDrawCAD2024_Utility.Settings = ObjSettingsutility
         Dim TextSize As Double = objSettings.DisplaySolenoidTextSize
         Dim rwspace As Double = TextSize * 1.5 * SolIndex
 

@@ -369,4 +369,47 @@ Partial Public Class SymbolProperty
             End Try
         End Using
     End Sub
+    ''' <summary>
+    ''' Reads a symbol, port, envelope or connection line into its system object: its handle (as
+    ''' ShapeID), item and assembly IDs, component type, application, model, design and internal
+    ''' properties, display properties, linked data and accessories. HydrwObject is filled when it
+    ''' is a Component, Port, Envelope or Connection; otherwise one of the entity's kind replaces it.
+    ''' </summary>
+    Public Sub ReadData(ByVal oEntity As Entity, ByRef HydrwObject As Object)
+        Dim oItem As HyDrawSystem.ComponentBase = TryCast(HydrwObject, HyDrawSystem.ComponentBase)
+        If oItem Is Nothing Then
+            If IsHyDrawConnector(oEntity) Then
+                oItem = New HyDrawSystem.Connection
+            ElseIf IsEnvelope(oEntity) Then
+                oItem = New HyDrawSystem.Envelope
+            ElseIf IsPortSymbol(oEntity) Then
+                oItem = New HyDrawSystem.Port
+            Else
+                oItem = New HyDrawSystem.Component
+            End If
+            HydrwObject = oItem
+        End If
+        oItem.Symbol.ShapeID = oEntity.Handle.Value.ToString()
+        oItem.Symbol.ItemID.Value = GetItemID(oEntity.ObjectId)
+        oItem.Symbol.AssemblyID.Value = GetAssemblyID(oEntity)
+        oItem.ComponentType = GetComponentType(oEntity)
+        oItem.Application = GetApplicationType(acDocument, oEntity.ObjectId)
+        For Each oSpec As HyDrawSystem.PropertySpec In ReadModelProperties(oEntity)
+            oItem.ModelData.AddProperty(oSpec)
+        Next
+        For Each oSpec As HyDrawSystem.PropertySpec In ReadDesignProperties(oEntity)
+            oItem.DesignData.AddProperty(oSpec)
+        Next
+        For Each oSpec As HyDrawSystem.PropertySpec In ReadSymbolProperties(oEntity, strInternalProperties)
+            oItem.InternalProperties.AddProperty(oSpec)
+        Next
+        ReadDisplayProp(oEntity, oItem)
+        oItem.LinkedData = ReadLinkedData(oEntity)
+        oItem.Accessories = ReadAccessory(oEntity)
+    End Sub
+
+    ''' <summary>Whether the balloon's XData names the symbol; its tag (the balloon type) comes back in balloonType.</summary>
+    Public Function isBalloonBelongsToSymbolforReplaceSymbol(ByVal SymbolID As Handle, ByVal xDataResBuffer As ResultBuffer, ByRef balloonType As String) As Boolean
+        Return isBalloonBelongsToSymbol(SymbolID, xDataResBuffer, balloonType)
+    End Function
 End Class

@@ -45,7 +45,7 @@ Partial Public Class SymbolProperty
                     str = AppendProperty(str, strProperty, oNodeName)
                     ' The new buffer is tagged with the envelope application name, the same name
                     ' IsEnvelope looks for in XData. Symbols use the other name in SavelinkedData.
-                    Dim resBufNew As ResultBuffer = GetBufferFromString(str, "EvvoLiaEnv")
+                    Dim resBufNew As ResultBuffer = GetBufferFromString(str, "VESTHyDrawEnv")
                     AddXRecordToEnvelope(acTrans, oEntity, resBufNew)
                     acTrans.Commit()
                 Catch
@@ -187,7 +187,7 @@ Partial Public Class SymbolProperty
         Dim blreturn As Boolean
         Try
             If TypeOf oEntity Is Polyline Then
-                If oEntity.GetXDataForApplication("EvvoLiaEnv") Is Nothing Then
+                If oEntity.GetXDataForApplication("VESTHyDrawEnv") Is Nothing Then
                     blreturn = False
                 Else
                     blreturn = True
@@ -216,7 +216,7 @@ Partial Public Class SymbolProperty
             oEntity = tr.GetObject(objID, OpenMode.ForRead)
             If TypeOf oEntity Is Polyline Then
 
-                If oEntity.GetXDataForApplication("EvvoLiaEnv") Is Nothing Then
+                If oEntity.GetXDataForApplication("VESTHyDrawEnv") Is Nothing Then
                     blReturn = False
                 Else
                     blReturn = True
@@ -497,7 +497,7 @@ Partial Public Class SymbolProperty
         Try
             If TypeOf oEntity Is Polyline Then
                 Dim reqBuff As ResultBuffer
-                reqBuff = oEntity.GetXDataForApplication("EvvoLia")
+                reqBuff = oEntity.GetXDataForApplication("VESTHyDraw")
                 If reqBuff Is Nothing Then
                     Return False
                 End If
@@ -627,7 +627,7 @@ Partial Public Class SymbolProperty
                 ' record after each save.
                 str = Me.RemovePropertiesSection(str, strLinkedData)
                 str = AppendProperty(str, strXml, strLinkedData)
-                Dim resBufNew As ResultBuffer = GetBufferFromString(str, "EvvoLia")
+                Dim resBufNew As ResultBuffer = GetBufferFromString(str, "VESTHyDraw")
                 AddXRecordData(acTrans, oEntity, resBufNew)
 
                 acTrans.Commit()
@@ -648,7 +648,7 @@ Partial Public Class SymbolProperty
                 Dim str As String = MInsertSymbol.GetStrFromBuffer(resBuf)
                 str = Me.RemovePropertiesSection(str, strLinkedData)
                 str = AppendProperty(str, strXml, strLinkedData)
-                Dim resBufNew As ResultBuffer = GetBufferFromString(str, "EvvoLia")
+                Dim resBufNew As ResultBuffer = GetBufferFromString(str, "VESTHyDraw")
                 AddXRecordData(acTrans, oEntity, resBufNew)
 
                 acTrans.Commit()
@@ -671,7 +671,7 @@ Partial Public Class SymbolProperty
                 Dim str As String = MInsertSymbol.GetStrFromBuffer(resBuf)
                 str = Me.RemovePropertiesSection(str, strLinkedData)
                 str = AppendProperty(str, strXml, strLinkedData)
-                Dim resBufNew As ResultBuffer = GetBufferFromString(str, "EvvoLia")
+                Dim resBufNew As ResultBuffer = GetBufferFromString(str, "VESTHyDraw")
                 AddXRecordData(acTrans, oEntity, resBufNew)
 
                 acTrans.Commit()

@@ -1,13 +1,12 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports ZalviNex2024_Utility.Connections
-Imports ZalviNex2024_Utility.Settings
-Imports ZalviNex2024_Utility.utility
+Imports HyDrawCAD2024_Utility.Connections
+Imports HyDrawCAD2024_Utility.Settings
+Imports HyDrawCAD2024_Utility.utility
 
 Partial Public Class SymbolProperty
 
-    Private Const BalloonXdataAppName As String = "JalnoVikBalloon"
     ''' <summary>
     ''' Finds the symbol's first item-number balloon and returns the move that brings the centre of
     ''' its extents onto the position GetEnvelopeAttributePosion gives. For extents (0,0)-(4,2) and

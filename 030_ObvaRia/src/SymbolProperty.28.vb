@@ -21,6 +21,8 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Colors
 
 Imports HyDrawCAD_DesignNote.DesignNote
+Imports OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode
+Imports ObjectId = Autodesk.AutoCAD.DatabaseServices.ObjectId
 
 Partial Public Class SymbolProperty
 

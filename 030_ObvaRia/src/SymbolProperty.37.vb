@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports HyDrawSystem
 Imports HyDrawSystem.Utilities
-Imports ZalviNex2024_Utility
+Imports HyDrawCAD2024_Utility
 Imports ZalviNex_CommonFunction
 Imports TalvaBex
 

@@ -8,6 +8,7 @@ Imports Autodesk.AutoCAD.Windows.Data
 Imports Autodesk.AutoCAD.Colors
 Imports HyDrawSystem
 Imports ObvaRia.MInsertSymbol
+Imports OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode
 
 Partial Public Class SymbolProperty
 

@@ -9,6 +9,7 @@ Imports Autodesk.AutoCAD.ApplicationServices.Core
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 Imports HyDrawCAD2024_Utility
+Namespace Global.HyDrawCAD_DesignNote
 
 ''' <summary>
 ''' Adds design notes to symbol blocks: one path tags a port block's ITEM# attribute definition with
@@ -373,3 +374,4 @@ Public Module ImpliedSelection
     Public ImpliedSelectedObjIDs As ObjectId
     Public oPosition As Point3d
 End Module
+End Namespace

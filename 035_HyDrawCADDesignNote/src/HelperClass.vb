@@ -6,6 +6,8 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
 Imports ObvaRia
 Imports HyDrawCAD2024_Utility
+Imports Application = Autodesk.AutoCAD.ApplicationServices.Application
+Namespace Global.HyDrawCAD_DesignNote
 
 
 ''' <summary>
@@ -662,3 +664,4 @@ Public Class HelperClass
     End Sub
 
 End Class
+End Namespace

@@ -7,7 +7,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
-Imports ZalviNex2019_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 Imports VestLocalization.ResManager
 
 Imports Autodesk.AutoCAD.ApplicationServices.Application
@@ -23,7 +23,7 @@ Partial Friend Class FAddSymbol
 	''' Created on first use in UpdateHandlesInSelfXdata, not in the constructor.
 	''' </summary>
 	Dim oSymbolProperty As ObvaRia.SymbolProperty
-	Dim oUtility As ZalviNex2019_Utility.CUtility
+	Dim oUtility As HyDrawCAD2024_Utility.CUtility
 	
 	Dim BasePoint As Point3d
 	
@@ -52,7 +52,7 @@ Partial Friend Class FAddSymbol
 		InitializeComponent()
 		mvrDrawingName = DrawingName
         acDoc = DocumentManager.MdiActiveDocument
-        oUtility = New ZalviNex2019_Utility.CUtility()
+        oUtility = New HyDrawCAD2024_Utility.CUtility()
         SubSystem = IsSubSystems
         ' Must run after InitializeComponent, because it receives the populated Controls
         ' collection and the designer's caption.
@@ -103,7 +103,7 @@ Partial Friend Class FAddSymbol
                                                                                            OpenMode.ForRead),
                                                                                            Autodesk.AutoCAD.DatabaseServices.Entity)
 
-                        If oSymbolProperty.IsJalnoVikConnector(oEnt) Then
+                        If oSymbolProperty.IsHyDrawConnector(oEnt) Then
                             oEnt.UpgradeOpen()
                             oSymbolProperty.AddXDataToChildComponent(oEnt)
                             oEnt.DowngradeOpen()
@@ -800,7 +800,7 @@ Partial Friend Class FAddSymbol
 	''' remain; the reference is erased, while the block definition stays in the drawing.
 	''' </summary>
 	Private Function InsertItemID(ByVal acTrans As Transaction, ByVal acDoc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal Point As Point3d) As Boolean
-		Dim ItemFilePath As String = (New ZalviNex2019_Utility.CUtility).SymbolLibraryPath & "\Miscellaneous Symbols\dwg\ItemID.dwg"
+		Dim ItemFilePath As String = (New HyDrawCAD2024_Utility.CUtility).SymbolLibraryPath & "\Miscellaneous Symbols\dwg\ItemID.dwg"
 		' A missing library file shows a localized message and returns False before anything is
 		' changed.
 		If Not File.Exists(ItemFilePath) Then
@@ -1028,6 +1028,6 @@ Partial Friend Class FAddSymbol
     ''' The form is repositioned on Shown, after it is first displayed, rather than on Load.
     ''' </summary>
     Private Sub FAddSymbol_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
-        ZalviNex2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 End Class

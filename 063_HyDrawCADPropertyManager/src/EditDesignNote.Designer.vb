@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports VestLocalization
+Namespace Global.HyDrawCAD_PropertyManager
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class EditDesignNote
@@ -102,3 +103,4 @@ Partial Class EditDesignNote
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents TextBox1 As System.Windows.Forms.RichTextBox
 End Class
+End Namespace

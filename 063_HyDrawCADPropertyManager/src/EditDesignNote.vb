@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports VestLocalization
+Namespace Global.HyDrawCAD_PropertyManager
 
 Public Class EditDesignNote
 
@@ -55,3 +56,4 @@ Public Class EditDesignNote
         HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 End Class
+End Namespace

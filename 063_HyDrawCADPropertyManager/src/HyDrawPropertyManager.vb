@@ -16,6 +16,7 @@ Imports ObvaRia
 Imports HyDrawCAD_Connections
 Imports HyDrawCAD_ObjectsManager
 Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
+Namespace Global.HyDrawCAD_PropertyManager
 
 ''' <summary>
 ''' Shared entry points that other modules call to show, refresh or hide the single property
@@ -272,3 +273,4 @@ Public Class HyDrawPropertyManager
 
     End Sub
 End Class
+End Namespace

@@ -11,6 +11,7 @@ Imports HyDrawControls
 Imports ObvaRia
 Imports HyDrawCAD_ObjectsManager
 Imports HyDrawCAD_Connections
+Namespace Global.HyDrawCAD_PropertyManager
 
 Partial Public Class PropertyManager
     Inherits System.Windows.Forms.UserControl
@@ -420,3 +421,4 @@ Partial Public Class PropertyManager
         Return bstring
     End Function
 End Class
+End Namespace

@@ -10,6 +10,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports HyDrawCAD_Connections
 Imports HyDrawCAD_ObjectsManager
 Imports HyDrawCAD2024_Utility
+Namespace Global.HyDrawCAD_PropertyManager
 
 
 Partial Public Class PropertyManager
@@ -471,3 +472,4 @@ Partial Public Class PropertyManager
 
 
 End Class
+End Namespace

@@ -17,6 +17,7 @@ Imports TalvaBex
 Imports HyDrawCAD2024_Utility
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Windows
+Namespace Global.HyDrawCAD_PropertyManager
 
 Partial Public Class PropertyManager
     Inherits System.Windows.Forms.UserControl
@@ -498,3 +499,4 @@ Partial Public Class PropertyManager
 #End Region
 
 End Class
+End Namespace

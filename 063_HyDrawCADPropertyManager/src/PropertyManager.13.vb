@@ -16,6 +16,7 @@ Imports HyDrawControls
 Imports HyDrawSystem
 Imports System.Drawing
 Imports VestLocalization
+Namespace Global.HyDrawCAD_PropertyManager
 Partial Public Class PropertyManager
     Inherits UserControl
 
@@ -369,3 +370,4 @@ Partial Public Class PropertyManager
 #End Region
 
 End Class
+End Namespace

@@ -10,6 +10,7 @@ Imports HyDrawControls.HMIAlarmControl
 Imports HyDrawControls.HyComponent
 Imports HyDrawSystem
 Imports VestLocalization
+Namespace Global.HyDrawCAD_PropertyManager
 
 Partial Public Class PropertyManager
     Inherits System.Windows.Forms.UserControl
@@ -426,3 +427,4 @@ Partial Public Class PropertyManager
     End Sub
 
 End Class
+End Namespace

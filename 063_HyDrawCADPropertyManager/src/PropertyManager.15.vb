@@ -26,6 +26,7 @@ Imports ObvaRia.CircuitFunction
 Imports ObvaRia.CircuitBasic
 Imports HyDraw.HyConst
 Imports ObvaRia.Generator2D
+Namespace Global.HyDrawCAD_PropertyManager
 
 Partial Public Class PropertyManager
     Inherits System.Windows.Forms.UserControl
@@ -134,3 +135,4 @@ Partial Public Class PropertyManager
 
 
 End Class
+End Namespace

@@ -7,6 +7,7 @@ Imports TalvaBex
 Imports VestLocalization
 Imports ObvaRia
 Imports HyDrawCAD_Connections
+Namespace Global.HyDrawCAD_PropertyManager
 
 Partial Public Class PropertyManager
     Inherits System.Windows.Forms.UserControl
@@ -539,3 +540,4 @@ Partial Public Class PropertyManager
     End Sub
 
 End Class
+End Namespace

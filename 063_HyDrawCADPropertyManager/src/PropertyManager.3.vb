@@ -9,6 +9,7 @@ Imports HyDrawCAD_ObjectsManager
 Imports System.ComponentModel.Design
 Imports HyDrawCAD2024_LicenseCheck
 Imports HyDrawCAD2024_Utility
+Namespace Global.HyDrawCAD_PropertyManager
 
 Partial Public Class PropertyManager
     Inherits System.Windows.Forms.UserControl
@@ -356,3 +357,4 @@ Partial Public Class PropertyManager
 
 
 End Class
+End Namespace

@@ -15,6 +15,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Geometry
 Imports HyDrawSystem.Accessory
 Imports System.Linq
+Namespace Global.HyDrawCAD_PropertyManager
 
 Partial Public Class PropertyManager
     Inherits UserControl
@@ -328,3 +329,4 @@ Partial Public Class PropertyManager
 
 
 End Class
+End Namespace

@@ -2,6 +2,7 @@ Imports VestLocalization
 Imports HyDrawCAD_CommonFunction.CCommonFunction
 Imports HyDrawCAD2024_Utility
 Imports HyDrawSystem
+Namespace Global.HyDrawCAD_PropertyManager
 Partial Public Class PropertyManager
     Inherits System.Windows.Forms.UserControl
 
@@ -473,3 +474,4 @@ Partial Public Class PropertyManager
     End Function
 
 End Class
+End Namespace

@@ -25,6 +25,8 @@ Imports HyDrawCAD_PropertyManager.Interfaces
 Imports Microsoft.VisualBasic.Compatibility
 Imports System.Globalization
 Imports System.Reflection.Emit
+Imports Component = HyDrawSystem.Component
+Namespace Global.HyDrawCAD_PropertyManager
 
 
 Partial Public Class PropertyManager
@@ -483,3 +485,4 @@ Partial Public Class PropertyManager
 
 
 End Class
+End Namespace

@@ -22,6 +22,7 @@ Imports HyDrawCAD2024_Utility
 Imports System.Globalization.CultureInfo
 Imports HyDrawCad2024.ObjectZoomExtension
 Imports System.Threading
+Namespace Global.HyDrawCAD_PropertyManager
 Partial Public Class PropertyManager
     Inherits System.Windows.Forms.UserControl
 
@@ -557,3 +558,4 @@ Partial Public Class PropertyManager
     End Sub
 
 End Class
+End Namespace

@@ -6,6 +6,7 @@ Imports HyDrawCAD_Connections
 Imports ObvaRia
 Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_ObjectsManager
+Namespace Global.HyDrawCAD_PropertyManager
 
 Partial Public Class PropertyManager
     Inherits UserControl
@@ -418,3 +419,4 @@ Partial Public Class PropertyManager
 
 
 End Class
+End Namespace

@@ -10,6 +10,7 @@ Imports HyDrawSystem
 Imports ObvaRia
 
 #End Region
+Namespace Global.HyDrawCAD_PropertyManager
 
 Partial Public Class PropertyManager
     Inherits System.Windows.Forms.UserControl
@@ -267,3 +268,4 @@ Partial Public Class PropertyManager
 #End Region
 
 End Class
+End Namespace

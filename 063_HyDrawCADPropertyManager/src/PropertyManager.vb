@@ -10,6 +10,7 @@ Imports HyDrawCAD_ObjectsManager
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Microsoft.Win32
 Imports HyDrawControls
+Namespace Global.HyDrawCAD_PropertyManager
 
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
@@ -283,3 +284,4 @@ Partial Public Class PropertyManager
     Friend WithEvents HyDrawPropertyGridSystem As HyDrawSystem.HyDrawPropertyGrid
 
 End Class
+End Namespace

@@ -1,3 +1,4 @@
+Namespace Global.HyDrawCAD_PropertyManager
 ''' <summary>
 ''' Behaves as a DataGridView except that exceptions thrown while painting are caught here.
 ''' </summary>
@@ -15,3 +16,4 @@ Public Class SafeDataGridView
         End Try
     End Sub
 End Class
+End Namespace

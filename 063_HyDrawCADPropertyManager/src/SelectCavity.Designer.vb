@@ -1,3 +1,4 @@
+Namespace Global.HyDrawCAD_PropertyManager
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class SelectCavity
     Inherits System.Windows.Forms.Form
@@ -197,3 +198,4 @@ Partial Class SelectCavity
     Friend WithEvents butCancel As System.Windows.Forms.Button
     Friend WithEvents lsbValues As System.Windows.Forms.ComboBox
 End Class
+End Namespace

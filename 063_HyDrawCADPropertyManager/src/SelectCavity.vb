@@ -3,6 +3,7 @@ Imports TalvaBex.DataLayer
 Imports TalvaBex
 Imports HyDraw.HyConst
 Imports VestLocalization
+Namespace Global.HyDrawCAD_PropertyManager
 
 Public Class SelectCavity
 
@@ -166,3 +167,4 @@ Public Class SelectCavity
 
     End Sub
 End Class
+End Namespace

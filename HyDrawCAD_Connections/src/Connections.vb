@@ -51,6 +51,44 @@ Namespace Global.HyDrawCAD_Connections
             Next
         End Sub
 
+        ''' <summary>The lines with an end on the symbol, each with the end that meets it ("StartPoint" or "EndPoint").</summary>
+        Public Function GetConnectedConnections(ByVal SymbolObjID As ObjectId) As Dictionary(Of ObjectId, String)
+            ReadConnections()
+            Dim oResult As New Dictionary(Of ObjectId, String)
+            For Each oConn As Connection In Values
+                If oConn.isStartContsToSymbol AndAlso oConn.StartConnectedToSymbolID = SymbolObjID Then
+                    oResult(oConn.ObjectId) = "StartPoint"
+                ElseIf oConn.isEndContsToSymbol AndAlso oConn.EndConnectedToSymbolID = SymbolObjID Then
+                    oResult(oConn.ObjectId) = "EndPoint"
+                End If
+            Next
+            Return oResult
+        End Function
+
+        ''' <summary>
+        ''' The lines with an end on one of the symbol's ports, each as "StartPoint@PORTNAME" or
+        ''' "EndPoint@PORTNAME", the port named by its port block's attribute text.
+        ''' </summary>
+        Public Function GetConnectedConnectionsForPort(ByVal SymbolObjID As ObjectId, ByVal oDocument As Document) As Dictionary(Of ObjectId, String)
+            Dim oResult As Dictionary(Of ObjectId, String) = GetConnectedConnections(SymbolObjID)
+            Using acTrans As Transaction = oDocument.Database.TransactionManager.StartOpenCloseTransaction()
+                For Each oId As ObjectId In oResult.Keys.ToList()
+                    Dim oConn As Connection = Item(oId)
+                    Dim oPortID As ObjectId = If(oResult(oId) = "StartPoint", oConn.StartConnectedToPortID, oConn.EndConnectedToPortID)
+                    Dim portName As String = String.Empty
+                    Dim oPort As BlockReference = If(oPortID.IsNull, Nothing, TryCast(acTrans.GetObject(oPortID, OpenMode.ForRead), BlockReference))
+                    If oPort IsNot Nothing Then
+                        For Each oAttId As ObjectId In oPort.AttributeCollection
+                            portName = CType(acTrans.GetObject(oAttId, OpenMode.ForRead), AttributeReference).TextString
+                            Exit For
+                        Next
+                    End If
+                    oResult(oId) = oResult(oId) & "@" & portName
+                Next
+            End Using
+            Return oResult
+        End Function
+
     End Class
 
 End Namespace

@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Security.Cryptography
 Imports System.Text
 
-Namespace Global.PrisaRel
+Namespace Global.HyDrawCAD_CommonFunction
 Public Class CryptoHelper
     'AES加密
     Private Shared enc As UTF8Encoding
