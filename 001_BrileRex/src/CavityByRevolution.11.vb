@@ -1,7 +1,7 @@
 Imports System.Math
 Imports VelviNex
-Imports WELRITOReadCavityData985.Extensions.classes
-Imports WELRITOCavityStructure985
+Imports VESTReadCavityData985.Extensions.classes
+Imports VESTCavityStructure985
 
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst

@@ -5,11 +5,11 @@ Imports CALRATRO
 Imports VeldeRo
 Imports Microsoft.Win32
 Imports System.Collections.ObjectModel
-Imports ZalveTra.Extensions.classes
+Imports VESTReadCavityData985.Extensions.classes
 Imports FendeLia
-Imports CynoVio
+Imports VESTCavityStructure985
 Imports VelviNex
-Imports BelnoRen
+Imports VESTColorCavity985
 Imports SolidWorks.Interop.sldworks
 
 #End Region ' Imports
@@ -79,7 +79,7 @@ Partial Public Class CavityByRevolution
                     ' non-virtual path.
                     sCavityData.Free1 = MOrificePlug.selectedCavityData.CavityID
                     sCavityData.ComponentID = strComponentFootprintID
-                    Dim vf As MelnoTix.VirtualFootprint = New MelnoTix.VirtualFootprint(swApp, partDoc, LengthUnit, sCavityData, Nothing)
+                    Dim vf As VESTVirtualFeature985.VirtualFootprint = New VESTVirtualFeature985.VirtualFootprint(swApp, partDoc, LengthUnit, sCavityData, Nothing)
                     vf.ComponetID = strComponentFootprintID
                     vf.InsertCavity(oface, oPoint, 0, True, True)
                     Dim swFeatCav As Feature
@@ -485,7 +485,7 @@ Partial Public Class CavityByRevolution
                         sCavityData.PortApplicationName = "CV"
                     End If
 
-                    Dim vf As MelnoTix.VirtualFootprint = New MelnoTix.VirtualFootprint(swApp, partDoc, LengthUnit, sCavityData, vFPColl1)
+                    Dim vf As VESTVirtualFeature985.VirtualFootprint = New VESTVirtualFeature985.VirtualFootprint(swApp, partDoc, LengthUnit, sCavityData, vFPColl1)
                     vf.ComponetID = strComponentFootprintID
                     vf.InsertCavity(oface, oPoint, MOrificePlug.evaluateCircleDia(sCavityData.FPEnvelopeAngle), True, True)
 
@@ -638,10 +638,10 @@ Partial Public Class CavityByRevolution
                             Dim undercuts As Collection
                             undercuts = MOrificePlug.selectedCavityData.GetAllUnderCutsAttachedToCavity
                             If undercuts.Count > 0 Then
-                                Dim ecadUtil As ZalveTra.Extensions.classes.Utility = New ZalveTra.Extensions.classes.Utility()
+                                Dim ecadUtil As VESTReadCavityData985.Extensions.classes.Utility = New VESTReadCavityData985.Extensions.classes.Utility()
                                 Dim swFeat As Feature, dim0 As Dimension, dimVal0 As DisplayDimension, vectDirection As MathVector, vectHoleAxis As MathVector
                                 For Each swFeat In undercuts
-                                    Dim ucCavData As New ZalveTra.Extensions.classes.CavityData(swApp, swFeat, partDoc, LengthUnit)
+                                    Dim ucCavData As New VESTReadCavityData985.Extensions.classes.CavityData(swApp, swFeat, partDoc, LengthUnit)
                                     If ucCavData.IsBulitInUC Then
                                         dimVal0 = CType(swFeat.GetFirstDisplayDimension, DisplayDimension)
                                         MOrificePlug.selectedCavityData.CavityAxis(vectHoleAxis)

@@ -7,19 +7,19 @@ Imports VB = Microsoft.VisualBasic
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports System.Runtime.InteropServices
-Imports WELRITOCavityStructure985
-Imports WELRITOCavityStructure985.CCavityStructure
-Imports WELRITOCavityStructure985.CCavityStructs
-Imports WELRITOReadCavityData985.Extensions.classes
-Imports WELRITOReadCavityData985.Extensions.EnumAndConst
+Imports VESTCavityStructure985
+Imports VESTCavityStructure985.CCavityStructure
+Imports VESTCavityStructure985.CCavityStructs
+Imports VESTReadCavityData985.Extensions.classes
+Imports VESTReadCavityData985.Extensions.EnumAndConst
 Imports CavityXSectionControl985
 Imports RalvoDor.LockCheck
-Imports WELRITOCavityBrowser985
-Imports WELRITOVirtualFeature985
-Imports WELRITOEmbossText985
+Imports VESTCavityBrowser985
+Imports VESTVirtualFeature985
+Imports VESTEmbossText985
 
 
-Imports WELRITOReadCavityData985
+Imports VESTReadCavityData985
 
 Partial Public Class CavityByRevolution
 
@@ -1252,7 +1252,7 @@ Partial Public Class CavityByRevolution
                     partDoc.FeatureManager.EnableFeatureTreeWindow = False
                     oModelView.EnableGraphicsUpdate = False
 
-                    Dim oColor As New WELRITOColorCavity985.Coloring(swApp, partDoc, LengthUnit)
+                    Dim oColor As New VESTColorCavity985.Coloring(swApp, partDoc, LengthUnit)
                     ' Colouring failures are ignored, and the undo step is still finished.
                     Try
                         oColor.ColorCavityWithCavityObject(stmpFeat, "", Nothing, Nothing, True)

@@ -6,12 +6,12 @@ Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.swdocumentmgr
 Imports IxmeMex
-Imports ZaltaTorStructure985
+Imports VESTCavityStructure985
 Imports RalmeRa985
 
 Imports System.Runtime.InteropServices.Marshal
 Imports System.Math
-Imports CydeRel985.ColorCavity
+Imports VESTColorCavity985.ColorCavity
 Imports RalbeRia985
 Imports FenleVio
 Imports VelveZo985

@@ -3,9 +3,9 @@ Imports System.Math
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 
-Imports BelnoRen
-Imports CynoVio
-Imports ZalveTra.Extensions.classes
+Imports VESTColorCavity985
+Imports VESTCavityStructure985
+Imports VESTReadCavityData985.Extensions.classes
 
 Partial Public Class CavityByRevolution
     ''' <summary>

@@ -4,13 +4,13 @@ Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports VestLocalization
 Imports VeldeRo
-Imports BelnoRen
+Imports VESTColorCavity985
 Imports VelviNex
 Imports FenleVio
-Imports WelvaTro
+Imports VESTEmbossText985
 Imports CALRATRO
 Imports FendeLia
-Imports MelnoTix
+Imports VESTVirtualFeature985
 
 Partial Public Class CavityByRevolution
 
@@ -18,7 +18,7 @@ Partial Public Class CavityByRevolution
     ' Purpose:      This function gets the envelope data from the cavity
     '               structure and creates the envelope in the sketch
     '---------------------------------------------------------------------
-    Private Function CreateEnvelope(ByRef oCavstruct As CynoVio.CCavityStructure, ByRef oRefpt As SketchPoint, Optional ByVal Face As String = "A") As Boolean
+    Private Function CreateEnvelope(ByRef oCavstruct As VESTCavityStructure985.CCavityStructure, ByRef oRefpt As SketchPoint, Optional ByVal Face As String = "A") As Boolean
 
         Dim EnvelopeData As String
         Dim iCtr As Short

@@ -1,9 +1,9 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports System.Runtime.InteropServices
-Imports WELRITOReadCavityData985.Extensions.classes
+Imports VESTReadCavityData985.Extensions.classes
 Imports VelviNex
-Imports WELRITOCavityStructure985
+Imports VESTCavityStructure985
 
 Partial Public Class CavityByRevolution
 
@@ -22,7 +22,7 @@ Partial Public Class CavityByRevolution
         oModelView.EnableGraphicsUpdate = False
 
         If Not swFeat Is Nothing Then
-            Dim oEmb As New WELRITOEmbossText985.Stamping(swApp, partDoc, partDoc, LengthUnit)
+            Dim oEmb As New VESTEmbossText985.Stamping(swApp, partDoc, partDoc, LengthUnit)
             Dim oLayoutVar As New LayoutVariables(swApp, partDoc)
 
             oEmb.StampingTextSize = EmbossText.TextHeight
@@ -132,7 +132,7 @@ Partial Public Class CavityByRevolution
                 If (oCavityStruct.Free9 Is Nothing) Then oCavityStruct.Free9 = String.Empty
                 If oCavityStruct.Free9 <> String.Empty Then
 
-                    Dim oEnv As New WELRITOAssyEnvelope985.CreateEnvelope(swApp, partDoc, LengthUnit)
+                    Dim oEnv As New VESTAssyEnvelope985.CreateEnvelope(swApp, partDoc, LengthUnit)
 
                     oEnv.CreateEnvelope(oFeat, oCavityStruct.Free9, False, True)
 

@@ -1,8 +1,8 @@
 Imports System.Text
 Imports System.Runtime.InteropServices
-Imports WELRITOCavityStructure985
+Imports VESTCavityStructure985
 
-Imports WELRITOReadCavityData985
+Imports VESTReadCavityData985
 
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
@@ -784,7 +784,7 @@ Partial Public Class CavityByRevolution
         '************************************************
 
         If IsCallFromConvert = False Then
-            Dim sColor = New WELRITOColorCavity985.Coloring(swApp, partDoc, LengthUnit)
+            Dim sColor = New VESTColorCavity985.Coloring(swApp, partDoc, LengthUnit)
             If sColor.ColorCavityWithCavityObject(oRevfeature, "", Nothing, Nothing, True) Then
             End If
             sColor = Nothing
@@ -805,9 +805,9 @@ Partial Public Class CavityByRevolution
         partDoc.BlankSketch()
 
         'Step 7.2: Angle alpha read & set
-        Dim cavData As WELRITOReadCavityData985.Extensions.classes.CavityData
+        Dim cavData As VESTReadCavityData985.Extensions.classes.CavityData
 
-        cavData = New WELRITOReadCavityData985.Extensions.classes.CavityData(swApp, parentFeature, partDoc, LengthUnit)
+        cavData = New VESTReadCavityData985.Extensions.classes.CavityData(swApp, parentFeature, partDoc, LengthUnit)
 
         ' Alpha is written only when it is not 0 after rounding to one decimal, so 0.04 is skipped
         ' and 0.2 is stored.

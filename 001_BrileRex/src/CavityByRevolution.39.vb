@@ -1,21 +1,21 @@
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.sldworks
-Imports WELRITOSelect985.SelectPropMgr
-Imports WELRITOCavityBrowser985
+Imports VESTSelect985.SelectPropMgr
+Imports VESTCavityBrowser985
 Imports System.Windows.Forms
-Imports WELRITOReadCavityData985.Extensions.classes
+Imports VESTReadCavityData985.Extensions.classes
 Imports System.Collections.Generic
-Imports WELRITOCavityStructure985
+Imports VESTCavityStructure985
 Imports IxmeMex.DataBaseClasses
 Imports VelviNex
 Imports System.Linq
 Imports RalvoDor
 Imports VestLocalization
-Imports WELRITOCavityGraphics985.CavityGraphics
+Imports VESTCavityGraphics985.CavityGraphics
 Imports FenleVio
-Imports WELRITOCavityGraphics985
-Imports WELRITOVirtualFeature985
-Imports WELRITOCavityStructure985.CavityStructure
+Imports VESTCavityGraphics985
+Imports VESTVirtualFeature985
+Imports VESTCavityStructure985.CavityStructure
 Imports FenleVio.CreateSlot
 
 Partial Public Class CavityByRevolution

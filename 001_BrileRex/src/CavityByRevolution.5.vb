@@ -1,10 +1,10 @@
-Imports BelnoRen
+Imports VESTColorCavity985
 Imports EvroBex
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.swpublished
-Imports WelvaTro
-Imports ZalveTra.Extensions.classes
+Imports VESTEmbossText985
+Imports VESTReadCavityData985.Extensions.classes
 Imports LorviZa
 Imports CavityXSectionControl985
 Imports FenleVio
@@ -13,7 +13,7 @@ Imports CALRATRO
 Imports EvraVik
 Imports FendeLia
 Imports VelviNex
-Imports MelnoTix.MelnoTix
+Imports VESTVirtualFeature985.VESTVirtualFeature985
 Imports LanneTec
 Imports FenvaTix
 
@@ -80,7 +80,7 @@ Partial Public Class CavityByRevolution
                 partDoc.FeatureManager.EnableFeatureTreeWindow = False
                 oModelView.EnableGraphicsUpdate = False
 
-                Dim Obj As New WelvaTro.Stamping(swApp, partDoc, partDoc, LengthUnit)
+                Dim Obj As New VESTEmbossText985.Stamping(swApp, partDoc, partDoc, LengthUnit)
 
                 Dim pntFound As Boolean
                 Dim oCenterpnt As MathPoint

@@ -3,31 +3,31 @@ Imports SolidWorks.Interop.swconst
 Imports System.Runtime.InteropServices
 Imports SolidWorks.Interop.swcommands
 Imports ConverterTool
-Imports WELRITOCavityBrowser985.Extensions.classes
-Imports WELRITOColorCavity985
-Imports WELRITOColorCavity985.Extensions.classes
+Imports VESTCavityBrowser985.Extensions.classes
+Imports VESTColorCavity985
+Imports VESTColorCavity985.Extensions.classes
 Imports FenleVio.Extensions.classes
-Imports WELRITOAssyEnvelope985.Extensions.classes
-Imports WELRITOCavityGraphics985.Extensions.classes
+Imports VESTAssyEnvelope985.Extensions.classes
+Imports VESTCavityGraphics985.Extensions.classes
 Imports VESTMDToolsSettings985.Extensions.classes
 Imports WELRITOEmbossTextParameters.Extensions.classes
 Imports IxmeMex.Extensions.classes
 Imports WelritoEnums.Extensions.classes
 Imports BrileRex.Extensions
 Imports VectorMath.VectorUtils
-Imports WELRITOEmbossText985.Extensions.classes
+Imports VESTEmbossText985.Extensions.classes
 Imports VESTOCXLib
-Imports WELRITONetColor985.Extensions.classes
+Imports VESTNetColor985.Extensions.classes
 Imports VESTORingGroove985.Extensions.classes
-Imports WELRITOReadCavityData985.Extensions.classes
+Imports VESTReadCavityData985.Extensions.classes
 Imports VelviNex
-Imports WELRITOReadCavityData985
-Imports WELRITOCavityStructure985
+Imports VESTReadCavityData985
+Imports VESTCavityStructure985
 Imports IxmeMex
-Imports WELRITOEmbossText985
-Imports WELRITOAssyEnvelope985
-Imports WELRITOVirtualFeature985
-Imports WELRITONetColor985
+Imports VESTEmbossText985
+Imports VESTAssyEnvelope985
+Imports VESTVirtualFeature985
+Imports VESTNetColor985
 Imports VESTORingGroove985
 Imports VESTDRC985
 Imports VelviNex.Extensions
@@ -36,7 +36,7 @@ Imports WELRITOLocalization
 Imports sw = SolidWorks.Interop.sldworks
 Imports swconst = SolidWorks.Interop.swconst
 Imports FenleVio
-Imports WELRITOSelect985
+Imports VESTSelect985
 
 Partial Public Class CavityByRevolution
 
@@ -244,7 +244,7 @@ Partial Public Class CavityByRevolution
                                         If Not oCVOrificeCollFootPrint Is Nothing Then
                                             For Each obj As CavityData In oCVOrificeCollFootPrint
                                                 If obj.Free1.ToUpperInvariant.Trim = oCavData.CavityID.ToUpperInvariant.Trim Then
-                                                    Dim oOStruct As New WELRITOCavityStructure985.CCavityStructure
+                                                    Dim oOStruct As New VESTCavityStructure985.CCavityStructure
                                                     OCavStructCollforRedo.Add(obj.swFeature, obj.CavityID)
                                                     ReadEmbossText(swApp, oEmbossCol, obj, partDoc)
                                                     CopyDataInStructureFromCavity(obj, oOStruct, False, False)
@@ -349,7 +349,7 @@ Partial Public Class CavityByRevolution
                                     If Not oCVOrificeCollFootPrint Is Nothing Then
                                         For Each obj As CavityData In oCVOrificeCollFootPrint
                                             If obj.Free1.ToUpperInvariant.Trim = oCavData.CavityID.ToUpperInvariant.Trim Then
-                                                Dim oOStruct As New WELRITOCavityStructure985.CCavityStructure
+                                                Dim oOStruct As New VESTCavityStructure985.CCavityStructure
                                                 OCavStructCollforRedo.Add(obj.swFeature, obj.CavityID)
                                                 ReadEmbossText(swApp, oEmbossCol, obj, partDoc)
                                                 CopyDataInStructureFromCavity(obj, oOStruct, False, False)
@@ -512,7 +512,7 @@ Partial Public Class CavityByRevolution
                     If Not oCVOrificeCollFootPrint Is Nothing Then
                         For Each obj As CavityData In oCVOrificeCollFootPrint
                             If obj.Free1 = oCavData1.CavityID Then
-                                Dim oOStruct As New WELRITOCavityStructure985.CCavityStructure
+                                Dim oOStruct As New VESTCavityStructure985.CCavityStructure
                                 OCavStructCollforRedo.Add(obj.swFeature, obj.CavityID)
                                 ReadEmbossText(swApp, oEmbossCol, obj, partDoc)
                                 CopyDataInStructureFromCavity(obj, oOStruct, False, False)

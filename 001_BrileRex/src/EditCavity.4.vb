@@ -2,10 +2,10 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports IxmeMex.utility
-Imports CynoVio
-Imports CynoVio.EnumAndConst
-Imports ZalveTra
-Imports ZalveTra.Extensions.classes
+Imports VESTCavityStructure985
+Imports VESTCavityStructure985.EnumAndConst
+Imports VESTReadCavityData985
+Imports VESTReadCavityData985.Extensions.classes
 Imports System.Math
 #End Region
 Partial Public Class EditCavity
@@ -131,7 +131,7 @@ Partial Public Class EditCavity
 
 
         oCreateSlot = New CavityByRevolution(swApp, oPartDoc, oLengthUnit)
-        Dim utlOutput As New ZalveTra.Extensions.classes.Utility
+        Dim utlOutput As New VESTReadCavityData985.Extensions.classes.Utility
         oCreateSlot.CreateAxisPlanes()
 
 
@@ -864,7 +864,7 @@ Partial Public Class EditCavity
                 isCavRegenError = True
             End If
             'Coloring 
-            Dim oColorCavity As New BelnoRen.Coloring(swApp, oPartDoc, LengthUnit)
+            Dim oColorCavity As New VESTColorCavity985.Coloring(swApp, oPartDoc, LengthUnit)
             If oColorCavity.ColorCavityWithCavityObject(exitfeat, "", Nothing, Nothing, True) Then
             End If
 
@@ -881,8 +881,8 @@ Partial Public Class EditCavity
             selSelected = oCrossHairFeature.Select2(False, 0)
             oPartDoc.BlankSketch()
 
-            Dim objcavitydata As ZalveTra.Extensions.classes.CavityData
-            objcavitydata = New ZalveTra.Extensions.classes.CavityData(swApp, oCreateSlot.parentFeature, oPartDoc, LengthUnit)
+            Dim objcavitydata As VESTReadCavityData985.Extensions.classes.CavityData
+            objcavitydata = New VESTReadCavityData985.Extensions.classes.CavityData(swApp, oCreateSlot.parentFeature, oPartDoc, LengthUnit)
             ' AngleAlpha is applied only when it rounds to nonzero at one decimal. For example,
             ' 0.04 is skipped.
             If Round(cavityStructure.AngleAlpha, 1) <> 0 Then objcavitydata.AngleAlpha = cavityStructure.AngleAlpha

@@ -14,11 +14,11 @@ Partial Public Class EditCavity
     ''' its attribute and colour. Every early exit returns False. It also changes cavityStructure
     ''' (FPEnvelopeAngle, IsFootPrint, axis, centre) and oSelectionPoint.
     ''' </summary>
-    Public Function CreateChildInclinedCavityFromStructureDataHole(ByVal swApp As SW100.SldWorks, ByVal oPartDoc As SW100.ModelDoc2, ByVal oLengthUnit As SWCONST100.swLengthUnit_e, ByRef oSelectionFace As SW100.Face2, ByRef oSelectionPoint As SW100.MathPoint, ByRef cavityStructure As ZaltaTorStructure985.CCavityStructure, ByRef strComponentFootprintID As String, ByRef Attname As String, ByVal oParentCavData As BelbeBex985.Extensions.classes.CavityData, ByRef oCavFeat As SW100.Feature, ByRef oInsertPoint As SW100.MathPoint) As Boolean
+    Public Function CreateChildInclinedCavityFromStructureDataHole(ByVal swApp As SW100.SldWorks, ByVal oPartDoc As SW100.ModelDoc2, ByVal oLengthUnit As SWCONST100.swLengthUnit_e, ByRef oSelectionFace As SW100.Face2, ByRef oSelectionPoint As SW100.MathPoint, ByRef cavityStructure As VESTCavityStructure985.CCavityStructure, ByRef strComponentFootprintID As String, ByRef Attname As String, ByVal oParentCavData As VESTReadCavityData985.Extensions.classes.CavityData, ByRef oCavFeat As SW100.Feature, ByRef oInsertPoint As SW100.MathPoint) As Boolean
 
         Const PI As Double = 3.14159265358979
 
-        Dim CavityData As BelbeBex985.Extensions.classes.CavityData = oParentCavData
+        Dim CavityData As VESTReadCavityData985.Extensions.classes.CavityData = oParentCavData
 
         Dim dblMaxDepth As Double
         Dim swThisSketch As SW100.Sketch = Nothing
@@ -50,7 +50,7 @@ Partial Public Class EditCavity
         Dim strAxisVector As String = ""
         Dim boolFlipAccordingToLeftOrRight As Boolean = True
         Dim swCavitySketch As SW100.Sketch = Nothing
-        Dim swCavityStructure As ZaltaTorStructure985.CCavityStructure = Nothing
+        Dim swCavityStructure As VESTCavityStructure985.CCavityStructure = Nothing
         Dim CavContPtData As New Collection
         Dim CavContPtSel As New Collection
         Dim nCont As Short = 0
@@ -102,7 +102,7 @@ Partial Public Class EditCavity
         Dim swManipulatedFeatureArr() As SW100.Feature
         Dim boolstatus1 As Boolean = False    'added in v10.5,build-1
         Dim CavityData1 As New CavityByRevolution(swApp, oPartDoc, oLengthUnit)
-        Dim CUtility As New BelbeBex985.Extensions.classes.Utility
+        Dim CUtility As New VESTReadCavityData985.Extensions.classes.Utility
         ' Creates the axis references that the parallel relations below use.
         CavityData1.CreateAxisPlanes()
         ' FPEnvelopeAngle is taken from the parent cavity data, replacing the structure's own
@@ -723,7 +723,7 @@ Partial Public Class EditCavity
                 cavityStructure.SetCavityAxis(cavAxis)
                 cavityStructure.SetCavityCenterModelCord(ptCavCoordinates)
 
-                Dim cDataTemp As BelbeBex985.Extensions.classes.CavityData = New BelbeBex985.Extensions.classes.CavityData(swApp, oCavFeat, oPartDoc, LengthUnit)
+                Dim cDataTemp As VESTReadCavityData985.Extensions.classes.CavityData = New VESTReadCavityData985.Extensions.classes.CavityData(swApp, oCavFeat, oPartDoc, LengthUnit)
 
                 '----for updating alpha angle in cavity data table
                 If Math.Round(cavityStructure.AngleAlpha, 1) <> 0 Then
@@ -731,7 +731,7 @@ Partial Public Class EditCavity
                 End If
 
                 cDataTemp = Nothing
-                Dim Colorclass As CydeRel985.Coloring = New CydeRel985.Coloring(swApp, oPartDoc, LengthUnit)
+                Dim Colorclass As VESTColorCavity985.Coloring = New VESTColorCavity985.Coloring(swApp, oPartDoc, LengthUnit)
                 If Colorclass.ColorCavityWithCavityObject(swOffsetfeature, "", Nothing, Nothing, True) Then
 
                 Else

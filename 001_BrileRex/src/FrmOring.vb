@@ -1,6 +1,6 @@
 Imports IxmeMex
 Imports VestLocalization
-Imports WELRITOReadCavityData985.Extensions.classes
+Imports VESTReadCavityData985.Extensions.classes
 
 Public Class FrmOring
     Private dtCavityOringGrooves As DataTable

@@ -1,14 +1,14 @@
 Imports SolidWorks.Interop.swconst
 Imports VelviNex
-Imports WELRITOCavityStructure985
+Imports VESTCavityStructure985
 Imports SolidWorks.Interop.sldworks
 Imports IxmeMex
 Imports System.Math
 Imports FenleVio
-Imports WELRITOEmbossText985
-Imports WELRITOCavityBrowser985
+Imports VESTEmbossText985
+Imports VESTCavityBrowser985
 Imports VESTDRC985
-Imports WELRITOAssyEnvelope985
+Imports VESTAssyEnvelope985
 Imports VestLocalization
 
 Partial Public Class PositionEmbossCavity

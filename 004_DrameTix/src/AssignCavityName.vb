@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 Imports System.ComponentModel
 Imports GarsaVan
 Imports VestLocalization
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 
 ''' <summary>
 ''' Dialog that lets the user pick a cavity (or footprint) library and then a cavity within it.
@@ -115,7 +115,7 @@ Public Class AssignCavityName
         Dim lstarra() As String ' For MD Tools
         If Not MDToolsMode Then
         Else
-            Dim cUtility As New HyDrawCAD2019_Utility.CUtility
+            Dim cUtility As New HyDrawCAD2024_Utility.CUtility
             Dim mdtoolsPath As String = cUtility.MDToolLibraryPath
             cUtility = Nothing
             ' Both catch branches show the same message and return with LibNmList unchanged.
@@ -219,7 +219,7 @@ Public Class AssignCavityName
             Me.Cursor = Cursors.WaitCursor
             If Not MDToolsMode Then
             Else
-                Dim cUtility As New HyDrawCAD2019_Utility.CUtility
+                Dim cUtility As New HyDrawCAD2024_Utility.CUtility
                 Dim mdtoolsPath As String = cUtility.MDToolLibraryPath
                 cUtility = Nothing
                 Dim cavityLib As GarsaVan.CavityLibrary
@@ -366,6 +366,6 @@ Public Class AssignCavityName
     ''' GetFormLocationAsPerScreen sets for the location is what stays.
     ''' </summary>
     Private Sub AssignCavityName_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        HyDrawCAD2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 End Class

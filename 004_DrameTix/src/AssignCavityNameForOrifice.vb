@@ -74,7 +74,7 @@ Public Class AssignCavityNameForOrifice
         Dim Libraries, ShowAllLibraries As String()
         If MDToolsMode = False Then
         Else
-            Dim aUtility As New HyDrawCAD2019_Utility.CUtility
+            Dim aUtility As New HyDrawCAD2024_Utility.CUtility
             Dim aLibPath As String = aUtility.MDToolLibraryPath
             aUtility = Nothing
             Try
@@ -169,7 +169,7 @@ Public Class AssignCavityNameForOrifice
 
         If MDToolsMode = False Then
         Else
-            Dim aUtility As New HyDrawCAD2019_Utility.CUtility
+            Dim aUtility As New HyDrawCAD2024_Utility.CUtility
             Dim aLibPath As String = aUtility.MDToolLibraryPath
             aUtility = Nothing
             Dim aCavityLibObj As GarsaVan.CavityLibrary
@@ -241,7 +241,7 @@ Public Class AssignCavityNameForOrifice
             Else
                 Dim aCavityLibObj As GarsaVan.CavityLibrary = Nothing
                 Try
-                    Dim aUtility As New HyDrawCAD2019_Utility.CUtility
+                    Dim aUtility As New HyDrawCAD2024_Utility.CUtility
                     Dim aLibPath As String = aUtility.MDToolLibraryPath
                     aUtility = Nothing
                     Try
@@ -338,7 +338,7 @@ Public Class AssignCavityNameForOrifice
     Private Sub AssignCavityNameForOrifice_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' Run on Shown, after the form has its final size, so the helper can place it on the
         ' screen.
-        HyDrawCAD2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
     ''' <summary>

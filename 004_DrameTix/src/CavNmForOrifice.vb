@@ -66,7 +66,7 @@ Public Class CavNmForOrifice
             LabelLib.Text = resManager.GetString("Library")
 
             Dim fileReader As String
-            Dim oUtility As New HyDrawCAD2019_Utility.CUtility
+            Dim oUtility As New HyDrawCAD2024_Utility.CUtility
             fileReader = oUtility.MDToolLibraryPath
             oUtility = Nothing
 
@@ -136,7 +136,7 @@ Public Class CavNmForOrifice
 
             Try
                 Dim fileReader As String
-                Dim oUtility As New HyDrawCAD2019_Utility.CUtility
+                Dim oUtility As New HyDrawCAD2024_Utility.CUtility
                 fileReader = oUtility.MDToolLibraryPath
                 oUtility = Nothing
                 Try
@@ -211,7 +211,7 @@ Public Class CavNmForOrifice
                 Dim oCavityLibrary As CavityLibrary = Nothing
                 Try
                     Dim fileReader As String
-                    Dim oUtility As New HyDrawCAD2019_Utility.CUtility
+                    Dim oUtility As New HyDrawCAD2024_Utility.CUtility
                     fileReader = oUtility.MDToolLibraryPath
                     oUtility = Nothing
                     Try
@@ -259,6 +259,6 @@ Public Class CavNmForOrifice
     Private Sub CavNmForOrifice_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         ' Runs on Shown, after StartPosition has centered the form, so the utility's placement
         ' takes effect last.
-        HyDrawCAD2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 End Class

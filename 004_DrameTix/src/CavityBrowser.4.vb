@@ -9,7 +9,7 @@ Imports Acd = Autodesk.AutoCAD.DatabaseServices
 Imports Ace = Autodesk.AutoCAD.EditorInput
 Imports Acg = Autodesk.AutoCAD.Geometry
 Imports Acm = Autodesk.AutoCAD
-Imports HydrawCAD2024_Utility
+Imports HyDrawCAD2024_Utility
 
 Imports HyDrawSystem
 Imports TalvaBex

@@ -7,7 +7,7 @@ Public Class CrossPilotConfig
     Dim mvarConnectionLineFile As String
 
     Public Sub New()
-        Dim oUtility As New HyDrawCAD2019_Utility.CUtility
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         mvarConnectionLineFile = oUtility.LocalSettingsPath & " \QMCrossPilotData.xml"
         ' Reads the file straight away, so CrossPilotConfigData is never Nothing once the
         ' constructor returns: it holds either the saved settings or an empty configuration.

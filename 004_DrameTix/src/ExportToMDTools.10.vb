@@ -351,8 +351,8 @@ Partial Public Class ExportToMDTools
             ' Only Inch selects the inch settings; any other drawing unit uses the metric values
             ' and "Millimeter". LengthUnit set here is later read by AsgnCompCavityBtn_Click and
             ' AssgnDefaultPortOutline.
-            Dim oSettings As HyDrawCAD2019_Utility.Settings = HyDrawCAD2019_Utility.CUtility.ReadData(acDoc)
-            If oSettings.DrawingUnit = HyDrawCAD2019_Utility.Settings.EnumUnitType.Inch Then
+            Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
+            If oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Inch Then
                 Manifold.LengthUnit = "Inch"
                 Manifold.MCAllwInnerBlockThick = My.Settings.WallThicknessInch
                 Manifold.MCAllwSurfaceThick = My.Settings.ComponentClearanceInch

@@ -396,7 +396,7 @@ Partial Public Class ExportToMDTools
         ' previous path and mode as they were.
         If fileCount = 0 Then
             TxtMDToolsPath.Text = FolderBrowserDialog1.SelectedPath
-            Dim CUtil As HyDrawCAD2019_Utility.CUtility = New HyDrawCAD2019_Utility.CUtility
+            Dim CUtil As HyDrawCAD2024_Utility.CUtility = New HyDrawCAD2024_Utility.CUtility
             MDToolsMode = True
             CUtil.MDToolLibraryPath = TxtMDToolsPath.Text
             CUtil = Nothing

@@ -129,7 +129,7 @@ Partial Public Class ExportToMDTools
     ''' returning False.
     ''' </summary>
     Public Function ShowExportToMDTools() As Boolean
-        Dim util As New HyDrawCAD2019_Utility.CUtility()
+        Dim util As New HyDrawCAD2024_Utility.CUtility()
         ' MDToolsMode is forced to True here. Later steps read it to choose the status text and
         ' the mounting-hole cavity name.
         MDToolsMode = True

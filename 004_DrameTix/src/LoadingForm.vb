@@ -57,6 +57,6 @@ Public Class LoadingForm
     End Sub
 
     Private Sub LoadingForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
-        Call HyDrawCAD2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        Call HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 End Class

@@ -62,8 +62,8 @@ Public Class fSetLibrary
         End If
 
 
-        Dim ol As HyDrawCAD2019_Utility.CUtility
-        ol = New HyDrawCAD2019_Utility.CUtility
+        Dim ol As HyDrawCAD2024_Utility.CUtility
+        ol = New HyDrawCAD2024_Utility.CUtility
 
         ' The path reaches CUtility only after validation, so an invalid entry never replaces the
         ' stored one.
@@ -103,8 +103,8 @@ Public Class fSetLibrary
     Private Sub fOptions_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 
-        Dim ol As HyDrawCAD2019_Utility.CUtility
-        ol = New HyDrawCAD2019_Utility.CUtility
+        Dim ol As HyDrawCAD2024_Utility.CUtility
+        ol = New HyDrawCAD2024_Utility.CUtility
 
         ' A stored path whose folder no longer exists is not shown, leaving the box blank.
         If System.IO.Directory.Exists(ol.MDToolLibraryPath) = True Then
@@ -125,6 +125,6 @@ Public Class fSetLibrary
     End Sub
 
     Private Sub fSetLibrary_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
-        Call HyDrawCAD2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        Call HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 End Class

@@ -18,7 +18,7 @@ Imports Autodesk.AutoCAD.Colors
 Imports Autodesk.AutoCAD.Windows
 Imports System.IO.Directory
 Imports System.Collections.Generic
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports ObvaRia
 Imports TalvaBex
 Imports HyDrawCAD_CommonFunction

@@ -98,7 +98,7 @@ Public Class FEditUserMenuItem
             Return
         End If
 
-        Dim oUtility As New HyDrawCAD2020_Utility.CUtility
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         'Get the data base Name
         If mvarLibraryName = "Subsystems" Then
             Dim strDatabaseNames As String = GetDatabaseNamebyLibraryName(mvarLibraryName, strLibraryName, _
@@ -165,7 +165,7 @@ Public Class FEditUserMenuItem
     Private Sub FEditUserMenuItem_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' Runs after the form is first displayed, so it acts after the designer's CenterParent
         ' placement.
-        HyDrawCAD2020_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
 End Class

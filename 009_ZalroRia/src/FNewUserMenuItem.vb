@@ -78,7 +78,7 @@ Public Class FNewUserMenuItem
         sDatabaseName = String.Empty
         sDatabasePath = String.Empty
 
-        Dim oUtil As New HyDrawCAD2020_Utility.CUtility
+        Dim oUtil As New HyDrawCAD2024_Utility.CUtility
         Dim objSymbolData As TalvaBex.SymbolLibraryData
         ' Subsystems libraries are found under the subsystem data path, in a MenuData subfolder
         ' named by the value this call returns. All other libraries append the path filled in by
@@ -165,7 +165,7 @@ Public Class FNewUserMenuItem
     ''' start position has been applied.
     ''' </summary>
     Private Sub FNewUserMenuItem_Shown(sender As Object, e As System.EventArgs) Handles MyBase.Shown
-        HyDrawCAD2020_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
 
     End Sub
 End Class

@@ -82,7 +82,7 @@ Partial Class ManageSymbol
         InsertStatusMsg = resManager.GetString("DoubleClickOrDragAndDropSymbolToInsert")
         InsertSelectedStatusMsg = resManager.GetString("SelectModelDoubleClickOrDragAndDropSymbolToInsert")
         MsgCaption = resManager.GetString("ManageSymbol")
-        oUtility = New HyDrawCAD2020_Utility.CUtility()
+        oUtility = New HyDrawCAD2024_Utility.CUtility()
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer, True)
         ToolTip1.SetToolTip(BtnSearch, resManager.GetString("Search"))
         ToolTip1.SetToolTip(BtnClear, resManager.GetString("Clear"))

@@ -151,7 +151,7 @@ Partial Public Class ManageSymbol
                 strGifFilename = strDestGIFSymbolDirectory & tempID & ".gif"
                 oFilename = strDestDWGSymbolDirectory & tempID & ".dwg"
 
-                HyDrawCAD2020_Utility.CUtility.ReadData(oActiveDocument)
+                HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
 
                 Dim acTempDb As Database
                 Dim acTempDoc As Document
@@ -170,7 +170,7 @@ Partial Public Class ManageSymbol
                         ' access below throws, and the outer Catch shows the exception text.
                         acTempDoc = oDocsManager.Add("HyDraw Metric.dwt")
                     Catch ex As Exception
-                        Dim myDWTFile As String = New HyDrawCAD2020_Utility.CUtility().LocalSettingsPath & "\HyDraw Metric.dwt"
+                        Dim myDWTFile As String = New HyDrawCAD2024_Utility.CUtility().LocalSettingsPath & "\HyDraw Metric.dwt"
                         If System.IO.File.Exists(myDWTFile) Then
                             acTempDoc = oDocsManager.Add(myDWTFile)
                         End If

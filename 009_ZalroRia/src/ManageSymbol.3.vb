@@ -7,7 +7,7 @@ Imports HyDrawCAD_CommonFunction.XDataAttributeFunction
 Imports ObvaRia
 Imports CalvaTec
 Imports HyDrawCAD2024_LicenseCheck
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawSystem
 Imports VestLocalization.ResManager
 Imports Autodesk.AutoCAD.ApplicationServices

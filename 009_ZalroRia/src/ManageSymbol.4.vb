@@ -7,7 +7,7 @@ Imports HydrawCAD_Exception
 Imports System.IO
 Imports System.Xml
 Imports TalvaBex
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports System.Resources
 Imports ApplicationServices = Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices

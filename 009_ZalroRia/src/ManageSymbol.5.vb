@@ -44,7 +44,7 @@ Partial Public Class ManageSymbol
     End Sub
     Private Function GetSymbolPath(SymbolPathInfo As String) As String
         Dim arraySymbolPath() As String = SymbolPathInfo.Split("@")
-        oUtility = New HyDrawCAD2020_Utility.CUtility
+        oUtility = New HyDrawCAD2024_Utility.CUtility
         Dim symbolLibraryPath As String = oUtility.SymbolLibraryPath + arraySymbolPath(2)
         Dim symbolPath As String
         Dim symbolPathGif As String
@@ -99,7 +99,7 @@ Partial Public Class ManageSymbol
     Private Function CheckFortheAutocadImage(SymbolPathInfo As String) As Boolean
         Try
             Dim arraySymbolPath() As String = SymbolPathInfo.Split("@")
-            oUtility = New HyDrawCAD2020_Utility.CUtility
+            oUtility = New HyDrawCAD2024_Utility.CUtility
             Dim symbolLibraryPath As String = oUtility.SymbolLibraryPath + arraySymbolPath(2)
             Dim FilePath As String
             Dim symbolGifPath As String
@@ -241,7 +241,7 @@ Partial Public Class ManageSymbol
     ''' </summary>
     Private Sub EditToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditSymbolToolStripMenuItem.Click
         Try
-            oUtility = New HyDrawCAD2020_Utility.CUtility
+            oUtility = New HyDrawCAD2024_Utility.CUtility
             If oUtility.CheckDataWritePermission(False) = False Then
                 Exit Sub
             End If
@@ -410,7 +410,7 @@ Partial Public Class ManageSymbol
         Dim dbPath As String = String.Empty
         GetDatabaseNamebyLibraryName(SelectedLibraryName, dbName, dbPath)
         Dim SymbolLibraryPath As String
-        Dim utility As New HyDrawCAD2020_Utility.CUtility
+        Dim utility As New HyDrawCAD2024_Utility.CUtility
         SymbolLibraryPath = utility.SymbolLibraryPath + dbPath
         Dim symbolLibrayObj As TalvaBex.SymbolLibraryData
         symbolLibrayObj = New TalvaBex.SymbolLibraryData(SymbolLibraryPath)
@@ -431,7 +431,7 @@ Partial Public Class ManageSymbol
     ''' </summary>
     Private Sub DeleteSymbolToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteSymbolToolStripMenuItem.Click
         Dim item As ListViewItem = Nothing
-        oUtility = New HyDrawCAD2020_Utility.CUtility
+        oUtility = New HyDrawCAD2024_Utility.CUtility
         If oUtility.CheckDataWritePermission(False) AndAlso ListViewExplorer.SelectedItems.Count > 0 Then
             Dim symbolPath As String
             Dim symbolPathGif As String

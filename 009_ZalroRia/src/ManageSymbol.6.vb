@@ -9,7 +9,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports System.Windows.Forms
 Imports System.Data
 Imports Autodesk.AutoCAD.Windows
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDraw_System
 Imports TalvaBex
 Imports ObvaRia

@@ -20,8 +20,8 @@ Partial Public Class ManageSymbol
     ''' Settings read from the drawing that EditSymbol opens, changed to millimetres, and written
     ''' back to that same drawing.
     ''' </summary>
-    Private Shared DrawingSettings As HyDrawCAD2020_Utility.Settings
-    Private oUtility As HyDrawCAD2020_Utility.CUtility
+    Private Shared DrawingSettings As HyDrawCAD2024_Utility.Settings
+    Private oUtility As HyDrawCAD2024_Utility.CUtility
     Private MsgCaption As String
     ''' <summary>
     ''' Library name that GetMenuData passes to GetDatabaseNamebyLibraryName to find the database
@@ -266,7 +266,7 @@ Partial Public Class ManageSymbol
             ' Fills both ByRef strings, but only the drawing path is used below.
             Call GetDatabaseNamebyLibraryName(SelectedLibraryName, SymlibraryPath, SymLibrarysymbolDrawingPath)
             Dim SymdatabasePath As String
-            Dim tutility As New HyDrawCAD2020_Utility.CUtility
+            Dim tutility As New HyDrawCAD2024_Utility.CUtility
             ' Joined with no separator, so the base path and the drawing path must supply the
             ' backslash between them.
             SymdatabasePath = tutility.SymbolLibraryPath & SymLibrarysymbolDrawingPath
@@ -344,7 +344,7 @@ Partial Public Class ManageSymbol
         Dim ConstDirectory As String = String.Empty
         Dim currentPathString As String 'Current path
         If oUtility Is Nothing Then
-            oUtility = New HyDrawCAD2020_Utility.CUtility
+            oUtility = New HyDrawCAD2024_Utility.CUtility
         End If
         'read drawing data from db
         If menuDataTable IsNot Nothing Then
@@ -482,9 +482,9 @@ Partial Public Class ManageSymbol
                         oActiveDocument.SendStringToExecute("_Zoom" & vbCr & "_E" & vbCr, True, False, False)
                         MoveAllEntitytoOrigin()
                         'Update hydraw settings as mm
-                        DrawingSettings = HyDrawCAD2020_Utility.CUtility.ReadData(oActiveDocument)
-                        DrawingSettings.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.MM
-                        HyDrawCAD2020_Utility.CUtility.SaveData(DrawingSettings, oActiveDocument)
+                        DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
+                        DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.MM
+                        HyDrawCAD2024_Utility.CUtility.SaveData(DrawingSettings, oActiveDocument)
                         'save drawing name and path in new dictionary for all components
                         AddExtensionData()
                         'used to open another drawing of other application

@@ -26,7 +26,7 @@ Partial Public Class ManageSymbol
         If ComLibrary.Text.Trim <> String.Empty Then
             SelectedLibraryName = ComLibrary.Text.Trim
 
-            Dim m_oUtility As New HyDrawCAD2020_Utility.CUtility()
+            Dim m_oUtility As New HyDrawCAD2024_Utility.CUtility()
 
             ' Cached menu data from the previous library is dropped here; the list view's
             ' drag-drop handler rebuilds it through GetMenuData before reading page data.
@@ -77,7 +77,7 @@ Partial Public Class ManageSymbol
     ''' </summary>
     Private Sub RenameFolder(ByVal sender As Object, _
                               ByVal e As System.EventArgs) Handles Btn_RenameFolder.Click, RenameToolStripMenuItem.Click
-        oUtility = New HyDrawCAD2020_Utility.CUtility()
+        oUtility = New HyDrawCAD2024_Utility.CUtility()
         If oUtility.CheckDataWritePermission = True Then
             If Not TreeViewComponent.SelectedNode Is Nothing Then
                 FEditUserMenuItem.SetResourceManager(resManager)
@@ -112,7 +112,7 @@ Partial Public Class ManageSymbol
     ''' </summary>
     Private Sub tsbDeleteFolder(ByVal sender As Object, _
                              ByVal e As System.EventArgs) Handles tsbDeleteFolderBut.Click, Btn_DeleteFolder.Click, DeleteToolStripMenuItem.Click
-        oUtility = New HyDrawCAD2020_Utility.CUtility()
+        oUtility = New HyDrawCAD2024_Utility.CUtility()
         If oUtility.CheckDataWritePermission = True Then
             If Not TreeViewComponent.SelectedNode Is Nothing Then
                 Dim Result As MsgBoxResult
@@ -136,7 +136,7 @@ Partial Public Class ManageSymbol
     Private Sub CreateNewFolder(ByVal sender As Object, _
                              ByVal e As System.EventArgs) Handles Btn_AddNewFolder.Click, AddNewFolderToolStripMenuItem.Click
 
-        oUtility = New HyDrawCAD2020_Utility.CUtility()
+        oUtility = New HyDrawCAD2024_Utility.CUtility()
 
 
         If oUtility.CheckDataWritePermission = True Then

@@ -2,7 +2,7 @@ Imports System.IO
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 
 Partial Public Class ManageSymbol
     Inherits System.Windows.Forms.UserControl

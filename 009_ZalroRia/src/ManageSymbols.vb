@@ -1,5 +1,5 @@
 Imports ObvaRia
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry

@@ -187,7 +187,7 @@ Public Class SaveForm
                 End Try
                 ' Runs after the transaction and lock are released, whether or not the commit
                 ' succeeded.
-                HyDrawCAD2020_Utility.CUtility.ReadData(oActiveDocument).DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.Inches
+                HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument).DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Inches
             End If
         End If
     End Sub
@@ -328,7 +328,7 @@ Public Class SaveForm
             ' SymbolLibraryPath\LibraryName\MenuData\DataBaseName. For example, LibraryName Valves
             ' and DataBaseName Sym.db give SymbolLibraryPath\Valves\MenuData\Sym.db. An empty
             ' result throws at Rows(0) and is swallowed, and the date is not changed.
-            Dim strDataBasePath As String = New HyDrawCAD2020_Utility.CUtility().SymbolLibraryPath & "\" & dtLibrary.Rows(0).Item("LibraryName") & "\MenuData\" & dtLibrary.Rows(0).Item("DataBaseName")
+            Dim strDataBasePath As String = New HyDrawCAD2024_Utility.CUtility().SymbolLibraryPath & "\" & dtLibrary.Rows(0).Item("LibraryName") & "\MenuData\" & dtLibrary.Rows(0).Item("DataBaseName")
 
             Dim sData As New SymbolLibraryData(strDataBasePath)
             sData.UpdateDateModified(ManageSymbol.StrSymbolName, False)

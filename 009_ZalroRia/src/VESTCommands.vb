@@ -4,7 +4,7 @@ Imports accoremgd = Autodesk.AutoCAD.Colors
 Imports AcWnd = Autodesk.AutoCAD.Windows
 Imports ProductInfo = HyDrawSystem.ProductInformation
 Imports ResManager = VestLocalization.ResManager
-Imports UTILITY2020 = HyDrawCAD2020_Utility.CUtility
+Imports UTILITY2020 = HyDrawCAD2024_Utility.CUtility
 Imports UTILITY = HyDrawLibraryManager_Utility.CUtility
 Imports CalvaTec
 Imports TalvaBex

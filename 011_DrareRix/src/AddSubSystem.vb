@@ -868,7 +868,7 @@ Public Class AddSubSystem
                 oInsertionPoint = GetInsertionPoint(ValidSymbolCount)
             End If
 
-            Dim oCUtility As New HyDrawCAD2020_Utility.CUtility()
+            Dim oCUtility As New HyDrawCAD2024_Utility.CUtility()
 
             ''// Get the Symbol Library path
             strLibraryPath = oCUtility.SubSystemDataPath
@@ -918,7 +918,7 @@ Public Class AddSubSystem
             Dim strSaveDwgName As String = DwgFilepath + strDwgName + ".dwg"
 
             ''// Get the user settings for drawing unit.
-            Dim oSettings As HyDrawCAD2020_Utility.Settings = HyDrawCAD2020_Utility.CUtility.ReadData(oActiveDocument)
+            Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
 
             Try
                 ''// Create the new drawing based on the user settings
@@ -932,7 +932,7 @@ Public Class AddSubSystem
                     doc = oDocsManager.Add("HyDraw Metric.dwt")
                 Catch ex As Exception
                     ''// Use the template from the local settings folder
-                    Dim oTemplateUtility As New HyDrawCAD2020_Utility.CUtility()
+                    Dim oTemplateUtility As New HyDrawCAD2024_Utility.CUtility()
                     Dim strTemplatePath As String = oTemplateUtility.LocalSettingsPath & "\HyDraw Metric.dwt"
                     oTemplateUtility = Nothing
                     If File.Exists(strTemplatePath) Then
@@ -1134,7 +1134,7 @@ Public Class AddSubSystem
                                 ' Only imperial settings change the factor, and only for drawings
                                 ' without ports. A drawing at most 10 units wide and high gets the
                                 ' 1/25.4 factor; anything larger keeps 1.
-                                If oSettings.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.eImperial Then
+                                If oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.eImperial Then
                                     ''//Applied only for new drawing created to extract the plan in HyDraw platform
                                     If IsSymbolDrawing = False Then
                                         ''///Drawing is max 10 inch then set scale factor to 1/25.4 and explode all blocks
@@ -2213,7 +2213,7 @@ L1:
         ' that commits. A missing file shows a message and returns False, and any other error is
         ' swallowed and also returns False.
         Dim IsInserted As Boolean
-        Dim oCUtility As New HyDrawCAD2020_Utility.CUtility()
+        Dim oCUtility As New HyDrawCAD2024_Utility.CUtility()
         ''// Get the Symbol Library path
         Dim strItemIDPath As String = oCUtility.SymbolLibraryPath & "\Miscellaneous Symbols\dwg\ItemID.dwg"
         If File.Exists(strItemIDPath) = False Then
@@ -2611,7 +2611,7 @@ L1:
     ''' <remarks></remarks>
     Private Sub FAddSymbol_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         ' Moves the form to a screen position once it has been shown.
-        HyDrawCAD2020_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
     ''' <summary>

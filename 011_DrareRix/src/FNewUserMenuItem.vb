@@ -1,5 +1,5 @@
 Imports TalvaBex
-Imports ZalviNex2020_Utility
+Imports HyDrawCAD2024_Utility
 
 ''' <summary>
 ''' Modal dialog that asks for a folder name and, on OK, inserts it under ParentNodeID in the

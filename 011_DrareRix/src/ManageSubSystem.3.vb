@@ -8,7 +8,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Geometry
 Imports System.Runtime.InteropServices
-Imports HyDrawCAD2020_Utility.modHelperSub
+Imports HyDrawCAD2024_Utility.modHelperSub
 Imports VestLocalization
 Imports HyDrawCAD2020_CommonFunction.modCommonFun
 Imports HyDrawCAD2020_DataInterface.DataInterface
@@ -99,14 +99,14 @@ Partial Public Class ManageSubSystem
         AddHandler oDocsManager.DocumentToBeActivated, AddressOf oDocsManager_DocumentToBeActivated
         Dim oResWriter As New ResWriter
         oResWriter = Nothing
-        oUtility = New HyDrawCAD2020_Utility.CUtility
+        oUtility = New HyDrawCAD2024_Utility.CUtility
         'update the resource strings
         resManager.UpdateFromResourceFile(Me.Controls, Me.Text)
         InsertStatusMsg = resManager.GetString("DoubleClickOrDragAndDropSymbolToInsert")
         InsertSelectedStatusMsg = resManager.GetString("SelectModelDoubleClickOrDragAndDropSymbolToInsert")
         MsgCaption = resManager.GetString("ManageSubsystems")
 
-        Dim oUtil As New HyDrawCAD2020_Utility.CUtility
+        Dim oUtil As New HyDrawCAD2024_Utility.CUtility
         TopLevelLibraryPath = oUtil.SubSystemDataPath
 
         'turn on double buffering to prevent flickering and make feasible for images in items

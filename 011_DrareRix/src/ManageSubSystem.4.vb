@@ -138,8 +138,8 @@ Partial Public Class ManageSubSystem
             Dim DatabaseName As String
             Dim strParentLibraryPath As String
 
-            Dim oUtility As HyDrawCAD2020_Utility.CUtility
-            oUtility = New HyDrawCAD2020_Utility.CUtility
+            Dim oUtility As HyDrawCAD2024_Utility.CUtility
+            oUtility = New HyDrawCAD2024_Utility.CUtility
             Dim oCDrawingData As New CDrawingData
 
             strSubsystem = "Subsystems"
@@ -214,7 +214,7 @@ Partial Public Class ManageSubSystem
         Dim DspOrderof As Integer
 
         If oUtility Is Nothing Then
-            oUtility = New HyDrawCAD2020_Utility.CUtility
+            oUtility = New HyDrawCAD2024_Utility.CUtility
         End If
 
         If Not menuDataTable Is Nothing Then
@@ -362,10 +362,10 @@ Partial Public Class ManageSubSystem
                         'Retrieve point unit value from active Initial Setup
 
 
-                        DrawingSettings = HyDrawCAD2020_Utility.CUtility.ReadData(oActiveDocument)
+                        DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
                         DrawingSettings.DrawingUnit = 0
                         ' Writes the settings back with DrawingUnit set to 0.
-                        HyDrawCAD2020_Utility.CUtility.SaveData(DrawingSettings, oActiveDocument)
+                        HyDrawCAD2024_Utility.CUtility.SaveData(DrawingSettings, oActiveDocument)
 
                         AddExtensionData()
 

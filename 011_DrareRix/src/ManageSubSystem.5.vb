@@ -90,7 +90,7 @@ Partial Public Class ManageSubSystem
             guidString = System.Guid.NewGuid().ToString().ToUpper(resManager.GetEnCurrentCulture())
             strGifFilename = SymbolImagePath & guidString & ".gif"
             SymbolDrawingPath = SymbolDrawingPath & guidString & ".dwg"
-            Dim uGauSettings As HyDrawCAD2020_Utility.Settings = HyDrawCAD2020_Utility.CUtility.ReadData(oActiveDocument)
+            Dim uGauSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
 
             ' Starts at 1 and is replaced by the scale of the first PORT reference found in the
             ' copied drawing.
@@ -103,7 +103,7 @@ Partial Public Class ManageSubSystem
                     ' to the copy in the local settings folder, used only if that file exists.
                     acTempDoc = oDocsManager.Add("HyDraw Metric.dwt")
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
-                    Dim oUtility As HyDrawCAD2020_Utility.CUtility = New HyDrawCAD2020_Utility.CUtility
+                    Dim oUtility As HyDrawCAD2024_Utility.CUtility = New HyDrawCAD2024_Utility.CUtility
                     Dim DWTFileName As String = oUtility.LocalSettingsPath & "\HyDraw Metric.dwt"
                     oUtility = Nothing
                     If (System.IO.File.Exists(DWTFileName)) Then

@@ -9,7 +9,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Colors
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction
 Imports VestLocalization
 Imports Autodesk.AutoCAD.PlottingServices

@@ -9,7 +9,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports System.Xml
 Imports ObvaRia
 Imports TalvaBex
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_PropertyManager
 Imports HyDrawLibraryManager_Utility
 

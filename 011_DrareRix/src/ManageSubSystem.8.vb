@@ -1,7 +1,7 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Runtime
 Imports HyDrawCAD_LibraryManager
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports TalvaBex
 Imports HyDrawCAD_CommonFunction
 Imports ObvaRia
@@ -433,7 +433,7 @@ Partial Public Class ManageSubSystem
         Dim oHyDrawGenData As New HyDrawGenData
         LibraryID = oHyDrawGenData.GetLibraryID("Subsystems")
 
-        Dim oSettings As HyDrawCAD2020_Utility.Settings = CUtility.ReadData(oActiveDocument)
+        Dim oSettings As HyDrawCAD2024_Utility.Settings = CUtility.ReadData(oActiveDocument)
 
         'Fill list view
         oSymbolProperty = New SymbolProperty(oActiveDocument)

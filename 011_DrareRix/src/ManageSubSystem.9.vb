@@ -51,7 +51,7 @@ Partial Public Class ManageSubSystem
     Private Sub RenameFolder(ByVal sender As Object, ByVal e As System.EventArgs) Handles RenameToolStripMenuItem.Click, Btn_RenameFolder.Click
         ' Nothing here runs unless CheckDataWritePermission returns True, and then nothing runs
         ' without a selected folder.
-        oUtility = New HyDrawCAD2020_Utility.CUtility
+        oUtility = New HyDrawCAD2024_Utility.CUtility
         If oUtility.CheckDataWritePermission(False) Then
             If TreeViewComponent.SelectedNode Is Nothing Then Exit Sub
             FEditUserMenuItem.SetResourceManager(resManager)
@@ -78,7 +78,7 @@ Partial Public Class ManageSubSystem
     End Sub
     Private Sub tsbDeleteFolder(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbDeleteFolderBut.Click, Btn_DeleteFolder.Click, DeleteToolStripMenuItem.Click
         oActiveDocument.SendStringToExecute("_SCALE", True, False, False)
-        oUtility = New HyDrawCAD2020_Utility.CUtility
+        oUtility = New HyDrawCAD2024_Utility.CUtility
         If oUtility.CheckDataWritePermission(False) Then
             If TreeViewComponent.SelectedNode Is Nothing Then Exit Sub
             ' The confirmation message is put together from three resource strings with the folder
@@ -93,7 +93,7 @@ Partial Public Class ManageSubSystem
         End If
     End Sub
     Private Sub CreateNewFolder(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddNewFolderToolStripMenuItem.Click, Btn_AddNewFolder.Click
-        oUtility = New HyDrawCAD2020_Utility.CUtility
+        oUtility = New HyDrawCAD2024_Utility.CUtility
         If oUtility.CheckDataWritePermission(False) Then
             Dim CreateFolderDialog As FNewUserMenuItem
             Dim newNode As TreeNode

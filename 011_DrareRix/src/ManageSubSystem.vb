@@ -7,7 +7,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Winforms = System.Windows.Forms
 Imports TalvaBex
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction.Functions
 Imports ObvaRia
 Imports CalvaTec
@@ -58,8 +58,8 @@ Partial Public Class ManageSubSystem
     ''' </summary>
     Private Shared symbolLibPath As String 'Complete symbol management & library folder path
     Private Shared SubSystemLibPath As String 'Complete symbol management & projects folder path
-    Private Shared DrawingSettings As HyDrawCAD2020_Utility.Settings
-    Private oUtility As HyDrawCAD2020_Utility.CUtility
+    Private Shared DrawingSettings As HyDrawCAD2024_Utility.Settings
+    Private oUtility As HyDrawCAD2024_Utility.CUtility
     Private Shared HyDrawLicenceSerialNo As String
     Private Shared oSymbolProperty As SymbolProperty
     Private Shared SelectedSymbolName As String

@@ -117,7 +117,7 @@ Partial Public Class ManageSubSystem
         Try
             Dim SymbolPath, DwgPath, GifPath As String
             Dim objSymbolData As TalvaBex.SymbolLibraryData
-            Dim objGenData As TalvaBex.JalnoVikGenData
+            Dim objGenData As TalvaBex.HyDrawGenData
             Dim TableName As System.Data.DataTable
             Dim TableNameLib As System.Data.DataTable
             Dim strMenuDataXMLPath As String
@@ -139,7 +139,7 @@ Partial Public Class ManageSubSystem
             End If
             If System.IO.File.Exists(GifPath) = True Then
                 If System.IO.File.Exists(DwgPath) = False Then
-                    objGenData = New TalvaBex.JalnoVikGenData
+                    objGenData = New TalvaBex.HyDrawGenData
                     TableNameLib = objGenData.GetLibraryDetail(LibraryID)
                     If Not objGenData Is Nothing Then
                         objGenData.Dispose()
@@ -281,7 +281,7 @@ Partial Public Class ManageSubSystem
 
             ' The data write permission is checked before the edit starts, and the method exits
             ' silently when CheckDataWritePermission returns False.
-            oUtility = New ZalviNex2020_Utility.CUtility
+            oUtility = New HyDrawCAD2024_Utility.CUtility
 
             If oUtility.CheckDataWritePermission(False) = False Then
                 Exit Sub
@@ -322,7 +322,7 @@ Partial Public Class ManageSubSystem
     Private Sub DeleteSymbolToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteSymbolToolStripMenuItem.Click
         Dim MyItem As ListViewItem = Nothing
         Dim objSymbolData As TalvaBex.SymbolLibraryData
-        oUtility = New ZalviNex2020_Utility.CUtility
+        oUtility = New HyDrawCAD2024_Utility.CUtility
 
         If oUtility.CheckDataWritePermission(False) = True Then
             If ListViewExplorer.SelectedItems.Count > 0 Then
@@ -336,7 +336,7 @@ Partial Public Class ManageSubSystem
 
                         Dim SplitStrings() As String
                         Dim SymbolPath, DwgPath, GifPath, DrawingName As String
-                        Dim objGenData As TalvaBex.JalnoVikGenData
+                        Dim objGenData As TalvaBex.HyDrawGenData
                         Dim TableNameLib As System.Data.DataTable
                         Dim ParentLibraryID As Integer
                         Dim strMenuDataXMLPath As String
@@ -349,7 +349,7 @@ Partial Public Class ManageSubSystem
                         GifPath = SymbolPath.Replace("dwg", "gif")
                         DrawingName = SplitStrings(1)
 
-                        objGenData = New TalvaBex.JalnoVikGenData
+                        objGenData = New TalvaBex.HyDrawGenData
                         TableNameLib = objGenData.GetLibraryDetail(LibraryID)
                         ParentLibraryID = objGenData.GetParentLibraryID(objGenData.GetLibraryName(LibraryID))
                         objGenData.Dispose()
@@ -811,7 +811,7 @@ Partial Public Class ManageSubSystem
     ''' later in AddSymbolObj_FromClose1.
     ''' </summary>
     Private Sub Btn_Add_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Add.Click, AddToolStripMenuItem.Click
-        oUtility = New ZalviNex2020_Utility.CUtility
+        oUtility = New HyDrawCAD2024_Utility.CUtility
 
         If oUtility.CheckDataWritePermission(False) = False Then
 

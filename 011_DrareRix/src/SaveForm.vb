@@ -311,7 +311,7 @@ Public Class SaveForm
             Dim dtLibraryDetail As DataTable = hgd.GetLibraryDetail(ManageSubSystem.LibraryID)
             hgd.Dispose()
             hgd = Nothing
-            Dim utility As New HyDrawCAD2020_Utility.CUtility
+            Dim utility As New HyDrawCAD2024_Utility.CUtility
             ' The library file path is built as SubSystemDataPath & "\MenuData\" & DataBaseName.
             Dim strFullDataBasePath As String = utility.SubSystemDataPath & "\MenuData\" & dtLibraryDetail.Rows(0).Item("DataBaseName")
             utility = Nothing
@@ -382,7 +382,7 @@ Public Class SaveForm
                 Dim acTrans As Transaction
                 acTrans = oActiveDocument.Database.TransactionManager.StartTransaction
                 Dim acDocLock As DocumentLock = oActiveDocument.LockDocument()
-                Dim settings As HyDrawCAD2020_Utility.Settings
+                Dim settings As HyDrawCAD2024_Utility.Settings
                 Try
 
 
@@ -405,8 +405,8 @@ Public Class SaveForm
                     acTrans.Dispose()
                     acDocLock.Dispose()
                 End Try
-                settings = HyDrawCAD2020_Utility.CUtility.ReadData(oActiveDocument)
-                settings.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.eMillimeter
+                settings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
+                settings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.eMillimeter
 
             End If
         End If

@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.Windows
 Imports ZalviNex_CommonFunction
 Imports TalvaBex
 Imports VestLocalization
-Imports ZalviNex2020_Utility
+Imports HyDrawCAD2024_Utility
 ''' <summary>
 ''' Builds the subsystem palette once per session and holds the shared handlers that show, hide and
 ''' refresh it. The palette set and its control live in shared fields, so every call and event
@@ -105,7 +105,7 @@ Public Class VESTCommands
     ''' through fSetLibrary when the paths still fail validation.
     ''' </summary>
     Private Shared Function CADUpdates(oResManager As ResManager) As Boolean
-        Dim oUtility As New ZalviNex2020_Utility.CUtility()
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility()
         If oUtility.IsLocalData Then
             If oUtility.LocalDataPath.Trim() = vbNullString Then
                 Dim oCUtility As JalnoVikLibraryManager_Utility.CUtility = New JalnoVikLibraryManager_Utility.CUtility
@@ -160,7 +160,7 @@ Public Class VESTCommands
     Private Shared Function CheckForMigratedLibrary(oResManager As ResManager) As Boolean
         ' Returns False only when UpdatetoCAD2018 fails. The not-migrated message does not stop
         ' the steps that follow.
-        Dim oCUtility As New ZalviNex2020_Utility.CUtility()
+        Dim oCUtility As New HyDrawCAD2024_Utility.CUtility()
         Dim oCompData As New ComponentData
         If oCompData.isDataAlreadyMigratedFor700() = False Then
             MsgBox(oResManager.GetString("DataBaseIsNotMigratedMigrateYourDataBaseFromJalnovikLibraryManager"),

@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Interop
 Imports Autodesk.AutoCAD.Runtime
-Imports HyDrawCAD2020_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 
 Partial Public Class ManagePort
     Inherits UserControl
@@ -86,7 +86,7 @@ Partial Public Class ManagePort
                 ' and they are written back to the same drawing.
                 DrawingSettings = ReadData(oActiveDocument)
 
-                DrawingSettings.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.Unitless
+                DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Unitless
                 SaveData(DrawingSettings, oActiveDocument)
 
                 ' The parameterless overload is used, so the xrecord stores StrSymbolName with

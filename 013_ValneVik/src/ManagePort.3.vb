@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports VestLocalization
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports ObvaRia
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.ApplicationServices.Core

@@ -10,7 +10,7 @@ Imports Microsoft.Win32
 Imports System.IO
 Imports HyDrawLibraryManager_Utility
 Imports VestLocalization
-Imports HyDrawCAD2020_Utility.Settings
+Imports HyDrawCAD2024_Utility.Settings
 Imports HyDrawCAD_CommonFunction.MiscMethods
 Imports ObvaRia
 
@@ -206,7 +206,7 @@ Partial Public Class ManagePort
     ''' </summary>
     Private Function InsertItemID(ByVal acTrans As Transaction, ByVal acDoc As Document, ByVal Point As Point3d) As Boolean
 
-        Dim cUtility As New HyDrawCAD2020_Utility.CUtility
+        Dim cUtility As New HyDrawCAD2024_Utility.CUtility
         Dim sSymbolFile As String = cUtility.SymbolLibraryPath & "\Miscellaneous Symbols\dwg\ItemID.dwg"
 
         ' Checked before any database work, so a missing file only shows a message and leaves the
@@ -509,17 +509,17 @@ EndLine:
                 Try
 
                     Dim InsertSymbol As Boolean = True
-                    Dim UtilityObj As New HyDrawCAD2020_Utility.CUtility
+                    Dim UtilityObj As New HyDrawCAD2024_Utility.CUtility
                     If AskForSymbolInsertionPoint = True Then
                         InsertSymbol = False
                         Dim Scale As Double = 1
 
-                        DrawingSettings = HyDrawCAD2020_Utility.CUtility.ReadData(oActiveDocument)
+                        DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
 
 
                         ' An imperial drawing scales the millimetre symbol by 1/25.4, rounded to
                         ' six places, which gives 0.03937.
-                        If DrawingSettings.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.Imperial Then
+                        If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
                             Dim MM As Double = 25.4
                             Scale = Math.Round((1 / MM), 6)
                         End If
@@ -571,7 +571,7 @@ EndLine:
 
                         Dim Irad As Double = 0.1
                         ' The metric radius is 2 drawing units and the imperial radius is 0.1.
-                        If DrawingSettings.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.Metric Then
+                        If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
                             Irad = 2
                         End If
                         Dim PInsertionPoint As New Point3d(SymbolInsertionPoint.X - Irad, SymbolInsertionPoint.Y - Irad, 0)

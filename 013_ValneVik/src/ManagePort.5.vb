@@ -1,7 +1,7 @@
 Imports TalvaBex
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.ApplicationServices.Core
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.DatabaseServices
@@ -73,8 +73,8 @@ Partial Public Class ManagePort
     Public Sub UpdateManagePorts()
         ''gets the current Application
         oActiveDocument = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        Dim oStngs As HyDrawCAD2020_Utility.Settings
-        oStngs = HyDrawCAD2020_Utility.CUtility.ReadData(oActiveDocument)
+        Dim oStngs As HyDrawCAD2024_Utility.Settings
+        oStngs = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
 
         oSymbolProperty = New ObvaRia.SymbolProperty(oActiveDocument)
 

@@ -10,7 +10,7 @@ Imports System.IO.Path
 Imports Autodesk.AutoCAD.Colors
 Imports Autodesk
 Imports Autodesk.AutoCAD.Windows
-Imports ZalviNex2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports CAPID_DataInterface
 Imports System.Runtime
 
@@ -334,7 +334,7 @@ Partial Public Class ManagePort
         Dim symbolPath As String = oUtility.SymbolLibraryPath & Me.symbolLibPath
 
         Dim DrawingsArray() As String = Nothing
-        Dim oJalnoVikGenData As New TalvaBex.JalnoVikGenData
+        Dim oJalnoVikGenData As New TalvaBex.HyDrawGenData
         Try
 
 

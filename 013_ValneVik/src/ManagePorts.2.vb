@@ -13,7 +13,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Windows
 
 Imports VestLocalization
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports System.ComponentModel
 Imports System.Drawing.SystemIcons
 

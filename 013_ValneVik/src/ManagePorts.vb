@@ -10,7 +10,7 @@ Imports System.Drawing
 Imports System.Runtime.InteropServices
 
 Imports ObvaRia.Utility
-Imports ZalviNex2020_Utility.modMain
+Imports HyDrawCAD2024_Utility.modMain
 Imports VestLocalization
 
 Imports Autodesk.AutoCAD
@@ -125,8 +125,8 @@ Partial Public Class ManagePort
     Private Shared symbolLibPath As String
     Private Shared SubSystemLibPath As String
 
-    Private Shared DrawingSettings As ZalviNex2020_Utility.Settings
-    Dim oUtility As ZalviNex2020_Utility.CUtility
+    Private Shared DrawingSettings As HyDrawCAD2024_Utility.Settings
+    Dim oUtility As HyDrawCAD2024_Utility.CUtility
 
     Private Shared JalnoVikLicenceSerialNo As String
 

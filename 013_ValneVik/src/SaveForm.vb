@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Windows
 Imports System.Runtime.InteropServices
 Imports Autodesk.AutoCAD.EditorInput
-Imports HyDrawCAD2020_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 Imports System.Threading
 Imports System.Windows.Markup
 Imports Autodesk.AutoCAD.Geometry
@@ -374,7 +374,7 @@ Public Class SaveForm
                 Dim trans As Transaction = oActiveDocument.Database.TransactionManager.StartTransaction
                 Dim lk As DocumentLock = oActiveDocument.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
                 Dim ScaleFactor As Double
-                Dim oSetting As HyDrawCAD2020_Utility.Settings
+                Dim oSetting As HyDrawCAD2024_Utility.Settings
                 Try
                     Dim tt As Double
                     ' Rounding 25.4 to six places leaves it 25.4.
@@ -395,7 +395,7 @@ Public Class SaveForm
                     lk.Dispose()
                 End Try
                 oSetting = ReadData(oActiveDocument)
-                oSetting.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.Millimeter
+                oSetting.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Millimeter
             End If
         End If
     End Sub

@@ -1,4 +1,4 @@
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction
 Imports TalvaBex
 Imports Autodesk.AutoCAD.Runtime
@@ -79,7 +79,7 @@ Public Class VESTCommands
     ''' dialog opens, and cancelling leaves the function early.
     ''' </summary>
     Private Shared Function CADUpdates(ByVal oResManager As ResManager) As Boolean
-        Dim oUtility As New HyDrawCAD2020_Utility.CUtility
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         If (oUtility.IsLocalData) Then
             ' Trim makes a path of only spaces count as empty.
             If (oUtility.LocalDataPath.Trim = "") Then
@@ -123,7 +123,7 @@ Public Class VESTCommands
     ''' UpdatetoCAD2018 on the current DataPath returns False, and that stops LoadManagePorts.
     ''' </summary>
     Private Shared Function CheckForMigratedLibrary(ByVal oResManager As ResManager) As Boolean
-        Dim oUtility As New HyDrawCAD2020_Utility.CUtility
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         Dim oCompData As New TalvaBex.ComponentData
         If (oCompData.isDataAlreadyMigratedFor700() = False) Then
             MsgBox(oResManager.GetString("DataBaseIsNotMigratedMigrateYourDataBaseFromHydrawLibraryManager"), vbCritical)

@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawSystem
 Imports TalvaBex
 
@@ -109,7 +109,7 @@ Public Class ConnectionCtl
     ''' <summary>
     ''' Receives the three jumping-reference checkbox states as they change.
     ''' </summary>
-    Private outil As New HyDrawCAD2020_Utility.Settings()
+    Private outil As New HyDrawCAD2024_Utility.Settings()
 #Region "CONNECTION LINES->SETTINGS"
     ''' <summary>
     ''' Localization runs after InitializeComponent because it walks Me.Controls and the tooltip

@@ -1,5 +1,5 @@
 Imports HyDrawControls
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 
 Partial Friend Class FSettings

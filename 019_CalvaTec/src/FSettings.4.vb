@@ -19,7 +19,7 @@ Partial Class FSettings
 
             ' Changing Checked raises the matching CheckedChanged handler, which refreshes
             ' captions and sizes only if isInitialise is already True.
-            If oConfig.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.INCH Then
+            If oConfig.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.INCH Then
                 RadImperial.Checked = True
             Else
                 ' RadMetric is default
@@ -61,8 +61,8 @@ Partial Class FSettings
             DataGridViewUnit.Rows.Clear()
             Dim ComboBoxCell1 As New DataGridViewComboBoxCell
             Dim ComboBoxCell2 As New DataGridViewComboBoxCell
-            Dim hdu As New HyDrawCAD2020_Utility.HyDrawUnits(acDoc, False)
-            Dim oUnitCategories As HyDrawCAD2020_Utility.HyDrawUnits.Units = hdu.Categories
+            Dim hdu As New HyDrawCAD2024_Utility.HyDrawUnits(acDoc, False)
+            Dim oUnitCategories As HyDrawCAD2024_Utility.HyDrawUnits.Units = hdu.Categories
             If oUnitCategories IsNot Nothing Then
                 For i As Integer = 0 To oUnitCategories.UnitCategories.Length - 1
                     iRowIndex = DataGridViewUnit.Rows.Add
@@ -197,7 +197,7 @@ Partial Class FSettings
                 If ChkAdvancedUnit.Checked Then
                     DisplayUnits()
                 End If
-                ConnectionCtl1.lblVelocityUnit1.Text = HyDrawCAD2020_Utility.CUtility.GetVelocityUnit(HyDrawCAD2020_Utility.Settings.EnumUnitType.INCH)
+                ConnectionCtl1.lblVelocityUnit1.Text = HyDrawCAD2024_Utility.CUtility.GetVelocityUnit(HyDrawCAD2024_Utility.Settings.EnumUnitType.INCH)
                 ConnectionCtl1.lblVelocityUnit2.Text = ConnectionCtl1.lblVelocityUnit1.Text
                 ' NumericUpDown throws if Value falls outside Minimum..Maximum, so the maximum is
                 ' set before the config values; a stored inch size above 2 raises an exception
@@ -280,7 +280,7 @@ Partial Class FSettings
                 If ChkAdvancedUnit.Checked Then
                     DisplayUnits()
                 End If
-                ConnectionCtl1.lblVelocityUnit1.Text = HyDrawCAD2020_Utility.CUtility.GetVelocityUnit(HyDrawCAD2020_Utility.Settings.EnumUnitType.MM)
+                ConnectionCtl1.lblVelocityUnit1.Text = HyDrawCAD2024_Utility.CUtility.GetVelocityUnit(HyDrawCAD2024_Utility.Settings.EnumUnitType.MM)
                 ConnectionCtl1.lblVelocityUnit2.Text = ConnectionCtl1.lblVelocityUnit1.Text
                 ' Maxima go up to 25 before the mm values are assigned, for the same range rule as
                 ' in the inch handler.
@@ -349,10 +349,10 @@ Partial Class FSettings
         End If
 
         If RadImperial.Checked Then
-            oConfig.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.INCH
+            oConfig.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.INCH
         Else
             ' RadMetric is default
-            oConfig.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.MM
+            oConfig.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.MM
         End If
 
         If ChkDualUnit.Checked Then
@@ -390,8 +390,8 @@ Partial Class FSettings
             Dim sztrPrimaryUnit As String = String.Empty
             Dim sztrAlternateUnitInternalName As String = String.Empty
             Dim sztrPrimaryUnitInternalName As String = String.Empty
-            Dim hdu As New HyDrawCAD2020_Utility.HyDrawUnits(acDoc, oReset)
-            Dim oUnitCategories As HyDrawCAD2020_Utility.HyDrawUnits.Units = hdu.Categories
+            Dim hdu As New HyDrawCAD2024_Utility.HyDrawUnits(acDoc, oReset)
+            Dim oUnitCategories As HyDrawCAD2024_Utility.HyDrawUnits.Units = hdu.Categories
             ' Collects the internal name of every grid row, used as both key and item; duplicates
             ' are skipped, and VB Collection keys compare case-insensitively.
             Dim oCurrentUnitCat As New Collection
@@ -410,16 +410,16 @@ Partial Class FSettings
                     If oUnitCategories.UnitCategoryExist(DataGridViewUnit.Rows(i).Tag.ToString()) = False Then
                         Dim ComboBoxCell As New DataGridViewComboBoxCell
                         ComboBoxCell = DataGridViewUnit.Rows(i).Cells(1)
-                        Dim oUnitCategory As New HyDrawCAD2020_Utility.HyDrawUnits.UnitCategory
+                        Dim oUnitCategory As New HyDrawCAD2024_Utility.HyDrawUnits.UnitCategory
                         oUnitCategory.Name = DataGridViewUnit.Rows(i).Cells(0).Value
                         oUnitCategory.InternalName = DataGridViewUnit.Rows(i).Tag.ToString
                         ' The ID comes from GetHyDrawGenData by internal name, not from the grid.
                         oUnitCategory.ID = GetHyDrawGenData.GetCategoryIDByInternalName(DataGridViewUnit.Rows(i).Tag.ToString)
                         sztrPrimaryUnit = DataGridViewUnit.Rows(i).Cells(1).Value
                         ' add new unit to config file
-                        Dim ouUnits(ComboBoxCell.Items.Count - 1) As HyDrawCAD2020_Utility.HyDrawUnits.Unit
+                        Dim ouUnits(ComboBoxCell.Items.Count - 1) As HyDrawCAD2024_Utility.HyDrawUnits.Unit
                         For j As Integer = 0 To ComboBoxCell.Items.Count - 1
-                            Dim ouUnit As New HyDrawCAD2020_Utility.HyDrawUnits.Unit
+                            Dim ouUnit As New HyDrawCAD2024_Utility.HyDrawUnits.Unit
                             ouUnit.DisplayName = ComboBoxCell.Items(j).ToString.Trim
                             ouUnit.InternalName = CommonModule.GetHyDrawGenData.GetUnitInternalName(ComboBoxCell.Items(j).ToString.Trim)
                             ouUnits(j) = ouUnit
@@ -465,9 +465,9 @@ Partial Class FSettings
                                         oUnitCategories.UnitCategories(j).ID = GetHyDrawGenData.GetCategoryIDByInternalName(oUnitCategories.UnitCategories(j).InternalName)
                                         Dim ComboBoxCell As New DataGridViewComboBoxCell
                                         ComboBoxCell = DataGridViewUnit.Rows(i).Cells(1)
-                                        Dim ouUnits(ComboBoxCell.Items.Count - 1) As HyDrawCAD2020_Utility.HyDrawUnits.Unit
+                                        Dim ouUnits(ComboBoxCell.Items.Count - 1) As HyDrawCAD2024_Utility.HyDrawUnits.Unit
                                         For k As Integer = 0 To ComboBoxCell.Items.Count - 1
-                                            Dim ouUnit As New HyDrawCAD2020_Utility.HyDrawUnits.Unit
+                                            Dim ouUnit As New HyDrawCAD2024_Utility.HyDrawUnits.Unit
                                             ouUnit.DisplayName = ComboBoxCell.Items(k).ToString.Trim
                                             ouUnit.InternalName = GetHyDrawGenData.GetUnitInternalName(ComboBoxCell.Items(k).ToString.Trim)
                                             ouUnits(k) = ouUnit
@@ -513,7 +513,7 @@ Partial Class FSettings
             End Try
             ' A failure in the row loop skips the remaining rows but still reaches this point, so
             ' the rows already processed are kept.
-            Dim ouUnitCat As HyDrawCAD2020_Utility.HyDrawUnits.Units
+            Dim ouUnitCat As HyDrawCAD2024_Utility.HyDrawUnits.Units
             ouUnitCat = UnusedUnitCategory(oUnitCategories, oCurrentUnitCat)
             ' When the filter keeps nothing, for instance with an empty grid, the whole unfiltered
             ' set is assigned instead of an empty one.
@@ -566,8 +566,8 @@ Partial Class FSettings
     ''' is in oCurrentUnitCat, that is those shown in the grid. An empty collection yields a Units
     ''' with nothing added, which SaveUnitInXML checks for before choosing what to assign.
     ''' </summary>
-    Private Function UnusedUnitCategory(ByVal oUnitCategories As HyDrawCAD2020_Utility.HyDrawUnits.Units, ByVal oCurrentUnitCat As Microsoft.VisualBasic.Collection) As HyDrawCAD2020_Utility.HyDrawUnits.Units
-        Dim oNewUnitCategories As New HyDrawCAD2020_Utility.HyDrawUnits.Units
+    Private Function UnusedUnitCategory(ByVal oUnitCategories As HyDrawCAD2024_Utility.HyDrawUnits.Units, ByVal oCurrentUnitCat As Microsoft.VisualBasic.Collection) As HyDrawCAD2024_Utility.HyDrawUnits.Units
+        Dim oNewUnitCategories As New HyDrawCAD2024_Utility.HyDrawUnits.Units
         If oCurrentUnitCat.Count > 0 Then
             For i As Integer = 0 To oUnitCategories.UnitCategories.Count - 1
                 If oCurrentUnitCat.Contains(oUnitCategories.UnitCategories(i).InternalName) Then

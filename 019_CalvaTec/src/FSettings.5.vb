@@ -1,4 +1,4 @@
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 
 Partial Friend Class FSettings
     Inherits System.Windows.Forms.Form

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports TalvaBex
 
 Partial Class FSettings

@@ -3,7 +3,7 @@ Imports System.Xml.Serialization
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Colors
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawControls
 
 Partial Friend Class FSettings
@@ -79,7 +79,7 @@ Public Sub SaveMiscellaneousSettings()
             oLayerConfig = CType(oTransaction.GetObject(acDoc.Database.LayerTableId, OpenMode.ForRead), LayerTable)
             Layerlcolor = String.Empty
 
-            Dim oLayerSettings As New HyDrawCAD2020_Utility.LayerSettings
+            Dim oLayerSettings As New HyDrawCAD2024_Utility.LayerSettings
 
             For Each oObjectId As ObjectId In oLayerConfig
                 ' Opened for write so the colour can be set, then downgraded at the end of each
@@ -127,7 +127,7 @@ End Function
 	''' through LayerSettings.
 	''' </summary>
 	Private Sub SetSymbolColor(ByVal IsColor As Boolean)
-		Dim oLayerSettings As New HyDrawCAD2020_Utility.LayerSettings
+		Dim oLayerSettings As New HyDrawCAD2024_Utility.LayerSettings
 		If IsColor = True Then
 			oLayerSettings.ChangeSymbolTOColor(acDoc)
 

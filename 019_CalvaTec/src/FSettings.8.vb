@@ -456,7 +456,7 @@ Partial Class FSettings
         port = TxtPort.Text.Trim()
         userName = TxtUserName.Text.Trim()
         password = TxtPwd.Text.Trim()
-        Call New HyDrawCAD2020_Utility.CUtility().SaveConnectionSettings(isAuthentication, isProxy, host, port, userName, password)
+        Call New HyDrawCAD2024_Utility.CUtility().SaveConnectionSettings(isAuthentication, isProxy, host, port, userName, password)
     End Sub
 
     ''' <summary>

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Xml.Serialization
 Imports TalvaBex
-Imports HyDrawCAD2020_Utility.Settings
+Imports HyDrawCAD2024_Utility.Settings
 
 Partial Class FSettings
     Inherits System.Windows.Forms.Form
@@ -48,7 +48,7 @@ Partial Class FSettings
     Private Sub FSettings_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
         ' Runs on Shown rather than Load so the form has its final size when it is placed on the
         ' screen.
-        HyDrawCAD2020_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
     Private Sub LoadERPSettings()

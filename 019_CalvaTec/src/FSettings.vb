@@ -95,7 +95,7 @@ Partial Friend Class FSettings
     Private dispSettings As DisplaySettings
     Private SearchCriteriaSettings As SearchCriteria
 
-    Dim oUtility As HyDrawCAD2020_Utility.CUtility
+    Dim oUtility As HyDrawCAD2024_Utility.CUtility
 
     ''' <summary>
     ''' The square brackets make this an escaped identifier, so callers write it as bool. Public on
@@ -129,7 +129,7 @@ Partial Friend Class FSettings
     ''' </summary>
     Dim LicenseJob As IntPtr
 
-    Dim oConfig As HyDrawCAD2020_Utility.Settings
+    Dim oConfig As HyDrawCAD2024_Utility.Settings
     Dim appObj As Application
     Dim isInitialise As Boolean
 
@@ -144,7 +144,7 @@ Partial Friend Class FSettings
     ''' An enum field starts as 0 of its type, not as a value read from settings, until it is
     ''' assigned.
     ''' </summary>
-    Dim AppUnitType As HyDrawCAD2020_Utility.Settings.EnumUnitType
+    Dim AppUnitType As HyDrawCAD2024_Utility.Settings.EnumUnitType
 
     ''' <summary>
     ''' Being Const, the value is fixed at compile time and is the same for every instance. Friend

@@ -9,42 +9,6 @@ Partial Public Class ListsCtl
     Inherits System.Windows.Forms.UserControl
 
     ''' <summary>
-    ''' Shared settings object that every radio-button handler writes into, through the keys
-    ''' "NetsList", "ActuationList" and "DesignNote". It must be assigned before any of the radio
-    ''' buttons changes state, because each handler dereferences it without a check.
-    ''' </summary>
-    Private ListSettings As ListSettings
-
-    ''' <summary>
-    ''' Each grid's Tag holds the position in its list's Format collection that the handlers edit.
-    ''' It is converted implicitly to Integer, so a Tag of Nothing becomes 0, and a value outside
-    ''' the collection makes the settings write throw.
-    ''' </summary>
-    Friend WithEvents ActuationDataGridView As System.Windows.Forms.DataGridView
-    Friend WithEvents DesignListDataGridView As System.Windows.Forms.DataGridView
-    Friend WithEvents NetListDataGridView As System.Windows.Forms.DataGridView
-    ''' <summary>
-    ''' The heading control's button Tag mirrors the stored heading value, so the button and the
-    ''' settings entry stay in step after every selection.
-    ''' </summary>
-    Friend WithEvents HeadingCtlNet As HeadingControl
-    Friend WithEvents HeadingCtlActuation As HeadingControl
-    Friend WithEvents HeadingCtlDesign As HeadingControl
-    ''' <summary>
-    ''' Each table has three radio buttons that map to the stored values "Above", "Below" and
-    ''' "NoHeader".
-    ''' </summary>
-    Friend WithEvents Net_RbtnNoHeader As System.Windows.Forms.RadioButton
-    Protected Friend WithEvents Net_RbtnHeaderDown As System.Windows.Forms.RadioButton
-    Protected Friend WithEvents Net_RbtnHeaderUp As System.Windows.Forms.RadioButton
-    Friend WithEvents Actuation_RbtnNoHeader As System.Windows.Forms.RadioButton
-    Protected Friend WithEvents Actuation_RbtnHeaderDown As System.Windows.Forms.RadioButton
-    Protected Friend WithEvents Actuation_RbtnHeaderUp As System.Windows.Forms.RadioButton
-    Friend WithEvents Design_RbtnNoHeader As System.Windows.Forms.RadioButton
-    Protected Friend WithEvents Design_RbtnHeaderDown As System.Windows.Forms.RadioButton
-    Protected Friend WithEvents Design_RbtnHeaderUp As System.Windows.Forms.RadioButton
-
-    ''' <summary>
     ''' Translates between the fixed internal alignment names and their localized display text. The
     ''' display strings are read from resManager once, when an instance is created.
     ''' </summary>

@@ -1,3 +1,4 @@
+Namespace Global.CalvaTec
 ''' <summary>
 ''' The search settings of the component search (saved as XML by SearchCriteriaCtl): search by
 ''' model code or part number, and the properties shown as search fields.
@@ -28,3 +29,4 @@ Public Class oPropertyy
     Public TableName As String = String.Empty
     Public DataType As Integer
 End Class
+End Namespace

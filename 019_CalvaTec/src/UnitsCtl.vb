@@ -72,7 +72,7 @@ Public Class UnitsCtl
 
             acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
-            Dim oJalnoVikUnits As New ZalviNex2024_Utility.JalnoVikUnits(acDoc, False)
+            Dim oJalnoVikUnits As New HyDrawCAD2024_Utility.HyDrawUnits(acDoc, False)
 
             With oJalnoVikUnits.Categories
                 For i As Integer = 0 To .UnitCategories.Length - 1
@@ -365,12 +365,12 @@ Public Class UnitsCtl
     ''' Returns a new Units that holds, in their original order, only the categories whose
     ''' InternalName is a key in oCurrentUnitCat; an empty collection gives an empty result.
     ''' </summary>
-    Public Function UnusedUnitCategory(ByVal oUnitCategories As ZalviNex2024_Utility.JalnoVikUnits.Units, ByVal oCurrentUnitCat As Collection) As ZalviNex2024_Utility.JalnoVikUnits.Units
+    Public Function UnusedUnitCategory(ByVal oUnitCategories As HyDrawCAD2024_Utility.HyDrawUnits.Units, ByVal oCurrentUnitCat As Collection) As HyDrawCAD2024_Utility.HyDrawUnits.Units
 
-        Dim oRetValUnits As New ZalviNex2024_Utility.JalnoVikUnits.Units
+        Dim oRetValUnits As New HyDrawCAD2024_Utility.HyDrawUnits.Units
 
         If oCurrentUnitCat.Count > 0 Then
-            For Each oUnitCategory As ZalviNex2024_Utility.JalnoVikUnits.UnitCategory In oUnitCategories.UnitCategories
+            For Each oUnitCategory As HyDrawCAD2024_Utility.HyDrawUnits.UnitCategory In oUnitCategories.UnitCategories
                 If (oCurrentUnitCat.Contains(oUnitCategory.InternalName) = True) Then
                     oRetValUnits.AddCaterory(oUnitCategory)
                 End If

@@ -94,19 +94,19 @@ Public Class CUtility
     End Property
     Public ReadOnly Property DispSettingsFile() As String
         Get
-            Return LocalSettingsPath & " \DisplaySettings.xml"
+            Return LocalSettingsPath & "\DisplaySettings.xml"
         End Get
     End Property
 
     Public ReadOnly Property SearchSettingsFile() As String
         Get
-            Return LocalSettingsPath & " \SearchSettings.xml"
+            Return LocalSettingsPath & "\SearchSettings.xml"
         End Get
     End Property
 
     Public ReadOnly Property SearchCriteriaSettingsFile() As String
         Get
-            Return LocalSettingsPath & " \SearchCriteriaSettings.xml"
+            Return LocalSettingsPath & "\SearchCriteriaSettings.xml"
         End Get
     End Property
 
@@ -372,12 +372,12 @@ Public Class CUtility
     End Property
     Public ReadOnly Property ListsSettingsFile() As String
         Get
-            Return LocalSettingsPath & " \ListsSettings.xml"
+            Return LocalSettingsPath & "\ListsSettings.xml"
         End Get
     End Property
     Public ReadOnly Property PortsLsitSettingsFile() As String
         Get
-            Return LocalSettingsPath & " \PortListSettings.xml"
+            Return LocalSettingsPath & "\PortListSettings.xml"
         End Get
     End Property
     Public ReadOnly Property ConfigFile() As String
@@ -387,7 +387,7 @@ Public Class CUtility
     End Property
     Public ReadOnly Property SettingsFile() As String
         Get
-            Return LocalSettingsPath & " \Settings.xml"
+            Return LocalSettingsPath & "\Settings.xml"
         End Get
     End Property
     Public Property LockServerPort() As String
@@ -1521,7 +1521,7 @@ Public Class CUtility
             SettingsFile = Util.SettingsFile
             Util = Nothing
         Else
-            SettingsFile = MUtility.AppLocalSettingsPath & " \Settings.xml"
+            SettingsFile = MUtility.AppLocalSettingsPath & "\Settings.xml"
         End If
 
         Dim SettingsFileinfo As System.IO.FileInfo = New System.IO.FileInfo(SettingsFile)

@@ -4,7 +4,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD
 Imports VestLocalization
-Imports HydrawCAD2024_Utility
+Imports HyDrawCAD2024_Utility
 Imports ObvaRia
 Imports HyDrawSystem
 Imports HyDrawControls

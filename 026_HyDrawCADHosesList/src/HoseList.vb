@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Colors
 Imports Autodesk.AutoCAD.DatabaseServices
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 Imports HyDrawCAD_CommonFunction.CCommand
 

@@ -13,7 +13,7 @@ Imports System.IO
 Imports System.Xml.Serialization
 Imports System.Math
 
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_PartsList
 Imports ObvaRia
 Imports RalriVio.ImpliedSelection

@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
-Imports ZalviNex2019_Utility.Settings
+Imports HyDrawCAD2024_Utility.Settings
 
 Public Module ImpliedSelection
     ''' <summary>

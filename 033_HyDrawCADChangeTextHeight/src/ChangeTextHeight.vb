@@ -5,7 +5,7 @@ Imports ObvaRia
 Imports HyDrawCAD_CommonFunction
 Imports HyDrawCAD_Connections
 Imports HyDrawSystem
-Imports HyDrawCAD2020_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 Imports HyDrawCAD2024_LicenseCheck
 

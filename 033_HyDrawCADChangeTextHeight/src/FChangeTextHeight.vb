@@ -1,4 +1,4 @@
-Imports HyDrawCAD2020_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 Friend Class FChangeTextHeight 
     Inherits System.Windows.Forms.Form
     ''' <summary>

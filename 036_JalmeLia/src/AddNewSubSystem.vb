@@ -8,7 +8,7 @@ Imports Autodesk.AutoCAD
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
-Imports HyDrawCAD2026_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 
 
 ''' <summary>

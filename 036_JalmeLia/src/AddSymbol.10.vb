@@ -11,7 +11,7 @@ Imports HyDrawCAD_CommonFunction.MiscMethods
 Imports HyDrawCAD_ObjectsManager
 Imports HyDrawCAD_ObjectsManager.HyDrawObjectsManager
 Imports ObvaRia
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports TalvaBex
 Imports HyDrawSystem
 Imports HyDrawControls

@@ -6,7 +6,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports TalvaBex
 Imports ObvaRia
 Imports HyDrawCAD_PropertyManager
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawSystem
 Imports VestLocalization
 Imports Exception = System.Exception

@@ -16,7 +16,7 @@ Imports Autodesk.AutoCAD.Interop.Common
 Imports Autodesk.AutoCAD.Windows
 Imports Autodesk.AutoCAD.Interop.Events
 
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 
 Partial Public Class AddSymbol
     Inherits Form

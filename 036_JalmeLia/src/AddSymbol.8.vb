@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports System.ComponentModel
 Imports System.Text
-Imports HyDrawCAD2026_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 Imports JalmeLia.CUtility
 Imports HyDrawSystem.CommonModule
 Imports HyDrawCAD2024_LicenseCheck.LicenseReader

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 Imports System.IO
-Imports ZalviNex2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput

@@ -55,10 +55,10 @@ Public Class BuildSymbol
             End If
             ' Settings are read from the current document before the new document is added, then
             ' saved into the new one, so the new drawing carries them over.
-            Dim oSettings As HyDrawCAD2026_Utility.Settings = HyDrawCAD2026_Utility.CUtility.ReadData(oDocCollection.CurrentDocument)
+            Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oDocCollection.CurrentDocument)
 
             Dim oDoc As Document = oDocCollection.Add("HyDraw Metric.dwt")
-            HyDrawCAD2026_Utility.CUtility.SaveData(oSettings, oDoc)
+            HyDrawCAD2024_Utility.CUtility.SaveData(oSettings, oDoc)
             ' The new document records the folder and library IDs held by LibraryExplorer.
             AddUserDataInDoc(oDoc, "FolderID", LibraryExplorer.mvrComponentFolderID)
             AddUserDataInDoc(oDoc, "LibraryID", LibraryExplorer.oLibraryID)

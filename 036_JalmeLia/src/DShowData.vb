@@ -1,4 +1,4 @@
-Imports HyDrawCAD2026_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 Imports VestLocalization
 Public Class DShowData
     ''' <summary>
@@ -9,7 +9,7 @@ Public Class DShowData
 	''' <summary>
 	''' Passed to each display-name lookup so the labels match the drawing's unit system.
 	''' </summary>
-	Private DrgUnitType As HyDrawCAD2026_Utility.Settings.EnumUnitType
+	Private DrgUnitType As HyDrawCAD2024_Utility.Settings.EnumUnitType
     ''' <summary>
     ''' Shared across all instances. SetResourceManager must run before the first dialog is
     ''' constructed, because New and the Shown handler both call it.
@@ -66,7 +66,7 @@ Public Class DShowData
 
 #Region " New "
 
-	Public Sub New(ByVal UnitType As HyDrawCAD2026_Utility.Settings.EnumUnitType, _
+	Public Sub New(ByVal UnitType As HyDrawCAD2024_Utility.Settings.EnumUnitType, _
 					ByVal oIsSubSystem As Boolean)
 		MyBase.New()
 		'This call is required by the Windows Form Designer.

@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
-Imports HyDrawCAD2026_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 Imports VestLocalization
 
 Public Class EditSymbol
@@ -109,12 +109,12 @@ Public Class EditSymbol
     ''' previous drawing, and the merged result is saved into the opened drawing. PrevDrgSettings is
     ''' changed in place, so the caller's object now holds the opened drawing's unit.
     ''' </summary>
-    Private Sub CopyDrawingSettingsToEditedDrawing(PrevDrgSettings As HyDrawCAD2026_Utility.Settings, EditedDrawing As Document)
-        Dim EditedDrgSettings As HyDrawCAD2026_Utility.Settings = HyDrawCAD2026_Utility.CUtility.ReadData(EditedDrawing)
+    Private Sub CopyDrawingSettingsToEditedDrawing(PrevDrgSettings As HyDrawCAD2024_Utility.Settings, EditedDrawing As Document)
+        Dim EditedDrgSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(EditedDrawing)
 
         PrevDrgSettings.DrawingUnit = EditedDrgSettings.DrawingUnit
 
-        HyDrawCAD2026_Utility.CUtility.SaveData(PrevDrgSettings, EditedDrawing)
+        HyDrawCAD2024_Utility.CUtility.SaveData(PrevDrgSettings, EditedDrawing)
     End Sub
     ''' <summary>
     ''' Takes a library drawing, puts its entities into a new block and opens that block in the
@@ -136,7 +136,7 @@ Public Class EditSymbol
                 AddUserDataInDoc(oAcDocs.CurrentDocument, "PropManagerVisible", False)
             End If
 
-            Dim DocSettings As HyDrawCAD2026_Utility.Settings = HyDrawCAD2026_Utility.CUtility.ReadData(oAcDocs.CurrentDocument)
+            Dim DocSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oAcDocs.CurrentDocument)
             ' A DrawingUnit of 1 counts as metric; this is read before
             ' CopyDrawingSettingsToEditedDrawing changes DocSettings, so it reflects the previous
             ' drawing.

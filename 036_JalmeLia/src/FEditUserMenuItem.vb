@@ -2,7 +2,7 @@ Imports TalvaBex.HomeSymbolLibrary
 
 Imports System.Windows.Forms
 Imports VestLocalization
-Imports HyDrawCAD2026_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 
 Partial Public Class FEditUserMenuItem
 
@@ -87,7 +87,7 @@ Partial Public Class FEditUserMenuItem
         Else
             connectionstring = String.Empty
             DatabasePath = String.Empty
-            Dim oUtil As New HyDrawCAD2026_Utility.CUtility
+            Dim oUtil As New HyDrawCAD2024_Utility.CUtility
             ' The match is exact and case-sensitive. Subsystems use a database file under
             ' SubSystemDataPath\MenuData, named by the lookup; other libraries append the path
             ' returned by reference to SymbolLibraryPath.

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports TalvaBex
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports System.Drawing.Imaging
 
 Public Class HyDrawSymbolListView
@@ -1331,7 +1331,7 @@ Public Class HyDrawSymbolListView
     ''' </summary>
     Private Sub PopulatePortImages()
         Try
-            Dim myProfile As HyDrawCAD2026_Utility.Settings = CUtility.ReadData(oDocs)
+            Dim myProfile As HyDrawCAD2024_Utility.Settings = CUtility.ReadData(oDocs)
 
             Dim tmpclass As New System.Collections.ObjectModel.Collection(Of String)()
             Dim transportArray() As String

@@ -7,7 +7,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports HyDrawCAD_CommonFunction
 Imports HyDrawCAD_Connections
 Imports TalvaBex
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 Imports System.Windows.Forms
 

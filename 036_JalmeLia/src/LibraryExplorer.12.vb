@@ -7,7 +7,7 @@ Imports HyDrawCAD_CommonFunction.MiscMethods
 Imports ObvaRia
 Imports HyDrawCAD_ObjectsManager
 Imports HyDrawCAD_PropertyManager
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawControls
 Imports HyDrawSystem
 Imports System.Data.OleDb

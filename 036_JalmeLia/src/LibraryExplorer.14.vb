@@ -501,7 +501,7 @@ Partial Public Class LibraryExplorer
     ''' IsSelectedNodeExists and does not depend on whether deserialization succeeded.
     ''' </summary>
     Private Function GetOnlineManufacturer() As Boolean
-        Dim settingsPath As HyDrawCAD2026_Utility.CUtility = New HyDrawCAD2026_Utility.CUtility()
+        Dim settingsPath As HyDrawCAD2024_Utility.CUtility = New HyDrawCAD2024_Utility.CUtility()
         Dim filePath As String = settingsPath.LocalSettingsPath + "\OnlineDataAccessSettings.xml"
         Dim IsFilter As Boolean = IsSelectedNodeExists(filePath)
         Try
@@ -529,7 +529,7 @@ Partial Public Class LibraryExplorer
 
             ' The drawing unit from the active document's settings is passed to
             ' GetPropertyDisplayname, so the label text follows that unit.
-            Dim objDocumentSettings As HyDrawCAD2026_Utility.Settings = HyDrawCAD2026_Utility.CUtility.ReadData(oActiveDocument)
+            Dim objDocumentSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
             Dim Para1 As Integer = My.Settings.Parameter1
             Dim Para2 As Integer = My.Settings.Parameter2
             Dim Para3 As Integer = My.Settings.Parameter3

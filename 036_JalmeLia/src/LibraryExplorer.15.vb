@@ -6,7 +6,7 @@ Imports TalvaBex
 Imports System.Xml.Serialization
 Imports System.ComponentModel
 Imports HyDrawCAD_Exception
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawSystem
 
 Partial Public Class LibraryExplorer
@@ -375,7 +375,7 @@ Partial Public Class LibraryExplorer
     ''' </summary>
     Private Sub GetConvertedValue(ByVal DataObject As Object, ByRef SearchCritera() As String, isOnline As Boolean)
         Dim oHyDrawGenData As New HyDrawGenData
-        Dim UnitObj As New HyDrawCAD2026_Utility.HyDrawSettings.HyDrawUnits(oActiveDocument, False)
+        Dim UnitObj As New HyDrawCAD2024_Utility.HyDrawUnits(oActiveDocument, False)
         Dim CurrentType As HyDrawSystem.Utilities.EnumUnitType
 
         ' Fills oFPTUnitCol if it is empty, because the online branch below reads it by key.
@@ -463,7 +463,7 @@ Partial Public Class LibraryExplorer
     Private Sub GetConvertedValueFromCurrentUnitToFPTUnit(ByVal DataObject As Object, ByRef Ovalue1 As String, ByRef Ovalue2 As String, ByRef Ovalue3 As String, ByVal Prop1 As String, ByVal Prop2 As String, ByVal Prop3 As String)
 
         Dim oHyDrawGenData As New HyDrawGenData
-        Dim UnitObj As New HyDrawCAD2026_Utility.HyDrawSettings.HyDrawUnits(oActiveDocument, False)
+        Dim UnitObj As New HyDrawCAD2024_Utility.HyDrawUnits(oActiveDocument, False)
         Dim FPTUnitCol As New Dictionary(Of String, String)
         GetFPTUnitCollection(FPTUnitCol)
 
@@ -613,8 +613,8 @@ Partial Public Class LibraryExplorer
         ' unit and any other value selects the metric one.
         Dim itm As Integer
         Dim Row As Integer
-        Dim UnitObj As New HyDrawCAD2026_Utility.HyDrawSettings.HyDrawUnits(oActiveDocument, False)
-        Dim CurrentUnit As HyDrawCAD2026_Utility.HyDrawSettings.HyDrawUnits.Units = UnitObj.Categories
+        Dim UnitObj As New HyDrawCAD2024_Utility.HyDrawUnits(oActiveDocument, False)
+        Dim CurrentUnit As HyDrawCAD2024_Utility.HyDrawUnits.Units = UnitObj.Categories
         Dim oGenData As New HyDrawGenData
         Dim UnitName As String = String.Empty
         ' For this call an OEM map replaces the field's reference, and the same object is emptied

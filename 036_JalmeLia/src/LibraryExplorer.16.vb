@@ -9,8 +9,8 @@ Imports CommandFunction
 Imports TalvaBex
 Imports HyDrawCAD_DBConnect
 Imports HyDrawCAD_Exception
-Imports HyDrawCAD2026_Utility
-Imports HyDrawCAD2026_Utility.HyDrawSettings
+Imports HyDrawCAD2024_Utility
+Imports HyDrawCAD2024_Utility.HyDrawSettings
 Imports HyDrawCAD3.Connections
 Imports HyDrawCADConnections
 Imports HyDrawControls

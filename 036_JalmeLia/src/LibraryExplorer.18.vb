@@ -1,4 +1,4 @@
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 
 Partial Public Class LibraryExplorer
     Inherits UserControl
@@ -178,7 +178,7 @@ Partial Public Class LibraryExplorer
             SearchAndNavigatorSubsystem.SetWaterMark(resManager.GetString("SubSystemType"))
             ' DrawingSettings must be read first, because the application name, the unit system
             ' and the default selection in PopulateSerachLib all come from it.
-            DrawingSettings = HyDrawCAD2026_Utility.CUtility.ReadData(oActiveDocument)
+            DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
             Dim ObjVestData As New TalvaBex.HyDrawGenData
             oApplication = DrawingSettings.Application
             Applicationid = ObjVestData.GetApplicationID(oApplication)
@@ -224,10 +224,10 @@ Partial Public Class LibraryExplorer
             ' An English drawing takes the imperial primary units for Pressure and Flow, and any
             ' other unit type takes the metric ones. These unit names become the headers of the
             ' port grid's first two rows.
-            Dim unit As New HyDrawCAD2026_Utility.HyDrawSettings.HyDrawUnits(oActiveDocument, False)
+            Dim unit As New HyDrawCAD2024_Utility.HyDrawUnits(oActiveDocument, False)
             Dim PressureUnit As String
             Dim FlowUnit As String
-            If DrawingSettings.DrawingUnit = HyDrawCAD2026_Utility.Settings.EnumUnitType.English Then
+            If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.English Then
                 PressureUnit = unit.Categories.UnitByInternalName("Pressure").PrimaryUnitImperial
                 FlowUnit = unit.Categories.UnitByInternalName("Flow").PrimaryUnitImperial
             Else
@@ -258,7 +258,7 @@ Partial Public Class LibraryExplorer
                 ' Column 1 is editable only in rows 0 and 1.
                 Me.DataGridPort.ColumnCount = 2
                 Me.DataGridPort.Columns(1).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
-                Me.DataGridPort.Columns(0).Width = HyDrawCAD2026_Utility.CUtility.ChangeDimValueAccordingToDPI(150, Me)
+                Me.DataGridPort.Columns(0).Width = HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(150, Me)
                 Me.DataGridPort.RowCount = 5
 
                 Dim PressureunitTobeDisplayed As String = ObjVestData.GetUnitDisplayName(PressureUnit)
@@ -271,7 +271,7 @@ Partial Public Class LibraryExplorer
                 Me.DataGridPort.Rows(2).Cells(0).Value = resManager.GetString("PortType")
                 Me.DataGridPort.Rows(3).Cells(0).Value = resManager.GetString("PortSize")
                 Me.DataGridPort.Rows(4).Cells(0).Value = resManager.GetString("Description")
-                Me.DataGridPort.Height = HyDrawCAD2026_Utility.CUtility.ChangeDimValueAccordingToDPI(100, Me)
+                Me.DataGridPort.Height = HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(100, Me)
                 Me.DataGridPort.Rows(0).Cells(0).ReadOnly = True
                 Me.DataGridPort.Rows(1).Cells(0).ReadOnly = True
                 Me.DataGridPort.Rows(2).Cells(0).ReadOnly = True
@@ -584,10 +584,10 @@ Partial Public Class LibraryExplorer
     Private Sub UpdateDesignSearchCriteria()
         Dim ObjComponentData As New TalvaBex.ComponentData
         Dim PropList As HyDrawSystem.Properties
-        If DrawingSettings.DrawingUnit = HyDrawCAD2026_Utility.Settings.EnumUnitType.English Then
-            PropList = ObjComponentData.GetPropertiesInsertSymbol(CombCompType.SelectedItem.ToString.Trim, Applicationid, HyDrawCAD2026_Utility.Settings.EnumUnitType.English, "")
+        If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.English Then
+            PropList = ObjComponentData.GetPropertiesInsertSymbol(CombCompType.SelectedItem.ToString.Trim, Applicationid, HyDrawCAD2024_Utility.Settings.EnumUnitType.English, "")
         Else
-            PropList = ObjComponentData.GetPropertiesInsertSymbol(CombCompType.SelectedItem.ToString.Trim, Applicationid, HyDrawCAD2026_Utility.Settings.EnumUnitType.Metric, "")
+            PropList = ObjComponentData.GetPropertiesInsertSymbol(CombCompType.SelectedItem.ToString.Trim, Applicationid, HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric, "")
         End If
 
         Me.PopulatedPropertiesCount = 0

@@ -93,7 +93,7 @@ Partial Public Class LibraryExplorer
     Private Sub ReadSearchCriteriaXmlFile(ByRef SearchCriteriaSettings As CalvaTec.SearchCriteria)
         ' This local CUtility hides the oUtility field and is used only to get the settings file
         ' path.
-        Dim oUtility As New HyDrawCAD2026_Utility.CUtility
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         Try
             Dim serializer As New XmlSerializer(GetType(CalvaTec.SearchCriteria))
             Dim grpSettingsFile As String = oUtility.SearchCriteriaSettingsFile
@@ -148,7 +148,7 @@ Partial Public Class LibraryExplorer
         LblHelp.Text = resManager.GetString("PopulatingModelProperties")
         ' Settings are read again from the active document, so the dialog and the unit conversions
         ' use the drawing's current unit.
-        DrawingSettings = HyDrawCAD2026_Utility.CUtility.ReadData(oActiveDocument)
+        DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
 
         If IsSubSystem Then
 
@@ -513,7 +513,7 @@ Partial Public Class LibraryExplorer
     ''' </summary>
     Private Sub HyDrawPropManager_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
-            oUtility = New HyDrawCAD2026_Utility.CUtility
+            oUtility = New HyDrawCAD2024_Utility.CUtility
             Dim oLicenseCheck As New HyDrawCAD2024_LicenseCheck.CLicenseCheck
             Dim ErrMsg As String = String.Empty
             If Not oLicenseCheck.CheckLicenseOnCommandRun(ErrMsg) Then
@@ -535,10 +535,10 @@ Partial Public Class LibraryExplorer
 
             SearchUsingLibrary()
 
-            HyDrawCAD2026_Utility.CUtility.SetImageScaling(Me.Controls)
+            HyDrawCAD2024_Utility.CUtility.SetImageScaling(Me.Controls)
             ' A width of 0 in MaximumSize means no width limit. Only the height is capped, at 300
             ' adjusted for DPI.
-            PanelModelCodeSearch.MaximumSize = New Size(0, HyDrawCAD2026_Utility.CUtility.ChangeDimValueAccordingToDPI(300, PanelModelCodeSearch))
+            PanelModelCodeSearch.MaximumSize = New Size(0, HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(300, PanelModelCodeSearch))
 
 
         Catch ex As Exception

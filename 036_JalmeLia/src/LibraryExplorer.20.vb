@@ -749,8 +749,8 @@ Partial Public Class LibraryExplorer
     ''' only when ChangeSymbolColor is set.
     ''' </summary>
     Private Sub SetSymbolColorPerSetting(ByVal SymbolID As ObjectId)
-        Dim oSymbolLayer As New HyDrawCAD2026_Utility.LayerSettings
-        DrawingSettings = HyDrawCAD2026_Utility.CUtility.ReadData(oActiveDocument)
+        Dim oSymbolLayer As New HyDrawCAD2024_Utility.LayerSettings
+        DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
         If DrawingSettings.ChangeSymbolColor Then
             oSymbolLayer.ChangeSymbolToNonColorForInsert(oActiveDocument, SymbolID)
         End If
@@ -760,8 +760,8 @@ Partial Public Class LibraryExplorer
     ''' not to one symbol id.
     ''' </summary>
     Private Sub SetSymbolColorPerSetting()
-        Dim oSymbolLayer As New HyDrawCAD2026_Utility.LayerSettings
-        DrawingSettings = HyDrawCAD2026_Utility.CUtility.ReadData(oActiveDocument)
+        Dim oSymbolLayer As New HyDrawCAD2024_Utility.LayerSettings
+        DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
         If DrawingSettings.ChangeSymbolColor Then
             oSymbolLayer.ChangeSymbolToNonColor(oActiveDocument)
         End If

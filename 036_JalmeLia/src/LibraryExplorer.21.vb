@@ -1,9 +1,9 @@
 Imports System.ComponentModel
-Imports HyDrawCAD2026_Utility
-Imports HyDrawCAD2026_Utility.CUtility
+Imports HyDrawCAD2024_Utility
+Imports HyDrawCAD2024_Utility.CUtility
 Imports TalvaBex
 Imports Autodesk.AutoCAD.ApplicationServices
-Imports HyDrawCAD2026_Utility.Settings
+Imports HyDrawCAD2024_Utility.Settings
 Imports System.Text
 Imports HyDrawLibraryManager.Utility
 Imports HyDrawCAD_Exception

@@ -192,7 +192,7 @@ Partial Public Class LibraryExplorer
     Private Sub SearchSymbols()
         Dim LibName As String = String.Empty
         Dim SymbolLibraryPath As String = String.Empty
-        Dim Cutility As New HyDrawCAD2026_Utility.CUtility
+        Dim Cutility As New HyDrawCAD2024_Utility.CUtility
         LibName = ComLibrary.Text
         Dim LibPath As String = String.Empty
         Dim DbName As String = String.Empty
@@ -721,7 +721,7 @@ Partial Public Class LibraryExplorer
         Try
 
             SubSysSearchDataTable = Nothing
-            DrawingSettings = HyDrawCAD2026_Utility.CUtility.ReadData(oActiveDocument)
+            DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
             Dim HyDrawGenData As New TalvaBex.HyDrawGenData
             ' A failed application id lookup is ignored, so Applicationid keeps its previous
             ' value.

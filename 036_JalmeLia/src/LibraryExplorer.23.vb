@@ -12,7 +12,7 @@ Imports HyDrawControls
 Imports HyDrawSystem
 Imports VestLocalization
 Imports System.Windows.Forms
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports Autodesk.AutoCAD.Internal
 
 Partial Public Class LibraryExplorer

@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
 Imports TalvaBex
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 
 Partial Public Class LibraryExplorer
     Inherits System.Windows.Forms.UserControl

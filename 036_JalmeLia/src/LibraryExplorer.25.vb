@@ -1,6 +1,6 @@
 Imports System.Data.OleDb
-Imports HyDrawCAD2026_Utility
-Imports HyDrawCAD2026_Utility.Settings
+Imports HyDrawCAD2024_Utility
+Imports HyDrawCAD2024_Utility.Settings
 Imports CalvaTec
 Imports HyDrawSystem
 Imports VestLocalization

@@ -4,7 +4,7 @@ Imports System.Windows.Input
 
 Imports HyDrawCAD2026.LicenseCheck
 Imports HyDrawCAD2026_CommonFunction
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 Imports VESTDataGridViewAutoFilter
 

@@ -5,7 +5,7 @@ Imports HyDrawCAD_CommonFunction
 Imports TalvaBex
 Imports ObvaRia
 Imports HyDrawCAD2024_LicenseCheck
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawSystem
 Imports VestLocalization
 Imports VESTDataGridViewAutoFilter

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 Imports System.Data.OleDb
 Imports System.Windows.Forms.ListViewItem

@@ -15,7 +15,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports TalvaBex
 Imports ObvaRia
 Imports HyDrawCAD_PropertyManager
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction
 Imports CalvaTec
 Imports VestLocalization
@@ -347,7 +347,7 @@ Partial Public Class LibraryExplorer
 
             oActiveDocument = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
-            Dim Units As New HyDrawCAD2026_Utility.HyDrawSettings.HyDrawUnits(oActiveDocument, False)
+            Dim Units As New HyDrawCAD2024_Utility.HyDrawUnits(oActiveDocument, False)
 
             DrawingSettings = CUtility.ReadData(oActiveDocument)
             Dim strPressureUnits As String

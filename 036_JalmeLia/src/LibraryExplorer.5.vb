@@ -4,7 +4,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports TalvaBex
 Imports ObvaRia
 Imports HyDrawCAD_PropertyManager
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 
 Partial Public Class LibraryExplorer
     Inherits UserControl

@@ -355,7 +355,7 @@ Partial Public Class LibraryExplorer
             Dim Location As String
             Dim databasename As String
             Dim sNewLocation As String
-            Dim pUtil As New HyDrawCAD2026_Utility.CUtility
+            Dim pUtil As New HyDrawCAD2024_Utility.CUtility
             Dim oDrawingData As New CDrawingData
             Location = "Subsystems"
             strMenuDBName = String.Empty
@@ -390,7 +390,7 @@ Partial Public Class LibraryExplorer
             ' The third argument comes back as the library's path relative to SymbolLibraryPath.
             Call GetDatabaseNamebyLibraryName(sLibraryname, databasename, path)
 
-            Dim pUtil As New HyDrawCAD2026_Utility.CUtility
+            Dim pUtil As New HyDrawCAD2024_Utility.CUtility
             sMenuLibraryPath = pUtil.SymbolLibraryPath & path
             ' olderlibrary is set on every first load here, and it mirrors the utility's
             ' UseSQLLibrary setting.
@@ -421,7 +421,7 @@ Partial Public Class LibraryExplorer
         Dim DrawingName As String
         Dim sUseLibaryNmae As String
         Dim ZipFileName As String
-        Dim pUtil As New HyDrawCAD2026_Utility.CUtility
+        Dim pUtil As New HyDrawCAD2024_Utility.CUtility
         Dim oDrawingData As String = String.Empty
 
         Dim oSearchData As New CDrawingData
@@ -524,7 +524,7 @@ Partial Public Class LibraryExplorer
             drawingFolderPath = String.Empty
             ZipFileName = String.Empty
             ' oUtility is created on first use and then reused on later calls.
-            If oUtility Is Nothing Then oUtility = New HyDrawCAD2026_Utility.CUtility
+            If oUtility Is Nothing Then oUtility = New HyDrawCAD2024_Utility.CUtility
 
             Dim index As Integer
             Dim DisplayOrder As Integer
@@ -678,7 +678,7 @@ Partial Public Class LibraryExplorer
         End If
 
         If RbtLocalDB.Checked Then
-            Dim utility As New HyDrawCAD2026_Utility.CUtility()
+            Dim utility As New HyDrawCAD2024_Utility.CUtility()
 
             ' Clearing the cached menu data makes the next GetMenuData call open the new library's
             ' database.

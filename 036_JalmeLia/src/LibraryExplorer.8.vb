@@ -10,7 +10,7 @@ Imports HyDrawCAD2026_LocalLibStruct
 Imports HyDrawCAD2026_Settings
 Imports HyDrawCAD2026_UnitConverter
 Imports HyDrawCAD2026_UserSettings
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD2026_VisualBasic
 Imports HyDrawCAD2026_VisualBasic.CUnitConverter
 Imports ZalbeVan

@@ -108,8 +108,8 @@ Partial Public Class LibraryExplorer
     Public Shared symbolLibPath As String
     Private Shared SubSystemLibPath As String
 
-    Private Shared DrawingSettings As HyDrawCAD2026_Utility.Settings
-    Private oUtility As HyDrawCAD2026_Utility.CUtility
+    Private Shared DrawingSettings As HyDrawCAD2024_Utility.Settings
+    Private oUtility As HyDrawCAD2024_Utility.CUtility
     Private Shared HyDrawLicenceSerialNo As String
 
     Private Shared oSymbolProperty As ObvaRia.SymbolProperty

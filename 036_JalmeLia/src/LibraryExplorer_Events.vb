@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 Imports System.Text
 Imports Autodesk.AutoCAD.Geometry '9.0.5
 Imports ObvaRia
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction
 Imports CalvaTec
 Imports HyDrawSystem
@@ -231,7 +231,7 @@ Partial Public Class LibraryExplorer
                         oInsertSymbol.ModelCode = String.Empty
                     End If
                     '9.0.5 start
-                    DrawingSettings = HyDrawCAD2026_Utility.CUtility.ReadData(oActiveDocument)
+                    DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
                     '9.0.5 end
                     If HasReplacedWithHose Then
                         ' If the replacing insert fails, Exit Sub leaves before the old symbol is

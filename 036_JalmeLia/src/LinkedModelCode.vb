@@ -1,5 +1,5 @@
 Imports TalvaBex
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Public Class LinkedModelCode
     ''' <summary>
     ''' Filled from the first cell of the selected row when Insert is pressed; stays empty if Insert

@@ -1,4 +1,4 @@
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Public Class LoadFrom
     Private Shared resManager As VestLocalization.ResManager
     Protected Overrides ReadOnly Property CreateParams() As System.Windows.Forms.CreateParams

@@ -21,7 +21,7 @@ Imports ObvaRia
 Imports System.Runtime.CompilerServices
 Imports System.Configuration
 Imports VestLocalization
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 
 ''' <summary>
 ''' Shared state and helpers used by the symbol-editing workflow. The block-editor session record,
@@ -1043,7 +1043,7 @@ Module PublicModule
                 Dim _Library As System.Data.DataTable = objGenData.GetLibraryDetail(LibraryExplorer.oLibraryID) 'SOM-595
                 objGenData.Dispose()
                 objGenData = Nothing
-                Dim objUtility As HyDrawCAD2026_Utility.CUtility = New HyDrawCAD2026_Utility.CUtility()
+                Dim objUtility As HyDrawCAD2024_Utility.CUtility = New HyDrawCAD2024_Utility.CUtility()
                 Dim DBPath As String
                 Dim objComponentDataLibrary As TalvaBex.SymbolLibraryData
                 If LibraryTpe.ToUpperInvariant.Equals("COMPONENT") Then
@@ -1083,7 +1083,7 @@ Module PublicModule
         Dim Imperial As Boolean = False
         Dim NeedToScale As Boolean = False
 
-        Dim oSettings = HyDrawCAD2026_Utility.CUtility.ReadData(odoc)
+        Dim oSettings = HyDrawCAD2024_Utility.CUtility.ReadData(odoc)
         If oSettings.DrawingUnit = Settings.EnumUnitType.Imperial Then
             Imperial = True
         End If
@@ -1193,7 +1193,7 @@ Module PublicModule
                                         Nothing, Nothing, False)
         Dim acTrans As Transaction
         acTrans = odoc.Database.TransactionManager.StartTransaction
-        Dim oSettings = HyDrawCAD2026_Utility.CUtility.ReadData(odoc)
+        Dim oSettings = HyDrawCAD2024_Utility.CUtility.ReadData(odoc)
 
         'Method:Start to count all entities in model space
         Using acDocumentLock
@@ -1604,7 +1604,7 @@ Module PublicModule
         ' The tag is inserted only when no ITEM# attribute exists, so calling this again on the
         ' same definition does not add a second one.
         If itemObjId.IsNull = True Then
-            Dim drawingSettings = HyDrawCAD2026_Utility.CUtility.ReadData(doc)
+            Dim drawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(doc)
             Dim IsImperial As Boolean = False
             If drawingSettings.DrawingUnit = Settings.EnumUnitType.Imperial Then
                 IsImperial = True
@@ -2370,7 +2370,7 @@ Module PublicModule
                 Dim gridUnitSpacing As Point2d = New Point2d(CDbl(UnitSpc), CDbl(UnitSpc))
                 If LibraryType.ToUpperInvariant <> "SUBSYSTEM" Then
                     If ToDefault = False Then '' In Symbol Edit
-                        Dim oSettings = HyDrawCAD2026_Utility.CUtility.ReadData(oDoc)
+                        Dim oSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oDoc)
                         ' Only the symbol-edit path converts values; the reset path applies the
                         ' stored values exactly as saved.
                         If oSettings.DrawingUnit = Settings.EnumUnitType.Imperial Then
@@ -2998,7 +2998,7 @@ Module PublicModule
     Public Sub ChangeSolenoidNamingAfterEdit(acDoc As Document)
 
         If GetNestedBlockListCount(acDoc) = 1 Then
-            Dim oSettings = HyDrawCAD2026_Utility.CUtility.ReadData(acDoc)
+            Dim oSettings = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
             Dim IsImperial As Boolean = False
             If oSettings.DrawingUnit = Settings.EnumUnitType.Imperial Then
                 IsImperial = True
@@ -3343,10 +3343,10 @@ Module PublicModule
     ''' </summary>
     Public Function GetCurrentDrawingUnitsCollectionForOEMServer(ByVal CurrentUnitType As HyDrawSystem.Utilities.EnumUnitType) As Dictionary(Of String, String)
         Dim RibbonUnits As New Dictionary(Of String, String)
-        Dim Units As HyDrawCAD2026_Utility.HyDrawSettings.HyDrawUnits
+        Dim Units As HyDrawCAD2024_Utility.HyDrawUnits
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Try
-            Units = New HyDrawCAD2026_Utility.HyDrawSettings.HyDrawUnits(oDoc, False)
+            Units = New HyDrawCAD2024_Utility.HyDrawUnits(oDoc, False)
             With Units.Categories
                 For Each unitCategory In .UnitCategories
                     If CurrentUnitType = HyDrawSystem.Utilities.EnumUnitType.Imperial Then

@@ -4,7 +4,7 @@ Imports System.Runtime.InteropServices
 Imports Autodesk.AutoCAD
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports HyDrawCAD2026_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction.PublicModule
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.ApplicationServices

@@ -150,7 +150,7 @@ Public Class SelectSubSystemPropFromMaster
     End Sub
 
     Private Sub SelectSubSystemPropFromMaster_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        HyDrawCAD2026_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
 End Class

@@ -1,4 +1,4 @@
-Imports HyDrawCAD2026_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 
 ''' <summary>
 ''' Lists one application's subsystem properties for a single pick, dropping rows named Manufacturer

@@ -143,7 +143,7 @@ Public Class VESTCommands
     ''' </summary>
     Private Shared Function CADUpdates(ByVal oResManager As VestLocalization.ResManager) As Boolean
         Try
-            Dim oHyDrawConfigUpdator As New HyDrawCAD2026_Utility.CUtility
+            Dim oHyDrawConfigUpdator As New HyDrawCAD2024_Utility.CUtility
             'When you calling this the HyDrawCAD.CUtility have already Cadsettings.xml file then call it.
             If oHyDrawConfigUpdator.UseSQLLibrary = False Then
                 '----------------------------Move to SYSDATA --------------------------------------------
@@ -225,7 +225,7 @@ Public Class VESTCommands
     ''' False, and the connection is disposed in Finally on both paths before the method returns.
     ''' </summary>
     Private Shared Function Checkconnection(ByVal SQLServerName As String, ByVal SQlDatabase As String, ByVal SQLUserName As String, ByVal SQLPwds As String) As Boolean
-        Dim oHyDrawConfigUpdator As New HyDrawCAD2026_Utility.CUtility
+        Dim oHyDrawConfigUpdator As New HyDrawCAD2024_Utility.CUtility
 
         Dim oConnectionBuilder As New System.Data.OleDb.OleDbConnectionStringBuilder
         oConnectionBuilder("Provider") = oHyDrawConfigUpdator.SQLProvider
@@ -287,7 +287,7 @@ Public Class VESTCommands
     ''' configured data path, whose result is returned.
     ''' </summary>
     Private Shared Function CheckForMigratedLibrary(ByVal oResManager As VestLocalization.ResManager) As Boolean
-        Dim oHyDrawConfigUpdator As New HyDrawCAD2026_Utility.CUtility
+        Dim oHyDrawConfigUpdator As New HyDrawCAD2024_Utility.CUtility
         Dim oComponentData As New TalvaBex.ComponentData
         If oComponentData.isDataAlreadyMigratedFor700 = False Then
             MsgBox(oResManager.GetString("DataBaseIsNotMigratedMigrateYourDataBaseFromHydrawLibraryManager"), MsgBoxStyle.Critical)

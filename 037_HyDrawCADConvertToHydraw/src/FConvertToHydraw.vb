@@ -22,7 +22,7 @@ Public Class FConvertToHydraw
     ''' field is Nothing.
     ''' </summary>
     Private acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-    Private oUtility As HyDrawCAD2020_Utility.CUtility
+    Private oUtility As HyDrawCAD2024_Utility.CUtility
     ''' <summary>
     ''' Filled by getInsertionPoint in Btn_SelComp_Click. ConvertSymbol passes it as the insertion
     ''' point, and CreateBlk uses it as the scaling centre and as the new block's origin, so the
@@ -93,8 +93,8 @@ Public Class FConvertToHydraw
     Private Sub populateConnetionType()
         ' Fills ComboLineType with the connection type names held by a newly constructed
         ' ConnectionConfig, in the order they appear there, and preselects the first one.
-        Dim pointConnnection As HyDrawCAD2020_Utility.ConnectionConfig
-        pointConnnection = New HyDrawCAD2020_Utility.ConnectionConfig()
+        Dim pointConnnection As HyDrawCAD2024_Utility.ConnectionConfig
+        pointConnnection = New HyDrawCAD2024_Utility.ConnectionConfig()
 
         With pointConnnection.ConnectionLines
             ' The upper bound is Count - 1, so an empty list skips the loop. In that case the
@@ -289,7 +289,7 @@ Public Class FConvertToHydraw
                     Dim oSymbolProperty As New ObvaRia.SymbolProperty(acDoc)
                     oSymbolProperty.ReDrawSymbolsBalloons(objectId, True, False)
                     oSymbolProperty = Nothing
-                    HyDrawCAD2020_Utility.CUtility.SaveLastItemIDUsed(TxtItmId.Text, acDoc)
+                    HyDrawCAD2024_Utility.CUtility.SaveLastItemIDUsed(TxtItmId.Text, acDoc)
                 End If
                 ' The source entities are erased only now, after CreateBlk has copied them into
                 ' the block definition. If anything throws, Abort restores them.
@@ -706,11 +706,11 @@ Public Class FConvertToHydraw
                     End While
                 End If
                 '..Task-8329
-                Dim objecttype As HyDrawCAD2020_Utility.Settings
+                Dim objecttype As HyDrawCAD2024_Utility.Settings
                 ' Settings are read from the form's acDoc rather than the doc parameter.
-                objecttype = HyDrawCAD2020_Utility.CUtility.ReadData(acDoc)
+                objecttype = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
                 Dim sf As Double = 1.0
-                If objecttype.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.EnumUnitmm Then
+                If objecttype.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.EnumUnitmm Then
                     sf = 25.4
                 End If
                 If sf.Equals(1.0) = False Then
@@ -852,11 +852,11 @@ Public Class FConvertToHydraw
             Item_objIDColl = ids
             Dim objEntity As Entity
             Dim ScaleVal As Double = 1.0
-            Dim objecttype As HyDrawCAD2020_Utility.Settings
+            Dim objecttype As HyDrawCAD2024_Utility.Settings
             ' ScaleVal becomes 25.4 in metric drawings. It is applied to the nested symbol's scale
             ' below, then may be overwritten by a port's scale.
-            objecttype = HyDrawCAD2020_Utility.CUtility.ReadData(acDoc)
-            If objecttype.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.EnumUnitmm Then
+            objecttype = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
+            If objecttype.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.EnumUnitmm Then
                 ScaleVal = 25.4
             End If
             '..Task-7485
@@ -974,7 +974,7 @@ Public Class FConvertToHydraw
     ''' </summary>
     Private Function InsertItemID(ByVal acTrans As Transaction, ByVal acDoc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal Point As Autodesk.AutoCAD.Geometry.Point3d, ByVal btrid As ObjectId, ByRef ItemIDObjID As ObjectId) As Boolean
 
-        Dim oUtility As New HyDrawCAD2020_Utility.CUtility
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         Dim strFilename As String = oUtility.SymbolLibraryPath _
                                     & "\Miscellaneous Symbols\dwg\ItemID.dwg"
         If System.IO.File.Exists(strFilename) = False Then
@@ -1066,9 +1066,9 @@ Public Class FConvertToHydraw
                 ' The lock is taken inside the transaction and released just before Commit.
                 Dim oDLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Doc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
                 Dim sf As Double = 1.0
-                Dim objecttype As HyDrawCAD2020_Utility.Settings
-                objecttype = HyDrawCAD2020_Utility.CUtility.ReadData(Doc)
-                If objecttype.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.EnumUnitmm Then
+                Dim objecttype As HyDrawCAD2024_Utility.Settings
+                objecttype = HyDrawCAD2024_Utility.CUtility.ReadData(Doc)
+                If objecttype.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.EnumUnitmm Then
                     sf = 25.4
                 End If
                 Dim blkRef As BlockReference = acTrans.GetObject(oEntityId, OpenMode.ForRead)
@@ -1117,7 +1117,7 @@ Public Class FConvertToHydraw
     ''' and the new port's ID is appended to objIdColl.
     ''' </summary>
     Public Sub InsertPort()
-        Dim oUtility As New HyDrawCAD2020_Utility.CUtility
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         Dim strFilename As String = oUtility.SymbolLibraryPath _
                                     & "\Miscellaneous Symbols\dwg\Port.dwg"
         If System.IO.File.Exists(strFilename) = False Then
@@ -1126,12 +1126,12 @@ Public Class FConvertToHydraw
         End If
 
         Dim sf As Double
-        Dim objecttype As HyDrawCAD2020_Utility.Settings
-        objecttype = HyDrawCAD2020_Utility.CUtility.ReadData(acDoc)
+        Dim objecttype As HyDrawCAD2024_Utility.Settings
+        objecttype = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
         Dim PortName As String = Nothing
         Dim OtherName As String = Nothing
         Dim BtrName As String = Nothing
-        If objecttype.DrawingUnit = HyDrawCAD2020_Utility.Settings.EnumUnitType.EnumUnitmm Then
+        If objecttype.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.EnumUnitmm Then
             ' Math.Round(0.03937007874015748, 6) = 0.03937 is the scale used in metric drawings;
             ' otherwise the scale is 1.0.
             sf = Math.Round(0.03937007874015748, 6)

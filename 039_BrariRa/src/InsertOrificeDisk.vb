@@ -432,12 +432,12 @@ Public Class InsertOrificeDisk
     Private Sub InsertOrificeShape(ByVal oActiveDocument As Autodesk.AutoCAD.ApplicationServices.Document, ByVal SymbolBlockObjID As ObjectId)
         Dim newBlkRefObjID As New ObjectId
 
-        Dim DrawingSettings As ZalviNex2024_Utility.Settings = ZalviNex2024_Utility.CUtility.ReadData(oActiveDocument)
+        Dim DrawingSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
         Dim oGap As Double
         ' oGap is passed to GetConnectedLineWithAllignment as the distance by which the base point
         ' is moved along the connected line away from the port end; its value depends on whether
         ' the drawing uses English units.
-        If DrawingSettings.DrawingUnit = ZalviNex2024_Utility.Settings.EnumUnitType.English Then
+        If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.English Then
             oGap = 1.76
         Else
             oGap = 0.08
@@ -593,7 +593,7 @@ Public Class InsertOrificeDisk
             Dim newsymbolwidth As Double = (oMaxXY.X - oMinXY.X)
             Dim newsymbolLength As Double = (oMaxXY.Y - oMinXY.Y)
             Dim GapVal As Double = newsymbolwidth
-            If DrawingSettings.DrawingUnit = ZalviNex2024_Utility.Settings.EnumUnitType.English Then
+            If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.English Then
                 GapVal = GapVal - 2
             Else
                 GapVal = GapVal - 0.08
@@ -773,7 +773,7 @@ Public Class InsertOrificeDisk
     ''' is saved too. ComponentData is created here and disposed before the linked-data step;
     ''' SymProp must already exist, which InsertOrificeShape ensures.
     ''' </summary>
-    Private Sub UpdateData(ByRef OrificeDisk As BlockReference, ByVal oSelectedModelCode As String, ByVal DrawingSettings As ZalviNex2024_Utility.Settings, ByVal ComponentType As String, ByVal SymbolType As String, ByVal oComTypeID As Integer)
+    Private Sub UpdateData(ByRef OrificeDisk As BlockReference, ByVal oSelectedModelCode As String, ByVal DrawingSettings As HyDrawCAD2024_Utility.Settings, ByVal ComponentType As String, ByVal SymbolType As String, ByVal oComTypeID As Integer)
         Dim accessoryOrificeDisk As HyDrawSystem.Accessory
         Dim oAccessoryModelData As HyDrawSystem.ModelData = Nothing
         Dim oAccProperty As HyDrawSystem.PropertySpec
@@ -1329,8 +1329,8 @@ Public Class InsertOrificeDisk
     ''' changes.
     ''' </summary>
     Private Sub SetLineProperties(ByRef oNewPolyLine As Polyline, ByRef ConApplication As String, ByRef ConnectioType As String, ByRef ConnInternalName As String)
-        Dim oDbConfig As New ZalviNex2024_Utility.ConnectionConfig
-        Dim oOptions As ZalviNex2024_Utility.ConnectionConfig.Connections = oDbConfig.ConnectionLines
+        Dim oDbConfig As New HyDrawCAD2024_Utility.ConnectionConfig
+        Dim oOptions As HyDrawCAD2024_Utility.ConnectionConfig.Connections = oDbConfig.ConnectionLines
         oDbConfig = Nothing
         For i As Integer = 0 To oOptions.ConnectionTypes.Length - 1
             'Set the name of the application in Connection Polyline xdata

@@ -1,12 +1,12 @@
 Imports System.IO
-Imports HyDrawCAD2021_Utility
+Imports HyDrawCAD2024_Utility
 Imports Autodesk.AutoCAD
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Geometry
-Imports HyDrawCAD2021_Utility.Settings
+Imports HyDrawCAD2024_Utility.Settings
 
 
 ''' <summary>
@@ -171,7 +171,7 @@ Public Class ISOBuildingBlocksUserControl
         Dim idCol As ObjectIdCollection
         Dim insertId As ObjectId
         Dim xScale As Double = 1
-        Dim oCalvaTec As Settings = HyDrawCAD2021_Utility.CUtility.ReadData(oActiveDocument)
+        Dim oCalvaTec As Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
         ' For millimetre drawings, rounding to 6 places gives 0.03937 (the literal equals 1/25.4).
         ' Every other unit keeps a scale of 1.
         If oCalvaTec.DrawingUnit = Settings.EnumUnitType.Millimeter Then

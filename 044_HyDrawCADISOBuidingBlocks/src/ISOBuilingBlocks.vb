@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Runtime
-Imports HyDrawCAD2021_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 
 Public Class ISOBuilingBlocks

@@ -10,7 +10,7 @@ Imports System.Drawing
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.DatabaseServices
 
-Imports HyDrawCAD2021_LicenseCheck
+Imports HyDrawCAD2024_LicenseCheck
 
 Public Class VESTCommands
     ''' <summary>

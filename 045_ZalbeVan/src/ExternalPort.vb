@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction
 Imports VestLocalization
 Imports ObvaRia

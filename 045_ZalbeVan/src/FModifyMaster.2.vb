@@ -99,7 +99,7 @@ Partial Friend Class FModifyMaster
             Exit Sub
         End If
 
-        Dim objCUtility As New HyDrawCAD2019_Utility.CUtility
+        Dim objCUtility As New HyDrawCAD2024_Utility.CUtility
         ' The port block always comes from this fixed location under the symbol library root.
         Dim PortSymbloFilePath As String = objCUtility.SymbolLibraryPath & "\Miscellaneous Symbols\dwg\Port.dwg"
 

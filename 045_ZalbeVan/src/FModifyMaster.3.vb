@@ -121,7 +121,7 @@ Partial Friend Class FModifyMaster
         WindowState = FormWindowState.Normal
         Try
             'Get the Hyd. settings from drawing
-            oHydSettings = HyDrawCAD2019_Utility.CUtility.ReadData(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+            oHydSettings = HyDrawCAD2024_Utility.CUtility.ReadData(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
             System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
 
             'Check existence of *.dwg file (MModifySymbol.mvrDwgPath) in the data folder
@@ -148,7 +148,7 @@ Partial Friend Class FModifyMaster
             ' With the single-letter naming style the ISO_TEX_DES_EU layer is turned on and
             ' ISO_TEX_DES_US off; any other style does the reverse. A layer that does not exist
             ' yet is created.
-            If oHydSettings.SolinoidNamingStyle = HyDrawCAD2019_Utility.Settings.EnumSolenoidNamingStyle.SingleLetters Then
+            If oHydSettings.SolinoidNamingStyle = HyDrawCAD2024_Utility.Settings.EnumSolenoidNamingStyle.SingleLetters Then
                 ChangeSolinoidLayer("ISO_TEX_DES_EU", True)
                 ChangeSolinoidLayer("ISO_TEX_DES_US", False)
             Else

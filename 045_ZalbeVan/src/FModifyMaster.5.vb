@@ -1,4 +1,4 @@
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.ApplicationServices

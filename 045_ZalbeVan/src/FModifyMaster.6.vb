@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports HyDrawCAD_CommonFunction.MCommonFunction
 Imports System.Runtime.InteropServices
 Imports HyDrawCAD_Connections.MConnections
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 Imports System.Windows.Forms
 

@@ -88,7 +88,7 @@ Partial Friend Class FModifyMaster
         Try
             ' The utility object is created here only to read LocalSettingsPath, which is the
             ' folder the old edit log is deleted from.
-            Dim oUtility As New HyDrawCAD2019_Utility.CUtility
+            Dim oUtility As New HyDrawCAD2024_Utility.CUtility
             System.IO.File.Delete(oUtility.LocalSettingsPath & "\VESTEditSymbolLog.txt")
         Catch ex As System.Exception
         End Try
@@ -114,7 +114,7 @@ Partial Friend Class FModifyMaster
     Dim PageLoad As Boolean = False
     Dim AddedDisplayShape() As String
 
-    Dim oHydSettings As HyDrawCAD2019_Utility.Settings
+    Dim oHydSettings As HyDrawCAD2024_Utility.Settings
     Dim mvarCompType As String
 
     Dim acDocMgr As Autodesk.AutoCAD.ApplicationServices.DocumentCollection

@@ -117,7 +117,7 @@ Partial Friend Class FModifyMasterSubSys
 
         ' For a library path L, the symbol is read from L followed by "\Miscellaneous
         ' Symbols\dwg\Port.dwg".
-        Dim ConnectionPath As String = New HyDrawCAD2019_Utility.CUtility().SymbolLibraryPath
+        Dim ConnectionPath As String = New HyDrawCAD2024_Utility.CUtility().SymbolLibraryPath
         Dim PortSymbolPath As String = ConnectionPath & "\Miscellaneous Symbols\dwg\Port.dwg"
 
         If Not File.Exists(PortSymbolPath) Then

@@ -163,7 +163,7 @@ Partial Friend Class FModifyMasterSubSys
 
         Try
             ' Settings are read from the document active before the symbol drawing is opened.
-            oHydSettings = HyDrawCAD2019_Utility.CUtility.ReadData(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+            oHydSettings = HyDrawCAD2024_Utility.CUtility.ReadData(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
 
             ' Turns off Windows Forms cross-thread checks for every control in the process.
             Control.CheckForIllegalCrossThreadCalls = False

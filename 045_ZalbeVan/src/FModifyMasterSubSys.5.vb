@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports System.Math
 Imports HyDrawCAD_Common
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 Imports System.Runtime.InteropServices
 Imports VestLocalization
 Imports System.ComponentModel

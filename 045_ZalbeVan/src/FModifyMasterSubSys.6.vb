@@ -6,7 +6,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports acApp = Autodesk.AutoCAD.ApplicationServices.Application
 Imports Microsoft.VisualBasic.ControlChars
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 
 Partial Friend Class FModifyMasterSubSys
     Inherits System.Windows.Forms.Form

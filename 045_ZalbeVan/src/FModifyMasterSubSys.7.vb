@@ -60,7 +60,7 @@ Partial Friend Class FModifyMasterSubSys
     Private Sub FModifyMasterSubSys_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         ' Runs on Shown rather than Load, so the form already has its final size when its position
         ' on screen is set.
-        HyDrawCAD2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
     ''' <summary>

@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.BoundaryRepresentation
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 Imports Microsoft.VisualBasic.CompilerServices
 Imports VestLocalization.ResManager
 Imports Point3d = Autodesk.AutoCAD.Geometry.Point3d
@@ -110,7 +110,7 @@ Partial Friend Class FModifyMasterSubSys
     Private PageLoad As Boolean = False
     Private AddedDisplayShape() As String
 
-    Private oHydSettings As HyDrawCAD2019_Utility.Settings
+    Private oHydSettings As HyDrawCAD2024_Utility.Settings
     Private mvarCompType As String
     Private acDocMgr As DocumentCollection
     Private oSymbol As BlockReference

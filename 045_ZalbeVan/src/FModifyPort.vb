@@ -72,7 +72,7 @@ Friend Class FModifyPort
     ''' Settings read from the active document in Load. BtnAdd_Click takes DisplayTextSizeMM from
     ''' it, so Load must have run before any display text is added.
     ''' </summary>
-    Private oHydSettings As HyDrawCAD2019_Utility.Settings
+    Private oHydSettings As HyDrawCAD2024_Utility.Settings
     Private mvarCompType As String
     Dim acDocMgr As DocumentCollection
 
@@ -96,7 +96,7 @@ Friend Class FModifyPort
         MyBase.New()
         InitializeComponent()
         Try
-            File.Delete((New HyDrawCAD2019_Utility.CUtility).LocalSettingsPath & "\VESTEditSymbolLog.txt")
+            File.Delete((New HyDrawCAD2024_Utility.CUtility).LocalSettingsPath & "\VESTEditSymbolLog.txt")
         Catch ex As System.Exception
         End Try
         ' Control texts and tooltips are replaced from the resource file after
@@ -179,7 +179,7 @@ Friend Class FModifyPort
         Dim dwgFileName As String
         ' Path under the symbol library folder. If Port.dwg is missing, nothing is inserted even
         ' when a Port definition already exists in the drawing.
-        dwgFileName = (New HyDrawCAD2019_Utility.CUtility).SymbolLibraryPath & "" & "\Miscellaneous Symbols\dwg\Port.dwg"
+        dwgFileName = (New HyDrawCAD2024_Utility.CUtility).SymbolLibraryPath & "" & "\Miscellaneous Symbols\dwg\Port.dwg"
         If File.Exists(dwgFileName) = False Then
             MsgBox(resManager.GetString("PortSymbolNotExistInLibrary"), _
                 MsgBoxStyle.OkOnly, msgboxCap)
@@ -429,7 +429,7 @@ Friend Class FModifyPort
         WindowState = System.Windows.Forms.FormWindowState.Normal
         Try
             ' Settings are read from the document that was active before the symbol drawing opens.
-            oHydSettings = HyDrawCAD2019_Utility.CUtility.ReadData(Application.DocumentManager.MdiActiveDocument)
+            oHydSettings = HyDrawCAD2024_Utility.CUtility.ReadData(Application.DocumentManager.MdiActiveDocument)
             ' This flag is Shared, so it switches off the cross-thread check for every control in
             ' the process, not just this form.
             Control.CheckForIllegalCrossThreadCalls = False
@@ -1623,7 +1623,7 @@ Friend Class FModifyPort
 
     Private Sub FModifyMaster_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         ' Position is adjusted only once the form is shown, after Load has set its final width.
-        HyDrawCAD2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
     ''' <summary>

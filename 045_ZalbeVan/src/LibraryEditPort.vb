@@ -939,7 +939,7 @@ Public Class LibraryEditPort
     Private Sub LibraryEditPort_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         ' Repositions the form once it is on screen, through the shared utility, so it opens in a
         ' visible place.
-        HyDrawCAD2026_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
     Private Sub LibraryEditPort_MouseEnter(sender As Object, e As EventArgs) Handles Me.MouseEnter

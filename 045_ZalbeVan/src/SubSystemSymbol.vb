@@ -14,7 +14,7 @@ Imports ZalbeVan.MModifySymbol
 Imports ZalbeVan.MSymbol
 Imports ObvaRia
 Imports HyDrawCAD_Connections
-Imports HyDrawCAD2019_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 ''' <summary>
 ''' Builds a subsystem symbol from a selection in two passes: the selection is split into linked

@@ -68,6 +68,8 @@ Partial Public Class SlotData
    Dim oResManager As New ResManager
 
    Dim IsVirtual As Boolean = False
+   Dim oUtil As Utility
+   Dim VirtualSlotData As CavityData
 
 #End Region
 

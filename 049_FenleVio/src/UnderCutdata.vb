@@ -87,6 +87,8 @@ Partial Public Class UnderCutdata
     ''' Decided once in the constructor. Every accessor tests it before touching the attribute set.
     ''' </summary>
     Private IsVirtual As Boolean = False
+    Private oUtil As VESTReadCavityData985.Extensions.classes.Utility
+    Private VirtualUnderCutData As VESTReadCavityData985.Extensions.classes.CavityData
 
     Public ReadOnly Property IsDimensionedFromThisCav() As Boolean
         Get

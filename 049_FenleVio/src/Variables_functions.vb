@@ -1348,8 +1348,8 @@ Module Variables_functions
         ' others.
         For i As Short = 0 To 12
             If oCavData.GetCircleDia(i) <> "" Then
-                oCavityObject.SetCircleAngle(i, Math.Round(oCavData.GetCircleAngle(i), 6))
-                oCavityObject.SetCircleDepth(i, Math.Round(oCavData.GetCircleDepth(i), 6))
+                oCavityObject.SetCircleAngle(i, Math.Round(CDbl(oCavData.GetCircleAngle(i)), 6))
+                oCavityObject.SetCircleDepth(i, Math.Round(CDbl(oCavData.GetCircleDepth(i)), 6))
                 oCavityObject.SetCircleDia(i, oCavData.GetCircleDia(i))
             End If
         Next

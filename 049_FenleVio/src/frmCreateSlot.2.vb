@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports System.Windows.Forms.DataGridViewComboBoxColumn
 Imports VestLocalization
-Imports ZalveTra
+Imports VESTReadCavityData985
 Imports FenleVio.Variables_functions
 Imports FenleVio.DoubleBufferForListView
 Imports SolidWorks.Interop.sldworks
@@ -115,7 +115,7 @@ Partial Class frmCreateSlot
                     oSelectedCavity.GetTypeName = "Cut" Or _
                     oSelectedCavity.GetTypeName.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
 
-                    oCavity = New ZalveTra.Extensions.classes.CavityData(oApp, oSelectedCavity, Model, LengthUnit)
+                    oCavity = New VESTReadCavityData985.Extensions.classes.CavityData(oApp, oSelectedCavity, Model, LengthUnit)
 
                     If Not oCavity.PrepareCavityForRead Then
                         MsgBox(resManager.GetString("SelectedCavityIsNotACavity"), MsgBoxStyle.Information, "MDTools")
@@ -134,7 +134,7 @@ Partial Class frmCreateSlot
 
                             Exit Sub
                         Else
-                            Dim ocavityTable As New ZalveTra.Extensions.classes.LayoutVariables(oApp, Model)
+                            Dim ocavityTable As New VESTReadCavityData985.Extensions.classes.LayoutVariables(oApp, Model)
                             oCavity = ocavityTable.GetCavityDataWithGUID(oApp, oApp.ActiveDoc, oCavity.Free1)
                             oSelectedCavity = oCavity.swFeature
                             ocavityTable = Nothing
@@ -158,7 +158,7 @@ Partial Class frmCreateSlot
 
                         oPointToInsert = GetCavityCenterPoint(oApp, oCavity)
 
-                        Dim oReturnPoint = ShowCoordinateSystematCavityCenter(oApp, oCavity, oCoordinateSystem)
+                        ShowCoordinateSystematCavityCenter(oApp, oCavity, oCoordinateSystem)
 
                         '******************Inserting Slot*******************
 
@@ -242,7 +242,7 @@ Partial Class frmCreateSlot
     ''' cavities, and any failure in the face lookup, use the model coordinate of the centre.
     ''' </summary>
     Private Function GetCavityCenterPoint(ByVal oApp As SolidWorks.Interop.sldworks.SldWorks, _
-                                         ByVal objCavity As ZalveTra.Extensions.classes.CavityData) As SolidWorks.Interop.sldworks.MathPoint
+                                         ByVal objCavity As VESTReadCavityData985.Extensions.classes.CavityData) As SolidWorks.Interop.sldworks.MathPoint
 
         Dim CavityWorldCordinate As SolidWorks.Interop.sldworks.MathPoint
 

@@ -364,7 +364,7 @@ Partial Friend Class frmCreateSlot
     ''' The cavity check box takes precedence. When neither box is checked, nothing runs. The
     ''' function always returns 0, the default, because no value is assigned.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
 
         If (chkCavity.CheckState = CheckState.Checked) Then
             chkCavity_CheckStateChanged()

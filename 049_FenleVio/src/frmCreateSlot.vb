@@ -95,6 +95,12 @@ Partial Friend Class frmCreateSlot
     Private oFaceToInsert As Face2
     Private oCavityStruct As VESTCavityStructure985.CCavityStructure
     Private oCavityStructColl As VESTCavityStructure985.CCavityStructs
+    Private oCavity As VESTReadCavityData985.Extensions.classes.CavityData
+    Private ConnectingCavData As VESTReadCavityData985.Extensions.classes.CavityData
+    Private oCoordinateSystem As VESTCavityGraphics985.CoordinateSystem
+    Private oCavityGraphics As VESTCavityGraphics985.CreateGraphics
+    Private oSlotGraphics As VESTCavityGraphics985.CreateGraphics
+    Private oUtility As VESTReadCavityData985.Extensions.classes.Utility
 #End Region
 
     Private LocOffsetX As Integer

@@ -13,6 +13,9 @@ Partial Public Class frmCreateUnderCut
     'Plain ASCII keys
     Private isKeyDown As Boolean = True
     Private isInitialised As Boolean = False
+    Friend oCavity As VESTReadCavityData985.Extensions.classes.CavityData
+    Private oCoordinateSystem As VESTCavityGraphics985.CoordinateSystem
+    Private oUCGraphics As VESTCavityGraphics985.CreateGraphics
     Private oApp As SolidWorks.Interop.sldworks.SldWorks
     Private Model As SolidWorks.Interop.sldworks.ModelDoc2
     Private swSelMgr As SolidWorks.Interop.sldworks.SelectionMgr
@@ -500,7 +503,7 @@ Partial Public Class frmCreateUnderCut
     ''' <summary>
     ''' Returning 0 tells SOLIDWORKS the notification was handled normally.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
 
         If chkCavity.CheckState = System.Windows.Forms.CheckState.Checked Then
             If Not IsCancel Then

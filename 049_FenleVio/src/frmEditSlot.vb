@@ -28,6 +28,10 @@ Partial Public Class frmEditSlot
     Private Shared resManager As VestLocalization.ResManager
     Dim oFaceToInsert As SolidWorks.Interop.sldworks.Face2
     Dim oPointToInsert As SolidWorks.Interop.sldworks.MathPoint
+    Dim oSlotAsCavityData As VESTReadCavityData985.Extensions.classes.CavityData
+    Dim pCavityData As VESTReadCavityData985.Extensions.classes.CavityData
+    Dim oCoordinateSystem As VESTCavityGraphics985.CoordinateSystem
+    Dim oSlotGraphics As VESTCavityGraphics985.CreateGraphics
     Private WithEvents objPopup As frmPopup
 
     ''' <summary>
@@ -37,7 +41,7 @@ Partial Public Class frmEditSlot
     ''' </summary>
     Public Sub New(ByVal Value As SolidWorks.Interop.sldworks.SldWorks, ByVal oDocument As SolidWorks.Interop.sldworks.ModelDoc2, ByVal nLengthUnit As SolidWorks.Interop.swconst.swLengthUnit_e)
         InitializeComponent()
-        Dim resMgr As WELRITOReadCavityData985.Extensions.classes.LayoutVariables
+        Dim resMgr As VESTReadCavityData985.Extensions.classes.LayoutVariables
         resManager.UpdateFromResourceFile(Me.Controls, Me.Text)
         resManager.UpdateToolTipFromResourseFile(Me.Controls, ToolTip1)
         If Value IsNot Nothing And oDocument IsNot Nothing Then
@@ -49,11 +53,11 @@ Partial Public Class frmEditSlot
                 oPartDoc = Me.oApp.ActiveDoc
                 LengthUnit = nLengthUnit
                 isInitialised = True
-                oCoordinateSystem = New WELRITOCavityGraphics985.CoordinateSystem(oApp, oPartDoc)
-                resMgr = New WELRITOReadCavityData985.Extensions.classes.LayoutVariables(oApp, oPartDoc)
+                oCoordinateSystem = New VESTCavityGraphics985.CoordinateSystem(oApp, oPartDoc)
+                resMgr = New VESTReadCavityData985.Extensions.classes.LayoutVariables(oApp, oPartDoc)
 
-                nDecimalLocation = resMgr.GetCurrentPrecision(oApp, oPartDoc, WELRITOReadCavityData985.PrecisionType.LOCATION)
-                nDecimalDepth = resMgr.GetCurrentPrecision(oApp, oPartDoc, WELRITOReadCavityData985.PrecisionType.DEPTH)
+                nDecimalLocation = resMgr.GetCurrentPrecision(oApp, oPartDoc, VESTReadCavityData985.PrecisionType.LOCATION)
+                nDecimalDepth = resMgr.GetCurrentPrecision(oApp, oPartDoc, VESTReadCavityData985.PrecisionType.DEPTH)
 
             End If
         End If
@@ -93,7 +97,7 @@ Partial Public Class frmEditSlot
     ''' </summary>
     Private Sub ProcessSelectedCavity()
         Dim nCircleAngle, nCircleDia, nCircleDepth As Double
-        Dim oCavityData As WELRITOReadCavityData985.Extensions.classes.CavityData
+        Dim oCavityData As VESTReadCavityData985.Extensions.classes.CavityData
         Dim CavityID As String
         If oSelectedCavity IsNot Nothing Then
             If oSelectedCavity.GetTypeName = "Cut" Or oSelectedCavity.GetTypeName = "BaseBody" Then
@@ -108,7 +112,7 @@ Partial Public Class frmEditSlot
                     Exit Sub
                 End If
 
-                Me.oSlotAsCavityData = New WELRITOReadCavityData985.Extensions.classes.CavityData(Me.oApp, Me.oSelectedCavity, (Me.Model), LengthUnit)
+                Me.oSlotAsCavityData = New VESTReadCavityData985.Extensions.classes.CavityData(Me.oApp, Me.oSelectedCavity, (Me.Model), LengthUnit)
                 If oSlotAsCavityData.PrepareCavityForRead = False Then
                     oSlotAsCavityData = Nothing
                 End If
@@ -123,10 +127,10 @@ Partial Public Class frmEditSlot
                 ' In virtual mode AngleAlpha is compared directly. Otherwise it is compared less
                 ' 90. If neither rounds to 0 or 90, no orientation button is set.
                 nCircleAngle = oSlotData.AngleAlpha - 90
-                If WELRITOReadCavityData985.Extensions.classes.LayoutVariables.IsVirtualMode(oApp, oPartDoc, False) Then
-                    If Math.Round(oSlotData.AngleAlpha, 4) = 0 Then
+                If VESTReadCavityData985.Extensions.classes.LayoutVariables.IsVirtualMode(oApp, oPartDoc, False) Then
+                    If Math.Round(CDbl(oSlotData.AngleAlpha), 4) = 0 Then
                         Option0.Checked = True
-                    ElseIf Math.Round(oSlotData.AngleAlpha, 4) = 90 Then
+                    ElseIf Math.Round(CDbl(oSlotData.AngleAlpha), 4) = 90 Then
                         Option90.Checked = True
                     End If
                 Else
@@ -142,14 +146,14 @@ Partial Public Class frmEditSlot
                 Me.TextNetName.Text = oSlotData.Port1NetName
                 Me.TxtMachiningID.Tag = oSlotData.CavityIDMachining
                 Me.TxtMachiningID.Text = TxtMachiningID.Tag
-                oCavityData = New WELRITOReadCavityData985.Extensions.classes.CavityData(oApp, oSelectedCavity, (Me.Model), LengthUnit)
+                oCavityData = New VESTReadCavityData985.Extensions.classes.CavityData(oApp, oSelectedCavity, (Me.Model), LengthUnit)
 
                 GetMachinInfoFromPart(oCavityData, Me.DataGridView1)
                 CavityID = oCavityData.Free1
                 ' pCavityData, the parent cavity, is only replaced when Free1 holds a GUID.
                 ' Otherwise it keeps its earlier value.
                 If CavityID <> String.Empty Then
-                    Dim oLayout As New WELRITOReadCavityData985.Extensions.classes.LayoutVariables(oApp, Model)
+                    Dim oLayout As New VESTReadCavityData985.Extensions.classes.LayoutVariables(oApp, Model)
                     pCavityData = oLayout.GetCavityDataWithGUID(oApp, CType(oApp.ActiveDoc, SolidWorks.Interop.sldworks.ModelDoc2), CavityID)
                     oLayout = Nothing
 
@@ -229,7 +233,7 @@ Partial Public Class frmEditSlot
                             MsgBox(resManager.GetString("SelectedCavityIsNotASlotSelectASlot"), MsgBoxStyle.Information, "MDTools")
                             Exit Sub
                         End If
-                        oSlotAsCavityData = New WELRITOReadCavityData985.Extensions.classes.CavityData(Me.oApp, Me.oSelectedCavity, (Me.Model), LengthUnit)
+                        oSlotAsCavityData = New VESTReadCavityData985.Extensions.classes.CavityData(Me.oApp, Me.oSelectedCavity, (Me.Model), LengthUnit)
                         If oSlotAsCavityData.PrepareCavityForRead = False Then
                             oSlotAsCavityData = Nothing
                         End If
@@ -252,11 +256,11 @@ Partial Public Class frmEditSlot
                         Me.TextNetName.Text = oSlotData.Port1NetName
                         Me.TxtMachiningID.Tag = oSlotData.CavityIDMachining
                         Me.TxtMachiningID.Text = TxtMachiningID.Tag
-                        Dim objCavity As New WELRITOReadCavityData985.Extensions.classes.CavityData(oApp, oSelectedCavity, (Me.Model), LengthUnit)
+                        Dim objCavity As New VESTReadCavityData985.Extensions.classes.CavityData(oApp, oSelectedCavity, (Me.Model), LengthUnit)
                         GetMachinInfoFromPart(objCavity, Me.DataGridView1)
                         CavityID = objCavity.Free1
                         If CavityID <> String.Empty Then
-                            Dim oLayout As New WELRITOReadCavityData985.Extensions.classes.LayoutVariables(oApp, Model)
+                            Dim oLayout As New VESTReadCavityData985.Extensions.classes.LayoutVariables(oApp, Model)
                             pCavityData = oLayout.GetCavityDataWithGUID(oApp, CType(oApp.ActiveDoc, SolidWorks.Interop.sldworks.ModelDoc2), CavityID)
                             oLayout = Nothing
 
@@ -296,7 +300,7 @@ Partial Public Class frmEditSlot
     ''' A sun cavity uses the centre point on its face. Other cavities, or a failure on that path,
     ''' use the model-coordinate centre written through the ByRef argument.
     ''' </summary>
-    Private Function GetCavityCenterPoint(ByVal oApp As SolidWorks.Interop.sldworks.SldWorks, ByVal objCavity As WELRITOReadCavityData985.Extensions.classes.CavityData) As SolidWorks.Interop.sldworks.MathPoint
+    Private Function GetCavityCenterPoint(ByVal oApp As SolidWorks.Interop.sldworks.SldWorks, ByVal objCavity As VESTReadCavityData985.Extensions.classes.CavityData) As SolidWorks.Interop.sldworks.MathPoint
         Dim oPoint As SolidWorks.Interop.sldworks.MathPoint = Nothing
         Try
             If objCavity.IsSunCavity Then
@@ -321,8 +325,8 @@ Partial Public Class frmEditSlot
 
     Private Sub CmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmdOK.Click
         Dim SlotFace As SolidWorks.Interop.sldworks.Face2
-        Dim oCavityData As WELRITOReadCavityData985.Extensions.classes.CavityData
-        Dim oCavity As WELRITOReadCavityData985.Extensions.classes.CavityData
+        Dim oCavityData As VESTReadCavityData985.Extensions.classes.CavityData
+        Dim oCavity As VESTReadCavityData985.Extensions.classes.CavityData
         Dim CavityID As String
         Dim oPort1Vector As SolidWorks.Interop.sldworks.MathVector
         Dim oPort1Tensor As SolidWorks.Interop.sldworks.MathTransform
@@ -333,7 +337,7 @@ Partial Public Class frmEditSlot
         End If
         ' This read is only used to confirm the feature is a slot and to get Free1, the GUID of
         ' the parent cavity. If the read fails, CavityID stays unset.
-        oCavityData = New WELRITOReadCavityData985.Extensions.classes.CavityData(oApp, Me.oSelectedCavity, (CType(Nothing, SolidWorks.Interop.sldworks.ModelDoc2)), SolidWorks.Interop.swconst.swLengthUnit_e.swMETER)
+        oCavityData = New VESTReadCavityData985.Extensions.classes.CavityData(oApp, Me.oSelectedCavity, (CType(Nothing, SolidWorks.Interop.sldworks.ModelDoc2)), SolidWorks.Interop.swconst.swLengthUnit_e.swMETER)
         If oCavityData.PrepareCavityForRead = True Then
             If oCavityData.CavityType.Trim.ToLowerInvariant() <> "Slot".ToLowerInvariant() Then
                 MsgBox(resManager.GetString("SelectedFeatureIsNotASlotSelectASlot"), MsgBoxStyle.Information, "MDTools")
@@ -387,7 +391,7 @@ Partial Public Class frmEditSlot
             End If
         End If
         Dim IsVirtualModel As Boolean = False
-        oCavity = New WELRITOReadCavityData985.Extensions.classes.LayoutVariables(oApp, oApp.ActiveDoc).GetCavityDataWithGUID(oApp, oApp.ActiveDoc, CavityID)
+        oCavity = New VESTReadCavityData985.Extensions.classes.LayoutVariables(oApp, oApp.ActiveDoc).GetCavityDataWithGUID(oApp, oApp.ActiveDoc, CavityID)
         IsVirtualModel = oCavity.IsVirtual
         Dim nPosIndex As Integer = oCavity.GetDrillIndex()
         Dim nTotLength As Double
@@ -486,17 +490,17 @@ Partial Public Class frmEditSlot
         oSlotData.Update()
         Model.EditRebuild3()
         oModelDocExtension.FinishRecordingUndoObject(resManager.GetString("EditSlot"))
-        WELRITOReadCavityData985.DrawingAnnotations.StoreChangeIdentifier(oApp, oPartDoc, WELRITOReadCavityData985.DrawingAnnotations.eChangeInPart.EDIT_SLOT_MODIFICATION_WITHOUT_VIEW, False, False, False, False, False, False, False, False)
+        VESTReadCavityData985.DrawingAnnotations.StoreChangeIdentifier(oApp, oPartDoc, VESTReadCavityData985.DrawingAnnotations.eChangeInPart.EDIT_SLOT_MODIFICATION_WITHOUT_VIEW, False, False, False, False, False, False, False, False)
         ' For a virtual model the undo list is cleared right after recording, so the step just
         ' made cannot be undone.
         If IsVirtualModel = True Then
             Model.ClearUndoList()
         End If
         Dim ColorIndex As Integer
-        Dim objNetColor As New WELRITONetColor985.CNetColor
+        Dim objNetColor As New VESTNetColor985.CNetColor
         ' Colouring runs after the rebuild and uses the net name just written to the slot.
         objNetColor.GetNetColor(oSlotData.Port1NetName, ColorIndex, oApp, Model)
-        Dim objColoring As New WELRITOColorCavity985.Coloring(oApp, Model, LengthUnit)
+        Dim objColoring As New VESTColorCavity985.Coloring(oApp, Model, LengthUnit)
         objColoring.ColorAFeature(Model, oSelectedCavity, ColorIndex)
         oSlotData = Nothing
         ' The expanded or collapsed state is saved only when OK succeeds. Cancel leaves the stored
@@ -546,7 +550,7 @@ Partial Public Class frmEditSlot
             Me.FrRotation.Enabled = False
             Me.GroupBoxMachInfo.Enabled = False
 
-            DatabasePath = New WELRITOReadCavityData985.Extensions.classes.LayoutVariables(Nothing, Nothing).LibraryPath
+            DatabasePath = New VESTReadCavityData985.Extensions.classes.LayoutVariables(Nothing, Nothing).LibraryPath
 
             ' The unit string chooses which unit set of the library is read for the presets.
             If LengthUnit = SolidWorks.Interop.swconst.swLengthUnit_e.swINCHES Then
@@ -814,7 +818,7 @@ Partial Public Class frmEditSlot
     ''' <summary>
     ''' Only acts while the pick button is pressed. Returning Nothing gives 0 as the Integer result.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         If chkCavity.CheckState = CheckState.Checked Then
             chkCavity_CheckStateChanged()
         End If
@@ -978,7 +982,7 @@ Partial Public Class frmEditSlot
             UpdatedSolidworksGraphicRedraw(Model)
         End Try
         Try
-            oSlotGraphics = New WELRITOCavityGraphics985.CreateGraphics(oApp, oPartDoc, LengthUnit)
+            oSlotGraphics = New VESTCavityGraphics985.CreateGraphics(oApp, oPartDoc, LengthUnit)
             ' Orientation comes from the option buttons. The tilt comes from the parent cavity's
             ' AngleAlpha and AngleBeta.
             oSlotGraphics.CreateSlotGraphics(CDbl(TxtSlDia.Text), nSlotDepth, CDbl(TxtSlwidth.Text), IIf(Option0.Checked, 0, 90), pCavityData.AngleAlpha, pCavityData.AngleBeta, oPointToInsert, oFaceToInsert, False)
@@ -1061,7 +1065,7 @@ Partial Public Class frmEditSlot
 
 
     Private Function ChangeValAccToDPI(ByVal InpVal As Double) As Double
-        Return WELRITOReadCavityData985.Extensions.classes.CavityData.ChangeDimValueAccordingToDPI(InpVal, Me)
+        Return VESTReadCavityData985.Extensions.classes.CavityData.ChangeDimValueAccordingToDPI(InpVal, Me)
     End Function
 
     ''' <summary>
@@ -1142,12 +1146,12 @@ Partial Public Class frmEditSlot
             Dim g As Graphics = Me.CreateGraphics()
 
 
-            Dim scaleX As Single = g.DpiX / WELRITOReadCavityData985._4kUtils.StandardDpi
+            Dim scaleX As Single = g.DpiX / VESTReadCavityData985._4kUtils.StandardDpi
             Dim zoomFactorX = g.DpiX
             Dim zoomFactorY = g.DpiY
 
-            Dim scaleXNew As Single = ((zoomFactorX / WELRITOReadCavityData985._4kUtils.StandardDpi))
-            Dim scaleYNew As Single = ((zoomFactorY / WELRITOReadCavityData985._4kUtils.StandardDpi))
+            Dim scaleXNew As Single = ((zoomFactorX / VESTReadCavityData985._4kUtils.StandardDpi))
+            Dim scaleYNew As Single = ((zoomFactorY / VESTReadCavityData985._4kUtils.StandardDpi))
 
             Dim xDefaultLoc As Integer = 10
             Dim yDefaultLoc As Integer = 34
@@ -1156,7 +1160,7 @@ Partial Public Class frmEditSlot
 
             ' At or above the high scale factor, the number column is placed at (10, 34) scaled by
             ' the DPI in each direction.
-            If scaleX >= WELRITOReadCavityData985._4kUtils.HighScaleFactor Then
+            If scaleX >= VESTReadCavityData985._4kUtils.HighScaleFactor Then
                 Dim locX As Integer
                 Dim locY As Integer
                 locX = (xDefaultLoc * scaleXNew)

@@ -26,6 +26,9 @@ Public Class frmEditUnderCut
     Private isKeyPressed As Boolean = False
     Private isKeyDown As Boolean = True
     Private isInitialised As Boolean = False
+    Private oCavData As VESTReadCavityData985.Extensions.classes.CavityData
+    Private oCoordinateSystem As VESTCavityGraphics985.CoordinateSystem
+    Private oUCGraphics As VESTCavityGraphics985.CreateGraphics
 
 
     Private oSlotRotation As String

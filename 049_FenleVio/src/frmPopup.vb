@@ -11,6 +11,7 @@ Public Class frmPopup
     Public DefaultNetColl As SortedList(Of String, Integer)
     Public SWApp As SolidWorks.Interop.sldworks.SldWorks
     Public oDoc As SolidWorks.Interop.sldworks.ModelDoc2
+    Private oLVar As VESTReadCavityData985.Extensions.classes.LayoutVariables
 
     Private FormLoaded As Boolean = False
     Private FormHeight As Int32

@@ -13,6 +13,7 @@ Public Class frmSelectCavity
     Private strSelectedCommand As String
     Private Shared myInstance As frmSelectCavity
     Private CavityLimitMsgTitle As String = "MDTools (Eval) Version"
+    Private oCavData As VESTReadCavityData985.Extensions.classes.CavityData
     Private isInitialised As Boolean = False
     Private swSelMgr As SelectionMgr
     Private LengthUnit As swLengthUnit_e

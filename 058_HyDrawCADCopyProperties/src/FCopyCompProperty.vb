@@ -433,7 +433,7 @@ Public Class FCopyCompProperty
                                 If ChkAccessories.Checked = True Then
                                     ' Drawing settings give the item-ID text size and the default
                                     ' accessory-ID visibility.
-                                    Dim acSettings As HyDrawCAD2019_Utility.Settings = HyDrawCAD2019_Utility.CUtility.ReadData(acDoc)
+                                    Dim acSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
                                     Dim ItemIDTextSize As Double = acSettings.ItemIDTextSize
                                     Dim AccessoryIDVisibility As Boolean = acSettings.DisplayAccessoryItemID
                                     ' The destination's existing accessories are read before they
@@ -475,7 +475,7 @@ Public Class FCopyCompProperty
 
                                                         oSymbolProperty.AddEnvelopeAccessoryItemIDText(acTrans, Symbol, i, SourceAccessories(i).ItemID.Value, ItemIDTextSize, AccessoryIDVisibility)
                                                     End If
-                                                    Dim BalloonAccessoryoption As HyDrawCAD2019_Utility.Settings.EnumBalloonType = oSymbolProperty.GetBalloonType(Symbol.ObjectId, True, False)
+                                                    Dim BalloonAccessoryoption As HyDrawCAD2024_Utility.Settings.EnumBalloonType = oSymbolProperty.GetBalloonType(Symbol.ObjectId, True, False)
                                                     oSymbolProperty.DrawEnvelopeAccssryBalloon(acTrans, Symbol, SourceAccessories(i).NameID, BalloonAccessoryoption)
                                                 Next
                                             Else
@@ -530,6 +530,6 @@ Public Class FCopyCompProperty
 
     Private Sub FCopyCompProperty_Shown(sender As Object, e As System.EventArgs) Handles Me.Shown
         ' StartPosition is Manual, so the form is placed here once it is first shown.
-        HyDrawCAD2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 End Class

@@ -9,7 +9,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports ObvaRia
 Imports HyDrawSystem
 
-Imports HyDrawCAD2019_Utility.CUtility
+Imports HyDrawCAD2024_Utility.CUtility
 
 ''' <summary>
 ''' A single-instance dialog that shows the ConnTypeProp values of one source line and lets the user
@@ -25,7 +25,7 @@ Public Class FMatchConnectionProp
     Dim SourceConnectionType As String
     Private acDoc As Document
     Private oSymbolProperty As SymbolProperty
-    Private oSettings As HyDrawCAD2019_Utility.Settings
+    Private oSettings As HyDrawCAD2024_Utility.Settings
  
     ''' <summary>
     ''' Filled by PopulateConnTypeArr starting at index 1. Index 0 is left empty, so ConnTypeCount
@@ -89,7 +89,7 @@ Public Class FMatchConnectionProp
         acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
         oSymbolProperty = New SymbolProperty(acDoc)
-        oSettings = HyDrawCAD2019_Utility.CUtility.ReadData(acDoc)
+        oSettings = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
 
         PopulateConnTypeArr()
 
@@ -226,7 +226,7 @@ Public Class FMatchConnectionProp
     ''' name is one of the ten cases below, in configuration order, and stores their display names.
     ''' </summary>
     Public Sub PopulateConnTypeArr()
-        Dim ConnectionLine As HyDrawCAD2019_Utility.ConnectionConfig.Connections = New HyDrawCAD2019_Utility.ConnectionConfig().ConnectionLines
+        Dim ConnectionLine As HyDrawCAD2024_Utility.ConnectionConfig.Connections = New HyDrawCAD2024_Utility.ConnectionConfig().ConnectionLines
 
 
         ConnTypeCount = 0
@@ -390,7 +390,7 @@ Public Class FMatchConnectionProp
             If CheckConnType.Checked = True Then
                 oConnType = ComboConnType.Text.Trim
 
-                Dim connectionInfo As HyDrawCAD2019_Utility.ConnectionConfig.Connections = New HyDrawCAD2019_Utility.ConnectionConfig().ConnectionLines
+                Dim connectionInfo As HyDrawCAD2024_Utility.ConnectionConfig.Connections = New HyDrawCAD2024_Utility.ConnectionConfig().ConnectionLines
 
                 ' Each property comes from the configuration entry whose display name equals the
                 ' combo text.

@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.EditorInput
 
 Imports HyDrawCAD_CommonFunction.CCommand
-Imports HyDrawCAD2021_Utility
+Imports HyDrawCAD2024_Utility
 Imports ObvaRia
 ''' <summary>
 ''' AutoStack keeps its working state in Shared fields: the selection, the sorted symbol list, the

@@ -109,7 +109,7 @@ Public Class FStack
     ''' </summary>
     Private Sub FStack_Shown(sender As Object, e As EventArgs) Handles Me.Shown
 
-        ZalviNex2021_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
 
     End Sub
 End Class

@@ -336,11 +336,11 @@ Partial Public Class ComponentData
         ' later calls reuse the cached object.
         If objhydarwunits Is Nothing Then
             Dim acDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-            objhydarwunits = New ZalviNex2024_Utility.JalnoVikUnits(acDoc, False)
+            objhydarwunits = New HyDrawCAD2024_Utility.HyDrawUnits(acDoc, False)
         End If
-        Dim objUnit As ZalviNex2024_Utility.JalnoVikUnits
+        Dim objUnit As HyDrawCAD2024_Utility.HyDrawUnits
         objUnit = objhydarwunits
-        Dim hyUnitCategory As ZalviNex2024_Utility.JalnoVikUnits.Units
+        Dim hyUnitCategory As HyDrawCAD2024_Utility.HyDrawUnits.Units
         ' Unit categories are later indexed by each property's UnitCategory number to find its
         ' primary units and ID.
         hyUnitCategory = objUnit.Categories

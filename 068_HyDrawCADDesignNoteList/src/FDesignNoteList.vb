@@ -10,7 +10,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 
-Imports HyDrawCAD2021_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 Imports HyDrawCAD_CommonFunction
 Imports ObvaRia
@@ -317,7 +317,7 @@ Public Class FDesignNoteList
     ''' SetTableStyleProperties read them, so those helpers depend on that assignment coming
     ''' first.
     ''' </summary>
-    Private DrawingUnit As HyDrawCAD2021_Utility.Settings.EnumDrawingLengthUnit
+    Private DrawingUnit As HyDrawCAD2024_Utility.Settings.EnumDrawingLengthUnit
     Private textHeight As Double
 
     ''' <summary>
@@ -920,7 +920,7 @@ Public Class FDesignNoteList
         Dim oSettings As New Settings
 
         ' Read for the drawing unit that the column widths are converted to.
-        oSettings = HyDrawCAD2021_Utility.CUtility.ReadData(Core.Application.DocumentManager.MdiActiveDocument)
+        oSettings = HyDrawCAD2024_Utility.CUtility.ReadData(Core.Application.DocumentManager.MdiActiveDocument)
 
         'Lets get the Design note list format name specified as default in the drawing settings in drawing database
         Dim strDesignNoteListdefualtFormat As String = oDesignNoteListSetting.Lists.Item("DesignNote").DefaultFormat

@@ -8,10 +8,10 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports VestLocalization
 ' Include namespace from dll files
-Imports HyDrawCAD2018_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD2024_LicenseCheck
 Imports HyDrawCAD_CommonFunction
-Imports HyDrawCAD2018_Utility.Settings
+Imports HyDrawCAD2024_Utility.Settings
 Imports ObvaRia
 
 ''' <summary>
@@ -322,7 +322,7 @@ Public Class AlignSymbols
                 Next
                 ' The balloon type is looked up for the moved symbol, and DrawBalloon is called
                 ' after its label has moved.
-                Dim SymbolType As HyDrawCAD2018_Utility.Settings.EnumBalloonType = ObjSymProperty.GetBalloonType(ChkObjId, False, False)
+                Dim SymbolType As HyDrawCAD2024_Utility.Settings.EnumBalloonType = ObjSymProperty.GetBalloonType(ChkObjId, False, False)
                 ObjSymProperty.DrawBalloon(acTrans, ChkBlkRef, SymbolType)
             Next
         End If
@@ -381,7 +381,7 @@ Public Class AlignSymbols
                         Exit For
                     End If
                 Next
-                Dim SymbolType As HyDrawCAD2018_Utility.Settings.EnumBalloonType = ObjSymProperty.GetBalloonType(ChkObjId, False, False)
+                Dim SymbolType As HyDrawCAD2024_Utility.Settings.EnumBalloonType = ObjSymProperty.GetBalloonType(ChkObjId, False, False)
                 ObjSymProperty.DrawBalloon(acTrans, ChkBlkRef, SymbolType)
             Next
         End If

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
-Imports HyDrawCAD2018_Utility
+Imports HyDrawCAD2024_Utility
 Imports VestLocalization
 
 ''' <summary>

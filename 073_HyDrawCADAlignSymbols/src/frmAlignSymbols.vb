@@ -1,7 +1,7 @@
 Imports ObvaRia
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.DatabaseServices
-Imports HyDrawCAD2018_Utility
+Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD2024_LicenseCheck
 Imports VestLocalization
 

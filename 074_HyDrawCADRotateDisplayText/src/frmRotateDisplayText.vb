@@ -613,6 +613,6 @@ Public Class frmRotateDisplayText
     Private Sub frmRotateDisplayText_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         ' Runs on Shown, after the form has its final size, and places it through the shared
         ' utility, as the designer sets StartPosition to Manual.
-        HyDrawCAD2019_Utility.CUtility.GetFormLocationAsPerScreen(Me)
+        HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 End Class

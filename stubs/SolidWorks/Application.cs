@@ -9,7 +9,7 @@ using System.Linq;
 
 namespace SolidWorks.Interop.sldworks
 {
-    public class SldWorks
+    public partial class SldWorks
     {
         internal readonly Dictionary<string, AttributeDef> AttributeDefs = new Dictionary<string, AttributeDef>(StringComparer.OrdinalIgnoreCase);
         readonly List<ModelDoc2> documents = new List<ModelDoc2>();
@@ -52,7 +52,7 @@ namespace SolidWorks.Interop.sldworks
         public object GetMathUtility() => new MathUtility();
     }
 
-    public class ModelDoc2
+    public partial class ModelDoc2
     {
         internal readonly SldWorks App;
         internal readonly List<Feature> Features = new List<Feature>();
@@ -86,7 +86,9 @@ namespace SolidWorks.Interop.sldworks
         public void InsertSketch2(bool UpdateEditRebuild)
         {
             if (activeSketch != null) { CloseSketch(); return; }
-            activeSketch = AddFeature(null, "ProfileFeature", "Sketch", new Sketch());
+            var sketch = new Sketch { Reference = Selection.Selected.Select(s => s.Key).FirstOrDefault(o => o is Face2 || o is RefPlane || (o as Feature)?.Specific is RefPlane) };
+            sketch.PlaceOn(RefPlane.FromSelection(this));
+            activeSketch = AddFeature(null, "ProfileFeature", "Sketch", sketch);
         }
 
         internal void CloseSketch() => activeSketch = null;
@@ -118,6 +120,8 @@ namespace SolidWorks.Interop.sldworks
         internal Feature AddFeature(Feature owner, string typeName, string baseName, object specific)
         {
             var feature = new Feature(this, owner, typeName, UniqueName(baseName), specific);
+            var sketch = specific as Sketch;
+            if (sketch != null) sketch.Feature = feature;
             (owner == null ? Features : owner.Children).Add(feature);
             if (owner == null) LastFeatureAdded = feature;
             return feature;
@@ -136,7 +140,7 @@ namespace SolidWorks.Interop.sldworks
         internal Feature FindFeature(string name) => AllFeatures().FirstOrDefault(f => string.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase));
     }
 
-    public class PartDoc : ModelDoc2
+    public partial class PartDoc : ModelDoc2
     {
         internal PartDoc(SldWorks app) : base(app) { }
 

@@ -5,7 +5,7 @@ using System.Linq;
 
 namespace SolidWorks.Interop.sldworks
 {
-    public class Feature
+    public partial class Feature
     {
         internal readonly ModelDoc2 Doc;
         internal Feature Owner;
@@ -41,7 +41,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>A named set of typed parameters; instances can be made only once it is registered.</summary>
-    public class AttributeDef
+    public partial class AttributeDef
     {
         readonly SldWorks app;
         internal readonly string Name;
@@ -78,7 +78,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class Attribute
+    public partial class Attribute
     {
         internal readonly AttributeDef Definition;
         internal readonly object Entity;
@@ -109,7 +109,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>One attribute parameter; numbers and text share one stored value.</summary>
-    public class Parameter
+    public partial class Parameter
     {
         internal readonly int Type;
         internal string Value = "";
@@ -119,17 +119,17 @@ namespace SolidWorks.Interop.sldworks
         public string GetStringValue() => Value;
         public double GetDoubleValue() { double d; return double.TryParse(Value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out d) ? d : 0; }
         public bool SetStringValue2(string StringValue, int ConfigurationOption, string ConfigurationName) { Value = StringValue ?? ""; return true; }
-        public bool SetDoubleValue2(double DoubleValue, int ConfigurationOption, string ConfigurationName) { Value = DoubleValue.ToString("R", System.Globalization.CultureInfo.InvariantCulture); return true; }
+        public bool SetDoubleValue2(double DoubleValue, int ConfigurationOption, string ConfigurationName = "") { Value = DoubleValue.ToString("R", System.Globalization.CultureInfo.InvariantCulture); return true; }
     }
 
-    public class Sketch
+    public partial class Sketch
     {
         internal readonly List<SketchPoint> Points = new List<SketchPoint>();
         internal readonly List<SketchSegment> Segments = new List<SketchSegment>();
 
         internal SketchPoint AddPoint(double x, double y, double z)
         {
-            var point = new SketchPoint { X = x, Y = y, Z = z };
+            var point = new SketchPoint { X = x, Y = y, Z = z, Sketch = this };
             Points.Add(point);
             return point;
         }
@@ -140,7 +140,7 @@ namespace SolidWorks.Interop.sldworks
         public object GetSketchPoints2() => Points.Cast<object>().ToArray();
     }
 
-    public class SketchPoint
+    public partial class SketchPoint
     {
         public double X { get; set; }
         public double Y { get; set; }

@@ -7,7 +7,7 @@ using System.Linq;
 
 namespace SolidWorks.Interop.sldworks
 {
-    public class MathUtility
+    public partial class MathUtility
     {
         public object CreatePoint(object ArrayDataIn) => new MathPoint { ArrayData = ArrayDataIn };
         public object CreateVector(object ArrayDataIn) => new MathVector { ArrayData = ArrayDataIn };
@@ -32,7 +32,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class MathPoint
+    public partial class MathPoint
     {
         internal double[] Data = new double[3];
 
@@ -48,7 +48,7 @@ namespace SolidWorks.Interop.sldworks
         public object ConvertToVector() => new MathVector { Data = Data.ToArray() };
     }
 
-    public class MathVector
+    public partial class MathVector
     {
         internal double[] Data = new double[3];
 
@@ -82,7 +82,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class MathTransform
+    public partial class MathTransform
     {
         internal double[] Data = { 1, 0, 0, 0, 1, 0, 0, 0, 1, 0, 0, 0, 1, 0, 0, 0 };
 

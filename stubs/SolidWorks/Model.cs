@@ -10,7 +10,7 @@ namespace SolidWorks.Interop.sldworks
     public delegate int DPartDocEvents_NewSelectionNotifyEventHandler();
 
     /// <summary>The selected objects of a document in order, each with its mark; indexes start at 1.</summary>
-    public class SelectionMgr
+    public partial class SelectionMgr
     {
         readonly ModelDoc2 doc;
         internal readonly List<KeyValuePair<object, int>> Selected = new List<KeyValuePair<object, int>>();
@@ -49,12 +49,12 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class SelectData
+    public partial class SelectData
     {
         public int Mark { get; set; }
     }
 
-    public class FeatureManager
+    public partial class FeatureManager
     {
         readonly ModelDoc2 doc;
         internal FeatureManager(ModelDoc2 doc) { this.doc = doc; }
@@ -84,12 +84,12 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class RevolveFeatureData
+    public partial class RevolveFeatureData
     {
         public double Angle { get; set; }
     }
 
-    public class ModelDocExtension
+    public partial class ModelDocExtension
     {
         readonly ModelDoc2 doc;
         internal readonly List<string> UndoRecords = new List<string>();
@@ -118,13 +118,13 @@ namespace SolidWorks.Interop.sldworks
         public bool FinishRecordingUndoObject2(string Name, bool Hidden) => FinishRecordingUndoObject(Name);
     }
 
-    public class ModelView
+    public partial class ModelView
     {
         public bool EnableGraphicsUpdate { get; set; } = true;
         public bool SuppressWaitCursorDuringRedraw { get; set; }
     }
 
-    public class SketchSegment
+    public partial class SketchSegment
     {
         internal Sketch Sketch;
         internal SketchPoint Start, End;
@@ -137,5 +137,5 @@ namespace SolidWorks.Interop.sldworks
         public object GetEndPoint2() => End;
     }
 
-    public class SketchLine : SketchSegment { }
+    public partial class SketchLine : SketchSegment { }
 }

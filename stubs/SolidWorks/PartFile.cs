@@ -1,6 +1,7 @@
 // Stand-in's own plain text format for a part document: one line a feature, indented one space a
 // level; fields are tab-separated: type, name, then key=value pairs (an attribute's definition and
-// parameters, a sketch's points, a suppressed flag).
+// parameters, a sketch's points and segments, dimensions, a colour, a suppressed flag); custom
+// properties stand first as "property", name, value.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -16,6 +17,7 @@ namespace SolidWorks.Interop.sldworks
         public static void Write(ModelDoc2 doc, string path)
         {
             var lines = new List<string> { "; SolidWorks stand-in part " + doc.Title };
+            lines.AddRange(doc.CustomProperties.Select(p => "property\t" + Escape(p.Key) + "\t" + Escape(p.Value)));
             foreach (var feature in doc.Features) WriteFeature(feature, 0, lines);
             File.WriteAllLines(path, lines);
         }
@@ -33,6 +35,10 @@ namespace SolidWorks.Interop.sldworks
             var sketch = feature.Specific as Sketch;
             if (sketch != null)
                 fields.AddRange(sketch.Points.Select(p => string.Format(Invariant, "point={0:R},{1:R},{2:R}", p.X, p.Y, p.Z)));
+            if (sketch != null)
+                fields.AddRange(sketch.Segments.Select(g => "segment=" + string.Join(",", new[] { g.Start, g.End, (g as SketchArc)?.Center }.Where(p => p != null).Select(p => sketch.Points.IndexOf(p))) + (g.ConstructionGeometry ? ",c" : "")));
+            fields.AddRange(feature.Dimensions.Select(d => string.Format(Invariant, "dim.{0}={1:R}", Escape(d.Name), d.Value)));
+            if (feature.MaterialPropertyValues != null) fields.Add("color=" + string.Join(",", feature.MaterialPropertyValues.Take(3).Select(v => v.ToString("R", Invariant))));
             lines.Add(string.Join("\t", fields));
             foreach (var child in feature.Children) WriteFeature(child, depth + 1, lines);
         }
@@ -46,20 +52,32 @@ namespace SolidWorks.Interop.sldworks
             {
                 if (line.Trim() == "" || line.StartsWith(";")) continue;
                 var fields = line.TrimStart(' ').Split('\t');
+                if (fields[0] == "property") { doc.CustomProperties[Unescape(fields[1])] = Unescape(fields[2]); continue; }
                 int depth = line.Length - line.TrimStart(' ').Length;
                 var pairs = fields.Skip(2).Select(f => f.Split(new[] { '=' }, 2)).ToList();
                 var feature = doc.AddFeature(depth > 0 ? owners[depth - 1] : null, fields[0], Unescape(fields[1]), null);
                 feature.Suppressed = pairs.Any(p => p[0] == "suppressed");
+                foreach (var d in pairs.Where(p => p[0].StartsWith("dim.")))
+                    feature.Dimensions.Add(new Dimension { Owner = feature, Name = Unescape(d[0].Substring(4)), Value = double.Parse(d[1], Invariant) });
+                var color = pairs.Where(p => p[0] == "color").Select(p => p[1].Split(',').Select(v => double.Parse(v, Invariant))).FirstOrDefault();
+                if (color != null) feature.MaterialPropertyValues = color.Concat(new double[] { 1, 1, 0.5, 0.4, 0, 0 }).ToArray();
                 var definitionName = pairs.Where(p => p[0] == "definition").Select(p => Unescape(p[1])).FirstOrDefault();
                 if (definitionName != null) feature.Specific = ReadAttribute(doc, feature, definitionName, pairs);
                 var points = pairs.Where(p => p[0] == "point").ToList();
                 if (points.Count > 0 || fields[0].Contains("Profile"))
                 {
-                    var sketch = new Sketch();
+                    var sketch = new Sketch { Feature = feature };
                     foreach (var p in points)
                     {
                         var xyz = p[1].Split(',').Select(v => double.Parse(v, Invariant)).ToArray();
-                        sketch.Points.Add(new SketchPoint { X = xyz[0], Y = xyz[1], Z = xyz[2] });
+                        sketch.AddPoint(xyz[0], xyz[1], xyz[2]);
+                    }
+                    foreach (var g in pairs.Where(p => p[0] == "segment").Select(p => p[1].Split(',')))
+                    {
+                        var ends = g.Where(v => v != "c").Select(v => sketch.Points[int.Parse(v)]).ToList();
+                        SketchSegment segment = ends.Count == 3 ? (SketchSegment)new SketchArc { Center = ends[2], SegmentType = (int)swconst.swSketchSegments_e.swSketchARC } : new SketchLine();
+                        segment.Sketch = sketch; segment.Start = ends[0]; segment.End = ends[1]; segment.ConstructionGeometry = g.Contains("c");
+                        sketch.Segments.Add(segment);
                     }
                     feature.Specific = sketch;
                 }

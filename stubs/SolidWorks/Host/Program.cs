@@ -2,9 +2,13 @@
 // the repo. It makes the stand-in SolidWorks application with a part (new, or opened from a file
 // in the stand-in's text format), loads the given assemblies, makes the project's classes by their
 // ProgIds as the add-in's CreateObject did, and runs typed lines:
-//   new NAME PROGID            make the class with that ProgId (or full name) as NAME
-//   call NAME METHOD ARGS...   call a public method; ARGS are $app, $doc, $NAME, "text", numbers
+//   new NAME PROGID [ARGS...]  make the class with that ProgId (or full name) as NAME; the add-in
+//                              gives $app, $doc and an access code to the classes that take them
+//   call NAME METHOD ARGS...   call a public method; ARGS are $app, $doc, $NAME, $result (what
+//                              the last call returned), nothing, "text", numbers
 //   part | open FILE | save FILE | tree     new part, open, save, print the feature tree
+//   select FEATURE             select a feature of the part, as a pick in the graphics area
+//   set CONTROL VALUE | click CONTROL      type into (1 checks a box) or click a dialog's control
 // Message boxes the code shows are printed and answered with their default button.
 // Start: mono VestHost.exe --load A.dll [--load B.dll] [part.txt] < session.txt
 using System;
@@ -29,9 +33,17 @@ namespace VestHost
             var app = new SldWorks();
             var objects = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase) { ["app"] = app };
             string partPath = null;
+            // Like an add-in host: an assembly a plug-in asks for in another version is the one
+            // beside the plug-ins.
+            var folders = new List<string>();
+            AppDomain.CurrentDomain.AssemblyResolve += (s, e) =>
+            {
+                var file = folders.Select(d => Path.Combine(d, new AssemblyName(e.Name).Name + ".dll")).FirstOrDefault(File.Exists);
+                return file == null ? null : Assembly.LoadFrom(file);
+            };
             for (int i = 0; i < args.Length; i++)
             {
-                if (args[i] == "--load") Assembly.LoadFrom(args[++i]);
+                if (args[i] == "--load") { folders.Add(Path.GetDirectoryName(Path.GetFullPath(args[++i]))); Assembly.LoadFrom(args[i]); }
                 else partPath = args[i];
             }
             Open(app, partPath, output);
@@ -48,6 +60,7 @@ namespace VestHost
                     {
                         objects["doc"] = app.ActiveDoc;
                         Execute(app, objects, words, output);
+                        Application.DoEvents();
                     }
                     catch (Exception ex)
                     {
@@ -56,6 +69,8 @@ namespace VestHost
                     }
                 }
             }
+            // The add-in unloads: dialogs still open are closed.
+            foreach (var form in Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList()) form.Close();
             return 0;
         }
 
@@ -74,12 +89,39 @@ namespace VestHost
                         PrintFeature(f, 0, output);
                     break;
                 case "new":
-                    objects[words[1]] = CreateObject(words[2]);
+                    objects[words[1]] = CreateObject(words[2], objects, words.Skip(3).ToList());
                     output.WriteLine(words[1] + " = " + words[2]);
                     break;
                 case "call": Call(objects, objects[words[1]], words[2], words.Skip(3).ToList(), output); break;
+                case "select":
+                    bool selected = ((ModelDoc2)app.ActiveDoc).Extension.SelectByID2(words[1], "", 0, 0, 0, false, 0, null, 0);
+                    output.WriteLine((selected ? "selected " : "no feature ") + words[1]);
+                    break;
+                case "set": SetControl(FindControl(words[1]), words[2].Trim('"')); break;
+                case "click":
+                    var button = FindControl(words[1]);
+                    button.Focus();
+                    ((IButtonControl)button).PerformClick();
+                    break;
                 default: output.WriteLine("unknown command: " + words[0]); break;
             }
+        }
+
+        /// <summary>A control of an open dialog by its name, the newest dialog first.</summary>
+        static Control FindControl(string name)
+        {
+            var control = Application.OpenForms.Cast<Form>().Reverse().Select(f => f.Controls.Find(name, true).FirstOrDefault(c => c.Name == name)).FirstOrDefault(c => c != null);
+            if (control == null) throw new ArgumentException("no control " + name + " in an open dialog");
+            return control;
+        }
+
+        static void SetControl(Control control, string value)
+        {
+            var check = control as CheckBox;
+            var option = control as RadioButton;
+            if (check != null) check.Checked = value == "1";
+            else if (option != null) option.Checked = value == "1";
+            else control.Text = value;
         }
 
         static void Open(SldWorks app, string path, TextWriter output)
@@ -97,13 +139,14 @@ namespace VestHost
         }
 
         /// <summary>What CreateObject does with a ProgId: the loaded class whose ProgId attribute or full name it is.</summary>
-        public static object CreateObject(string progId)
+        public static object CreateObject(string progId, Dictionary<string, object> objects, List<string> words)
         {
             var type = AppDomain.CurrentDomain.GetAssemblies().SelectMany(LoadableTypes).FirstOrDefault(t =>
                 t.FullName == progId || t.GetCustomAttributes(typeof(System.Runtime.InteropServices.ProgIdAttribute), false)
                     .Cast<System.Runtime.InteropServices.ProgIdAttribute>().Any(a => a.Value == progId));
             if (type == null) throw new TypeLoadException("Cannot create ActiveX component " + progId);
-            return Activator.CreateInstance(type);
+            var parameters = type.GetConstructors().First(c => c.GetParameters().Length == words.Count).GetParameters();
+            return Activator.CreateInstance(type, words.Select((w, i) => Argument(objects, w, parameters[i].ParameterType.IsByRef ? parameters[i].ParameterType.GetElementType() : parameters[i].ParameterType)).ToArray());
         }
 
         static IEnumerable<Type> LoadableTypes(Assembly assembly)
@@ -120,6 +163,7 @@ namespace VestHost
             for (int i = 0; i < words.Count; i++)
                 values[i] = Argument(objects, words[i], parameters[i].ParameterType.IsByRef ? parameters[i].ParameterType.GetElementType() : parameters[i].ParameterType);
             var result = method.Invoke(target, values);
+            objects["result"] = result;
             output.WriteLine(method.Name + " -> " + Show(result));
             for (int i = 0; i < parameters.Length; i++)
                 if (parameters[i].ParameterType.IsByRef && !(values[i] is SldWorks) && !(values[i] is ModelDoc2))
@@ -128,6 +172,7 @@ namespace VestHost
 
         static object Argument(Dictionary<string, object> objects, string word, Type type)
         {
+            if (word == "nothing") return null;
             if (word.StartsWith("$")) return objects[word.Substring(1)];
             if (word.StartsWith("\"")) word = word.Trim('"');
             if (type.IsEnum) return Enum.Parse(type, word, true);

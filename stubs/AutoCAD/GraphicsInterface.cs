@@ -1,0 +1,17 @@
+// Stand-in for the AutoCAD .NET API (Autodesk.AutoCAD.GraphicsInterface): what jigs draw into. The
+// stand-in renders nothing; drawing only measures that the entity has geometry. Not Autodesk's code.
+namespace Autodesk.AutoCAD.GraphicsInterface
+{
+    public abstract class Drawable { }
+
+    public class WorldGeometry
+    {
+        internal WorldGeometry() { }
+        public bool Draw(Drawable value) => value != null;
+    }
+
+    public class WorldDraw
+    {
+        public WorldGeometry Geometry { get; } = new WorldGeometry();
+    }
+}

@@ -1,0 +1,195 @@
+// The host program of the AutoCAD stand-in: the start of every HyDrawCAD command. It loads plug-in
+// assemblies the way NETLOAD does, opens a drawing and raises the document events, then reads typed
+// lines (stdin or --script file): a command name runs that command, the following lines answer its
+// prompts; OPEN <file>, SAVE [file], PICK <handles> (the pickfirst set) and QUIT are its own lines.
+//   mono AcadHost.exe --load A.dll [--load B.dll] [--script session.txt] [drawing]
+// Not Autodesk's code.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Runtime;
+using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
+
+namespace AcadHost
+{
+    public sealed class Host
+    {
+        private sealed class Command
+        {
+            internal MethodInfo Method;
+            internal CommandFlags Flags;
+        }
+
+        private readonly Dictionary<string, Command> commands = new Dictionary<string, Command>(StringComparer.OrdinalIgnoreCase);
+        private readonly Dictionary<Tuple<Document, Type>, object> instances = new Dictionary<Tuple<Document, Type>, object>();
+        private readonly List<IExtensionApplication> applications = new List<IExtensionApplication>();
+        private bool quit;
+
+        public Host(TextReader input, TextWriter output)
+        {
+            CommandLine.In = input;
+            CommandLine.Out = output;
+            CommandLine.Transparent = RunTransparent;
+        }
+
+        public static int Main(string[] args)
+        {
+            var loads = new List<string>();
+            string script = null, drawing = null;
+            for (int i = 0; i < args.Length; i++)
+            {
+                if (args[i] == "--load" && i + 1 < args.Length) loads.Add(args[++i]);
+                else if (args[i] == "--script" && i + 1 < args.Length) script = args[++i];
+                else drawing = args[i];
+            }
+            using (var input = script == null ? Console.In : File.OpenText(script))
+            {
+                var host = new Host(input, Console.Out);
+                host.Start(loads, drawing);
+                host.Run();
+                host.Stop();
+            }
+            return 0;
+        }
+
+        /// <summary>Makes the first document, loads the plug-ins, then announces the document.</summary>
+        public void Start(IEnumerable<string> assemblies, string drawing)
+        {
+            var doc = Application.DocumentManager.Open(drawing, false);
+            foreach (var path in assemblies) Load(path);
+            Autodesk.AutoCAD.ApplicationServices.Application.EventsStarted = true;
+            Application.DocumentManager.Announce(doc);
+        }
+
+        /// <summary>Like NETLOAD: runs each IExtensionApplication.Initialize and registers every
+        /// CommandMethod under its global name with its flags.</summary>
+        public void Load(string path)
+        {
+            var assembly = Assembly.LoadFrom(Path.GetFullPath(path));
+            Type[] types;
+            try { types = assembly.GetTypes(); }
+            catch (ReflectionTypeLoadException e)
+            {
+                types = e.Types.Where(t => t != null).ToArray();
+                foreach (var le in e.LoaderExceptions.Take(3)) CommandLine.Write("Load warning: " + le.Message + "\n");
+            }
+            foreach (var type in types.Where(t => typeof(IExtensionApplication).IsAssignableFrom(t) && !t.IsAbstract && !t.IsInterface))
+            {
+                var app = (IExtensionApplication)Activator.CreateInstance(type);
+                app.Initialize();
+                applications.Add(app);
+            }
+            foreach (var type in types)
+                foreach (var method in type.GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.Instance | BindingFlags.DeclaredOnly))
+                    foreach (CommandMethodAttribute a in method.GetCustomAttributes(typeof(CommandMethodAttribute), false))
+                    {
+                        if (commands.ContainsKey(a.GlobalName)) { CommandLine.Write("Command " + a.GlobalName + " is already defined; kept the first.\n"); continue; }
+                        commands[a.GlobalName] = new Command { Method = method, Flags = a.Flags };
+                    }
+        }
+
+        /// <summary>Reads command lines until the end of the input or QUIT.</summary>
+        public void Run()
+        {
+            while (!quit)
+            {
+                CommandLine.Write("Command: ");
+                var line = CommandLine.ReadLine();
+                if (line == null) break;
+                Execute(line);
+            }
+        }
+
+        public void Stop()
+        {
+            foreach (var app in applications) app.Terminate();
+            applications.Clear();
+        }
+
+        public void Execute(string line)
+        {
+            if (line.Length == 0) return;
+            if (line == CommandLine.Cancel) { CommandLine.Write("*Cancel*\n"); return; }
+            var name = line.Split(' ')[0].TrimStart('\'');
+            var rest = line.Length > name.Length ? line.Substring(line.IndexOf(' ') + 1).Trim() : "";
+            var doc = Application.DocumentManager.MdiActiveDocument;
+            switch (name.ToUpperInvariant())
+            {
+                case "QUIT":
+                    quit = true;
+                    return;
+                case "OPEN":
+                    var open = rest.Length > 0 ? rest : CommandLine.ReadAnswer("Enter name of drawing to open: ");
+                    if (string.IsNullOrEmpty(open) || open == CommandLine.Cancel) return;
+                    try { Application.DocumentManager.Open(open, false); CommandLine.Write("Opened " + open + "\n"); }
+                    catch (System.Exception e) { CommandLine.Write("Cannot open " + open + ": " + e.Message + "\n"); }
+                    return;
+                case "SAVE":
+                    var save = rest.Length > 0 ? rest : doc.Name;
+                    doc.Database.SaveAs(save, DwgVersion.Current);
+                    doc.Name = Path.GetFullPath(save);
+                    CommandLine.Write("Saved " + save + "\n");
+                    return;
+                case "PICK":
+                    var ids = rest.Split(new[] { ' ', ',' }, StringSplitOptions.RemoveEmptyEntries)
+                        .Select(h => doc.Database.AllObjects.FirstOrDefault(o => o.Handle.ToString().Equals(h, StringComparison.OrdinalIgnoreCase)))
+                        .Where(o => o is Entity && !o.IsErased).Select(o => o.ObjectId).ToArray();
+                    doc.Editor.SetImpliedSelection(ids);
+                    CommandLine.Write(ids.Length + " picked\n");
+                    return;
+            }
+            if (!commands.TryGetValue(name, out var command))
+            {
+                CommandLine.Write("Unknown command \"" + name.ToUpperInvariant() + "\".  Press F1 for help.\n");
+                return;
+            }
+            RunCommand(name, command, doc);
+        }
+
+        private bool RunTransparent(string name)
+        {
+            if (!commands.TryGetValue(name, out var command) || (command.Flags & CommandFlags.Transparent) == 0) return false;
+            RunCommand(name, command, Application.DocumentManager.MdiActiveDocument);
+            return true;
+        }
+
+        /// <summary>Raises CommandWillStart, runs the method on the document's instance of its class
+        /// (made on first use), and ends with CommandEnded, CommandCancelled or CommandFailed.</summary>
+        private void RunCommand(string name, Command command, Document doc)
+        {
+            if ((command.Flags & CommandFlags.UsePickSet) == 0) doc.Editor.SetImpliedSelection((ObjectId[])null);
+            var outer = doc.CommandInProgress;
+            doc.CommandInProgress = name.ToUpperInvariant();
+            CommandLine.Cancelled = false;
+            doc.RaiseCommand("WillStart", name);
+            var ending = "Ended";
+            var docLock = (command.Flags & CommandFlags.Session) == 0 ? doc.LockDocument() : null;
+            try
+            {
+                object target = null;
+                if (!command.Method.IsStatic)
+                {
+                    var key = Tuple.Create(doc, command.Method.DeclaringType);
+                    if (!instances.TryGetValue(key, out target)) instances[key] = target = Activator.CreateInstance(command.Method.DeclaringType);
+                }
+                command.Method.Invoke(target, null);
+                if (CommandLine.Cancelled) ending = "Cancelled";
+            }
+            catch (TargetInvocationException e)
+            {
+                CommandLine.Write("Error in command " + name.ToUpperInvariant() + ": " + e.InnerException.Message + "\n");
+                ending = "Failed";
+            }
+            finally
+            {
+                docLock?.Dispose();
+                doc.CommandInProgress = outer;
+            }
+            doc.RaiseCommand(ending, name);
+        }
+    }
+}

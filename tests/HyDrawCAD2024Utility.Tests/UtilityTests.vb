@@ -1,0 +1,98 @@
+Imports System.IO
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.Colors
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports HyDrawCAD2024_Utility
+Imports Xunit
+
+''' <summary>The settings, ID counters, units and layer colours that every HyDrawCAD part reads through 023, on drawings of the AutoCAD stand-in.</summary>
+Public Class UtilityTests
+
+    Private Shared Function NewDrawing() As Document
+        Return Core.Application.DocumentManager.Add("")
+    End Function
+
+    <Fact>
+    Public Sub SettingsSavedInADrawingAreReadBackFromIt()
+        Dim doc As Document = NewDrawing()
+        Dim oSettings As Settings = CUtility.ReadData(doc)
+        oSettings.DrawingUnit = Settings.EnumUnitType.kMetric
+        CUtility.SaveData(oSettings, doc)
+        Dim drawing As String = Path.Combine(Path.GetTempPath(), "utility-settings.dwg")
+        doc.Database.SaveAs(drawing, DwgVersion.Current)
+
+        ' The application's own file (read for a new drawing) now says otherwise.
+        Dim oApp As Settings = CUtility.ReadData(Nothing)
+        oApp.DrawingUnit = Settings.EnumUnitType.kImperial
+        CUtility.SaveData(oApp, Nothing)
+        Assert.True(File.Exists(New CUtility().LocalSettingsPath & "/Settings.xml"))
+
+        Dim reopened As Document = Core.Application.DocumentManager.Open(drawing)
+        Assert.Equal(Settings.EnumUnitType.kMetric, CUtility.ReadData(reopened).DrawingUnit)
+        Assert.Equal(Settings.EnumUnitType.kImperial, CUtility.ReadData(NewDrawing()).DrawingUnit)
+    End Sub
+
+    <Fact>
+    Public Sub AnUnreadableSettingsFileGivesTheDefaults()
+        Dim util As New CUtility
+        File.WriteAllText(util.SettingsFile, "not xml")
+        Assert.Equal(New Settings().DrawingUnit, CUtility.ReadData(Nothing).DrawingUnit)
+        ' ReadData leaves the unreadable file open; let the collector close it for the other tests.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+        File.Delete(util.SettingsFile)
+    End Sub
+
+    <Fact>
+    Public Sub ItemAndHoseIDsCountOnFromTheLastUsed()
+        Dim doc As Document = NewDrawing()
+        Assert.Equal("1", CUtility.GetNewItemID(doc))
+        CUtility.SaveLastItemIDUsed("A9", doc)
+        CUtility.SaveLastHoseIDUsed("H1", doc)
+        Assert.Equal("A10", CUtility.GetNewItemID(doc))
+        Assert.Equal("H2", CUtility.GetNewHoseID(doc))
+    End Sub
+
+    <Theory>
+    <InlineData("12", "13")>
+    <InlineData("AZ", "BA")>
+    <InlineData("Z", "AA")>
+    <InlineData("A-5", "A-6")>
+    Public Sub ItemIDsCountOnThroughLettersAndSigns(current As String, expected As String)
+        Assert.Equal(expected, CUtility.GetNewItemID(current))
+    End Sub
+
+    <Fact>
+    Public Sub UnitsAreLookedUpByCategoryInTheDrawing()
+        Dim units As New HyDrawUnits(NewDrawing(), False)
+        Dim pressure As HyDrawUnits.UnitCategory = units.Categories.UnitByInternalName("pressure")
+        Assert.Equal("psi", pressure.PrimaryUnitImperial)
+        Assert.Equal("bar", pressure.UnitByInternalName("bar").DisplayName)
+        Assert.Null(units.Categories.UnitCategory(99))
+    End Sub
+
+    <Fact>
+    Public Sub LayerColoursComeBackAfterTheNonColourStyle()
+        Dim doc As Document = NewDrawing()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim layers As LayerTable = tr.GetObject(doc.Database.LayerTableId, OpenMode.ForWrite)
+            Dim layer As New LayerTableRecord With {.Name = "ISO_LIN_FLU", .Color = Color.FromColorIndex(ColorMethod.ByAci, 3)}
+            layers.Add(layer)
+            tr.AddNewlyCreatedDBObject(layer, True)
+            tr.Commit()
+        End Using
+        Dim oLayerSettings As New LayerSettings
+        oLayerSettings.GenerateLayerXData(doc)
+        oLayerSettings.ChangeSymbolToNonColor(doc)
+        Assert.Equal(CShort(7), LayerColour(doc))
+        oLayerSettings.ChangeSymbolTOColor(doc)
+        Assert.Equal(CShort(3), LayerColour(doc))
+    End Sub
+
+    Private Shared Function LayerColour(doc As Document) As Short
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim layers As LayerTable = tr.GetObject(doc.Database.LayerTableId, OpenMode.ForRead)
+            Return CType(tr.GetObject(layers("ISO_LIN_FLU"), OpenMode.ForRead), LayerTableRecord).Color.ColorIndex
+        End Using
+    End Function
+End Class
