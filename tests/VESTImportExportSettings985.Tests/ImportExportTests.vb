@@ -29,6 +29,10 @@ Public Class ImportExportTests
         File.WriteAllText(Path.Combine(target, "Settings.xml"), "<UtilityParam><LengthUnit>MM</LengthUnit><Precision>2</Precision></UtilityParam>")
         File.WriteAllText(Path.Combine(target, "MDToolsSqlDBSettings.xml"), "<VESTMDToolsSqlSetting><DataSource>old</DataSource><Password>kept</Password></VESTMDToolsSqlSetting>")
         Dim exported As String = Path.Combine(configHome, "exported.xml")
+        ' The code prefers the machine-wide folder when it exists; another part's run may have made it.
+        Dim common As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "VEST", "MDTools 985")
+        Dim commonAside As String = common & ".aside-" & Guid.NewGuid().ToString("N")
+        If Directory.Exists(common) Then Directory.Move(common, commonAside)
         Try
             Using form As New FrmSelectImportExport
                 form.fillComboBoxVersion()
@@ -56,6 +60,7 @@ Public Class ImportExportTests
             Assert.Equal("kept", sql.SelectSingleNode("/VESTMDToolsSqlSetting/Password").InnerText)
         Finally
             Directory.Delete(configHome, True)
+            If Directory.Exists(commonAside) Then Directory.Move(commonAside, common)
         End Try
     End Sub
 End Class
