@@ -95,6 +95,8 @@ Partial Public Class Settings
     Public Enum EnumDrawingLengthUnit
         kInch = 1
         kMm = 2
+        Feet_Inches = kInch
+        MM = kMm
     End Enum
     ''' <summary>
     ''' Numbered 0 and 1, unlike UnitLength and EnumDrawingLengthUnit, which number inches as 1 and
@@ -106,9 +108,11 @@ Partial Public Class Settings
         kImperial = 1
         Metric = kMetric
         MM = kMetric
+        Millimeter = kMetric
         Imperial = kImperial
         English = kImperial
         Inch = kImperial
+        Inches = kImperial
     End Enum
     Public Enum EnumItemIDSeparator
         kNone = 0

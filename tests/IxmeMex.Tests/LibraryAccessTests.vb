@@ -16,6 +16,10 @@ Public Class LibraryAccessTests
         Dim libraryFolder As String = Path.Combine(configHome, "Library")
         Directory.CreateDirectory(libraryFolder)
         Dim settingsFile As String = Nothing
+        ' The code prefers the machine-wide settings folder when it exists; another part's run may have made it.
+        Dim common As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "VEST", "MDTools 985")
+        Dim commonAside As String = common & ".aside-" & Guid.NewGuid().ToString("N")
+        If Directory.Exists(common) Then Directory.Move(common, commonAside)
         ' The per-user copy of the SQL settings is read when the common folder cannot be written.
         Try
             Dim ex As FileNotFoundException = Assert.Throws(Of FileNotFoundException)(Function() New CavityAddOns(libraryFolder, "Inch"))
@@ -37,6 +41,8 @@ Public Class LibraryAccessTests
                 Dim oReset As New SqlDataConnection(libraryFolder, "INCH")
             End If
             Directory.Delete(configHome, True)
+            If Directory.Exists(common) Then Directory.Delete(common, True)
+            If Directory.Exists(commonAside) Then Directory.Move(commonAside, common)
         End Try
     End Sub
 End Class

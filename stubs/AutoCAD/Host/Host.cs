@@ -59,7 +59,13 @@ namespace AcadHost
         /// <summary>Makes the first document, loads the plug-ins, then announces the document.</summary>
         public void Start(IEnumerable<string> assemblies, string drawing)
         {
-            var doc = Application.DocumentManager.Open(drawing, false);
+            Document doc;
+            try { doc = Application.DocumentManager.Open(drawing, false); }
+            catch (System.Exception e)
+            {
+                CommandLine.Write("Cannot open " + drawing + ": " + e.Message + "\n");
+                doc = Application.DocumentManager.Open(null, false);
+            }
             foreach (var path in assemblies) Load(path);
             Autodesk.AutoCAD.ApplicationServices.Application.EventsStarted = true;
             Application.DocumentManager.Announce(doc);
@@ -80,8 +86,8 @@ namespace AcadHost
             foreach (var type in types.Where(t => typeof(IExtensionApplication).IsAssignableFrom(t) && !t.IsAbstract && !t.IsInterface))
             {
                 var app = (IExtensionApplication)Activator.CreateInstance(type);
-                app.Initialize();
-                applications.Add(app);
+                try { app.Initialize(); applications.Add(app); }
+                catch (System.Exception e) { CommandLine.Write("Initialize of " + type.FullName + " failed: " + e.Message + "\n"); }
             }
             foreach (var type in types)
                 foreach (var method in type.GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.Instance | BindingFlags.DeclaredOnly))
