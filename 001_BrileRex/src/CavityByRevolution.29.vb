@@ -9,7 +9,7 @@ Imports VestManifold
 Imports FenleVio
 Imports VESTVirtualFeature985
 Imports VESTCavityBrowser985
-Imports VestAssyEnvelope
+Imports VESTAssyEnvelope985
 Imports VESTMDToolsSettings985
 Imports VESTSelect985
 Imports RalvoDor

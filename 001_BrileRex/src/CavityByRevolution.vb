@@ -21,6 +21,11 @@ Partial Public Class CavityByRevolution
     Private swApp As SldWorks
     Private oModeler As Modeler
     Private partDoc As ModelDoc2
+    Private utility As VESTReadCavityData985.Extensions.classes.Utility
+    Private layoutVariables As VESTReadCavityData985.Extensions.classes.LayoutVariables
+    Private NetNameColl As Collection
+    Private tmpStructureToStoreAddedOP As VESTCavityStructure985.CCavityStructure
+    Private CavityVersion As String
 
     Private swMathUtil As MathUtility
     Private swSelMgr As SelectionMgr

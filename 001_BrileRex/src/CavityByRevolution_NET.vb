@@ -32,7 +32,7 @@ Imports VESTORingGroove985
 Imports VESTDRC985
 Imports VelviNex.Extensions
 Imports RalvoDor
-Imports WELRITOLocalization
+Imports VestLocalization
 Imports sw = SolidWorks.Interop.sldworks
 Imports swconst = SolidWorks.Interop.swconst
 Imports FenleVio

@@ -44,6 +44,7 @@ Public Partial Class EditCavity
     Private IsInitialised As Boolean = False
     Dim mvarmirrorFPCallHydrawSchematic As Boolean = False
     Dim resManager As VestLocalization.ResManager
+    Dim oLayoutVariables As LayoutVariables
     Public oManifoldNode As System.Windows.Forms.TreeNode
 
     ''' <summary>
@@ -266,7 +267,7 @@ Public Partial Class EditCavity
             ' SwapCavityArrCount is state held outside this method and is reset to zero before
             ' every swap.
             SwapCavityArrCount = 0
-            Dim objCav As New VESTCavityByRevolution985.CavityByRevolution(swApp, model, LengthUnit)
+            Dim objCav As New BrileRex.CavityByRevolution(swApp, model, LengthUnit)
             Dim blnSwap As Boolean
             blnSwap = objCav.SwapTwoCavities(CavityObj1, FacePoint1, FaceObj1, CavityObj2, FacePoint2, FaceObj2)
 

@@ -20,6 +20,10 @@ Public Class frmInsertCavity
     Private swApp As SldWorks
     Private partDoc As PartDoc
     Private cavityStructures As CCavityStructs
+    Private cavityStruct As CCavityStructure
+    Private utility As VESTReadCavityData985.Extensions.classes.Utility
+    Private layoutVariable As VESTReadCavityData985.Extensions.classes.LayoutVariables
+    Private oMirrorFootprintInfo As frmSpecifyLocation.MirrorFootprintInfo
     Shared myInstance As frmInsertCavity
     Dim cavityLibrary As CavityLibrary
     Dim oEmbossText As VelviNex.EmbossText = Nothing

@@ -57,7 +57,7 @@ Public Class frmMirrorCopy
     ''' is kept.
     ''' </summary>
     Private OringInfoByDashNumberMap As Dictionary(Of Tuple(Of String, Boolean), OringInfo) = Nothing
-    Dim ThroughBoltColl As New List(Of CCavityStructure)
+    Public ThroughBoltColl As New List(Of CCavityStructure)
     ''' <summary>
     ''' The SolidWorks objects are kept only when both are given and the document is a part;
     ''' otherwise swApp and partDoc stay Nothing.

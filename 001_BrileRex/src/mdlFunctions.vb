@@ -11,7 +11,7 @@ Imports VESTVirtualFeature985
 Imports VESTDimlib
 Imports VESTORingGroove985
 Imports FenleVio
-Imports VestFunctionsAndSubs985
+Imports VESTOrificePlug985
 Imports VESTSketchFunctions985
 
 Module mdlFunctions
@@ -73,7 +73,7 @@ Module mdlFunctions
     Public Sub ValidateDiaNumericData(ByVal textBoxFeild As System.Windows.Forms.TextBox)
 
         ' Zero counts as invalid here, unlike in ValidateNumericData.
-        If VestFunctionsAndSubs985.MOrificePlug.evaluateCircleDia(textBoxFeild.Text) > 0 Then
+        If VESTOrificePlug985.MOrificePlug.evaluateCircleDia(textBoxFeild.Text) > 0 Then
             textBoxFeild.ForeColor = Color.Black
         Else
             textBoxFeild.ForeColor = Color.Red

@@ -23,7 +23,7 @@ Imports HyDrawCAD_PropertyManager.HyDrawPropertyManager
 Imports HyDrawCAD_CopyCutProperties
 Imports ObvaRia
 Imports ZalbeVan
-Imports HyDrawCAD_EditSymbolPortName.EditSymbolPortName
+Imports HyDrawCAD_EditSymbolPortName.EditSymbolPort
 Imports System.Text.Encoding
 Imports HyDraw
 Imports Autodesk.AutoCAD.Internal

@@ -952,8 +952,10 @@ Public Class FInsertTitleBlock
 
     ''' <summary>
     ''' Entering any cell of a row records that row's size code, since the grid selects whole rows.
+    ''' Under Mono the first row is entered while it is added, before its values are set, so an
+    ''' empty size is taken until another row is entered.
     ''' </summary>
     Private Sub dgvSheetSizes_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles dgvSheetSizes.CellEnter
-        TitleSize = dgvSheetSizes.CurrentRow.Cells(0).Value.ToString()
+        TitleSize = Convert.ToString(dgvSheetSizes.CurrentRow.Cells(0).Value)
     End Sub
 End Class

@@ -212,7 +212,7 @@ Module PublicModule
         If Not IsNothing(CompPropList) Then
             For i As Integer = 0 To CompPropList.Length - 1
                 If AttName.ToUpperInvariant = CompPropList(i).DisplayName.ToUpperInvariant Then
-                    Return CompPropList(i).IsVisible
+                    Return CompPropList(i).CheckStatus
                 End If
             Next
         End If

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 ''' form and ReadFromString makes the structure again from it. Circles are numbered 0 to 12,
 ''' ports 1 to 6.
 ''' </summary>
-Public Class CCavityStructure
+Partial Public Class CCavityStructure
 
     Public CavityID As String = ""
     Public CavityType As String = ""
@@ -144,7 +144,22 @@ End Class
 
 ''' <summary>A list of cavity structures (a footprint and its cavities), counted from 1.</summary>
 Public Class CCavityStructs
+    Implements IEnumerable
     Private ReadOnly colItems As New Collection
+
+    Default Public ReadOnly Property ItemAt(ByVal nIndex As Object) As CCavityStructure
+        Get
+            Return Item(nIndex)
+        End Get
+    End Property
+
+    Public Sub Remove(ByVal nIndex As Object)
+        colItems.Remove(nIndex)
+    End Sub
+
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        Return colItems.GetEnumerator()
+    End Function
 
     Public ReadOnly Property Count() As Integer
         Get

@@ -55,6 +55,23 @@ Public Class ResManager
         Next
     End Sub
 
+    ''' <summary>
+    ''' Sets the text of each menu item (and of the items under it) that the file names by the
+    ''' item's name; the others keep their designer text.
+    ''' </summary>
+    Public Sub UpdateContexControls(ByVal menu As ToolStrip)
+        If menu Is Nothing Then Return
+        UpdateMenuItems(menu.Items)
+    End Sub
+
+    Private Sub UpdateMenuItems(ByVal items As ToolStripItemCollection)
+        For Each oItem As ToolStripItem In items
+            Dim text As String = LookUp(oItem.Name)
+            If text IsNot Nothing Then oItem.Text = text
+            If TypeOf oItem Is ToolStripDropDownItem Then UpdateMenuItems(CType(oItem, ToolStripDropDownItem).DropDownItems)
+        Next
+    End Sub
+
     Private Function LookUp(ByVal key As String) As String
         Try
             Return oResources.GetString(key, GetCurrentCulture())

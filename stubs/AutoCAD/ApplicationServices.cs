@@ -43,7 +43,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
     public delegate void DocumentDestroyedEventHandler(object sender, DocumentDestroyedEventArgs e);
     public delegate void CommandEventHandler(object sender, CommandEventArgs e);
 
-    public class Document
+    public partial class Document
     {
         public Database Database { get; }
         public Editor Editor { get; }
@@ -76,7 +76,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         }
 
         public DocumentLock LockDocument() => new DocumentLock(this);
-        public DocumentLock LockDocument(DocumentLockMode lockMode, string globalCommandName, string localCommandName, bool promptIfFails) => new DocumentLock(this);
+        public DocumentLock LockDocument(DocumentLockMode lockMode, string cmdName, string reason, bool isApplyToXref) => new DocumentLock(this);
 
         /// <summary>Queues the text as typed input: each Chr(3) is a cancel, a CR, LF or space ends
         /// a line. The host reads queued lines before its own input.</summary>
@@ -152,7 +152,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
     }
 
     /// <summary>The application (also under ApplicationServices.Core, as in AutoCAD).</summary>
-    public static class Application
+    public static partial class Application
     {
         public static DocumentCollection DocumentManager => Core.Application.DocumentManager;
         public static object GetSystemVariable(string name) => Core.Application.GetSystemVariable(name);

@@ -49,7 +49,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             (Str(key, "")).Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries).Select(s => owned(ParseHex(s))).Where(i => !i.IsNull).ToList();
     }
 
-    public abstract class DBObject : GraphicsInterface.Drawable, IDisposable
+    public abstract partial class DBObject : GraphicsInterface.Drawable, IDisposable
     {
         public ObjectId ObjectId { get; internal set; }
         public ObjectId OwnerId { get; internal set; }
@@ -165,9 +165,11 @@ namespace Autodesk.AutoCAD.DatabaseServices
         private readonly List<TypedValue> values = new List<TypedValue>();
         public ResultBuffer() { }
         public ResultBuffer(params TypedValue[] values) { this.values.AddRange(values); }
-        public void Add(TypedValue value) => values.Add(value);
+        /// <summary>Binary data is copied, as AutoCAD copies each value into its own chain.</summary>
+        public void Add(TypedValue value) => values.Add(value.Value is byte[] b ? new TypedValue(value.TypeCode, (byte[])b.Clone()) : value);
         public TypedValue[] AsArray() => values.ToArray();
-        public System.Collections.IEnumerator GetEnumerator() => values.GetEnumerator();
+        public ResultBufferEnumerator GetEnumerator() => new ResultBufferEnumerator(values);
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() => GetEnumerator();
         public void Dispose() { }
 
         /// <summary>Each value as code:kind:text, joined by '|' (text escaped).</summary>

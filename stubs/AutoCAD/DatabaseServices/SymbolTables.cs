@@ -76,7 +76,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         LineWeight140 = 140, LineWeight158 = 158, LineWeight200 = 200, LineWeight211 = 211,
     }
 
-    public class LayerTableRecord : SymbolTableRecord
+    public partial class LayerTableRecord : SymbolTableRecord
     {
         private bool isOff, isFrozen, isLocked;
         private Color color = Color.FromColorIndex(ColorMethod.ByAci, 7);
