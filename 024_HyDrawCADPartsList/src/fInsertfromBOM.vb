@@ -147,7 +147,7 @@ Friend Class fInsertfromBOM
                 'Start Excel and open the parts list file
                 oExcel = CreateObject("Excel.Application")
             Catch ex As System.Exception
-                MsgBox(resManager.GetString("CouldNotOpenExcel") & Environment.NewLine & ex.Message, Title:=Me.Text, Style:=MsgBoxStyle.Critical)
+                MsgBox(resManager.GetString("CouldNotOpenExcel") & Environment.NewLine & ex.Message, Title:=Me.Text, Buttons:=MsgBoxStyle.Critical)
                 ' Exit Sub still runs the Finally block, where the objects that were never set are
                 ' skipped.
                 Exit Sub
@@ -669,10 +669,10 @@ Friend Class fInsertfromBOM
                             LVBOM.Items(i).BackColor = Color.PaleGreen
                             GetSybmolInsertionData(acDoc, Path, InsertedItemLeftCornerMax, MaxHeight)
 
-                            ' xMax sets the right edge for wrapping. When DrawingUnit is UnitMM it
+                            ' xMax sets the right edge for wrapping. When DrawingUnit is MM it
                             ' is the first symbol's maximum X plus Math.Round(10 ×
                             ' 0.03937007874015748, 6) = 0.393701; otherwise it is that X plus 10.
-                            If oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.UnitMM Then
+                            If oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.MM Then
                                 xMax = InsertedItemLeftCornerMax.X + Math.Round((10 * 0.03937007874015748), 6)
                             Else
                                 xMax = InsertedItemLeftCornerMax.X + 10

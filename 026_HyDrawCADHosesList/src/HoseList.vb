@@ -270,7 +270,7 @@ Partial Public Class Lists
     ''' "hoseassemblylist" finds "HoseAssemblyList". The first match wins.
     ''' </summary>
     <System.Xml.Serialization.XmlAttributeAttribute()> _
-    Default Public Property Formats(ByVal oListName As String) As ListFormats
+    Public Property Formats(ByVal oListName As String) As ListFormats
         Get
             Dim i As Integer
             Dim oRetValue As ListFormats
@@ -296,6 +296,15 @@ Partial Public Class Lists
                 End If
             Next
         End Set
+    End Property
+    ''' <summary>
+    ''' The list of that name, as Formats(name) gives it: a default property can't overload the
+    ''' array property Formats, so the lookup by name is the default under this name.
+    ''' </summary>
+    Default Public ReadOnly Property Item(ByVal oListName As String) As ListFormats
+        Get
+            Return Formats(oListName)
+        End Get
     End Property
     ''' <summary>
     ''' Appends one list by growing the array one slot at a time, creating it on first use.
@@ -623,7 +632,7 @@ Partial Public Class Columns
     ''' millimetres.
     ''' </summary>
     Public Function GetWidthinCurrentUnit(ByVal CurrentUnit As Settings.EnumUnitType) As Double
-        If CurrentUnit = Settings.EnumUnitType.TextINCH Then
+        If CurrentUnit = Settings.EnumUnitType.Inch Then
             If mvrcolWidthIN > 0 Then
                 Return mvrcolWidthIN
             Else
@@ -655,7 +664,7 @@ Partial Public Class Columns
     ''' value is positive.
     ''' </summary>
     Public Function SetWidthInCurrentUnit(ByVal CurrentUnit As Settings.EnumUnitType, ByVal Value As Double) As Double
-        If CurrentUnit = Settings.EnumUnitType.TextINCH Then
+        If CurrentUnit = Settings.EnumUnitType.Inch Then
             mvrcolWidthIN = Value
         Else
             Try

@@ -1,5 +1,5 @@
 Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.ApplicationServices.Core
+Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Geometry

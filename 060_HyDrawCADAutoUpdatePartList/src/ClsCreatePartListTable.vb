@@ -260,9 +260,9 @@ Public Class ClsCreatePartListTable
     ''' " Standard " matches a format named "Standard". Nothing is returned when the XML cannot be
     ''' deserialized, when the entry has no formats, or when no name matches.
     ''' </summary>
-    Public Function ReadPartListFormat() As HyDrawCAD_PartsList.Formats
-        Dim oListSettings As HyDrawCAD_PartsList.ListSettings
-        Dim oSerializer As New XmlSerializer(GetType(HyDrawCAD_PartsList.ListSettings))
+    Public Function ReadPartListFormat() As CalvaTec.Formats
+        Dim oListSettings As CalvaTec.ListSettings
+        Dim oSerializer As New XmlSerializer(GetType(CalvaTec.ListSettings))
         Dim strSettingsFile As String
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         strSettingsFile = oUtility.ListsSettingsFile
@@ -272,9 +272,9 @@ Public Class ClsCreatePartListTable
         ' document lock and its Try, so the command stops at that point.
         Dim oReader As New StreamReader(strSettingsFile)
         Dim strDefaultFormat As String
-        Dim oFormats() As HyDrawCAD_PartsList.Formats
+        Dim oFormats() As CalvaTec.Formats
         Try
-            oListSettings = CType(oSerializer.Deserialize(oReader), HyDrawCAD_PartsList.ListSettings)
+            oListSettings = CType(oSerializer.Deserialize(oReader), CalvaTec.ListSettings)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -304,7 +304,7 @@ Public Class ClsCreatePartListTable
     Public Sub UpdatePartList()
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
-        Dim oPartListFormats As HyDrawCAD_PartsList.Formats
+        Dim oPartListFormats As CalvaTec.Formats
 
         oPartListFormats = ReadPartListFormat()
 
@@ -669,7 +669,7 @@ Public Class ClsCreatePartListTable
     ''' MiddleCenter and MiddleRight. Any other text, an empty value, or no matching column falls
     ''' back to MiddleLeft, so unknown columns are left-aligned instead of causing an error.
     ''' </summary>
-    Private Function GetAlignment(ByVal Format As HyDrawCAD_PartsList.Formats, ByVal ColName As String) As Autodesk.AutoCAD.DatabaseServices.CellAlignment
+    Private Function GetAlignment(ByVal Format As CalvaTec.Formats, ByVal ColName As String) As Autodesk.AutoCAD.DatabaseServices.CellAlignment
         Dim strAlignment As String = String.Empty
         For i As Integer = 0 To Format.Columns.Length - 1 Step 1
             If Format.Columns(i).InternalName.ToUpperInvariant = ColName.ToUpperInvariant Then
@@ -698,7 +698,7 @@ Public Class ClsCreatePartListTable
     ''' are inserted at 8, 9 and onward. Any failure after the list is built ends the rebuild
     ''' silently, possibly after rows were already deleted.
     ''' </summary>
-    Private Sub UpdateSystemAccessoriesForErased(ByRef mPartListTable As Autodesk.AutoCAD.DatabaseServices.Table, ByVal oFormat As HyDrawCAD_PartsList.Formats)
+    Private Sub UpdateSystemAccessoriesForErased(ByRef mPartListTable As Autodesk.AutoCAD.DatabaseServices.Table, ByVal oFormat As CalvaTec.Formats)
         Dim newtable As New System.Data.DataTable
         Dim oFPartsList As HyDrawCAD_PartsList.FPartsList
         ' The resource manager has to be set before the FPartsList is constructed.
@@ -762,7 +762,7 @@ Public Class ClsCreatePartListTable
     ''' rows for those objects, and they are inserted at oRowNo. oRowNo and IsErasedRow go back to
     ''' the caller by reference.
     ''' </summary>
-    Private Sub UpdateCompAccessoriesForErased(ByRef mPartListTable As Autodesk.AutoCAD.DatabaseServices.Table, ByVal oFormat As HyDrawCAD_PartsList.Formats, ByVal acdoc As Document, ByRef oRowNo As Integer, ByRef IsErasedRow As Boolean)
+    Private Sub UpdateCompAccessoriesForErased(ByRef mPartListTable As Autodesk.AutoCAD.DatabaseServices.Table, ByVal oFormat As CalvaTec.Formats, ByVal acdoc As Document, ByRef oRowNo As Integer, ByRef IsErasedRow As Boolean)
         Dim strSymbolloop As Integer = 0
         Dim oRow As Autodesk.AutoCAD.DatabaseServices.Row = mPartListTable.Rows(oRowNo)
 
@@ -856,7 +856,7 @@ Public Class ClsCreatePartListTable
     ''' down by the inserts, is then deleted. IsErasedRow tells the caller that the row at the given
     ''' index was removed.
     ''' </summary>
-    Private Function CheckForGrouping(ByVal acdoc As Document, ByRef mPartListTable As Autodesk.AutoCAD.DatabaseServices.Table, ByVal oRowNo As Integer, ByVal oFormat As HyDrawCAD_PartsList.Formats, ByRef IsErasedRow As Boolean) As Integer
+    Private Function CheckForGrouping(ByVal acdoc As Document, ByRef mPartListTable As Autodesk.AutoCAD.DatabaseServices.Table, ByVal oRowNo As Integer, ByVal oFormat As CalvaTec.Formats, ByRef IsErasedRow As Boolean) As Integer
         Dim oRow As Autodesk.AutoCAD.DatabaseServices.Row = mPartListTable.Rows(oRowNo)
         Dim oHandleList() As String = oRow.GetCustomData("Handle").ToString.Split(CChar(";"))
 

@@ -10,7 +10,7 @@ Imports HyLibrary.EventsUsage.Events
 Imports HyLibrary.EventArguments
 Imports HyDrawCAD_PortList
 Imports HyDrawCAD_PortList.FPortList
-Imports HyDrawCAD_PortList.ListSettings
+Imports CalvaTec.ListSettings
 Imports HyDrawCAD2024_Utility
 Imports System.Xml.Serialization
 Imports System.IO
@@ -524,19 +524,19 @@ Public Class ClsCreatePortListTable
     ''' PortsList format whose name matches the default format name. Returns Nothing when no
     ''' PortsList formats are defined or none of them matches.
     ''' </summary>
-    Public Function ReadPortListFormat() As HyDrawCAD_PortList.Formats
+    Public Function ReadPortListFormat() As CalvaTec.Formats
 
         Dim SettingXmlFile As String
-        Dim Formatssettings As HyDrawCAD_PortList.ListSettings
+        Dim Formatssettings As CalvaTec.ListSettings
         ' The serializer maps the whole settings file onto ListSettings; the port list formats are
         ' one keyed entry in its Lists.Formats collection.
-        Dim myXmlSerializer As New XmlSerializer(GetType(HyDrawCAD_PortList.ListSettings))
+        Dim myXmlSerializer As New XmlSerializer(GetType(CalvaTec.ListSettings))
         SettingXmlFile = New CUtility().ListsSettingsFile
         Dim myStreamReader As New StreamReader(SettingXmlFile)
 
 
         Try
-            Formatssettings = CType(myXmlSerializer.Deserialize(myStreamReader), HyDrawCAD_PortList.ListSettings)
+            Formatssettings = CType(myXmlSerializer.Deserialize(myStreamReader), CalvaTec.ListSettings)
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             ReadPortListFormat = Nothing
             Return ReadPortListFormat
@@ -546,7 +546,7 @@ Public Class ClsCreatePortListTable
             ReadPortListFormat = Nothing
         Else
             Dim DefaultFormat As String = Formatssettings.Lists.Formats("PortsList").DefaultFormat
-            Dim Formats() As HyDrawCAD_PortList.Formats = Formatssettings.Lists.Formats("PortsList").Format
+            Dim Formats() As CalvaTec.Formats = Formatssettings.Lists.Formats("PortsList").Format
             For i = 0 To Formats.Length - 1
                 ' Both names are trimmed and then compared with case, so a default of " Standard "
                 ' matches Standard but not standard.
@@ -636,7 +636,7 @@ Public Class ClsCreatePortListTable
     ''' and the old row is then deleted. Returns the number of rows inserted; IsErasedRow is set
     ''' whenever the old row is removed.
     ''' </summary>
-    Private Function CheckForGrouping(ByVal acdoc As Document, ByRef mPortListTable As Table, ByVal oRowNo As Integer, ByVal oFormat As HyDrawCAD_PortList.Formats, ByRef IsErasedRow As Boolean) As Integer
+    Private Function CheckForGrouping(ByVal acdoc As Document, ByRef mPortListTable As Table, ByVal oRowNo As Integer, ByVal oFormat As CalvaTec.Formats, ByRef IsErasedRow As Boolean) As Integer
 
         Dim oProjectRow As Row = mPortListTable.Rows(oRowNo)
         ' Example: a Handle of 101,102;205 splits into 101, 102 and 205, and each is looked up in
@@ -759,7 +759,7 @@ Public Class ClsCreatePortListTable
     ''' Finds the format column whose InternalName matches ColName when case is ignored and maps its
     ''' ColAlignment to a middle-row CellAlignment.
     ''' </summary>
-    Private Function GetAlignment(ByVal Format As HyDrawCAD_PortList.Formats, ByVal ColName As String) As CellAlignment
+    Private Function GetAlignment(ByVal Format As CalvaTec.Formats, ByVal ColName As String) As CellAlignment
         Dim Alignment As String = String.Empty
         For ind = 0 To Format.Columns.Length - 1
             If Format.Columns(ind).InternalName.ToUpperInvariant = ColName.ToUpperInvariant Then
@@ -824,7 +824,7 @@ Public Class ClsCreatePortListTable
     ''' deleted from the bottom up, and the rows built by FPortList are then appended at the end of
     ''' the table.
     ''' </summary>
-    Private Sub UpdateSystemAccessoriesForErased(ByRef mPortListTable As Table, ByVal oFormat As HyDrawCAD_PortList.Formats)
+    Private Sub UpdateSystemAccessoriesForErased(ByRef mPortListTable As Table, ByVal oFormat As CalvaTec.Formats)
 
         Dim mPortListDataTable As New DataTable
 
@@ -901,7 +901,7 @@ Public Class ClsCreatePortListTable
     ''' are deleted, and the rows FPortList builds for those components are inserted at oRowNo.
     ''' oRowNo is passed by reference and follows the deletions and insertions.
     ''' </summary>
-    Private Sub UpdateCompAccessoriesForErased(ByRef mPortListTable As Table, ByVal oFormat As HyDrawCAD_PortList.Formats, ByVal acdoc As Document, ByRef oRowNo As Integer, ByRef IsErasedRow As Boolean)
+    Private Sub UpdateCompAccessoriesForErased(ByRef mPortListTable As Table, ByVal oFormat As CalvaTec.Formats, ByVal acdoc As Document, ByRef oRowNo As Integer, ByRef IsErasedRow As Boolean)
 
         Dim oProjectRow As Row = mPortListTable.Rows(oRowNo)
         Dim HandleStr As String() = DirectCast(oProjectRow, CellRange).GetCustomData("Handle").ToString.Split(";")
