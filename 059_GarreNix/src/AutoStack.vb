@@ -1809,14 +1809,15 @@ PortNamedonce:
     ''' <summary>
     ''' Unstack the symbol
     ''' </summary>
-    ''' <param name="SymbolId"></param>
     ''' <remarks></remarks>
     <CommandMethod("UnStack")>
-    Public Sub UnStack(ByVal SymbolId As ObjectId)
-        ' Clears the StackData XData from every member of the stack that holds the given symbol
+    Public Sub UnStack()
+        ' Clears the StackData XData from every member of the stack that holds the picked symbol
         ' and resets each member's stack position. Any failure rolls the whole change back.
         Dim SelSymId As ObjectId
         Dim acdoc As Document = Application.DocumentManager.MdiActiveDocument
+        If oResManager Is Nothing Then oResManager = New VestLocalization.ResManager
+        Dim SymbolId As ObjectId = acdoc.Editor.GetEntity(oResManager.GetString("SelectSymbol")).ObjectId
         Dim acTrans As Transaction = acdoc.TransactionManager.StartTransaction
         Try
             Dim oStackIDCol As New ObjectIdCollection

@@ -1,6 +1,5 @@
 Imports System.Reflection.Assembly
 Imports System.Drawing.Color
-Imports Microsoft.VisualBasic
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
@@ -11,7 +10,6 @@ Imports VestLocalization
 Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD2024_LicenseCheck
 Imports HyDrawCAD_CommonFunction
-Imports HyDrawCAD2024_Utility.Settings
 Imports ObvaRia
 
 ''' <summary>
