@@ -411,7 +411,7 @@ Partial Public Class CavityByRevolution
                     Else
                         Dim structureSketch As Sketch = Nothing
                         Dim structureFeature As Feature = Nothing
-                        Dim footPrintEnvelopeDim As Dimension = Nothing
+                        Dim footPrintEnvelopeDim As SolidWorks.Interop.sldworks.Dimension = Nothing
                         If MOrificePlug.selectedCavityData.GetParentCavityOffsetSketchForFootPrint(structureSketch) Then
                             structureFeature = structureSketch
                             footPrintEnvelopeDim = structureFeature.Parameter(sFPEnvelAngle)

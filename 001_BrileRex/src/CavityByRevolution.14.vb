@@ -56,10 +56,10 @@ Partial Public Class CavityByRevolution
 
             If oOrificePlugFormObj.optMergeCavities.CheckState = CheckState.Unchecked Then
                 ' Both branches read the same component ID from the dialog.
-                strComponentFootprintID = Trim(oOrificePlugFormObj.ComponentID)
+                strComponentFootprintID = Strings.Trim(oOrificePlugFormObj.ComponentID)
             Else
                 'Select the same component which user had selected on the dialog
-                strComponentFootprintID = Trim(oOrificePlugFormObj.ComponentID)
+                strComponentFootprintID = Strings.Trim(oOrificePlugFormObj.ComponentID)
             End If
 
             ' This exits before any undo recording or display change, so nothing needs restoring.
@@ -906,7 +906,7 @@ Partial Public Class CavityByRevolution
                             ' For an advanced hole, the existing hole feature is edited in place
                             ' instead of building a new cavity. Its near-side elements are
                             ' replaced by those built from oFP.
-                            Dim fFpHole As SolidWorks.Interop.sldworks.Feature = partDoc.FeatureByName(Trim(selectedCavityData.ComponentID & "-" & selectedCavityData.PortApplicationName))
+                            Dim fFpHole As SolidWorks.Interop.sldworks.Feature = partDoc.FeatureByName(Strings.Trim(selectedCavityData.ComponentID & "-" & selectedCavityData.PortApplicationName))
                             Dim hd As AdvancedHoleFeatureData = fFpHole.GetDefinition
                             hd.AccessSelections(partDoc, Nothing)
                             Dim nfos As AdvancedHoleElementData() = Nothing
@@ -972,14 +972,14 @@ Partial Public Class CavityByRevolution
 
                             'Link the depth of the built-in under cuts to the depth of the cavity
                             If uUnderCutOnCavityColl.Count > 0 Then
-                                Dim objUtility As New Utility
+                                Dim objUtility As New VESTReadCavityData985.Extensions.classes.Utility
                                 Dim fd As Feature
                                 For Each fd In uUnderCutOnCavityColl
                                     Dim ouc As New CavityData(swApp, fd, partDoc, LengthUnit)
 
                                     If ouc.IsBulitInUC Then
                                         Dim dimUC As DisplayDimension = fd.GetFirstDisplayDimension
-                                        Dim dimUCContent As Dimension
+                                        Dim dimUCContent As SolidWorks.Interop.sldworks.Dimension
                                         Dim dirVec As MathVector
                                         ' Get the Dimension Line Direction
                                         selectedCavityData.CavityAxis(dirVec)

@@ -44,7 +44,7 @@ Partial Public Class CavityByRevolution
         ' cavity is built. Every exit path below must undo each of these settings.
         partDoc.Lock()
         Dim featureM As FeatureManager = partDoc.FeatureManager
-        Dim bIsVirtual As Boolean = Extensions.classes.LayoutVariables.IsVirtualMode(swApp, partDoc, False)
+        Dim bIsVirtual As Boolean = VESTReadCavityData985.Extensions.classes.LayoutVariables.IsVirtualMode(swApp, partDoc, False)
         If bIsVirtual Then
             partDoc.Extension.StartRecordingUndoObject()
         End If

@@ -115,7 +115,7 @@ Partial Public Class CavityByRevolution
                         End If
                         Dim oDestLoc As MathPoint
                         Try
-                            Dim oUtility As New Utility
+                            Dim oUtility As New VESTReadCavityData985.Extensions.classes.Utility
                             Dim swMathUtil As MathUtility = DirectCast(swApp.GetMathUtility(), MathUtility)
                             Dim pArr(2) As Double
                             pArr(0) = oUtility.ChangeValueInInternalUnit(SLotItem.SlotCenterModelCord.X, LengthUnit)
@@ -154,7 +154,7 @@ Partial Public Class CavityByRevolution
                             End If
                             oVirtualSlot = Nothing
                         Else
-                            Dim oUtility As New Utility
+                            Dim oUtility As New VESTReadCavityData985.Extensions.classes.Utility
                             dia = oUtility.ChangeValueInInternalUnit(dia, LengthUnit)
                             depth = oUtility.ChangeValueInInternalUnit(depth, LengthUnit)
                             width = oUtility.ChangeValueInInternalUnit(width, LengthUnit)

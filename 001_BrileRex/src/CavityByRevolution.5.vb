@@ -69,7 +69,7 @@ Partial Public Class CavityByRevolution
     ''' made per match.
     ''' </summary>
     Public Sub InsertEngraving(ByVal EngravingColl As Collection, ByVal oface As Face2, ByVal oCavity As CavityData)
-        Dim oUtility As New Utility
+        Dim oUtility As New VESTReadCavityData985.Extensions.classes.Utility
         For Each StampEng As stampinfo In EngravingColl
             ' The match ignores case, and only the engraving's ID is trimmed.
             If StampEng.AttachedCavityID.Trim.ToUpperInvariant = oCavity.CavityID.ToUpperInvariant Then

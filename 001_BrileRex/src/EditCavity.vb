@@ -731,7 +731,7 @@ Public Partial Class EditCavity
                     ' The collection returned by SelectObject is overwritten at once and the
                     ' caller's collection is rotated instead. strPAngle starts at "90" and reaches
                     ' RotateFootprintByAngle unchanged unless SelectObject alters it.
-                    oCollection = oSwSelect.SelectObject(Utility.SelectionObject.oCavity, pt, False, False, False, strPAngle, 4, Nothing, Nothing)
+                    oCollection = oSwSelect.SelectObject(VESTSelect985.Utility.SelectionObject.oCavity, pt, False, False, False, strPAngle, 4, Nothing, Nothing)
                     oCollection = Nothing
                     oCollection = New Collection
                     oCollection = oCavityObjectCollection

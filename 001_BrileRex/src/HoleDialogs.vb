@@ -12,7 +12,7 @@ Public Class FInsertOrificePlugOnCavity
 
     Public ComponentID As String = ""
     Friend WithEvents txtComponentID As New TextBox With {.Location = New Point(110, 12), .Width = 150}
-    Friend WithEvents optMergeCavities As New RadioButton With {.Text = "Merge with cavity", .Location = New Point(12, 42), .Checked = True, .AutoSize = True}
+    Friend WithEvents optMergeCavities As New CheckBox With {.Text = "Merge with cavity", .Location = New Point(12, 42), .Checked = True, .AutoSize = True}
 
     Public Sub New()
         Controls.AddRange(New Control() {New Label With {.Text = "Component ID", .Location = New Point(12, 15), .AutoSize = True},

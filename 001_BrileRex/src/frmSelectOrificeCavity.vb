@@ -19,7 +19,7 @@ Public Class frmSelectOrificeCavity
 
     Public ComponentID As String = ""
     Friend WithEvents txtComponentID As TextBox
-    Friend WithEvents optMergeCavities As RadioButton
+    Friend WithEvents optMergeCavities As CheckBox
     Friend WithEvents optSeparateCavity As RadioButton
     Friend WithEvents cmdOK As Button
     Friend WithEvents cmdCancel As Button
@@ -29,7 +29,7 @@ Public Class frmSelectOrificeCavity
         partDoc = oDocument
         lengthUnit = nLengthUnit
         txtComponentID = New TextBox With {.Location = New Point(110, 12), .Width = 150}
-        optMergeCavities = New RadioButton With {.Text = "Merge with cavity", .Location = New Point(12, 42), .Checked = True, .AutoSize = True}
+        optMergeCavities = New CheckBox With {.Text = "Merge with cavity", .Location = New Point(12, 42), .Checked = True, .AutoSize = True}
         optSeparateCavity = New RadioButton With {.Text = "Separate cavity", .Location = New Point(140, 42), .AutoSize = True}
         cmdOK = New Button With {.Text = "OK", .Location = New Point(110, 72)}
         cmdCancel = New Button With {.Text = "Cancel", .Location = New Point(190, 72)}

@@ -17,6 +17,10 @@ Public Class SearchCriteria
     Public Function GetPropertyy(ByVal InternalName As String) As oPropertyy
         Return DisplayProperty.FirstOrDefault(Function(p) String.Equals(p.InternalName, InternalName, StringComparison.OrdinalIgnoreCase))
     End Function
+
+    Public Function IsContains(ByVal InternalName As String) As Boolean
+        Return GetPropertyy(InternalName) IsNot Nothing
+    End Function
 End Class
 
 ''' <summary>A search field: the property, its comparison (Condition) with a deviation in percent (Range), and whether its values come from a master table.</summary>

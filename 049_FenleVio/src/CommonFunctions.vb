@@ -139,4 +139,100 @@ Public Module CommonFunctions
         Return False
     End Function
 
+    ''' <summary>Half of pi, and pi.</summary>
+    Public Const HalfPI As Double = Math.PI / 2
+    Public Const Pi As Double = Math.PI
+
+    ''' <summary>A length in the unit as metres, and back.</summary>
+    Public Function ChangeValueInInternalUnit(ByVal dValue As Double, ByVal nLengthUnit As swLengthUnit_e) As Double
+        Return New Utility().ChangeValueInInternalUnit(dValue, nLengthUnit)
+    End Function
+
+    Public Function GetValueFromInternalUnit(ByVal dValue As Double, ByVal nLengthUnit As swLengthUnit_e) As Double
+        Return New Utility().GetValueFromInternalUnit(dValue, nLengthUnit)
+    End Function
+
+    ''' <summary>A value (text or number) as a number; text that is no number gives 0.</summary>
+    Public Function CDouble(ByVal vValue As Object) As Double
+        If vValue Is Nothing OrElse IsDBNull(vValue) Then Return 0
+        Return EvaluateToDoubleT(CStr(vValue))
+    End Function
+
+    ''' <summary>The distance of two points.</summary>
+    Public Function GetDistanceBetweenPoints(ByVal oPoint1 As MathPoint, ByVal oPoint2 As MathPoint) As Double
+        Return CType(oPoint1.Subtract(oPoint2), MathVector).GetLength()
+    End Function
+
+    ''' <summary>The side of the block (A to F) that the face looks to.</summary>
+    Public Function DecideFaceSide(ByVal oFace As Face2) As String
+        Return Variables_functions.DecideFaceSide(oFace)
+    End Function
+
+    Public Function DecideActualFaceSide(ByVal oFace As Face2) As String
+        Return Variables_functions.DecideFaceSide(oFace)
+    End Function
+
+    ''' <summary>True when the face looks straight along an axis of the block (a flat side face).</summary>
+    Public Function DecideFlatFaceSide(ByVal oFace As Face2) As Boolean
+        If oFace Is Nothing Then Return False
+        Dim dNormal() As Double = oFace.Normal
+        Return dNormal.Any(Function(v) Math.Abs(Math.Abs(v) - 1) < 0.000001)
+    End Function
+
+    Public Function GetNearestPointOnFace(ByVal swMathUtil As MathUtility, ByVal oFace As Face2, ByVal X As Double, ByVal Y As Double, ByVal Z As Double) As MathPoint
+        Return Variables_functions.GetNearestPointOnFace(swMathUtil, oFace, X, Y, Z)
+    End Function
+
+    ''' <summary>True when the side (A to F) is among the preferred faces (A=1, B=2, ... F=32); no or all faces preferred is every side.</summary>
+    Public Function IsOnPreferredFace(ByVal strFace As String, ByVal vPreferredFaces As Object) As Boolean
+        Dim nFaces As Integer = CInt(Val(vPreferredFaces))
+        If nFaces <= 0 OrElse nFaces >= 63 OrElse strFace.Trim() = "" Then Return True
+        Dim nSide As Integer = "ABCDEF".IndexOf(strFace.Trim())
+        Return nSide >= 0 AndAlso (nFaces And (1 << nSide)) <> 0
+    End Function
+
+    ''' <summary>The preferred faces as their letters ("A, C").</summary>
+    Public Function PreferredFaces(ByVal vPreferredFaces As Object) As String
+        Dim nFaces As Integer = CInt(Val(vPreferredFaces))
+        Return String.Join(", ", Enumerable.Range(0, 6).Where(Function(i) (nFaces And (1 << i)) <> 0).Select(Function(i) "ABCDEF"(i).ToString()))
+    End Function
+
+    ''' <summary>The offset of an undercut from its cavity's centre.</summary>
+    Public Function GetUnderOffset(ByVal oUndercut As CavityData, ByVal nLengthUnit As swLengthUnit_e) As String
+        Return oUndercut.CenterOffset
+    End Function
+
+    ''' <summary>The faces of a bolt-hole group feature, each once.</summary>
+    Public Function GetUniqueCavitiesFaceFromGroupBHFeature(ByVal swApp As SldWorks, ByVal oFeature As Feature) As Collection
+        Dim col As New Collection
+        If oFeature Is Nothing OrElse oFeature.GetFaces() Is Nothing Then Return col
+        For Each oFace As Face2 In oFeature.GetFaces()
+            If Not col.Cast(Of Object)().Contains(oFace) Then col.Add(oFace)
+        Next
+        Return col
+    End Function
+
+    ''' <summary>Writes a value into the first attribute of the feature (as GetStoredVirtualCavAttribute reads it); False when it has no such parameter.</summary>
+    Public Function SetVirtualCavAttribute(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal strAttName As String, ByVal strValue As String) As Boolean
+        Dim oSubFeature As Feature = oFeature.GetFirstSubFeature()
+        While oSubFeature IsNot Nothing
+            If oSubFeature.GetTypeName2() = "Attribute" Then
+                Dim oParameter As Parameter = CType(oSubFeature.GetSpecificFeature2(), SolidWorks.Interop.sldworks.Attribute).GetParameter(strAttName)
+                Return oParameter IsNot Nothing AndAlso oParameter.SetStringValue2(strValue, swInConfigurationOpts_e.swAllConfiguration, "")
+            End If
+            oSubFeature = oSubFeature.GetNextSubFeature()
+        End While
+        Return False
+    End Function
+
+    ''' <summary>The cavity of the part with that ID; Nothing when there is none.</summary>
+    Public Function GetCavityDataWithGUID(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal strCavityID As String) As CavityData
+        Return New LayoutVariables(swApp, oDoc).GetCavityDataWithGUID(swApp, oDoc, strCavityID)
+    End Function
+
+    ''' <summary>The manifold the part was made from (custom property ManifoldData, XML); "" when none.</summary>
+    Public Function GetStoredManifoldDataHI(ByVal oDoc As ModelDoc2) As String
+        Return oDoc.CustomInfo2("", "ManifoldData")
+    End Function
+
 End Module

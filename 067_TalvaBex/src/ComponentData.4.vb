@@ -16,7 +16,7 @@ Partial Public Class ComponentData
 #Region "Public Functions/Methods"
     ''' <summary>
     ''' Each query method follows one pattern: when UseWCFService() is true the call goes to
-    ''' returnClientJalnoVik32BitDataService, and any exception is shown with the localized
+    ''' returnClientHyDraw32BitDataService, and any exception is shown with the localized
     ''' error text and turned into a neutral value (0 here); otherwise the call goes to
     ''' oDataComponent, and its exceptions are not caught here. A caller cannot tell a failed
     ''' service call from a real 0 result.
@@ -24,7 +24,7 @@ Partial Public Class ComponentData
     Public Function GetDesignPropertyUnitCategoryID(ByVal InternalName As String) As Integer
         If UseWCFService() Then
             Try
-                Return returnClientJalnoVik32BitDataService.GetDesignPropertyUnitCategoryID(InternalName)
+                Return returnClientHyDraw32BitDataService.GetDesignPropertyUnitCategoryID(InternalName)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return 0
@@ -41,7 +41,7 @@ Partial Public Class ComponentData
     Public Function GetDesignPropertyUnits(ByVal InternalName As String, ByVal UnitType As HyDrawSystem.Utilities.EnumUnitType) As String
         If UseWCFService() Then
             Try
-                Return CStr(returnClientJalnoVik32BitDataService.GetDesignPropertyUnits(InternalName, UnitType))
+                Return CStr(returnClientHyDraw32BitDataService.GetDesignPropertyUnits(InternalName, UnitType))
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return String.Empty
@@ -56,7 +56,7 @@ Partial Public Class ComponentData
     Public Function isDataAlreadyMigrated() As Boolean
         If UseWCFService() Then
             Try
-                Return returnClientJalnoVik32BitDataService.isDataAlreadyMigrated()
+                Return returnClientHyDraw32BitDataService.isDataAlreadyMigrated()
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return False
@@ -72,7 +72,7 @@ Partial Public Class ComponentData
     Public Function isDataAlreadyMigratedFor700() As Boolean
         If UseWCFService() Then
             Try
-                Return returnClientJalnoVik32BitDataService.isDataAlreadyMigratedFor700()
+                Return returnClientHyDraw32BitDataService.isDataAlreadyMigratedFor700()
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return False
@@ -88,7 +88,7 @@ Partial Public Class ComponentData
     Public Function IsDesignProperty(ByVal internalName As String) As Boolean
         If UseWCFService() Then
             Try
-                Return returnClientJalnoVik32BitDataService.IsDesignProperty(internalName)
+                Return returnClientHyDraw32BitDataService.IsDesignProperty(internalName)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return False
@@ -103,7 +103,7 @@ Partial Public Class ComponentData
     Public Function IsPropertyCurencyType(ByVal InternalName As String) As Boolean
         If UseWCFService() Then
             Try
-                Return returnClientJalnoVik32BitDataService.IsPropertyCurencyType(InternalName)
+                Return returnClientHyDraw32BitDataService.IsPropertyCurencyType(InternalName)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return False
@@ -118,7 +118,7 @@ Partial Public Class ComponentData
     ''' </summary>
     Public Function IsYesNoProperty(ByVal DataType As Integer) As Boolean
         Select Case DataType
-            Case HyDrawSystem.PropertySpec.EnumDataType.list
+            Case HyDrawSystem.PropertySpec.EnumDataType.SelectList
                 Return True
             Case Else
                 Return False
@@ -144,7 +144,7 @@ Partial Public Class ComponentData
     Public Function IsNumericProperty(ByVal InternalName As String) As Boolean
         If UseWCFService() Then
             Try
-                Return returnClientJalnoVik32BitDataService.IsNumericProperty_InternalName(InternalName)
+                Return returnClientHyDraw32BitDataService.IsNumericProperty_InternalName(InternalName)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return Nothing
@@ -161,7 +161,7 @@ Partial Public Class ComponentData
     Public Function IsNumericProperty(ByVal PropID As Integer) As Boolean
         If UseWCFService() Then
             Try
-                Return returnClientJalnoVik32BitDataService.IsNumericProperty_PropID(PropID)
+                Return returnClientHyDraw32BitDataService.IsNumericProperty_PropID(PropID)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return Nothing
@@ -204,7 +204,7 @@ Partial Public Class ComponentData
                     Next
                     ' strMsg is ByRef and is passed straight through, so any failure message
                     ' the service writes reaches the caller.
-                    Return returnClientJalnoVik32BitDataService.UpdateComponentData(components, IDModelCode, strMsg, UnitType)
+                    Return returnClientHyDraw32BitDataService.UpdateComponentData(components, IDModelCode, strMsg, UnitType)
                 Else
                     Return False
                 End If
@@ -231,7 +231,7 @@ Partial Public Class ComponentData
         ' the caller that linking failed.
         If UseWCFService() Then
             Try
-                returnClientJalnoVik32BitDataService.LinkComponentToSymbol(symbolname, modelCodeID, LibraryID)
+                returnClientHyDraw32BitDataService.LinkComponentToSymbol(symbolname, modelCodeID, LibraryID)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
             End Try
@@ -264,7 +264,7 @@ Partial Public Class ComponentData
                         components(i) = CType(oCompData.Item(i), HyDrawSystem.PropertySpec)
 
                     Next
-                    Return returnClientJalnoVik32BitDataService.InsertCompData(components, compTypeID, ApplicationID, UnitType)
+                    Return returnClientHyDraw32BitDataService.InsertCompData(components, compTypeID, ApplicationID, UnitType)
                 Else
                     Return False
                 End If
@@ -420,7 +420,7 @@ Partial Public Class ComponentData
             Dim CompType As String = String.Empty
             ' The component type is resolved within the accessory's application; an ID of 0
             ' means the library does not contain that type.
-            Dim appId As Integer = GetJalnoVikGentData().GetApplicationID(Application)
+            Dim appId As Integer = GetHyDrawGentData().GetApplicationID(Application)
             Dim compTypeID As Integer = GetCompTypeIDFromCompType(oAccesryN.ComponentType, appId)
             ' If the user answers No, compTypeID stays 0 and CompType stays empty, and the
             ' save at the end still runs with the original component type.
@@ -458,7 +458,7 @@ Partial Public Class ComponentData
                                 objPropSpec.UnitCategory = CType(CompActualProperty.Rows(indx)("UnitCategory"), Integer)
                                 ' List-typed properties get ShowList set so that their value
                                 ' list can be shown.
-                                If objPropSpec.Datatype = HyDrawSystem.PropertySpec.EnumDataType.list Then
+                                If objPropSpec.Datatype = HyDrawSystem.PropertySpec.EnumDataType.SelectList Then
                                     objPropSpec.ShowList = True
                                 End If
                                 CompProperty.AddProperty(objPropSpec)
@@ -534,6 +534,11 @@ Partial Public Class ComponentData
             oDataComponent.SaveAccessory(oAccesryN, Application, UnitType)
         End If
 
+    End Sub
+
+    ''' <summary>Saves the accessory through the 32-bit data service.</summary>
+    Private Sub SaveAccessoryWCF(ByVal oAccesry As HyDrawSystem.Accessory, ByVal Application As String, ByVal UnitType As HyDrawSystem.Utilities.EnumUnitType)
+        returnClientHyDraw32BitDataService.SaveAccessory(oAccesry, Application, UnitType)
     End Sub
 
 #End Region 'Accessoreis

@@ -183,7 +183,7 @@ Partial Public Class ComponentData
                     If oRows.Length > 0 Then
                         ' The source unit is the category's primary unit for the requested system:
                         ' imperial when UnitType is eeIMPERIAL, metric for any other value.
-                        If UnitType = EnumUnitType.eeIMPERIAL Then
+                        If UnitType = EnumUnitType.Imperial Then
                             strUnit = oUnitsCategory.UnitCategory(oPropspec.UnitCategory).PrimaryUnitImperial
                         Else
                             strUnit = oUnitsCategory.UnitCategory(oPropspec.UnitCategory).PrimaryUnitMetric

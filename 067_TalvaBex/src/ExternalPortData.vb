@@ -421,7 +421,7 @@ Public Class ExternalPortData
             For Each property1 As HyDrawSystem.PropertySpec In retOProp
                 ' Only CUnitFloat properties with a positive UnitCategory and a matching category
                 ' row are converted; everything else keeps its value.
-                If property1.Datatype = HyDrawSystem.PropertySpec.EnumDataType.CUnitFloat Then
+                If property1.Datatype = HyDrawSystem.PropertySpec.EnumDataType.Double Then
                     If property1.UnitCategory > 0 Then
                         ' The filter is built by concatenation; for UnitCategory 3 the expression
                         ' is "UnitCategoryID =3", and only the first match (rows(0)) is used.

@@ -500,7 +500,7 @@ Public Class FAccessory
             ' when no range is set.
             If Prop.Condition = "=" And Prop.Range <> "" Then
                 lbl.Text = lbl.Text & "  " & Prop.Condition & "  +/- " & Prop.Range & "%"
-            ElseIf DataType <> PropertySpec.EnumDataType.enBoolean Then
+            ElseIf DataType <> PropertySpec.EnumDataType.Boolean Then
                 lbl.Text = lbl.Text & "  " & Prop.Condition
             End If
 
@@ -882,7 +882,7 @@ Public Class FAccessory
             Dim TotalWidth As Double = 0
 
             Dim SearchResultDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-            Dim oHyDrawUnits As New HyDrawCAD2024_Utility.HyDrawUnits(SearchResultDoc, back:=False)
+            Dim oHyDrawUnits As New HyDrawCAD2024_Utility.HyDrawUnits(SearchResultDoc, False)
 
             Dim unitsDecimalSeparator As Units = oHyDrawUnits.Categories
             oHyDrawUnits = Nothing
@@ -1304,7 +1304,7 @@ Public Class FAccessory
                 OldModelData = New ModelData
                 For i = 0 To ModelProp.Count - 1
                     OldPropSpec = ModelProp.Item(i)
-                    If OldPropSpec.Datatype = PropertySpec.EnumDataType.enLookupnumeric Then
+                    If OldPropSpec.Datatype = PropertySpec.EnumDataType.SelectList Then
                         ' Lookup-numeric properties are flagged to show their value list.
                         OldPropSpec.ShowList = True
                     End If
@@ -2225,7 +2225,7 @@ Public Class FAccessory
                     OldModelData = New ModelData
                     For i = 0 To ModelProp.Count - 1
                         OldPropSpec = ModelProp.Item(i)
-                        If OldPropSpec.Datatype = PropertySpec.EnumDataType.enLookupnumeric Then
+                        If OldPropSpec.Datatype = PropertySpec.EnumDataType.SelectList Then
                             OldPropSpec.ShowList = True
                         End If
                         OldModelData.AddProperty(OldPropSpec)

@@ -1009,7 +1009,7 @@ Public Class FComponentSelect
                         TxtModelCode.Text.Trim, TxtModelFamily.Text.Trim, shapeName, selectedModelUnitType,
                         SearchParam, SearchCondition, HyDrawSystem.Utilities.EnumUnitType.Imperial, Nothing, IsUserOnlineData, DiskID)
 
-            If Not tempTable Is Nothing Then MDataInterface.ChangeTableValuesToCurrentUnitForFPT(tempTable, UnitType)
+            If Not tempTable Is Nothing Then MDataInterface.ChangeTableValuesToCurrentUnitForFPT(tempTable, UnitType, Nothing)
 
             hydraComponentData = Nothing
             Me.Cursor = Cursors.Default
@@ -1818,7 +1818,7 @@ Public Class FComponentSelect
             End If
         Next
         Dim SelForm As New SelectProperty
-        Dim SelectedIndex As Integer = SelForm.m(DispName)
+        Dim SelectedIndex As Integer = SelForm.ShowSelectProperty(DispName)
         SelForm = Nothing
         ' Return -1 if no parameter selected.
         If SelectedIndex >= 0 Then

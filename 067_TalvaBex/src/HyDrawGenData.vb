@@ -35,6 +35,11 @@ Public Class HyDrawGenData
         Return CInt(If(Value("SELECT ApplicationID FROM Applications WHERE ApplicationName=@p0 OR InternalName=@p0", ApplicationName), 0))
     End Function
 
+    ''' <summary>The application names, as a property's selection list.</summary>
+    Public Function GetApplicationList() As String()
+        Return GetApplications().AsEnumerable.Select(Function(r) r("ApplicationName").ToString).ToArray
+    End Function
+
     Public Function GetApplicationName(ByVal ApplicationID As Integer) As String
         Return CStr(If(Value("SELECT ApplicationName FROM Applications WHERE ApplicationID=@p0", ApplicationID), String.Empty))
     End Function
@@ -71,6 +76,15 @@ Public Class HyDrawGenData
 
     Public Function GetUnitsCategories() As DataTable
         Return oConn.Table("SELECT UnitCategoryID, InternalName, DisplayName, UnitIDMetric, UnitIDImperial FROM UnitCategory ORDER BY UnitCategoryID")
+    End Function
+
+    ''' <summary>The unit categories with the library's unit setting (CurrentUnitType).</summary>
+    Public Function GetUnitCategoryWithUnitSetting() As DataTable
+        Return oConn.Table("SELECT UnitCategoryID, InternalName, DisplayName, UnitIDMetric, UnitIDImperial, (SELECT Value FROM Settings WHERE Name='CurrentUnitType') AS CurrentUnitType FROM UnitCategory ORDER BY UnitCategoryID")
+    End Function
+
+    Public Function GetUnitWithUnitPrecision() As DataTable
+        Return oConn.Table("SELECT UnitID, InternalName, DisplayName, UnitCategoryID, UnitPrecision FROM Units ORDER BY UnitID")
     End Function
 
     Public Function GetUnitsByCategoryID(ByVal CategoryID As Integer) As DataTable

@@ -11,9 +11,16 @@ Public Class LibrariesData
     Private oLibrary As HyDrawDataBase
     Private Const SymbolColumns As String = "SELECT SymbolID, DrawingName, NodeID, Path, ApplicationID, ComponentTypeID, ComponentType, SymbolType, IsStackable, DateCreated, DateModified, DisplayOrder, VESTModified, ModifiedBy FROM SymbolData "
 
+    ''' <summary>False until a menu file has been given the SymbolData columns it lacks (once a session).</summary>
+    Public Shared IsDisplayOrderChecked As Boolean
+
     Public Sub New(ByVal LibraryPath As String, ByVal DataPath As String, ByVal oUtility As CUtility)
         oConn = New HyDrawDataBase(LibraryPath)
         oLibrary = New HyDrawDataBase(DataPath & "\" & oUtility.LibraryName)
+        If Not IsDisplayOrderChecked AndAlso Not oConn.ErrorInDataConnection Then
+            CheckMissingColumnAndInsertNew()
+            IsDisplayOrderChecked = True
+        End If
     End Sub
 
     Public ReadOnly Property ErrorInDataConnection() As Boolean

@@ -62,22 +62,33 @@ Partial Public Class CCavityStructure
         End Set
     End Property
 
-    ''' <summary>Circles with a diameter.</summary>
-    Public ReadOnly Property NumberOfSteps() As Integer
+    Private nStepsGiven As Integer = -1
+    Private nPortsGiven As Integer = -1
+
+    ''' <summary>Circles with a diameter, unless the number was given.</summary>
+    <XmlIgnore> Public Property NumberOfSteps() As Integer
         Get
+            If nStepsGiven >= 0 Then Return nStepsGiven
             Return CircleDia.Count(Function(s) Val(s) > 0)
         End Get
+        Set(ByVal value As Integer)
+            nStepsGiven = value
+        End Set
     End Property
 
-    ''' <summary>Ports with a diameter or a depth.</summary>
-    Public ReadOnly Property NumberofPorts() As Integer
+    ''' <summary>Ports with a diameter or a depth, unless the number was given.</summary>
+    <XmlIgnore> Public Property NumberofPorts() As Integer
         Get
+            If nPortsGiven >= 0 Then Return nPortsGiven
             Dim nCount As Integer = 0
             For i As Integer = 1 To 6
                 If Val(PortDiameter(i)) > 0 OrElse Val(PortDepth(i)) > 0 Then nCount += 1
             Next
             Return nCount
         End Get
+        Set(ByVal value As Integer)
+            nPortsGiven = value
+        End Set
     End Property
 
     ''' <summary>The drill is the last circle with a diameter.</summary>
@@ -145,6 +156,17 @@ Partial Public Class CCavityStructure
 
     Public Function GetCavityAxis() As Double()
         Return CavityAxis
+    End Function
+
+    ''' <summary>The axis or centre as an array; False when unknown.</summary>
+    Public Function GetCavityAxis(ByRef vAxis As Object) As Boolean
+        vAxis = CavityAxis
+        Return CavityAxis IsNot Nothing
+    End Function
+
+    Public Function GetCavityCenterModelCord(ByRef vCenter As Object) As Boolean
+        vCenter = CavityCenter
+        Return CavityCenter IsNot Nothing
     End Function
 
     <XmlIgnore> Public Property Circle0Dia() As String

@@ -172,7 +172,7 @@ Public Class CCavityStructs
     End Function
 
     ''' <summary>Adds a structure under a key (none when the key is empty).</summary>
-    Public Sub Add(ByVal oStructure As CCavityStructure, ByVal strKey As String)
-        If strKey = "" Then colItems.Add(oStructure) Else colItems.Add(oStructure, strKey)
+    Public Sub Add(ByVal CavityStruct As CCavityStructure, Optional ByVal strKey As String = "")
+        If strKey = "" Then colItems.Add(CavityStruct) Else colItems.Add(CavityStruct, strKey)
     End Sub
 End Class

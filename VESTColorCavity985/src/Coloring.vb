@@ -22,14 +22,24 @@ Public Class Coloring
         oFeature.SetMaterialPropertyValues2(dMaterial, swInConfigurationOpts_e.swAllConfiguration, Nothing)
     End Sub
 
-    ''' <summary>Colours a cavity by the net of its first port (the whole cavity when no net is given).</summary>
-    Public Sub ColorCavityWithCavityObject(ByVal oFeature As Feature, ByVal strNetName As String, ByVal oFace As Object, ByVal oCavity As Object, ByVal bWholeCavity As Boolean)
+    ''' <summary>Colours a cavity by the net of its first port (the whole cavity when no net is given); False when it is no cavity.</summary>
+    Public Function ColorCavityWithCavityObject(ByVal oFeature As Feature, ByVal strNetName As String, ByVal oFace As Object, ByVal oCavity As Object, ByVal bWholeCavity As Boolean) As Boolean
         Dim oCavityData As New CavityData(oApp, oFeature, oPartDoc, LengthUnit)
-        If Not oCavityData.PrepareCavityForRead() Then Exit Sub
+        If Not oCavityData.PrepareCavityForRead() Then Return False
         If strNetName = "" Then strNetName = oCavityData.Port1NetName
         Dim nColor As Integer
         Call New CNetColor().GetNetColor(strNetName, nColor, oApp, oPartDoc)
         ColorAFeature(oPartDoc, oFeature, nColor)
+        Return True
+    End Function
+
+    ''' <summary>A suppressed footprint cavity is shown as a grey circle (its suppressed feature in the dead-area colour) or, when shown again, in its net colour.</summary>
+    Public Sub DisplaySupressesFPCavAsCircleV2(ByVal strCavityID As String, ByVal bShow As Boolean, ByVal bColor As Boolean)
+        Dim oCavity As CavityData = New LayoutVariables(oApp, oPartDoc).GetCavityDataWithGUID(oApp, oPartDoc, strCavityID)
+        If oCavity Is Nothing Then Exit Sub
+        Dim nColor As Integer
+        Call New CNetColor().GetDeadAreaColor(nColor, oApp, oPartDoc)
+        If bShow OrElse Not bColor Then ColorAFeature(oPartDoc, oCavity.swFeature, nColor) Else ColorCavityWithCavityObject(oCavity.swFeature, "", Nothing, Nothing, True)
     End Sub
 
     ''' <summary>Colours every cavity of the part by its nets.</summary>

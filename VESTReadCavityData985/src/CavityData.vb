@@ -9,7 +9,7 @@ Namespace Extensions.classes
     ''' parameters of the first Attribute sub-feature that has a CavityID. A value stored as
     ''' "dimension name;value" reads as its value; an empty value is stored as a space.
     ''' </summary>
-    Public Class CavityData
+    Partial Public Class CavityData
 
         Private ReadOnly oApp As SldWorks
         Private ReadOnly oPartDoc As ModelDoc2
@@ -685,7 +685,7 @@ Namespace Extensions.classes
             If bUpdate Then Update(True)
         End Sub
 
-        Public Sub Update(ByVal bRebuild As Boolean)
+        Public Sub Update(Optional ByVal bRebuild As Boolean = False)
             If bRebuild AndAlso oPartDoc IsNot Nothing Then oPartDoc.ForceRebuild3(True)
         End Sub
 

@@ -35,10 +35,13 @@ Namespace Extensions.classes
         End Function
 
         ''' <summary>The folder of the tooling library.</summary>
-        Public ReadOnly Property LibraryPath() As String
+        Public Property LibraryPath() As String
             Get
                 Return GetSetting("LibraryPath", "")
             End Get
+            Set(ByVal value As String)
+                SetSetting("LibraryPath", value)
+            End Set
         End Property
 
         ''' <summary>"1" when cavities are coloured by their nets as they change.</summary>

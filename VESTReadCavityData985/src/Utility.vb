@@ -58,6 +58,17 @@ Namespace Extensions.classes
             Return Math.Acos(Math.Max(-1, Math.Min(1, dValue)))
         End Function
 
+        ''' <summary>True when the value is zero within 1e-8.</summary>
+        Public Function IsTendsToZero(ByVal dValue As Double) As Boolean
+            Return Math.Abs(dValue) < 0.00000001
+        End Function
+
+        ''' <summary>A point of the math utility as a point of the cavity model.</summary>
+        Public Function MathPointToUnitPoint(ByVal oPoint As SolidWorks.Interop.sldworks.MathPoint) As VelviNex.Cavity.CenterPoint
+            Dim d() As Double = oPoint.ArrayData
+            Return New VelviNex.Cavity.CenterPoint With {.X = d(0), .Y = d(1), .Z = d(2)}
+        End Function
+
         Public Function ConvertToCurrentDecimalSeperator(ByVal strValue As String) As String
             Dim strSeparator As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
             Return strValue.Replace(".", strSeparator).Replace(",", strSeparator)

@@ -7,7 +7,7 @@ Imports SolidWorks.Interop.swconst
 ''' </summary>
 Friend Module VirtualEntity
 
-    Private ReadOnly ParameterNames() As String = {"VirtualEntityType", "CavityID", "CavityType", "CavityName", "Free1", "CircleDia0", "CircleDepth0", "CircleAngle0", "AngleAlpha", "Centeroffset", "Port1NetName", "FootPrintOEMName", "IsBuiltInCavity"}
+    Private ReadOnly ParameterNames() As String = {"VirtualEntityType", "CavityID", "CavityType", "CavityName", "Free1", "CircleDia0", "CircleDepth0", "CircleAngle0", "AngleAlpha", "Centeroffset", "Port1NetName", "FootPrintOEMName", "IsBuiltInCavity", "FeatureCavityStructure", "VirtualParentFeatureID"}
 
     Friend Function Create(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal strName As String, ByVal colValues As Dictionary(Of String, String)) As Feature
         Dim oDefinition As AttributeDef = swApp.DefineAttribute("MDToolsVirtualEntity")

@@ -24,6 +24,17 @@ Public Class VirtualSlot
         colValues.Add("Port1NetName", strNetName)
     End Sub
 
+    Public Sub SetSlotId(ByVal strID As String)
+        colValues("CavityID") = strID
+    End Sub
+
+    ''' <summary>The slot with its centre at the point (model coordinates), kept as its Centeroffset.</summary>
+    Public Function CreateSlotAtLocation(ByVal bColor As Boolean, ByVal oLocation As MathPoint, ByVal oFace As Object) As Feature
+        Dim d() As Double = oLocation.ArrayData
+        colValues("Centeroffset") = d(0) & ";" & d(1) & ";" & d(2)
+        Return CreateSlot(bColor)
+    End Function
+
     Public Function CreateSlot(ByVal bColor As Boolean) As Feature
         Return VirtualEntity.Create(oApp, oPartDoc, "Slot", colValues)
     End Function

@@ -27,7 +27,17 @@ Public Class VirtualUC
         colValues.Add("IsBuiltInCavity", If(bBuiltIn, "1", "0"))
     End Sub
 
-    Public Function CreateUC(ByVal bColor As Boolean) As Feature
+    ''' <summary>The ID the undercut is made with.</summary>
+    Public Property CavityID() As String
+        Get
+            Return colValues("CavityID")
+        End Get
+        Set(ByVal value As String)
+            colValues("CavityID") = value
+        End Set
+    End Property
+
+    Public Function CreateUC(Optional ByVal bColor As Boolean = False) As Feature
         Return VirtualEntity.Create(oApp, oPartDoc, "UnderCut", colValues)
     End Function
 

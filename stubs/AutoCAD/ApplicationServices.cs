@@ -91,7 +91,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
     }
 
     /// <summary>The open documents; the host opens, activates and closes them and raises the events.</summary>
-    public class DocumentCollection : IEnumerable
+    public partial class DocumentCollection : IEnumerable
     {
         private readonly List<Document> docs = new List<Document>();
         public Document MdiActiveDocument { get; private set; }
@@ -132,6 +132,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
         internal void Activate(Document doc)
         {
+            if (MdiActiveDocument != null && MdiActiveDocument != doc) RaiseToBeDeactivated(MdiActiveDocument);
             DocumentToBeActivated?.Invoke(this, new DocumentCollectionEventArgs(doc));
             MdiActiveDocument = doc;
             DocumentActivated?.Invoke(this, new DocumentCollectionEventArgs(doc));
@@ -173,11 +174,11 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
 namespace Autodesk.AutoCAD.ApplicationServices.Core
 {
-    public static class Application
+    public static partial class Application
     {
         public static DocumentCollection DocumentManager { get; } = new DocumentCollection();
 
-        private static readonly Dictionary<string, object> variables = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase)
+        internal static readonly Dictionary<string, object> variables = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase)
         {
             { "BLOCKEDITOR", (short)0 }, // the stand-in has no block editor
             { "CVPORT", (short)2 },      // model space's viewport

@@ -150,7 +150,7 @@ namespace Autodesk.AutoCAD.EditorInput
         internal override bool Nullable => AllowNone;
     }
 
-    public class PromptSelectionOptions
+    public partial class PromptSelectionOptions
     {
         public string MessageForAdding { get; set; } = "Select objects";
         public bool SingleOnly { get; set; }
@@ -163,7 +163,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public SelectionFilter(TypedValue[] value) { Values = value; }
     }
 
-    public class SelectedObject
+    public partial class SelectedObject
     {
         public ObjectId ObjectId { get; }
         internal SelectedObject(ObjectId id) { ObjectId = id; }
@@ -180,7 +180,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public static SelectionSet FromObjectIds(ObjectId[] ids) => new SelectionSet(ids);
     }
 
-    public class Editor
+    public partial class Editor
     {
         private readonly Document document;
         private List<ObjectId> implied = new List<ObjectId>();
@@ -330,7 +330,10 @@ namespace Autodesk.AutoCAD.EditorInput
             { "Line", "LINE" }, { "DBText", "TEXT" }, { "MText", "MTEXT" }, { "BlockReference", "INSERT" },
             { "AttributeDefinition", "ATTDEF" }, { "AttributeReference", "ATTRIB" }, { "Circle", "CIRCLE" },
             { "Arc", "ARC" }, { "Polyline", "LWPOLYLINE" }, { "Hatch", "HATCH" }, { "Table", "ACAD_TABLE" },
+            { "DBPoint", "POINT" }, { "Ellipse", "ELLIPSE" }, { "Polyline2d", "POLYLINE" },
         };
+
+        internal static string DxfName(Type type) => dxfNames.TryGetValue(type.Name, out var n) ? n : type.Name.ToUpperInvariant();
 
         private static bool Like(string value, object pattern) =>
             Convert.ToString(pattern).Split(',').Any(p => Regex.IsMatch(value ?? "", "^" + Regex.Escape(p.Trim()).Replace("\\*", ".*").Replace("\\?", ".") + "$", RegexOptions.IgnoreCase));

@@ -5,12 +5,13 @@ using System.Globalization;
 
 namespace Autodesk.AutoCAD.Geometry
 {
-    public static class Tolerance
+    public class Tolerance
     {
+        public static Tolerance Global { get; } = new Tolerance();
         public const double EqualPoint = 1e-10;
     }
 
-    public struct Point3d
+    public partial struct Point3d
     {
         public double X { get; }
         public double Y { get; }
@@ -31,7 +32,7 @@ namespace Autodesk.AutoCAD.Geometry
         public override string ToString() => string.Format(CultureInfo.InvariantCulture, "({0},{1},{2})", X, Y, Z);
     }
 
-    public struct Point2d
+    public partial struct Point2d
     {
         public double X { get; }
         public double Y { get; }
@@ -40,7 +41,7 @@ namespace Autodesk.AutoCAD.Geometry
         public override string ToString() => string.Format(CultureInfo.InvariantCulture, "({0},{1})", X, Y);
     }
 
-    public struct Vector3d
+    public partial struct Vector3d
     {
         public double X { get; }
         public double Y { get; }
@@ -61,7 +62,7 @@ namespace Autodesk.AutoCAD.Geometry
         public static Vector3d operator -(Vector3d a) => new Vector3d(-a.X, -a.Y, -a.Z);
     }
 
-    public struct Scale3d
+    public partial struct Scale3d
     {
         public double X { get; }
         public double Y { get; }
@@ -97,10 +98,10 @@ namespace Autodesk.AutoCAD.Geometry
     }
 
     /// <summary>A 4x4 affine transformation, row-major; points are column vectors.</summary>
-    public struct Matrix3d
+    public partial struct Matrix3d
     {
         private readonly double[] m;
-        private Matrix3d(double[] values) { m = values; }
+        public Matrix3d(double[] values) { m = values; }
         private double this[int r, int c] => m == null ? (r == c ? 1 : 0) : m[r * 4 + c];
         public static Matrix3d Identity => new Matrix3d(new double[] { 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1 });
 

@@ -4,13 +4,13 @@ namespace Autodesk.AutoCAD.GraphicsInterface
 {
     public abstract class Drawable { }
 
-    public class WorldGeometry
+    public partial class WorldGeometry
     {
         internal WorldGeometry() { }
         public bool Draw(Drawable value) => value != null;
     }
 
-    public class WorldDraw
+    public partial class WorldDraw
     {
         public WorldGeometry Geometry { get; } = new WorldGeometry();
     }

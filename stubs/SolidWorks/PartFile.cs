@@ -37,7 +37,7 @@ namespace SolidWorks.Interop.sldworks
                 fields.AddRange(sketch.Points.Select(p => string.Format(Invariant, "point={0:R},{1:R},{2:R}", p.X, p.Y, p.Z)));
             if (sketch != null)
                 fields.AddRange(sketch.Segments.Select(g => "segment=" + string.Join(",", new[] { g.Start, g.End, (g as SketchArc)?.Center }.Where(p => p != null).Select(p => sketch.Points.IndexOf(p))) + (g.ConstructionGeometry ? ",c" : "")));
-            fields.AddRange(feature.Dimensions.Select(d => string.Format(Invariant, "dim.{0}={1:R}", Escape(d.Name), d.Value)));
+            fields.AddRange(feature.Dimensions.Select(d => string.Format(Invariant, "dim.{0}={1:R}", Escape(d.Name), d.SystemValue)));
             if (feature.MaterialPropertyValues != null) fields.Add("color=" + string.Join(",", feature.MaterialPropertyValues.Take(3).Select(v => v.ToString("R", Invariant))));
             lines.Add(string.Join("\t", fields));
             foreach (var child in feature.Children) WriteFeature(child, depth + 1, lines);
@@ -58,7 +58,7 @@ namespace SolidWorks.Interop.sldworks
                 var feature = doc.AddFeature(depth > 0 ? owners[depth - 1] : null, fields[0], Unescape(fields[1]), null);
                 feature.Suppressed = pairs.Any(p => p[0] == "suppressed");
                 foreach (var d in pairs.Where(p => p[0].StartsWith("dim.")))
-                    feature.Dimensions.Add(new Dimension { Owner = feature, Name = Unescape(d[0].Substring(4)), Value = double.Parse(d[1], Invariant) });
+                    feature.Dimensions.Add(new Dimension { Owner = feature, Name = Unescape(d[0].Substring(4)), SystemValue = double.Parse(d[1], Invariant) });
                 var color = pairs.Where(p => p[0] == "color").Select(p => p[1].Split(',').Select(v => double.Parse(v, Invariant))).FirstOrDefault();
                 if (color != null) feature.MaterialPropertyValues = color.Concat(new double[] { 1, 1, 0.5, 0.4, 0, 0 }).ToArray();
                 var definitionName = pairs.Where(p => p[0] == "definition").Select(p => Unescape(p[1])).FirstOrDefault();

@@ -177,16 +177,17 @@ namespace SolidWorks.Interop.sldworks
         public void BlankRefGeom() { foreach (var f in SelectedObjects.OfType<Feature>()) f.Hidden = true; }
 
         /// <summary>A plane parallel to the selected plane or face at the distance along its normal (D1).</summary>
-        public void CreatePlaneAtOffset3(double Val, bool FlipDir, bool ThroughLines)
+        public object CreatePlaneAtOffset3(double Val, bool FlipDir, bool ThroughLines)
         {
             var basis = RefPlane.FromSelection(this);
             var normal = FlipDir ? basis.Normal.Select(v => -v).ToArray() : basis.Normal;
             var plane = new RefPlane { Origin = MathVector.Combine(basis.Origin, normal, Val), Normal = normal, Selections = SelectedObjects.ToArray() };
             plane.AddTo(this, Val);
+            return plane;
         }
 
         /// <summary>A plane through the selected line at the angle (radians, D1) to the selected plane.</summary>
-        public void CreatePlaneAtAngle3(double Val, bool FlipDir, bool PlaneAtAngle)
+        public object CreatePlaneAtAngle3(double Val, bool FlipDir, bool PlaneAtAngle)
         {
             var basis = RefPlane.FromSelection(this);
             var line = SelectedObjects.OfType<SketchLine>().FirstOrDefault();
@@ -194,6 +195,7 @@ namespace SolidWorks.Interop.sldworks
             var rotation = (MathTransform)new MathUtility().CreateTransformRotateAxis(new MathPoint { Data = basis.Origin }, new MathVector { Data = axis }, FlipDir ? -Val : Val);
             var plane = new RefPlane { Origin = basis.Origin, Normal = rotation.Apply(basis.Normal, false), Selections = SelectedObjects.ToArray() };
             plane.AddTo(this, Val);
+            return plane;
         }
 
         /// <summary>The sketch the sketch tools act on: the open one, else the selected one.</summary>
@@ -271,7 +273,7 @@ namespace SolidWorks.Interop.sldworks
 
         internal Dimension AddDimension(double value)
         {
-            var dimension = new Dimension { Owner = this, Name = "D" + (Dimensions.Count + 1), Value = value };
+            var dimension = new Dimension { Owner = this, Name = "D" + (Dimensions.Count + 1), SystemValue = value };
             Dimensions.Add(dimension);
             return dimension;
         }
@@ -289,7 +291,7 @@ namespace SolidWorks.Interop.sldworks
             return children.Length == 0 ? null : children;
         }
         public object GetSpecificFeature() => Specific;
-        public object GetDefinition() => Specific is RefPlane ? (object)new RefPlaneFeatureData { Selections = ((RefPlane)Specific).Selections } : TypeName == "RevCut" ? new RevolveFeatureData2 { Angle = (Specific as RevolveFeatureData)?.Angle ?? 2 * Math.PI, Feature = this } : null;
+        public object GetDefinition() => Specific is AdvancedHoleFeatureData ? Specific : Specific is RefPlane ? (object)new RefPlaneFeatureData { Selections = ((RefPlane)Specific).Selections } : TypeName == "RevCut" ? new RevolveFeatureData2 { Angle = (Specific as RevolveFeatureData)?.Angle ?? 2 * Math.PI, Feature = this } : null;
         public bool SetUIState(int StateType, bool Flag) { if (StateType == (int)swconst.swUIStates_e.swIsHiddenInFeatureMgr) Hidden = Flag; return true; }
 
         /// <summary>A dimension of the feature or of its sketches by its name ("D1" or "D1@Sketch1").</summary>
@@ -332,13 +334,14 @@ namespace SolidWorks.Interop.sldworks
     public partial class Dimension
     {
         internal Feature Owner;
-        internal double Value;
+        /// <summary>The value in the part's internal unit (metre, radian).</summary>
+        public double SystemValue { get; set; }
 
         public string Name { get; set; }
         public string FullName => Name + "@" + Owner.Name;
         public string GetNameForSelection() => FullName;
-        public object GetSystemValue3(int WhichConfigurations, object Config_names) => new[] { Value };
-        public int SetSystemValue3(double NewValue, int WhichConfigurations, object Config_names) { Value = NewValue; return 0; }
+        public object GetSystemValue3(int WhichConfigurations, object Config_names) => new[] { SystemValue };
+        public int SetSystemValue3(double NewValue, int WhichConfigurations, object Config_names) { SystemValue = NewValue; return 0; }
     }
 
     public partial class DisplayDimension

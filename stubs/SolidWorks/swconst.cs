@@ -7,6 +7,6 @@ namespace SolidWorks.Interop.swconst
     public enum swInConfigurationOpts_e { swConfigPropertySuppressFeatures = 0, swThisConfiguration = 1, swAllConfiguration = 2, swSpecifyConfiguration = 3, swInThisConfiguration = 1 }
     public enum swParamType_e { swParamTypeDefault = 0, swParamTypeInteger = 1, swParamTypeDouble = 2, swParamTypeString = 3 }
     public enum swParamOption_e { swParamOptionNone = 0 }
-    public enum swSelectType_e { swSelNOTHING = 0, swSelFACES = 2, swSelDATUMPLANES = 4, swSelSKETCHES = 9, swSelSKETCHSEGS = 10, swSelSKETCHPOINTS = 11, swSelBODYFEATURES = 22, swSelATTRIBUTES = 23 }
-    public enum swSketchSegments_e { swSketchLINE = 0, swSketchARC = 1, swSketchTEXT = 4 }
+    public enum swSelectType_e { swSelNOTHING = 0, swSelEDGES = 1, swSelFACES = 2, swSelDATUMPLANES = 4, swSelSKETCHES = 9, swSelSKETCHSEGS = 10, swSelSKETCHPOINTS = 11, swSelBODYFEATURES = 22, swSelATTRIBUTES = 23 }
+    public enum swSketchSegments_e { swSketchLINE = 0, swSketchARC = 1, swSketchTEXT = 4, swSketchELLIPSE = 5 }
 }

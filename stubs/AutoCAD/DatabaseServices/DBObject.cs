@@ -160,7 +160,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override string ToString() => "(" + TypeCode + "," + Value + ")";
     }
 
-    public class ResultBuffer : IDisposable, System.Collections.IEnumerable
+    public partial class ResultBuffer : IDisposable, System.Collections.IEnumerable
     {
         private readonly List<TypedValue> values = new List<TypedValue>();
         public ResultBuffer() { }

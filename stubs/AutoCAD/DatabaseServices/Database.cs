@@ -22,7 +22,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override string ToString() => Value.ToString("X");
     }
 
-    public struct ObjectId : IComparable<ObjectId>
+    public partial struct ObjectId : IComparable<ObjectId>
     {
         private readonly Database db;
         private readonly long handle;
@@ -70,7 +70,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     /// <summary>Source-to-clone pairs filled by Insert and WblockCloneObjects.</summary>
-    public class IdMapping : IEnumerable, IDisposable
+    public partial class IdMapping : IEnumerable, IDisposable
     {
         internal readonly Dictionary<ObjectId, IdPair> Pairs = new Dictionary<ObjectId, IdPair>();
         public IdPair this[ObjectId key] => Pairs.TryGetValue(key, out var p) ? p : throw new Runtime.Exception(ErrorStatus.KeyNotFound);

@@ -12,7 +12,7 @@ using Autodesk.AutoCAD.Runtime;
 namespace Autodesk.AutoCAD.DatabaseServices
 {
     /// <summary>Records looked up by name without regard to case; erased records are skipped.</summary>
-    public abstract class SymbolTable : DBObject, IEnumerable
+    public abstract partial class SymbolTable : DBObject, IEnumerable
     {
         internal readonly List<ObjectId> RecordIds = new List<ObjectId>();
         internal IEnumerable<ObjectId> Live => RecordIds.Where(i => i.IsValid && !i.IsErased);
@@ -103,7 +103,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     /// <summary>A block definition: its entities in drawing order and its base point.</summary>
-    public class BlockTableRecord : SymbolTableRecord, IEnumerable
+    public partial class BlockTableRecord : SymbolTableRecord, IEnumerable
     {
         public const string ModelSpace = "*Model_Space";
         public const string PaperSpace = "*Paper_Space";

@@ -196,6 +196,7 @@ namespace AcadHost
                 doc.CommandInProgress = outer;
             }
             doc.RaiseCommand(ending, name);
+            doc.Editor.RaiseQuiescent();
         }
     }
 }
