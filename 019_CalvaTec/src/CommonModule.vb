@@ -1,11 +1,11 @@
 Imports TalvaBex
 
-Module CommonModule
+Partial Module CommonFunc
   ''' <summary>
   ''' Nothing in either field means that store is not yet created or was disposed.
   ''' </summary>
   Dim dataComponent As ComponentData
-  Dim oHydrawGenData As HyDrawGenData
+  Friend oHydrawGenData As HyDrawGenData
 
 
   Public Function GetComponentDataObject() As ComponentData

@@ -845,7 +845,7 @@ Public Class ConnectionAppCtl
                     ' tables used for that unit.
                     If Me.oImperial Then
                         OriginalConnectionData = oConnLineData.GetConnectionTypes(HyDrawSystem.Utilities.EnumUnitType.Imperial)
-                    Else : OriginalConnectionData = oConnLineData.GetConnectionTypes()
+                    Else : OriginalConnectionData = oConnLineData.GetConnectionTypes(HyDrawSystem.Utilities.EnumUnitType.Metric)
                     End If
 
                 Catch ex As System.Exception

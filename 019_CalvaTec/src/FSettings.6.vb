@@ -285,16 +285,6 @@ Partial Class FSettings
         End If
     End Sub
 
-    ''' <summary>
-    ''' Creates a ComponentData object just for this call, runs its update against the new component
-    ''' data path, and then disposes it.
-    ''' </summary>
-    Private Sub UpdatesForCAD2018(ByVal NewDatapath As String, ByVal NewSubSyspath As String)
-
-        Dim OComponentData As New ComponentData
-        OComponentData.UpdatetoCAD2018(NewDatapath)
-        OComponentData.Dispose()
-    End Sub
 
 #End Region
 

@@ -194,57 +194,6 @@ End Function
 		End Try
 
 	End Sub
-	''' <summary>
-	''' Finds LayerName and turns it on or off; if no such layer exists, it creates a yellow layer
-	''' with 0.25 mm line weight in the requested state.
-	''' </summary>
-	Private Sub ChangeSolinoidLayer(ByVal LayerName As String, ByVal IsVisible As Boolean)
-
-		Dim trans As Transaction = acDoc.Database.TransactionManager.StartTransaction
-		Try
-			Dim IsEUExist As Boolean = False
-
-			Dim oLayerConfig As LayerTable = CType(trans.GetObject(acDoc.Database.LayerTableId, OpenMode.ForRead), LayerTable)
-
-			Dim oLayerTableRecord As LayerTableRecord
-			For Each oObjectId As ObjectId In oLayerConfig
-				oLayerTableRecord = CType(trans.GetObject(oObjectId, OpenMode.ForRead), LayerTableRecord)
-				If oLayerTableRecord.Name = LayerName Then
-					IsEUExist = True
-					oLayerTableRecord.UpgradeOpen()
-					oLayerTableRecord.IsOff = Not IsVisible
-					Exit For
-				End If
-
-			Next
-
-			' The table is opened for read, so it must be upgraded before a new record can be
-			' added to it.
-			If IsEUExist = False Then
-
-				oLayerConfig.UpgradeOpen()
-				oLayerTableRecord = New LayerTableRecord()
-				oLayerTableRecord.Name = LayerName
-				oLayerTableRecord.Color = Color.FromColor(System.Drawing.Color.Yellow)
-				oLayerTableRecord.LineWeight = LineWeight.LineWeight025
-
-				oLayerTableRecord.IsOff = Not IsVisible
-				oLayerConfig.Add(oLayerTableRecord)
-
-				trans.AddNewlyCreatedDBObject(oLayerTableRecord, True)
-			End If
-
-			trans.Commit()
-		Catch ex As Exception
-			' Any failure rolls back the transaction, leaving the layer table unchanged.
-			trans.Abort()
-
-		Finally
-			trans.Dispose()
-
-		End Try
-
-	End Sub
 
 	''' <summary>
 	''' Each Save method either writes its own file or fills oConfig, so CUtility.SaveData must run

@@ -312,30 +312,6 @@ Partial Class FSettings
         End If
     End Sub
 
-    ''' <summary>
-    ''' Compares numerically, so "0.5" matches "0.50" at index 11 of the metric table. A value that
-    ''' matches no entry returns 0, the "0.00" entry. A value CDbl cannot parse throws instead of
-    ''' returning.
-    ''' </summary>
-    Private Function GetLineWeightindex(value As String, Optional isMetric As Boolean = True) As Integer
-        Dim i As Integer
-        If isMetric Then
-            For i = 0 To LineWeightMetric.Length - 1 Step 1
-                If (CDbl(value).Equals(CDbl(LineWeightMetric(i)))) Then
-                    Return i
-                End If
-            Next
-
-        Else
-            For i = 0 To LineWeightImperial.Length - 1 Step 1
-                If (CDbl(value).Equals(CDbl(LineWeightImperial(i)))) Then
-                    Return i
-                End If
-            Next
-        End If
-
-        Return 0
-    End Function
 
     ''' <summary>
     ''' isInitialise is set right after InitializeComponent, before any Load routine runs.

@@ -152,7 +152,6 @@ Partial Friend Class FSettings
     ''' </summary>
     Friend Const SelectedBackColor As Integer = &H69D5F9
 
-    Private acDoc As Autodesk.AutoCAD.ApplicationServices.Document
 
     ''' <summary>
     ''' Shared like myInStance, so it is set once for all instances and outlives any single form.

@@ -53,9 +53,9 @@ Public Class PropertyDisplayCtl
             ' The culture name must equal "it-IT" exactly. Any other culture, including other
             ' Italian regions, gets the default resource.
             If CommonFunc.resManager.GetCurrentCulture().ToString = "it-IT" Then 'Italian
-                oStream = System.Reflection.Assembly.GetAssembly(GetType(CUtility)).GetManifestResourceStream("HyDrawCAD2021_Utility.DisplaySettings_IT.xml")
+                oStream = System.Reflection.Assembly.GetAssembly(GetType(CUtility)).GetManifestResourceStream("HyDrawCAD2024_Utility.DisplaySettings_IT.xml")
             Else
-                oStream = System.Reflection.Assembly.GetAssembly(GetType(CUtility)).GetManifestResourceStream("HyDrawCAD2021_Utility.DisplaySettings.xml")
+                oStream = System.Reflection.Assembly.GetAssembly(GetType(CUtility)).GetManifestResourceStream("HyDrawCAD2024_Utility.DisplaySettings.xml")
             End If
             'Deserialize the xml file
             CommonFunc.dispSettings = xmlReader.Deserialize(oStream)

@@ -210,9 +210,9 @@ Public Class SearchCriteriaCtl
             Dim m_Serializer As New XmlSerializer(GetType(SearchCriteria))
             Dim m_TextReader As Stream
             If resManager.GetCurrentCulture().ToString() = "it-IT" Then
-                m_TextReader = System.Reflection.Assembly.GetAssembly(GetType(HyDrawCAD2024_Utility.CUtility)).GetManifestResourceStream("ZalviNex2024_Utility.SearchCriteriaSettings_IT.xml")
+                m_TextReader = System.Reflection.Assembly.GetAssembly(GetType(HyDrawCAD2024_Utility.CUtility)).GetManifestResourceStream("HyDrawCAD2024_Utility.SearchCriteriaSettings_IT.xml")
             Else
-                m_TextReader = System.Reflection.Assembly.GetAssembly(GetType(HyDrawCAD2024_Utility.CUtility)).GetManifestResourceStream("ZalviNex2024_Utility.SearchCriteriaSettings.xml")
+                m_TextReader = System.Reflection.Assembly.GetAssembly(GetType(HyDrawCAD2024_Utility.CUtility)).GetManifestResourceStream("HyDrawCAD2024_Utility.SearchCriteriaSettings.xml")
             End If
             SearchCriteriaSettings = m_Serializer.Deserialize(m_TextReader)
             m_TextReader.Close()

@@ -215,7 +215,7 @@ Public Class UnitsCtl
             Dim oDgComboBoxCellAlternateUnit As New DataGridViewComboBoxCell
 
             Try
-                oDTUnitCategories = CommonFunc.GetJalnoVikGenData.GetUnitsCategories
+                oDTUnitCategories = CommonFunc.GetHyDrawGenData.GetUnitsCategories
                 If (Not oDTUnitCategories Is Nothing) Then
                     DataGridViewUnit.Rows.Clear()
 
@@ -232,7 +232,7 @@ Public Class UnitsCtl
 
                 For iRow As Integer = 0 To DataGridViewUnit.Rows.Count - 1
                     ' Column 0 of the returned table is the unit name used as the combo item.
-                    oDatatable = CommonFunc.GetJalnoVikGenData.GetUnitsByCategoryID(DataGridViewUnit.Item(0, iRow).Tag)
+                    oDatatable = CommonFunc.GetHyDrawGenData.GetUnitsByCategoryID(DataGridViewUnit.Item(0, iRow).Tag)
 
                     '-- Set The DataGridViewComboBoxCell
                     oDgComboBoxCellUnit = DataGridViewUnit.Rows(iRow).Cells(1)
@@ -246,9 +246,9 @@ Public Class UnitsCtl
                     If (RadImperial.Checked = True) Then
                         ' The default is looked up by the category's display name (cell 0 Value),
                         ' not by its ID.
-                        strDefaultUnitname = CommonFunc.GetJalnoVikGenData.GetDefaultUnit(DataGridViewUnit.Rows(iRow).Cells(0).Value, HyDrawSystem.Utilities.EnumUnitType.Imperial)
+                        strDefaultUnitname = CommonFunc.GetHyDrawGenData.GetDefaultUnit(DataGridViewUnit.Rows(iRow).Cells(0).Value, HyDrawSystem.Utilities.EnumUnitType.Imperial)
                     Else
-                        strDefaultUnitname = CommonFunc.GetJalnoVikGenData.GetDefaultUnit(DataGridViewUnit.Rows(iRow).Cells(0).Value, HyDrawSystem.Utilities.EnumUnitType.Metric)
+                        strDefaultUnitname = CommonFunc.GetHyDrawGenData.GetDefaultUnit(DataGridViewUnit.Rows(iRow).Cells(0).Value, HyDrawSystem.Utilities.EnumUnitType.Metric)
                     End If
 
                     If (strDefaultUnitname.Trim = String.Empty) Then

@@ -5,7 +5,15 @@ Imports TalvaBex.HyDrawDataService
 ''' </summary>
 Public Class HyDrawComponentDataService
     Implements IDisposable
-    Private ReadOnly oClient As HyDrawDataServiceClient = HyDrawDataServiceClientConfigurator.GetConfiguredClient()
+    Private oConfiguredClient As HyDrawDataServiceClient
+
+    ''' <summary>The service client, configured at the first call: a local search makes this object too and calls nothing on it.</summary>
+    Private ReadOnly Property oClient As HyDrawDataServiceClient
+        Get
+            If oConfiguredClient Is Nothing Then oConfiguredClient = HyDrawDataServiceClientConfigurator.GetConfiguredClient()
+            Return oConfiguredClient
+        End Get
+    End Property
 
     Public Function ValidateVESTOnlineDataUser(ByVal SerialNumber As String, ByRef IsError As Boolean, ByRef SubscriptionStartDate As DateTime, ByRef SubscriptionExpiryDate As DateTime, ByRef SubscriptionExpired As Boolean) As Boolean
         Dim oReply As ValidateUserBySerialNumberResponse = oClient.Service.ValidateUserBySerialNumber(New ValidateUserBySerialNumberRequest With {.SerialNumber = SerialNumber})
@@ -41,7 +49,7 @@ Public Class HyDrawComponentDataService
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If oClient IsNot Nothing Then oClient.Abort()
+        If oConfiguredClient IsNot Nothing Then oConfiguredClient.Abort()
     End Sub
 End Class
 

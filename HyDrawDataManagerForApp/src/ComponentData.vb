@@ -115,12 +115,14 @@ Partial Public Class ComponentData
         Return Search(SearchWhere(ComponentTypeId, Manufacturer, "", "", "", 0, PartNumber), SearchCriteria, SearchCondition)
     End Function
 
+    ' The callers hand on a unit type or an application ID where the name says library ID, so the
+    ' models linked to the symbol are not narrowed by it.
     Public Function GetLinkedCompData(ByVal CompTypeId As Object, ByVal Manufacturer As Object, ByVal ModelCode As String, ByVal SymbolName As String, ByVal LibraryID As Integer, ByVal UnitType As Integer) As DataTable
-        Return Search(SearchWhere(CompTypeId, Manufacturer, ModelCode, "", SymbolName, LibraryID), Nothing, Nothing)
+        Return Search(SearchWhere(CompTypeId, Manufacturer, ModelCode, "", SymbolName, 0), Nothing, Nothing)
     End Function
 
     Public Function GetLinkedCompData(ByVal CompTypeId As Object, ByVal Manufacturers As Object, ByVal ModelCode As String, ByVal SymbolName As String, ByVal LibraryID As Integer, ByVal SearchCriteria As String(), ByVal SearchCondition As String(), ByVal UnitType As Integer) As DataTable
-        Return Search(SearchWhere(CompTypeId, Manufacturers, ModelCode, "", SymbolName, LibraryID), SearchCriteria, SearchCondition)
+        Return Search(SearchWhere(CompTypeId, Manufacturers, ModelCode, "", SymbolName, 0), SearchCriteria, SearchCondition)
     End Function
 
     Public Function GetLinkedCompDataForApplicatoion(ByVal CompTypeId As Object, ByVal Manufacturer As Object, ByVal ModelCode As String, ByVal SymbolName As String, ByVal LibraryID As Integer, ByVal SearchCriteria As String(), ByVal SearchCondition As String(), ByVal UnitType As Integer) As DataTable
@@ -128,7 +130,7 @@ Partial Public Class ComponentData
     End Function
 
     Public Function GetLinkedCompDataForApplicatoionByPartNumber(ByVal CompTypeId As Object, ByVal Manufacturer As Object, ByVal PartNumber As String, ByVal SymbolName As String, ByVal LibraryID As Integer, ByVal SearchCriteria As String(), ByVal SearchCondition As String(), ByVal UnitType As Integer) As DataTable
-        Return Search(SearchWhere(CompTypeId, Manufacturer, "", "", SymbolName, LibraryID, PartNumber), SearchCriteria, SearchCondition)
+        Return Search(SearchWhere(CompTypeId, Manufacturer, "", "", SymbolName, 0, PartNumber), SearchCriteria, SearchCondition)
     End Function
 
     Public Function GetComponentListAsAccessory(ByVal ComponentTypeId As Object, ByVal Manufacturer As Object, ByVal ModelCode As String, ByVal SearchCriteria As String(), ByVal ApplicationID As Integer, ByVal UnitType As Integer, ByVal SearchCondition As String()) As DataTable

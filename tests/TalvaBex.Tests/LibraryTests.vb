@@ -104,4 +104,49 @@ Public Class LibraryTests
         Assert.Equal({"P-200-A", "V-10-N"}, oRows.AsEnumerable.Select(Function(r) r("ModelCode").ToString).ToArray)
         Assert.Equal("350", oRows.Rows(1)("MaxPressure"))
     End Sub
+    <Fact>
+    Public Sub FComponentSelectFindsAPumpOfTheLibrary()
+        UseLibrary(Built)
+        Dim oPump As New Component With {.Application = "Hydraulic"}
+        oPump.InternalProperties.AddProperty(New PropertySpec("ComponentType", "Component Type", "Pump"))
+        oPump.InternalProperties.AddProperty(New PropertySpec("SymbolName", "Symbol Name", "PUMP_FIXED"))
+        oPump.InternalProperties.AddProperty(New PropertySpec("LibraryName", "Library Name", "Hydraulic Symbols"))
+        Dim Listed As New List(Of String), oFault As Exception = Nothing
+        ' The user's part, once the modal dialog is up: type a model code, search, click the second row, OK.
+        Dim oTimer As New Timer With {.Interval = 300}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oForm = Application.OpenForms.OfType(Of FComponentSelect).FirstOrDefault
+                                    If oForm Is Nothing OrElse Not oForm.Visible Then Return
+                                    oTimer.Stop()
+                                    ' A message box on the way (no result, an error) is closed and fails the test.
+                                    Dim oWatch As New Timer With {.Interval = 2000}
+                                    AddHandler oWatch.Tick, Sub()
+                                                                For Each oOther In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot oForm).ToArray
+                                                                    oFault = New Exception("Message shown: " & String.Join(" ", oOther.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                                                    oOther.Close()
+                                                                Next
+                                                            End Sub
+                                    oWatch.Start()
+                                    Try
+                                        CType(oForm.Controls.Find("rbAllModels", True)(0), RadioButton).Checked = True
+                                        oForm.Controls.Find("TxtModelCode", True)(0).Text = "P-"
+                                        CType(oForm.Controls.Find("ButtSearch", True)(0), Button).PerformClick()
+                                        Dim oGrid = CType(oForm.Controls.Find("DGVModelProperties", True)(0), DataGridView)
+                                        Listed.AddRange(oGrid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("ModelCode").Value.ToString))
+                                        oGrid.CurrentCell = oGrid.Rows(Listed.IndexOf("P-200-A")).Cells("ModelCode")
+                                        GetType(DataGridView).GetMethod("OnCellMouseClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oGrid, {New DataGridViewCellMouseEventArgs(oGrid.CurrentCell.ColumnIndex, oGrid.CurrentCell.RowIndex, 1, 1, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))})
+                                        CType(oForm.Controls.Find("ButtOK", True)(0), Button).PerformClick()
+                                    Catch ex As Exception
+                                        oFault = ex
+                                    End Try
+                                    oWatch.Stop()
+                                    If oForm.Visible Then oForm.Close()
+                                End Sub
+        oTimer.Start()
+        FComponentSelect.SetResourceManager(New VestLocalization.ResManager)
+        Dim oModel As ModelData = New FComponentSelect().SelectComponent(oPump, Utilities.EnumUnitType.Metric, False, False, False, Nothing, "", "", False, False)
+        Assert.Null(oFault)
+        Assert.Equal({"P-100-A", "P-100-B", "P-200-A"}, Listed.OrderBy(Function(s) s).ToArray)
+        Assert.Equal("P-200-A", oModel.GetPropertyByInternalName("ModelCode").Value)
+    End Sub
 End Class

@@ -1,0 +1,95 @@
+Imports System.IO
+Imports CalvaTec
+Imports HyDrawCAD2024_Utility
+Imports Xunit
+
+''' <summary>
+''' The Options command and dialogs under Xvfb, on a drawing open in the AutoCAD stand-in's host.
+''' The licence stand-in refuses, so `op` ends at its check; the tests of the dialog begin behind it.
+''' </summary>
+Public Class OptionsTests
+    Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "calvatec-tests")
+    Private Shared ReadOnly Host As AcadHost.Host
+
+    Shared Sub New()
+        Directory.CreateDirectory(Dir)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Dir, "config"))
+        ' The component library that ships with the build.
+        Dim library As String = Path.Combine(Path.GetDirectoryName(GetType(OptionsTests).Assembly.Location), "HyDrawLibrary")
+        Directory.CreateDirectory(Path.Combine(Dir, "SubSystems", "MenuData"))
+        File.Copy(Path.Combine(library, "SubSystems", "MyStacksData.mdb"), Path.Combine(Dir, "SubSystems", "MenuData", "SubsystemData.mdb"), True)
+        With New CUtility()
+            .LocalDataPath = Path.Combine(library, "Data")
+            .LocalSymbolLibraryPath = Directory.CreateDirectory(Path.Combine(Dir, "Symbols", "Miscellaneous Symbols")).Parent.FullName
+            .LocalSubSystemDataPath = Path.Combine(Dir, "SubSystems")
+            .IsLocalData = True
+        End With
+        Host = New AcadHost.Host(New StringReader(""), New StringWriter())
+        Host.Start({GetType(CSettings).Assembly.Location}, Nothing)
+        NewfSettings.SetResourceManager(New VestLocalization.ResManager)
+        fSetLibrary.SetResourceManager(New VestLocalization.ResManager)
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
+        Return DirectCast(parent.Controls.Find(name, True)(0), T)
+    End Function
+
+    ''' <summary>Runs the call; every form it opens is closed, and the text of each is returned.</summary>
+    Private Shared Function FormsShownBy(ByVal show As Action, ByVal ParamArray keep() As Form) As List(Of String)
+        Dim shown As New List(Of String)
+        Using timer As New Timer With {.Interval = 300}
+            AddHandler timer.Tick, Sub()
+                                       For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) Not keep.Contains(f)).ToArray()
+                                           shown.Add(String.Join(" ", dialog.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(dialog)))))
+                                           dialog.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            show()
+        End Using
+        Return shown
+    End Function
+
+    Private Shared Sub Click(ByVal button As Button)
+        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(button, {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub OpCommandStopsAtTheLicenceCheck()
+        Dim output As New StringWriter()
+        Dim opened As List(Of String) = FormsShownBy(Sub()
+                                                         Dim h As New AcadHost.Host(New StringReader("op" & vbLf), output)
+                                                         h.Start({GetType(CSettings).Assembly.Location}, Nothing)
+                                                         h.Run()
+                                                     End Sub)
+        Assert.Empty(opened)
+        Assert.DoesNotContain("Error in command", output.ToString())
+        Assert.Equal(DialogResult.Cancel, New CSettings().showOptions(0))
+    End Sub
+
+    ''' <summary>Opens the dialog on the active drawing, lets change() set its pages, presses OK and returns the drawing's settings.</summary>
+    Private Shared Function SaveThroughOptions(ByVal change As Action(Of NewfSettings)) As Settings
+        Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using dialog As New NewfSettings(0, "")
+            Dim shown As List(Of String) = FormsShownBy(Sub()
+                                                            dialog.Show()
+                                                            Application.DoEvents()
+                                                        End Sub, dialog)
+            change(dialog)
+            shown.AddRange(FormsShownBy(Sub() Click(Find(Of Button)(dialog, "BtnOK")), dialog))
+        End Using
+        Return CUtility.ReadData(doc)
+    End Function
+
+    <Fact>
+    Public Sub OptionsSaveASettingOfEachTabIntoTheDrawing()
+        Dim before As Settings = CUtility.ReadData(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+        Dim saved As Settings = SaveThroughOptions(Sub(dialog)
+                                                       Find(Of TextBox)(dialog, "TxtCompItemID").Text = "200"
+                                                       Find(Of CheckBox)(dialog, "ChkCommandLine").Checked = Not before.UseCommandLine
+                                                   End Sub)
+        Assert.Equal("200", saved.CompItemIDStartWith)
+        Assert.Equal(Not before.UseCommandLine, saved.UseCommandLine)
+    End Sub
+
+End Class
