@@ -27,12 +27,12 @@ Public Class frmAllignCavity
         swApp = value
         partDoc = oDocument
         lengthUnit = nLengthUnit
-        txtFirstCavity = New TextBox With {.Location = New Point(12, 12), .Width = 170, .ReadOnly = True}
-        optX = New RadioButton With {.Text = "X", .Location = New Point(12, 42), .Checked = True, .AutoSize = True}
-        optY = New RadioButton With {.Text = "Y", .Location = New Point(62, 42), .AutoSize = True}
-        optZ = New RadioButton With {.Text = "Z", .Location = New Point(112, 42), .AutoSize = True}
-        cmdOK = New Button With {.Text = "OK", .Location = New Point(12, 72)}
-        cmdCancel = New Button With {.Text = "Cancel", .Location = New Point(100, 72)}
+        txtFirstCavity = New TextBox With {.Name = "txtFirstCavity", .Location = New Point(12, 12), .Width = 170, .ReadOnly = True}
+        optX = New RadioButton With {.Name = "optX", .Text = "X", .Location = New Point(12, 42), .Checked = True, .AutoSize = True}
+        optY = New RadioButton With {.Name = "optY", .Text = "Y", .Location = New Point(62, 42), .AutoSize = True}
+        optZ = New RadioButton With {.Name = "optZ", .Text = "Z", .Location = New Point(112, 42), .AutoSize = True}
+        cmdOK = New Button With {.Name = "cmdOK", .Text = "OK", .Location = New Point(12, 72)}
+        cmdCancel = New Button With {.Name = "cmdCancel", .Text = "Cancel", .Location = New Point(100, 72)}
         Controls.AddRange(New Control() {txtFirstCavity, optX, optY, optZ, cmdOK, cmdCancel})
         Text = "Align Cavities"
         ClientSize = New Size(195, 105)

@@ -33,12 +33,12 @@ Public Class frmCopyCavity
         swApp = value
         partDoc = oDocument
         lengthUnit = nLengthUnit
-        lblCavity = New Label With {.Text = "Cavity", .Location = New Point(12, 15), .AutoSize = True}
-        txtCavity = New TextBox With {.Location = New Point(110, 12), .Width = 160, .ReadOnly = True}
-        lblComponentID = New Label With {.Text = "Component ID", .Location = New Point(12, 45), .AutoSize = True}
-        txtComponentID = New TextBox With {.Location = New Point(110, 42), .Width = 160}
-        cmdOK = New Button With {.Text = "OK", .Location = New Point(110, 75)}
-        cmdCancel = New Button With {.Text = "Cancel", .Location = New Point(195, 75), .DialogResult = DialogResult.Cancel}
+        lblCavity = New Label With {.Name = "lblCavity", .Text = "Cavity", .Location = New Point(12, 15), .AutoSize = True}
+        txtCavity = New TextBox With {.Name = "txtCavity", .Location = New Point(110, 12), .Width = 160, .ReadOnly = True}
+        lblComponentID = New Label With {.Name = "lblComponentID", .Text = "Component ID", .Location = New Point(12, 45), .AutoSize = True}
+        txtComponentID = New TextBox With {.Name = "txtComponentID", .Location = New Point(110, 42), .Width = 160}
+        cmdOK = New Button With {.Name = "cmdOK", .Text = "OK", .Location = New Point(110, 75)}
+        cmdCancel = New Button With {.Name = "cmdCancel", .Text = "Cancel", .Location = New Point(195, 75), .DialogResult = DialogResult.Cancel}
         Controls.AddRange(New Control() {lblCavity, txtCavity, lblComponentID, txtComponentID, cmdOK, cmdCancel})
         Text = "Copy Cavity"
         ClientSize = New Size(285, 110)

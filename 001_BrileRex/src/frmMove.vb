@@ -31,11 +31,11 @@ Public Class frmMove
         Else
             oCavityFeature = oCavityOrFace
         End If
-        txtX = New TextBox With {.Location = New Point(40, 12), .Width = 90, .Text = "0"}
-        txtY = New TextBox With {.Location = New Point(40, 40), .Width = 90, .Text = "0"}
-        txtZ = New TextBox With {.Location = New Point(40, 68), .Width = 90, .Text = "0"}
-        cmdOK = New Button With {.Text = "OK", .Location = New Point(150, 12)}
-        cmdCancel = New Button With {.Text = "Cancel", .Location = New Point(150, 42)}
+        txtX = New TextBox With {.Name = "txtX", .Location = New Point(40, 12), .Width = 90, .Text = "0"}
+        txtY = New TextBox With {.Name = "txtY", .Location = New Point(40, 40), .Width = 90, .Text = "0"}
+        txtZ = New TextBox With {.Name = "txtZ", .Location = New Point(40, 68), .Width = 90, .Text = "0"}
+        cmdOK = New Button With {.Name = "cmdOK", .Text = "OK", .Location = New Point(150, 12)}
+        cmdCancel = New Button With {.Name = "cmdCancel", .Text = "Cancel", .Location = New Point(150, 42)}
         Controls.AddRange(New Control() {New Label With {.Text = "dX", .Location = New Point(12, 15), .AutoSize = True}, txtX,
                                          New Label With {.Text = "dY", .Location = New Point(12, 43), .AutoSize = True}, txtY,
                                          New Label With {.Text = "dZ", .Location = New Point(12, 71), .AutoSize = True}, txtZ, cmdOK, cmdCancel})

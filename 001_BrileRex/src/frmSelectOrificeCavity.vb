@@ -28,11 +28,11 @@ Public Class frmSelectOrificeCavity
         swApp = value
         partDoc = oDocument
         lengthUnit = nLengthUnit
-        txtComponentID = New TextBox With {.Location = New Point(110, 12), .Width = 150}
-        optMergeCavities = New CheckBox With {.Text = "Merge with cavity", .Location = New Point(12, 42), .Checked = True, .AutoSize = True}
-        optSeparateCavity = New RadioButton With {.Text = "Separate cavity", .Location = New Point(140, 42), .AutoSize = True}
-        cmdOK = New Button With {.Text = "OK", .Location = New Point(110, 72)}
-        cmdCancel = New Button With {.Text = "Cancel", .Location = New Point(190, 72)}
+        txtComponentID = New TextBox With {.Name = "txtComponentID", .Location = New Point(110, 12), .Width = 150}
+        optMergeCavities = New CheckBox With {.Name = "optMergeCavities", .Text = "Merge with cavity", .Location = New Point(12, 42), .Checked = True, .AutoSize = True}
+        optSeparateCavity = New RadioButton With {.Name = "optSeparateCavity", .Text = "Separate cavity", .Location = New Point(140, 42), .AutoSize = True}
+        cmdOK = New Button With {.Name = "cmdOK", .Text = "OK", .Location = New Point(110, 72)}
+        cmdCancel = New Button With {.Name = "cmdCancel", .Text = "Cancel", .Location = New Point(190, 72)}
         Controls.AddRange(New Control() {New Label With {.Text = "Component ID", .Location = New Point(12, 15), .AutoSize = True},
                                          txtComponentID, optMergeCavities, optSeparateCavity, cmdOK, cmdCancel})
         Text = "Insert Orifice"

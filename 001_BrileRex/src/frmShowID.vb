@@ -27,10 +27,10 @@ Public Class frmShowID
         swApp = value
         partDoc = oDocument
         lengthUnit = nLengthUnit
-        optShow = New RadioButton With {.Text = "Show", .Location = New Point(12, 12), .Checked = True, .AutoSize = True}
-        optHide = New RadioButton With {.Text = "Hide", .Location = New Point(12, 38), .AutoSize = True}
-        cmdOK = New Button With {.Text = "OK", .Location = New Point(110, 10)}
-        cmdCancel = New Button With {.Text = "Cancel", .Location = New Point(110, 40)}
+        optShow = New RadioButton With {.Name = "optShow", .Text = "Show", .Location = New Point(12, 12), .Checked = True, .AutoSize = True}
+        optHide = New RadioButton With {.Name = "optHide", .Text = "Hide", .Location = New Point(12, 38), .AutoSize = True}
+        cmdOK = New Button With {.Name = "cmdOK", .Text = "OK", .Location = New Point(110, 10)}
+        cmdCancel = New Button With {.Name = "cmdCancel", .Text = "Cancel", .Location = New Point(110, 40)}
         Controls.AddRange(New Control() {optShow, optHide, cmdOK, cmdCancel})
         Text = "Show/Hide Cavity ID"
         ClientSize = New Size(200, 75)

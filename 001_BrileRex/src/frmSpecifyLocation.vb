@@ -56,9 +56,9 @@ Public Class frmSpecifyLocation
         oCavityStruct = oStruct
         oCavityStructs = oStructs
         oInsertForm = oParentForm
-        lblPrompt = New Label With {.Text = "Select the face and the point for the cavity.", .Location = New Point(12, 12), .AutoSize = True}
-        cmdOK = New Button With {.Text = "OK", .Location = New Point(12, 40)}
-        cmdCancel = New Button With {.Text = "Cancel", .Location = New Point(100, 40)}
+        lblPrompt = New Label With {.Name = "lblPrompt", .Text = "Select the face and the point for the cavity.", .Location = New Point(12, 12), .AutoSize = True}
+        cmdOK = New Button With {.Name = "cmdOK", .Text = "OK", .Location = New Point(12, 40)}
+        cmdCancel = New Button With {.Name = "cmdCancel", .Text = "Cancel", .Location = New Point(100, 40)}
         Controls.AddRange(New Control() {lblPrompt, cmdOK, cmdCancel})
         Text = "Specify Location"
         ClientSize = New Size(280, 75)

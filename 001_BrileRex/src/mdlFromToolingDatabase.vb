@@ -34,7 +34,7 @@ Module mdlFromToolingDatabase
             End Try
 
             Dim objToolList() As String = Nothing
-            objToolLib.GetToolsList(ToolLibrary.VestToolType.vestDrill, 0, 999999, objToolList)
+            objToolLib.GetToolsList(ToolLibrary.VestToolType.VestDrillTool, 0, 999999, objToolList)
 
             If objToolLib IsNot Nothing Then objToolLib.CloseConn()
             objToolLib = Nothing

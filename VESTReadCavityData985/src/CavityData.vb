@@ -681,7 +681,8 @@ Namespace Extensions.classes
         ''' <summary>Moves the cavity's centre to the point (in model coordinates).</summary>
         Public Sub MoveCavity(ByVal oPoint As MathPoint, ByVal bUpdate As Boolean)
             Dim dPoint() As Double = oPoint.ArrayData
-            SetValue("CavityCenterData", dPoint(0) & ";" & dPoint(1) & ";" & dPoint(2))
+            Dim oParameter As Parameter = oAttset.GetParameter("CavityCenterData")
+            If oParameter IsNot Nothing Then oParameter.SetStringValue2(String.Join(";", dPoint.Take(3).Select(Function(d) d.ToString(Globalization.CultureInfo.InvariantCulture))), swInConfigurationOpts_e.swAllConfiguration, "")
             If bUpdate Then Update(True)
         End Sub
 

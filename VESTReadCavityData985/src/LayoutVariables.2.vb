@@ -89,12 +89,12 @@ Namespace Extensions.classes
             Return dLength > 0 AndAlso dWidth > 0 AndAlso dThickness > 0
         End Function
 
-        ''' <summary>Every cavity of the part as CavityData (nType -1: all kinds, else only that many ports).</summary>
-        Public Function GetAllCavityDataCollection(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal nType As Integer) As Collection
+        ''' <summary>Every cavity of the part as CavityData, read in the given unit (-1: millimetres).</summary>
+        Public Function GetAllCavityDataCollection(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal nLengthUnit As swLengthUnit_e) As Collection
             Dim col As New Collection
-            For Each oFeature As Feature In GetCavityFeatures(swApp, oDoc, swLengthUnit_e.swMM)
-                Dim oCavity As New CavityData(swApp, oFeature, oDoc, swLengthUnit_e.swMM)
-                If nType = -1 OrElse oCavity.NumberOfPorts = nType Then col.Add(oCavity)
+            If nLengthUnit < 0 Then nLengthUnit = swLengthUnit_e.swMM
+            For Each oFeature As Feature In GetCavityFeatures(swApp, oDoc, nLengthUnit)
+                col.Add(New CavityData(swApp, oFeature, oDoc, nLengthUnit))
             Next
             Return col
         End Function
@@ -267,17 +267,18 @@ Namespace Extensions.classes
             Return ShiftCavityCenterPointToResolveFeatureError(oFeature, swLengthUnit_e.swMM)
         End Function
 
-        ''' <summary>Suppresses or unsuppresses the cavity, or every cavity of its footprint when it is one.</summary>
-        Public Function SuppressUnSuppressCavityOrFP(ByVal swApp As SldWorks, ByVal oFeature As Feature, ByVal bSuppress As Boolean) As Boolean
+        ''' <summary>Suppresses the cavity when it is unsuppressed, else unsuppresses it; with bWholeFootprint every cavity of its footprint likewise.</summary>
+        Public Function SuppressUnSuppressCavityOrFP(ByVal swApp As SldWorks, ByVal oFeature As Feature, ByVal bWholeFootprint As Boolean) As Boolean
             Dim oDoc As ModelDoc2 = swApp.ActiveDoc
             Dim colCavities As New Collection
             Dim oCavity As New CavityData(swApp, oFeature, oDoc, swLengthUnit_e.swMM)
-            If oCavity.PrepareCavityForRead() AndAlso oCavity.IsFootPrint Then oCavity.GetAllCavitiesOfFootprint(colCavities) Else colCavities.Add(oFeature)
+            If bWholeFootprint AndAlso oCavity.PrepareCavityForRead() AndAlso oCavity.IsFootPrint Then oCavity.GetAllCavitiesOfFootprint(colCavities) Else colCavities.Add(oFeature)
+            Dim vSuppressed As Object = oFeature.IsSuppressed2(swInConfigurationOpts_e.swThisConfiguration, Nothing)
             oDoc.ClearSelection2(True)
             For Each oMember As Feature In colCavities
                 oMember.Select2(True, 0)
             Next
-            Dim bDone As Boolean = If(bSuppress, oDoc.EditSuppress2(), oDoc.EditUnsuppress2())
+            Dim bDone As Boolean = If(CBool(vSuppressed(UBound(vSuppressed))), oDoc.EditUnsuppress2(), oDoc.EditSuppress2())
             oDoc.ClearSelection2(True)
             Return bDone
         End Function

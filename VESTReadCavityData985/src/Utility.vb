@@ -5,6 +5,13 @@ Namespace Extensions.classes
     ''' <summary>Unit conversions between the part's internal units (metre, radian) and the user's, and angle helpers.</summary>
     Public Class Utility
 
+        ''' <summary>Per document, whether the add-in's document events are attached (1) or detached (0).</summary>
+        Private Shared ReadOnly oSWEventsState As New Dictionary(Of Object, Integer)
+
+        Public Sub AttachSWEvents(ByVal oDoc As Object, ByVal nState As Integer)
+            If oDoc IsNot Nothing Then oSWEventsState(oDoc) = nState
+        End Sub
+
         ''' <summary>A length in the given unit as metres.</summary>
         Public Function ChangeValueInInternalUnit(ByVal dValue As Double, ByVal nLengthUnit As swLengthUnit_e) As Double
             Select Case nLengthUnit

@@ -241,7 +241,7 @@ namespace SolidWorks.Interop.sldworks
 
         /// <summary>
         /// Selects the nearest face whose plane the ray meets ahead of its start (within the
-        /// radius behind it); faces only (type 2). False when no face is met.
+        /// radius behind it), picked where the ray meets it; faces only (type 2). False when no face is met.
         /// </summary>
         public bool SelectByRay(double PointX, double PointY, double PointZ, double DirX, double DirY, double DirZ, double Radius, int TypeWanted, bool Append, int Mark, int Option)
         {
@@ -250,7 +250,7 @@ namespace SolidWorks.Interop.sldworks
             var direction = new[] { DirX, DirY, DirZ };
             Face2 nearest = null;
             double best = double.MaxValue;
-            foreach (var face in doc.AllFeatures().SelectMany(f => f.Faces))
+            foreach (var face in doc.AllFeatures().SelectMany(f => ((object[])f.GetFaces() ?? new object[0]).Cast<Face2>()))
             {
                 double along = direction[0] * face.NormalData[0] + direction[1] * face.NormalData[1] + direction[2] * face.NormalData[2];
                 if (Math.Abs(along) < 1e-12) continue;
@@ -258,7 +258,10 @@ namespace SolidWorks.Interop.sldworks
                 double t = (offset[0] * face.NormalData[0] + offset[1] * face.NormalData[1] + offset[2] * face.NormalData[2]) / along;
                 if (t >= -Radius && t < best) { best = t; nearest = face; }
             }
-            return nearest != null && doc.Selection.Select(nearest, Append, Mark);
+            if (nearest == null || !doc.Selection.Select(nearest, Append, Mark)) return false;
+            // The pick point is where the ray meets the face.
+            doc.Selection.PickPoints[nearest] = MathVector.Combine(start, direction, best);
+            return true;
         }
     }
 

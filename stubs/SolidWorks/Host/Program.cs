@@ -4,10 +4,13 @@
 // ProgIds as the add-in's CreateObject did, and runs typed lines:
 //   new NAME PROGID [ARGS...]  make the class with that ProgId (or full name) as NAME; the add-in
 //                              gives $app, $doc and an access code to the classes that take them
-//   call NAME METHOD ARGS...   call a public method; ARGS are $app, $doc, $NAME, $result (what
+//   call NAME METHOD ARGS...   call a public method (set_FIELD VALUE sets a public field); ARGS are $app, $doc, $NAME, $result (what
 //                              the last call returned), nothing, "text", numbers
 //   part | open FILE | save FILE | tree     new part, open, save, print the feature tree
 //   select FEATURE             select a feature of the part, as a pick in the graphics area
+//   ray X Y Z DX DY DZ         pick the face a ray meets, where it meets it (metres)
+//   collect NAME FEATURE...    the features as a Collection named NAME, as the add-in hands on
+//                              the cavities picked in its browser
 //   set CONTROL VALUE | click CONTROL      type into (1 checks a box) or click a dialog's control
 // Message boxes the code shows are printed and answered with their default button.
 // Start: mono VestHost.exe --load A.dll [--load B.dll] [part.txt] < session.txt
@@ -97,6 +100,16 @@ namespace VestHost
                     bool selected = ((ModelDoc2)app.ActiveDoc).Extension.SelectByID2(words[1], "", 0, 0, 0, false, 0, null, 0);
                     output.WriteLine((selected ? "selected " : "no feature ") + words[1]);
                     break;
+                case "ray":
+                    var ray = words.Skip(1).Select(w => double.Parse(w, CultureInfo.InvariantCulture)).ToArray();
+                    bool hit = ((ModelDoc2)app.ActiveDoc).Extension.SelectByRay(ray[0], ray[1], ray[2], ray[3], ray[4], ray[5], 0.001, 2, false, 0, 0);
+                    output.WriteLine(hit ? "picked a face" : "no face");
+                    break;
+                case "collect":
+                    var features = new Microsoft.VisualBasic.Collection();
+                    foreach (var name in words.Skip(2)) features.Add(((ModelDoc2)app.ActiveDoc).FeatureByName(name));
+                    objects[words[1]] = features;
+                    break;
                 case "set": SetControl(FindControl(words[1]), words[2].Trim('"')); break;
                 case "click":
                     var button = FindControl(words[1]);
@@ -157,7 +170,15 @@ namespace VestHost
 
         static void Call(Dictionary<string, object> objects, object target, string name, List<string> words, TextWriter output)
         {
-            var method = target.GetType().GetMethods().First(m => m.Name.Equals(name, StringComparison.OrdinalIgnoreCase) && m.GetParameters().Length == words.Count);
+            var method = target.GetType().GetMethods().FirstOrDefault(m => m.Name.Equals(name, StringComparison.OrdinalIgnoreCase) && m.GetParameters().Length == words.Count);
+            var field = method == null && name.StartsWith("set_") ? target.GetType().GetField(name.Substring(4)) : null;
+            if (field != null)
+            {
+                // A public field is set as a property would be.
+                field.SetValue(target, Argument(objects, words[0], field.FieldType));
+                return;
+            }
+            if (method == null) throw new MissingMethodException(target.GetType().FullName, name);
             var parameters = method.GetParameters();
             var values = new object[words.Count];
             for (int i = 0; i < words.Count; i++)

@@ -1,0 +1,100 @@
+Imports System.IO
+Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
+Imports VESTReadCavityData985.Extensions.classes
+Imports Xunit
+
+''' <summary>
+''' The cavity editing commands as the add-in runs them: through the host example, on a part of
+''' cartridge-valve cavities (revolve cuts with their cavity attribute), read back from the part
+''' the session saves.
+''' </summary>
+Public Class EditCavityTests
+
+    Private ReadOnly strFolder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "brilerex-" & Guid.NewGuid().ToString("N"))).FullName
+
+    ''' <summary>A part (in the stand-in's file form) with the cavities Cut-Revolve0.. (IDs cv-0..), each a 12 mm drill 30 mm deep along -Y.</summary>
+    Private Function MakePart(ByVal nCavities As Integer) As String
+        Dim strPart As String = "; SolidWorks stand-in part" & vbLf
+        For i As Integer = 0 To nCavities - 1
+            strPart &= String.Join(vbTab, "RevCut", "Cut-Revolve" & i) & vbLf &
+                String.Join(vbTab, " ProfileFeature", "Sketch", "point=0,0,0", "point=0,-0.03,0", "point=0,0,0", "point=0.006,0,0", "point=0.006,0,0", "point=0.006,-0.03,0", "segment=0,1,c", "segment=2,3", "segment=4,5") & vbLf &
+                String.Join(vbTab, " Attribute", "CavityAttributes", "definition=MDToolsS / WCCavityAttributes6_1", "param.CavityID=3:cv-" & i, "param.CavityVersion=3:2",
+                            "param.CavityType=3:CV", "param.NumberofPorts=3:1", "param.CircleDia0=3:20", "param.CircleDepth0=3:0", "param.CircleDia1=3:12", "param.CircleDepth1=3:30",
+                            "param.Port1Dia=3:8", "param.Port1NetName=3:P", "param.FOOTPRINTID=3:cv-" & i, "param.FPEnvelopeAngle=3:0", "param.CavityCenterData=3:0;0;0", "param.CavityAxisData=3:0;-1;0") & vbLf
+        Next
+        File.WriteAllText(Path.Combine(strFolder, "part.txt"), strPart)
+        Return Path.Combine(strFolder, "part.txt")
+    End Function
+
+    ''' <summary>Makes the command class with the access code, runs the lines in the host on the part, saves it as out.txt and gives what the host printed.</summary>
+    Private Function RunHost(ByVal strPart As String, ByVal strAccessCode As String, ParamArray strLines() As String) As String
+        Dim strBin As String = Path.GetDirectoryName(GetType(BrileRex.EditCavity).Assembly.Location)
+        Dim oStart As New ProcessStartInfo("mono", String.Format("""{0}"" --load ""{1}"" ""{2}""", Path.Combine(strBin, "VestHost.exe"), Path.Combine(strBin, "BrileRex.dll"), strPart)) With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
+        Using oHost As Process = Process.Start(oStart)
+            oHost.StandardInput.WriteLine("new e EditCavity_NET.EditCavity $app $doc """ & strAccessCode & """ false" & vbLf & "collect c Cut-Revolve0" & vbLf &
+                                          String.Join(vbLf, strLines) & vbLf & "save " & Path.Combine(strFolder, "out.txt"))
+            oHost.StandardInput.Close()
+            Dim strOutput As String = oHost.StandardOutput.ReadToEnd()
+            oHost.WaitForExit()
+            Return strOutput
+        End Using
+    End Function
+
+    Private Function OpenOutput(ByRef oCavity As CavityData) As ModelDoc2
+        Dim oApp As New SldWorks()
+        Dim oDoc As ModelDoc2 = oApp.OpenDoc6(Path.Combine(strFolder, "out.txt"), 1, 0, "", 0, 0)
+        oCavity = New CavityData(oApp, oDoc.FeatureByName("Cut-Revolve0"), oDoc, swLengthUnit_e.swMM)
+        Return oDoc
+    End Function
+
+    <Fact>
+    Public Sub ShowHideCavityID_PutsANoteOnEachCavity()
+        RunHost(MakePart(1), "1000", "call e ShowHideCavityID", "click cmdOK")
+        Assert.NotNull(OpenOutput(Nothing).FeatureByName("CavityID_Cut-Revolve0"))
+    End Sub
+
+    <Fact>
+    Public Sub deleteCavity_RemovesThePickedCavity()
+        RunHost(MakePart(2), "1000", "call e deleteCavity $c false false")
+        Dim oDoc As ModelDoc2 = OpenOutput(Nothing)
+        Assert.Null(oDoc.FeatureByName("Cut-Revolve0"))
+        Assert.NotNull(oDoc.FeatureByName("Cut-Revolve1"))
+    End Sub
+
+    <Fact>
+    Public Sub SuppressUnsuppressCavity_SuppressesAnUnsuppressedCavityAndBack()
+        RunHost(MakePart(1), "1000", "call e SuppressUnsuppressCavity $c false", "save " & Path.Combine(strFolder, "once.txt"), "call e SuppressUnsuppressCavity $c false")
+        Dim oOnce As ModelDoc2 = New SldWorks().OpenDoc6(Path.Combine(strFolder, "once.txt"), 1, 0, "", 0, 0)
+        Assert.True(oOnce.FeatureByName("Cut-Revolve0").IsSuppressed2(1, Nothing)(0))
+        Assert.False(OpenOutput(Nothing).FeatureByName("Cut-Revolve0").IsSuppressed2(1, Nothing)(0))
+    End Sub
+
+    <Fact>
+    Public Sub MoveCavity_MovesTheCentreByTheTypedDistances()
+        RunHost(MakePart(1), "1000", "call e MoveCavity $c", "set txtX 5", "set txtZ -2", "click cmdOK")
+        Dim oCavity As CavityData = Nothing, oCenter As MathPoint = Nothing
+        OpenOutput(oCavity)
+        Assert.True(oCavity.CavityCenterModelCord(oCenter))
+        Assert.Equal({0.005, 0, -0.002}, CType(oCenter.ArrayData, Double()))
+    End Sub
+
+    <Fact>
+    Public Sub RotateFootprint_TurnsTheFootprintByTheAngle()
+        RunHost(MakePart(1), "1000", "call e RotateFootprint $c ""90""")
+        Dim oCavity As CavityData = Nothing
+        OpenOutput(oCavity)
+        Assert.Equal("90", oCavity.FPEnvelopeAngle)
+    End Sub
+
+    ''' <summary>Without the add-in's own access code the lock check applies: a part past ten cavities is refused and nothing is done.</summary>
+    <Fact>
+    Public Sub LockCheck_RefusesEditingPastTenCavities()
+        Dim strOutput As String = RunHost(MakePart(11), "0", "call e deleteCavity $c false false")
+        Assert.Contains("at most 10 cavities", strOutput)
+        Assert.NotNull(OpenOutput(Nothing).FeatureByName("Cut-Revolve0"))
+        RunHost(MakePart(10), "0", "call e deleteCavity $c false false")
+        Assert.Null(OpenOutput(Nothing).FeatureByName("Cut-Revolve0"))
+    End Sub
+End Class
