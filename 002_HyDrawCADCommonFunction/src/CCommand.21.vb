@@ -339,7 +339,7 @@ Partial Public Class CCommand
 
                 ' Only the Custom naming style records the ID just used, through
                 ' CUtility.SaveLastItemIDUsed.
-                If ObjsettingsUtility.NamingStyle = Settings.EnumNamingStyle.Custom Then
+                If ObjsettingsUtility.NamingStyle = Settings.EnumNamingStyle.kCustomStyle Then
                     'save last item id used name incase naming style is "Custom"
                     CUtility.SaveLastItemIDUsed(oPropertySpec.Value, acDoc)
                 End If

@@ -24,6 +24,8 @@ Partial Public Class Settings
         OnlySum = 10
         OnlySubNum = 11
         Both = 12
+        Pentagon = 13
+        SquareUnderline = 14
     End Enum
     ''' <summary>
     ''' kOptionSequential is 0, so it is what an unset field of this type holds. Settings starts its
@@ -46,17 +48,21 @@ Partial Public Class Settings
         CountItem_DotCount = 12
         DotCount_CountItem = 13
         CountItem_DashCount = 14
+        BranchBased = 15
+        ItemCode = 16
     End Enum
     Public Enum EnumSolenoidNamingStyle
         kus = 0
         kEurope = 1
         SingleLetters = 2
+        JIS = 3
     End Enum
     Public Enum EnumNamingPreference
         kLeftToRight = 1
         kRightToLeft = 2
         kTopToBottom = 3
         kBottomToTop = 4
+        Component = 5
     End Enum
     Public Enum EnumConnectorSize
         kSmall = 0
@@ -129,10 +135,20 @@ Partial Public Class Settings
         kNumeric = 1
         kNone = 2
         CountComponentPerAssembly = 3
+        Alphanumeric = 4
+        VariableDigits = 5
+        Once = 6
+        Multiple = 7
+        Alternating = 8
     End Enum
     Public Enum EnumAutoStackAccessoryID
         kVertical = 0
         kHorizontal = 1
+        LeftToRight = 2
+        Leftside = 3
+        AutoPositionFromCenterOfAccessrory = 4
+        SubSystem = 5
+        Accessory = 6
     End Enum
     ''' <summary>
     ''' Where an inserted symbol came from; its name is written with the symbol's properties.
@@ -145,7 +161,66 @@ Partial Public Class Settings
         MakeSymbol = 4
         Anonymous = 5
         OEM = 6
+        Manual = 7
     End Enum
+    ''' <summary>
+    ''' Connection-line text: the spacing of its lines (4 mm, 0.157 in), and whether, and from
+    ''' which connection length, the text is shown at both ends.
+    ''' </summary>
+    Dim mvarDistanceBwLinesMM As Double = 4
+    Dim mvarDistanceBwLinesIN As Double = 0.157
+    Dim mvarDisplayTextBothSide As Boolean = False
+    Dim mvarConnectionLengthDispTextMM As Double = 100
+    Dim mvarConnectionLengthDispTextIN As Double = 4
+    Public Property DistanceBwLinesMM() As Double
+        Get
+            Return mvarDistanceBwLinesMM
+        End Get
+        Set(ByVal Value As Double)
+            mvarDistanceBwLinesMM = Value
+        End Set
+    End Property
+    Public Property DistanceBwLinesIN() As Double
+        Get
+            Return mvarDistanceBwLinesIN
+        End Get
+        Set(ByVal Value As Double)
+            mvarDistanceBwLinesIN = Value
+        End Set
+    End Property
+    Public Property DisplayTextBothSide() As Boolean
+        Get
+            Return mvarDisplayTextBothSide
+        End Get
+        Set(ByVal Value As Boolean)
+            mvarDisplayTextBothSide = Value
+        End Set
+    End Property
+    Public Property ConnectionLengthDispTextMM() As Double
+        Get
+            Return mvarConnectionLengthDispTextMM
+        End Get
+        Set(ByVal Value As Double)
+            mvarConnectionLengthDispTextMM = Value
+        End Set
+    End Property
+    Public Property ConnectionLengthDispTextIN() As Double
+        Get
+            Return mvarConnectionLengthDispTextIN
+        End Get
+        Set(ByVal Value As Double)
+            mvarConnectionLengthDispTextIN = Value
+        End Set
+    End Property
+    Public ReadOnly Property MinConLengthDualDispText() As Double
+        Get
+            If DrawingUnit = EnumUnitType.kImperial Then
+                Return mvarConnectionLengthDispTextIN
+            Else
+                Return mvarConnectionLengthDispTextMM
+            End If
+        End Get
+    End Property
     Dim mvarISOElementLoadBehavior As Boolean = True
     Public Property ISOElementLoadAtStartup() As Boolean
         Get

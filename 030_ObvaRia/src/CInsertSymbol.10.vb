@@ -289,7 +289,7 @@ Partial Public Class CInsertSymbol
             End If
             'Apply the scale factor
             With ObjSettingsutility
-                If .DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.ENGLISH_Unit Then
+                If .DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                     ScaleFactor = Math.Round((1 / 25.4), 6)
                 Else
                     ScaleFactor = 1

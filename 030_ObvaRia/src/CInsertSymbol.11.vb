@@ -585,19 +585,19 @@ err:
                         ' In Once mode the accessory's one-based position is appended, for example
                         ' parent P12 gives P12-1 and P12-2, or P12.1 and P12.2.
                         If drgSetting.AccessoryItemIDCount = Settings.EnumItemIDCount.Once Then
-                            If drgSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.Hyphen Then
+                            If drgSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.kDash Then
                                 oNewItemID = OItemID & "-" & CStr(i + 1)
 
-                            ElseIf drgSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.Period Then
+                            ElseIf drgSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
                                 oNewItemID = OItemID & "." & CStr(i + 1)
                             End If
                         ElseIf drgSetting.AccessoryItemIDCount = Settings.EnumItemIDCount.Alternating Then
                             ' In Alternating mode a letter suffix is appended instead, for example
                             ' P12-A or P12.B.
-                            If drgSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.Hyphen Then
+                            If drgSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.kDash Then
                                 oNewItemID = OItemID & "-" & GetSuffixChar(i + 1)
 
-                            ElseIf drgSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.Period Then
+                            ElseIf drgSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
                                 oNewItemID = OItemID & "." & CStr(GetSuffixChar(i + 1))
                             Else
                                 ' For any other separator the letter is appended directly, as in

@@ -550,8 +550,8 @@ Partial Public Class CInsertSymbol
                 Next
 
                 If oAccessories.Count > 0 Then
-                    Dim oFLinkedAccessories As FLinkedAccessories
-                    oFLinkedAccessories = New FLinkedAccessories
+                    Dim oFLinkedAccessories As HyDrawSystem.FLinkedAccessories
+                    oFLinkedAccessories = New HyDrawSystem.FLinkedAccessories
                     ' Runs only when accessories exist and receives the collection before
                     ' serialization, so whatever it leaves in oAccessories is what
                     ' GetAccessoriesString writes below.

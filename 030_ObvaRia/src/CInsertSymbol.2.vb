@@ -67,7 +67,7 @@ Partial Public Class CInsertSymbol
         Dim IsFactor As Boolean = False
 
 
-        If oSetting.DrawingUnit = Settings.EnumUnitType.Englisth_Unit Then
+        If oSetting.DrawingUnit = Settings.EnumUnitType.kImperial Then
             IsFactor = True
         End If
 
@@ -78,7 +78,7 @@ Partial Public Class CInsertSymbol
         ScaleFactor = 1.0
 
         If IsSubSystem = False Then
-            If oSetting.DrawingUnit = Settings.EnumUnitType.Englisth_Unit Then
+            If oSetting.DrawingUnit = Settings.EnumUnitType.kImperial Then
                 ScaleFactor = Math.Round(1 / 25.4, 6)
             Else
                 ScaleFactor = 1.0
@@ -90,7 +90,7 @@ Partial Public Class CInsertSymbol
         Dim oId As ObjectId
         ' Metric is also what ReadSymbolDrawingUnit returns when the library drawing stores no
         ' unit, so both paths agree on the default.
-        Dim SymbolDrawingUnit As Settings.EnumUnitType = Settings.EnumUnitType.Metric_Unit ' Mod2023Sep06, For older version if system did not save drawing unit
+        Dim SymbolDrawingUnit As Settings.EnumUnitType = Settings.EnumUnitType.kMetric ' Mod2023Sep06, For older version if system did not save drawing unit
         Using acLckDoc As DocumentLock = oDocument.LockDocument
             Using acTrans As Transaction = db.TransactionManager.StartTransaction
 
@@ -115,14 +115,14 @@ Partial Public Class CInsertSymbol
                 ' is scaled by 0.03937 to 3.937. An imperial sub-system in a metric drawing grows
                 ' 25.4 times. Matching units keep 1.0.
                 If IsSubSystem Then ' Mod2023Sep06
-                    If oSetting.DrawingUnit = Settings.EnumUnitType.Englisth_Unit Then
-                        If SymbolDrawingUnit = Settings.EnumUnitType.Metric_Unit Then
+                    If oSetting.DrawingUnit = Settings.EnumUnitType.kImperial Then
+                        If SymbolDrawingUnit = Settings.EnumUnitType.kMetric Then
                             ScaleFactor = Math.Round(1 / 25.4, 6)
                         End If
 
                     Else
 
-                        If SymbolDrawingUnit = Settings.EnumUnitType.Englisth_Unit Then
+                        If SymbolDrawingUnit = Settings.EnumUnitType.kImperial Then
                             ScaleFactor = 25.4
                         End If
 
@@ -303,7 +303,7 @@ Partial Public Class CInsertSymbol
                                     dOffsetTextY = 5.0
                                 End If
 
-                                If oSetting.DrawingUnit = Settings.EnumUnitType.Englisth_Unit Then
+                                If oSetting.DrawingUnit = Settings.EnumUnitType.kImperial Then
 
                                     dOffsetTextY = dOffsetTextY * (1 / 25.4)
                                 End If
@@ -318,7 +318,7 @@ Partial Public Class CInsertSymbol
                                     Else
                                         dOffsetTextY = 5.0
                                     End If
-                                    If oSetting.DrawingUnit = Settings.EnumUnitType.Englisth_Unit Then
+                                    If oSetting.DrawingUnit = Settings.EnumUnitType.kImperial Then
 
                                         dOffsetTextY = dOffsetTextY * (1 / 25.4)
                                     End If
@@ -399,7 +399,7 @@ Partial Public Class CInsertSymbol
                     ' The ENU style passes True for ISO_TEX_DES_EU and False for ISO_TEX_DES_US.
                     ' Any other style swaps the two flags, so exactly one layer gets True. This
                     ' runs for ports as well.
-                    If oSetting.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.ENU Then
+                    If oSetting.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.kus Then
                         ChangeSolinoidLayer("ISO_TEX_DES_EU", True)
                         ChangeSolinoidLayer("ISO_TEX_DES_US", False)
                     Else
@@ -442,7 +442,7 @@ Partial Public Class CInsertSymbol
     ''' from ObjSettingsutility.
     ''' </summary>
     Private Sub AssignItemIDForExceptionFromObjectManager(ByVal acTrans As Transaction, ByRef blkRef As BlockReference)
-        Dim oSym As New HyDrawCAD2024_Utility.SymbolProperty(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+        Dim oSym As New ObvaRia.SymbolProperty(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
         Dim oCompPropdata As New HyDrawSystem.Component
         oSym.ReadData(blkRef, oCompPropdata)
         Dim oSetting As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
@@ -508,7 +508,7 @@ Partial Public Class CInsertSymbol
         Dim oXRecordData As ResultBuffer
 
 
-        Dim UnitType As Settings.EnumUnitType = Settings.EnumUnitType.Metric_Unit
+        Dim UnitType As Settings.EnumUnitType = Settings.EnumUnitType.kMetric
         Try
             oXRecordData = ReadDocumentXData(oDB, "DrawingUnit")
             If oXRecordData IsNot Nothing Then

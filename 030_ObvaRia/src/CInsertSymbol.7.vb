@@ -246,7 +246,7 @@ Partial Public Class CInsertSymbol
 
                     ' Passes True for the designation layer that matches the solenoid naming style
                     ' and False for the other, so exactly one of the EU and US layers is selected.
-                    If objUtility.SolinoidNamingStyle = HyDrawCAD2024_Utility.Settings.EnumSolenoidNamingStyle.EU Then
+                    If objUtility.SolinoidNamingStyle = HyDrawCAD2024_Utility.Settings.EnumSolenoidNamingStyle.kEurope Then
                         ChangeSolinoidLayer("ISO_TEX_DES_EU", True)
                         ChangeSolinoidLayer("ISO_TEX_DES_US", False)
                     Else

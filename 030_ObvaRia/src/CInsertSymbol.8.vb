@@ -55,7 +55,7 @@ Partial Public Class CInsertSymbol
         ' For millimetre drawings, 1/25.4 = 0.0393700787 rounded to six places gives 0.03937. This
         ' value goes to the preview and to the reference's scale.
         ScaleFactor = 1
-        If objSettingsObj.DrawingUnit = Settings.EnumUnitType.Millimeters_mm Then
+        If objSettingsObj.DrawingUnit = Settings.EnumUnitType.kMetric Then
             ScaleFactor = Math.Round(1 / 25.4, 6)
         End If
         Dim result As Boolean = False
@@ -263,7 +263,7 @@ Partial Public Class CInsertSymbol
                                 If displayIndex <> 0 Then
                                     textVertical = 5
                                 End If
-                                If objSettingsObj.DrawingUnit = Settings.EnumUnitType.Millimeters_mm Then
+                                If objSettingsObj.DrawingUnit = Settings.EnumUnitType.kMetric Then
                                     textVertical = textVertical * (1 / 25.4)
                                 End If
                                 symbolProp.AddDisplayProperties(acBlkRef.ObjectId, symbolDisplayTable.Rows(rowIndex)(1), AppID, ComponentType, txtHeight, textVertical, isVisible, "", False, isSolinoidExist, False, Nothing)
@@ -275,7 +275,7 @@ Partial Public Class CInsertSymbol
                                 If displayIndex <> 0 Then
                                     textVertical = 5
                                 End If
-                                If objSettingsObj.DrawingUnit = Settings.EnumUnitType.Millimeters_mm Then
+                                If objSettingsObj.DrawingUnit = Settings.EnumUnitType.kMetric Then
                                     textVertical = textVertical * (1 / 25.4)
                                 End If
                                 symbolProp.AddDisplayProperties(acBlkRef.ObjectId, symbolDisplayTable.Rows(rowIndex)(1), AppID, ComponentType, txtHeight, textVertical, isVisible, "", False, isSolinoidExist, False, Nothing)
@@ -313,14 +313,14 @@ Partial Public Class CInsertSymbol
 
                             AssignAccessoryItemID(tr, acBlkRef, objSettingsObj, symbolProp)
                         Else
-                            AssignItemID(acBlkRef.ObjectId, ItemID, CStr(ReplaceSymbolObjId.Handle.Value))
+                            HyDrawCAD_ObjectsManager.HyDrawObjectsManager.AssignItemID(acBlkRef.ObjectId, ItemID, CStr(ReplaceSymbolObjId.Handle.Value))
                         End If
                     End If
 
                     ' EU style turns the EU naming layer on and the US one off; any other style
                     ' does the reverse. Each call starts its own transaction, nested inside the
                     ' one still open here.
-                    If objSettingsObj.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.EU Then
+                    If objSettingsObj.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.kEurope Then
                         'show EU naming of solinoid
                         ChangeSolinoidLayer("ISO_TEX_DES_EU", True)
                         ChangeSolinoidLayer("ISO_TEX_DES_US", False)

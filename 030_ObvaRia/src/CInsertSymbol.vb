@@ -781,7 +781,7 @@ Partial Public Class CInsertSymbol
                         ' Exactly one solenoid designation layer is switched on to match the
                         ' naming style; EU shows the EU layer and hides the US one, and every
                         ' other style does the reverse.
-                        If .SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.EU Then
+                        If .SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.kEurope Then
                             ChangeSolinoidLayer("ISO_TEX_DES_EU", True)
                             ChangeSolinoidLayer("ISO_TEX_DES_US", False)
                         Else

@@ -29,9 +29,9 @@ Partial Public Class SymbolProperty
             Dim strSeparator As String = String.Empty
             ' The separator setting picks the strategy: a hyphen or dot cuts at that character,
             ' and any other value falls through to the trailing-digit scan below.
-            If DrgSetting.ComponentItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.hyphen Then
+            If DrgSetting.ComponentItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDash Then
                 strSeparator = "-"
-            ElseIf DrgSetting.ComponentItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.dot Then
+            ElseIf DrgSetting.ComponentItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDot Then
                 strSeparator = "."
             End If
 

@@ -86,7 +86,7 @@ Partial Public Class SymbolProperty
 							propSpec.Datatype = CInt(AccessoryXmlSpecNode.Attributes.GetNamedItem(strDataType).InnerText)
 							' Only a data type equal to Dropdown turns on ShowList. Any other
 							' value leaves ShowList at its default.
-							If propSpec.Datatype = HyDrawSystem.PropertySpec.EnumDataType.Dropdown Then
+							If propSpec.Datatype = HyDrawSystem.PropertySpec.EnumDataType.SelectList Then
 								propSpec.ShowList = True
 							End If
 						Catch ex As Exception

@@ -427,22 +427,22 @@ Partial Public Class SymbolProperty
 
         Select Case balloonType
             Case 0
-                Return Settings.EnumBalloonType.None
+                Return Settings.EnumBalloonType.kNone
 
             Case 1
-                Return Settings.EnumBalloonType.Circle
+                Return Settings.EnumBalloonType.kCircle
             Case 2
-                Return Settings.EnumBalloonType.Oval
+                Return Settings.EnumBalloonType.kOval
 
             Case 3
-                Return Settings.EnumBalloonType.Rectangle
+                Return Settings.EnumBalloonType.kRectangle
             Case 4
-                Return Settings.EnumBalloonType.RoundedRectangle
+                Return Settings.EnumBalloonType.kRoundedRectangle
             Case 5
-                Return Settings.EnumBalloonType.Hexagon
+                Return Settings.EnumBalloonType.kHexagon
             Case Else
 
-                Return Settings.EnumBalloonType.None
+                Return Settings.EnumBalloonType.kNone
         End Select
 
     End Function
@@ -471,7 +471,7 @@ Partial Public Class SymbolProperty
                     Dim objColBRefIds As ObjectIdCollection = btr1.GetBlockReferenceIds(True, False)
 
                     'Exit the function if no block reference id collection stored by key
-                    If objColBRefIds.Count = 0 Then Return Settings.EnumBalloonType.None
+                    If objColBRefIds.Count = 0 Then Return Settings.EnumBalloonType.kNone
 
                     Dim oBRef As BlockReference = CType(trans.GetObject(objColBRefIds.Item(0), OpenMode.ForRead), BlockReference)
                     Dim oBTR As BlockTableRecord = trans.GetObject(oBRef.BlockTableRecord, OpenMode.ForRead)
@@ -530,22 +530,22 @@ Partial Public Class SymbolProperty
 
         Select Case balloonType
             Case 0
-                Return Settings.EnumBalloonType.None
+                Return Settings.EnumBalloonType.kNone
 
             Case 1
-                Return Settings.EnumBalloonType.Circle
+                Return Settings.EnumBalloonType.kCircle
             Case 2
-                Return Settings.EnumBalloonType.Oval
+                Return Settings.EnumBalloonType.kOval
 
             Case 3
-                Return Settings.EnumBalloonType.Rectangle
+                Return Settings.EnumBalloonType.kRectangle
             Case 4
-                Return Settings.EnumBalloonType.RoundedRectangle
+                Return Settings.EnumBalloonType.kRoundedRectangle
             Case 5
-                Return Settings.EnumBalloonType.Hexagon
+                Return Settings.EnumBalloonType.kHexagon
             Case Else
 
-                Return Settings.EnumBalloonType.None
+                Return Settings.EnumBalloonType.kNone
         End Select
 
     End Function
@@ -620,15 +620,15 @@ Partial Public Class SymbolProperty
         Select Case BalloonType
             Case 0
                 Return GetResmanagerObject.GetString("None")
-            Case Settings.EnumBalloonType.Circle
+            Case Settings.EnumBalloonType.kCircle
                 Return GetResmanagerObject.GetString("Circle")
-            Case Settings.EnumBalloonType.Hexagon
+            Case Settings.EnumBalloonType.kHexagon
                 Return GetResmanagerObject.GetString("Hexagon")
-            Case Settings.EnumBalloonType.Oval
+            Case Settings.EnumBalloonType.kOval
                 Return GetResmanagerObject.GetString("Oval")
-            Case Settings.EnumBalloonType.Rectangle
+            Case Settings.EnumBalloonType.kRectangle
                 Return GetResmanagerObject.GetString("Rectangle")
-            Case Settings.EnumBalloonType.RoundedRectangle
+            Case Settings.EnumBalloonType.kRoundedRectangle
                 Return GetResmanagerObject.GetString("RoundedRectangle")
             Case Else
                 Return GetResmanagerObject.GetString("None")

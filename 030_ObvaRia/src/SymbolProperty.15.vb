@@ -205,12 +205,12 @@ Partial Public Class SymbolProperty
 
         strQuadrant = GetQuadrantForItemID(blkRef, PrvItemIDPosition)
 
-        If ObjSettingsutility Is Nothing Then ObjSettingsutility = ReadData(oDocument)
+        If ObjSettingsutility Is Nothing Then ObjSettingsutility = CUtility.ReadData(oDocument)
         ' In a right-hand corner the labels step right unless the earlier ones already ran
         ' left; in a left-hand corner they step left unless the earlier ones ran right. An
         ' established direction therefore wins over the corner: TOP|RIGHT with positionhor 2
         ' steps left.
-        If ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.StackHorizontal Then
+        If ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.kHorizontal Then
             '- HYDRA-326 update acc id
             If (strQuadrant = "TOP|RIGHT" Or strQuadrant = "BOTTOM|RIGHT") And (positionhor = 0 Or positionhor = 1) Then
                 AlignmentPoint = New Point3d(PrvItemIDPosition.X + prvItemIDWidth + textHalfwidth, PrvItemIDPosition.Y, 0)
@@ -223,7 +223,7 @@ Partial Public Class SymbolProperty
 
             End If
             '- HYDRA-326 update acc id
-        ElseIf ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.StackVertical Then
+        ElseIf ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.kVertical Then
             ' Same rule vertically: top corners step up, bottom corners step down, unless
             ' positionver shows the chain already runs the other way. Example: previous at
             ' Y=5, height 2, half height 0.5, stepping up gives Y=7.5.
@@ -255,8 +255,8 @@ Partial Public Class SymbolProperty
         'HYDRA-243
         strQuadrant = GetQuadrantForEnvelopeItemID(acTrans, oEntiy.ObjectId, PrvItemIDPosition)
 
-        If ObjSettingsutility Is Nothing Then ObjSettingsutility = ReadData(oDocument)
-        If ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.StackHorizontal Then
+        If ObjSettingsutility Is Nothing Then ObjSettingsutility = CUtility.ReadData(oDocument)
+        If ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.kHorizontal Then
             If strQuadrant = "TOP|RIGHT" Then
                 AlignmentPoint = New Point3d(PrvItemIDPosition.X + prvItemIDWidth + textHalfwidth, PrvItemIDPosition.Y, 0)
             ElseIf strQuadrant = "TOP|LEFT" Then
@@ -266,7 +266,7 @@ Partial Public Class SymbolProperty
             ElseIf strQuadrant = "BOTTOM|LEFT" Then
                 AlignmentPoint = New Point3d(PrvItemIDPosition.X - prvItemIDWidth - textHalfwidth, PrvItemIDPosition.Y, 0)
             End If
-        ElseIf ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.StackVertical Then
+        ElseIf ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.kVertical Then
             If strQuadrant = "TOP|RIGHT" Then
                 AlignmentPoint = New Point3d(PrvItemIDPosition.X, PrvItemIDPosition.Y + prvItemIDWidth + textHalfwidth, 0)
             ElseIf strQuadrant = "TOP|LEFT" Then

@@ -524,7 +524,7 @@ Partial Public Class SymbolProperty
                     Dim hexagon As Polyline2d
                     Dim triangle As Polyline2d
                     Select Case BalloonType
-                        Case Settings.EnumBalloonType.Cirlce
+                        Case Settings.EnumBalloonType.kCircle
 
                             Dim radius As Double
 
@@ -558,7 +558,7 @@ Partial Public Class SymbolProperty
                             ' Registering the new entity with the transaction is what makes
                             ' Commit keep it and Abort discard it.
                             acTrans.AddNewlyCreatedDBObject(BalloonCircle, True)
-                        Case Settings.EnumBalloonType.Ellipse
+                        Case Settings.EnumBalloonType.kOval
 
                             ' The ratio passed to the Ellipse constructor comes from the
                             ' unpadded Height/Width and is raised to at least 0.5. The major
@@ -587,7 +587,7 @@ Partial Public Class SymbolProperty
                                 ObjID = acBlkTblRec.AppendEntity(BalloonEllipse)
                             End If
                             acTrans.AddNewlyCreatedDBObject(BalloonEllipse, True)
-                        Case Settings.EnumBalloonType.Rectangle
+                        Case Settings.EnumBalloonType.kRectangle
 
                             ' The rectangle adds a single margin to each dimension and centres
                             ' it on centre. Example: 6 by 2 with unit not 1 becomes 7 by 3,
@@ -626,7 +626,7 @@ Partial Public Class SymbolProperty
 
                             acTrans.AddNewlyCreatedDBObject(pline, True)
 
-                        Case Settings.EnumBalloonType.Hexagon
+                        Case Settings.EnumBalloonType.kHexagon
 
                             ' Only Height receives the margin. The straight edges span
                             ' Width/2.25 each side of centre.

@@ -81,7 +81,8 @@ Partial Public Class SymbolProperty
     ''' </summary>
     Public Function IsValidSymbol(ByVal SymbolId As ObjectId) As Boolean
         Dim blReturn As Boolean = False
-        Using acTrans As Transaction = Nothing
+        Dim acTrans As Transaction = Nothing
+        Using acTrans
             Try
                 acTrans = Me.oTransactionManager.StartTransaction()
                 Dim oEntity As Entity = CType(acTrans.GetObject(SymbolId, OpenMode.ForRead), Entity)
@@ -122,7 +123,8 @@ Partial Public Class SymbolProperty
     Public Function IsValidSubSystem(ByVal SymbolId As ObjectId) As Boolean
         Dim blReturn As Boolean = False
 
-        Using acTrans As Transaction = Nothing
+        Dim acTrans As Transaction = Nothing
+        Using acTrans
             Try
 
                 acTrans = Me.oTransactionManager.StartTransaction()

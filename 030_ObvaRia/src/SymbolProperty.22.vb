@@ -18,7 +18,7 @@ Partial Public Class SymbolProperty
         Try
             Dim strBalloonType As String = String.Empty
             Dim collBallonDict As Collection = Nothing
-            Dim oIdCollection As ObjectIdCollection = GetSymbolBalloonIDs(acTrans, oLine.Handle, collBallonDict)
+            Dim oIdCollection As ObjectIdCollection = GetSymbolBalloonIDs(acTrans, oLine.Handle, collBallonDict, False)
             If oIdCollection.Count > 0 Then
                 For Each oId As ObjectId In oIdCollection
                     Dim oEntity As Entity = acTrans.GetObject(oId, OpenMode.ForRead)
@@ -190,9 +190,9 @@ Partial Public Class SymbolProperty
                 ' vertical stack, and "T" or "B" gives a horizontal stack. Any other letter leaves
                 ' the field unchanged.
                 If UpperParentBallDic.Values(0) = "R" Or UpperParentBallDic.Values(0) = "L" Then
-                    AccessoryAutostack = EnumAutoStackAccessoryID.VerticalStack
+                    AccessoryAutostack = EnumAutoStackAccessoryID.kVertical
                 ElseIf UpperParentBallDic.Values(0) = "T" Or UpperParentBallDic.Values(0) = "B" Then
-                    AccessoryAutostack = EnumAutoStackAccessoryID.HorizontalStack
+                    AccessoryAutostack = EnumAutoStackAccessoryID.kHorizontal
                 End If
             End If
             RePositionBalloonToAlign(acTrans, alignedBalloonId, AccessryID, oBalloonId, blkRef, CheckUpperLayer, AccessoryAutostack, Nothing)

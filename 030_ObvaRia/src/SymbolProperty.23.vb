@@ -157,7 +157,7 @@ Partial Public Class SymbolProperty
                         RePositionBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, ParentEntity, IsSubSys, blkRef)
                     Else
                         AddXdataToBalloon(IDBalloonMTextObjID, blkRef.Handle, CType(BalloonType, Settings.EnumBalloonType), AccessryID)
-                        RePositionBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, blkRef, IsSubSys, Nothing)
+                        RePositionBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, blkRef, IsSubSys, ModelSpaceEntity:=Nothing)
                     End If
                 Else
                     AddXdataToBalloon(IDBalloonMTextObjID, blkRef.Handle, CType(BalloonType, Settings.EnumBalloonType), AccessryID)
@@ -166,7 +166,7 @@ Partial Public Class SymbolProperty
                     ' reposition happens only when none do.
                     If CommandInProgress.ToUpperInvariant.Equals("PASTECLIP") Or CommandInProgress.ToUpperInvariant.Contains("COPY") Or CommandInProgress.ToUpperInvariant.Equals("GRIP_STRETCH") Or IsOpenINBE() Then _
                         CheckForIntersectingBalloons(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, blkRef, IsSubSys) _
-                   Else If Not IsOpenINBE() Then RePositionBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, blkRef, IsSubSys, Nothing)
+                   Else If Not IsOpenINBE() Then RePositionBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, blkRef, IsSubSys, ModelSpaceEntity:=Nothing)
 
 
                 End If
@@ -387,14 +387,14 @@ Partial Public Class SymbolProperty
         End If
     End Sub
     'draws accessory balloons to parent
-    Public Sub DrawAccssryBalloon(SymbolID As ObjectId, AccessryID As String, Optional BalloonType As Settings.EnumBalloonType = HyDrawCAD2024_Utility.Settings.EnumBalloonType.noBalloon)
+    Public Sub DrawAccssryBalloon(SymbolID As ObjectId, AccessryID As String, Optional BalloonType As Settings.EnumBalloonType = HyDrawCAD2024_Utility.Settings.EnumBalloonType.kNone)
 
         ' This overload owns its transaction. It starts, commits, aborts and disposes it itself,
         ' takes no document lock and ignores reference-edit mode. IsSubSys stays False throughout.
         Dim IsSubSys As Boolean = False
         ' noBalloon, the default, means "use the configured accessory balloon type". Settings are
         ' read only when not already cached.
-        If BalloonType = Settings.EnumBalloonType.noBalloon Then
+        If BalloonType = Settings.EnumBalloonType.kNone Then
             If ObjSettingsutility Is Nothing Then ObjSettingsutility = CUtility.ReadData(acDocument)
             BalloonType = ObjSettingsutility.AccessoryBalloonType
         End If
@@ -438,7 +438,7 @@ Partial Public Class SymbolProperty
 
             ' This overload always does a full reposition and never the overlap-only adjustment
             ' used for copy, paste and stretch.
-            RePositionBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, oSymbol, IsSubSys, Nothing)
+            RePositionBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, oSymbol, IsSubSys, ModelSpaceEntity:=Nothing)
 
             ' Realignment happens before the commit, so the replacement and the shifted followers
             ' are saved together.

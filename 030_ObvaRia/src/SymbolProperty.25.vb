@@ -187,13 +187,13 @@ Partial Public Class SymbolProperty
              MinaccpointAlgn.Y + (MaxaccpointAlgn.Y - MinaccpointAlgn.Y) / 2, 0)     'new accessoryID midpoint
 
         If ObjSettingsutility Is Nothing Then
-            ObjSettingsutility = ReadData(acDocument)
+            ObjSettingsutility = CUtility.ReadData(acDocument)
         End If
         ' Text-only accessories get a gap: 0.09 on each size for metric drawings, 2.5 otherwise.
         ' Because the new midpoint is offset by half the padded size, a 0.09 pad shifts the text
         ' 0.045 farther from the target, and the padding also widens the overlap checks.
         If AccryBalloonObjID.Handle.Value = 0 Then
-            If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.MetricUnits Then
+            If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.kMetric Then
                 AccBalloonHeight = AccBalloonHeight + 0.09
                 AccBalloonWidth = AccBalloonWidth + 0.09
             Else

@@ -156,7 +156,7 @@ Partial Public Class SymbolProperty
         ExpectActualDisY = MaxPt1.Y - MinPt1.Y
 
         If ObjSettingsutility Is Nothing Then
-            ObjSettingsutility = ReadData(acDocument)
+            ObjSettingsutility = HyDrawCAD2024_Utility.CUtility.ReadData(acDocument)
         End If
         ' Bare text with no balloon is padded by 0.09 in metric drawings and 2.5 otherwise, so it
         ' keeps a gap from its neighbour; e.g. a metric text 3 wide is treated as 3.09.
@@ -494,7 +494,7 @@ Partial Public Class SymbolProperty
 
         ' The settings are reloaded on every call and replace the cached copy, so style changes
         ' take effect immediately.
-        ObjSettingsutility = ReadData(acDocument)
+        ObjSettingsutility = HyDrawCAD2024_Utility.CUtility.ReadData(acDocument)
         Dim BalloonType As EnumBalloonType = ObjSettingsutility.AccessoryBalloonType
 
 

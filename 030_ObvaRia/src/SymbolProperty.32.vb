@@ -355,7 +355,7 @@ Partial Public Class SymbolProperty
 
             ' The settings are read again on every call, so a change to the setting shows up on
             ' the next refresh.
-            Dim acSetting As HyDrawCAD2024_Utility.Settings = ReadData(Me.acDocument)
+            Dim acSetting As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(Me.acDocument)
 
             Try
                 ' With no primary unit the value is returned unchanged, whatever ShowUnit and the

@@ -152,7 +152,7 @@ Partial Public Class SymbolProperty
                                             ' DisplayDualUnit builds the displayed text. If
                                             ' DisplayDualUnit returns an empty string, only the
                                             ' prefix and suffix remain.
-                                            If ispropdatatype = enumDataType.enmDbl Then
+                                            If ispropdatatype = enumDataType.Double Then
                                                 Dim val As Double
                                                 If Double.TryParse(newstrvalue, val) Then
                                                     If val >= 0 Then
@@ -168,7 +168,7 @@ Partial Public Class SymbolProperty
                                                 If updateDualDisplayValue <> "" Then
                                                     finalstr = finalstr & updateDualDisplayValue
                                                 End If
-                                            ElseIf ispropdatatype = enumDataType.enmCurr Then
+                                            ElseIf ispropdatatype = enumDataType.Number Then
                                                 ' FormatCurrency serves only as a check here. Its
                                                 ' result is discarded, and a non-numeric string
                                                 ' makes it throw. On failure the warning is shown,

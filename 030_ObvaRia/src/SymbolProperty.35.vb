@@ -142,7 +142,7 @@ Partial Public Class SymbolProperty
                                         ' returns empty, the value is dropped but the prefix
                                         ' and suffix already or later added stay. Other types
                                         ' are appended as stored.
-                                        If oType = HyDrawSystem.PropertySpec.EnumDataType.ValueWithUnit Then
+                                        If oType = HyDrawSystem.PropertySpec.EnumDataType.UnitData Then
                                             value = DisplayDualUnit(dataStr, PrimaryUnit, AlternateUnit, oSelectNode.Attributes.Item("PmUnitInternalName").Value, oSelectNode.Attributes.Item("AltUnitInternalName").Value, showUnit)
                                             If value <> "" Then
                                                 oDisp += value
@@ -401,7 +401,7 @@ Partial Public Class SymbolProperty
                                         PrimaryUnit = oSelectNode.Attributes.Item("PrimaryUnit").Value
                                         AlternateUnit = oSelectNode.Attributes.Item("AlternateUnit").Value
                                         Dim value As String = ""
-                                        If oType = HyDrawSystem.PropertySpec.EnumDataType.ValueWithUnit Then
+                                        If oType = HyDrawSystem.PropertySpec.EnumDataType.UnitData Then
                                             value = DisplayDualUnit(dataStr, PrimaryUnit, AlternateUnit, oSelectNode.Attributes.Item("PmUnitInternalName").Value, oSelectNode.Attributes.Item("AltUnitInternalName").Value, showUnit)
                                             If value <> "" Then
                                                 oDisp += value

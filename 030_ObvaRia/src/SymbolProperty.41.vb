@@ -231,7 +231,7 @@ Partial Public Class SymbolProperty
                                     ' to NoCategory. The other four unit attributes keep their
                                     ' previous values, which are empty if they were just
                                     ' appended.
-                                    oChildNode.Attributes.GetNamedItem(strUnitCategory).Value = CommonFunction.UnitCategory.NoCategory
+                                    oChildNode.Attributes.GetNamedItem(strUnitCategory).Value = HyDrawCAD_CommonFunction.CommonFunction.UnitCategory.NoCategory
                                 End If
                             End If
                         Catch ex As Exception

@@ -439,7 +439,7 @@ Partial Public Class SymbolProperty
             Select Case .ItemIDSeparator
                 Case HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.Dash
                     ItemIDTextSeperator = "-"
-                Case HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.Period
+                Case HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDot
                     ItemIDTextSeperator = "."
                 Case Else
                     ItemIDTextSeperator = String.Empty

@@ -288,19 +288,19 @@ Partial Public Class SymbolProperty
     Public Function BalloonEnumValue(ByVal BalStr As String) As HyDrawCAD2024_Utility.Settings.EnumBalloonType
         Select Case BalStr
             Case "None"
-                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.None
+                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.kNone
             Case "Circle"
-                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.Circle
+                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.kCircle
             Case "Oval"
-                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.Oval
+                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.kOval
             Case "Rectangle"
-                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.Rectangle
+                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.kRectangle
             Case "Rounded Rectangle"
-                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.RoundedRectangle
+                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.kRoundedRectangle
             Case "Hexagon"
-                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.Hexagon
+                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.kHexagon
             Case Else
-                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.None
+                Return HyDrawCAD2024_Utility.Settings.EnumBalloonType.kNone
         End Select
 
     End Function

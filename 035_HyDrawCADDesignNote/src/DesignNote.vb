@@ -113,7 +113,7 @@ Public Class DesignNote
 
                         sXML = oSymbolproperty.ReadDesignNote(acEnt)
                         If Not sXML.Trim Is String.Empty Then
-                            Dim oEditDesignNote As New EditDesignNote
+                            Dim oEditDesignNote As New HyDrawCAD_PropertyManager.EditDesignNote
                             oEditDesignNote.EditNote(sXML, oDocument, Position)
                             ' Writes sXML back to the same symbol after the editor returns.
                             oSymbolproperty.SaveDesignNote(acEnt.ObjectId, sXML)

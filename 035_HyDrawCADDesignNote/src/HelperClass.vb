@@ -268,7 +268,7 @@ Public Class HelperClass
                 Dim PortBalloonCenterPoint As Point3d
                 ' Uses the same offsets as DrawItemIDDesignNote: 0.152 above the label center for
                 ' SI drawings and 3.4 otherwise.
-                If oUtility.DrawingUnit = Settings.EnumUnitType.SI_System Then
+                If oUtility.DrawingUnit = Settings.EnumUnitType.kMetric Then
                     PortBalloonCenterPoint = New Point3d(oSymbolIDPnt.X, oSymbolIDPnt.Y + 0.152, oSymbolIDPnt.Z)
                 Else
                     PortBalloonCenterPoint = New Point3d(oSymbolIDPnt.X, oSymbolIDPnt.Y + 3.4, oSymbolIDPnt.Z)
@@ -309,7 +309,7 @@ Public Class HelperClass
         Dim scaleFct As Double
         Dim cntlnPoints As New Point3dCollection
 
-        If utility.DrawingUnit = Settings.EnumUnitType.SI_System Then
+        If utility.DrawingUnit = Settings.EnumUnitType.kMetric Then
             ' SI drawings scale the block by 0.1 / 2.54 = 0.0393700787..., rounded to 0.03937;
             ' other drawings use it at full size. The label offset follows the unit the same way:
             ' 0.152 or 3.4.
@@ -328,7 +328,7 @@ Public Class HelperClass
                 Try
                     ' The template drawing is read from the running assembly's directory; when it
                     ' is absent, a message is written and a null id is returned.
-                    Dim strPath As String = My.Application.Info.DirectoryPath + "\DesignNote.dwg"
+                    Dim strPath As String = ObvaRia.My.Application.Info.DirectoryPath + "\DesignNote.dwg"
                     If Not System.IO.File.Exists(strPath) Then
                         acDoc.Editor.WriteMessage("DesignNoteDrawingNotExist" + vbLf)
                         Exit Function
@@ -505,7 +505,7 @@ Public Class HelperClass
         Else
             Dim offSet As Double = 0
             Dim utility As Settings = CUtility.ReadData(acDoc)
-            If utility.DrawingUnit = Settings.EnumUnitType.SI_System Then
+            If utility.DrawingUnit = Settings.EnumUnitType.kMetric Then
                 offSet = 0.152
             Else
                 offSet = 3.4

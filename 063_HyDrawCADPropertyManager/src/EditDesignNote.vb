@@ -40,6 +40,16 @@ Public Class EditDesignNote
             Return False
         End If
     End Function
+    ''' <summary>The same edit, with the dialog opened at the screen point (the mouse position).</summary>
+    Public Function EditNote(ByRef DesignNote As String, ByVal oDocument As Autodesk.AutoCAD.ApplicationServices.Document, ByVal Position As System.Drawing.Point) As Boolean
+        Dim DesignForm As New EditDesignNote()
+        DesignForm.StartPosition = FormStartPosition.Manual
+        DesignForm.Location = Position
+        DesignForm.TextBox1.Text = DesignNote
+        If Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(DesignForm) <> Windows.Forms.DialogResult.OK Then Return False
+        DesignNote = DesignForm.TextBox1.Text
+        Return True
+    End Function
     Public Sub New()
 
         ' This call is required by the designer.

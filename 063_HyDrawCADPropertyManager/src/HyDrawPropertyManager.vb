@@ -59,7 +59,7 @@ Public Class HyDrawPropertyManager
 
                 PropertyManagerpalette.ShowPropertyMngr()
 
-                PropManagerPaletteSet.Icon = My.Resources.HyDrawCAD2017
+                PropManagerPaletteSet.Icon = ObvaRia.My.Resources.HyDrawCAD2017
                 objCommand.HideStausMessage()
                 objCommand = Nothing
                 PropManagerPaletteSet.Visible = True

@@ -63,7 +63,7 @@ Partial Public Class PropertyManager
             Dim shapeid As String = e.ObjectChanged.Symbol.ShapeID
             Dim tempemntparent As Autodesk.AutoCAD.DatabaseServices.Entity = Nothing
 
-            Dim Label1 As String = e.ObjectChanged.Symbol.Label1
+            Dim Label1 As String = e.ObjectChanged.Symbol.Label
 
             ' If any step below throws, the rest is skipped with no message, including the screen
             ' update and the tag refresh.

@@ -91,7 +91,7 @@ Partial Public Class PropertyManager
                     ' so suffixes are appended straight onto the component ID.
                     If objsettingsutilty.ItemIDSeparator = Settings.EnumItemIDSeparator.Dash Then
                         oSeparatorString = "-"
-                    ElseIf objsettingsutilty.ItemIDSeparator = Settings.EnumItemIDSeparator.Point Then
+                    ElseIf objsettingsutilty.ItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
                         oSeparatorString = "."
                     End If
                     Dim oStringToBeRemove As String
@@ -128,15 +128,15 @@ Partial Public Class PropertyManager
                             If oPreviousID = "" Then
                                 Dim UcaseBase As Integer = 64 'A
                                 If isNo1Exist Then
-                                    If objsettingsutilty.AccessoryItemIDCount = Settings.EnumItemIDCount.Number Then
+                                    If objsettingsutilty.AccessoryItemIDCount = Settings.EnumItemIDCount.kNumeric Then
                                         NewItemID = sComponentID & oSeparatorString & i + 2
-                                    ElseIf objsettingsutilty.AccessoryItemIDCount = Settings.EnumItemIDCount.Character Then
+                                    ElseIf objsettingsutilty.AccessoryItemIDCount = Settings.EnumItemIDCount.kAlphabetic Then
                                         NewItemID = sComponentID & oSeparatorString & Chr(UcaseBase + 2)
                                     End If
                                 Else
-                                    If objsettingsutilty.AccessoryItemIDCount = Settings.EnumItemIDCount.Number Then
+                                    If objsettingsutilty.AccessoryItemIDCount = Settings.EnumItemIDCount.kNumeric Then
                                         NewItemID = sComponentID & oSeparatorString & i + 1
-                                    ElseIf objsettingsutilty.AccessoryItemIDCount = Settings.EnumItemIDCount.Character Then
+                                    ElseIf objsettingsutilty.AccessoryItemIDCount = Settings.EnumItemIDCount.kAlphabetic Then
                                         NewItemID = sComponentID & oSeparatorString & Chr(UcaseBase + 1)
                                     End If
                                 End If
@@ -456,17 +456,17 @@ Partial Public Class PropertyManager
         ' Each balloon shape maps to its localized display name, and any value not listed falls
         ' back to the "None" text.
         Select Case BalloonType
-            Case Settings.EnumBalloonType.None
+            Case Settings.EnumBalloonType.kNone
                 Return resManager.GetString("None")
-            Case Settings.EnumBalloonType.CircleBalloon
+            Case Settings.EnumBalloonType.kCircle
                 Return resManager.GetString("Circle")
-            Case Settings.EnumBalloonType.OvalBalloon
+            Case Settings.EnumBalloonType.kOval
                 Return resManager.GetString("Oval")
-            Case Settings.EnumBalloonType.RectangularBalloon
+            Case Settings.EnumBalloonType.kRectangle
                 Return resManager.GetString("Rectangle")
-            Case Settings.EnumBalloonType.RoundedRectangularBalloon
+            Case Settings.EnumBalloonType.kRoundedRectangle
                 Return resManager.GetString("RoundedRectangle")
-            Case Settings.EnumBalloonType.HexagonBalloon
+            Case Settings.EnumBalloonType.kHexagon
                 Return resManager.GetString("Hexagon")
             Case Else
                 Return resManager.GetString("None")

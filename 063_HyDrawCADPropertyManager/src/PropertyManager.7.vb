@@ -182,7 +182,7 @@ Partial Public Class PropertyManager
         Dim oPricespec As PropertySpec
         Dim oModeldata As ModelData
         Dim oAccessory As Accessory
-        Dim oprops As Properties
+        Dim oprops As HyDrawSystem.Properties
         Dim AccessoryCounter As Integer = 0
         Try
 

@@ -75,7 +75,7 @@ Partial Public Class PropertyManager
                 AssemblyID = oSymbolProperty.GetAssemblyID(oEntity)
                 ' The default joint between the assembly ID and the item ID is "."; the hyphen
                 ' setting switches it. For example, assembly "A2" with item "5" shows "A2-5".
-                If objsettingsutilty.ItemIDSeparator = Settings.EnumItemIDSeparator.HyphenSymbol Then
+                If objsettingsutilty.ItemIDSeparator = Settings.EnumItemIDSeparator.kDash Then
                     AsseblyIDSeparator = "-"
                 End If
             End If
@@ -288,7 +288,7 @@ Partial Public Class PropertyManager
             objsettingsutilty = CUtility.ReadData(oDocument)
         End If
         If objsettingsutilty.DisplayAssemblyID Then
-            If objsettingsutilty.ItemIDSeparator = Settings.EnumItemIDSeparator.HyphenSymbol Then
+            If objsettingsutilty.ItemIDSeparator = Settings.EnumItemIDSeparator.kDash Then
                 AssemblyIDSeparator = "."
                 ItemIDAsseblyIDSeparator = "-"
             End If

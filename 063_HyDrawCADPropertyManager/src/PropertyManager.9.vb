@@ -51,7 +51,7 @@ Partial Public Class PropertyManager
                 ' ItemIDSeparator is Dot, the pair swaps and AccValue1 becomes ".".
                 Dim CompValue1 = "."
                 Dim AccValue1 = "-"
-                If objsettingsutilty.ItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.Dot Then
+                If objsettingsutilty.ItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDot Then
                     CompValue1 = "-"
                     AccValue1 = "."
                 End If
@@ -120,9 +120,9 @@ Partial Public Class PropertyManager
     Private Shared Function RemoveCountFromCompItemID(ByVal ItemID As String, ByVal DrgSetting As HyDrawCAD2024_Utility.Settings) As String
         If DrgSetting.CompGroupIdenticalItems Then
             Dim CompSeparator As String = String.Empty
-            If DrgSetting.ComponentItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.Hyphen Then
+            If DrgSetting.ComponentItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDash Then
                 CompSeparator = "-"
-            ElseIf DrgSetting.ComponentItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.Dot Then
+            ElseIf DrgSetting.ComponentItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDot Then
                 CompSeparator = "."
             End If
 
@@ -155,9 +155,9 @@ Partial Public Class PropertyManager
         ElseIf DrgSetting.DisplayItemIDAsNo1 Then
             Dim AccSeparator As String = String.Empty
 
-            If DrgSetting.ItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.Hyphen Then
+            If DrgSetting.ItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDash Then
                 AccSeparator = "-"
-            ElseIf DrgSetting.ItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.Dot Then
+            ElseIf DrgSetting.ItemIDSeparator = HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDot Then
                 AccSeparator = "."
             End If
             If Not AccSeparator = String.Empty Then

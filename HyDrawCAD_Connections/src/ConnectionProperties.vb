@@ -312,7 +312,16 @@ Namespace Global.HyDrawCAD_Connections
         ''' names: the line lists the new text, the text names the new line, and the line now counts
         ''' its own handle as the one it was drawn with.
         ''' </summary>
-        Public Sub ChangeDisplayTextHandleOfConnectionLines(ByVal oLineIDs As ObjectIdCollection, ByVal oTextIDs As ObjectIdCollection)
+        Public Sub ChangeDisplayTextHandleOfConnectionLines(ByVal oLineIDs As IdMapping, ByVal oTextIDs As IdMapping)
+            RelinkDisplayTexts(oLineIDs.Cast(Of IdPair)().Select(Function(p) p.Value), oTextIDs.Cast(Of IdPair)().Select(Function(p) p.Value))
+        End Sub
+
+        ''' <summary>The same, with the copies keyed by the handles of what they were copied from.</summary>
+        Public Sub ChangeDisplayTextHandleOfConnectionLines_New(ByVal oLineIDs As Dictionary(Of String, ObjectId), ByVal oTextIDs As Dictionary(Of String, ObjectId))
+            RelinkDisplayTexts(oLineIDs.Values, oTextIDs.Values)
+        End Sub
+
+        Private Sub RelinkDisplayTexts(ByVal oLineIDs As IEnumerable(Of ObjectId), ByVal oTextIDs As IEnumerable(Of ObjectId))
             Using acTrans As Transaction = acDocument.Database.TransactionManager.StartTransaction()
                 RegisterApp(acTrans, acDocument.Database, ComponentHandleAppName)
                 For Each oLineID As ObjectId In oLineIDs
@@ -331,9 +340,6 @@ Namespace Global.HyDrawCAD_Connections
             End Using
         End Sub
 
-        Public Sub ChangeDisplayTextHandleOfConnectionLines_New(ByVal oLineIDs As ObjectIdCollection, ByVal oTextIDs As ObjectIdCollection)
-            ChangeDisplayTextHandleOfConnectionLines(oLineIDs, oTextIDs)
-        End Sub
 
         Friend Sub SetOriginalHandle(ByVal acTrans As Transaction, ByVal oLine As Entity)
             RegisterApp(acTrans, acDocument.Database, ComponentHandleAppName)

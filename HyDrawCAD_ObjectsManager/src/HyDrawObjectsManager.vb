@@ -61,10 +61,12 @@ Namespace Global.HyDrawCAD_ObjectsManager
             oSystem.Accessories.Clear()
             Dim oSymbolProperty As New SymbolProperty(acDoc)
             Dim oConnectionProperty As New ConnectionProperties(acDoc)
+            UpdateInProgress = True
             oSymbolProperty.ReadSystemAccessory(oSystem)
             For Each oId As ObjectId In GetModelSpaceIds(acDoc)
                 ReadItem(oSystem, oId, oSymbolProperty, oConnectionProperty)
             Next
+            UpdateInProgress = False
             RaiseEvent ActiveHyDrawSystemUpdated(Nothing, acDoc)
         End Sub
 
@@ -235,6 +237,111 @@ Namespace Global.HyDrawCAD_ObjectsManager
             Dim oNewID As ObjectId = New ConnectionProperties(ActiveDocument).ConvertHandleToObjectID(strNewHandle)
             If Not oNewID.IsNull Then UpdateActiveHyDrawSystem(oNewID, Nothing, Nothing)
             RefreshListTables(strListAppName)
+        End Sub
+#End Region
+
+#Region "Item IDs"
+        ''' <summary>True while the whole drawing is being read into the active system.</summary>
+        Public Shared Property UpdateInProgress As Boolean
+
+        ''' <summary>The separator the settings put between a component's ID and a sub number.</summary>
+        Private Shared Function Separator(ByVal oSetting As HyDrawCAD2024_Utility.Settings) As String
+            Select Case oSetting.ItemIDSeparator
+                Case HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDot : Return "."
+                Case HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.kDash : Return "-"
+                Case Else : Return ""
+            End Select
+        End Function
+
+        ''' <summary>
+        ''' The next item ID of the drawing's counter; the counter's first ID is the settings'
+        ''' CompItemIDStartWith.
+        ''' </summary>
+        Public Shared Function GetNewItemID(ByVal oEntityID As ObjectId, ByVal IsEnvelope As Boolean, ByVal strPrefix As String, ByVal strSuffix As String, ByVal oSetting As HyDrawCAD2024_Utility.Settings, ByVal oSymbolProperty As SymbolProperty) As String
+            Dim strItemID As String = HyDrawCAD2024_Utility.CUtility.GetNewItemID(ActiveDocument)
+            If strItemID = "1" AndAlso oSetting.CompItemIDStartWith.Trim() <> String.Empty Then strItemID = oSetting.CompItemIDStartWith
+            Return strPrefix & strItemID & strSuffix
+        End Function
+
+        ''' <summary>
+        ''' Numbers a symbol or envelope: the given ID (kept from a symbol it replaces), or the next
+        ''' ID of the drawing's counter, which is then saved as the last one used. A symbol of type
+        ''' NONE and a port get no number. The system then reads the entity again.
+        ''' </summary>
+        Public Shared Sub AssignItemID(ByVal oEntityID As ObjectId, ByVal strItemID As String, ByVal strReplacedHandle As String)
+            Dim acDoc As Document = ActiveDocument
+            Dim oSymbolProperty As New SymbolProperty(acDoc)
+            Dim oSetting As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
+            Dim bEnvelope As Boolean = oSymbolProperty.IsEnvelope(oEntityID)
+            Dim strType As String = If(bEnvelope, "ENVELOPE", oSymbolProperty.GetComponentType(oEntityID).ToUpperInvariant())
+            If strType <> "NONE" AndAlso strType <> "PORT" Then
+                If strItemID.Trim() = String.Empty Then strItemID = GetNewItemID(oEntityID, bEnvelope, "", "", oSetting, oSymbolProperty)
+                If bEnvelope Then
+                    oSymbolProperty.ChangeEnvelopeItemID(oEntityID, strItemID)
+                Else
+                    oSymbolProperty.UpadateItemID(oEntityID, strItemID)
+                End If
+                If strReplacedHandle.Trim() = String.Empty Then HyDrawCAD2024_Utility.CUtility.SaveLastItemIDUsed(strItemID, acDoc)
+            End If
+            UpdateActiveHyDrawSystem(oEntityID, oSymbolProperty, Nothing)
+        End Sub
+
+        ''' <summary>
+        ''' Numbers each accessory of the component that has no ID yet: after the component's own
+        ''' ID (ID, separator, position) when the settings number accessories per component, else
+        ''' with the drawing's next IDs. The IDs are shown beside the symbol when the settings say so.
+        ''' </summary>
+        Public Shared Sub AssignItemIDToCompAccessory(ByVal oEntityID As ObjectId, ByVal oComponent As HyDrawSystem.ComponentBase, ByVal bAssignLeader As Boolean, ByVal bCleanup As Boolean, ByVal bHasAccessory As Boolean)
+            Dim acDoc As Document = ActiveDocument
+            Dim oSymbolProperty As New SymbolProperty(acDoc)
+            Dim oSetting As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
+            Dim strCompID As String = oSymbolProperty.GetItemID(oEntityID)
+            For i As Integer = 0 To oComponent.Accessories.Count - 1
+                Dim oAccessory As HyDrawSystem.Accessory = oComponent.Accessories(i)
+                If Convert.ToString(oAccessory.ItemID.Value).Trim() <> String.Empty Then Continue For
+                If oSetting.DisplayAccessoryItemIDAsPerComponent Then
+                    oAccessory.ItemID.Value = strCompID & Separator(oSetting) & CStr(i + 1)
+                Else
+                    oAccessory.ItemID.Value = GetNewItemID(oEntityID, False, "", "", oSetting, oSymbolProperty)
+                    HyDrawCAD2024_Utility.CUtility.SaveLastItemIDUsed(CStr(oAccessory.ItemID.Value), acDoc)
+                End If
+                If bAssignLeader AndAlso oSetting.DisplayAccessoryItemID Then
+                    oSymbolProperty.AddAccessoryItemIDText(oEntityID, i, CStr(oAccessory.ItemID.Value), oSetting.ItemIDTextSize, oAccessory.ShowItemID)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>Numbers a new system accessory with the drawing's next ID.</summary>
+        Public Shared Sub AssignItemIDToSystemAccessory(ByVal oAccessory As HyDrawSystem.Accessory, ByVal oAccessories As HyDrawSystem.Accessories)
+            Dim acDoc As Document = ActiveDocument
+            Dim strItemID As String = HyDrawCAD2024_Utility.CUtility.GetNewItemID(acDoc)
+            oAccessory.ItemID.Value = strItemID
+            HyDrawCAD2024_Utility.CUtility.SaveLastItemIDUsed(strItemID, acDoc)
+        End Sub
+
+        ''' <summary>Gives the component's ID the sub number 1 (ID, separator, 1) once it has accessories.</summary>
+        Public Shared Sub AddSubItemIDToCompID(ByVal oEntity As Entity, ByVal oComponent As HyDrawSystem.ComponentBase, ByVal oSetting As HyDrawCAD2024_Utility.Settings, ByVal oSymbolProperty As SymbolProperty)
+            Dim strItemID As String = oSymbolProperty.GetItemID(oEntity.ObjectId)
+            Dim strSub As String = Separator(oSetting) & "1"
+            If strItemID.Trim() = String.Empty OrElse strItemID.EndsWith(strSub) Then Return
+            oSymbolProperty.UpadateItemID(oEntity.ObjectId, strItemID & strSub)
+            oComponent.Symbol.ItemID.Value = strItemID & strSub
+        End Sub
+
+        ''' <summary>Takes the sub number 1 off the component's ID when its last accessory is gone.</summary>
+        Public Shared Sub RemoveSubItemIdFromCompId(ByVal oEntity As Entity, ByVal oComponent As HyDrawSystem.ComponentBase, ByVal oSetting As HyDrawCAD2024_Utility.Settings, ByVal oSymbolProperty As SymbolProperty)
+            Dim strItemID As String = oSymbolProperty.GetItemID(oEntity.ObjectId)
+            Dim strSub As String = Separator(oSetting) & "1"
+            If Not strItemID.EndsWith(strSub) OrElse strItemID.Length = strSub.Length Then Return
+            strItemID = strItemID.Substring(0, strItemID.Length - strSub.Length)
+            oSymbolProperty.UpadateItemID(oEntity.ObjectId, strItemID)
+            oComponent.Symbol.ItemID.Value = strItemID
+        End Sub
+
+        ''' <summary>A connection line of that handle changed: the system reads it again.</summary>
+        Public Shared Sub UpdateConnectorChange(ByVal strHandle As String)
+            Dim oID As ObjectId = New ConnectionProperties(ActiveDocument).ConvertHandleToObjectID(strHandle)
+            If Not oID.IsNull Then UpdateActiveHyDrawSystem(oID, Nothing, Nothing)
         End Sub
 #End Region
 

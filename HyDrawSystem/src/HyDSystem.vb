@@ -87,7 +87,7 @@ Public Class ObjectPropertyChangedEventArgs
     Inherits EventArgs
     Public ReadOnly Property ObjectChanged As ComponentBase
     Public ReadOnly Property PropertyChanged As PropertySpec
-    Public ReadOnly Property OldValue As Object
+    Public Property OldValue As Object
 
     Public Sub New(ByVal objectChanged As ComponentBase, ByVal propertyChanged As PropertySpec, ByVal oldValue As Object)
         Me.ObjectChanged = objectChanged

@@ -231,7 +231,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public DBPoint(Point3d position) { this.position = position; }
         public Point3d Position { get => position; set { Modifying(); position = value; } }
         public override void TransformBy(Matrix3d m) { base.TransformBy(m); position = position.TransformBy(m); }
-        internal override Extents3d? Bounds(Matrix3d m) => Of(new[] { position.TransformBy(m) });
+        internal override Extents3d? ExtentsIn(Matrix3d m) => Of(new[] { position.TransformBy(m) });
         internal override FieldWriter WriteFields() { var w = base.WriteFields(); w.Add("Position", position); return w; }
         internal override void ReadFields(FieldReader r) { base.ReadFields(r); position = r.Pt("Position"); }
     }

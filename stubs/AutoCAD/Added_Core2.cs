@@ -28,6 +28,7 @@ namespace Autodesk.AutoCAD.Geometry
     {
         public static Point3d operator /(Point3d p, double d) => new Point3d(p.X / d, p.Y / d, p.Z / d);
         public static Point3d operator *(Point3d p, double d) => new Point3d(p.X * d, p.Y * d, p.Z * d);
+        public static Vector3d operator -(Point3d a, Point3d b) => b.GetVectorTo(a);
     }
 
     public partial struct Vector3d
@@ -45,7 +46,12 @@ namespace Autodesk.AutoCAD.Geometry
 
     public partial struct Scale3d
     {
+        [System.Runtime.CompilerServices.IndexerName("Coordinate")]
         public double this[int index] => index == 0 ? X : index == 1 ? Y : Z;
+        public static bool operator ==(Scale3d a, Scale3d b) => a.X == b.X && a.Y == b.Y && a.Z == b.Z;
+        public static bool operator !=(Scale3d a, Scale3d b) => !(a == b);
+        public override bool Equals(object o) => o is Scale3d s && s == this;
+        public override int GetHashCode() => X.GetHashCode() ^ (Y.GetHashCode() * 31);
     }
 
     public partial struct Matrix3d
@@ -184,7 +190,31 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public abstract partial class DBObject
     {
-        public ObjectId Id => ObjectId;
+        public override ObjectId Id => ObjectId;
+    }
+
+    public partial struct Handle
+    {
+        public static bool operator ==(Handle a, Handle b) => a.Value == b.Value;
+        public static bool operator !=(Handle a, Handle b) => a.Value != b.Value;
+        public override bool Equals(object o) => o is Handle h && h == this;
+        public override int GetHashCode() => Value.GetHashCode();
+    }
+
+    public partial class ObjectIdCollection
+    {
+        public void CopyTo(ObjectId[] array, int index) { foreach (ObjectId id in this) array[index++] = id; }
+    }
+
+    public partial class TextStyleTableRecord
+    {
+        private string font = "";
+        private double size;
+        public GraphicsInterface.FontDescriptor Font { get => new GraphicsInterface.FontDescriptor(font, false, false, 0, 0); set { Modifying(); font = value.TypeFace; } }
+        public string FileName { get => font; set { Modifying(); font = value; } }
+        public double TextSize { get => size; set { Modifying(); size = value; } }
+        internal override FieldWriter WriteFields() { var w = base.WriteFields(); w.Add("Font", font); w.Add("Size", size); return w; }
+        internal override void ReadFields(FieldReader r) { base.ReadFields(r); font = r.Str("Font", ""); size = r.Dbl("Size"); }
     }
 
     public abstract partial class Entity
@@ -248,10 +278,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
                     if (!points.Cast<Point3d>().Any(q => q.DistanceTo(p) < 1e-9)) points.Add(p);
                 }
         }
-        public void IntersectWith(Entity entityPointer, Intersect intersectType, Point3dCollection points, long thisGraphicSystemMarker, long otherGraphicSystemMarker) =>
-            IntersectWith(entityPointer, intersectType, points, IntPtr.Zero, IntPtr.Zero);
-        public void IntersectWith(Entity entityPointer, Intersect intersectType, Point3dCollection points, int thisGraphicSystemMarker, int otherGraphicSystemMarker) =>
-            IntersectWith(entityPointer, intersectType, points, IntPtr.Zero, IntPtr.Zero);
 
         internal static Point3d Closest(IEnumerable<LineSegment3d> segments, Point3d p)
         {
@@ -412,22 +438,27 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public partial class AttributeReference
     {
-        /// <summary>Attributes of the stand-in are single-line texts.</summary>
-        public bool IsMTextAttribute => false;
+        private bool isMText;
+        private MText mtext;
+        /// <summary>A multiline attribute keeps its text in an MText; UpdateMTextAttribute writes
+        /// that text back to the attribute.</summary>
+        public bool IsMTextAttribute { get => isMText; set { Modifying(); isMText = value; } }
         public MText MTextAttribute
         {
-            get => new MText { Location = Position, TextHeight = Height, Rotation = Rotation, Contents = TextString };
-            set { if (value != null) TextString = value.Contents; }
+            get => mtext ?? (mtext = new MText { Location = Position, TextHeight = Height, Rotation = Rotation, Contents = TextString });
+            set { mtext = value; if (value != null) TextString = value.Contents; }
         }
-        public void UpdateMTextAttribute() { }
+        public void UpdateMTextAttribute() { if (mtext != null) TextString = mtext.Contents; }
     }
 
     public partial class MText
     {
+        private AttachmentPoint attachment = AttachmentPoint.TopLeft;
+        public AttachmentPoint Attachment { get => attachment; set { Modifying(); attachment = value; } }
         /// <summary>The four corners of the text box.</summary>
         public Point3dCollection GetBoundingPoints()
         {
-            var e = Bounds(Matrix3d.Identity).Value;
+            var e = ExtentsIn(Matrix3d.Identity).Value;
             return new Point3dCollection(new[] { new Point3d(e.MinPoint.X, e.MaxPoint.Y, 0), new Point3d(e.MaxPoint.X, e.MaxPoint.Y, 0), new Point3d(e.MinPoint.X, e.MinPoint.Y, 0), new Point3d(e.MaxPoint.X, e.MinPoint.Y, 0) });
         }
     }
@@ -459,7 +490,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             radius *= Vector3d.XAxis.TransformBy(m).Length; center = center.TransformBy(m);
             startAngle = Math.Atan2(s.Y - center.Y, s.X - center.X); endAngle = Math.Atan2(e.Y - center.Y, e.X - center.X);
         }
-        internal override Extents3d? Bounds(Matrix3d m) => Of(ArcPoints(center, radius, startAngle, endAngle).Select(p => p.TransformBy(m)));
+        internal override Extents3d? ExtentsIn(Matrix3d m) => Of(ArcPoints(center, radius, startAngle, endAngle).Select(p => p.TransformBy(m)));
         internal override FieldWriter WriteFields() { var w = base.WriteFields(); w.Add("Center", center); w.Add("Radius", radius); w.Add("Start", startAngle); w.Add("End", endAngle); return w; }
         internal override void ReadFields(FieldReader r) { base.ReadFields(r); center = r.Pt("Center"); radius = r.Dbl("Radius"); startAngle = r.Dbl("Start"); endAngle = r.Dbl("End"); }
     }
@@ -481,7 +512,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
         internal override IEnumerable<LineSegment3d> Segments() => Chain(Outline(), false);
         public override void TransformBy(Matrix3d m) { base.TransformBy(m); center = center.TransformBy(m); major = major.TransformBy(m); }
-        internal override Extents3d? Bounds(Matrix3d m) => Of(Outline().Select(p => p.TransformBy(m)));
+        internal override Extents3d? ExtentsIn(Matrix3d m) => Of(Outline().Select(p => p.TransformBy(m)));
         internal override FieldWriter WriteFields() { var w = base.WriteFields(); w.Add("Center", center); w.Add("Major", new Point3d(major.X, major.Y, major.Z)); w.Add("Ratio", ratio); return w; }
         internal override void ReadFields(FieldReader r) { base.ReadFields(r); center = r.Pt("Center"); var a = r.Pt("Major"); major = new Vector3d(a.X, a.Y, a.Z); ratio = r.Dbl("Ratio", 1); }
     }
@@ -501,7 +532,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Point3d EndPoint => closed ? StartPoint : vertices.LastOrDefault();
         internal override IEnumerable<LineSegment3d> Segments() => Chain(vertices, closed);
         public override void TransformBy(Matrix3d m) { base.TransformBy(m); for (int i = 0; i < vertices.Count; i++) vertices[i] = vertices[i].TransformBy(m); }
-        internal override Extents3d? Bounds(Matrix3d m) => Of(vertices.Select(p => p.TransformBy(m)));
+        internal override Extents3d? ExtentsIn(Matrix3d m) => Of(vertices.Select(p => p.TransformBy(m)));
         public IEnumerator GetEnumerator() => vertices.GetEnumerator();
         internal override FieldWriter WriteFields()
         {
@@ -526,6 +557,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Width { get; set; } = 400;
         public Point3d Target { get; set; }
         public Vector3d ViewDirection { get; set; } = Vector3d.ZAxis;
+        public double ViewTwist { get; set; }
     }
 
     public class ViewportTableRecord : SymbolTableRecord
@@ -543,6 +575,17 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
 namespace Autodesk.AutoCAD.GraphicsInterface
 {
+    public struct FontDescriptor
+    {
+        public string TypeFace { get; }
+        public bool Bold { get; }
+        public bool Italic { get; }
+        public int CharacterSet { get; }
+        public int PitchAndFamily { get; }
+        public FontDescriptor(string typeFace, bool bold, bool italic, int characterSet, int pitchAndFamily)
+        { TypeFace = typeFace; Bold = bold; Italic = italic; CharacterSet = characterSet; PitchAndFamily = pitchAndFamily; }
+    }
+
     public class SubEntityTraits
     {
         public short Color { get; set; }

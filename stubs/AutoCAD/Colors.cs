@@ -12,7 +12,7 @@ namespace Autodesk.AutoCAD.Colors
         None = 0xC8,
     }
 
-    public sealed class Color
+    public sealed partial class Color
     {
         public ColorMethod ColorMethod { get; }
         public short ColorIndex { get; }

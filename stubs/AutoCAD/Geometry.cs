@@ -7,7 +7,9 @@ namespace Autodesk.AutoCAD.Geometry
 {
     public class Tolerance
     {
-        public static Tolerance Global { get; } = new Tolerance();
+        public static Tolerance Global { get; } = new Tolerance(1e-10, 1e-10);
+        public double EqualVector { get; }
+        public Tolerance(double equalVector, double equalPoint) { EqualVector = equalVector; }
         public const double EqualPoint = 1e-10;
     }
 

@@ -2,7 +2,11 @@
 // stand-in renders nothing; drawing only measures that the entity has geometry. Not Autodesk's code.
 namespace Autodesk.AutoCAD.GraphicsInterface
 {
-    public abstract class Drawable { }
+    public abstract class Drawable
+    {
+        /// <summary>The database object's id; a transient drawable has none.</summary>
+        public virtual DatabaseServices.ObjectId Id => DatabaseServices.ObjectId.Null;
+    }
 
     public partial class WorldGeometry
     {

@@ -15,7 +15,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public enum DuplicateRecordCloning { NotApplicable = 0, Ignore = 1, Replace = 2, MangleName = 4 }
     public enum DwgVersion { Current = 0, Newest = 0 }
 
-    public struct Handle
+    public partial struct Handle
     {
         public long Value { get; }
         public Handle(long value) { Value = value; }
@@ -45,7 +45,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override string ToString() => "(" + handle + ")";
     }
 
-    public class ObjectIdCollection : IEnumerable
+    public partial class ObjectIdCollection : IEnumerable
     {
         private readonly List<ObjectId> items = new List<ObjectId>();
         public ObjectIdCollection() { }

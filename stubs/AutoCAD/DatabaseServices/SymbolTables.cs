@@ -54,8 +54,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public class DimStyleTable : SymbolTable { }
 
     public class RegAppTableRecord : SymbolTableRecord { }
-    public class TextStyleTableRecord : SymbolTableRecord { }
-    public class LinetypeTableRecord : SymbolTableRecord
+    public partial class TextStyleTableRecord : SymbolTableRecord { }
+    public partial class LinetypeTableRecord : SymbolTableRecord
     {
         private string description = "", pattern = "";
         public string AsciiDescription { get => description; set { Modifying(); description = value; } }
@@ -160,7 +160,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     /// <summary>Walks a snapshot of the block's ids, so erasing while walking is safe.</summary>
-    public sealed class BlockTableRecordEnumerator : IEnumerator
+    public sealed class BlockTableRecordEnumerator : IEnumerator, IDisposable
     {
         private readonly List<ObjectId> ids;
         private int index = -1;
@@ -169,5 +169,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         object IEnumerator.Current => Current;
         public bool MoveNext() => ++index < ids.Count;
         public void Reset() => index = -1;
+        public void Dispose() { }
     }
 }
