@@ -454,7 +454,7 @@ Partial Public Class CCommand
         End If
         dtEnvelope = Nothing
         'Get Properties 
-        Dim InsertSymbolProperties As Properties = DataIntCompData.GetPropertiesInsertSymbol(CompType, AppID, ObjSettingsData.DrawingUnit, "")
+        Dim InsertSymbolProperties As Properties = DataIntCompData.GetPropertiesInsertSymbol(CompType, AppID, CType(ObjSettingsData.DrawingUnit, HyDrawSystem.Utilities.EnumUnitType), "")
         ' Both property sets are looked up with the final CompType and the settings' drawing unit.
         Dim DesignProperties As Properties = DataIntCompData.GetComponentDesignProperties(CompType, CStr(AppID), ObjSettingsData.DrawingUnit)
         Dim MaterialCode As String = String.Empty

@@ -25,33 +25,33 @@ Public Class BallloonCtl
             ' then stores Circle, so an unknown stored value is replaced by Circle once the page
             ' has been loaded and saved.
             Select Case oConfig.BalloonType
-                Case EnumBalloonType.Circle
+                Case EnumBalloonType.kCircle
                     With CompBalloonCtrl
-                        .StateChanged(EnumBalloonType.Circle)
+                        .StateChanged(EnumBalloonType.kCircle)
                     End With
-                Case EnumBalloonType.Oval
+                Case EnumBalloonType.kOval
                     With CompBalloonCtrl
-                        .StateChanged(EnumBalloonType.Oval)
+                        .StateChanged(EnumBalloonType.kOval)
                     End With
-                Case EnumBalloonType.Rectangle
+                Case EnumBalloonType.kRectangle
                     With CompBalloonCtrl
-                        .StateChanged(EnumBalloonType.Rectangle)
+                        .StateChanged(EnumBalloonType.kRectangle)
                     End With
-                Case EnumBalloonType.RoundedRectangle
+                Case EnumBalloonType.kRoundedRectangle
                     With CompBalloonCtrl
-                        .StateChanged(EnumBalloonType.RoundedRectangle)
+                        .StateChanged(EnumBalloonType.kRoundedRectangle)
                     End With
-                Case EnumBalloonType.Hexagon
+                Case EnumBalloonType.kHexagon
                     With CompBalloonCtrl
-                        .StateChanged(EnumBalloonType.Hexagon)
+                        .StateChanged(EnumBalloonType.kHexagon)
                     End With
-                Case EnumBalloonType.None
+                Case EnumBalloonType.kNone
                     With CompBalloonCtrl
-                        .StateChanged(EnumBalloonType.None)
+                        .StateChanged(EnumBalloonType.kNone)
                     End With
                 Case Else
                     With CompBalloonCtrl
-                        .StateChanged(EnumBalloonType.Circle)
+                        .StateChanged(EnumBalloonType.kCircle)
                     End With
             End Select
             ' ScaleControls is called once per editor, right after its shape has been set through
@@ -60,33 +60,33 @@ Public Class BallloonCtl
             ' The accessory editor follows the same mapping, with Circle as the fallback for
             ' unlisted values.
             Select Case oConfig.AccessoryBalloonType
-                Case EnumBalloonType.Circle
+                Case EnumBalloonType.kCircle
                     With AccessoryBalloonCtrl
-                        .StateChanged(EnumBalloonType.Circle)
+                        .StateChanged(EnumBalloonType.kCircle)
                     End With
-                Case EnumBalloonType.Oval
+                Case EnumBalloonType.kOval
                     With AccessoryBalloonCtrl
-                        .StateChanged(EnumBalloonType.Oval)
+                        .StateChanged(EnumBalloonType.kOval)
                     End With
-                Case EnumBalloonType.Rectangle
+                Case EnumBalloonType.kRectangle
                     With AccessoryBalloonCtrl
-                        .StateChanged(EnumBalloonType.Rectangle)
+                        .StateChanged(EnumBalloonType.kRectangle)
                     End With
-                Case EnumBalloonType.RoundedRectangle
+                Case EnumBalloonType.kRoundedRectangle
                     With AccessoryBalloonCtrl
-                        .StateChanged(EnumBalloonType.RoundedRectangle)
+                        .StateChanged(EnumBalloonType.kRoundedRectangle)
                     End With
-                Case EnumBalloonType.Hexagon
+                Case EnumBalloonType.kHexagon
                     With AccessoryBalloonCtrl
-                        .StateChanged(EnumBalloonType.Hexagon)
+                        .StateChanged(EnumBalloonType.kHexagon)
                     End With
-                Case EnumBalloonType.None
+                Case EnumBalloonType.kNone
                     With AccessoryBalloonCtrl
-                        .StateChanged(EnumBalloonType.None)
+                        .StateChanged(EnumBalloonType.kNone)
                     End With
                 Case Else
                     With AccessoryBalloonCtrl
-                        .StateChanged(EnumBalloonType.Circle)
+                        .StateChanged(EnumBalloonType.kCircle)
                     End With
             End Select
             AccessoryBalloonCtrl.ScaleControls()
@@ -95,66 +95,66 @@ Public Class BallloonCtl
             ' (component, accessory, sub-system, hose) differs from the save order, but each
             ' editor is handled on its own, so the order does not change the result.
             Select Case oConfig.SubSystemBalloonType
-                Case EnumBalloonType.Circle
+                Case EnumBalloonType.kCircle
                     With SubSystemBalloonCtrl
-                        .StateChanged(EnumBalloonType.Circle)
+                        .StateChanged(EnumBalloonType.kCircle)
                     End With
-                Case EnumBalloonType.Oval
+                Case EnumBalloonType.kOval
                     With SubSystemBalloonCtrl
-                        .StateChanged(EnumBalloonType.Oval)
+                        .StateChanged(EnumBalloonType.kOval)
                     End With
-                Case EnumBalloonType.Rectangle
+                Case EnumBalloonType.kRectangle
                     With SubSystemBalloonCtrl
-                        .StateChanged(EnumBalloonType.Rectangle)
+                        .StateChanged(EnumBalloonType.kRectangle)
                     End With
-                Case EnumBalloonType.RoundedRectangle
+                Case EnumBalloonType.kRoundedRectangle
                     With SubSystemBalloonCtrl
-                        .StateChanged(EnumBalloonType.RoundedRectangle)
+                        .StateChanged(EnumBalloonType.kRoundedRectangle)
                     End With
-                Case EnumBalloonType.Hexagon
+                Case EnumBalloonType.kHexagon
                     With SubSystemBalloonCtrl
-                        .StateChanged(EnumBalloonType.Hexagon)
+                        .StateChanged(EnumBalloonType.kHexagon)
                     End With
-                Case EnumBalloonType.None
+                Case EnumBalloonType.kNone
                     With SubSystemBalloonCtrl
-                        .StateChanged(EnumBalloonType.None)
+                        .StateChanged(EnumBalloonType.kNone)
                     End With
                 Case Else
                     With SubSystemBalloonCtrl
-                        .StateChanged(EnumBalloonType.Circle)
+                        .StateChanged(EnumBalloonType.kCircle)
                     End With
             End Select
             SubSystemBalloonCtrl.ScaleControls()
 
             ' The hose editor uses the same mapping and Circle fallback.
             Select Case oConfig.HoseBalloonType
-                Case EnumBalloonType.Circle
+                Case EnumBalloonType.kCircle
                     With HoseBalloonCtrl
-                        .StateChanged(EnumBalloonType.Circle)
+                        .StateChanged(EnumBalloonType.kCircle)
                     End With
-                Case EnumBalloonType.Oval
+                Case EnumBalloonType.kOval
                     With HoseBalloonCtrl
-                        .StateChanged(EnumBalloonType.Oval)
+                        .StateChanged(EnumBalloonType.kOval)
                     End With
-                Case EnumBalloonType.Rectangle
+                Case EnumBalloonType.kRectangle
                     With HoseBalloonCtrl
-                        .StateChanged(EnumBalloonType.Rectangle)
+                        .StateChanged(EnumBalloonType.kRectangle)
                     End With
-                Case EnumBalloonType.RoundedRectangle
+                Case EnumBalloonType.kRoundedRectangle
                     With HoseBalloonCtrl
-                        .StateChanged(EnumBalloonType.RoundedRectangle)
+                        .StateChanged(EnumBalloonType.kRoundedRectangle)
                     End With
-                Case EnumBalloonType.Hexagon
+                Case EnumBalloonType.kHexagon
                     With HoseBalloonCtrl
-                        .StateChanged(EnumBalloonType.Hexagon)
+                        .StateChanged(EnumBalloonType.kHexagon)
                     End With
-                Case EnumBalloonType.None
+                Case EnumBalloonType.kNone
                     With HoseBalloonCtrl
-                        .StateChanged(EnumBalloonType.None)
+                        .StateChanged(EnumBalloonType.kNone)
                     End With
                 Case Else
                     With HoseBalloonCtrl
-                        .StateChanged(EnumBalloonType.Circle)
+                        .StateChanged(EnumBalloonType.kCircle)
                     End With
             End Select
             HoseBalloonCtrl.ScaleControls()
@@ -183,64 +183,64 @@ Public Class BallloonCtl
     Private Sub SaveBalloonTabSettings()
 
         If CompBalloonCtrl.RbtnCircle.Checked Then
-            oConfig.BalloonType = EnumBalloonType.Circle
+            oConfig.BalloonType = EnumBalloonType.kCircle
         ElseIf CompBalloonCtrl.RbtnOval.Checked Then
-            oConfig.BalloonType = EnumBalloonType.Oval
+            oConfig.BalloonType = EnumBalloonType.kOval
         ElseIf CompBalloonCtrl.RbtnRectangle.Checked Then
-            oConfig.BalloonType = EnumBalloonType.Rectangle
+            oConfig.BalloonType = EnumBalloonType.kRectangle
         ElseIf CompBalloonCtrl.RbtnRoundedRectangle.Checked Then
-            oConfig.BalloonType = EnumBalloonType.RoundedRectangle
+            oConfig.BalloonType = EnumBalloonType.kRoundedRectangle
         ElseIf CompBalloonCtrl.RbtnHexagon.Checked Then
-            oConfig.BalloonType = EnumBalloonType.Hexagon
+            oConfig.BalloonType = EnumBalloonType.kHexagon
         ElseIf CompBalloonCtrl.RbtnNone.Checked Then
-            oConfig.BalloonType = EnumBalloonType.None
+            oConfig.BalloonType = EnumBalloonType.kNone
         End If
 
         ' The sub-system shape is saved with the same button-to-enum mapping and the same
         ' first-checked-wins rule.
         If SubSystemBalloonCtrl.RbtnCircle.Checked Then
-            oConfig.SubSystemBalloonType = EnumBalloonType.Circle
+            oConfig.SubSystemBalloonType = EnumBalloonType.kCircle
         ElseIf SubSystemBalloonCtrl.RbtnOval.Checked Then
-            oConfig.SubSystemBalloonType = EnumBalloonType.Oval
+            oConfig.SubSystemBalloonType = EnumBalloonType.kOval
         ElseIf SubSystemBalloonCtrl.RbtnRectangle.Checked Then
-            oConfig.SubSystemBalloonType = EnumBalloonType.Rectangle
+            oConfig.SubSystemBalloonType = EnumBalloonType.kRectangle
         ElseIf SubSystemBalloonCtrl.RbtnRoundedRectangle.Checked Then
-            oConfig.SubSystemBalloonType = EnumBalloonType.RoundedRectangle
+            oConfig.SubSystemBalloonType = EnumBalloonType.kRoundedRectangle
         ElseIf SubSystemBalloonCtrl.RbtnHexagon.Checked Then
-            oConfig.SubSystemBalloonType = EnumBalloonType.Hexagon
+            oConfig.SubSystemBalloonType = EnumBalloonType.kHexagon
         ElseIf SubSystemBalloonCtrl.RbtnNone.Checked Then
-            oConfig.SubSystemBalloonType = EnumBalloonType.None
+            oConfig.SubSystemBalloonType = EnumBalloonType.kNone
         End If
 
         ' The accessory shape is saved the same way. If no accessory button is checked,
         ' AccessoryBalloonType stays unchanged.
         If AccessoryBalloonCtrl.RbtnCircle.Checked Then
-            oConfig.AccessoryBalloonType = EnumBalloonType.Circle
+            oConfig.AccessoryBalloonType = EnumBalloonType.kCircle
         ElseIf AccessoryBalloonCtrl.RbtnOval.Checked Then
-            oConfig.AccessoryBalloonType = EnumBalloonType.Oval
+            oConfig.AccessoryBalloonType = EnumBalloonType.kOval
         ElseIf AccessoryBalloonCtrl.RbtnRectangle.Checked Then
-            oConfig.AccessoryBalloonType = EnumBalloonType.Rectangle
+            oConfig.AccessoryBalloonType = EnumBalloonType.kRectangle
         ElseIf AccessoryBalloonCtrl.RbtnRoundedRectangle.Checked Then
-            oConfig.AccessoryBalloonType = EnumBalloonType.RoundedRectangle
+            oConfig.AccessoryBalloonType = EnumBalloonType.kRoundedRectangle
         ElseIf AccessoryBalloonCtrl.RbtnHexagon.Checked Then
-            oConfig.AccessoryBalloonType = EnumBalloonType.Hexagon
+            oConfig.AccessoryBalloonType = EnumBalloonType.kHexagon
         ElseIf AccessoryBalloonCtrl.RbtnNone.Checked Then
-            oConfig.AccessoryBalloonType = EnumBalloonType.None
+            oConfig.AccessoryBalloonType = EnumBalloonType.kNone
         End If
 
         ' The hose shape is saved the same way as the other three.
         If HoseBalloonCtrl.RbtnCircle.Checked Then
-            oConfig.HoseBalloonType = EnumBalloonType.Circle
+            oConfig.HoseBalloonType = EnumBalloonType.kCircle
         ElseIf HoseBalloonCtrl.RbtnOval.Checked Then
-            oConfig.HoseBalloonType = EnumBalloonType.Oval
+            oConfig.HoseBalloonType = EnumBalloonType.kOval
         ElseIf HoseBalloonCtrl.RbtnRectangle.Checked Then
-            oConfig.HoseBalloonType = EnumBalloonType.Rectangle
+            oConfig.HoseBalloonType = EnumBalloonType.kRectangle
         ElseIf HoseBalloonCtrl.RbtnRoundedRectangle.Checked Then
-            oConfig.HoseBalloonType = EnumBalloonType.RoundedRectangle
+            oConfig.HoseBalloonType = EnumBalloonType.kRoundedRectangle
         ElseIf HoseBalloonCtrl.RbtnHexagon.Checked Then
-            oConfig.HoseBalloonType = EnumBalloonType.Hexagon
+            oConfig.HoseBalloonType = EnumBalloonType.kHexagon
         ElseIf HoseBalloonCtrl.RbtnNone.Checked Then
-            oConfig.HoseBalloonType = EnumBalloonType.None
+            oConfig.HoseBalloonType = EnumBalloonType.kNone
         End If
 
         ' This undoes the inversion used on load. Checked means "no balloons on external ports",

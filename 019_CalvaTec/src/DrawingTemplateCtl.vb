@@ -101,7 +101,7 @@ Public Class DrawingTemplateCtl
 			DGVTitleSize.Rows.Add()
 		End If
 
-		If CommonFunc.oConfig.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric_unit Then
+		If CommonFunc.oConfig.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kMetric Then
 			DGVTitleSize.Rows(0).Cells(0).Value = "A0"
 			DGVTitleSize.Rows(1).Cells(0).Value = "A1"
 			DGVTitleSize.Rows(2).Cells(0).Value = "A2"
@@ -142,7 +142,7 @@ Public Class DrawingTemplateCtl
 
 		' Both branches clear the same five cells; GetValueFromString puts the saved choices back
 		' afterwards.
-		If CommonFunc.oConfig.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric_unit Then
+		If CommonFunc.oConfig.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kMetric Then
 			DGVTitleSize.Rows(0).Cells(1).Value = ""
 			DGVTitleSize.Rows(1).Cells(1).Value = ""
 			DGVTitleSize.Rows(2).Cells(1).Value = ""
@@ -167,7 +167,7 @@ Public Class DrawingTemplateCtl
 
         ' The saved mapping for the active unit is applied: inches for English units, millimetres
         ' otherwise.
-        If CommonFunc.oConfig.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.English_unit Then
+        If CommonFunc.oConfig.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
             GetValueFromString(CommonFunc.oConfig.TitleInchSize)
         Else
             GetValueFromString(CommonFunc.oConfig.TitleMMSize)

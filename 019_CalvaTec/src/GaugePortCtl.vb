@@ -442,7 +442,7 @@ Public Class GaugePortCtl
 
             ' US units show the inch values and labels; any other unit shows the millimetre
             ' values. Writing the text runs the numeric-check handlers.
-            If CommonFunc.oConfig.DrawingUnit = Settings.EnumUnitType.US_Unit Then
+            If CommonFunc.oConfig.DrawingUnit = Settings.EnumUnitType.kImperial Then
                 TxtDstfrmPort.Text = CommonFunc.oConfig.PortDistanceIN
                 TxtConnDist.Text = CommonFunc.oConfig.ConnectionDistanceIN
                 LblUnitDstFrmPort.Text = "inch"

@@ -196,13 +196,13 @@ Public Class ItemIDCtl
                 Else
                     CmbItemIDSeparator.SelectedIndex = 0
                 End If
-            ElseIf oUtil.ItemIDSeparator = Settings.EnumItemIDSeparator.Dot Then
+            ElseIf oUtil.ItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
                 If (CmbItemIDSeparator.Items.Contains(resManager.GetString("Dot"))) = True Then
                     CmbItemIDSeparator.SelectedItem = resManager.GetString("Dot")
                 Else
                     CmbItemIDSeparator.SelectedIndex = 0
                 End If
-            ElseIf oUtil.ItemIDSeparator = Settings.EnumItemIDSeparator.None Then
+            ElseIf oUtil.ItemIDSeparator = Settings.EnumItemIDSeparator.kNone Then
                 ' There is no Contains check for None. If the list lacks it, setting SelectedItem
                 ' changes nothing and the earlier selection stays.
                 CmbItemIDSeparator.SelectedItem = resManager.GetString("None")
@@ -262,9 +262,9 @@ Public Class ItemIDCtl
             ' Only a list the user can choose from takes the saved AccessoryItemIDCount; a fixed
             ' list keeps its single item.
             If cmbAccessoryID.Enabled = True Then
-                If oUtil.AccessoryItemIDCount = Settings.EnumItemIDCount.Alphabetic Then
+                If oUtil.AccessoryItemIDCount = Settings.EnumItemIDCount.kAlphabetic Then
                     cmbAccessoryID.SelectedItem = resManager.GetString("Alphabetic")
-                ElseIf oUtil.AccessoryItemIDCount = Settings.EnumItemIDCount.Numeric Then
+                ElseIf oUtil.AccessoryItemIDCount = Settings.EnumItemIDCount.kNumeric Then
                     cmbAccessoryID.SelectedItem = resManager.GetString("Numeric")
                 Else
                     cmbAccessoryID.SelectedIndex = 0
@@ -704,7 +704,7 @@ Public Class ItemIDCtl
                 ' Checking ISO fires OptionNameStyleISO_CheckedChanged, which clears grouping. The
                 ' saved component separator and count are still placed in the disabled combos.
                 ' Their own Try keeps a failed selection from aborting the load.
-                Case Settings.EnumNamingStyle.StandardizedISOTNumberingStyle
+                Case Settings.EnumNamingStyle.kISOStyle
                     OptionNameStyleISO.Checked = True
                     ChkComponentCode.Enabled = False
                     chkCompIdenticalGrouping.Enabled = False
@@ -713,16 +713,16 @@ Public Class ItemIDCtl
                     Try
                         If oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.Dash Then
                             CmbComponentSeparator.SelectedItem = resManager.GetString("Dash")
-                        ElseIf oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.Dot Then
+                        ElseIf oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
                             CmbComponentSeparator.SelectedItem = resManager.GetString("Dot")
                         Else
                             CmbComponentSeparator.SelectedItem = resManager.GetString("None")
                         End If
 
 
-                        If oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.Alphabetic Then
+                        If oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.kAlphabetic Then
                             CmbComponentCount.SelectedItem = resManager.GetString("Alphabetic")
-                        ElseIf oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.Numeric Then
+                        ElseIf oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.kNumeric Then
                             CmbComponentCount.SelectedItem = resManager.GetString("Numeric")
                         Else
                             CmbComponentCount.SelectedItem = resManager.GetString("None")
@@ -735,7 +735,7 @@ Public Class ItemIDCtl
                 ' restore: None/None, None/Alphabetic, Dot/Numeric and Dash/Numeric. The separator
                 ' is set before the count because the separator handler rebuilds the count list,
                 ' and Dot or Dash leaves only Numeric.
-                Case Settings.EnumNamingStyle.SequentialNumberIdenticalNone
+                Case Settings.EnumNamingStyle.kOption0
                     ChkComponentCode.Checked = oConfig.GroupByComponentCode
                     chkCompIdenticalGrouping.Checked = True
                     CmbComponentSeparator.Enabled = True
@@ -743,7 +743,7 @@ Public Class ItemIDCtl
                     OptionNameStyleSequential.Checked = True
                     CmbComponentSeparator.SelectedItem = resManager.GetString("None")
                     CmbComponentCount.SelectedItem = resManager.GetString("None")
-                Case Settings.EnumNamingStyle.SequentialNumberIdenticalAlpha
+                Case Settings.EnumNamingStyle.kOption1
                     ChkComponentCode.Checked = oConfig.GroupByComponentCode
                     chkCompIdenticalGrouping.Checked = True
                     CmbComponentSeparator.Enabled = True
@@ -751,7 +751,7 @@ Public Class ItemIDCtl
                     OptionNameStyleSequential.Checked = True
                     CmbComponentSeparator.SelectedItem = resManager.GetString("None")
                     CmbComponentCount.SelectedItem = resManager.GetString("Alphabetic")
-                Case Settings.EnumNamingStyle.SequentialNumberIdenticalDot
+                Case Settings.EnumNamingStyle.kOption2
                     ChkComponentCode.Checked = oConfig.GroupByComponentCode
                     chkCompIdenticalGrouping.Checked = True
                     CmbComponentSeparator.Enabled = True
@@ -759,7 +759,7 @@ Public Class ItemIDCtl
                     OptionNameStyleSequential.Checked = True
                     CmbComponentSeparator.SelectedItem = resManager.GetString("Dot")
                     CmbComponentCount.SelectedItem = resManager.GetString("Numeric")
-                Case Settings.EnumNamingStyle.SequentialNumberIdenticalDash
+                Case Settings.EnumNamingStyle.kOption3
                     ChkComponentCode.Checked = oConfig.GroupByComponentCode
                     chkCompIdenticalGrouping.Checked = True
                     CmbComponentSeparator.Enabled = True
@@ -770,7 +770,7 @@ Public Class ItemIDCtl
                 ' The custom sequential style starts without identical grouping and restores the
                 ' saved separator and count into the disabled combos. Component-code grouping is
                 ' allowed only for a numeric start ID.
-                Case Settings.EnumNamingStyle.SequentialNumberCustom
+                Case Settings.EnumNamingStyle.kOptionSequential
                     OptionNameStyleSequential.Checked = True
 
                     chkCompIdenticalGrouping.Checked = False
@@ -779,15 +779,15 @@ Public Class ItemIDCtl
                     CmbComponentCount.Enabled = False
                     If oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.Dash Then
                         CmbComponentSeparator.SelectedItem = resManager.GetString("Dash")
-                    ElseIf oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.Dot Then
+                    ElseIf oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
                         CmbComponentSeparator.SelectedItem = resManager.GetString("Dot")
                     Else
                         CmbComponentSeparator.SelectedItem = resManager.GetString("None")
                     End If
 
-                    If oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.Alphabetic Then
+                    If oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.kAlphabetic Then
                         CmbComponentCount.SelectedItem = resManager.GetString("Alphabetic")
-                    ElseIf oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.Numeric Then
+                    ElseIf oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.kNumeric Then
                         CmbComponentCount.SelectedItem = resManager.GetString("Numeric")
                     Else
                         CmbComponentCount.SelectedItem = resManager.GetString("None")
@@ -833,15 +833,15 @@ Public Class ItemIDCtl
             ' combos.
             If oConfig.HoseItemIDSeparator = Settings.EnumItemIDSeparator.Dash Then
                 CmbHoseSeparator.SelectedItem = resManager.GetString("Dash")
-            ElseIf oConfig.HoseItemIDSeparator = Settings.EnumItemIDSeparator.Dot Then
+            ElseIf oConfig.HoseItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
                 CmbHoseSeparator.SelectedItem = resManager.GetString("Dot")
             Else
                 CmbHoseSeparator.SelectedItem = resManager.GetString("None")
             End If
 
-            If oConfig.HoseItemIDCount = Settings.EnumItemIDCount.Alphabetic Then
+            If oConfig.HoseItemIDCount = Settings.EnumItemIDCount.kAlphabetic Then
                 cmbHoseCount.SelectedItem = resManager.GetString("Alphabetic")
-            ElseIf oConfig.HoseItemIDCount = Settings.EnumItemIDCount.Numeric Then
+            ElseIf oConfig.HoseItemIDCount = Settings.EnumItemIDCount.kNumeric Then
                 cmbHoseCount.SelectedItem = resManager.GetString("Numeric")
             Else
                 cmbHoseCount.SelectedItem = resManager.GetString("None")
@@ -879,7 +879,7 @@ Public Class ItemIDCtl
                 ' ShowSelectedItemIDSeparator. Any resulting change event re-derives the accessory
                 ' list before its own value is set below.
                 CmbItemIDSeparator.SelectedItem = resManager.GetString("Dash")
-            ElseIf oConfig.ItemIDSeparator = Settings.EnumItemIDSeparator.Dot Then
+            ElseIf oConfig.ItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
                 CmbItemIDSeparator.SelectedItem = resManager.GetString("Dot")
             Else
                 CmbItemIDSeparator.SelectedItem = resManager.GetString("None")
@@ -887,16 +887,16 @@ Public Class ItemIDCtl
 
             ' A value absent from the accessory list built by ShowSelectedAccessoryID leaves the
             ' current choice in place.
-            If oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.Alphabetic Then
+            If oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.kAlphabetic Then
                 cmbAccessoryID.SelectedItem = resManager.GetString("Alphabetic")
-            ElseIf oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.Numeric Then
+            ElseIf oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.kNumeric Then
                 cmbAccessoryID.SelectedItem = resManager.GetString("Numeric")
             Else
                 cmbAccessoryID.SelectedItem = resManager.GetString("None")
             End If
 
             ' Any value other than H restores vertical stacking, the designer default.
-            If oConfig.AutoStackAccID = Settings.EnumAutoStackAccessoryID.H Then
+            If oConfig.AutoStackAccID = Settings.EnumAutoStackAccessoryID.kHorizontal Then
                 RadAccIDH.Checked = True
             Else
                 RadAccIDV.Checked = True

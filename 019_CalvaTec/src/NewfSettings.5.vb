@@ -405,12 +405,12 @@ Partial Public Class NewfSettings
             ' "ISO_TEX_DES_EU" and True for "ISO_TEX_DES_US", and the European style swaps them.
             If MiscDocClt1.RadUs.Checked = True Then
 
-                oConfig.SolinoidNamingStyle = HyDrawCAD2024_Utility.Settings.EnumSolenoidNamingStyle.US
+                oConfig.SolinoidNamingStyle = HyDrawCAD2024_Utility.Settings.EnumSolenoidNamingStyle.kus
                 ChangeSolinoidLayer("ISO_TEX_DES_EU", False)
                 ChangeSolinoidLayer("ISO_TEX_DES_US", True)
             Else
 
-                oConfig.SolinoidNamingStyle = HyDrawCAD2024_Utility.Settings.EnumSolenoidNamingStyle.European
+                oConfig.SolinoidNamingStyle = HyDrawCAD2024_Utility.Settings.EnumSolenoidNamingStyle.kEurope
                 ChangeSolinoidLayer("ISO_TEX_DES_EU", True)
                 ChangeSolinoidLayer("ISO_TEX_DES_US", False)
             End If
@@ -448,107 +448,107 @@ Partial Public Class NewfSettings
         Try
 
             If BallloonCtl1.CompBalloonCtrl.RbtnCircle.Checked = True Then
-                oConfig.BalloonType = EnumBalloonType.Circle
+                oConfig.BalloonType = EnumBalloonType.kCircle
 
             ElseIf BallloonCtl1.CompBalloonCtrl.RbtnOval.Checked = True Then
 
 
-                oConfig.BalloonType = EnumBalloonType.Oval
+                oConfig.BalloonType = EnumBalloonType.kOval
 
 
             ElseIf BallloonCtl1.CompBalloonCtrl.RbtnRectangle.Checked = True Then
 
 
-                oConfig.BalloonType = EnumBalloonType.Rectangle
+                oConfig.BalloonType = EnumBalloonType.kRectangle
 
 
             ElseIf BallloonCtl1.CompBalloonCtrl.RbtnRoundedRectangle.Checked = True Then
 
 
-                oConfig.BalloonType = EnumBalloonType.RoundedRectangle
+                oConfig.BalloonType = EnumBalloonType.kRoundedRectangle
 
 
             ElseIf BallloonCtl1.CompBalloonCtrl.RbtnHexagon.Checked = True Then
 
 
-                oConfig.BalloonType = EnumBalloonType.Hexagon
+                oConfig.BalloonType = EnumBalloonType.kHexagon
 
 
             ElseIf BallloonCtl1.CompBalloonCtrl.RbtnNone.Checked = True Then
-                oConfig.BalloonType = EnumBalloonType.None
+                oConfig.BalloonType = EnumBalloonType.kNone
 
 
             End If
 
             If BallloonCtl1.SubSystemBalloonCtrl.RbtnCircle.Checked = True Then
 
-                oConfig.SubSystemBalloonType = EnumBalloonType.Circle
+                oConfig.SubSystemBalloonType = EnumBalloonType.kCircle
 
             ElseIf BallloonCtl1.SubSystemBalloonCtrl.RbtnOval.Checked = True Then
 
-                oConfig.SubSystemBalloonType = EnumBalloonType.Oval
+                oConfig.SubSystemBalloonType = EnumBalloonType.kOval
 
             ElseIf BallloonCtl1.SubSystemBalloonCtrl.RbtnRectangle.Checked = True Then
 
 
-                oConfig.SubSystemBalloonType = EnumBalloonType.Rectangle
+                oConfig.SubSystemBalloonType = EnumBalloonType.kRectangle
 
             ElseIf BallloonCtl1.SubSystemBalloonCtrl.RbtnRoundedRectangle.Checked = True Then
 
 
-                oConfig.SubSystemBalloonType = EnumBalloonType.RoundedRectangle
+                oConfig.SubSystemBalloonType = EnumBalloonType.kRoundedRectangle
 
             ElseIf BallloonCtl1.SubSystemBalloonCtrl.RbtnHexagon.Checked = True Then
 
 
-                oConfig.SubSystemBalloonType = EnumBalloonType.Hexagon
+                oConfig.SubSystemBalloonType = EnumBalloonType.kHexagon
 
             ElseIf BallloonCtl1.SubSystemBalloonCtrl.RbtnNone.Checked = True Then
-                oConfig.SubSystemBalloonType = EnumBalloonType.None
+                oConfig.SubSystemBalloonType = EnumBalloonType.kNone
             End If
             If BallloonCtl1.AccessoryBalloonCtrl.RbtnCircle.Checked = True Then
 
-                oConfig.AccessoryBalloonType = EnumBalloonType.Circle
+                oConfig.AccessoryBalloonType = EnumBalloonType.kCircle
             ElseIf BallloonCtl1.AccessoryBalloonCtrl.RbtnOval.Checked = True Then
 
-                oConfig.AccessoryBalloonType = EnumBalloonType.Oval
+                oConfig.AccessoryBalloonType = EnumBalloonType.kOval
 
             ElseIf BallloonCtl1.AccessoryBalloonCtrl.RbtnRectangle.Checked = True Then
 
 
-                oConfig.AccessoryBalloonType = EnumBalloonType.Rectangle
+                oConfig.AccessoryBalloonType = EnumBalloonType.kRectangle
             ElseIf BallloonCtl1.AccessoryBalloonCtrl.RbtnRoundedRectangle.Checked = True Then
 
-                oConfig.AccessoryBalloonType = EnumBalloonType.RoundedRectangle
+                oConfig.AccessoryBalloonType = EnumBalloonType.kRoundedRectangle
             ElseIf BallloonCtl1.AccessoryBalloonCtrl.RbtnHexagon.Checked = True Then
 
 
-                oConfig.AccessoryBalloonType = EnumBalloonType.Hexagon
+                oConfig.AccessoryBalloonType = EnumBalloonType.kHexagon
             ElseIf BallloonCtl1.AccessoryBalloonCtrl.RbtnNone.Checked = True Then
-                oConfig.AccessoryBalloonType = EnumBalloonType.None
+                oConfig.AccessoryBalloonType = EnumBalloonType.kNone
             End If
 
             If BallloonCtl1.HoseBalloonCtrl.RbtnCircle.Checked = True Then
 
-                oConfig.HoseBalloonType = EnumBalloonType.Circle
+                oConfig.HoseBalloonType = EnumBalloonType.kCircle
             ElseIf BallloonCtl1.HoseBalloonCtrl.RbtnOval.Checked = True Then
 
-                oConfig.HoseBalloonType = EnumBalloonType.Oval
+                oConfig.HoseBalloonType = EnumBalloonType.kOval
 
             ElseIf BallloonCtl1.HoseBalloonCtrl.RbtnRectangle.Checked = True Then
 
 
-                oConfig.HoseBalloonType = EnumBalloonType.Rectangle
+                oConfig.HoseBalloonType = EnumBalloonType.kRectangle
             ElseIf BallloonCtl1.HoseBalloonCtrl.RbtnRoundedRectangle.Checked = True Then
 
 
-                oConfig.HoseBalloonType = EnumBalloonType.RoundedRectangle
+                oConfig.HoseBalloonType = EnumBalloonType.kRoundedRectangle
             ElseIf BallloonCtl1.HoseBalloonCtrl.RbtnHexagon.Checked = True Then
 
 
-                oConfig.HoseBalloonType = EnumBalloonType.Hexagon
+                oConfig.HoseBalloonType = EnumBalloonType.kHexagon
             ElseIf BallloonCtl1.HoseBalloonCtrl.RbtnNone.Checked = True Then
-                oConfig.HoseBalloonType = EnumBalloonType.None
+                oConfig.HoseBalloonType = EnumBalloonType.kNone
 
             End If
             ' The stored Portballoon value is the inverse of the checkbox: ticked saves False,

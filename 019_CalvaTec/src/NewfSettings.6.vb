@@ -28,15 +28,15 @@ Partial Public Class NewfSettings
                 ' The Sequential radio button carries its padding variant in its Tag. An unmatched
                 ' Tag, or neither radio button checked, leaves NamingStyle at its previous value.
                 If ItemIDCtl1.OptionNameStyleSequential.Tag = "kOption0" Then
-                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.SequentialNo0
+                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.kOption0
                 ElseIf ItemIDCtl1.OptionNameStyleSequential.Tag = "kOption1" Then
-                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.SequentialNo00
+                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.kOption1
                 ElseIf ItemIDCtl1.OptionNameStyleSequential.Tag = "kOption2" Then
-                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.SequentialNo000
+                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.kOption2
                 ElseIf ItemIDCtl1.OptionNameStyleSequential.Tag = "kOption3" Then
-                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.SequentialNo0000
+                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.kOption3
                 ElseIf ItemIDCtl1.OptionNameStyleSequential.Tag = "kOptionSequential" Then
-                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.Sequential
+                    CommonFunc.oConfig.NamingStyle = Settings.EnumNamingStyle.kOptionSequential
                 End If
             End If
 
@@ -49,27 +49,27 @@ Partial Public Class NewfSettings
 
             'To save Accessory ID start with Radio button value (Start from 1 or high)
             If ItemIDCtl1.RadAccIDH.Checked Then
-                CommonFunc.oConfig.AutoStackAccID = Settings.EnumAutoStackAccessoryID.High
+                CommonFunc.oConfig.AutoStackAccID = Settings.EnumAutoStackAccessoryID.kHorizontal
             Else
-                CommonFunc.oConfig.AutoStackAccID = Settings.EnumAutoStackAccessoryID.Normal
+                CommonFunc.oConfig.AutoStackAccID = Settings.EnumAutoStackAccessoryID.kVertical
             End If
 
             'Component Separator Dot or dash
             If ItemIDCtl1.CmbComponentSeparator.Text = CommonFunc.resManager.GetString("Dash") Then
                 CommonFunc.oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.Dash
             ElseIf ItemIDCtl1.CmbComponentSeparator.Text = CommonFunc.resManager.GetString("Dot") Then
-                CommonFunc.oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.Dot
+                CommonFunc.oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.kDot
             Else
-                CommonFunc.oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.NoSeparator
+                CommonFunc.oConfig.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.kNone
             End If
 
             'Component Count Alphabetic or Numeric or Numeric-Alphabetic
             If ItemIDCtl1.CmbComponentCount.Text = CommonFunc.resManager.GetString("Alphabetic") Then
-                CommonFunc.oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.Alphabetic
+                CommonFunc.oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.kAlphabetic
             ElseIf ItemIDCtl1.CmbComponentCount.Text = CommonFunc.resManager.GetString("Numeric") Then
-                CommonFunc.oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.Numeric
+                CommonFunc.oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.kNumeric
             Else
-                CommonFunc.oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.NumericAlphabetic
+                CommonFunc.oConfig.ComponentItemIDCount = Settings.EnumItemIDCount.kNone
             End If
 
             CommonFunc.oConfig.DisplayAssemblyID = ItemIDCtl1.ChkDispAssemblyID.Checked
@@ -83,17 +83,17 @@ Partial Public Class NewfSettings
             If ItemIDCtl1.CmbHoseSeparator.Text = CommonFunc.resManager.GetString("Dash") Then
                 CommonFunc.oConfig.HoseItemIDSeparator = Settings.EnumItemIDSeparator.Dash
             ElseIf ItemIDCtl1.CmbHoseSeparator.Text = CommonFunc.resManager.GetString("Dot") Then
-                CommonFunc.oConfig.HoseItemIDSeparator = Settings.EnumItemIDSeparator.Dot
+                CommonFunc.oConfig.HoseItemIDSeparator = Settings.EnumItemIDSeparator.kDot
             Else
-                CommonFunc.oConfig.HoseItemIDSeparator = Settings.EnumItemIDSeparator.NoSeparator
+                CommonFunc.oConfig.HoseItemIDSeparator = Settings.EnumItemIDSeparator.kNone
             End If
 
             If ItemIDCtl1.cmbHoseCount.Text = CommonFunc.resManager.GetString("Alphabetic") Then
-                CommonFunc.oConfig.HoseItemIDCount = Settings.EnumItemIDCount.Alphabetic
+                CommonFunc.oConfig.HoseItemIDCount = Settings.EnumItemIDCount.kAlphabetic
             ElseIf ItemIDCtl1.cmbHoseCount.Text = CommonFunc.resManager.GetString("Numeric") Then
-                CommonFunc.oConfig.HoseItemIDCount = Settings.EnumItemIDCount.Numeric
+                CommonFunc.oConfig.HoseItemIDCount = Settings.EnumItemIDCount.kNumeric
             Else
-                CommonFunc.oConfig.HoseItemIDCount = Settings.EnumItemIDCount.NumericAlphabetic
+                CommonFunc.oConfig.HoseItemIDCount = Settings.EnumItemIDCount.kNone
             End If
 
             ' The checkbox state goes into DisplayAccessoryItemID unchanged, with checked giving
@@ -116,23 +116,23 @@ Partial Public Class NewfSettings
                 CommonFunc.oConfig.DisplayItemIDAsNo1 = False
             End If
             ' Accessory ID counting follows the same three-way localized match, with
-            ' NumericAlphabetic as the fallback.
+            ' kNone as the fallback.
             If ItemIDCtl1.cmbAccessoryID.Text = CommonFunc.resManager.GetString("Alphabetic") Then
-                CommonFunc.oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.Alphabetic
+                CommonFunc.oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.kAlphabetic
             ElseIf ItemIDCtl1.cmbAccessoryID.Text = CommonFunc.resManager.GetString("Numeric") Then
-                CommonFunc.oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.Numeric
+                CommonFunc.oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.kNumeric
             Else
-                CommonFunc.oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.NumericAlphabetic
+                CommonFunc.oConfig.AccessoryItemIDCount = Settings.EnumItemIDCount.kNone
             End If
 
             ' This general separator is kept apart from the component and hose separators and uses
-            ' the same Dash, Dot or NoSeparator fallback.
+            ' the same Dash, Dot or kNone fallback.
             If ItemIDCtl1.CmbItemIDSeparator.Text = CommonFunc.resManager.GetString("Dash") Then
                 CommonFunc.oConfig.ItemIDSeparator = Settings.EnumItemIDSeparator.Dash
             ElseIf ItemIDCtl1.CmbItemIDSeparator.Text = CommonFunc.resManager.GetString("Dot") Then
-                CommonFunc.oConfig.ItemIDSeparator = Settings.EnumItemIDSeparator.Dot
+                CommonFunc.oConfig.ItemIDSeparator = Settings.EnumItemIDSeparator.kDot
             Else
-                CommonFunc.oConfig.ItemIDSeparator = Settings.EnumItemIDSeparator.NoSeparator
+                CommonFunc.oConfig.ItemIDSeparator = Settings.EnumItemIDSeparator.kNone
             End If
 
             'Save the Automatic Numbering 

@@ -1431,7 +1431,7 @@ Public Class FAccessory
     ''' AutoCAD window, and on OK removes the deleted accessories from Accesories and appends the
     ''' new ones. Returns False on cancel, leaving Accesories untouched.
     ''' </summary>
-    Public Function SelectComponent(ByRef Accesories As Accessories, ByVal oModelCode As String, ByVal applicationType As String, ByVal UnitType As Utilities.EnumUnitType, ByRef NewAccessories As Accessories, Optional ByVal OEMName As String = "") As Boolean
+    Public Function SelectComponent(ByRef Accesories As Accessories, Optional ByVal oModelCode As String = "", Optional ByVal applicationType As String = "", Optional ByVal UnitType As Utilities.EnumUnitType = Nothing, Optional ByRef NewAccessories As Accessories = Nothing, Optional ByVal OEMName As String = "") As Boolean
 
         Dim FAcc As New FAccessory
         FAcc.drawingCalled = True

@@ -110,6 +110,10 @@ Public Class HyDrawGenData
         Return CInt(If(Value("SELECT UnitID FROM Units WHERE DisplayName=@p0", DisplayName), 0))
     End Function
 
+    Public Function GetUnitCatIDByUnitDisplayname(ByVal DisplayName As String) As Integer
+        Return CInt(If(Value("SELECT UnitCategoryID FROM Units WHERE DisplayName=@p0", DisplayName), 0))
+    End Function
+
     Public Function GetUnitIDByInternalName(ByVal InternalName As String) As Integer
         Return CInt(If(Value("SELECT UnitID FROM Units WHERE InternalName=@p0", InternalName), 0))
     End Function
@@ -154,6 +158,32 @@ Public Class HyDrawGenData
     ''' <summary>From the given unit to the library's unit of the category.</summary>
     Public Function GetConvertedValueToDBUnit(ByVal Value As Object, ByVal FromUnit As Object, ByVal CategoryID As Integer, Optional ByVal PrecisionRow As Object = Nothing, Optional ByVal ToRow As Object = Nothing) As String
         Return GetConvertedValue(If(Value, "").ToString, UnitIDOf(FromUnit), DataUnitID(CategoryID))
+    End Function
+
+    ''' <summary>Every unit: UnitID, DisplayName, UnitPrecision, InternalName.</summary>
+    Public Function GetAllUnits() As DataTable
+        Return oConn.Table("SELECT UnitID, DisplayName, UnitPrecision, InternalName FROM Units ORDER BY UnitID")
+    End Function
+#End Region
+
+#Region "Connection lines"
+    ''' <summary>ISO 1219 line styles for the hydraulic connection types: pilot and drain lines dashed, working lines continuous.</summary>
+    Public Sub UpdateConnectionLineAsperISO()
+        oConn.Exec("UPDATE ConnectionType SET LineType=CASE WHEN InternalName LIKE @p0 OR InternalName LIKE @p1 THEN @p2 ELSE @p3 END WHERE ApplicationType<>@p4", "%Pilot%", "%Drain%", "Dashed", "Continuous", "Electrical")
+    End Sub
+
+    ''' <summary>The model or design properties (DisplayName, InternalName) linked to the physical line types, given as one string "A','B".</summary>
+    Private Function LineTypeProperties(ByVal LineTypes As String, ByVal Design As Boolean) As DataTable
+        Return oConn.Table("SELECT DISTINCT p.DisplayName, p.InternalName, p.SortKey FROM Properties p JOIN ConnTypeProperty l ON l.PropertyID=p.PropertyID JOIN LineType t ON t.LineTypeID=l.LineTypeID " &
+                           "WHERE (t.LineType IN (@p0) OR t.InternalName IN (@p0)) AND p.IsDesign=@p1 ORDER BY p.SortKey", CObj(Split(LineTypes, "','")), If(Design, 1, 0))
+    End Function
+
+    Public Function GetLinkedModelPropertiesToConnectionType(ByVal LineTypes As String) As DataTable
+        Return LineTypeProperties(LineTypes, False)
+    End Function
+
+    Public Function GetLinkedDesignPropertiesToConnectionType(ByVal LineTypes As String) As DataTable
+        Return LineTypeProperties(LineTypes, True)
     End Function
 #End Region
 End Class

@@ -120,6 +120,22 @@ Public Class OEMComponentDataService
         Return oAccessories
     End Function
 
+    ''' <summary>The accessories linked to the model of the OEM library, each with its model properties and linked documents and CAD files.</summary>
+    Public Function GetLinkedAccessoryFromModelCode(ByVal DatabaseName As String, ByVal OEMName As String, ByVal ModelCode As String, ByVal UnitType As HyDrawSystem.Utilities.EnumUnitType) As HyDrawSystem.Accessories
+        Dim Linked() As DTOAccessories = Nothing
+        Dim oTable As DataTable = oClient.GetLinkedAccessoryFromCompModelCode(DatabaseName, Culture, OEMName, ModelCode, Linked, Nothing)
+        Dim oAccessories As New HyDrawSystem.Accessories
+        If oTable Is Nothing Then Return oAccessories
+        For Each oRow As DataRow In oTable.Rows
+            Dim oAccessory As New HyDrawSystem.Accessory With {.NameID = oRow("ModelCode").ToString, .ModelData = ModelDataOf(oRow)}
+            If oTable.Columns.Contains("ComponentType") Then oAccessory.ComponentType = oRow("ComponentType").ToString
+            Dim oLinked As DTOAccessories = If(Linked, {}).FirstOrDefault(Function(l) l.ModelCode = oAccessory.NameID)
+            If oLinked IsNot Nothing Then oAccessory.Quantity.Value = oLinked.Quantity : oAccessory.LinkedData = LinkedDataOf(oLinked.LinkedDocsAccesories, oLinked.LinkedCADFilesAccesories)
+            oAccessories.Add(oAccessory)
+        Next
+        Return oAccessories
+    End Function
+
     ''' <summary>The model's properties with its linked documents and CAD files and its accessories.</summary>
     Public Function GetModelPropertiesAndLinkedDocOEM(ByVal DatabaseName As String, ByVal OEMName As String, ByVal ModelCode As String, ByVal UnitType As HyDrawSystem.Utilities.EnumUnitType, ByRef UnitConverting As Dictionary(Of String, String)) As Dictionary(Of HyDrawSystem.ModelData, (HyDrawSystem.LinkedData, HyDrawSystem.Accessories))
         Dim Docs() As LinkedDocument = Nothing, Geometries() As LinkedGeometry = Nothing, Linked() As DTOAccessories = Nothing

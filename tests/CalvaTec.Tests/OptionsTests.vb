@@ -16,12 +16,10 @@ Public Class OptionsTests
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Dir, "config"))
         ' The component library that ships with the build.
         Dim library As String = Path.Combine(Path.GetDirectoryName(GetType(OptionsTests).Assembly.Location), "HyDrawLibrary")
-        Directory.CreateDirectory(Path.Combine(Dir, "SubSystems", "MenuData"))
-        File.Copy(Path.Combine(library, "SubSystems", "MyStacksData.mdb"), Path.Combine(Dir, "SubSystems", "MenuData", "SubsystemData.mdb"), True)
         With New CUtility()
             .LocalDataPath = Path.Combine(library, "Data")
-            .LocalSymbolLibraryPath = Directory.CreateDirectory(Path.Combine(Dir, "Symbols", "Miscellaneous Symbols")).Parent.FullName
-            .LocalSubSystemDataPath = Path.Combine(Dir, "SubSystems")
+            .LocalSymbolLibraryPath = Path.Combine(library, "Symbols")
+            .LocalSubSystemDataPath = Path.Combine(library, "SubSystems")
             .IsLocalData = True
         End With
         Host = New AcadHost.Host(New StringReader(""), New StringWriter())
@@ -76,7 +74,7 @@ Public Class OptionsTests
                                                             Application.DoEvents()
                                                         End Sub, dialog)
             change(dialog)
-            shown.AddRange(FormsShownBy(Sub() Click(Find(Of Button)(dialog, "BtnOK")), dialog))
+            shown.AddRange(FormsShownBy(Sub() Click(DirectCast(dialog.Controls.Find("BtnOK", True).Single(Function(b) b.Parent Is dialog OrElse b.Parent.Parent Is dialog), Button)), dialog))
         End Using
         Return CUtility.ReadData(doc)
     End Function
@@ -90,6 +88,25 @@ Public Class OptionsTests
                                                    End Sub)
         Assert.Equal("200", saved.CompItemIDStartWith)
         Assert.Equal(Not before.UseCommandLine, saved.UseCommandLine)
+    End Sub
+
+    <Fact>
+    Public Sub SetLibraryTestsTheLocationAndStoresIt()
+        Dim library As String = Path.Combine(Path.GetDirectoryName(GetType(OptionsTests).Assembly.Location), "HyDrawLibrary")
+        Dim empty As String = Directory.CreateDirectory(Path.Combine(Dir, "Empty")).FullName
+        Dim utility As New CUtility With {.LocalDataPath = empty}
+        Using dialog As New fSetLibrary()
+            FormsShownBy(Sub() dialog.Show(), dialog)
+            Find(Of TextBox)(dialog, "TextCompDataPath").Text = empty
+            Find(Of TextBox)(dialog, "TextLibraryDataPath").Text = Path.Combine(library, "Symbols")
+            Find(Of TextBox)(dialog, "TextStackDataPath").Text = Path.Combine(library, "SubSystems")
+            Dim shown As List(Of String) = FormsShownBy(Sub() Click(Find(Of Button)(dialog, "OK_Button")), dialog)
+            Assert.Contains(shown, Function(t) t.Contains(New VestLocalization.ResManager().GetString("InvalidDataLibraryFolderDataFileDoesNotExist")))
+            Assert.Equal(empty, utility.LocalDataPath)
+            Find(Of TextBox)(dialog, "TextCompDataPath").Text = Path.Combine(library, "Data")
+            Assert.Empty(FormsShownBy(Sub() Click(Find(Of Button)(dialog, "OK_Button")), dialog))
+        End Using
+        Assert.Equal(Path.Combine(library, "Data"), New CUtility().LocalDataPath)
     End Sub
 
 End Class

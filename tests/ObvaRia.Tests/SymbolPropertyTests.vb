@@ -1,0 +1,54 @@
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports ObvaRia
+Imports Xunit
+
+''' <summary>The cycle's symbol rules on a drawing of the AutoCAD stand-in: a valve symbol, a port, a plain line and a connection polyline.</summary>
+Public Class SymbolPropertyTests
+    ''' <summary>The symbol's internal properties as its "VESTHyDraw" XData holds them: UTF-8 XML in binary chunks.</summary>
+    Private Shared Function HyDrawXData(ByVal ComponentType As String) As ResultBuffer
+        Dim Xml As String = "<Properties><Property InternalName=""ComponentType"" Value=""" & ComponentType & """ /></Properties>"
+        Return New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), "VESTHyDraw"),
+                                New TypedValue(1004, System.Text.Encoding.UTF8.GetBytes(Xml)))
+    End Function
+
+    Private Shared Function Add(ByVal oDoc As Document, ByVal oEntity As Entity, ByVal oXData As ResultBuffer) As Entity
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oRegApps As RegAppTable = CType(tr.GetObject(oDoc.Database.RegAppTableId, OpenMode.ForWrite), RegAppTable)
+            If Not oRegApps.Has("VESTHyDraw") Then
+                Dim oRegApp As New RegAppTableRecord With {.Name = "VESTHyDraw"}
+                oRegApps.Add(oRegApp)
+                tr.AddNewlyCreatedDBObject(oRegApp, True)
+            End If
+            Dim bt As BlockTable = CType(tr.GetObject(oDoc.Database.BlockTableId, OpenMode.ForRead), BlockTable)
+            Dim ms As BlockTableRecord = CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
+            ms.AppendEntity(oEntity)
+            tr.AddNewlyCreatedDBObject(oEntity, True)
+            If oXData IsNot Nothing Then oEntity.XData = oXData
+            tr.Commit()
+        End Using
+        Return oEntity
+    End Function
+
+    <Fact>
+    Public Sub IsValidSymbolAndIsPortSymbolTellTheEntitiesApart()
+        Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
+        Dim oValve As Entity = Add(oDoc, New BlockReference(New Point3d(0, 0, 0), oDoc.Database.BlockTableId), HyDrawXData("Valve"))
+        Dim oPort As Entity = Add(oDoc, New BlockReference(New Point3d(10, 0, 0), oDoc.Database.BlockTableId), HyDrawXData("Port"))
+        Dim oLine As Entity = Add(oDoc, New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)), HyDrawXData("Valve"))
+        Dim oConnection As New Polyline
+        oConnection.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
+        oConnection.AddVertexAt(1, New Point2d(10, 0), 0, 0, 0)
+        Add(oDoc, oConnection, Nothing)
+        Dim oSymbols As New SymbolProperty(oDoc)
+
+        Assert.True(oSymbols.IsValidSymbol(oValve.ObjectId))
+        Assert.False(oSymbols.IsPortSymbol(oValve.ObjectId))
+        Assert.True(oSymbols.IsPortSymbol(oPort.ObjectId))
+        ' Only block references carry symbols, whatever XData a line has.
+        Assert.False(oSymbols.IsValidSymbol(oLine.ObjectId))
+        Assert.False(oSymbols.IsValidSymbol(oConnection.ObjectId))
+        Assert.False(oSymbols.IsPortSymbol(oConnection.ObjectId))
+    End Sub
+End Class
