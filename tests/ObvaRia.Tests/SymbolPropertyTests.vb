@@ -7,7 +7,7 @@ Imports Xunit
 ''' <summary>The cycle's symbol rules on a drawing of the AutoCAD stand-in: a valve symbol, a port, a plain line and a connection polyline.</summary>
 Public Class SymbolPropertyTests
     ''' <summary>The symbol's internal properties as its "VESTHyDraw" XData holds them: UTF-8 XML in binary chunks.</summary>
-    Private Shared Function HyDrawXData(ByVal ComponentType As String) As ResultBuffer
+    Friend Shared Function HyDrawXData(ByVal ComponentType As String) As ResultBuffer
         Dim Xml As String = "<Properties><Property InternalName=""ComponentType"" Value=""" & ComponentType & """ /></Properties>"
         Return New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), "VESTHyDraw"),
                                 New TypedValue(1004, System.Text.Encoding.UTF8.GetBytes(Xml)))
