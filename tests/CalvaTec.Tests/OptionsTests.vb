@@ -12,6 +12,7 @@ Public Class OptionsTests
     Private Shared ReadOnly Host As AcadHost.Host
 
     Shared Sub New()
+        If Directory.Exists(Dir) Then Directory.Delete(Dir, True)
         Directory.CreateDirectory(Dir)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Dir, "config"))
         ' The component library that ships with the build.
@@ -107,6 +108,72 @@ Public Class OptionsTests
             Assert.Empty(FormsShownBy(Sub() Click(Find(Of Button)(dialog, "OK_Button")), dialog))
         End Using
         Assert.Equal(Path.Combine(library, "Data"), New CUtility().LocalDataPath)
+    End Sub
+
+    <Fact>
+    Public Sub OptionsSaveTheDrawingUnit()
+        Dim before As Settings = CUtility.ReadData(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+        Dim other As Settings.EnumUnitType = If(before.DrawingUnit = Settings.EnumUnitType.Metric, Settings.EnumUnitType.Imperial, Settings.EnumUnitType.Metric)
+        Dim saved As Settings = SaveThroughOptions(Sub(dialog) Find(Of RadioButton)(dialog, If(other = Settings.EnumUnitType.Metric, "RadMetric", "RadImperial")).Checked = True)
+        Assert.Equal(other, saved.DrawingUnit)
+    End Sub
+
+    <Fact>
+    Public Sub OptionsRejectAMixedItemIDAndTrimIt()
+        Dim shown As New List(Of String)
+        Dim saved As Settings = SaveThroughOptions(Sub(dialog) shown = FormsShownBy(Sub() Find(Of TextBox)(dialog, "TxtCompItemID").Text = "A100", dialog))
+        Assert.Contains(shown, Function(t) t.Contains(New VestLocalization.ResManager().GetString("ItemIdShouldBeEitherNumericOrAlphabetic")))
+        Assert.Equal("A", saved.CompItemIDStartWith)
+    End Sub
+
+    Private Shared Function SavedListSettings() As ListSettings
+        Using reader As New StreamReader(New CUtility().ListsSettingsFile)
+            Return DirectCast(New Xml.Serialization.XmlSerializer(GetType(ListSettings)).Deserialize(reader), ListSettings)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub SelectPartColumnsAddsThePickedColumnToThePartsList()
+        Dim preselected As New List(Of String), listed As New List(Of String)
+        Dim picked As String = Nothing
+        Dim before As New List(Of String)
+        SaveThroughOptions(Sub(dialog)
+                               before.AddRange(Find(Of DataGridView)(dialog, "PartListDataGridColumnView").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Tag & "|" & r.Cells(1).Value)))
+                               Using timer As New Timer With {.Interval = 300}
+                                   AddHandler timer.Tick, Sub()
+                                                              Dim picker As DSelectPartColumns = Application.OpenForms.OfType(Of DSelectPartColumns)().FirstOrDefault()
+                                                              If picker Is Nothing Then Return
+                                                              timer.Stop()
+                                                              Dim list As CheckedListBox = Find(Of CheckedListBox)(picker, "CheckedListBox1")
+                                                              preselected.AddRange(list.CheckedItems.Cast(Of Object).Select(Function(i) CStr(i.Item(1))))
+                                                              listed.AddRange(list.Items.Cast(Of Object).Select(Function(i) CStr(i.Item(1))))
+                                                              Dim index As Integer = Enumerable.Range(0, list.Items.Count).First(Function(i) Not list.GetItemChecked(i))
+                                                              picked = CStr(list.Items(index).Item(1) & "|" & list.Items(index).Item(2))
+                                                              list.SetItemChecked(index, True)
+                                                              Click(Find(Of Button)(picker, "OK_Button"))
+                                                          End Sub
+                                   timer.Start()
+                                   Click(Find(Of Button)(dialog, "PartListAddNewBtn"))
+                               End Using
+                           End Sub)
+        Dim columns As Columns() = SavedListSettings().Lists("PartsList").Format(0).Columns
+        ' Item ID and Quantity stay; the other columns stay, in their order, while their property is ticked, and the picked one comes last.
+        Dim kept = before.Where(Function(c) {"ItemID", "Quantity"}.Concat(preselected).Contains(c.Split("|"c)(0)))
+        ' The picker starts with the list's current columns ticked.
+        Assert.Equal(before.Select(Function(c) c.Split("|"c)(0)).Where(Function(c) listed.Contains(c)).OrderBy(Function(c) c), preselected.OrderBy(Function(c) c))
+        Assert.Equal(kept.Concat({picked}), columns.Select(Function(c) c.InternalName & "|" & c.Name))
+    End Sub
+
+    <Fact>
+    Public Sub OptionsSaveAListFormatsColumns()
+        Dim removed As String = Nothing
+        SaveThroughOptions(Sub(dialog)
+                               Dim grid As DataGridView = Find(Of DataGridView)(dialog, "PartListDataGridColumnView")
+                               grid.CurrentCell = grid.Rows(grid.Rows.Count - 1).Cells(0)
+                               removed = CStr(grid.CurrentCell.Tag)
+                               Click(Find(Of Button)(dialog, "PartListDeleteColumnBtn"))
+                           End Sub)
+        Assert.DoesNotContain(SavedListSettings().Lists("PartsList").Format(0).Columns, Function(c) c.InternalName = removed)
     End Sub
 
 End Class

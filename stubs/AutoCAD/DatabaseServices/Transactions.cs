@@ -10,7 +10,7 @@ using Autodesk.AutoCAD.Runtime;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public class TransactionManager
+    public partial class TransactionManager
     {
         private readonly Database db;
         internal readonly List<Transaction> Active = new List<Transaction>();
