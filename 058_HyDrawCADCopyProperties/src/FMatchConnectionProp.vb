@@ -824,6 +824,24 @@ Public Class FMatchConnectionProp
 
 
     ''' <summary>
+    ''' Loads the named line type (upper-cased) from HyDrawiso.lin, else HyDraw.lin, when the
+    ''' drawing lacks it.
+    ''' </summary>
+    Private Sub LoadLineType(ByVal LineTypeName As String)
+        Using tN As Transaction = acDoc.Database.TransactionManager.StartTransaction()
+            Dim oLineTypeTable As LinetypeTable = CType(tN.GetObject(acDoc.Database.LinetypeTableId, OpenMode.ForRead), LinetypeTable)
+            If Not oLineTypeTable.Has(LineTypeName.ToUpper) Then
+                Try
+                    acDoc.Database.LoadLineTypeFile(LineTypeName.ToUpper, "HyDrawiso.lin")
+                Catch
+                    acDoc.Database.LoadLineTypeFile(LineTypeName.ToUpper, "HyDraw.lin")
+                End Try
+            End If
+            tN.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Creates the named layer when no layer has exactly that name; the comparison is
     ''' case-sensitive. The colour is split into red, green and blue by GetRGB, and an existing
     ''' layer is left unchanged.

@@ -63,7 +63,7 @@ Partial Public Class PropertyManager
                     ' value with 0.25 as the last argument. Hiding leaves connector labels
                     ' alone in this branch.
                     If (oSymbolProperty.IsHyDrawConnector(oEnt) = True) Then
-                        If (e.PropertyChanged.Visible = True) Then
+                        If (e.PropertyChanged.Visible = DisplayState.Visible) Then
                             If (oSymbolProperty.DisplayTextExist(oEnt.Id, e.PropertyChanged.InternalName & CStr(i))) Then
                                 oSymbolProperty.ShowHideDisplayText(oEnt.Id, e.PropertyChanged.InternalName & CStr(i), CUInt(e.PropertyChanged.Visible))
                             Else
@@ -76,7 +76,7 @@ Partial Public Class PropertyManager
                         ' Envelopes use their own existence check and show/hide calls. A
                         ' missing label is created only when showing, and hiding a missing
                         ' label does nothing.
-                        If (e.PropertyChanged.Visible = True) Then
+                        If (e.PropertyChanged.Visible = DisplayState.Visible) Then
                             If (oSymbolProperty.EnvelopeDisplayTextExist(oEnt.Id, e.PropertyChanged.InternalName & CStr(i))) Then
                                 oSymbolProperty.ShowHideEnvelopeDisplayText(oEnt.Id, e.PropertyChanged.InternalName & CStr(i), True)
                             Else
@@ -103,7 +103,7 @@ Partial Public Class PropertyManager
                     ' The accessory balloon follows the new visibility for every entity kind,
                     ' keyed like the label. It is drawn with the accessory balloon type from
                     ' settings when shown and deleted when hidden.
-                    If (e.PropertyChanged.Visible = True) Then
+                    If (e.PropertyChanged.Visible = DisplayState.Visible) Then
                         oSymbolProperty.DrawAccssryBalloon(oEnt.Id, "AccessoryID" & CStr(i), objsettingsutilty.AccessoryBalloonType)
                     Else
                         oSymbolProperty.DeleteAccssryBalloon(oEnt.Id, "AccessoryID" & CStr(i))
@@ -151,7 +151,7 @@ Partial Public Class PropertyManager
                     If (oSymbolProperty.IsRefEditMode(oDocument)) Then
                         oNewData = oSymbolProperty.ReadChildDataUsingParentOrigin(oEnt, oDocument)
                     End If
-                    If (e.PropertyChanged.Visible = True) Then
+                    If (e.PropertyChanged.Visible = DisplayState.Visible) Then
                         If (oNewData IsNot Nothing) Then
                             oSymbolProperty.ShowHideEnvelopeDisplayTextNew(oNewData, e.PropertyChanged, True, e.PropertyChanged.InternalName)
 

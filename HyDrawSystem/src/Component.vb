@@ -15,9 +15,10 @@ Public Class DisplayPropertySpec
     End Sub
 End Class
 
+' Callers compare a display property's Boolean Visible with these, so they carry False's and True's values.
 Public Enum DisplayState As Integer
     Hidden = 0
-    Shown = 1
+    Visible = -1
 End Enum
 
 ''' <summary>The properties a symbol shows, keyed by internal name.</summary>
