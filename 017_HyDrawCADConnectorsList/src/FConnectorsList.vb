@@ -154,10 +154,10 @@ Public Class FConnectorsList
         ' DrawConnectorList later overrides textHeight from the format.
         If oSettings.DrawingUnit = Utility.Settings.EnumUnitType.English Then
             textHeight = oSettings.ListTextSizeIN
-            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.Inches
+            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.kInch
         Else
             textHeight = oSettings.ListTextSizeMM
-            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.Millimeter
+            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.kMm
         End If
         'populate format list
         LoadFormats()
@@ -266,7 +266,7 @@ Public Class FConnectorsList
                 AlignmentHashTable.Add("Key" + DColumn.ColumnName.ToUpperInvariant, selectedColumns(i).IntColAlignment)
                 oArrayofWidth(i) = selectedColumns(i).GetWidthinCurrentUnit(oSettings.DrawingUnit)
 
-                If DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.Millimeter Then
+                If DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.kMm Then
                     oArrayofWidth(i) = oArrayofWidth(i)
                 End If
             End If
@@ -1097,10 +1097,10 @@ Public Class FConnectorsList
         ' settings.
         If oSettings.DrawingUnit = Utility.Settings.EnumUnitType.English Then
             textHeight = CurrentFormat.TextSizeInch
-            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.Inches
+            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.kInch
         Else
             textHeight = CurrentFormat.TextSizeMM
-            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.Millimeter
+            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.kMm
         End If
 
         Dim dwg As Document = Application.DocumentManager.MdiActiveDocument
@@ -1450,7 +1450,7 @@ Public Class FConnectorsList
     Private Sub updatetablecellmargin(ByRef acTableStyle As TableStyle)
 
         Dim TableMargin As Double = 1
-        If DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.Inches Then TableMargin = 0.04
+        If DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.kInch Then TableMargin = 0.04
 
         acTableStyle.SetMargin(CellMargins.Top, TableMargin, "_DATA")
         acTableStyle.SetMargin(CellMargins.Bottom, TableMargin, "_DATA")
@@ -1486,7 +1486,7 @@ Public Class FConnectorsList
         acTableStyle.SetTextHeight(textHeight, 4)
 
         Dim TableMargin As Double = 1
-        If DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.Inches Then TableMargin = 0.04
+        If DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.kInch Then TableMargin = 0.04
 
         '
         acTableStyle.SetMargin(CellMargins.Top, TableMargin, "_DATA")
@@ -2290,10 +2290,10 @@ Public Class FConnectorsList
 
         If oSettings.DrawingUnit = Utility.Settings.EnumUnitType.English Then
             textHeight = oSettings.ListTextSizeIN
-            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.Inches
+            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.kInch
         Else
             textHeight = oSettings.ListTextSizeMM
-            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.Millimeter
+            DrawingUnit = Utility.Settings.EnumDrawingLengthUnit.kMm
         End If
         LoadFormats()
         ReadConnectorListSettings(oSettings)

@@ -143,6 +143,36 @@ Namespace Global.HyDrawCAD_Connections
             Next
         End Sub
 
+        ''' <summary>
+        ''' For each given connection line: "From" and "To", the item ID of the symbol at its start
+        ''' and end ("" where none), and "IsConnectedToHoseAssembly", whether either end meets a hose.
+        ''' Ids that are not connection lines get no entry.
+        ''' </summary>
+        Public Shared Function GetConnectionInfoForList(ByVal acDoc As Document, ByVal oLineIDs As ObjectIdCollection) As Dictionary(Of ObjectId, Collection)
+            Dim oInfo As New Dictionary(Of ObjectId, Collection)
+            Dim oSymProp As New ObvaRia.SymbolProperty(acDoc)
+            Using acTrans As Transaction = acDoc.Database.TransactionManager.StartOpenCloseTransaction()
+                For Each oId As ObjectId In oLineIDs
+                    Dim oLine As Polyline = TryCast(acTrans.GetObject(oId, OpenMode.ForRead), Polyline)
+                    If oLine Is Nothing OrElse Not IsConnectionLine(oLine) Then Continue For
+                    Dim oConn As Connection = ReadConnection(acDoc.Database, oLine)
+                    Dim oColl As New Collection
+                    oColl.Add(SymbolItemID(oConn.StartConnectedToSymbolID), "From")
+                    oColl.Add(SymbolItemID(oConn.EndConnectedToSymbolID), "To")
+                    oColl.Add({oConn.StartConnectedToSymbolID, oConn.EndConnectedToSymbolID}.Any(Function(s) Not s.IsNull AndAlso oSymProp.IsHose(s)), "IsConnectedToHoseAssembly")
+                    oInfo(oId) = oColl
+                Next
+            End Using
+            Return oInfo
+        End Function
+
+        Private Shared Function SymbolItemID(ByVal oSymbolID As ObjectId) As String
+            If oSymbolID.IsNull Then Return ""
+            Dim oItem As HyDrawSystem.ComponentBase = HyDrawCAD_ObjectsManager.HyDrawObjectsManager.ActiveHydrawSystem.GetItembyID(oSymbolID.Handle.Value.ToString)
+            If oItem Is Nothing OrElse oItem.Symbol.ItemID.Value Is Nothing Then Return ""
+            Return oItem.Symbol.ItemID.Value.ToString
+        End Function
+
         ''' <summary>Refreshes every connection line of the active drawing after its settings change.</summary>
         Public Sub UpdateSetting()
             Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
