@@ -70,7 +70,7 @@ Public Class frmCopyCavity
 
     ''' <summary>
     ''' Copies oCav to the face selected in the part at the selection point. Returns False when no
-    ''' cavity, face or point is there or the copy fails.
+    ''' cavity, face or point is there.
     ''' </summary>
     Public Function PlaceCavity() As Boolean
         Dim oSelMgr As SelectionMgr = partDoc.SelectionManager
@@ -84,7 +84,9 @@ Public Class frmCopyCavity
         Next
         If oCav Is Nothing OrElse oFace Is Nothing OrElse oPoint Is Nothing Then Return False
         Dim oCavity As New CavityByRevolution(swApp, partDoc, lengthUnit)
-        Return oCavity.CreateCopyofCavity(oFace, oPoint, oCav, Trim(txtComponentID.Text), bCutCavity)
+        ' CreateCopyofCavity gives no result (its value stays False); its own messages tell a failure.
+        oCavity.CreateCopyofCavity(oFace, oPoint, oCav, Trim(txtComponentID.Text), bCutCavity)
+        Return True
     End Function
 
     Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOK.Click

@@ -4,7 +4,7 @@ Imports System.Data
 Imports System.IO
 Imports System.Windows.Forms
 Imports System.ComponentModel
-Imports GarsaVan
+Imports IxmeMex
 Imports VestLocalization
 Imports HyDrawCAD2024_Utility
 

@@ -1,4 +1,4 @@
-Imports GarsaVan
+Imports IxmeMex
 Imports System.IO
 Imports VestLocalization
 

@@ -6,11 +6,11 @@ Imports HyDrawCAD.Common
 Imports HyDrawCAD.NETModelData.ModelData
 Imports VestLocalization
 Imports Vest.BackendDB.Utility
-Imports GarsaVan.AutocadCommon
+Imports IxmeMex.AutocadCommon
 Imports Vest.Utility.UtilityFunctions
 Imports HyDrawSystem
 Imports VESTCOMMON
-Imports GarsaVan
+Imports IxmeMex
 
 
 Partial Public Class CavityBrowser

@@ -64,7 +64,7 @@ Partial Public Class CavityBrowser
         docmanager = Application.DocumentManager 'And set application manager
         System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
         Dim mstext As String = ""
-        Dim objImport As New HyDrawCAD_CommonFunction.CCommon_Function
+        Dim objImport As New HyDrawCAD_CommonFunction.CCommand
         txtSchematicNameHI.Text = MDToolsLibraryPath
         Dim dbCmd As New HyDrawCAD_CommonFunction.CCommand()
         acDoc = Application.DocumentManager.MdiActiveDocument

@@ -2,8 +2,8 @@ Option Explicit On
 
 Imports System.Text
 Imports VestLocalization
-Imports PrideLia
-Imports GarsaVan
+Imports VelviNex
+Imports IxmeMex
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Acd = Autodesk.AutoCAD.DatabaseServices
 Imports Ace = Autodesk.AutoCAD.EditorInput
@@ -462,7 +462,7 @@ Partial Public Class CavityBrowser
         ps.Name = "UseMaxPortDia"
         ps.Value = ReadUserPropValue(OBlk, "UseMaxPortDia")
         ' Marked Boolean so consumers read the text from ReadUserPropValue as a flag.
-        ps.Datatype = PropertySpec.EnumDataType.DataType_Boolean
+        ps.Datatype = PropertySpec.EnumDataType.Boolean
         intProperty.AddProperty(ps)
 
         ps = New PropertySpec

@@ -5,10 +5,10 @@ Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Colors
 Imports Microsoft.Win32
-Imports PrideLia.Manifold
+Imports VelviNex.Manifold
 Imports VestLocalization
 Imports System.Math
-Imports GarsaVan
+Imports IxmeMex
 
 
 Partial Public Class CavityBrowser
@@ -472,7 +472,7 @@ Partial Public Class CavityBrowser
     Private Function SetIsFootprintByCavityForComponentsAndPorts() As Boolean
         Dim mdToolsCavityLib As CavityLibrary = Nothing
         Try
-            mdToolsCavityLib = New CavityLibrary(MDToolsLibraryPath, objManifoldHI.LengthUnit, UseMDToolsSQLDB, UseSQlParam)
+            mdToolsCavityLib = New CavityLibrary(MDToolsLibraryPath, objManifoldHI.LengthUnit)
         Catch ex As FileNotFoundException
             MsgBox(resManager.GetString("MdtoolsCavityLibraryCouldNotBeOpenedPleaseCheckTheLibraryExistsAtSpecifiedLibraryPath"), , msgboxCaption)
             mdToolsCavityLib = Nothing
@@ -631,7 +631,7 @@ Partial Public Class CavityBrowser
         If IsMDToolsLibAvail = True Then
             Dim mdToolsCavityLib As CavityLibrary = Nothing
             Try
-                mdToolsCavityLib = New CavityLibrary(MDToolsLibraryPath, objManifoldHI.LengthUnit, UseMDToolsSQLDB, UseSQlParam)
+                mdToolsCavityLib = New CavityLibrary(MDToolsLibraryPath, objManifoldHI.LengthUnit)
                 mdToolsCavityLib.GetCavitiesAvailability(CavitiesDetailsTable)
             Catch ex As System.Exception
                 MsgBox(resManager.GetString("UnableToFetchCavitiesAvailabilityFromMdtoolsCavityLibrary"), , msgboxCaption)

@@ -4,8 +4,8 @@ Imports System.Text
 Imports System.Windows.Forms
 Imports System.Xml
 Imports Microsoft.VisualBasic.Interaction
-Imports GarsaVan
-Imports PrideLia
+Imports IxmeMex
+Imports VelviNex
 Imports Acad = Autodesk.AutoCAD.ApplicationServices.Application
 Imports AcadDB = Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.ApplicationServices
@@ -42,7 +42,7 @@ Partial Public Class CavityBrowser
         For Each tv As TypedValue In myResBuffer
             ' Chunks are decoded one at a time and appended, so the chunk order in the buffer must
             ' match the order they were written in.
-            If tv.TypeCode = CInt(DxfCode.ExtendedDataBinaryChunk) Then
+            If tv.TypeCode = CInt(AcadDB.DxfCode.ExtendedDataBinaryChunk) Then
                 strData += ByteArrayToStr(CType(tv.Value, Byte()))
             End If
         Next
@@ -97,7 +97,7 @@ Partial Public Class CavityBrowser
     Private Function GetBufferFromString(ByVal xmlStr As String, ByVal AppName As String) As ResultBuffer
 
         Dim xdata_buf As New ResultBuffer()
-        xdata_buf.Add(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), AppName))
+        xdata_buf.Add(New TypedValue(CInt(AcadDB.DxfCode.ExtendedDataRegAppName), AppName))
         Dim enc As ASCIIEncoding = New ASCIIEncoding
         Dim b(126) As Byte
         Dim byData() As Byte
@@ -112,14 +112,14 @@ Partial Public Class CavityBrowser
             ' up to 127 bytes, goes into a buffer sized exactly to it.
             If iStartIndex < byData.Length - 127 Then
                 Array.Copy(byData, iStartIndex, b, 0, 127)
-                xdata_buf.Add(New TypedValue(CInt(DxfCode.ExtendedDataBinaryChunk), b))
+                xdata_buf.Add(New TypedValue(CInt(AcadDB.DxfCode.ExtendedDataBinaryChunk), b))
                 iStartIndex += 127
             Else
                 If iStartIndex < byData.Length Then
                     Dim iBalLen As Integer = byData.Length - iStartIndex
                     ReDim b(iBalLen - 1)
                     Array.Copy(byData, iStartIndex, b, 0, iBalLen)
-                    xdata_buf.Add(New TypedValue(CInt(DxfCode.ExtendedDataBinaryChunk), b))
+                    xdata_buf.Add(New TypedValue(CInt(AcadDB.DxfCode.ExtendedDataBinaryChunk), b))
                     iStartIndex += 127
                 End If
             End If
@@ -444,8 +444,7 @@ Partial Public Class CavityBrowser
             Dim oLib1 As MaterialLibrary = Nothing
             Try
                 Dim materialsarray1(0 To 0) As String
-                oLib1 = New MaterialLibrary(MDToolsLibraryPath, objManifoldHI.LengthUnit, _
-                                           UseMDToolsSQLDB, UseSQlParam)
+                oLib1 = New MaterialLibrary(MDToolsLibraryPath, objManifoldHI.LengthUnit)
                 ' GetMaterialList fills materialsarray1, and every element it ends up with becomes
                 ' a combo item.
                 oLib1.GetMaterialList(materialsarray1)

@@ -8,7 +8,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports VestUtility
-Imports PrideLia
+Imports VelviNex
 Imports HyDrawCAD.CommonFunction
 Imports HyDrawCAD_NetList
 Imports System.Drawing

@@ -15,8 +15,8 @@ Imports utility = HyDrawCAD2024_Utility.CUtility
 Imports cmg = HyDrawCAD_Common.ClsCommon
 Imports hm = HyDrawCAD_NetList.HyDrawMain
 
-Imports PrideLia
-Imports GarsaVan
+Imports VelviNex
+Imports IxmeMex
 Imports VestLocalization
 Imports TalvaBex.HyDrawGenData
 #End Region

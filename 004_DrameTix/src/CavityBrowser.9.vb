@@ -7,6 +7,7 @@ Imports System
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
+Imports Exception = System.Exception
 Imports Autodesk.AutoCAD.DatabaseServices
 
 Partial Public Class CavityBrowser

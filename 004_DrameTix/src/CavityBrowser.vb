@@ -9,10 +9,10 @@ Imports System.Collections.ObjectModel
 Imports System.Windows.Forms.VisualStyles
 Imports Microsoft.VisualBasic.ControlChars
 Imports System.Security.Cryptography
-Imports PrideLia
+Imports VelviNex
 Imports VestLocalization
 Imports HyDrawSystem
-Imports GarsaVan
+Imports IxmeMex
 Imports System.Text
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>

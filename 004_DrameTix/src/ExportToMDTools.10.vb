@@ -4,11 +4,11 @@ Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 
 Imports VestLocalization
-Imports GarsaVan
+Imports IxmeMex
 Imports System.Xml.Serialization.XmlSerializer
 Imports Autodesk.AutoCAD.Geometry
 
-Imports PrideLia
+Imports VelviNex
 
 Partial Public Class ExportToMDTools
     Inherits System.Windows.Forms.UserControl
@@ -164,10 +164,10 @@ Partial Public Class ExportToMDTools
 
     ''' <summary>
     ''' Returns the ResultBuffer of the "VESTHyDraw" Xrecord in the entity's extension dictionary.
-    ''' The parameter is untyped, so ExtensionDictionary is resolved at run time. The dictionary is
+    ''' The parameter is an Object, so ExtensionDictionary is resolved at run time. The dictionary is
     ''' opened outside the Try, so only failures from the key lookup onward give Nothing.
     ''' </summary>
-    Private Function GetXRecordData(ByVal tr As Transaction, ByVal oEntity) As Object
+    Private Function GetXRecordData(ByVal tr As Transaction, ByVal oEntity As Object) As Object
         ' Open our extension dictionary
         Dim extDictEntId As ObjectId = oEntity.ExtensionDictionary
         Dim pExtDict As DBDictionary = tr.GetObject(extDictEntId, OpenMode.ForRead)

@@ -9,7 +9,7 @@ Imports HyDrawCAD.ExceptionManager
 Imports HyDrawCAD.Networking
 Imports HyDrawCAD.Windows
 Imports HyDrawSystem
-Imports PrideLia
+Imports VelviNex
 
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Colors

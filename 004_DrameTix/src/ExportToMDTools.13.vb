@@ -5,7 +5,7 @@ Imports HyDrawSystem
 Imports System.Data.OleDb
 Imports VestLocalization
 Imports System.Text
-Imports GarsaVan
+Imports IxmeMex
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 Imports System.IO

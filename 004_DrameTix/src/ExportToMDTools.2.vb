@@ -1,5 +1,5 @@
-Imports PrideLia.Manifold
-Imports PrideLia
+Imports VelviNex.Manifold
+Imports VelviNex
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports System.ComponentModel

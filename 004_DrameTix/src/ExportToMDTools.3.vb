@@ -9,7 +9,7 @@ Imports System.Windows.Forms
 Imports HyDrawCAD.Exceptions.HyDrawCADExceptions
 Imports VestLocalization
 Imports System.Linq
-Imports PrideLia.Manifold
+Imports VelviNex.Manifold
 
 Partial Public Class ExportToMDTools
     Inherits System.Windows.Forms.UserControl

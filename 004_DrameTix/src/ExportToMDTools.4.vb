@@ -13,8 +13,8 @@ Imports TalvaBex.SpecFilesImportExport
 Imports ObvaRia
 Imports HyDrawCAD_NetList
 Imports HyDrawSystem
-Imports GarsaVan
-Imports PrideLia
+Imports IxmeMex
+Imports VelviNex
 Imports VestLocalization
 
 Partial Public Class ExportToMDTools
@@ -370,7 +370,7 @@ Partial Public Class ExportToMDTools
         prpt.Name = "UseMaxPortDia"
         prpt.Value = ReadUserPropValue(OBlk, "UseMaxPortDia")
         ' Typed as Bool so the value is handled as a flag rather than as text.
-        prpt.Datatype = PropertySpec.EnumDataType.Bool
+        prpt.Datatype = PropertySpec.EnumDataType.Boolean
         intProperty.AddProperty(prpt)
 
         prpt = New PropertySpec

@@ -5,8 +5,8 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.EditorInput
 Imports VestLocalization.ResManager
 Imports System.ServiceModel
-Imports PrideLia
-Imports GarsaVan
+Imports VelviNex
+Imports IxmeMex
 
 Imports HyDrawCAD.CommonFunctions.PublicFunctions
 Imports System.Windows.Forms.Control

@@ -1,6 +1,6 @@
 Imports HyDrawSystem
 Imports VestLocalization
-Imports PrideLia
+Imports VelviNex
 
 
 Partial Public Class ExportToMDTools

@@ -14,7 +14,7 @@ Imports Autodesk.AutoCAD.Windows
 Imports System.Globalization
 Imports System.Threading
 Imports ObvaRia
-Imports PrideLia
+Imports VelviNex
 Imports System.Data
 
 
@@ -455,7 +455,7 @@ Partial Public Class ExportToMDTools
         Dim tools() As GarsaVan.ToolLibrary.VESTTool = Nothing
         Try
 
-            toolLib.GetTools(GarsaVan.ToolLibrary.VestToolType.DrillLibrary, tools)
+            toolLib.GetTools(GarsaVan.ToolLibrary.VestToolType.VestDrillTool, tools)
             ' Existing drills are removed before the tool list is checked, so an empty library
             ' leaves the model with no drills.
             manifoldBlock.RemoveAllDrills()

@@ -1,7 +1,7 @@
 Imports VESTDB_Utility
 Imports HyDrawCAD_ManifoldInterface
 Imports HyDrawCAD
-Imports PrideLia
+Imports VelviNex
 Imports VestLocalization
 Imports rap = Autodesk.AutoCAD.Runtime
 Imports acApl = Autodesk.AutoCAD.ApplicationServices

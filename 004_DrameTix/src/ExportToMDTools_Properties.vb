@@ -3,7 +3,7 @@ Imports HyDrawCAD.COMMONConstants
 Imports HyDrawCAD.Functional.CommonFunction
 Imports HyDrawCAD.ManifoldUtils
 
-Imports PrideLia
+Imports VelviNex
 Imports System.Math
 Imports System.Windows.Forms
 Partial Public Class ExportToMDTools
@@ -372,7 +372,7 @@ Partial Public Class ExportToMDTools
             AllCavityid(i + countcompandPort) = DataGridOrifice.Rows(i).Cells(1).Value
         Next
 
-        Dim invalidCavities As New ComponentModel.BindingList(Of Object)
+        Dim invalidCavities As New System.ComponentModel.BindingList(Of Object)
         Dim message As String = String.Empty
         Dim cavities As String = String.Empty
 

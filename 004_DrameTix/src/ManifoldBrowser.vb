@@ -1,6 +1,6 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports System.Collections.Generic
-Imports PrideLia
+Imports VelviNex
 Imports VESTDataInterFace
 Imports System.Xml
 Imports System.Drawing

@@ -1104,7 +1104,7 @@ Public Class AddSymbol
     ''' block definition and attribute it uses, is set to colour index 7 with ColorMethod.None, and
     ''' the PORT_SYM layer is switched off. The changes are committed to that drawing only.
     ''' </summary>
-    Private Sub ChangeSymbolToNonColor(ByVal CurrentDocs As Document)
+    Friend Shared Sub ChangeSymbolToNonColor(ByVal CurrentDocs As Document)
         Using acTrans As Transaction = CurrentDocs.Database.TransactionManager.StartTransaction()
             Dim acBlkTbl As BlockTable
             acBlkTbl = acTrans.GetObject(CurrentDocs.Database.BlockTableId, OpenMode.ForRead)
@@ -1147,7 +1147,7 @@ Public Class AddSymbol
     ''' Recurses through nested block references. A definition used by several references is
     ''' recoloured again each time it is reached.
     ''' </summary>
-    Private Sub ChangeBlockEnityColorToMonoChrome(ByVal acTrans As Transaction, ByVal Blkref As BlockReference)
+    Private Shared Sub ChangeBlockEnityColorToMonoChrome(ByVal acTrans As Transaction, ByVal Blkref As BlockReference)
         Blkref.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.None, 7S)
         Dim acAttColl As AttributeCollection
         acAttColl = Blkref.AttributeCollection

@@ -1,4 +1,4 @@
-Class CDrawingData
+Public Class CDrawingData
 
     ''' <summary>
     ''' Parallel arrays that share one index: the entry from the nth AddDrawingData call sits at

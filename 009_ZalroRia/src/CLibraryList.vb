@@ -1,4 +1,4 @@
-Class CLibraryList
+Public Class CLibraryList
 
     ''' <summary>
     ''' Nine parallel arrays that RedimArrays keeps the same length (mvarCount + 1). The nth row of

@@ -1,4 +1,4 @@
-Class CNodeData
+Public Class CNodeData
 
     ''' <summary>
     ''' Four parallel arrays, indexed from 1 to getCount like the other list classes. Index 0 is

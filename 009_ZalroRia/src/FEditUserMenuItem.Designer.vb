@@ -10,7 +10,7 @@ Partial Class FEditUserMenuItem
     End Sub
     Friend WithEvents ButtonCancel As System.Windows.Forms.Button
     Friend WithEvents ButtonOK As System.Windows.Forms.Button
-    Friend WithEvents TextBoxName As System.Windows.Forms.TextBox
+    Public WithEvents TextBoxName As System.Windows.Forms.TextBox
     Friend WithEvents LabelNodeName As System.Windows.Forms.Label
 
     'Required by the Windows Form Designer

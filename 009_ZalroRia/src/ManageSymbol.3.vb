@@ -45,7 +45,7 @@ Partial Public Class ManageSymbol
         Dim MaxWidth As UInteger
         ChangePortName(acTempDoc)
         ChangeSolinoidLayer(acTempDoc)
-        ChangeSymbolToNonColor(acTempDoc)
+        AddSymbol.ChangeSymbolToNonColor(acTempDoc)
         Dim topleft(1) As Double
         Dim bottomRight(1) As Double
         Dim acCurDb As Database

@@ -410,7 +410,7 @@ Partial Public Class ManageSymbol
     ''' symbol panel. It then sets the help text according to whether the library panel is
     ''' collapsed.
     ''' </summary>
-    Public Sub PopulateManageSymbols()
+    Public Sub PopulateManageSymbols() Handles Me.Load
         Try
             ' Turns off the Windows Forms check on cross-thread control access, process-wide.
             Control.CheckForIllegalCrossThreadCalls = False
@@ -637,11 +637,11 @@ Partial Public Class ManageSymbol
         Dim oLayerTbl As LayerTable
         Dim oLayerRec As LayerTableRecord
         Try
-            oLayerTbl = oTr.GetObject(oActiveDocument.Database.LayerTableId, OpenMode.ForRead)
+            oLayerTbl = oTr.GetObject(oActiveDocument.Database.LayerTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             Dim DrColor As String = String.Empty
             Dim oLayerSet As New LayerSettings
             For Each oOid As ObjectId In oLayerTbl
-                oLayerRec = oTr.GetObject(oOid, OpenMode.ForWrite)
+                oLayerRec = oTr.GetObject(oOid, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
                 DrColor = oLayerSet.ReadLayerColorFromLayerXData(oActiveDocument, oTr, oLayerRec.Name)
                 If DrColor <> "" Then
                     ' A stored value of "5" becomes colour index 5.

@@ -345,7 +345,7 @@ Partial Public Class ManageSymbol
             docLock.Dispose()
             oTR.Dispose()
         End Try
-        ChangeSymbolToNonColor(oActiveDocument)
+        AddSymbol.ChangeSymbolToNonColor(oActiveDocument)
         oActiveDocument.Editor.Regen()
         ' The box size is stored as UInteger, so each difference is rounded to a whole number, and
         ' zero is used when no visible entity was found.

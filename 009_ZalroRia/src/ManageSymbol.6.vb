@@ -194,7 +194,7 @@ Partial Class ManageSymbol
         oClass.Dispose()
         ' Path is SymbolLibraryPath\LibraryName\MenuData\DataBaseName, taken from the first row
         ' only, so GetLibraryDetail must return at least one row.
-        Dim dbPath As String = New CUtility().SymbolLibraryPath & "\" & ds.Rows(0).Item("LibraryName") & "\MenuData\" & ds.Rows(0).Item("DataBaseName")
+        Dim dbPath As String = New HyDrawCAD2024_Utility.CUtility().SymbolLibraryPath & "\" & ds.Rows(0).Item("LibraryName") & "\MenuData\" & ds.Rows(0).Item("DataBaseName")
 
         Dim oLib As SymbolLibraryData = New SymbolLibraryData(dbPath)
         oLib.UpdateDateModified(StrSymbolName, False)
@@ -278,7 +278,7 @@ Partial Class ManageSymbol
     End Sub
 
     Private Sub Btn_Add_Click(sender As Object, e As EventArgs) Handles Btn_Add.Click, AddSymbolToolStripMenuItem.Click
-        oUtility = New CUtility()
+        oUtility = New HyDrawCAD2024_Utility.CUtility()
         ' Without write permission the click does nothing.
         If (oUtility.CheckDataWritePermission(False)) Then
 

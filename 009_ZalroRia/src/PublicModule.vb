@@ -14,7 +14,7 @@ Imports Autodesk.AutoCAD.Geometry
 ''' stand alone. One erases text on two layers of the active drawing in a single transaction, two
 ''' check names, and two scan a bitmap for the edge of its non-white content.
 ''' </summary>
-Module PublicModule
+Public Module PublicModule
 #Region "Declare reference AutoCAD window"
     Public VisIWin32Window As System.Windows.Forms.NativeWindow
     Public Const GWL_STYLE As Short = -16

@@ -19,13 +19,11 @@ Partial Public Class ManageSubSystem
 
 
 #Region "Document Property"
-    ''' <summary>
-    ''' MoveAllEntitytoOrigin and AddExtensionData both work on this document, so EditSubSystem must
-    ''' assign the opened drawing here before calling them.
-    ''' </summary>
-    Private Property oActiveDocument As Document
+    ' <summary>
+    ' MoveAllEntitytoOrigin and AddExtensionData both work on this document, so EditSubSystem must
+    ' assign the opened drawing here before calling them.
+    ' </summary>
 
-    Private Property EditFormObj As SaveForm
 #End Region
     ''' <summary>
     ''' Builds the subtree recursively. Each call scans every entry and adds those whose parent ID

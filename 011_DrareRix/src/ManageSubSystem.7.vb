@@ -297,7 +297,7 @@ Partial Public Class ManageSubSystem
             ' In Visual Basic, Nothing compares equal to String.Empty. A command run before
             ' any drop or double-click therefore exits here.
             If SelectedSymbolName = String.Empty Then Exit Sub
-            Dim oInsertSymbolUiltity As New CUtility
+            Dim oInsertSymbolUiltity As New HyDrawCAD2024_Utility.CUtility
             Dim acTrans As Transaction
 
             Dim Descriptionsymbolname As String

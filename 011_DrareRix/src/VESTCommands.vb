@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Windows
-Imports ZalviNex_CommonFunction
+Imports HyDrawCAD_CommonFunction
 Imports TalvaBex
 Imports VestLocalization
 Imports HyDrawCAD2024_Utility
@@ -13,7 +13,7 @@ Imports HyDrawCAD2024_Utility
 ''' </summary>
 Public Class VESTCommands
     'Object of the PaletteSet window.
-    Public Shared ManageSubSystemPaletteSet As JalnoVikPaletteSet
+    Public Shared ManageSubSystemPaletteSet As HyDrawPaletteSet
     'User control shown in the PaletteSet.
     Public Shared mypalete As ManageSubSystem
 
@@ -47,7 +47,7 @@ Public Class VESTCommands
             ' below.
             oCommand.ShowStatusMessage(oResManager.GetString("LoadingJalnoVikLibraryExplorer"))
             'Creating new object of PaletteSet window.
-            ManageSubSystemPaletteSet = New JalnoVikPaletteSet(oResManager.GetString("ManageSubsystems"), New Guid("463F1CF4-8DD2-48AF-86A2-9EBAE8CEAB52"))
+            ManageSubSystemPaletteSet = New HyDrawPaletteSet(oResManager.GetString("ManageSubsystems"), New Guid("463F1CF4-8DD2-48AF-86A2-9EBAE8CEAB52"))
 
             'Creating new object of Userinterface
             ManageSubSystem.SetResourceManager(oResManager)
@@ -65,7 +65,7 @@ Public Class VESTCommands
             ManageSubSystemPaletteSet.Add(oResManager.GetString("JalnoVikLibraryExplorer"), mypalete)
 
             ' The icon comes from resources and the size from the PalleteSize setting.
-            ManageSubSystemPaletteSet.Icon = My.Resources.ZalviNex2017
+            ManageSubSystemPaletteSet.Icon = My.Resources.HyDrawCAD2017
             'Setting the Palette Size
             ManageSubSystemPaletteSet.Size = New Size(My.Settings.PalleteSize)
             'Show the PalleteSet
@@ -108,7 +108,7 @@ Public Class VESTCommands
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility()
         If oUtility.IsLocalData Then
             If oUtility.LocalDataPath.Trim() = vbNullString Then
-                Dim oCUtility As JalnoVikLibraryManager_Utility.CUtility = New JalnoVikLibraryManager_Utility.CUtility
+                Dim oCUtility As HyDrawLibraryManager_Utility.CUtility = New HyDrawLibraryManager_Utility.CUtility
                 Dim strLocalDataPath As String = oCUtility.DataPath
                 ' Paths are copied only when the candidate folder exists, so a missing folder
                 ' leaves the setting blank for the validation below.
@@ -120,7 +120,7 @@ Public Class VESTCommands
             End If
         Else
             If oUtility.CorporateDataPath.Trim() = vbNullString Then
-                Dim oCUtility As JalnoVikLibraryManager_Utility.CUtility = New JalnoVikLibraryManager_Utility.CUtility
+                Dim oCUtility As HyDrawLibraryManager_Utility.CUtility = New HyDrawLibraryManager_Utility.CUtility
                 Dim strCorporateDataPath As String = oCUtility.DataPath
                 If System.IO.Directory.Exists(strCorporateDataPath) Then
                     oUtility.CorporateDataPath = oCUtility.DataPath.Trim
@@ -132,7 +132,7 @@ Public Class VESTCommands
 
         ' The general path set is filled the same way whichever branch ran above.
         If oUtility.DataPath.Trim() = vbNullString Then
-            Dim oCUtility As JalnoVikLibraryManager_Utility.CUtility = New JalnoVikLibraryManager_Utility.CUtility
+            Dim oCUtility As HyDrawLibraryManager_Utility.CUtility = New HyDrawLibraryManager_Utility.CUtility
             Dim strDataPath As String = oCUtility.DataPath
             If System.IO.Directory.Exists(strDataPath) Then
                 oUtility.DataPath = oCUtility.DataPath.Trim

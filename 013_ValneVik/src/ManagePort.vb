@@ -376,4 +376,37 @@ Partial Public Class ManagePort
         ListViewPort.Items.Clear()
     End Sub
 
+    ''' <summary>
+    ''' The palette's layout: the port tool strip on top, the port list, the drop area with its add
+    ''' button under it and the help line last.
+    ''' </summary>
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+        Me.PanelMain = New System.Windows.Forms.Panel() With {.Dock = DockStyle.Fill}
+        Me.ToolStrip = New System.Windows.Forms.ToolStrip()
+        Me.Btn_AddPort = New System.Windows.Forms.ToolStripButton("Add Port")
+        Me.Btn_EditPort = New System.Windows.Forms.ToolStripButton("Edit Port")
+        Me.Btn_DeletePort = New System.Windows.Forms.ToolStripButton("Delete Port")
+        Me.tsbAddDWGSymbol = New System.Windows.Forms.ToolStripMenuItem("Add Drawing")
+        Me.tsbEditSymbol = New System.Windows.Forms.ToolStripMenuItem("Edit Port")
+        Me.tsbDeleteSymbol = New System.Windows.Forms.ToolStripMenuItem("Delete Port")
+        Me.ListViewPort = New System.Windows.Forms.ListView() With {.Dock = DockStyle.Fill, .AllowDrop = True, .MultiSelect = False, .HideSelection = False}
+        Me.PanelBottom = New System.Windows.Forms.Panel() With {.Dock = DockStyle.Bottom, .Height = 80}
+        Me.LblDropSymbol = New System.Windows.Forms.LinkLabel() With {.Dock = DockStyle.Fill, .AllowDrop = True, .Text = "Drop port here", .TextAlign = ContentAlignment.MiddleCenter}
+        Me.Btn_AddNewPort = New System.Windows.Forms.Button() With {.Dock = DockStyle.Bottom, .Text = "Add"}
+        Me.LblHelpManage = New System.Windows.Forms.Label() With {.Dock = DockStyle.Bottom, .Height = 40}
+        Me.ContextMenuLibrary = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.AddToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem("AddPort")
+        Me.EditSymbolToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem("EditSymbol")
+        Me.DeleteSymbolToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem("DeleteSymbol")
+
+        Me.ContextMenuLibrary.Items.AddRange(New ToolStripItem() {Me.AddToolStripMenuItem, Me.EditSymbolToolStripMenuItem, Me.DeleteSymbolToolStripMenuItem})
+        Me.ToolStrip.Items.AddRange(New ToolStripItem() {Me.Btn_AddPort, Me.Btn_EditPort, Me.Btn_DeletePort, Me.tsbAddDWGSymbol, Me.tsbEditSymbol, Me.tsbDeleteSymbol})
+        Me.PanelBottom.Controls.AddRange(New Control() {Me.LblDropSymbol, Me.Btn_AddNewPort})
+        Me.PanelMain.Controls.AddRange(New Control() {Me.ListViewPort, Me.ToolStrip, Me.PanelBottom, Me.LblHelpManage})
+        Me.Controls.Add(Me.PanelMain)
+        Me.Name = "ManagePort"
+        Me.Size = New Size(300, 600)
+    End Sub
 End Class

@@ -2,7 +2,7 @@ Imports HyDrawCAD2024_Utility
 Imports HyDrawSystem
 Imports VestLocalization
 Imports HyDrawCAD_ObjectsManager
-Friend Class FHoseID
+Public Class FHoseID
     Inherits System.Windows.Forms.Form
 
     'Added to store Components Information in an Array
@@ -170,7 +170,7 @@ Friend Class FHoseID
 
             ' ISO mode requires a circuit number. The installation code is optional, and the
             ' medium code is read from the combo further down.
-            If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+            If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
                 If TxtCircuit.Text = String.Empty Then
                     MsgBox(oResManager.GetString("EnterCircuitNumber"), MsgBoxStyle.OkOnly, Me.Text)
                     Exit Sub
@@ -224,9 +224,9 @@ Friend Class FHoseID
 
             ' Separator used before the accessory sub-number. Any setting other than dash or dot
             ' joins the parts with nothing between them.
-            If oHyDwSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.DashSeparator Then
+            If oHyDwSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.kDash Then
                 ItemIdSeparator = "-"
-            ElseIf oHyDwSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.DotSeparator Then
+            ElseIf oHyDwSetting.ItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
                 ItemIdSeparator = "."
             Else
                 ItemIdSeparator = ""
@@ -264,7 +264,7 @@ Friend Class FHoseID
             lblStatus.Text = String.Empty
             ' In ISO mode the circuit box is advanced for the next run: circuit "3" parses to 3,
             ' and the text becomes "4". A non-numeric circuit such as "A" is left unchanged.
-            If OnamingStyle <> Settings.EnumNamingStyle.IsoNaming Or oHyDwSetting.HoseItemIDSameAsComponent = False Then
+            If OnamingStyle <> Settings.EnumNamingStyle.kISOStyle Or oHyDwSetting.HoseItemIDSameAsComponent = False Then
                 CUtility.SaveLastHoseIDUsed(Me.txtStartWith.Text.Trim, acDoc)
             Else
 
@@ -360,7 +360,7 @@ Friend Class FHoseID
         ' ISO mode shows the installation, circuit and medium fields; every other mode shows the
         ' start number and prefix fields. The medium combo is filled only in ISO mode, so
         ' GetMediumCode returns an empty code otherwise.
-        If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+        If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
             SplitContainerItemIDOptions.Panel1Collapsed = False
             SplitContainerItemIDOptions.Panel2Collapsed = True
             Me.PanelISO.Visible = True
@@ -505,7 +505,7 @@ Friend Class FHoseID
                         totalSequence(index + 1) = NumberStartAt
                         totalIdenSymbol(index + 1) = 0
                     Else
-                        If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+                        If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
                             NumberStartAt = 1
                             totalSequence(index) = NumberStartAt
                             NumberStartAt = Increment(NumberStartAt)
@@ -551,7 +551,7 @@ Friend Class FHoseID
                         totalSequence(index + 1) = NumberStartAt
                         totalIdenSymbol(index + 1) = 0
                     Else
-                        If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+                        If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
                             NumberStartAt = Increment(NumberStartAt)
                             totalSequence(index + 1) = NumberStartAt
                             totalIdenSymbol(index + 1) = 0
@@ -599,7 +599,7 @@ Friend Class FHoseID
 
         ElseIf totalSymbol = 1 Then
             ' index is still 0 here, so index + 1 addresses the single entry 1.
-            If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+            If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
 
                 ' NumberStartAt is "0" in ISO mode, so the single hose gets 0 + 1 = 1.
                 totalSequence(index + 1) = NumberStartAt + 1
@@ -630,7 +630,7 @@ Friend Class FHoseID
                 ' symbol that has no item there is still renamed in the drawing.
                 Dim oHydItem As Object = HyDrawObjectsManager.ActiveHydrawSystem.GetItembyID(oSymbolObjID.Handle.Value.ToString())
                 ItemID = String.Empty
-                If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+                If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
                     If installationNumber <> "" Then ItemID &= installationNumber & "-"
 
                     If MediumCode.Trim <> "" Then
@@ -644,26 +644,26 @@ Friend Class FHoseID
                     ' number (80.1, 80-2). With GroupIncreamentsItemID or any other setting, only
                     ' the shared number is used.
                     If totalIdenSymbol(index) <> 0 Then
-                        If oHyDwSetting.HoseGroupIdenticalItems And oHyDwSetting.HoseItemIDCount = Settings.EnumItemIDCount.AsPerGroupCount Then
+                        If oHyDwSetting.HoseGroupIdenticalItems And oHyDwSetting.HoseItemIDCount = Settings.EnumItemIDCount.kAlphabetic Then
                             If oHyDwSetting.GroupByComponentCode And oHyDwSetting.HoseItemIDSameAsComponent Then
                                 ItemID = componentCode(index)
                             End If
                             ItemID &= totalSequence(index) & GetSuffixChar(totalIdenSymbol(index))
-                        ElseIf oHyDwSetting.HoseGroupIdenticalItems And oHyDwSetting.HoseItemIDSeparator = Settings.EnumItemIDSeparator.DotSeparator Then
+                        ElseIf oHyDwSetting.HoseGroupIdenticalItems And oHyDwSetting.HoseItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
 
                             If oHyDwSetting.GroupByComponentCode And oHyDwSetting.HoseItemIDSameAsComponent Then
                                 ItemID = componentCode(index)
                             End If
                             ItemID &= totalSequence(index) & "." & totalIdenSymbol(index)
 
-                        ElseIf oHyDwSetting.HoseGroupIdenticalItems And oHyDwSetting.HoseItemIDSeparator = Settings.EnumItemIDSeparator.DashSeparator Then
+                        ElseIf oHyDwSetting.HoseGroupIdenticalItems And oHyDwSetting.HoseItemIDSeparator = Settings.EnumItemIDSeparator.kDash Then
 
                             If oHyDwSetting.GroupByComponentCode And oHyDwSetting.HoseItemIDSameAsComponent Then
                                 ItemID = componentCode(index)
                             End If
                             ItemID &= totalSequence(index) & "-" & totalIdenSymbol(index)
 
-                        ElseIf oHyDwSetting.HoseGroupIdenticalItems And oHyDwSetting.HoseItemIDCount = Settings.EnumItemIDCount.GroupIncreamentsItemID Then
+                        ElseIf oHyDwSetting.HoseGroupIdenticalItems And oHyDwSetting.HoseItemIDCount = Settings.EnumItemIDCount.kNone Then
                             If oHyDwSetting.GroupByComponentCode And oHyDwSetting.HoseItemIDSameAsComponent Then
 
                                 ItemID = componentCode(index)
@@ -753,8 +753,8 @@ Friend Class FHoseID
                     totalSameNoIdenSymbol(index) = 0
                     ' The Or sits outside the bracketed And, so IndividualNaming alone is enough
                     ' to skip grouping.
-                    If (OnamingStyle = Settings.EnumNamingStyle.GroupNaming And oHyDwSetting.CompGroupIdenticalItems = False) _
-                    Or OnamingStyle = Settings.EnumNamingStyle.IndividualNaming Then
+                    If (OnamingStyle = Settings.EnumNamingStyle.kOptionSequential And oHyDwSetting.CompGroupIdenticalItems = False) _
+                    Or OnamingStyle = Settings.EnumNamingStyle.kOption0 Then
                         If oHyDwSetting.GroupByComponentCode Then
 
                             If UCase(ArrComponents(index).ComponentType) = UCase(ArrComponents(index + 1).ComponentType) And ArrComponents(index).ComponentType.Trim <> "" And ArrComponents(index + 1).ComponentType.Trim <> "" Then
@@ -777,7 +777,7 @@ Friend Class FHoseID
                         ' In ISO mode the numbering always restarts at 1 within the circuit,
                         ' whatever the start box holds, and then counts 1, 2, 3 across the
                         ' selection.
-                        If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+                        If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
                             NumberStartAt = 1
                             totalSequence(index) = NumberStartAt
                             NumberStartAt = Increment(NumberStartAt)
@@ -807,8 +807,8 @@ Friend Class FHoseID
                     End If
                 Else
 
-                    If (OnamingStyle = Settings.EnumNamingStyle.GroupNaming And oHyDwSetting.CompGroupIdenticalItems = False) _
-                    Or OnamingStyle = Settings.EnumNamingStyle.IndividualNaming Then
+                    If (OnamingStyle = Settings.EnumNamingStyle.kOptionSequential And oHyDwSetting.CompGroupIdenticalItems = False) _
+                    Or OnamingStyle = Settings.EnumNamingStyle.kOption0 Then
 
                         If oHyDwSetting.GroupByComponentCode Then
 
@@ -830,7 +830,7 @@ Friend Class FHoseID
                         End If
 
                     Else
-                        If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+                        If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
                             NumberStartAt = Increment(NumberStartAt)
 
                             totalSequence(index + 1) = NumberStartAt
@@ -885,7 +885,7 @@ Friend Class FHoseID
         ElseIf totalSymbol = 1 Then
             ' index is still 0, so entry 1 is set. NumberStartAt is "0" in ISO mode, so the single
             ' hose gets number 1.
-            If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+            If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
 
                 totalSequence(index + 1) = Increment(NumberStartAt)
                 NumberStartAt = Increment(NumberStartAt)
@@ -916,7 +916,7 @@ Friend Class FHoseID
                 ' An ISO ID is the installation code with a dash, the medium letter, the circuit,
                 ' a dot and the number. Installation "2", medium "H", circuit "3" and number 5
                 ' give "2-H3.5", or "2-H3.5-1" with an accessory and the dash separator.
-                If OnamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+                If OnamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
                     If installationNumber <> "" Then ItemID &= installationNumber & "-"
 
                     If MediumCode.Trim <> "" Then
@@ -937,7 +937,7 @@ Friend Class FHoseID
                     ' "-count" (5-1). GroupNaming follows the component count and separator
                     ' settings; other styles use the bare number.
                     If totalSameNoIdenSymbol(index) <> 0 Then
-                        If OnamingStyle = Settings.EnumNamingStyle.AllItemsNamingWithDash Then
+                        If OnamingStyle = Settings.EnumNamingStyle.kOption1 Then
                             If oHyDwSetting.GroupByComponentCode Then
                                 ItemID = componentCode(index)
 
@@ -954,7 +954,7 @@ Friend Class FHoseID
                             Else
                                 ItemID &= totalSequence(index) & GetSuffixChar(totalSameNoIdenSymbol(index))
                             End If
-                        ElseIf OnamingStyle = Settings.EnumNamingStyle.AllItemsNamingWithDots Then
+                        ElseIf OnamingStyle = Settings.EnumNamingStyle.kOption2 Then
 
                             If oHyDwSetting.GroupByComponentCode Then
                                 ItemID = componentCode(index)
@@ -969,7 +969,7 @@ Friend Class FHoseID
                             Else
                                 ItemID &= totalSequence(index) & "." & totalSameNoIdenSymbol(index)
                             End If
-                        ElseIf OnamingStyle = Settings.EnumNamingStyle.AllItemsNamingWithDash1 Then
+                        ElseIf OnamingStyle = Settings.EnumNamingStyle.kOption3 Then
 
                             If oHyDwSetting.GroupByComponentCode Then
                                 ItemID = componentCode(index)
@@ -984,8 +984,8 @@ Friend Class FHoseID
                             Else
                                 ItemID &= totalSequence(index) & "-" & totalSameNoIdenSymbol(index)
                             End If
-                        ElseIf OnamingStyle = Settings.EnumNamingStyle.GroupNaming Then
-                            If oHyDwSetting.CompGroupIdenticalItems And oHyDwSetting.ComponentItemIDCount = Settings.EnumItemIDCount.AsPerGroupCount Then
+                        ElseIf OnamingStyle = Settings.EnumNamingStyle.kOptionSequential Then
+                            If oHyDwSetting.CompGroupIdenticalItems And oHyDwSetting.ComponentItemIDCount = Settings.EnumItemIDCount.kAlphabetic Then
 
                                 If oHyDwSetting.GroupByComponentCode Then
                                     ItemID = componentCode(index)
@@ -1001,7 +1001,7 @@ Friend Class FHoseID
 
                                     ItemID &= totalSequence(index) & GetSuffixChar(totalSameNoIdenSymbol(index))
                                 End If
-                            ElseIf oHyDwSetting.CompGroupIdenticalItems And oHyDwSetting.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.DotSeparator Then
+                            ElseIf oHyDwSetting.CompGroupIdenticalItems And oHyDwSetting.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.kDot Then
 
 
                                 If oHyDwSetting.GroupByComponentCode Then
@@ -1017,7 +1017,7 @@ Friend Class FHoseID
                                 Else
                                     ItemID &= totalSequence(index) & "." & totalSameNoIdenSymbol(index)
                                 End If
-                            ElseIf oHyDwSetting.CompGroupIdenticalItems And oHyDwSetting.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.DashSeparator Then
+                            ElseIf oHyDwSetting.CompGroupIdenticalItems And oHyDwSetting.ComponentItemIDSeparator = Settings.EnumItemIDSeparator.kDash Then
 
                                 If oHyDwSetting.GroupByComponentCode Then
                                     ItemID = componentCode(index)
@@ -1033,7 +1033,7 @@ Friend Class FHoseID
 
                                     ItemID &= totalSequence(index) & "-" & totalSameNoIdenSymbol(index)
                                 End If
-                            ElseIf oHyDwSetting.CompGroupIdenticalItems And oHyDwSetting.ComponentItemIDCount = Settings.EnumItemIDCount.GroupIncreamentsItemID Then
+                            ElseIf oHyDwSetting.CompGroupIdenticalItems And oHyDwSetting.ComponentItemIDCount = Settings.EnumItemIDCount.kNone Then
 
                                 ' This option puts only the shared number in the ID, with no
                                 ' component code and no accessory part.
@@ -1093,7 +1093,7 @@ Friend Class FHoseID
                 Dim ItemIDFinal As String = ""
                 ' ISO IDs ignore the free prefix box; all other styles put its trimmed text in
                 ' front.
-                If oHyDwSetting.NamingStyle = Settings.EnumNamingStyle.IsoNaming And oHyDwSetting.HoseItemIDSameAsComponent Then
+                If oHyDwSetting.NamingStyle = Settings.EnumNamingStyle.kISOStyle And oHyDwSetting.HoseItemIDSameAsComponent Then
                     ItemIDFinal = Trim(ItemID)
                 Else
                     ItemIDFinal = txtPrefix.Text.Trim() & Trim(ItemID)

@@ -339,7 +339,7 @@ Partial Public Class SchematicCheck
   ''' PortsErrorDict through BothPortsUnconnected. Other ports go to ComponentErrorDict unless their
   ''' position lies on the shape's bounding box.
   ''' </summary>
-  Private Sub CheckUnconnectedSymbolPort(ByVal oConnections As Connections)
+  Private Sub CheckUnconnectedSymbolPort(ByVal oConnections As HyDrawCAD_Connections.Connections)
     ' BothPortsUnconnected counts appearances per run, so the visited keys must start empty.
     visitedPortsColl.Clear()
     ' These per-entity checks run before the transaction loop that reads SymbolPortHandle.
@@ -591,7 +591,7 @@ Partial Public Class SchematicCheck
   ''' MultipleDestinationConDict, and later ones are not stored. For each duplicated key, both the
   ''' first and the second connection get the multiple-connection message in ErrorDict.
   ''' </summary>
-  Private Sub CheckFormultipleConnectioninOnePort(ByVal oConnections As Connections)
+  Private Sub CheckFormultipleConnectioninOnePort(ByVal oConnections As HyDrawCAD_Connections.Connections)
     Dim MultipleSCDict As New Dictionary(Of String, String)
     Dim MultipleDestinationConDict As New Dictionary(Of String, String)
     Dim SymbolPortKey As String

@@ -26,6 +26,24 @@ Partial Public Class Settings
         Both = 12
         Pentagon = 13
         SquareUnderline = 14
+        Circle = kCircle
+        CircleBalloon = kCircle
+        eCircle = kCircle
+        Oval = kOval
+        OvalBalloon = kOval
+        eOval = kOval
+        Rectangle = kRectangle
+        RectangleBalloon = kRectangle
+        eRectangle = kRectangle
+        RoundedRectangle = kRoundedRectangle
+        RoundedRectangleBalloon = kRoundedRectangle
+        eRoundedRectangle = kRoundedRectangle
+        Hexagon = kHexagon
+        HexagonBalloon = kHexagon
+        eHexagon = kHexagon
+        None = kNone
+        NoBalloon = kNone
+        eNone = kNone
     End Enum
     ''' <summary>
     ''' kOptionSequential is 0, so it is what an unset field of this type holds. Settings starts its
@@ -42,20 +60,37 @@ Partial Public Class Settings
         ISO = kISOStyle
         StyleA = 7
         StyleB = 8
-        InstallationNumber = 9
+        InstallationNumber = kISOStyle
         InstallationNumber_CircuitNumber_CountItem = 10
-        CircuitNumber_CountItem = 11
-        CountItem_DotCount = 12
-        DotCount_CountItem = 13
-        CountItem_DashCount = 14
+        CircuitNumber_CountItem = kOption0
+        CountItem_DotCount = kOption1
+        DotCount_CountItem = kOption2
+        CountItem_DashCount = kOption3
         BranchBased = 15
         ItemCode = 16
+        PIDBased = kISOStyle
+        Component = kISOStyle
+        ComponentNumber = kOption0
+        Alphabet = kOption1
+        AlphabeticalNumeric = kOption1
+        Numeric = kOption2
+        NumericFullStop = kOption2
+        SubFix = kOption3
+        NumericDash = kOption3
+        None = kOptionSequential
+        ItemBased = kOptionSequential
+        Designation = kOptionSequential
+        ComponentID = 17
+        SubsystemID = 18
+        Item_CompId_Number = 19
     End Enum
     Public Enum EnumSolenoidNamingStyle
         kus = 0
         kEurope = 1
         SingleLetters = 2
         JIS = 3
+        US = kus
+        Alphabetic = SingleLetters
     End Enum
     Public Enum EnumNamingPreference
         kLeftToRight = 1
@@ -112,19 +147,27 @@ Partial Public Class Settings
     Public Enum EnumUnitType
         kMetric = 0
         kImperial = 1
+        Unitless = 2
         Metric = kMetric
         MM = kMetric
         Millimeter = kMetric
+        E_Metric_MM = kMetric
+        eMillimeter = kMetric
+        eImperial = kImperial
         Imperial = kImperial
         English = kImperial
         Inch = kImperial
         Inches = kImperial
+        EnumUnitmm = kMetric
     End Enum
     Public Enum EnumItemIDSeparator
         kNone = 0
         kDot = 1
         kDash = 2
         Dash = kDash
+        eDash = kDash
+        Dot = kDot
+        None = kNone
     End Enum
     ''' <summary>
     ''' Settings also uses this type for AccessoryItemIDCount. Its backing field is named like a
@@ -140,6 +183,9 @@ Partial Public Class Settings
         Once = 6
         Multiple = 7
         Alternating = 8
+        Alphabetic = kAlphabetic
+        Numeric = kNumeric
+        Numbers = kNumeric
     End Enum
     Public Enum EnumAutoStackAccessoryID
         kVertical = 0

@@ -237,7 +237,7 @@ Partial Public Class FGenerateItem
                 lblStatus.Text = resManager.GetString("ReadingComponents")
                 ' DoEvents lets the status label repaint before the long-running step that
                 ' follows.
-                Application.DoEvents()
+                System.Windows.Forms.Application.DoEvents()
                 ' With per-component display off, accessories are sorted and numbered in one pass.
                 ' With it on, they are first numbered per component using the separator and sub-ID
                 ' style, then RemoveComponentAccessories runs before the general
@@ -268,7 +268,7 @@ Partial Public Class FGenerateItem
                 HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdateSystsemAccessories()
             End If
             lblStatus.Text = resManager.GetString("UpdatingPartsList")
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
             HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdatePartListTableforActiveSystem(SymbolObjIds, True)
             If ChkHoses.Checked = True Then
                 HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdateHoseListTableforActiveSystem(SymbolObjIds, True)

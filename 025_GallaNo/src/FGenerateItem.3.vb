@@ -21,7 +21,7 @@ Partial Public Class FGenerateItem
         ChkIncludeChild.Checked = My.Settings.IncludeChildItems
 
         ' This must run before SymbolProperty is created, because that object is built from acDoc.
-        acDoc = Application.DocumentManager.MdiActiveDocument
+        acDoc = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
 
         OnamingStyle = oHyDwSetting.NamingStyle ''naming style
         If OnamingStyle = EnumNamingStyle.ISO Then

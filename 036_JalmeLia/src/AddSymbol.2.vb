@@ -423,7 +423,7 @@ Partial Public Class AddSymbol
     ''' Entry point of the form. Without build mode, the user picks objects, and the picks become
     ''' the implied selection. In build mode, SelectAllEntitesForBuild supplies the action. The call
     ''' then returns early if CheckOnlyBalloonsSelected reports true. Otherwise it counts valid
-    ''' symbols and either warns about more than one, starts InitAddSymbol, or shows this form
+    ''' symbols and either warns about more than one, starts AddComponent, or shows this form
     ''' modelessly.
     ''' </summary>
     Public Sub AddValidSymbol(ByVal IsBuildMode As Boolean)
@@ -485,12 +485,12 @@ Partial Public Class AddSymbol
             MsgBox(resManager.GetString("OnlyASingleValidSymbolCanBeAddedToTheLibraryAtATime"), MsgBoxStyle.Exclamation, MsgHeading)
         Else
             If IsBuildMode Then
-                InitAddSymbol(True, False, action, Nothing)
+                AddComponent(True, False, action, Nothing)
             Else
                 If validSymbolSelected Then
                     Dim ApplicationType As String = oSymbolProperty.GetApplicationType(oActiveDocument, oSymbolID)
                     ComponentType = oSymbolProperty.GetComponentType(oSymbolID)
-                    InitAddSymbol(False, True, ApplicationType, oSymbolID)
+                    AddComponent(False, True, ApplicationType, oSymbolID)
                 Else
                     ' With no valid symbol selected, the form is shown modelessly so the user can
                     ' still interact with the drawing.

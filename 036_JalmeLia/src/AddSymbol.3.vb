@@ -313,7 +313,14 @@ Partial Public Class AddSymbol
 
     End Sub
 
+    ''' <summary>
+    ''' Appends one line to the Library Explorer's log file in the temporary folder, creating the
+    ''' file if it is absent.
+    ''' </summary>
     Public Sub writeLog(ByVal msg As String)
+        Using sWriter As New System.IO.StreamWriter(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "LibraryExplorer.txt"), True)
+            sWriter.WriteLine(msg)
+        End Using
     End Sub
 
 

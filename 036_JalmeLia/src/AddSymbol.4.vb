@@ -22,7 +22,7 @@ Partial Public Class AddSymbol
     ''' closes the copy. Finally it appends the symbol to the folder's display order and can replace
     ''' the selection with the new symbol.
     ''' </summary>
-    Sub Main(ByVal IsBuildMode As Boolean, isvalidSymbol As Boolean, ByVal ApplicationType As String, Optional ByVal ObjID As ObjectId = Nothing)
+    Sub AddComponent(ByVal IsBuildMode As Boolean, isvalidSymbol As Boolean, ByVal ApplicationType As String, Optional ByVal ObjID As ObjectId = Nothing)
         LibraryType = "COMPONENT"
         Dim ReplaceSymbol As Boolean = False
         ' Captured before the new document is opened, because opening it changes the active

@@ -255,7 +255,7 @@ Partial Public Class AddSymbol
                     ' The block name is upper-cased, so "Port" and "port" match too. The tag test
                     ' below is exact-case, unlike the one in HidePortText.
                     If (acBlkRef.Name.ToUpperInvariant = "PORT") Then
-                        Dim attRefs As AttributeCollection = acBlkRef.AttributeCollection
+                        Dim attRefs As Autodesk.AutoCAD.DatabaseServices.AttributeCollection = acBlkRef.AttributeCollection
                         For index As Integer = 0 To attRefs.Count - 1
                             Dim attRef As AttributeReference = acTrans.GetObject(attRefs(index), OpenMode.ForRead)
                             If attRef.Tag = "PORT_NAME" Then
@@ -436,7 +436,7 @@ Partial Public Class AddSymbol
                         Dim blkRef As BlockReference = acObject
                         If (blkRef.Name.ToUpperInvariant = "PORT") Then
                             Dim ComponentList As New Collection
-                            Dim attRefs As AttributeCollection = blkRef.AttributeCollection
+                            Dim attRefs As Autodesk.AutoCAD.DatabaseServices.AttributeCollection = blkRef.AttributeCollection
                             For Each oId As ObjectId In attRefs
                                 Dim attRef As AttributeReference = acTemp.GetObject(oId, OpenMode.ForRead)
                                 If (attRef.Tag.ToUpperInvariant = "PORT_NAME") Then
@@ -497,7 +497,7 @@ Partial Public Class AddSymbol
                             Dim blkRef As BlockReference = acObject
                             If (blkRef.Name.ToUpperInvariant = "PORT") Then
                                 Dim ComponentList As New Collection
-                                Dim attRefs As AttributeCollection = blkRef.AttributeCollection
+                                Dim attRefs As Autodesk.AutoCAD.DatabaseServices.AttributeCollection = blkRef.AttributeCollection
                                 For Each oId As ObjectId In attRefs
                                     Dim attRef As AttributeReference = acTemp.GetObject(oId, OpenMode.ForRead)
                                     If (attRef.Tag.ToUpperInvariant = "PORT_NAME") Then
@@ -520,7 +520,7 @@ Partial Public Class AddSymbol
                         Dim acBlkRef As BlockReference = oCurrentSelEntity
                         If (acBlkRef.Name.ToUpperInvariant = "PORT") And (Not oSymbolProperty.IsValidSymbol(oCurrentSelEntity)) Then
                             Dim ComponentList As New Collection
-                            Dim attRefs As AttributeCollection = acBlkRef.AttributeCollection
+                            Dim attRefs As Autodesk.AutoCAD.DatabaseServices.AttributeCollection = acBlkRef.AttributeCollection
                             For Each Id As ObjectId In attRefs
                                 Dim attRef As AttributeReference = acTemp.GetObject(Id, OpenMode.ForRead)
                                 If (attRef.Tag.ToUpperInvariant = "PORT_NAME") Then

@@ -242,13 +242,8 @@ Partial Public Class AddSymbol
     Private NewItemIdposition As Point3d
     Friend Shared myInstance As AddSymbol
 
-    Private strDwgName As String
-    Private DwgFilepath As String
-    Private ConvertToSymbolBasePoint As Double()
     ' Boolean expression to decide subsystem symbol insertion
-    Private LibraryType As String
     Private SelectedEntities As ObjectId()
-    Public LibraryID As Integer 'TO HOLD LIBRARY ID
     ''' <summary>
     ''' Fills the application list and restores the saved check box states, which are kept
     ''' separately for symbols and subsystems. resManager must already be set before the form loads,

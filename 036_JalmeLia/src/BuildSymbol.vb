@@ -30,7 +30,7 @@ Public Class BuildSymbol
             AddUserDataInDoc(oDoc, "PropManagerVisible", False)
         End If
         ' Clears any pickfirst selection before the empty block is created.
-        oDoc.Editor.SetImpliedSelection(Nothing)
+        oDoc.Editor.SetImpliedSelection(CType(Nothing, ObjectId()))
         LibraryType = "COMPONENT"
         BuildSymbolFromBlockEditor(EditMode.IsBuildSymbol, oDoc)
         ' The default application and component type are set only after the block editor has been
@@ -97,7 +97,7 @@ Public Class BuildSymbol
         Dim oSelectionPrompt As PromptSelectionResult = oDocs.Editor.SelectImplied()
         If oSelectionPrompt.Status = PromptStatus.OK Then
             oSelectedIds = oSelectionPrompt.Value.GetObjectIds
-            oDocs.Editor.SetImpliedSelection(Nothing)
+            oDocs.Editor.SetImpliedSelection(CType(Nothing, ObjectId()))
         End If
         If oSelectedIds Is Nothing Then
             oDocs.Window.Focus()

@@ -67,7 +67,7 @@ Public Class DShowData
 #Region " New "
 
 	Public Sub New(ByVal UnitType As HyDrawCAD2024_Utility.Settings.EnumUnitType, _
-					ByVal oIsSubSystem As Boolean)
+					Optional ByVal oIsSubSystem As Boolean = False)
 		MyBase.New()
 		'This call is required by the Windows Form Designer.
 		InitializeComponent()
@@ -93,7 +93,7 @@ Public Class DShowData
 		oHyDrawProperty = New TalvaBex.ComponentData
 
         For Count = 0 To oProps.Count - 1
-			DispName = oHyDrawProperty.GetPropertyDisplayname(oProps.Item(Count).InternalName, DrgUnitType)
+			DispName = oHyDrawProperty.GetPropertyDisplayname(oProps.Item(Count).InternalName, If(DrgUnitType = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial, HyDrawSystem.Utilities.EnumUnitType.Imperial, HyDrawSystem.Utilities.EnumUnitType.Metric))
 			' Falls back to the internal name when the lookup returns blank or whitespace.
 			If DispName.Trim <> String.Empty Then
 				DataGridView1.Rows(Count).Cells(0).Value = DispName
@@ -136,7 +136,7 @@ Public Class DShowData
 		dbSub = New TalvaBex.Subsystems
 
 		For Count = 1 To tempTable.Columns.Count - 1
-			ColumnName = dbSub.GetPropertyDisplayName(tempTable.Columns.Item(Count).ToString, DrgUnitType)
+			ColumnName = dbSub.GetPropertyDisplayName(tempTable.Columns.Item(Count).ToString, If(DrgUnitType = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial, HyDrawSystem.Utilities.EnumUnitType.Imperial, HyDrawSystem.Utilities.EnumUnitType.Metric))
 			If ColumnName.Trim <> String.Empty Then
 				DataGridView1.Rows(Count - 1).Cells(0).Value = ColumnName
 			Else

@@ -1,5 +1,4 @@
 Imports System.Runtime
-Imports HyDrawCAD_CommonFunction.Commonfunction
 Imports Autodesk
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
@@ -72,7 +71,7 @@ Public Class EditSymbol
                 ' count, the palette updates below still run, with the library type still
                 ' "COMPONENT" and an empty application type.
                 If oSelectedSymbolIDs.Count = 1 Then
-                    Dim oSymbolIDs(oSelectedSymbolIDs.Count) As ObjectId
+                    Dim oSymbolIDs(oSelectedSymbolIDs.Count - 1) As ObjectId
                     oSelectedSymbolIDs.CopyTo(oSymbolIDs, 0)
                     ' The subsystem check comes first, so a symbol that is both a subsystem and a
                     ' port is edited as a subsystem.

@@ -159,7 +159,7 @@ Public Class HyDrawSymbolListView
     End Property
     Public Sub DisplaySymbols(ByVal LibrarayPath As String, Optional ByVal symbolsNames() As String = Nothing, _
                               Optional ByVal IsSelected As Boolean = False, Optional ByVal SelectedSymbolName As String = "", Optional ByVal isOEM As Boolean = False, _
-                            Optional oemImageData As System.ComponentModel.BindingList(Of HyDrawOnlineService.ImageData) = Nothing)
+                            Optional oemImageData As System.ComponentModel.BindingList(Of TalvaBex.HyDrawDataService.ImageData) = Nothing)
         ' Position of the entry whose drawing name matches SelectedSymbolName. It stays 0 when
         ' nothing matches, so the first item is then the one focused or moved.
         Dim SymbIndx As Integer = 0
@@ -190,7 +190,7 @@ Public Class HyDrawSymbolListView
         Dim SymbHeight As Integer = 0
         Dim ImageFileName As String
         Dim DWGFileName As String
-        Dim ListViewImagesList As List(Of HyDrawOnlineService.ImageData) = New List(Of HyDrawOnlineService.ImageData)
+        Dim ListViewImagesList As List(Of TalvaBex.HyDrawDataService.ImageData) = New List(Of TalvaBex.HyDrawDataService.ImageData)
         ' 32-bit depth keeps the alpha channel of the drawn thumbnails. A lower depth would reduce
         ' colours and transparency.
         iLASa.ColorDepth = ColorDepth.Depth32Bit
@@ -1628,7 +1628,7 @@ Public Class HyDrawSymbolListView
         Else
             sa.LibraryType = "COMPONENT"
         End If
-        sa.l()
+        sa.BuildSymbolInNewDoc()
 
 
     End Sub
@@ -1735,8 +1735,15 @@ Public Class HyDrawSymbolListView
 
     End Sub
 
+    ''' <summary>
+    ''' Enables or disables the add and build menu items, so that no second add starts while one
+    ''' is running.
+    ''' </summary>
     Private Sub SetButtonState(ByVal State As Boolean)
-
+        AddSymbolToolStripMenuItem.Enabled = State
+        BuildNewSymbolToolStripMenuItem.Enabled = State
+        AddSubSysToolStripMenuItem.Enabled = State
+        BuildNewSubSysToolStripMenuItem.Enabled = State
     End Sub
 
     ''' <summary>
@@ -1752,7 +1759,7 @@ Public Class HyDrawSymbolListView
         LibraryExplorer.ImagePopulated = False
         Dim sa As New BuildSymbol
         sa.LibraryType = "SUBSYSTEM"
-        sa.l()
+        sa.BuildSymbolInNewDoc()
     End Sub
 
     ''' <summary>

@@ -86,7 +86,7 @@ Partial Public Class LibraryExplorer
                     blockId = oBtr.Id
                     oBtr.Dispose()
                 End If
-                Dim oSymbolPreview As New SymbolPreview(oBlockName, ScaleFactor, False, False, False, False)
+                Dim oSymbolPreview As New ObvaRia.SymbolPreview(oBlockName, ScaleFactor, False, False, False, False)
                 oSymbolPreview.IsPortSymnol = True
                 ' DoGetPoint returns True only when the user picks a point; the picked point then
                 ' replaces SymbolInsertionPoint.

@@ -336,7 +336,7 @@ Partial Public Class LibraryExplorer
             ' Only manufacturer (OEM) searches fetch images; it looks up by ModelCode when that
             ' column is present and otherwise by BaseModel as the family.
             If RbtOEM.Checked Then
-                Dim oImageDictionary As Dictionary(Of String, BindingList(Of HyDrawOnlineService.ImageData))
+                Dim oImageDictionary As Dictionary(Of String, BindingList(Of TalvaBex.HyDrawDataService.ImageData))
                 If DGVBaseModels.Columns.Contains("ModelCode") Then
                     ' Row.Field(Of String) returns Nothing for DBNull cells, so the model list can
                     ' hold Nothing entries.
@@ -372,9 +372,9 @@ Partial Public Class LibraryExplorer
                 If oImageDictionary IsNot Nothing Then
                     If oImageDictionary.Count > 0 Then
 
-                        For Each kvp As KeyValuePair(Of String, BindingList(Of HyDrawOnlineService.ImageData)) In oImageDictionary
+                        For Each kvp As KeyValuePair(Of String, BindingList(Of TalvaBex.HyDrawDataService.ImageData)) In oImageDictionary
                             Dim key As String = kvp.Key.ToString()
-                            Dim value As BindingList(Of HyDrawOnlineService.ImageData) = kvp.Value
+                            Dim value As BindingList(Of TalvaBex.HyDrawDataService.ImageData) = kvp.Value
 
                             ' Each entry lasts until it has gone unread for 5 hours; NotRemovable
                             ' keeps it from being evicted under memory pressure.

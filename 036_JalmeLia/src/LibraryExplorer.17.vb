@@ -412,7 +412,7 @@ Partial Public Class LibraryExplorer
     ''' </summary>
     Private Sub UpdateSearchCriteria(ByVal CompType As String, ByVal ApplicationID As Integer, ByRef SearchCriteria() As String, ByVal dataComponent As ComponentData)
         Dim fnproperties As HyDrawSystem.Properties
-        fnproperties = dataComponent.GetPropertiesInsertSymbol(CompType, ApplicationID, HyDrawCAD2024_Utility.Settings.EnumUnitType.NoUnit, "")
+        fnproperties = dataComponent.GetPropertiesInsertSymbol(CompType, ApplicationID, HyDrawSystem.Utilities.EnumUnitType.NoUnit, "")
         Dim strsc As New List(Of String)
         If fnproperties.Count > 0 Then
             'rel:2024 fix(Multiple modelcode change wrong search result issue)

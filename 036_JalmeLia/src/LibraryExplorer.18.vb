@@ -585,9 +585,9 @@ Partial Public Class LibraryExplorer
         Dim ObjComponentData As New TalvaBex.ComponentData
         Dim PropList As HyDrawSystem.Properties
         If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.English Then
-            PropList = ObjComponentData.GetPropertiesInsertSymbol(CombCompType.SelectedItem.ToString.Trim, Applicationid, HyDrawCAD2024_Utility.Settings.EnumUnitType.English, "")
+            PropList = ObjComponentData.GetPropertiesInsertSymbol(CombCompType.SelectedItem.ToString.Trim, Applicationid, HyDrawSystem.Utilities.EnumUnitType.English, "")
         Else
-            PropList = ObjComponentData.GetPropertiesInsertSymbol(CombCompType.SelectedItem.ToString.Trim, Applicationid, HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric, "")
+            PropList = ObjComponentData.GetPropertiesInsertSymbol(CombCompType.SelectedItem.ToString.Trim, Applicationid, HyDrawSystem.Utilities.EnumUnitType.Metric, "")
         End If
 
         Me.PopulatedPropertiesCount = 0

@@ -4,7 +4,7 @@ Imports SearchAndNavigator
 Imports System.Runtime.Caching
 Imports System.Xml
 Imports System.Xml.Serialization
-Imports HyDrawOnlineService
+Imports TalvaBex.HyDrawDataService
 Imports HyDrawControls.VESTImageList
 Imports HyDrawControls
 Imports System.Text
@@ -474,11 +474,11 @@ Partial Public Class LibraryExplorer
     ''' does not already start with it. For example, base "C:\Docs" with folder "Pumps" gives
     ''' "C:\Docs\Pumps", while "/pumps" on a URL base is appended as it is.
     ''' </summary>
-    Private Function PopulateLinkedDoc(ByVal LinkedDocDataRow As DataRow) As LinkedDocument
+    Private Function PopulateLinkedDoc(ByVal LinkedDocDataRow As DataRow) As HyDrawSystem.LinkedDocument
 
         'READ LINKED DOCUMENTS
         ' 0-Reference ID, 1-File Name, 2-Description, 3-File Path, 4-Base doc path, 5-IsUrl
-        Dim oLinkDoc As New LinkedDocument
+        Dim oLinkDoc As New HyDrawSystem.LinkedDocument
         oLinkDoc.FileName = LinkedDocDataRow.Item(1)
         oLinkDoc.Description = LinkedDocDataRow.Item(2)
 

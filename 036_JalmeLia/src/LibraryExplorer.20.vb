@@ -78,7 +78,7 @@ Partial Public Class LibraryExplorer
                 ' A new service instance replaces the one created above before the online lookup.
                 hyDrawCompData = New TalvaBex.HyDrawComponentDataService()
                 dtComponent = hyDrawCompData.GetModelsLinkedByModelFamilyServices(HyDrawLicenceSerialNo, 0, arrComponentType, selectedModelFamily, ModelFamily, _
-                        Applicationid, HyDrawSystem.Utilities.EnumUnitType.ImperialInch, Models, totalCount, IsUserOnlineData, DiskID)
+                        Applicationid, HyDrawSystem.Utilities.EnumUnitType.Imperial, Models, totalCount, IsUserOnlineData, DiskID)
             End If
 
             If Not dtComponent Is Nothing Then

@@ -673,7 +673,7 @@ Partial Public Class LibraryExplorer
                     CacheKey &= DGVBaseModels.SelectedRows(0).Cells("ComponentTypeID").Value.ToString
                 End If
             End If
-            Dim CachedImages As System.ComponentModel.BindingList(Of HyDrawOnlineService.ImageData) = CType(AdvCache(CacheKey), System.ComponentModel.BindingList(Of HyDrawOnlineService.ImageData))
+            Dim CachedImages As System.ComponentModel.BindingList(Of TalvaBex.HyDrawDataService.ImageData) = CType(AdvCache(CacheKey), System.ComponentModel.BindingList(Of TalvaBex.HyDrawDataService.ImageData))
             ' Nothing is shown on a cache miss; OEM symbols here come only from AdvCache.
             If CachedImages IsNot Nothing Then
                 LsSearchedSymbol.DisplaySymbols(OEMLibList.GetOEMSymbolLibrary(OEMManufacturerCombobox.SelectedIndex), Nothing, False, "", True, CachedImages)

@@ -396,9 +396,9 @@ Partial Public Class LibraryExplorer
         Dim dataComponents As TalvaBex.ComponentData = New TalvaBex.ComponentData
         Dim PropertiesInsertSymbol As HyDrawSystem.Properties
         If DrawingSettings.DrawingUnit = 1 Then
-            PropertiesInsertSymbol = dataComponents.GetPropertiesInsertSymbol(CombStackCategory.SelectedItem.ToString.Trim, Applicationid, EnumUnitType.Imperial, "")
+            PropertiesInsertSymbol = dataComponents.GetPropertiesInsertSymbol(CombStackCategory.SelectedItem.ToString.Trim, Applicationid, Utilities.EnumUnitType.Imperial, "")
         Else
-            PropertiesInsertSymbol = dataComponents.GetPropertiesInsertSymbol(CombStackCategory.SelectedItem.ToString.Trim, Applicationid, EnumUnitType.Metric, "")
+            PropertiesInsertSymbol = dataComponents.GetPropertiesInsertSymbol(CombStackCategory.SelectedItem.ToString.Trim, Applicationid, Utilities.EnumUnitType.Metric, "")
         End If
 
 

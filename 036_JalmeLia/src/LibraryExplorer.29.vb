@@ -607,9 +607,9 @@ Partial Public Class LibraryExplorer
     Private Sub StoreImageDataInCache(nodes As List(Of Integer))
         If nodes.Count > 0 Then
             ' All three OEM lookups use the index of ComLibrary's text in its item list.
-            Dim retVal As Dictionary(Of Integer, BindingList(Of HyDrawOnlineService.ImageData)) = hydrawOEMServices.FetchGIFImagesOEM(OEMLibList.GetOEMDatabaseName(ComLibrary.Items.IndexOf(ComLibrary.Text)), OEMLibList.GetOEMSymbolData(ComLibrary.Items.IndexOf(ComLibrary.Text)), OEMLibList.GetOEMSymbolLibrary(ComLibrary.Items.IndexOf(ComLibrary.Text)), nodes.ToArray(), OEMApplicationID)
+            Dim retVal As Dictionary(Of Integer, BindingList(Of TalvaBex.HyDrawDataService.ImageData)) = hydrawOEMServices.FetchGIFImagesOEM(OEMLibList.GetOEMDatabaseName(ComLibrary.Items.IndexOf(ComLibrary.Text)), OEMLibList.GetOEMSymbolData(ComLibrary.Items.IndexOf(ComLibrary.Text)), OEMLibList.GetOEMSymbolLibrary(ComLibrary.Items.IndexOf(ComLibrary.Text)), nodes.ToArray(), OEMApplicationID)
 
-            For Each kvp0 As KeyValuePair(Of Integer, BindingList(Of HyDrawOnlineService.ImageData)) In retVal
+            For Each kvp0 As KeyValuePair(Of Integer, BindingList(Of TalvaBex.HyDrawDataService.ImageData)) In retVal
                 Dim cacheKey As String = String.Concat(ComLibrary.Text, "^", kvp0.Key.ToString())
 
                 Dim imageDta = kvp0.Value

@@ -3,13 +3,6 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Partial Public Class LibraryExplorer
     Inherits System.Windows.Forms.UserControl
 
-    ''' <summary>
-    ''' Sends a window message synchronously and returns its result; here it is used only to set
-    ''' tree view extended styles.
-    ''' </summary>
-    Private Declare Function SendMessageA Lib "User32" (ByVal hWnd As IntPtr, ByVal m As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
-
-    Private Const TVM_SETEXTENDEDSTYLE As Int32 = &H112C
 
     Public Shared Sub SetResourceManager(oResourceManager As VestLocalization.ResManager)
         resManager = oResourceManager

@@ -301,18 +301,18 @@ Partial Public Class LibraryExplorer
             ' its right edge. For example, a combo 492 wide and a label 20 wide give X = 492 − 20
             ' + 7 = 479.
             If GetScalingFactor() > 1.0F Then
-                ComLibrary.Size = New Size(CInt(CUtility.ChangeDimValueAccordingToDPI(328, Me)), CInt(CUtility.ChangeDimValueAccordingToDPI(30, Me)))
+                ComLibrary.Size = New Size(CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(328, Me)), CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(30, Me)))
                 LblSerachColapse.Location = New Point(ComLibrary.Width - LblSerachColapse.Width + 7, LblSerachColapse.Location.Y)
             End If
             ' The navigator hosts are sized for DPI before they are added to their panels, so they
             ' show at the scaled size from the start.
-            elementHost.Size = New Size(CInt(CUtility.ChangeDimValueAccordingToDPI(288, Me)), CInt(CUtility.ChangeDimValueAccordingToDPI(30, Me)))
+            elementHost.Size = New Size(CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(288, Me)), CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(30, Me)))
             Panel11.Controls.Add(elementHost)
-            elementHostSub.Size = New Size(CInt(CUtility.ChangeDimValueAccordingToDPI(260, Me)), CInt(CUtility.ChangeDimValueAccordingToDPI(30, Me)))
+            elementHostSub.Size = New Size(CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(260, Me)), CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(30, Me)))
             Panel13.Controls.Add(elementHostSub)
-            TabControl1.ItemSize = New Size(CInt(CUtility.ChangeDimValueAccordingToDPI(36, Me)), CInt(CUtility.ChangeDimValueAccordingToDPI(24, Me)))
-            ToolStrip1.ImageScalingSize = New Size(CInt(CUtility.ChangeDimValueAccordingToDPI(16, Me)), CInt(CUtility.ChangeDimValueAccordingToDPI(16, Me)))
-            ToolStrip1.Size = New Size(CInt(CUtility.ChangeDimValueAccordingToDPI(62, Me)), CInt(CUtility.ChangeDimValueAccordingToDPI(28, Me)))
+            TabControl1.ItemSize = New Size(CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(36, Me)), CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(24, Me)))
+            ToolStrip1.ImageScalingSize = New Size(CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(16, Me)), CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(16, Me)))
+            ToolStrip1.Size = New Size(CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(62, Me)), CInt(HyDrawCAD2024_Utility.CUtility.ChangeDimValueAccordingToDPI(28, Me)))
         End If
 
     End Sub
@@ -349,7 +349,7 @@ Partial Public Class LibraryExplorer
 
             Dim Units As New HyDrawCAD2024_Utility.HyDrawUnits(oActiveDocument, False)
 
-            DrawingSettings = CUtility.ReadData(oActiveDocument)
+            DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
             Dim strPressureUnits As String
             Dim strFlowUnits As String
             ' A DrawingUnit of 1 selects the imperial primary units; every other value selects
@@ -379,7 +379,7 @@ Partial Public Class LibraryExplorer
             PopulatePortImages(False, String.Empty)
             SearchUsingLibrary()
 
-            Dim oUtil As New CUtility
+            Dim oUtil As New HyDrawCAD2024_Utility.CUtility
 
             ' While edit mode is checked and the user lacks local-data permission, the button is
             ' made visible and its click handling is run.
@@ -470,7 +470,7 @@ Partial Public Class LibraryExplorer
     ''' compared in upper case, so a Tag of LIBA and a setting of liba count as unchanged. A Tag of
     ''' Nothing also counts as unchanged.
     ''' </summary>
-    Private Function needtoupdate(ByVal outility As CUtility) As Boolean
+    Private Function needtoupdate(ByVal outility As HyDrawCAD2024_Utility.CUtility) As Boolean
         If outility.UseSQLLibrary <> olderlibrary Then
             Return True
         End If

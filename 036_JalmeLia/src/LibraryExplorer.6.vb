@@ -11,7 +11,7 @@ Imports TalvaBex
 Imports CalvaTec
 Imports HyDrawControls
 Imports HyDrawLibraryManager_Utility
-Imports HyDrawOnlineService
+Imports TalvaBex.HyDrawDataService
 Imports HyDrawSystem
 Imports SearchAndNavigator
 Imports VESTDataGridViewAutoFilter.DataGridDropDownFilter

@@ -193,7 +193,7 @@ Partial Public Class LibraryExplorer
         Dim oConnections As New HyDrawCAD_Connections.Connections(aDoc)
         oConnections.ReadConnections()
 
-        For Each oConn As HyDrawCAD_Connections.Connection In oConnections.Connections
+        For Each oConn As HyDrawCAD_Connections.Connection In oConnections.Connections.Values
             ' Each connection's start end is tested before its end end. The first connection whose
             ' block and port IDs both match stops the search.
             If oConn.isStartContsToSymbol = True Then

@@ -195,7 +195,7 @@ Partial Public Class LibraryExplorer
                     Catch
                         Continue While
                     End Try
-                    For io = 0 To osinters.Count - 1
+                    For io As Integer = 0 To osinters.Count - 1
                         Dim oInters = osinters(io)
                         ' Moved into drawing coordinates with the block transform, the same space
                         ' as oPortMidPointWCS, so that GetPortAlignment can compare the two

@@ -344,7 +344,7 @@ Partial Public Class LibraryExplorer
 
                             ' HyDraw online properties are requested in decimal inches and
                             ' converted to the drawing unit below.
-                            modelData = oComponentData.GetModelProperties(HyDrawLicenceSerialNo, SelectedModelCode, HyDrawSystem.Utilities.EnumUnitType.eInchDecimal, IsUserOnlineData)
+                            modelData = oComponentData.GetModelProperties(HyDrawLicenceSerialNo, SelectedModelCode, HyDrawSystem.Utilities.EnumUnitType.Imperial, IsUserOnlineData)
                             linkedData = oComponentData.GetLnkedDocs(HyDrawLicenceSerialNo, SelectedModelCode, IsUserOnlineData)
                             oComponentData = Nothing
                         End If
@@ -362,7 +362,7 @@ Partial Public Class LibraryExplorer
                             ' The ModelData property set is read, filled from the downloaded
                             ' values, and then saved back under the same name, together with
                             ' accessories and linked documents.
-                            Dim ModelDatap As Properties = oSymbolProperty.ReadSymbolProperties(objectiddgv, "ModelData")
+                            Dim ModelDatap As HyDrawSystem.Properties = oSymbolProperty.ReadSymbolProperties(objectiddgv, "ModelData")
                             SetModelData(ModelDatap, modelData)
                             If accessories IsNot Nothing AndAlso accessories.Count > 0 Then
                                 oSymbolProperty.SaveAccessories(objectiddgv, accessories)

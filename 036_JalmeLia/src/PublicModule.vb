@@ -50,7 +50,7 @@ Module PublicModule
     ''' GetDatabaseNamebyLibraryName, GetDataBasePathByLibraryName or the other lookups are called;
     ''' otherwise they throw.
     ''' </summary>
-    Public oLibList As TalvaBex.CLibraryList
+    Public oLibList As CLibraryList
     Public Const IsDWGVersion = True
     ''' <summary>
     ''' These four fields hold the block-editor background, crosshair and major/minor grid colours

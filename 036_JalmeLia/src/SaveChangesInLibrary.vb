@@ -52,7 +52,7 @@ Public Class SaveChangesInLibrary
         dwgFilePath = filepath
         LibraryType = oLibType
         IsSearchedSymbol = IsSearched
-        EditingDocument = Application.DocumentManager.MdiActiveDocument
+        EditingDocument = ApplicationServices.Application.DocumentManager.MdiActiveDocument
         LTS = EditingDocument.Database.Ltscale
     End Sub
 
@@ -63,7 +63,7 @@ Public Class SaveChangesInLibrary
     ''' </summary>
     Public Function SaveAfterEdit()
         Dim oMetricUnit As Boolean = False
-        oActiveDocument = Application.DocumentManager.MdiActiveDocument
+        oActiveDocument = ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim oSettingData As Settings
         oSettingData = CUtility.ReadData(oActiveDocument)
 
@@ -162,7 +162,7 @@ Public Class SaveChangesInLibrary
         ' corner of the visible geometry, both in drawing units.
         Dim InsPoint(1) As Double
         Dim ImageSize(1) As Double
-        oActiveDocument = Application.DocumentManager.MdiActiveDocument
+        oActiveDocument = ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim DocTrans As Transaction = oActiveDocument.Database.TransactionManager.StartTransaction
         Dim oDocLock As DocumentLock = oActiveDocument.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
         Dim oSettingData As Settings
@@ -255,11 +255,11 @@ Public Class SaveChangesInLibrary
             Try
                 ' The background is forced to white for the capture and restored in Finally, so
                 ' even a failed capture leaves the user's colour unchanged.
-                oTemp = Application.Preferences.Display.GraphicsWinModelBackgrndColor
-                Application.Preferences.Display.GraphicsWinModelBackgrndColor = Convert.ToUInt32(System.Drawing.ColorTranslator.ToOle(Drawing.Color.White))
+                oTemp = ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor
+                ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor = Convert.ToUInt32(System.Drawing.ColorTranslator.ToOle(Drawing.Color.White))
 
-                OSmooth = Application.GetSystemVariable("LINESMOOTHING")
-                Application.SetSystemVariable("LINESMOOTHING", 0)
+                OSmooth = ApplicationServices.Application.GetSystemVariable("LINESMOOTHING")
+                ApplicationServices.Application.SetSystemVariable("LINESMOOTHING", 0)
 
                 ' Assigning a Double to UInteger rounds to the nearest whole number, so a width of
                 ' 12.6 units becomes 13.
@@ -275,11 +275,11 @@ Public Class SaveChangesInLibrary
                 Call CalculateImageSize(iWidth, iHeight)
 
                 CaptureImage(iWidth, iHeight, LTS, oActiveDocument)
-                Application.SetSystemVariable("LINESMOOTHING", OSmooth)
+                ApplicationServices.Application.SetSystemVariable("LINESMOOTHING", OSmooth)
             Catch ex As Exception
 
             Finally
-                Application.Preferences.Display.GraphicsWinModelBackgrndColor = oTemp
+                ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor = oTemp
             End Try
 
         End If
@@ -479,7 +479,7 @@ Public Class SaveChangesInLibrary
             End Try
             ' LTSCALE is changed on the active drawing so that dashed lines are drawn at the scale
             ' prepared in SaveAfterEdit, and the Regen makes the change visible.
-            Application.SetSystemVariable("LTSCALE", LTS)
+            ApplicationServices.Application.SetSystemVariable("LTSCALE", LTS)
             oMydoc.SendCommand("_ZOOM" & vbCr & "_E" & vbCr)
             oMydoc.Regen(Interop.Common.AcRegenType.acAllViewports)
 
@@ -544,7 +544,7 @@ Public Class SaveChangesInLibrary
         acTempDoc.Window.DeviceIndependentSize = Sz1
         acTempDoc.Editor.Regen()
         ' Unlike CaptureImage, this path always draws with linetype scale 4.
-        Application.SetSystemVariable("LTSCALE", 4)
+        ApplicationServices.Application.SetSystemVariable("LTSCALE", 4)
         Call ZoomToWindow(acTempDoc)
 
         Dim oimg As Drawing.Bitmap = acTempDoc.CapturePreviewImage(owidth, oheight)
@@ -761,7 +761,7 @@ Public Class SaveChangesInLibrary
     ''' or "Function". Contains is case-sensitive, so a name such as "id" does not match.
     ''' </summary>
     Private Function IsSolenoidTextEntity(blkEntity As DBText) As Boolean
-        Dim oActDocument As Document = Application.DocumentManager.MdiActiveDocument
+        Dim oActDocument As Document = ApplicationServices.Application.DocumentManager.MdiActiveDocument
         If Not blkEntity.XData Is Nothing Then
             Dim oRbuf As ResultBuffer = blkEntity.XData
             For Each tVal As TypedValue In oRbuf

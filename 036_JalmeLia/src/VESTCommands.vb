@@ -78,8 +78,9 @@ Public Class VESTCommands
                 LibraryExplorerPaletteSet.Add(oResManager.GetString("HyDrawLibraryExplorer"), mypalete)
                 LibraryExplorerPaletteSet.Icon = My.Resources.HyDrawCAD2017
                 ' The size comes from the saved setting, which
-                ' LibraryExplorerPaletteSetSizeChanged writes back when it handles a resize.
+                ' LibraryExplorerPaletteSetSizeChanged writes back on each resize.
                 LibraryExplorerPaletteSet.Size = New Size(My.Settings.PalleteSize)
+                AddHandler LibraryExplorerPaletteSet.SizeChanged, AddressOf LibraryExplorerPaletteSetSizeChanged
 
                 oStart.HideStausMessage()
                 oStart = Nothing

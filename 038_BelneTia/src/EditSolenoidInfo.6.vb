@@ -75,7 +75,7 @@ Partial Public Class EditSolenoidInfo
             Dim xdataForItemID As New ResultBuffer
             xdataForItemID.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, attRef.Tag))
             xdataForItemID.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, SolXDataToStore))
-            CommonFunctions.PublicMethods.AddXDataApp(Me.acDoc, attRef.Tag)
+            PublicMethods.AddXDataApp(Me.acDoc, attRef.Tag)
             attRef.XData = xdataForItemID
         End If
     End Sub
@@ -472,7 +472,7 @@ Partial Public Class EditSolenoidInfo
                         Dim xdataForItemID As New ResultBuffer
                         xdataForItemID.Add(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), attRef1.Tag))
                         xdataForItemID.Add(New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), solTextValue))
-                        CommonFunctions.PublicMethods.AddXDataApp(Me.acDoc, xdataForItemID.AsArray()(0).Value)
+                        PublicMethods.AddXDataApp(Me.acDoc, xdataForItemID.AsArray()(0).Value)
                         attRef1.XData = xdataForItemID
 
                         ' The reference is appended to the block reference before it is added to

@@ -541,8 +541,8 @@ Public Class FinsertOrificeDisc
 
     ''' <summary>
     ''' Checks that a symbol exists for the given drawing name. If it does not, the user is told,
-    ''' and FAssignOrifice is offered with every orifice symbol. After OK the name in
-    ''' DrawingSettings.OrificePortDiscShapeName is returned; otherwise the name passed in comes
+    ''' and FAssignOrifice is offered with every orifice symbol. After OK the name chosen (the port
+    ''' shape for a port symbol, else the disc shape) is returned; otherwise the name passed in comes
     ''' back unchanged.
     ''' </summary>
     Private Function GetOrifice(ByVal DwgName As String) As String
@@ -560,11 +560,11 @@ Public Class FinsertOrificeDisc
             MsgBox(resManager.GetString("CouldNotFindOrificeDiscSymbol"), MsgBoxStyle.OkOnly, DialogCaption)
             Dim noOrifice As DataTable = AddOrificeFromList(cpageData)
             ' Shares this form's resource manager with FAssignOrifice before creating it.
-            ' UnitNumber is passed at its default of False.
+            ' A port symbol's disc is saved, and read back, as the port shape; any other as the disc shape.
             FAssignOrifice.SetResourceManager(resManager)
-            Dim oAssignOrifice As New FAssignOrifice(DrawingSettings, noOrifice, oDoc, UnitNumber)
+            Dim oAssignOrifice As New FAssignOrifice(DrawingSettings, noOrifice, oDoc, InsertOrificeDisk.IsPortSymbol)
             If oAssignOrifice.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                DwgName = DrawingSettings.OrificePortDiscShapeName
+                DwgName = If(InsertOrificeDisk.IsPortSymbol, DrawingSettings.OrificePortDiscShapeName, DrawingSettings.OrificeDiscShapeName)
                 Return DwgName
             Else
                 Return DwgName

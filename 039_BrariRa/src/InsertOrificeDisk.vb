@@ -12,7 +12,7 @@ Imports System.Data.OleDb
 Imports System.Windows.Forms
 Imports System.Text
 Imports ObvaRia
-Imports ZalviNex_CommonFunction.MiscMethods
+Imports HyDrawCAD_CommonFunction.MiscMethods
 Imports System.Xml.Linq
 
 ''' <summary>
@@ -86,7 +86,7 @@ Public Class InsertOrificeDisk
         'Check if the document is NULL
         If Not acDoc Is Nothing Then
             'check if the command selects a correct shape
-            If ZalviNex_CommonFunction.CCommand.SelectASymbolForOrificeDisc(acDoc, SymbolBlockObjID) Then
+            If HyDrawCAD_CommonFunction.CCommand.SelectASymbolForOrificeDisc(acDoc, SymbolBlockObjID) Then
                 'Insert the orifice disc into the drawing
                 If Not SymbolBlockObjID.IsNull Then
                     ' The acDoc field set above is also read inside InsertOrificeShape when the
@@ -119,14 +119,14 @@ Public Class InsertOrificeDisk
     Private Function GetPortPosition(ByVal trans As Transaction, ByVal blkref As BlockReference, ByRef oConnectedPortObjID As ObjectId, _
                             ByVal IsPortSymbol As Boolean, ByRef IsBasePortPresent As Boolean, _
                             ByRef PortCollection As Dictionary(Of ObjectId, Point3d), ByRef IsStartPoint As Boolean) As Boolean
-        Dim oConnection As ZalviNex_Connections.Connection
+        Dim oConnection As HyDrawCAD_Connections.Connection
         Dim attref As AttributeReference
         Dim addata As String
         Dim atttag As String
         Dim daBlkTableRecObj As DBObject
         ' Connections are read fresh from the drawing on every call; both branches below match
         ' polylines to ports through this list.
-        Dim oConnections As New ZalviNex_Connections.Connections(acDoc)
+        Dim oConnections As New HyDrawCAD_Connections.Connections(acDoc)
         oConnections.ReadConnections()
         Dim blkTable As BlockTableRecord = CType(trans.GetObject(blkref.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
         Dim iter As BlockTableRecordEnumerator = blkTable.GetEnumerator()
@@ -626,7 +626,7 @@ Public Class InsertOrificeDisk
                 ' it about.
                 Dim oInscPoint As Point3d
                 oInscPoint = newblkref.Position
-                ZalviNex_CommonFunction.CCommand.RotateSymbol(trans, newblkref, 90)
+                HyDrawCAD_CommonFunction.CCommand.RotateSymbol(trans, newblkref, 90)
                 newblkref.TransformBy(Matrix3d.Displacement(newblkref.Position.GetVectorTo(oInscPoint)))
                 ' Extents are read again because the rotation changed them; the disc then moves
                 ' left until its right edge sits on the base point.
@@ -641,7 +641,7 @@ Public Class InsertOrificeDisk
                 oInscPoint = newblkref.Position
                 ' RIGHT rotates the other way, by -90 degrees, restores the position, then moves
                 ' the disc right until its left edge sits on the base point.
-                ZalviNex_CommonFunction.CCommand.RotateSymbol(trans, newblkref, -90)
+                HyDrawCAD_CommonFunction.CCommand.RotateSymbol(trans, newblkref, -90)
                 newblkref.TransformBy(Matrix3d.Displacement(newblkref.Position.GetVectorTo(oInscPoint)))
                 oMaxXY = newblkref.GeometryExtentsBestFit().MaxPoint
                 oMinXY = newblkref.GeometryExtentsBestFit().MinPoint
@@ -704,7 +704,7 @@ Public Class InsertOrificeDisk
             ' When automatic numbering is on in the drawing settings, the new disc is given an
             ' item ID through the objects manager.
             If DrawingSettings.AutomaticNumbering = True Then
-                ZalviNex_ObjectsManager.JalnoVikObjectsManager.AssignItemID(newblkref.ObjectId, "", "")
+                HyDrawCAD_ObjectsManager.HyDrawObjectsManager.AssignItemID(newblkref.ObjectId, "", "")
             End If
             ' Create a xdata info for the inserted Orifice with link to P&ID Port symbol
             ' As
@@ -762,7 +762,7 @@ Public Class InsertOrificeDisk
             doclock.Dispose()
             trans.Dispose()
             oActiveDocument.Editor.UpdateScreen()
-            ZalviNex_CommonFunction.MiscMethods.acedPostCommandPrompt()
+            HyDrawCAD_CommonFunction.MiscMethods.acedPostCommandPrompt()
         End Try
 
     End Sub
@@ -1018,7 +1018,7 @@ Public Class InsertOrificeDisk
                     oNewPortPosition = New Point3d(oEnvelopeAlignPoint, PortSymbol.Position.Y, 0)
             End Select
 
-            Dim MyCCmd As New ZalviNex_CommonFunction.CCommand(oActiveDocument)
+            Dim MyCCmd As New HyDrawCAD_CommonFunction.CCommand(oActiveDocument)
 
             Dim oMaxXY As Point3d, oMinXY As Point3d
             ' Find the extents of the Port symbol
@@ -1041,11 +1041,11 @@ Public Class InsertOrificeDisk
             ' Extents are read again only after a real rotation; both branches call RotateSymbol,
             ' the second with an angle of 0.
             If Not Rotation.Equals(0) Then
-                ZalviNex_CommonFunction.CCommand.RotateSymbol(oTrans, PortSymbol, Rotation)
+                HyDrawCAD_CommonFunction.CCommand.RotateSymbol(oTrans, PortSymbol, Rotation)
                 oMaxXY = PortSymbol.GeometryExtentsBestFit().MaxPoint
                 oMinXY = PortSymbol.GeometryExtentsBestFit().MinPoint
             Else
-                ZalviNex_CommonFunction.CCommand.RotateSymbol(oTrans, PortSymbol, Rotation)
+                HyDrawCAD_CommonFunction.CCommand.RotateSymbol(oTrans, PortSymbol, Rotation)
             End If
 
             MyCCmd = Nothing
@@ -1243,7 +1243,7 @@ Public Class InsertOrificeDisk
     ''' crossing returns True. A port without EnvelopeData gives False.
     ''' </summary>
     Private Function IsPortPresentonSelectedSide(ByVal oActiveDocument As Document, ByVal checkingPt As Point3d, ByVal Direction As String, ByVal oPort As BlockReference) As Boolean
-        Dim SymbolIDColl As ObjectIdCollection = ZalviNex_CommonFunction.CCommand.SelectAllPorts(oActiveDocument)
+        Dim SymbolIDColl As ObjectIdCollection = HyDrawCAD_CommonFunction.CCommand.SelectAllPorts(oActiveDocument)
         Dim line As New Line(oPort.Position, checkingPt)
         Dim blkRef As BlockReference
         Dim checkPoints As New Point3dCollection
@@ -1380,14 +1380,14 @@ Public Class InsertOrificeDisk
         Next
     End Sub
     ''' <summary>
-    ''' Marks a polyline as a connection by attaching xdata under VESTJalnoVik: an XML document with
-    ''' root JalnoVikConnection holding AppVersion R1 and an empty DisplayText element, stored as
+    ''' Marks a polyline as a connection by attaching xdata under VESTHyDraw: an XML document with
+    ''' root HyDrawConnection holding AppVersion R1 and an empty DisplayText element, stored as
     ''' UTF-8 bytes in one binary (1004) entry. The application is first registered in the given
     ''' transaction; AutoCAD errors are swallowed.
     ''' </summary>
     Friend Sub AddXdataToConnection(ByVal acDocument As Document, ByVal acTrans As Transaction, ByVal acPLine As Polyline)
-        Dim acAppName As String = "VESTJalnoVik"
-        Dim acXDataStartName As String = "JalnoVikConnection"
+        Dim acAppName As String = "VESTHyDraw"
+        Dim acXDataStartName As String = "HyDrawConnection"
         Dim acXDataDisplayText As String = "DisplayText"
         Try
             Dim oRegAppTable As RegAppTable = CType(acTrans.GetObject(acDocument.Database.RegAppTableId, OpenMode.ForWrite), RegAppTable)
@@ -1546,9 +1546,9 @@ Public Class InsertOrificeDisk
         Dim oObjCollection As New ObjectIdCollection
         Dim IsStartconnected As Boolean = False
         Dim CPOConnectionId As ObjectId
-        Dim oConnections As New ZalviNex_Connections.Connections(aDoc)
+        Dim oConnections As New HyDrawCAD_Connections.Connections(aDoc)
         oConnections.ReadConnections()
-        For Each oConnection As ZalviNex_Connections.Connection In oConnections.Connections.Values
+        For Each oConnection As HyDrawCAD_Connections.Connection In oConnections.Connections.Values
             If oConnection.isStartContsToSymbol Then
                 If blkRef.ObjectId = oConnection.StartConnectedToSymbolID Then
                     If oConnectedPortObjID = oConnection.StartConnectedToPortID Then

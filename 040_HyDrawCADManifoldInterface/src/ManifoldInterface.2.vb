@@ -408,7 +408,7 @@ Partial Public Class ManifoldInterface
         ' nested port blocks sit among the definition's entities.
         Dim acBlkTblRec As BlockTableRecord = CType(acTrans.GetObject(blkRef.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
         Dim tableRecordEnumerator As BlockTableRecordEnumerator = acBlkTblRec.GetEnumerator()
-        Dim attCollection As AttributeCollection = blkRef.AttributeCollection
+        Dim attCollection As Autodesk.AutoCAD.DatabaseServices.AttributeCollection = blkRef.AttributeCollection
         ' The text of the reference's first attribute is used as CompId, the prefix of every
         ' free-port key, so the symbol must carry at least one attribute.
         Dim objhvdtext As AttributeReference = CType(acTrans.GetObject(attCollection(0), OpenMode.ForRead), AttributeReference)
@@ -434,7 +434,7 @@ Partial Public Class ManifoldInterface
                 If blockName.ToUpperInvariant = SymbolPortBlockName Then
                     'imno-969 20240610 one port symbol can have single internal and multiple external port
                     Dim PortCollection As New Collection
-                    Dim attCol As AttributeCollection = blockInstance.AttributeCollection
+                    Dim attCol As Autodesk.AutoCAD.DatabaseServices.AttributeCollection = blockInstance.AttributeCollection
 
                     For Each attId As ObjectId In attCol
                         Dim attRef As AttributeReference = CType(acTrans.GetObject(attId, OpenMode.ForRead), AttributeReference)

@@ -8,7 +8,7 @@ Imports HyDrawSystem
 Imports HyDrawCAD_CommonFunctions.CommonFunctions
 Imports VestLocalization
 Imports HyDrawCAD_NetList
-Imports PrideLia
+Imports VelviNex
 Imports HyDraw_Utility
 Imports HyDrawCAD_Connections
 Imports System.ComponentModel

@@ -21,7 +21,7 @@ Imports Autodesk.AutoCAD.GraphicsInterface
 Imports HyDrawCAD_Connections
 Imports HyDrawCAD_NetList
 
-Imports PrideLia
+Imports VelviNex
 Imports ObvaRia
 Imports HyDrawSystem
 
@@ -156,7 +156,7 @@ Partial Public Class ManifoldInterface
                        ' just "5".
                        If hydSysOrifice(index).Symbol.AssemblyID.Value.Trim <> "" _
                            Then
-                           If drgSettig.ItemIDSeparator = Settings.EnumItemIDSeparator.CharacterDash Then ' Carakter dash
+                           If drgSettig.ItemIDSeparator = Settings.EnumItemIDSeparator.kDash Then ' Carakter dash
                                NewOrifice.ComponentID = hydSysOrifice(index).Symbol.AssemblyID.Value & "-" & hydSysOrifice(index).Symbol.ItemID.Value
                            Else
                                NewOrifice.ComponentID = hydSysOrifice(index).Symbol.AssemblyID.Value & "." & hydSysOrifice(index).Symbol.ItemID.Value

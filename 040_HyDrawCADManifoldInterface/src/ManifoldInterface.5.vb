@@ -6,7 +6,7 @@ Imports Autodesk.AutoCAD.Runtime
 
 
 Imports HyDrawSystem
-Imports PrideLia
+Imports VelviNex
 Imports HyDrawCAD2024_Utility
 Imports ObvaRia
 

@@ -6,7 +6,7 @@ Imports System.Runtime.InteropServices
 Imports Autodesk.AutoCAD
 Imports Autodesk.AutoCAD.Runtime
 
-Imports PrideLia
+Imports VelviNex
 
 
 Partial Public Class ManifoldInterface

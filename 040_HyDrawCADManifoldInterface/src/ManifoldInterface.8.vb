@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 
-Imports PrideLia
+Imports VelviNex
 Imports VestLocalization
 Imports ObvaRia
 Imports HyDrawSystem

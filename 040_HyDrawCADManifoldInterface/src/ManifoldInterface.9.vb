@@ -31,7 +31,7 @@ Partial Public Class ManifoldInterface
     ''' <remarks></remarks>
     Private Function CreateNetListifNot(ByVal objectIdColl As ObjectIdCollection,
                                         ByRef Msg As String,
-                                        ByVal objconnection As Connections,
+                                        ByVal objconnection As HyDrawCAD_Connections.Connections,
                                         ByVal objconnectionprop As ConnectionProperties,
                                         Optional ByVal objSettingsutility As HyDrawCAD2024_Utility.Settings = Nothing,
                                         Optional ByVal HyDrawInsertSymb As ObvaRia.SymbolProperty = Nothing

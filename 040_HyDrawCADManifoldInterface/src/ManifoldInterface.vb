@@ -1,6 +1,6 @@
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports PrideLia
+Imports VelviNex
 Imports HyDrawSystem
 Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_CommonFunction
@@ -36,6 +36,13 @@ Partial Public Class ManifoldInterface
     Private oResManager As ResManager
     Private drgSettig As Settings
     Private Const StackXData As String = "StackData"
+
+    ''' <summary>
+    ''' The constructor AutoCAD calls for the EXpManifold command.
+    ''' </summary>
+    Public Sub New()
+        Me.New("Export to MDTools")
+    End Sub
 
     ''' <summary>
     ''' The optional title is stored first but then replaced by the localized "ExportToMdtools"

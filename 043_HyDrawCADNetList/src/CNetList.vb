@@ -349,12 +349,12 @@ Public Class CNetList
         ' read again.
         acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         'Read the settings data
-        If objSettingsutility Is Nothing Then objSettingsutility = ReadData(acDoc)
+        If objSettingsutility Is Nothing Then objSettingsutility = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
 
         ' ConRad is set from the drawing unit: 0.254 for metric drawings, 0.01 otherwise.
         Dim tmpdrawingunit As HyDrawCAD2024_Utility.Settings.EnumUnitType = objSettingsutility.DrawingUnit
         'Radius for moving name dimension
-        If tmpdrawingunit = HyDrawCAD2024_Utility.Settings.EnumUnitType.MetricUnit Then ConRad = 0.254 Else ConRad = 0.01
+        If tmpdrawingunit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then ConRad = 0.254 Else ConRad = 0.01
 
         mvarNetLists = New NetLists
 
@@ -478,7 +478,7 @@ Public Class CNetList
             oSymbolproperty = objSymbolproperty
         End If
         'Read the settings data
-        If oSettings Is Nothing Then oSettings = ReadData(acDoc)
+        If oSettings Is Nothing Then oSettings = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
 
         If objConnections Is Nothing Then
             oConnections = New HyDrawCAD_Connections.Connections(acDoc)
@@ -487,7 +487,7 @@ Public Class CNetList
         End If
 
         oConnections.ReadConnections(objectIdColl)
-        If oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.MetricUnit Then ConRad = 0.254 Else ConRad = 0.01
+        If oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then ConRad = 0.254 Else ConRad = 0.01
         oSettings = Nothing
 
         ' Hides the previous run's markers before any new dot is placed.
@@ -1015,7 +1015,7 @@ Public Class CNetList
         Dim angle As Double = oEntity.Rotation
         If angle = 0 Then
         Else
-            angle = PI / angle
+            angle = Math.PI / angle
         End If
         ' The extents are aligned to the world axes, so a rotated symbol gets the axis-aligned box
         ' that encloses it.
@@ -1332,9 +1332,9 @@ Public Class CNetList
 
         ' Settings are read again on every dot, so the scale always follows the drawing's current
         ' unit.
-        Dim oSetting As HyDrawCAD2024_Utility.Settings = ReadData(acDoc)
+        Dim oSetting As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
         Dim dScaleFact As Double
-        If oSetting.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.ImperialUnit Then
+        If oSetting.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
             dScaleFact = Math.Round(1.0 / 25.4, 6)
         Else
             dScaleFact = 1.0

@@ -98,7 +98,7 @@ Public Class FShowNetList
     ''' AlignmentHashTable maps "Key" plus the upper-cased internal column name to that column's
     ''' alignment code 0, 1 or 2.
     ''' </summary>
-    Dim selectedColumns As HyDrawCAD2024_Utility.Columns() = Nothing
+    Dim selectedColumns As CalvaTec.Columns() = Nothing
     Dim CurrentFormat As Formats = Nothing
     Dim AlignmentHashTable As Hashtable
 
@@ -1259,10 +1259,10 @@ Public Class FShowNetList
             ' ReadNetsListSettings.
             If oCurrentdrawingSettings.DrawingUnit = Settings.EnumUnitType.Imperial Then
                 textHeight = CurrentFormat.TextSizeInch
-                Me.DrawingUnit = Settings.EnumDrawingLengthUnit.Inchese
+                Me.DrawingUnit = Settings.EnumDrawingLengthUnit.kInch
             Else
                 textHeight = CurrentFormat.TextSizeMM
-                Me.DrawingUnit = Settings.EnumDrawingLengthUnit.Millimeter
+                Me.DrawingUnit = Settings.EnumDrawingLengthUnit.kMm
             End If
 
             Dim acBlkTbl As BlockTable
@@ -1620,7 +1620,7 @@ Public Class FShowNetList
     Private Sub updatetablecellmargin(ByRef acTableStyle As TableStyle)
         Dim marValue As Double
         marValue = 1.0
-        If Me.DrawingUnit = Settings.EnumDrawingLengthUnit.Inchese Then
+        If Me.DrawingUnit = Settings.EnumDrawingLengthUnit.kInch Then
             marValue = 0.04
         End If
 
@@ -1651,7 +1651,7 @@ Public Class FShowNetList
         acTableStyle.SetTextHeight(textHeight, 4)
         Dim marValue As Double
         marValue = 1.0
-        If Me.DrawingUnit = Settings.EnumDrawingLengthUnit.Inchese Then
+        If Me.DrawingUnit = Settings.EnumDrawingLengthUnit.kInch Then
             marValue = 0.04
         End If
 
@@ -1976,9 +1976,9 @@ Public Class FShowNetList
                 ' DrawingUnit is assigned only in InsertNetList, so this scaling depends on
                 ' whether a table was inserted earlier during the form's life. A width of 100
                 ' scales to 17.05, which CInt rounds to 17.
-                If CInt(selectedColumns(i).IntColWidth) > 0 Then
+                If CInt(selectedColumns(i).GetWidthinCurrentUnit(olistSysSetting.DrawingUnit)) > 0 Then
                     oArrayofWidth(i) = selectedColumns(i).GetWidthinCurrentUnit(olistSysSetting.DrawingUnit)
-                    If DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumDrawingLengthUnit.Millimeter Then
+                    If DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumDrawingLengthUnit.kMm Then
                         oArrayofWidth(i) = CInt(oArrayofWidth(i) * 0.1705)
                     End If
                 End If

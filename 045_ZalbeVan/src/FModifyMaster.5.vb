@@ -493,7 +493,7 @@ Partial Class FModifyMaster
                     i = DataGridViewSolenoid.Rows.Add()
                     ' Column 0 shows the localized word "Solenoid" followed by the US or EU name,
                     ' depending on the naming style setting.
-                    If oHydSettings.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.Imperial Then
+                    If oHydSettings.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.kus Then
                         DataGridViewSolenoid.Rows(i).Cells(0).Value = resManager.GetString("Solenoid") & " " & USUnit
                     Else
                         DataGridViewSolenoid.Rows(i).Cells(0).Value = resManager.GetString("Solenoid") & " " & EUUnit

@@ -114,7 +114,7 @@ Partial Friend Class FModifyMaster
                     acObject = acTrans.GetObject(acObjectId, OpenMode.ForRead)
                     If TypeOf acObject Is DBText Then
                         Dim acText As DBText = CType(acObject, DBText)
-                        If oHydSettings.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.SolenoidName_US Then
+                        If oHydSettings.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.kus Then
                             If acText.Layer.ToString = "ISO_TEX_DES_US" Then
                                 ' The shown value is the localized word for solenoid followed by
                                 ' the label, e.g. "Solenoid A".
@@ -173,7 +173,7 @@ Partial Friend Class FModifyMaster
                     ' The handle check keeps the label from matching itself.
                     If TypeOf acObject Is DBText And Not acObject.Handle.Equals(ForSolShape.Handle) Then
                         Dim acText As DBText = CType(acObject, DBText)
-                        If oHydSettings.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.SolenoidName_US Then
+                        If oHydSettings.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.kus Then
                             ' In US style the label sits on the US layer, so its counterpart is
                             ' searched on the EU layer; the Else branch does the reverse.
                             If acText.Layer.ToString = "ISO_TEX_DES_EU" Then

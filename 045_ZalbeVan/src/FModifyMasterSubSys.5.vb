@@ -496,7 +496,7 @@ Partial Class FModifyMasterSubSys
 
                     ' The naming style picks which name is shown. The Tag keeps both names as
                     ' "US|EU" so either style can be restored.
-                    If oHydSettings.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.UserChoice Then
+                    If oHydSettings.SolinoidNamingStyle = Settings.EnumSolenoidNamingStyle.kus Then
                         DataGridViewSolenoid.Rows(i).Cells(0).Value = resManager.GetString("Solenoid") & " " & SolUSName
                     Else
                         DataGridViewSolenoid.Rows(i).Cells(0).Value = resManager.GetString("Solenoid") & " " & SolEUName

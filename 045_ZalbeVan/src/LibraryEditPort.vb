@@ -705,8 +705,8 @@ Public Class LibraryEditPort
                     ' leaves the alternate name "X", and the text is rebuilt as "IN(X)". Text
                     ' without "(" keeps the names read from XData.
                     If strDisplayText.Contains("(") Then
-                        PortName = strDisplayText.Split("(", StringSplitOptions.None)(0)
-                        OtherName = strDisplayText.Split("(", StringSplitOptions.None)(1)
+                        PortName = strDisplayText.Split({"("}, StringSplitOptions.None)(0)
+                        OtherName = strDisplayText.Split({"("}, StringSplitOptions.None)(1)
                         OtherName = OtherName.Replace(")", "")
                     End If
                     ' An alternate name that is blank or only spaces leaves just the trimmed

@@ -137,10 +137,10 @@ Public Class FActuationChart
         If (oSetting.DrawingUnit = Settings.EnumUnitType.English) Then
             textHeight = CDbl(CurrentFormat.TextSizeInch)
             insScale = 0.03937007874015748
-            DrawingUnit = CUtility.EnumDrawingLengthUnit.Inch
+            DrawingUnit = CUtility.EnumDrawingLengthUnit.kInch
         Else
             textHeight = CDbl(CurrentFormat.TextSizeMM)
-            DrawingUnit = CUtility.EnumDrawingLengthUnit.Millimeter
+            DrawingUnit = CUtility.EnumDrawingLengthUnit.kMm
         End If
         oSymbolProperty = New ObvaRia.SymbolProperty(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
         ReadActuationChart()
@@ -1802,7 +1802,7 @@ Public Class FActuationChart
     ''' </summary>
     Private Sub updatetablecellmargin(ByRef acTableStyle As TableStyle)
         Dim CellMargin As Double = 1
-        If (DrawingUnit = CUtility.EnumDrawingLengthUnit.Inch) Then
+        If (DrawingUnit = CUtility.EnumDrawingLengthUnit.kInch) Then
             CellMargin = 0.04
         End If
         acTableStyle.SetMargin(CellMargins.Top, CellMargin, "_DATA")
@@ -1833,7 +1833,7 @@ Public Class FActuationChart
         acTableStyle.SetTextHeight(textHeight, 2)
         acTableStyle.SetTextHeight(textHeight, 4)
         Dim CellMargin As Double = 1
-        If (DrawingUnit = CUtility.EnumDrawingLengthUnit.Inch) Then
+        If (DrawingUnit = CUtility.EnumDrawingLengthUnit.kInch) Then
             CellMargin = 0.04
         End If
         acTableStyle.SetMargin(CellMargins.Top, CellMargin, "_DATA")

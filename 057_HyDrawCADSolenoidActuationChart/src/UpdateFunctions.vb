@@ -185,7 +185,7 @@ Public Class UpdateFunctions
       ' The buffer starts with the application name and then holds the ASCII bytes in binary
       ' chunks of at most 127 bytes; characters outside ASCII are encoded as "?".
       Dim strBuf As New ResultBuffer
-      strBuf.Add(New TypedValue(Autodesk.AutoCAD.Runtime.DxfCode.ExtendedDataRegAppName, AppName))
+      strBuf.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataRegAppName, AppName))
       Dim ascenc As New System.Text.ASCIIEncoding
       Dim rbByteArray() As Byte
       Dim retArray(126) As Byte
@@ -197,7 +197,7 @@ Public Class UpdateFunctions
       For i As Integer = 0 To (rbByteArray.Length - 1) / 127
          If retIndex < rbByteArray.Length - 127 Then
             System.Array.Copy(rbByteArray, retIndex, retArray, 0, 127)
-            strBuf.Add(New TypedValue(Autodesk.AutoCAD.Runtime.DxfCode.ExtendedDataBinaryChunk, retArray))
+            strBuf.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataBinaryChunk, retArray))
             retIndex = retIndex + 127
          Else
             ' The remainder is at most 127 bytes here because the If branch runs while more than
@@ -206,7 +206,7 @@ Public Class UpdateFunctions
                Dim remainArrayLength As Integer = rbByteArray.Length - retIndex
                ReDim retArray(remainArrayLength - 1)
                System.Array.Copy(rbByteArray, retIndex, retArray, 0, remainArrayLength)
-               strBuf.Add(New TypedValue(Autodesk.AutoCAD.Runtime.DxfCode.ExtendedDataBinaryChunk, retArray))
+               strBuf.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataBinaryChunk, retArray))
                retIndex = retIndex + 127
             End If
          End If

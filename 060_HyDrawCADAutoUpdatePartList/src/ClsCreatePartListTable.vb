@@ -82,16 +82,16 @@ Public Class ClsCreatePartListTable
         ' this must follow the AddOverrule calls for the markers to appear.
         Overrule.Overruling = True
         myDrawPortList = New DrawPortList
-        myDrawPartList.SetXDataFilter("VESTHyDrawPortsList")
+        myDrawPortList.SetXDataFilter("VESTHyDrawPortsList")
         Overrule.AddOverrule(RXObject.GetClass(GetType(Autodesk.AutoCAD.DatabaseServices.Table)), myDrawPortList, False)
         Overrule.Overruling = True
         myDrawHoseList = New DrawHoseList
-        myDrawPartList.SetXDataFilter("VESTHyDrawHoseList")
-        Overrule.AddOverrule(RXObject.GetClass(GetType(Autodesk.AutoCAD.DatabaseServices.Table)), myDrawPortList, False)
+        myDrawHoseList.SetXDataFilter("VESTHyDrawHoseList")
+        Overrule.AddOverrule(RXObject.GetClass(GetType(Autodesk.AutoCAD.DatabaseServices.Table)), myDrawHoseList, False)
         Overrule.Overruling = True
         myDrawConnectorList = New DrawConnectorList
-        myDrawPartList.SetXDataFilter("VESTHyDrawConnectorList")
-        Overrule.AddOverrule(RXObject.GetClass(GetType(Autodesk.AutoCAD.DatabaseServices.Table)), myDrawPortList, False)
+        myDrawConnectorList.SetXDataFilter("VESTHyDrawConnectorList")
+        Overrule.AddOverrule(RXObject.GetClass(GetType(Autodesk.AutoCAD.DatabaseServices.Table)), myDrawConnectorList, False)
         Overrule.Overruling = True
         ' These three events keep acDocument, the drawing-unit setting and the per-document
         ' handlers in step as the user creates, switches between and closes drawings.
@@ -111,7 +111,7 @@ Public Class ClsCreatePartListTable
     ''' overrule in the session, not only the ones registered by this class.
     ''' </summary>
     Public Sub Terminate() Implements IExtensionApplication.Terminate
-        Overrule.RemoveOverrule(RXObject.GetClass(GetType(Autodesk.AutoCAD.DatabaseServices.Polyline)), myDrawPartList)
+        Overrule.RemoveOverrule(RXObject.GetClass(GetType(Autodesk.AutoCAD.DatabaseServices.Table)), myDrawPartList)
         Overrule.Overruling = False
         myDrawPartList.Dispose()
     End Sub

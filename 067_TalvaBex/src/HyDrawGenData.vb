@@ -59,6 +59,16 @@ Public Class HyDrawGenData
     Public Function GetLibraryDetail(ByVal LibraryID As Integer) As DataTable
         Return oConn.Table("SELECT LibraryID, LibraryName, ParentLibraryID, ApplicationID, DatabaseName, LibraryPath FROM Libraries WHERE LibraryID=@p0", LibraryID)
     End Function
+
+    ''' <summary>The library of that name, with its ID also under the column name ID.</summary>
+    Public Function GetLibraryDetails(ByVal LibraryName As String) As DataTable
+        Return oConn.Table("SELECT LibraryID AS ID, * FROM Libraries WHERE LibraryName=@p0", LibraryName)
+    End Function
+
+    ''' <summary>Every library, in ID order, with its ID also under the column name ID.</summary>
+    Public Function GetLibraryDetailsList() As DataTable
+        Return oConn.Table("SELECT LibraryID AS ID, * FROM Libraries ORDER BY LibraryID")
+    End Function
 #End Region
 
 #Region "Units"

@@ -393,10 +393,10 @@ Public Class FDesignNoteList
             ' below.
             If oSettings.DrawingUnit = Settings.EnumUnitType.Inch Then
                 textHeight = CurrentFormat.TextSizeInch
-                DrawingUnit = Settings.EnumDrawingLengthUnit.Inch
+                DrawingUnit = Settings.EnumDrawingLengthUnit.kInch
             Else
                 textHeight = CurrentFormat.TextSizeMM
-                DrawingUnit = Settings.EnumDrawingLengthUnit.Millimeter
+                DrawingUnit = Settings.EnumDrawingLengthUnit.kMm
             End If
 
             Dim bt As BlockTable = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForWrite), BlockTable)
@@ -771,7 +771,7 @@ Public Class FDesignNoteList
         ' millimetre drawing thus gets 1 mm on every side of each data, title and header cell.
         Dim margin As Double = 1.0
         Select Case DrawingUnit
-            Case Settings.EnumDrawingLengthUnit.Inch
+            Case Settings.EnumDrawingLengthUnit.kInch
                 margin = 0.04
         End Select
 
@@ -812,7 +812,7 @@ Public Class FDesignNoteList
         Dim margin As Double = 1.0
         ' Same margin rule as updatetablecellmargin: 1.0 unit, or 0.04 for an inch drawing.
         Select Case DrawingUnit
-            Case Settings.EnumDrawingLengthUnit.Inch
+            Case Settings.EnumDrawingLengthUnit.kInch
                 margin = 0.04
         End Select
         acTableStyle.SetMargin(CellMargins.Top, margin, "_DATA")
@@ -1017,7 +1017,7 @@ Public Class FDesignNoteList
                 oArrayofWidth(CurrentColumnIndex) = selectedColumns(CurrentColumnIndex).GetWidthinCurrentUnit(
                                                               oSettings.DrawingUnit)
 
-                If DrawingUnit = Settings.EnumDrawingLengthUnit.Millimeter Then
+                If DrawingUnit = Settings.EnumDrawingLengthUnit.kMm Then
                     oArrayofWidth(CurrentColumnIndex) = oArrayofWidth(CurrentColumnIndex)
                 End If
 

@@ -90,7 +90,7 @@ Public Class FDisplayFormat
     ''' picked.
     ''' </summary>
     <CommandMethod("AddDisplayFormat1")>
-    Public Sub AddNewDisplayFormat1()
+    Public Shared Sub AddNewDisplayFormat1()
         ' Without an active drawing there is nothing to select or write to.
         If Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument Is Nothing Then
             Return
@@ -102,7 +102,7 @@ Public Class FDisplayFormat
             Return
         End If
         If SymbolIds.Count > 0 Then
-            SetResource(resManager)
+            SetResource(New VestLocalization.ResManager)
             Dim oDialog As New FDisplayFormat(SymbolIds)
             ' ShowModalDialog hosts the form modally inside AutoCAD; all drawing changes happen in
             ' the Add handler before the form closes.

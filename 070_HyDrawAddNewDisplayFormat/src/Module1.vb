@@ -1,4 +1,4 @@
-Module Module1
+Public Module Module1
     ''' <summary>
     ''' Values run from 0 to 3, with None last at 3.
     ''' </summary>

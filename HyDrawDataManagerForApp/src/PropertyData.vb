@@ -159,16 +159,18 @@ Public MustInherit Class PropertyData
     End Function
 
     Public Function GetDisplayPropertyInfo(ByVal DisplayPropID As Integer) As DataTable
-        Return oConn.Table("SELECT DisplayPropID, PropertyID, IsDesignProp, Prefix, Suffix, ShowUnit, PropIndex FROM DisplayPropertyInfo WHERE DisplayPropID=@p0 ORDER BY PropIndex", DisplayPropID)
+        Return oConn.Table("SELECT DisplayPropID, PropertyID, IsDesignProp AS isDesignProperty, Prefix, Suffix, ShowUnit, PropIndex FROM DisplayPropertyInfo WHERE DisplayPropID=@p0 ORDER BY PropIndex", DisplayPropID)
     End Function
 
-    ''' <summary>The format lines of the display properties in the first column of the given table, with each property's names and unit category.</summary>
+    ''' <summary>The format lines of the display properties in the first column of the given table, with each property's names and unit category
+    ''' (design properties stand in Properties too, so their Design* columns name the same row).</summary>
     Public Function GetDisplayPropertyInfoWithPropDetails(ByVal DisplayPropIDs As DataTable) As DataTable
         Dim IDs As New List(Of Object)
         For Each oRow As DataRow In DisplayPropIDs.Rows
             IDs.Add(oRow(0))
         Next
-        Return oConn.Table("SELECT i.DisplayPropID, i.PropertyID, i.IsDesignProp, i.Prefix, i.Suffix, i.ShowUnit, i.PropIndex, p.InternalName, p.DisplayName, p.UnitCategory, p.PropertyDataType " &
+        Return oConn.Table("SELECT i.DisplayPropID, i.PropertyID, i.IsDesignProp AS isDesignProperty, i.Prefix, i.Suffix, i.ShowUnit, i.PropIndex, p.InternalName, p.DisplayName, p.UnitCategory, p.PropertyDataType, " &
+                           "p.InternalName AS DesignInternalName, p.DisplayName AS DesignDispName, p.UnitCategory AS DesignUnitCat " &
                            "FROM DisplayPropertyInfo i JOIN Properties p ON p.PropertyID=i.PropertyID WHERE i.DisplayPropID IN (@p0) ORDER BY i.DisplayPropID, i.PropIndex", CObj(IDs.ToArray))
     End Function
 

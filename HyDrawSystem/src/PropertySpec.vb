@@ -14,6 +14,10 @@ Public Class PropertySpec
         StockLength = 6
         Dual = 7
         Physical = 8
+        YesNo = [Boolean]
+        NumericInteger = Number
+        NumericReal = [Double]
+        NumericTwoPlaces = 9
     End Enum
 
     Public Property InternalName As String = String.Empty

@@ -5,6 +5,7 @@ Public Class Utilities
         NoUnit = 0
         Imperial = 1
         Metric = 2
+        English = Imperial
     End Enum
 
 End Class

@@ -11,7 +11,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 namespace Autodesk.AutoCAD.Windows
 {
     /// <summary>A window of the host; the stand-in draws none, so each has only a handle of its own.</summary>
-    public class Window : System.Windows.Forms.IWin32Window
+    public partial class Window : System.Windows.Forms.IWin32Window
     {
         private static long next = 0x1000;
         public IntPtr Handle { get; } = new IntPtr(System.Threading.Interlocked.Increment(ref next));
@@ -104,7 +104,7 @@ namespace Autodesk.AutoCAD.Internal
         public static void PostCommandPrompt() { }
     }
 
-    public static class AcAeUtilities
+    public static partial class AcAeUtilities
     {
         /// <summary>The stand-in has no block editor (BLOCKEDITOR is 0).</summary>
         public static bool IsInBlockEditor => Convert.ToInt32(ApplicationServices.Core.Application.GetSystemVariable("BLOCKEDITOR")) != 0;
@@ -167,7 +167,7 @@ namespace Autodesk.AutoCAD.Geometry
 namespace Autodesk.AutoCAD.Runtime
 {
     /// <summary>The runtime class of a managed type; overrules are registered per class.</summary>
-    public sealed class RXClass
+    public sealed partial class RXClass
     {
         public Type Type { get; }
         public string Name => Type.Name;

@@ -72,7 +72,7 @@ namespace Autodesk.AutoCAD.Geometry
     }
 
 
-    public class LineSegment3d
+    public partial class LineSegment3d : Curve3d
     {
         public Point3d StartPoint { get; }
         public Point3d EndPoint { get; }
@@ -560,7 +560,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double ViewTwist { get; set; }
     }
 
-    public class ViewportTableRecord : SymbolTableRecord
+    public partial class ViewportTableRecord : SymbolTableRecord
     {
         public Point2d GridIncrements { get; set; } = new Point2d(10, 10);
         public bool GridEnabled { get; set; }
@@ -586,7 +586,7 @@ namespace Autodesk.AutoCAD.GraphicsInterface
         { TypeFace = typeFace; Bold = bold; Italic = italic; CharacterSet = characterSet; PitchAndFamily = pitchAndFamily; }
     }
 
-    public class SubEntityTraits
+    public partial class SubEntityTraits
     {
         public short Color { get; set; }
         public int TrueColor { get; set; }

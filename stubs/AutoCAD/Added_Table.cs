@@ -105,14 +105,15 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public string Style { get => First.Style ?? "_DATA"; set => Set(c => c.Style = value); }
         public CellAlignment Alignment { get => First.Alignment ?? CellAlignment.TopLeft; set => Set(c => c.Alignment = value); }
-        public double TextHeight { get => table.TextHeightOf(First); set => Set(c => c.TextHeight = value); }
+        public double? TextHeight { get => table.TextHeightOf(First); set => Set(c => c.TextHeight = value); }
         public Color ContentColor { get => First.ContentColor ?? Color.FromColorIndex(ColorMethod.ByBlock, 0); set => Set(c => c.ContentColor = value); }
 
         public void SetCustomData(string key, object data) { table.Change(); foreach (var i in DataItems().ToList()) i.Data[key] = data; }
-        public object GetCustomData(string key) => DataItems().First().Data.TryGetValue(key, out var v) ? v : null;
+        /// <summary>As in AutoCAD, a key that was never stored is an error (KeyNotFound).</summary>
+        public object GetCustomData(string key) => DataItems().First().Data.TryGetValue(key, out var v) ? v : throw new Runtime.Exception(ErrorStatus.KeyNotFound, "Custom data " + key + " not found.");
     }
 
-    public class Cell : CellRange
+    public partial class Cell : CellRange
     {
         internal Cell(Table table, int row, int column) : base(table, row, column, row, column) { }
         internal override IEnumerable<TableItem> DataItems() =>
@@ -167,17 +168,16 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    /// <summary>A new table has one row and one column; it grows down and to the right of Position.</summary>
-    public partial class Table : Entity
+    /// <summary>A new table has one row and one column; it grows down and to the right of Position.
+    /// As in AutoCAD, a table is a block reference (its Position, Normal and transform are the reference's).</summary>
+    public partial class Table : BlockReference
     {
         internal const double DefaultSize = 1;
         internal List<TableItem> rows = new List<TableItem> { new TableItem { Size = DefaultSize } };
         internal List<TableItem> columns = new List<TableItem> { new TableItem { Size = DefaultSize } };
         internal List<List<TableItem>> cells = new List<List<TableItem>> { new List<TableItem> { new TableItem() } };
-        private Point3d position;
         private ObjectId tableStyle;
 
-        public Point3d Position { get => position; set { Modifying(); position = value; } }
         public ObjectId TableStyle { get => tableStyle; set { Modifying(); tableStyle = value; } }
         public RowsCollection Rows => new RowsCollection(this);
         public ColumnsCollection Columns => new ColumnsCollection(this);
@@ -244,19 +244,13 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 }
         }
 
-        public override void TransformBy(Matrix3d m)
-        {
-            base.TransformBy(m);
-            position = position.TransformBy(m);
-        }
-
         internal override Extents3d? ExtentsIn(Matrix3d m) =>
-            Of(new[] { position, position + new Vector3d(Width, 0, 0), position - new Vector3d(0, Height, 0), position + new Vector3d(Width, -Height, 0) }.Select(p => p.TransformBy(m)));
+            Of(new[] { Position, Position + new Vector3d(Width, 0, 0), Position - new Vector3d(0, Height, 0), Position + new Vector3d(Width, -Height, 0) }.Select(p => p.TransformBy(m)));
 
         internal override FieldWriter WriteFields()
         {
             var w = base.WriteFields();
-            w.Add("Position", position); w.Id("TableStyle", tableStyle);
+            w.Id("TableStyle", tableStyle);
             w.Add("Rows", string.Join("\u001e", rows.Select(r => r.Encode())));
             w.Add("Columns", string.Join("\u001e", columns.Select(c => c.Encode())));
             w.Add("Cells", string.Join("\u001e", cells.SelectMany(r => r).Select(c => c.Encode())));
@@ -266,7 +260,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal override void ReadFields(FieldReader r)
         {
             base.ReadFields(r);
-            position = r.Pt("Position"); tableStyle = r.Id("TableStyle");
+            tableStyle = r.Id("TableStyle");
             rows = r.Str("Rows", "").Split('\u001e').Select(TableItem.Decode).ToList();
             columns = r.Str("Columns", "").Split('\u001e').Select(TableItem.Decode).ToList();
             var all = r.Str("Cells", "").Split('\u001e').Select(TableItem.Decode).ToList();

@@ -94,8 +94,10 @@ namespace Autodesk.AutoCAD.ApplicationServices
     public partial class DocumentCollection : IEnumerable
     {
         private readonly List<Document> docs = new List<Document>();
-        public Document MdiActiveDocument { get; private set; }
-        public Document CurrentDocument => MdiActiveDocument;
+        private Document active;
+        /// <summary>Setting either one activates that document (with its events).</summary>
+        public Document MdiActiveDocument { get => active; set { if (value != null && value != active) Activate(value); else active = value; } }
+        public Document CurrentDocument { get => active; set => MdiActiveDocument = value; }
         public int Count => docs.Count;
         public IEnumerator GetEnumerator() => docs.ToList().GetEnumerator();
 
@@ -117,7 +119,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
             var doc = new Document(db, string.IsNullOrEmpty(fileName) ? "Drawing" + (docs.Count + 1) + ".dwg" : Path.GetFullPath(fileName));
             docs.Add(doc);
             if (Application.EventsStarted) Announce(doc);
-            else MdiActiveDocument = doc;
+            else active = doc;
             return doc;
         }
 
@@ -134,7 +136,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         {
             if (MdiActiveDocument != null && MdiActiveDocument != doc) RaiseToBeDeactivated(MdiActiveDocument);
             DocumentToBeActivated?.Invoke(this, new DocumentCollectionEventArgs(doc));
-            MdiActiveDocument = doc;
+            active = doc;
             DocumentActivated?.Invoke(this, new DocumentCollectionEventArgs(doc));
             DocumentBecameCurrent?.Invoke(this, new DocumentCollectionEventArgs(doc));
         }
@@ -185,6 +187,7 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
             { "CMDECHO", (short)1 },
             { "FILEDIA", (short)1 },
             { "OSMODE", (short)0 },
+            { "PICKAUTO", (short)1 },
         };
 
         /// <summary>INSBASE is the active drawing's own; the others are the application's.</summary>

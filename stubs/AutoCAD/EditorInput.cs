@@ -389,7 +389,7 @@ namespace Autodesk.AutoCAD.EditorInput
                 var found = line.Equals("ALL", StringComparison.OrdinalIgnoreCase)
                     ? SpaceEntities().ToList()
                     : line.Split(new[] { ' ', ',' }, StringSplitOptions.RemoveEmptyEntries).Select(ParseEntity).Where(i => !i.IsNull).ToList();
-                found = found.Where(i => Passes(i, filter)).ToList();
+                found = FilterAdded(found.Where(i => Passes(i, filter)).ToArray()).ToList();
                 CommandLine.Write(found.Count + " found\n");
                 chosen.AddRange(found);
                 if (options.SingleOnly && chosen.Count > 0) break;

@@ -22,7 +22,7 @@ namespace Autodesk.AutoCAD.Windows
         internal Palette(string name) { Name = name; }
     }
 
-    public class PaletteSet : IDisposable
+    public partial class PaletteSet : IDisposable
     {
         private readonly Form window = new Form { ShowInTaskbar = false, FormBorderStyle = FormBorderStyle.SizableToolWindow };
         private readonly TabControl tabs = new TabControl { Dock = System.Windows.Forms.DockStyle.Fill };

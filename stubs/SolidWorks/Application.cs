@@ -11,16 +11,16 @@ namespace SolidWorks.Interop.sldworks
 {
     public partial class SldWorks
     {
-        internal readonly Dictionary<string, AttributeDef> AttributeDefs = new Dictionary<string, AttributeDef>(StringComparer.OrdinalIgnoreCase);
         readonly List<ModelDoc2> documents = new List<ModelDoc2>();
         int partNumber;
 
         public object ActiveDoc { get; private set; }
 
-        /// <summary>Makes an empty part document and makes it the active one.</summary>
+        /// <summary>Makes a part document holding only the three standard planes, as a new part does, and makes it the active one.</summary>
         public object NewPart()
         {
             var part = new PartDoc(this) { Title = "Part" + (++partNumber) };
+            part.AddStandardPlanes();
             documents.Add(part);
             ActiveDoc = part;
             return part;
@@ -41,13 +41,8 @@ namespace SolidWorks.Interop.sldworks
         /// <summary>Closes the application: its documents are dropped.</summary>
         public void ExitApp() { documents.Clear(); ActiveDoc = null; }
 
-        public object DefineAttribute(string Name)
-        {
-            AttributeDef definition;
-            if (!AttributeDefs.TryGetValue(Name, out definition))
-                definition = new AttributeDef(this, Name);
-            return definition;
-        }
+        /// <summary>A new definition, to be given its parameters and registered before it makes instances (each call makes another).</summary>
+        public object DefineAttribute(string Name) => new AttributeDef(Name);
 
         public object GetMathUtility() => new MathUtility();
     }
@@ -133,6 +128,18 @@ namespace SolidWorks.Interop.sldworks
             int i = 1;
             while (FindFeature(baseName + i) != null) i++;
             return baseName + i;
+        }
+
+        /// <summary>Puts the standard planes first in the tree: Front (XY), Top (ZX), Right (YZ), through the origin.</summary>
+        internal void AddStandardPlanes()
+        {
+            var names = new[] { "Front Plane", "Top Plane", "Right Plane" };
+            for (int i = 0; i < 3; i++)
+            {
+                var plane = new RefPlane { Normal = new double[] { i == 2 ? 1 : 0, i == 1 ? 1 : 0, i == 0 ? 1 : 0 } };
+                plane.Feature = new Feature(this, null, "RefPlane", names[i], plane);
+                Features.Insert(i, plane.Feature);
+            }
         }
 
         internal IEnumerable<Feature> AllFeatures() => Features.SelectMany(f => f.SelfAndDescendants());

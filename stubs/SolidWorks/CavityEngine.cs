@@ -149,17 +149,19 @@ namespace SolidWorks.Interop.sldworks
             return bodies.Length == 0 ? null : bodies;
         }
 
-        /// <summary>A reference axis through the two selected points or along the selected line.</summary>
+        /// <summary>A reference axis through the two selected points, along the selected line, or where the two selected planes meet.</summary>
         public bool InsertAxis2(bool AutoSize)
         {
             var selected = SelectedObjects.ToList();
             var points = selected.OfType<SketchPoint>().Select(p => p.Model).ToList();
             var line = selected.OfType<SketchSegment>().FirstOrDefault();
             if (line != null) { points.Clear(); points.Add(line.Start.Model); points.Add(line.End.Model); }
+            var planes = selected.OfType<Feature>().Select(f => f.Specific).OfType<RefPlane>().ToList();
+            if (points.Count < 2 && planes.Count == 2) points = planes[0].Intersection(planes[1]);
             if (points.Count < 2) return false;
             var axis = new RefAxis();
             axis.Feature = AddFeature(null, "RefAxis", "Axis", axis);
-            axis.Feature.Parents.AddRange(selected.OfType<SketchPoint>().Select(p => p.Sketch.Feature).Concat(selected.OfType<SketchSegment>().Select(s => s.Sketch.Feature)).Distinct());
+            axis.Feature.Parents.AddRange(planes.Select(p => p.Feature).Concat(selected.OfType<SketchPoint>().Select(p => p.Sketch.Feature).Concat(selected.OfType<SketchSegment>().Select(s => s.Sketch.Feature))).Distinct());
             axis.Points = points.Take(2).ToArray();
             Selection.Selected.Clear();
             return true;
@@ -207,6 +209,19 @@ namespace SolidWorks.Interop.sldworks
     public partial class RefPlane
     {
         public static implicit operator Feature(RefPlane plane) => plane?.Feature;
+
+        /// <summary>Two points a unit apart on the line where this plane meets the other one (none when they are parallel).</summary>
+        internal List<double[]> Intersection(RefPlane other)
+        {
+            MathVector n1 = new MathVector { Data = Normal }, n2 = new MathVector { Data = other.Normal };
+            var direction = (MathVector)n1.Cross(n2);
+            double square = direction.Dot(direction);
+            if (square < 1e-24) return new List<double[]>();
+            double d1 = n1.Dot(new MathVector { Data = Origin }), d2 = n2.Dot(new MathVector { Data = other.Origin });
+            // The point of the line nearest the origin: (d1 (n2 x u) + d2 (u x n1)) / |u|^2.
+            var point = MathVector.Combine(((MathVector)n2.Cross(direction)).Data.Select(v => v * d1 / square).ToArray(), ((MathVector)direction.Cross(n1)).Data, d2 / square);
+            return new List<double[]> { point, MathVector.Combine(point, direction.Data, 1 / Math.Sqrt(square)) };
+        }
     }
 
     public partial class ModelDocExtension

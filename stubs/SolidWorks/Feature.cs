@@ -43,12 +43,11 @@ namespace SolidWorks.Interop.sldworks
     /// <summary>A named set of typed parameters; instances can be made only once it is registered.</summary>
     public partial class AttributeDef
     {
-        readonly SldWorks app;
         internal readonly string Name;
         internal readonly Dictionary<string, int> ParameterTypes = new Dictionary<string, int>(StringComparer.OrdinalIgnoreCase);
         internal bool Registered;
 
-        internal AttributeDef(SldWorks app, string name) { this.app = app; Name = name; }
+        internal AttributeDef(string name) { Name = name; }
 
         public bool AddParameter(string NameIn, int Type, double DefaultValue, int Options)
         {
@@ -61,7 +60,6 @@ namespace SolidWorks.Interop.sldworks
         {
             if (Registered) return false;
             Registered = true;
-            app.AttributeDefs[Name] = this;
             return true;
         }
 

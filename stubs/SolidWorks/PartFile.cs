@@ -1,6 +1,7 @@
 // Stand-in's own plain text format for a part document: one line a feature, indented one space a
 // level; fields are tab-separated: type, name, then key=value pairs (an attribute's definition and
-// parameters, a sketch's points and segments, dimensions, a colour, a suppressed flag); custom
+// parameters, a sketch's points and segments, a plane's point and normal, an axis's two points,
+// dimensions, a colour, a suppressed flag); custom
 // properties stand first as "property", name, value.
 using System;
 using System.Collections.Generic;
@@ -37,6 +38,10 @@ namespace SolidWorks.Interop.sldworks
                 fields.AddRange(sketch.Points.Select(p => string.Format(Invariant, "point={0:R},{1:R},{2:R}", p.X, p.Y, p.Z)));
             if (sketch != null)
                 fields.AddRange(sketch.Segments.Select(g => "segment=" + string.Join(",", new[] { g.Start, g.End, (g as SketchArc)?.Center }.Where(p => p != null).Select(p => sketch.Points.IndexOf(p))) + (g.ConstructionGeometry ? ",c" : "")));
+            var plane = feature.Specific as RefPlane;
+            if (plane != null) fields.Add("plane=" + string.Join(",", plane.Origin.Concat(plane.Normal).Select(v => v.ToString("R", Invariant))));
+            var axis = feature.Specific as RefAxis;
+            if (axis?.Points != null) fields.Add("axis=" + string.Join(",", axis.Points.SelectMany(p => p).Select(v => v.ToString("R", Invariant))));
             fields.AddRange(feature.Dimensions.Select(d => string.Format(Invariant, "dim.{0}={1:R}", Escape(d.Name), d.SystemValue)));
             if (feature.MaterialPropertyValues != null) fields.Add("color=" + string.Join(",", feature.MaterialPropertyValues.Take(3).Select(v => v.ToString("R", Invariant))));
             lines.Add(string.Join("\t", fields));
@@ -47,6 +52,7 @@ namespace SolidWorks.Interop.sldworks
         {
             doc.PathName = path;
             doc.Title = Path.GetFileNameWithoutExtension(path);
+            doc.Features.Clear();
             var owners = new List<Feature>();
             foreach (var line in File.ReadAllLines(path))
             {
@@ -81,9 +87,14 @@ namespace SolidWorks.Interop.sldworks
                     }
                     feature.Specific = sketch;
                 }
+                var geometry = pairs.Where(p => p[0] == "plane" || p[0] == "axis").Select(p => p[1].Split(',').Select(v => double.Parse(v, Invariant)).ToArray()).FirstOrDefault();
+                if (fields[0] == "RefPlane") feature.Specific = new RefPlane { Feature = feature, Origin = geometry?.Take(3).ToArray() ?? new double[3], Normal = geometry?.Skip(3).ToArray() ?? new double[] { 0, 0, 1 } };
+                if (fields[0] == "RefAxis") feature.Specific = new RefAxis { Feature = feature, Points = geometry == null ? null : new[] { geometry.Take(3).ToArray(), geometry.Skip(3).ToArray() } };
                 if (owners.Count > depth) owners.RemoveRange(depth, owners.Count - depth);
                 owners.Add(feature);
             }
+            // A part always holds the standard planes: a file written without them gets them.
+            if (!doc.Features.Any(f => f.TypeName == "RefPlane")) doc.AddStandardPlanes();
         }
 
         static Attribute ReadAttribute(ModelDoc2 doc, Feature feature, string definitionName, List<string[]> pairs)

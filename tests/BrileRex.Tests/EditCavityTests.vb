@@ -42,10 +42,10 @@ Public Class EditCavityTests
         End Using
     End Function
 
-    Private Function OpenOutput(ByRef oCavity As CavityData) As ModelDoc2
+    Private Function OpenOutput(ByRef oCavity As CavityData, Optional ByVal strCavity As String = "Cut-Revolve0") As ModelDoc2
         Dim oApp As New SldWorks()
         Dim oDoc As ModelDoc2 = oApp.OpenDoc6(Path.Combine(strFolder, "out.txt"), 1, 0, "", 0, 0)
-        oCavity = New CavityData(oApp, oDoc.FeatureByName("Cut-Revolve0"), oDoc, swLengthUnit_e.swMM)
+        oCavity = New CavityData(oApp, oDoc.FeatureByName(strCavity), oDoc, swLengthUnit_e.swMM)
         Return oDoc
     End Function
 
@@ -81,11 +81,47 @@ Public Class EditCavityTests
     End Sub
 
     <Fact>
+    Public Sub Copy_MakesTheCavityAgainAtThePickedPoint()
+        RunHost(MakePart(1), "1000", "call e Copy Cut-Revolve0 false 0 0", "ray 0.02 0.01 0 0 -1 0", "set txtComponentID V2", "click cmdOK")
+        Dim oCopy As CavityData = Nothing
+        Assert.NotNull(OpenOutput(oCopy, "V2-CV").FeatureByName("Cut-Revolve0"))
+        Assert.True(oCopy.PrepareCavityForRead())
+        Assert.Equal({"12", "30", "P"}, {oCopy.Circle1Dia, oCopy.GetCircleDepth(1), oCopy.Port1NetName})
+    End Sub
+
+    ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it (the tooling-library read fails under Mono, which lacks OleDb).</summary>
+    <Fact>
+    Public Sub InsertCavityNew_CutsTheStructuresCavityAtThePickedPoint()
+        RunHost(MakePart(1), "1000", "new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 0 0 -1 0", "call l TakeLocation",
+                "new s VESTCavityStructure985.CCavityStructure", "call s set_CavityType CV", "call s set_ComponentID V3", "call s SetCircleDia 0 16", "call s SetCircleDia 1 10", "call s SetCircleDepth 1 25",
+                "new fp VESTCavityStructure985.CCavityStructs", "new cr CavityByRevolution_NET.CavityByRevolution $app $doc swMM", "call cr InsertCavityNew $s $fp CV3 0 0")
+        Dim oCavity As CavityData = Nothing
+        OpenOutput(oCavity, "V3-CV")
+        Assert.True(oCavity.PrepareCavityForRead())
+        Assert.Equal({"10", "25"}, {oCavity.Circle1Dia, oCavity.GetCircleDepth(1)})
+    End Sub
+
+    <Fact>
     Public Sub RotateFootprint_TurnsTheFootprintByTheAngle()
         RunHost(MakePart(1), "1000", "call e RotateFootprint $c ""90""")
         Dim oCavity As CavityData = Nothing
         OpenOutput(oCavity)
         Assert.Equal("90", oCavity.FPEnvelopeAngle)
+    End Sub
+
+    ''' <summary>The O-ring groove dialog (frmMirrorCopy opens it from an O-ring cell): OK with no groove chosen clears the O-ring it was given. Its groove list comes from the tooling library through 005 (OleDb, empty under Mono).</summary>
+    <Fact>
+    Public Sub FrmOring_OKWithNoGrooveChosenClearsTheORing()
+        Dim strOutput As String = RunHost(MakePart(1), "1000", "new o BrileRex.FrmOring nolib MM false 20 -010 6 9 1.5", "call o Show", "click cmdOK", "call o get_DashNumber", "call o get_isCancelClicked")
+        Assert.Contains("get_DashNumber -> " & vbLf, strOutput)
+        Assert.Contains("get_isCancelClicked -> False", strOutput)
+    End Sub
+
+    ''' <summary>Mirror Footprint (opened by the schematic insert of a mirrored footprint): with no bolt holes listed, as when the tooling library can't be read, OK makes nothing.</summary>
+    <Fact>
+    Public Sub frmMirrorCopy_OKWithNoBoltHolesListedMakesNothing()
+        Dim strOutput As String = RunHost(MakePart(1), "1000", "new m BrileRex.frmMirrorCopy $app $doc swMM", "call m Show", "click cmdOK", "call m get_DialogResult")
+        Assert.Contains("get_DialogResult -> None", strOutput)
     End Sub
 
     ''' <summary>Without the add-in's own access code the lock check applies: a part past ten cavities is refused and nothing is done.</summary>

@@ -13,7 +13,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     public enum OpenMode { ForRead = 0, ForWrite = 1, ForNotify = 2 }
     public enum DuplicateRecordCloning { NotApplicable = 0, Ignore = 1, Replace = 2, MangleName = 4 }
-    public enum DwgVersion { Current = 0, Newest = 0 }
+    public enum DwgVersion { Current = 0, Newest = 0, CurrentVersion = 0, AC1032 = 0 }
 
     public partial struct Handle
     {

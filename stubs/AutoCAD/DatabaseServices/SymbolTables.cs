@@ -33,7 +33,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
             RecordIds.Add(id);
             return id;
         }
-        public IEnumerator GetEnumerator() => Live.ToList().GetEnumerator();
+        public SymbolTableEnumerator GetEnumerator() => new SymbolTableEnumerator(Live.ToList());
+        IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
         internal override FieldWriter WriteFields() { var w = base.WriteFields(); w.Owned("Records", RecordIds); return w; }
         internal override void ReadFields(FieldReader r) { base.ReadFields(r); RecordIds.Clear(); RecordIds.AddRange(r.Owned("Records")); }
     }

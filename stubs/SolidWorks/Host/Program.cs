@@ -5,7 +5,7 @@
 //   new NAME PROGID [ARGS...]  make the class with that ProgId (or full name) as NAME; the add-in
 //                              gives $app, $doc and an access code to the classes that take them
 //   call NAME METHOD ARGS...   call a public method (set_FIELD VALUE sets a public field); ARGS are $app, $doc, $NAME, $result (what
-//                              the last call returned), nothing, "text", numbers
+//                              the last call returned), nothing, "text", numbers, a feature by its name
 //   part | open FILE | save FILE | tree     new part, open, save, print the feature tree
 //   select FEATURE             select a feature of the part, as a pick in the graphics area
 //   ray X Y Z DX DY DZ         pick the face a ray meets, where it meets it (metres)
@@ -198,6 +198,7 @@ namespace VestHost
             if (word.StartsWith("\"")) word = word.Trim('"');
             if (type.IsEnum) return Enum.Parse(type, word, true);
             if (type == typeof(object)) return word;
+            if (type == typeof(Feature)) return ((ModelDoc2)objects["doc"]).FeatureByName(word);
             return Convert.ChangeType(word, type, CultureInfo.InvariantCulture);
         }
 

@@ -1,0 +1,2 @@
+' The library editor forms are Friend; their test drives them directly.
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("ZalbeVan.Tests")>

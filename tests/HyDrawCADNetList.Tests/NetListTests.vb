@@ -1,0 +1,119 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports HyDrawCAD_NetList
+Imports Xunit
+Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
+
+''' <summary>
+''' A drawing of a pump (item 1), a relief valve (2) and a cylinder (3) from the shipped symbol library:
+''' a hose from the pump's upper port to the valve, a hose from the valve to the cylinder, and a branch
+''' from the first hose to the cylinder's other port, all inside a manifold envelope drawn by the core's
+''' Env command. The pump's lower port stays unconnected.
+''' </summary>
+Public Class NetListTests
+    Private Shared ReadOnly PlugIn As String = Path.Combine(Path.GetDirectoryName(GetType(NetListTests).Assembly.Location), "HyDrawCADNetList.dll")
+    Private Shared ReadOnly Core As String = Path.Combine(Path.GetDirectoryName(PlugIn), "ObvaRia.dll")
+    Private Shared ReadOnly Library As String = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary")
+    Private ReadOnly DrawingPath As String = Path.Combine(Path.GetTempPath(), "netlist-" & Guid.NewGuid.ToString("N") & ".dwg")
+    Private ReadOnly Envelope As String
+
+    Shared Sub New()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Path.GetTempPath(), "netlist-tests", "config"))
+    End Sub
+
+    Public Sub New()
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.DataPath = Path.Combine(Library, "Data")
+        oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
+        oUtility.SubSystemDataPath = Path.Combine(Library, "SubSystems")
+        Dim oHost As New AcadHost.Host(New StringReader("Env" & vbLf & "-1,-1" & vbLf & "11,5" & vbLf & "SAVE " & DrawingPath & vbLf), New StringWriter())
+        oHost.Start({Core, PlugIn}, Nothing)
+        InsertLibrarySymbol("PUMP_FIXED", "Pumps", "Pump", 0, 0)
+        InsertLibrarySymbol("RELIEF_VALVE", "Valves", "Valve", 5, 0)
+        InsertLibrarySymbol("CYLINDER_DA", "Actuators", "Cylinder", 10, 0)
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            AddHose(tr, oDoc, 0, 0.3937, 0, 2, 4.6063, 2, 4.6063, 0)
+            AddHose(tr, oDoc, 5.3937, 0, 9.6063, 0, 9.6063, -0.3937)
+            AddHose(tr, oDoc, 2, 2, 2, 4, 10.3937, 4, 10.3937, -0.3937)
+            tr.Commit()
+        End Using
+        oHost.Run()
+        oHost.Stop()
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Envelope = ModelSpace(oDoc).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).
+                First(Function(e) TypeOf e Is Polyline AndAlso New ObvaRia.SymbolProperty(oDoc).IsEnvelope(e)).Handle.ToString()
+        End Using
+    End Sub
+
+    Private Shared Sub InsertLibrarySymbol(ByVal Name As String, ByVal Folder As String, ByVal ComponentType As String, ByVal X As Double, ByVal Y As Double)
+        Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = X, .InsertPointY = Y,
+            .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = ComponentType, .DrawingName = Name & ".dwg",
+            .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", Folder)}
+        Dim SymbolId As ObjectId, Message As String = ""
+        Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
+    End Sub
+
+    ''' <summary>A polyline through the points, made a hose as the connection commands do.</summary>
+    Private Shared Sub AddHose(ByVal tr As Transaction, ByVal oDoc As Document, ByVal ParamArray XY As Double())
+        Dim oLine As New Polyline
+        For i As Integer = 0 To XY.Length - 1 Step 2
+            oLine.AddVertexAt(i \ 2, New Point2d(XY(i), XY(i + 1)), 0, 0, 0)
+        Next
+        CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oLine)
+        tr.AddNewlyCreatedDBObject(oLine, True)
+        Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+    End Sub
+
+    Private Shared Function ModelSpace(ByVal oDoc As Document) As ObjectIdCollection
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Return New ObjectIdCollection(CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().ToArray())
+        End Using
+    End Function
+
+    ''' <summary>Where the error dots stand.</summary>
+    Private Shared Function ErrorDots(ByVal oDoc As Document) As Point3d()
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Return ModelSpace(oDoc).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().
+                Where(Function(r) r.Name = "HyDrawNetListErrorDot").Select(Function(r) r.Position).ToArray()
+        End Using
+    End Function
+
+    Private Shared Function NetStrings(ByVal oNets As NetLists) As String()
+        Return oNets.Cast(Of NetList)().Select(Function(n) n.NetName & ": " & n.NetListString).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub NetListCommand_StopsAtTheLicenceCheck()
+        Dim Output As New StringWriter()
+        Dim oHost As New AcadHost.Host(New StringReader("NetList" & vbLf), Output)
+        oHost.Start({PlugIn}, DrawingPath)
+        oHost.Run()
+        oHost.Stop()
+        Assert.DoesNotContain("Unknown command", Output.ToString())
+        Assert.DoesNotContain("Error in command", Output.ToString())
+    End Sub
+
+    ''' <summary>Behind the licence check: the net-list dialog on the whole drawing, closed with OK; the
+    ''' nets are read back from the saved drawing, and the pump's free port carries an error dot.</summary>
+    <Fact>
+    Public Sub NetList_BuildsTheNetsMarksTheFreePortAndSavesThemInTheDrawing()
+        Dim Saved As String = DrawingPath & ".saved.dwg"
+        Dim oHost As New AcadHost.Host(New StringReader(Envelope & vbLf & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
+        oHost.Start({PlugIn}, DrawingPath)
+        FShowNetList.SetResourceManager(New VestLocalization.ResManager)
+        Dim oForm As New FShowNetList
+        Assert.True(oForm.PrepareNetInfo())
+        oForm.Show()
+        CType(oForm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+        oHost.Run()
+        oHost.Stop()
+
+        Dim oDoc As Document = Application.DocumentManager.Open(Saved, False)
+        Assert.Equal({"NET-1: 1-, 2-, 3-", "NET-2: 2-, 3-"}, NetStrings(New CNetList().ReadNetList(ModelSpace(oDoc))))
+        Assert.Equal({New Point3d(0, -0.3937, 0)}, ErrorDots(oDoc))
+    End Sub
+End Class
