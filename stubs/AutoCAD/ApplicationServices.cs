@@ -188,13 +188,18 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
             { "FILEDIA", (short)1 },
             { "OSMODE", (short)0 },
             { "PICKAUTO", (short)1 },
+            { "HQGEOM", (short)1 },
+            { "LINESMOOTHING", (short)0 },
+            { "GRIDUNIT", new Point2d(10, 10) },
+            { "SNAPUNIT", new Point2d(10, 10) },
         };
 
-        /// <summary>INSBASE is the active drawing's own; the others are the application's.</summary>
+        /// <summary>INSBASE and LTSCALE are the active drawing's own; the others are the application's.</summary>
         public static object GetSystemVariable(string name)
         {
             var db = DocumentManager.MdiActiveDocument?.Database;
             if (string.Equals(name, "INSBASE", StringComparison.OrdinalIgnoreCase) && db != null) return db.Insbase;
+            if (string.Equals(name, "LTSCALE", StringComparison.OrdinalIgnoreCase) && db != null) return db.Ltscale;
             if (string.Equals(name, "DWGNAME", StringComparison.OrdinalIgnoreCase)) return Path.GetFileName(DocumentManager.MdiActiveDocument?.Name ?? "");
             if (string.Equals(name, "DWGPREFIX", StringComparison.OrdinalIgnoreCase)) return (Path.GetDirectoryName(DocumentManager.MdiActiveDocument?.Name ?? "") ?? "") + Path.DirectorySeparatorChar;
             if (variables.TryGetValue(name, out var v)) return v;
@@ -205,6 +210,7 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
         {
             var db = DocumentManager.MdiActiveDocument?.Database;
             if (string.Equals(name, "INSBASE", StringComparison.OrdinalIgnoreCase) && db != null) { db.Insbase = (Point3d)value; return; }
+            if (string.Equals(name, "LTSCALE", StringComparison.OrdinalIgnoreCase) && db != null) { db.Ltscale = Convert.ToDouble(value); return; }
             if (!variables.ContainsKey(name)) throw new ArgumentException("Unknown system variable " + name);
             variables[name] = value;
         }

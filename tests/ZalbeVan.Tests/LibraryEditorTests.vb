@@ -1,10 +1,11 @@
 Imports System.IO
 Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
 Imports Xunit
 
-''' <summary>The library editor (045) on a copy of a symbol drawing of the shipped library.</summary>
+''' <summary>The library editor (045) on a symbol drawing (a plain symbol without ports).</summary>
 Public Class LibraryEditorTests
-    Private Shared ReadOnly Bin As String = Path.GetDirectoryName(GetType(LibraryEditorTests).Assembly.Location)
     Private ReadOnly oHost As New AcadHost.Host(New StringReader(""), New StringWriter())
 
     ''' <summary>The editor's module takes the active document when first used, so the host starts first.</summary>
@@ -19,7 +20,14 @@ Public Class LibraryEditorTests
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "zalbevan-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Folder)
         Dim Drawing As String = Path.Combine(Folder, "RELIEF_VALVE.dwg")
-        File.Copy(Path.Combine(Bin, "HyDrawLibrary", "Symbols", "Hydraulic Symbols", "Valves", "RELIEF_VALVE.dwg"), Drawing)
+        Using oDb As New Database(True, False)
+            Using oTrans As Transaction = oDb.TransactionManager.StartTransaction()
+                Dim oSpace As BlockTableRecord = oTrans.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite)
+                oSpace.AppendEntity(New Line(New Point3d(0, 0, 0), New Point3d(10, 5, 0)))
+                oTrans.Commit()
+            End Using
+            oDb.SaveAs(Drawing, DwgVersion.Current)
+        End Using
         File.SetLastWriteTimeUtc(Drawing, New DateTime(2000, 1, 1))
         EditAndSave(Drawing, Path.Combine(Folder, "RELIEF_VALVE.gif"))
         oHost.Stop()

@@ -83,6 +83,8 @@ namespace AcadHost
                 types = e.Types.Where(t => t != null).ToArray();
                 foreach (var le in e.LoaderExceptions.Take(3)) CommandLine.Write("Load warning: " + le.Message + "\n");
             }
+            // A type whose fields need an assembly this machine lacks (WPF under Mono) is left out, with its commands.
+            types = types.Where(t => { try { return typeof(IExtensionApplication).IsAssignableFrom(t) || t.GetMethods() != null; } catch (TypeLoadException e) { CommandLine.Write("Load warning: " + e.Message + "\n"); return false; } }).ToArray();
             foreach (var type in types.Where(t => typeof(IExtensionApplication).IsAssignableFrom(t) && !t.IsAbstract && !t.IsInterface))
             {
                 var app = (IExtensionApplication)Activator.CreateInstance(type);
