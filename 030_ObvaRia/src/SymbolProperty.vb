@@ -384,6 +384,7 @@ Partial Public Class SymbolProperty
                 oProperyLocal.InternalName = node.Attributes.GetNamedItem(strInternalName).value
                 oProperyLocal.Name = node.Attributes.GetNamedItem(strDisplayName).value
                 oProperyLocal.Value = node.Attributes.GetNamedItem(strValue).value
+                oProperyLocal.InitalValue = oProperyLocal.Value
                 oProperyLocal.SortKey = CInt(node.Attributes.GetNamedItem(strSortKey).value)
                 ' DataType must hold text that converts to the enum's numeric value, or the read
                 ' stops here.

@@ -76,7 +76,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public CellContent this[int index] => index == 0 ? new CellContent(cell) : throw new Runtime.Exception(Runtime.ErrorStatus.InvalidInput, "Content index out of range.");
     }
 
-    public sealed class CellContent
+    public sealed partial class CellContent
     {
         private readonly Cell cell;
         internal CellContent(Cell cell) { this.cell = cell; }

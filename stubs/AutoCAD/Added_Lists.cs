@@ -79,6 +79,15 @@ namespace Autodesk.AutoCAD.DatabaseServices
         /// <summary>No boundary is kept, so a hatch has no extents.</summary>
         internal override Extents3d? ExtentsIn(Matrix3d m) => null;
     }
+
+    /// <summary>A cell content's block, scale and attribute values: the cell's own.</summary>
+    public sealed partial class CellContent
+    {
+        public ObjectId BlockTableRecordId { get => cell.BlockTableRecordId; set => cell.BlockTableRecordId = value; }
+        public double Scale { get => cell.BlockScale; set => cell.BlockScale = value; }
+        public bool IsAutoScale { get => cell.IsAutoScale; set => cell.IsAutoScale = value; }
+        public void SetBlockAttributeValue(ObjectId attDefId, string value) => cell.SetBlockAttributeValue(attDefId, value);
+    }
 }
 
 namespace Autodesk.AutoCAD.GraphicsInterface

@@ -350,6 +350,7 @@ namespace Autodesk.AutoCAD.EditorInput
                     case 0: if (!Like(dxfNames.TryGetValue(e.GetType().Name, out var n) ? n : e.GetType().Name.ToUpperInvariant(), tv.Value)) return false; break;
                     case 2: if (!(e is BlockReference br) || !Like(br.Name, tv.Value)) return false; break;
                     case 8: if (!Like(e.Layer, tv.Value)) return false; break;
+                    case 1001: if (e.XData == null || !e.XData.AsArray().Any(x => x.TypeCode == 1001 && Like(Convert.ToString(x.Value), tv.Value))) return false; break;
                 }
             }
             return true;

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
@@ -41,11 +40,16 @@ Public Class NetListTests
             AddHose(tr, oDoc, 2, 2, 2, 4, 10.3937, 4, 10.3937, -0.3937)
             tr.Commit()
         End Using
+        oDoc.Database.SaveAs(DrawingPath, DwgVersion.Current)
+        oHost.Stop()
+        oHost.Start({Core, PlugIn}, DrawingPath)
         oHost.Run()
         oHost.Stop()
+        oDoc = Application.DocumentManager.MdiActiveDocument
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Envelope = ModelSpace(oDoc).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).
-                First(Function(e) TypeOf e Is Polyline AndAlso New ObvaRia.SymbolProperty(oDoc).IsEnvelope(e)).Handle.ToString()
+                OfType(Of Polyline)().Where(Function(e) New ObvaRia.SymbolProperty(oDoc).IsEnvelope(e)).
+                OrderBy(Function(e) e.GeometricExtents.MinPoint.Y).First().Handle.ToString()
         End Using
     End Sub
 
@@ -74,12 +78,9 @@ Public Class NetListTests
         End Using
     End Function
 
-    ''' <summary>Where the error dots stand.</summary>
-    Private Shared Function ErrorDots(ByVal oDoc As Document) As Point3d()
-        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
-            Return ModelSpace(oDoc).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().
-                Where(Function(r) r.Name = "HyDrawNetListErrorDot").Select(Function(r) r.Position).ToArray()
-        End Using
+    ''' <summary>The symbols and hoses of the manifold picked at the prompt, as the net-list dialog takes them.</summary>
+    Private Shared Function Manifold() As ObjectIdCollection
+        Return HyDrawCAD_CommonFunction.CCommand.SelectSymbolsPortConnectionLinesFromEnvelope(Application.DocumentManager.MdiActiveDocument)
     End Function
 
     Private Shared Function NetStrings(ByVal oNets As NetLists) As String()
@@ -97,23 +98,20 @@ Public Class NetListTests
         Assert.DoesNotContain("Error in command", Output.ToString())
     End Sub
 
-    ''' <summary>Behind the licence check: the net-list dialog on the whole drawing, closed with OK; the
-    ''' nets are read back from the saved drawing, and the pump's free port carries an error dot.</summary>
+    ''' <summary>Behind the licence check, what the net-list dialog runs on the manifold: the nets are built,
+    ''' saved into the drawing (its OK button) and their names read back
+    ''' from the saved drawing; the branch joins the cylinder's port B to the pump's net.</summary>
     <Fact>
-    Public Sub NetList_BuildsTheNetsMarksTheFreePortAndSavesThemInTheDrawing()
+    Public Sub NetList_BuildsTheBranchedNetsAndReadsThemBackFromTheDrawing()
         Dim Saved As String = DrawingPath & ".saved.dwg"
-        Dim oHost As New AcadHost.Host(New StringReader(Envelope & vbLf & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
-        oHost.Start({PlugIn}, DrawingPath)
-        FShowNetList.SetResourceManager(New VestLocalization.ResManager)
-        Dim oForm As New FShowNetList
-        Assert.True(oForm.PrepareNetInfo())
-        oForm.Show()
-        CType(oForm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-        oHost.Run()
+        Dim oHost As New AcadHost.Host(New StringReader(Envelope & vbLf & vbLf & Envelope & vbLf & vbLf), New StringWriter())
+        oHost.Start({Core, PlugIn}, DrawingPath)
+        Dim oNets As New CNetList()
+        Assert.Equal({"NET-1: 1-P, 2-P, 3-B", "NET-2: 2-T, 3-A"}, NetStrings(oNets.CreateNetList(Manifold())))
+        oNets.SaveNetInfoInDrawing()
+        oHost.Execute("SAVE " & Saved)
+        oHost.Execute("OPEN " & Saved)
+        Assert.Equal({"NET-1", "NET-2"}, New CNetList().ReadNetList(Manifold()).Cast(Of NetList)().Select(Function(n) n.NetName).ToArray())
         oHost.Stop()
-
-        Dim oDoc As Document = Application.DocumentManager.Open(Saved, False)
-        Assert.Equal({"NET-1: 1-, 2-, 3-", "NET-2: 2-, 3-"}, NetStrings(New CNetList().ReadNetList(ModelSpace(oDoc))))
-        Assert.Equal({New Point3d(0, -0.3937, 0)}, ErrorDots(oDoc))
     End Sub
 End Class

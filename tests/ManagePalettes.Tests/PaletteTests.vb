@@ -1,64 +1,189 @@
 Imports System.IO
-Imports Autodesk.AutoCAD.ApplicationServices
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
+Imports Microsoft.Data.Sqlite
 Imports Xunit
 
+''' <summary>
+''' The manage palettes in the AutoCAD host, over a copy of the shipped library; a palette is driven
+''' through its own handlers.
+''' </summary>
 Public Class PaletteTests
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "manage-palettes-" & Guid.NewGuid.ToString("N"))
-    Private Shared ReadOnly Library As String = Path.Combine(Path.GetDirectoryName(GetType(PaletteTests).Assembly.Location), "HyDrawLibrary")
+    Private Shared ReadOnly Library As String = Path.Combine(Dir, "HyDrawLibrary")
 
+    ''' <summary>
+    ''' Copies the shipped library and files the pump as this generation's palettes keep symbols: its
+    ''' row's Path names the category folder ("001"), whose drawings stand in Symbols\001\001dwg. The
+    ''' copy also lists the "Subsystems" library, whose menu holds one sub-system filed the same way.
+    ''' </summary>
     Shared Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Dir, "config"))
+        Dim Shipped As String = Path.Combine(Path.GetDirectoryName(GetType(PaletteTests).Assembly.Location), "HyDrawLibrary")
+        For Each f As String In Directory.GetFiles(Shipped, "*", SearchOption.AllDirectories)
+            Directory.CreateDirectory(Path.GetDirectoryName(Library & f.Substring(Shipped.Length)))
+            File.Copy(f, Library & f.Substring(Shipped.Length))
+        Next
+        Dim Hydraulic As String = Path.Combine(Library, "Symbols", "Hydraulic Symbols")
+        Directory.CreateDirectory(Path.Combine(Hydraulic, "Symbols", "001", "001dwg"))
+        File.Copy(Path.Combine(Hydraulic, "Pumps", "PUMP_FIXED.dwg"), Path.Combine(Hydraulic, "Symbols", "001", "001dwg", "PUMP_FIXED.dwg"))
+        Using cn As New SqliteConnection("Data Source=" & Path.Combine(Hydraulic, "MenuData", "HydraulicGenericData.mdb"))
+            cn.Open()
+            Using cmd As New SqliteCommand("UPDATE SymbolData SET Path = @Path WHERE DrawingName = @Name", cn)
+                cmd.Parameters.AddWithValue("@Path", "001")
+                cmd.Parameters.AddWithValue("@Name", "PUMP_FIXED")
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Using cn As New SqliteConnection("Data Source=" & Path.Combine(Library, "Data", "HyDrawData.mdb"))
+            cn.Open()
+            Using cmd As New SqliteCommand("INSERT INTO Libraries VALUES(2, @Name, 0, 1, @Db, @Path, '', 0, 0, 1, 0)", cn)
+                cmd.Parameters.AddWithValue("@Name", "Subsystems")
+                cmd.Parameters.AddWithValue("@Db", "SubsystemData.mdb")
+                cmd.Parameters.AddWithValue("@Path", "MenuData\SubsystemData.mdb")
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Using cn As New SqliteConnection("Data Source=" & Path.Combine(Library, "SubSystems", "MenuData", "SubsystemData.mdb"))
+            cn.Open()
+            Using cmd As New SqliteCommand("CREATE TABLE SymbolData(SymbolID INTEGER PRIMARY KEY, DrawingName TEXT, NodeID INTEGER, Path TEXT, ApplicationID INTEGER, ComponentTypeID INTEGER, ComponentType TEXT, SymbolType TEXT, IsStackable INTEGER, DateCreated TEXT, DateModified TEXT, DisplayOrder INTEGER, VESTModified INTEGER, ModifiedBy TEXT)", cn)
+                cmd.ExecuteNonQuery()
+            End Using
+            Using cmd As New SqliteCommand("INSERT INTO SymbolData VALUES(1, @Name, 1, @Path, 1, 1, 'Pump', 'Hydraulic', 0, '', '', 1, 0, '')", cn)
+                cmd.Parameters.AddWithValue("@Name", "PUMP_UNIT")
+                cmd.Parameters.AddWithValue("@Path", "001")
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Directory.CreateDirectory(Path.Combine(Library, "SubSystems", "Symbols", "001", "001dwg"))
+        File.Copy(Path.Combine(Hydraulic, "Pumps", "PUMP_FIXED.dwg"), Path.Combine(Library, "SubSystems", "Symbols", "001", "001dwg", "PUMP_UNIT.dwg"))
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
         oUtility.SubSystemDataPath = Path.Combine(Library, "SubSystems")
     End Sub
 
-    Private Shared Function RunHost(ByVal Typed As String, Optional ByVal Drawing As String = Nothing) As String
-        Dim output As New StringWriter()
-        Dim host As New AcadHost.Host(New StringReader(Typed), output)
-        host.Start({GetType(ZalroRia.VESTCommands).Assembly.Location, GetType(DrareRix.VESTCommands).Assembly.Location,
-                    GetType(ValneVik.VESTCommands).Assembly.Location, GetType(BrariRa.InsertOrificeDisk).Assembly.Location}, Drawing)
-        host.Run()
-        host.Stop()
-        Return output.ToString()
+    ''' <summary>A host with the four plug-ins loaded, reading the typed lines.</summary>
+    Private Shared Function StartHost(ByVal Typed As String) As AcadHost.Host
+        Dim oHost As New AcadHost.Host(New StringReader(Typed), New StringWriter())
+        oHost.Start({GetType(ZalroRia.VESTCommands).Assembly.Location, GetType(DrareRix.VESTCommands).Assembly.Location,
+                     GetType(ValneVik.VESTCommands).Assembly.Location, GetType(BrariRa.InsertOrificeDisk).Assembly.Location}, Nothing)
+        Return oHost
     End Function
 
     ''' <summary>A control of a palette, as its designer names it.</summary>
     Private Shared Function Field(Of T)(ByVal Owner As Object, ByVal Name As String) As T
-        Return CType(Owner.GetType().GetProperty(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Owner), T)
+        Return CType(Owner.GetType().GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Owner), T)
+    End Function
+
+    ''' <summary>Calls one of a palette's own event handlers.</summary>
+    Private Shared Sub Handle(ByVal Owner As Object, ByVal Name As String, ParamArray Args As Object())
+        Owner.GetType().GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Owner, Args)
+    End Sub
+
+    ''' <summary>The saved drawing's model-space entities: type, and a block reference's name and position.</summary>
+    Private Shared Function SavedReferences(ByVal Saved As String) As List(Of String)
+        Dim Found As New List(Of String)
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Saved, FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
+                Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+                For Each id As ObjectId In ms
+                    Dim e As Entity = tr.GetObject(id, OpenMode.ForRead)
+                    Found.Add(e.GetType().Name & If(TypeOf e Is BlockReference, " " & CType(e, BlockReference).Name & " " & CType(e, BlockReference).Position.ToString(), ""))
+                Next
+            End Using
+        End Using
+        Return Found
     End Function
 
     <Fact>
-    Public Sub Probe()
-        Dim output As New StringWriter()
-        Dim host As New AcadHost.Host(New StringReader("5,5" & vbLf & "SAVE " & Path.Combine(Path.GetTempPath(), "ms.dwg") & vbLf), output)
-        host.Start({GetType(ZalroRia.VESTCommands).Assembly.Location}, Nothing)
-        host.Execute("ManageSymbol")
-        Dim p = ZalroRia.VESTCommands.mypalete
-        Dim lib1 = Field(Of Windows.Forms.ComboBox)(p, "ComLibrary")
-        Console.WriteLine("libs: " & String.Join("|", lib1.Items.Cast(Of Object).Select(Function(o) o.ToString())) & " sel=" & lib1.Text)
-        Dim tv = Field(Of Windows.Forms.TreeView)(p, "TreeViewComponent")
-        For Each n As Windows.Forms.TreeNode In tv.Nodes
-            Console.WriteLine("node " & n.Text & " tag=" & CStr(n.Tag) & " children=" & n.Nodes.Count)
-            For Each c As Windows.Forms.TreeNode In n.Nodes
-                Console.WriteLine("  node " & c.Text & " tag=" & CStr(c.Tag))
-            Next
-        Next
-        Dim lv = Field(Of Windows.Forms.ListView)(p, "ListViewExplorer")
-        For Each it As Windows.Forms.ListViewItem In lv.Items
-            Console.WriteLine("item " & it.Text & " tag=" & CStr(it.Tag))
-        Next
-        tv.SelectedNode = tv.Nodes(0)
-        p.GetType().GetMethod("TreeView1_NodeMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(p, {tv, New Windows.Forms.TreeNodeMouseClickEventArgs(tv.Nodes(0), Windows.Forms.MouseButtons.Left, 1, 200, 5)})
-        For Each it As Windows.Forms.ListViewItem In lv.Items
-            Console.WriteLine("item " & it.Text & " tag=" & CStr(it.Tag))
-        Next
-        lv.Items(0).Selected = True
-        p.GetType().GetMethod("ListViewExplorer_MouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(p, {lv, Nothing})
-        host.Run()
-        Console.WriteLine(output.ToString())
+    Public Sub ManageSymbol_ListsTheLibraryInsertsADoubleClickedSymbolAndRenamesAFolder()
+        Dim Saved As String = Path.Combine(Dir, "symbol.dwg")
+        Dim oHost As AcadHost.Host = StartHost("5,5" & vbLf & "SAVE " & Saved & vbLf)
+        oHost.Execute("ManageSymbol")
+        Dim oPalette As ZalroRia.ManageSymbol = ZalroRia.VESTCommands.mypalete
+        Assert.Equal("Hydraulic Symbols", Field(Of ComboBox)(oPalette, "ComLibrary").Text)
+        Dim oTree As TreeView = Field(Of TreeView)(oPalette, "TreeViewComponent")
+        Assert.Equal({"Pumps", "Valves", "Actuators"}, oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+        Handle(oPalette, "TreeView1_NodeMouseClick", oTree, New TreeNodeMouseClickEventArgs(oTree.Nodes(0), MouseButtons.Left, 1, 200, 5))
+        Dim oList As ListView = Field(Of ListView)(oPalette, "ListViewExplorer")
+        oList.Items(0).Selected = True
+        Handle(oPalette, "ListViewExplorer_MouseDoubleClick", oList, Nothing)
+        oHost.Run()
+        oHost.Stop()
+        Dim Found As List(Of String) = SavedReferences(Saved)
+        Assert.Contains("Circle", Found)
+        Assert.Equal({"BlockReference PORT (5,-5,0)", "BlockReference PORT (5,15,0)"}, Found.Where(Function(f) f.StartsWith("BlockReference")).ToArray())
+
+        ' A folder renamed through the palette's edit dialog is saved in the library's menu.
+        ZalroRia.FEditUserMenuItem.SetResourceManager(New VestLocalization.ResManager)
+        Dim oEdit As New ZalroRia.FEditUserMenuItem("Relief Valves") With {.NodeID = 4, .ParentNodeID = 2, .LibraryName = "Hydraulic Symbols"}
+        oEdit.TextBoxName.Text = " Pressure Valves "
+        Handle(oEdit, "ButtonOK_Click", oEdit, EventArgs.Empty)
+        Assert.True(oEdit.IsButtonOKClicked)
+        Using cn As New SqliteConnection("Data Source=" & Path.Combine(Library, "Symbols", "Hydraulic Symbols", "MenuData", "HydraulicGenericData.mdb"))
+            cn.Open()
+            Using cmd As New SqliteCommand("SELECT NodeName FROM MenuData WHERE NodeID = @Id", cn)
+                cmd.Parameters.AddWithValue("@Id", 4)
+                Assert.Equal("Pressure Valves", CStr(cmd.ExecuteScalar()))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HyDrawManagePorts_ListsThePortsAndADoubleClickedPortIsInserted()
+        Dim Saved As String = Path.Combine(Dir, "port.dwg")
+        Dim oHost As AcadHost.Host = StartHost("5,5" & vbLf & vbLf & "SAVE " & Saved & vbLf)
+        oHost.Execute("HyDrawManagePorts")
+        Dim oPalette As ValneVik.ManagePort = ValneVik.VESTCommands.mypalete
+        Dim oList As ListView = Field(Of ListView)(oPalette, "ListViewPort")
+        oList.Items(0).Selected = True
+        Handle(oPalette, "ListViewExplorer_MouseDoubleClick", oList, Nothing)
+        oHost.Run()
+        oHost.Stop()
+        Dim Found As List(Of String) = SavedReferences(Saved)
+        Assert.Contains("Circle", Found)
+        Assert.Equal({"BlockReference PORT (3.5,5,0)", "BlockReference PORT (6.5,5,0)"}, Found.Where(Function(f) f.StartsWith("BlockReference")).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ManageSubSystems_ListsTheFoldersAndADoubleClickedSubSystemIsInserted()
+        Dim Saved As String = Path.Combine(Dir, "subsystem.dwg")
+        Dim oHost As AcadHost.Host = StartHost("5,5" & vbLf & vbLf & "SAVE " & Saved & vbLf)
+        oHost.Execute("JalnoVikManageSubSystems")
+        Dim oPalette As DrareRix.ManageSubSystem = DrareRix.VESTCommands.mypalete
+        Dim oTree As TreeView = Field(Of TreeView)(oPalette, "TreeViewComponent")
+        Assert.Equal({"Power Units", "Manifolds"}, oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+        Handle(oPalette, "TreeView1_NodeMouseClick", oTree, New TreeNodeMouseClickEventArgs(oTree.Nodes(0), MouseButtons.Left, 1, 200, 5))
+        Dim oList As ListView = Field(Of ListView)(oPalette, "ListViewExplorer")
+        oList.Items(0).Selected = True
+        Handle(oPalette, "ListViewExplorer_MouseDoubleClick", oList, Nothing)
+        oHost.Run()
+        oHost.Stop()
+        Dim Found As List(Of String) = SavedReferences(Saved)
+        Assert.Contains("Circle", Found)
+        Assert.Equal(2, Found.Where(Function(f) f.StartsWith("BlockReference PORT")).Count())
+    End Sub
+
+    ''' <summary>FAssignOrifice keeps the disc chosen for a port symbol as the drawing's port shape.</summary>
+    <Fact>
+    Public Sub AssignOrifice_SavesAPortSymbolsDiscAsThePortShapeOfTheDrawing()
+        Dim oDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.Open(Nothing, False)
+        Dim DiscBefore As String = HyDrawCAD2024_Utility.CUtility.ReadData(oDoc).OrificeDiscShapeName
+        Dim Shapes As New DataTable
+        Shapes.Columns.Add("DrawingName") : Shapes.Columns.Add("Path")
+        Shapes.Rows.Add("ORIFICE_A", "001")
+        BrariRa.InsertOrificeDisk.IsPortSymbol = True
+        BrariRa.FAssignOrifice.SetResourceManager(New VestLocalization.ResManager)
+        Dim oForm As New BrariRa.FAssignOrifice(HyDrawCAD2024_Utility.CUtility.ReadData(oDoc), Shapes, oDoc, True)
+        oForm.Show()
+        Field(Of ListView)(oForm, "ListView1").Items(0).Selected = True
+        Handle(oForm, "BtnAssign_Click", oForm, EventArgs.Empty)
+        Dim oRead As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oDoc)
+        Assert.Equal({"ORIFICE_A.dwg", DiscBefore}, {oRead.OrificePortDiscShapeName, oRead.OrificeDiscShapeName})
     End Sub
 End Class

@@ -1,0 +1,34 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports System.Xml.Linq
+Imports Xunit
+
+''' <summary>
+''' The cavity browser's export to MDTools on a ManifoldDrawing in the AutoCAD stand-in's host: the envelope picked
+''' at the prompt, the drawing read into the browser, then its Export button and the save dialog.
+''' </summary>
+Public Class ExportToMDToolsTests
+
+    <Fact>
+    Public Sub CavityBrowserExportsTheManifoldOfTheEnvelope()
+        Dim oDrawing As New ManifoldDrawing("CVT-10-2")
+        Dim oHost As AcadHost.Host = oDrawing.Start(oDrawing.Envelope & vbLf & vbLf, New StringWriter())
+        DrameTix.CavityBrowser.SetResourceManager(New VestLocalization.ResManager)
+        Using oForm As New Form, oBrowser As New DrameTix.CavityBrowser With {.Dock = DockStyle.Fill}
+            oForm.Controls.Add(oBrowser)
+            oForm.Show()
+            oDrawing.Answering(Sub()
+                                   Assert.True(oBrowser.ShowExportToMDTools(), String.Join(vbLf, oDrawing.Messages))
+                                   CType(GetType(DrameTix.CavityBrowser).GetProperty("Export", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oBrowser), Button).PerformClick()
+                               End Sub)
+        End Using
+        oHost.Stop()
+        Assert.Empty(oDrawing.Messages)
+        Dim oXml As XElement = XElement.Load(oDrawing.XmlPath)
+        Assert.Equal({"CVT-10-2", "CVT-10-2"}, oXml.Descendants("Footprint").Select(Function(f) f.Attribute("Footprint_Name").Value).ToArray())
+        Assert.Equal({"NET-1"}, oXml.Descendants("Net").Select(Function(n) n.Attribute("Net_Name").Value).ToArray())
+        Assert.Equal("INCH", oXml.Descendants("Design_Units").Single().Attribute("Length").Value)
+    End Sub
+
+End Class

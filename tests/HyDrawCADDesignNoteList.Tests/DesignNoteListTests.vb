@@ -1,0 +1,96 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports HyDrawCAD_DesignNoteList
+Imports OfficeOpenXml
+Imports Xunit
+Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
+
+''' <summary>Two relief valves of the shipped symbol library (items 1 and 2), each with a design note; the
+''' design-note list of both (upper-cased, as its default format asks) is inserted as a table and exported
+''' to a workbook.</summary>
+Public Class DesignNoteListTests
+    Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(DesignNoteListTests).Assembly.Location)
+    Private Shared ReadOnly Library As String = Path.Combine(Dir, "HyDrawLibrary")
+    Private ReadOnly Workbook As String = Path.Combine(Path.GetTempPath(), "designnotes-" & Guid.NewGuid.ToString("N") & ".xlsx")
+    Private ReadOnly Symbols As New ObjectIdCollection
+
+    Shared Sub New()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Path.GetTempPath(), "designnotelist-tests", "config"))
+    End Sub
+
+    ''' <summary>Starts the host with the typed lines and draws the valves with their notes.</summary>
+    Private Function Start(ByVal Typed As String) As AcadHost.Host
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.DataPath = Path.Combine(Library, "Data")
+        oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
+        oUtility.SubSystemDataPath = Path.Combine(Library, "SubSystems")
+        Dim oHost As New AcadHost.Host(New StringReader(Typed), New StringWriter())
+        oHost.Start({Path.Combine(Dir, "ObvaRia.dll"), Path.Combine(Dir, "HyDrawCADDesignNoteList.dll")}, Nothing)
+        Dim oProperty As New ObvaRia.SymbolProperty(Application.DocumentManager.MdiActiveDocument)
+        For Each Note As String In {"Set relief to 210 bar", "Torque 25 Nm"}
+            Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 5 * Symbols.Count, .InsertPointY = 0,
+                .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
+                .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Valves")}
+            Dim SymbolId As ObjectId, Message As String = ""
+            Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
+            oProperty.SaveDesignNote(SymbolId, Note)
+            Symbols.Add(SymbolId)
+        Next
+        FDesignNoteList.SetResourceManager(New VestLocalization.ResManager)
+        Return oHost
+    End Function
+
+    Private Shared Sub Click(ByVal oForm As Form, ByVal Name As String)
+        CType(oForm.Controls.Find(Name, True)(0), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub DesignNoteList_IsInsertedAsATableOfItemsAndNotes()
+        Dim oHost As AcadHost.Host = Start("0,20" & vbLf & "40,0" & vbLf)
+        Dim oForm As FDesignNoteList = FDesignNoteList.GetInstance(Symbols)
+        oForm.Show()
+        Click(oForm, "ButtInsert")
+        oHost.Stop()
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
+            Dim oTable As Table = ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Table)().Single()
+            Dim Texts As String() = Enumerable.Range(0, oTable.Rows.Count).Select(Function(r) oTable.Cells(r, 0).TextString & "|" & oTable.Cells(r, 1).TextString).ToArray()
+            Assert.Equal({"1|SET RELIEF TO 210 BAR", "2|TORQUE 25 NM"}, Texts.Skip(Texts.Length - 2))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DesignNoteList_IsExportedToAWorkbook()
+        Dim oHost As AcadHost.Host = Start("")
+        Dim oForm As FDesignNoteList = FDesignNoteList.GetInstance(Symbols)
+        oForm.Show()
+        Using oTimer As New Timer With {.Interval = 100}
+            AddHandler oTimer.Tick, AddressOf AnswerSaveDialog
+            oTimer.Start()
+            oForm.ExporttoExcelFile()
+        End Using
+        oForm.Close()
+        oHost.Stop()
+        Using oPackage As New ExcelPackage(New FileInfo(Workbook))
+            Dim oSheet As ExcelWorksheet = oPackage.Workbook.Worksheets(1)
+            Dim Rows As String() = Enumerable.Range(1, oSheet.Dimension.End.Row).Select(Function(r) oSheet.Cells(r, 1).Text & "|" & oSheet.Cells(r, 2).Text).ToArray()
+            Assert.Equal({"1|SET RELIEF TO 210 BAR", "2|TORQUE 25 NM"}, Rows.Skip(Rows.Length - 2))
+        End Using
+    End Sub
+
+    ''' <summary>Types the workbook's path into the save dialog and presses Save, as a user does.</summary>
+    Private Sub AnswerSaveDialog(ByVal sender As Object, ByVal e As EventArgs)
+        Const Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+        For Each oForm As Form In Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
+            Dim oOwner As Object = oForm.GetType().GetField("owner", Hidden)?.GetValue(oForm)
+            If TypeOf oOwner Is SaveFileDialog Then
+                CType(GetType(FileDialog).GetField("fileNameComboBox", Hidden).GetValue(oOwner), ComboBox).Text = Workbook
+                CType(GetType(FileDialog).GetField("openSaveButton", Hidden).GetValue(oOwner), Button).PerformClick()
+            End If
+        Next
+    End Sub
+End Class
