@@ -165,8 +165,8 @@ Partial Public Class CCommand
                     Dim olEd As Polyline = DirectCast(oConnCopyTrans.GetObject(oConn.ObjectId, OpenMode.ForWrite), Polyline)
                     olEd.Erase()
                 Next
-                For Each obj As Object In oConnCompletedCollection
-                    obj.RecordGraphicsModified(True)
+                For Each obj As ObjectId In oConnCompletedCollection
+                    CType(oConnCopyTrans.GetObject(obj, OpenMode.ForWrite, True), Entity).RecordGraphicsModified(True)
                 Next
                 ' Emptied before commit so the field carries nothing from this run into the next
                 ' use of the command.

@@ -13,7 +13,6 @@ Partial Public Class HyDrawEventHandler
 	Private Const AlignCommandstoHandle As String = "LEFTALIGN,BOTTOM,MIDDLE,CENTRE,RIGHTALIGN,TOP,X-AXIS,Y-AXIS"
 	Private Const CommandstoHandle As String = "-BEDIT, EXPLODE, COPY, ERASE, PASTECLIP, EATTEDIT, MOVE, GRIP_STRETCH, OFFSET, MIRROR,ALIGNSYMPORTS,DROPGEOM"
 	Private Const LibraryCommands As String = "LIBRARYEXPLORER"
-	Private Const OptionCommands As String = "HYDRAWOPTIONS|" & "CONFIGCON|" & "INTERNETSETTINGS|" & "BCLOSE"
 	'To exclude the commands which are running slow due to below code
 	Private Const CommandsToExcludeForSlowness As String = "_REFEDIT|UPDATEPROPS|REFRESHPROPS|ADDNEWDISPPROPS|SHOWHIDEPROPS|_REFCLOSE|PURGEPROPS|AUDIT"
 	Private Const ConnectionCommands As String = "PRESLINE|RESERVOIRLINE|DRAINLINE|SUCTLINE|CONTROLLINE|WORKINGLINE|CUSTLINE1|CUSTLINE2|CUSTLINE3|CUSTLINE4|CUSTLINE5"

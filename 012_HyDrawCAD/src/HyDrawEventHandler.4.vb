@@ -83,7 +83,7 @@ Partial Public Class HyDrawEventHandler
                                 'redraw symbol balloon
                                 If Not symbProp.IsHyDrawJumpingReference(oEntity) Then
                                     If oEntity.BlockName.ToLowerInvariant().Equals("*Model_Space".ToLowerInvariant()) Then
-                                        symbProp.ReDrawSymbolsBalloons(acTrans, BlkRef, False)
+                                        symbProp.ReDrawSymbolsBalloons(acTrans, BlkRef, False, False)
                                     End If
                                 End If
                             End If

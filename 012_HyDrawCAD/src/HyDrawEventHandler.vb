@@ -25,7 +25,7 @@ Imports ObvaRia
 Imports HyDrawCAD_Connections
 Imports System.ComponentModel
 Imports System.Security.Cryptography
-Imports HyDrawCAD_ObjectsPropManger
+Imports HyDrawCAD_ObjectsManager.HyDrawObjectsManager
 Imports ZalbeVan
 Imports HyDrawCAD_Interface
 Imports HyDrawCAD_ISOBuildingBlocks
@@ -489,7 +489,7 @@ Partial Public Class HyDrawEventHandler
     Private Sub SendZoomCommandForEditor(ByVal oEditModeType As PublicModule.EditMode, ByVal oUnit As HyDrawCAD2024_Utility.Settings.EnumUnitType)
 
         If (oEditModeType = PublicModule.EditMode.IsAddMaster Or oEditModeType = PublicModule.EditMode.IsBuildSymbol) Then
-            If (oUnit = Settings.EnumUnitType.IsInches) Then
+            If (oUnit = Settings.EnumUnitType.Inches) Then
                 SendCommand("_ZOOM" & vbCr & "_W" & vbCr & "-30,15" & vbCr & "30,-15" & vbCr)
             Else
                 SendCommand("_ZOOM" & vbCr & "_W" & vbCr & "-1.2,0.6" & vbCr & "1.2,-0.6" & vbCr)
@@ -556,7 +556,7 @@ Partial Public Class HyDrawEventHandler
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim acTr As Transaction = acDoc.Database.TransactionManager.StartTransaction()
         Dim objbtr As BlockTableRecord = acTr.GetObject(blockReference.BlockTableRecord, OpenMode.ForRead)
-        Dim AttributeCollection As AttributeCollection = blockReference.AttributeCollection
+        Dim AttributeCollection As Autodesk.AutoCAD.DatabaseServices.AttributeCollection = blockReference.AttributeCollection
 
         Using acLckDoc As DocumentLock = acDoc.LockDocument()
             For Each itmID As ObjectId In AttributeCollection

@@ -96,7 +96,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
 namespace Autodesk.AutoCAD.Internal
 {
-    public static class Utils
+    public static partial class Utils
     {
         public static void EnableFloatingWindows(bool enable) { }
         public static void SetFocusToDwgView() { }

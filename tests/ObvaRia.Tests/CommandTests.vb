@@ -1,64 +1,185 @@
 Imports System.IO
+Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports Xunit
 
-''' <summary>The core's commands typed in the AutoCAD stand-in's host on a drawing of two valve symbols.</summary>
+''' <summary>
+''' The core's commands typed in the AutoCAD stand-in's host on a drawing of two relief valves from the
+''' shipped symbol library, at 0,0 and 2,0, joined by a connection from the first one's right port to the
+''' second one's left port; each result is read back from the saved drawing.
+''' </summary>
 Public Class CommandTests
     Private Shared ReadOnly PlugIn As String = Path.Combine(Path.GetDirectoryName(GetType(CommandTests).Assembly.Location), "ObvaRia.dll")
+    Private Shared ReadOnly Library As String = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary")
+    Private ReadOnly DrawingPath As String = Path.Combine(Path.GetTempPath(), "obvaria-" & Guid.NewGuid.ToString("N") & ".dwg")
+    ''' <summary>The handles of the two valves and of the connection.</summary>
+    Private ReadOnly Valve1, Valve2, Connection As String
 
-    ''' <summary>Saves a drawing with two valve symbols at 0,0 and 20,0 and returns their handles.</summary>
-    Private Shared Function TwoValves(ByVal DrawingPath As String) As String()
-        Dim ValveHandles As New List(Of String)
-        Using db As New Database(True, True)
-            Using tr As Transaction = db.TransactionManager.StartTransaction()
-                Dim oRegApps As RegAppTable = CType(tr.GetObject(db.RegAppTableId, OpenMode.ForWrite), RegAppTable)
-                Dim oRegApp As New RegAppTableRecord With {.Name = "VESTHyDraw"}
-                oRegApps.Add(oRegApp)
-                tr.AddNewlyCreatedDBObject(oRegApp, True)
-                Dim bt As BlockTable = CType(tr.GetObject(db.BlockTableId, OpenMode.ForWrite), BlockTable)
-                Dim oValve As New BlockTableRecord With {.Name = "Valve"}
-                bt.Add(oValve)
-                tr.AddNewlyCreatedDBObject(oValve, True)
-                oValve.AppendEntity(New Line(New Point3d(-5, 0, 0), New Point3d(5, 0, 0)))
-                Dim ms As BlockTableRecord = CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
-                For Each X As Double In {0, 20}
-                    Dim oRef As New BlockReference(New Point3d(X, 0, 0), oValve.ObjectId)
-                    ms.AppendEntity(oRef)
-                    tr.AddNewlyCreatedDBObject(oRef, True)
-                    oRef.XData = SymbolPropertyTests.HyDrawXData("Valve")
-                    ValveHandles.Add(oRef.Handle.ToString())
-                Next
-                tr.Commit()
-            End Using
-            db.SaveAs(DrawingPath, DwgVersion.Current)
+    ''' <summary>Points the library paths at the library built beside the tests, as a user sets them in
+    ''' Options, and saves the drawing.</summary>
+    Public Sub New()
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.DataPath = Path.Combine(Library, "Data")
+        oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
+        oUtility.SubSystemDataPath = Path.Combine(Library, "SubSystems")
+        Dim oHost As New AcadHost.Host(New StringReader("SAVE " & DrawingPath & vbLf), New StringWriter())
+        oHost.Start({PlugIn}, Nothing)
+        Dim oValves As ObjectId() = {InsertLibrarySymbol("RELIEF_VALVE", "Valves", "Valve", 0, 0), InsertLibrarySymbol("RELIEF_VALVE", "Valves", "Valve", 2, 0)}
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oLine As New Polyline
+            For Each i As Integer In {0, 1}
+                Dim oValve As BlockReference = CType(tr.GetObject(oValves(i), OpenMode.ForRead), BlockReference)
+                oLine.AddVertexAt(i, New Point2d(Ports(tr, oValves(i))(1 - i).Position.TransformBy(oValve.BlockTransform).X, 0), 0, 0, 0)
+            Next
+            Dim ms As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            ms.AppendEntity(oLine)
+            tr.AddNewlyCreatedDBObject(oLine, True)
+            Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+            tr.Commit()
+            Valve1 = oValves(0).Handle.ToString()
+            Valve2 = oValves(1).Handle.ToString()
+            Connection = oLine.Handle.ToString()
         End Using
-        Return ValveHandles.ToArray()
+        oHost.Run()
+        oHost.Stop()
+    End Sub
+
+    ''' <summary>Inserts a symbol of the shipped library through CInsertSymbol, as the library explorer does.</summary>
+    Private Shared Function InsertLibrarySymbol(ByVal Name As String, ByVal Folder As String, ByVal ComponentType As String, ByVal X As Double, ByVal Y As Double) As ObjectId
+        Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = X, .InsertPointY = Y,
+            .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = ComponentType, .DrawingName = Name & ".dwg",
+            .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", Folder)}
+        Dim SymbolId As ObjectId, Message As String = ""
+        Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
+        Return SymbolId
     End Function
 
-    ''' <summary>Runs the host on the drawing with the typed lines, saves it and returns the handles of the
-    ''' block references left in model space.</summary>
-    Private Shared Function RunAndReadBack(ByVal DrawingPath As String, ByVal Typed As String) As String()
+    ''' <summary>The PORT blocks of a symbol's definition, from left to right.</summary>
+    Private Shared Function Ports(ByVal tr As Transaction, ByVal SymbolId As ObjectId) As BlockReference()
+        Dim oDef As BlockTableRecord = CType(tr.GetObject(CType(tr.GetObject(SymbolId, OpenMode.ForRead), BlockReference).BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
+        Return oDef.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().OrderBy(Function(p) p.Position.X).ToArray()
+    End Function
+
+    ''' <summary>Runs the host on the drawing with the typed lines, saves it and opens the saved drawing.</summary>
+    Private Function Run(ByVal Typed As String) As Document
         Dim Saved As String = DrawingPath & ".saved.dwg"
         Dim oHost As New AcadHost.Host(New StringReader(Typed & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
         oHost.Start({PlugIn}, DrawingPath)
         oHost.Run()
         oHost.Stop()
-        Using db As New Database(False, True)
-            db.ReadDwgFile(Saved, FileShare.Read, True, "")
-            Using tr As Transaction = db.TransactionManager.StartTransaction()
-                Dim bt As BlockTable = CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
-                Dim ms As BlockTableRecord = CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
-                Return ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().Select(Function(r) r.Handle.ToString()).ToArray()
-            End Using
-        End Using
+        Return Application.DocumentManager.Open(Saved, False)
+    End Function
+
+    Private Shared Function Read(Of T As DBObject)(ByVal tr As Transaction, ByVal oDoc As Document, ByVal Handle As String) As T
+        Return CType(tr.GetObject(oDoc.Database.GetObjectId(False, New Handle(Convert.ToInt64(Handle, 16)), 0), OpenMode.ForRead), T)
+    End Function
+
+    ''' <summary>The block references in model space.</summary>
+    Private Shared Function References(ByVal tr As Transaction, ByVal oDoc As Document) As BlockReference()
+        Dim ms As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
+        Return ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().ToArray()
     End Function
 
     <Fact>
+    Public Sub LibrarySymbolIsInsertedWithItsPropertiesAndItemNumber()
+        Dim oDoc As Document = Run("")
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oValve As BlockReference = Read(Of BlockReference)(tr, oDoc, Valve2)
+            Assert.Equal(New Point3d(2, 0, 0), oValve.Position)
+            Assert.Equal("Valve", New ObvaRia.SymbolProperty(oDoc).GetComponentType(oValve))
+            Dim oItem As AttributeReference = CType(tr.GetObject(oValve.AttributeCollection(0), OpenMode.ForRead), AttributeReference)
+            Assert.Equal({"ITEM#", "2"}, {oItem.Tag, oItem.TextString})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeleteSymbolErasesTheSelectedSymbolOnly()
-        Dim DrawingPath As String = Path.Combine(Path.GetTempPath(), "obvaria-delete.dwg")
-        Dim Valves As String() = TwoValves(DrawingPath)
-        Dim Left As String() = RunAndReadBack(DrawingPath, "DeleteSymbol" & vbLf & Valves(0) & vbLf)
-        Assert.Equal({Valves(1)}, Left)
+        Dim oDoc As Document = Run("DeleteSymbol" & vbLf & Valve1 & vbLf)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.Equal({Valve2}, References(tr, oDoc).Select(Function(r) r.Handle.ToString()).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HyDrawMoveMovesTheSelectedSymbolOnly()
+        Dim oDoc As Document = Run("HyDrawMove" & vbLf & Valve2 & vbLf & vbLf & "0,0" & vbLf & "0,1" & vbLf)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(New Point3d(2, 1, 0), Read(Of BlockReference)(tr, oDoc, Valve2).Position)
+            Assert.Equal(New Point3d(0, 0, 0), Read(Of BlockReference)(tr, oDoc, Valve1).Position)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HyDrawMoveMovesAStackTogetherAndKeepsItsRecord()
+        Dim oDoc As Document = Application.DocumentManager.Open(DrawingPath, False)
+        Dim Members As String() = {Valve1, Valve2}.Select(Function(h) Convert.ToInt64(h, 16).ToString()).ToArray()
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            For Each Handle As String In {Valve1, Valve2}
+                Read(Of BlockReference)(tr, oDoc, Handle).XData = New ResultBuffer(New TypedValue(1001, "StackData"), New TypedValue(1000, Members(0)), New TypedValue(1000, Members(1)))
+            Next
+            tr.Commit()
+        End Using
+        oDoc.Database.SaveAs(DrawingPath, DwgVersion.Current)
+        oDoc = Run("HyDrawMove" & vbLf & Valve2 & vbLf & vbLf & "0,0" & vbLf & "1,1" & vbLf)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(New Point3d(1, 1, 0), Read(Of BlockReference)(tr, oDoc, Valve1).Position)
+            Assert.Equal(New Point3d(3, 1, 0), Read(Of BlockReference)(tr, oDoc, Valve2).Position)
+            Dim Stack As String() = Read(Of BlockReference)(tr, oDoc, Valve1).GetXDataForApplication("StackData").AsArray().Skip(1).Select(Function(v) CStr(v.Value)).ToArray()
+            Assert.Equal(Members, Stack)
+        End Using
+    End Sub
+    <Fact>
+    Public Sub EnvDrawsAnEnvelopeAndSplitsTheCrossingConnectionAtAPort()
+        Dim oDoc As Document = Run("Env" & vbLf & "1,-1" & vbLf & "3,1" & vbLf)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oEntities As Entity() = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).ToArray()
+            Dim oEnvelope As Polyline() = oEntities.OfType(Of Polyline)().Where(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing).ToArray()
+            Assert.Contains(New Point3d(3, -1, 0), oEnvelope.SelectMany(Function(p) Enumerable.Range(0, p.NumberOfVertices).Select(Function(i) p.GetPoint3dAt(i))))
+            ' The connection now ends short of the envelope's left side, where an envelope port stands.
+            Assert.True(Read(Of Polyline)(tr, oDoc, Connection).EndPoint.X < 1)
+            Assert.Contains(oEntities.OfType(Of BlockReference)().Where(Function(r) r.GetXDataForApplication("EnvelopeData") IsNot Nothing), Function(r) Math.Abs(r.Position.X - 1) < 0.1 AndAlso Math.Abs(r.Position.Y) < 0.1)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PortPlacesANamedPortBlock()
+        Dim oDoc As Document = Run("Port" & vbLf & "P" & vbLf & "T" & vbLf & "5,5" & vbLf)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oPort As BlockReference = References(tr, oDoc).Single(Function(r) r.Name.ToUpperInvariant() = "PORT")
+            Assert.Equal(New Point3d(5, 5, 0), oPort.Position)
+            Dim oName As AttributeReference = CType(tr.GetObject(oPort.AttributeCollection(0), OpenMode.ForRead), AttributeReference)
+            Assert.Equal("P(T)", oName.TextString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SymbolPortAddsAPortToTheSymbolsDefinition()
+        Dim oDoc As Document = Run("SymbolPort" & vbLf & Valve1 & vbLf & "P" & vbLf & "" & vbLf & "0,0.3" & vbLf)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oValve As BlockReference = Read(Of BlockReference)(tr, oDoc, Valve1)
+            Dim oPorts As BlockReference() = Ports(tr, oValve.ObjectId)
+            Assert.Equal(3, oPorts.Length)
+            Assert.Contains(oPorts, Function(p) p.Position.TransformBy(oValve.BlockTransform).DistanceTo(New Point3d(0, 0.3, 0)) < 0.000001)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TerPlacesATerminatorOnTheFreePort()
+        Dim oDoc As Document = Application.DocumentManager.Open(DrawingPath, False)
+        Dim Port, Circle As String
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oPort As BlockReference = Ports(tr, Read(Of BlockReference)(tr, oDoc, Valve1).ObjectId)(0)
+            Port = oPort.Handle.ToString()
+            Circle = CType(tr.GetObject(oPort.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().First().Handle.ToString()
+        End Using
+        ' The pick goes through the symbol and its port to the port's circle.
+        oDoc = Run("Ter" & vbLf & Valve1 & "/" & Port & "/" & Circle & vbLf & "^C" & vbLf)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oTerminator As BlockReference = References(tr, oDoc).Single(Function(r) r.Name = "PortTerminator")
+            Assert.True(oTerminator.Position.DistanceTo(New Point3d(-0.3937, 0, 0)) < 0.000001)
+            Assert.Equal(oTerminator.Handle.Value.ToString(), Read(Of BlockReference)(tr, oDoc, Port).GetXDataForApplication("TerminatorHandle").AsArray()(1).Value.ToString())
+        End Using
     End Sub
 End Class

@@ -259,8 +259,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (i < 0) throw new Runtime.Exception(ErrorStatus.KeyNotFound, objId.ToString());
             entries.RemoveAt(i);
         }
-        public System.Collections.IEnumerator GetEnumerator() =>
-            entries.Where(e => !e.Value.IsErased).Select(e => new DBDictionaryEntry(e.Key, e.Value)).ToList().GetEnumerator();
+        public DbDictionaryEnumerator GetEnumerator() =>
+            new DbDictionaryEnumerator(entries.Where(e => !e.Value.IsErased).Select(e => new DBDictionaryEntry(e.Key, e.Value)).ToList());
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() => GetEnumerator();
 
         internal override FieldWriter WriteFields()
         {

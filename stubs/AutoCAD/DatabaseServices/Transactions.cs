@@ -49,6 +49,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (obj.IsErased && !openErased) throw new Runtime.Exception(ErrorStatus.WasErased);
             Keep(obj);
             obj.IsWriteEnabled = mode == OpenMode.ForWrite;
+            if (obj.IsWriteEnabled) obj.Database?.RaiseOpenedForModify(obj);
             return obj;
         }
 
