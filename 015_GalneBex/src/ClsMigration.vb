@@ -73,6 +73,7 @@ Public Class ClsMigration
                 ' The LoadFrom form is shown modeless as a busy indicator while
                 ' MigratingSettingFiles runs synchronously on the same thread; it is closed as
                 ' soon as that call returns.
+                LoadFrom.SetResourceManager(resManager)
                 Dim oFrmLoadFrom As New LoadFrom
                 oFrmLoadFrom.Show()
                 MigratingSettingFiles()

@@ -9,8 +9,8 @@ Imports System.Runtime.InteropServices
 ''' edits, and writes them back whenever Categories is assigned or SaveCategoryProperty is called;
 ''' ComClass exposes this class and its nested types to COM.
 ''' </summary>
-<ComClass(JalnoVikUnits.ClassId, JalnoVikUnits.InterfaceId, JalnoVikUnits.EventsId)> _
-Public Class JalnoVikUnits
+<ComClass(HyDrawUnits.ClassId, HyDrawUnits.InterfaceId, HyDrawUnits.EventsId)> _
+Public Class HyDrawUnits
     ''' <summary>
     ''' Fixed GUIDs give the COM class, its interface and its events a stable identity, so
     ''' registered COM clients keep binding to it; the nested classes follow the same pattern.

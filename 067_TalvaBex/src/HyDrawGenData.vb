@@ -98,7 +98,7 @@ Public Class HyDrawGenData
     End Function
 
     Public Function GetUnitsByCategoryID(ByVal CategoryID As Integer) As DataTable
-        Return oConn.Table("SELECT UnitID, InternalName, DisplayName, UnitPrecision, UnitType FROM Units WHERE UnitCategoryID=@p0 ORDER BY UnitID", CategoryID)
+        Return oConn.Table("SELECT DisplayName AS Unit, InternalName, UnitID, UnitPrecision, UnitType FROM Units WHERE UnitCategoryID=@p0 ORDER BY UnitID", CategoryID)
     End Function
 
     Public Function IsUnitCategoryExist(ByVal CategoryID As Integer) As Boolean

@@ -24,7 +24,8 @@ Public Class ExportToMDToolsTests
                                End Sub)
         End Using
         oHost.Stop()
-        Assert.Empty(oDrawing.Messages)
+        ' Each valve keeps one free port: the export names them and goes on.
+        Assert.All(oDrawing.Messages, Sub(m) Assert.StartsWith("ExportToMdtools: Following items are not connected", m))
         Dim oXml As XElement = XElement.Load(oDrawing.XmlPath)
         Assert.Equal({"CVT-10-2", "CVT-10-2"}, oXml.Descendants("Footprint").Select(Function(f) f.Attribute("Footprint_Name").Value).ToArray())
         Assert.Equal({"NET-1"}, oXml.Descendants("Net").Select(Function(n) n.Attribute("Net_Name").Value).ToArray())

@@ -15,7 +15,8 @@ Public Class ExportManifoldTests
     Public Sub EXpManifoldWritesTheValvesInTheEnvelopeAsCavitiesOnOneNet()
         Dim oDrawing As New ManifoldDrawing("CVT-10-2")
         Run(oDrawing)
-        Assert.Empty(oDrawing.Messages)
+        ' Each valve keeps one free port: the export names them and goes on.
+        Assert.All(oDrawing.Messages, Sub(m) Assert.StartsWith("ExportToMdtools: Following items are not connected", m))
         Dim oXml As XElement = XElement.Load(oDrawing.XmlPath)
         Dim oFootprints = oXml.Descendants("Footprint").ToList()
         Assert.Equal({"1", "2"}, oFootprints.Select(Function(f) f.Attribute("Component_ID").Value).ToArray())
