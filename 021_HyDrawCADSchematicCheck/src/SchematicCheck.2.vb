@@ -129,7 +129,7 @@ Partial Public Class SchematicCheck
             Dim ConnECollAll As Autodesk.AutoCAD.DatabaseServices.ObjectId() = Nothing
 
             Dim Counter As Integer = 0
-            For Each oConn As Connection In oConnections.Connections
+            For Each oConn As Connection In oConnections.Connections.Values
                 If IsZeroLength(oConn) = False Then
                     OrigConnObjColl.Add(oConn.ObjectId)
                     ' The array grows by one slot per kept connection; with three non-zero lines
@@ -239,7 +239,7 @@ Partial Public Class SchematicCheck
         Try
             Dim oConnConfig As New ConnectionConfig
             Dim oConnDT As ConnectionConfig.Connections = oConnConfig.ConnectionLines
-            For Each oConnection As Connection In oConnections.Connections
+            For Each oConnection As Connection In oConnections.Connections.Values
                 Dim oConn1 As Polyline = oTransaction.GetObject(oConnection.ObjectId, OpenMode.ForWrite)
                 Dim ConnectionType1 As String = oConnProp.GetPropValue(oTransaction, oConn1, "InternalName", "InternalProperties")
                 Dim ConnectionInternalName1 As String = oConnDT.GetConnectionType(ConnectionType1)

@@ -595,7 +595,7 @@ Partial Public Class SchematicCheck
     Dim MultipleSCDict As New Dictionary(Of String, String)
     Dim MultipleDestinationConDict As New Dictionary(Of String, String)
     Dim SymbolPortKey As String
-    For Each oCon As Connection In oConnections.Connections.Values
+    For Each oCon As MConnections.Connection In oConnections.Connections.Values
       If oCon.isStartContsToSymbol Then
         SymbolPortKey = oCon.StartConnectedToSymbolID.Handle.Value & "&" & oCon.StartConnectedToPortID.Handle.Value
         If MultipleSCDict.ContainsKey(SymbolPortKey) Then

@@ -481,7 +481,7 @@ Partial Public Class SchematicCheck
             Try
                 ' Uses the connections last loaded by IsSymbolPortConnected, so at least one port
                 ' test must run first.
-                For Each oConn As Connection In oConnections.Connections.Values
+                For Each oConn As MConnections.Connection In oConnections.Connections.Values
 
                     ' The start and end are checked separately, so a line that is loose at both
                     ' ends gets two dots.

@@ -7,6 +7,7 @@ Imports Microsoft.VisualBasic
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode
 Imports Autodesk.AutoCAD.DatabaseServices.DatabaseReactorFramework
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
@@ -305,7 +306,7 @@ Partial Public Class SchematicCheck
             ' intersection probe and never added to the drawing.
             Dim myCircle As New Circle(Pt, Vector3d.ZAxis, 10 / 1000)
 
-            For Each oconObj As Connection In oConnections.Connections
+            For Each oconObj As Connection In oConnections.Connections.Values
                 If oconObj.EndConnectedToPortID.Equals(PortBlockRef.ObjectId) And oconObj.EndConnectedToSymbolID.Equals(SymbolBlk.ObjectId) Then
                     Result = True
                     Exit For

@@ -177,7 +177,7 @@ Partial Public Class Settings
         kAlphabetic = 0
         kNumeric = 1
         kNone = 2
-        CountComponentPerAssembly = 3
+        CountComponentPerAssembly = kNone
         Alphanumeric = 4
         VariableDigits = 5
         Once = 6

@@ -52,10 +52,10 @@ Public Class SolenoidInfo
                 If SymbolsId.IsNull = True Then
                     MsgBox(oResManager.GetString("NoValidSymbolSelected"), , oResManager.GetString("SolenoidInfo"))
                 Else
-                    Dim oEditSolenoidInfo As New EditSolenoidInfo(SymbolsId, AcadApp.Core.Application.DocumentManager.MdiActiveDocument)
-                    ' The resource manager is set on the class itself, before LoadSolenoidInfo
-                    ' runs and before the dialog is shown.
+                    ' The resource manager is set on the class itself, before the dialog's
+                    ' constructor localizes its controls through it.
                     EditSolenoidInfo.SetResourceManager(oResManager)
+                    Dim oEditSolenoidInfo As New EditSolenoidInfo(SymbolsId, AcadApp.Core.Application.DocumentManager.MdiActiveDocument)
                     ' The dialog is shown only when loading returns True; otherwise the command
                     ' ends without a message.
                     If oEditSolenoidInfo.LoadSolenoidInfo = True Then

@@ -1,7 +1,16 @@
 // Stand-in for the AutoCAD .NET API (Autodesk.AutoCAD.DatabaseServices): members 025 GallaNo and
-// 038 BelneTia and 070 HyDraw_AddNewDisplayFormat call. Not Autodesk's code.
+// 038 BelneTia, 070 HyDraw_AddNewDisplayFormat and 021 HyDrawCAD_SchematicCheck call. Not Autodesk's code.
 namespace Autodesk.AutoCAD.DatabaseServices
 {
+    public abstract partial class DBObject
+    {
+        /// <summary>Two wrappers are equal when they are the same open object.</summary>
+        public static bool operator ==(DBObject a, DBObject b) => ReferenceEquals(a, b);
+        public static bool operator !=(DBObject a, DBObject b) => !ReferenceEquals(a, b);
+        public override bool Equals(object obj) => ReferenceEquals(this, obj);
+        public override int GetHashCode() => System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(this);
+    }
+
     public partial class ObjectIdCollection
     {
         public void RemoveAt(int index) => items.RemoveAt(index);
