@@ -308,7 +308,7 @@ Partial Friend Class FAddSymbol
 	''' then attribute definitions and solenoid texts erased. The size of the picture comes from the
 	''' extents of what remains visible.
 	''' </summary>
-	Private Sub SaveImage(ByVal acTempDoc As Document, ByVal GifFilepath As String)
+	Friend Sub SaveImage(ByVal acTempDoc As Document, ByVal GifFilepath As String)
 		Dim Width As UInteger
 		Dim Height As UInteger
         Dim MinPoint(1) As Double

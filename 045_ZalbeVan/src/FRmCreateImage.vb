@@ -98,6 +98,7 @@ Public Class FRmCreateImage
 
     Private Sub FileInfo(ByVal SubDir As DirectoryInfo)
         ' One FAddSymbol instance is created per folder and reused for every drawing in it.
+        FAddSymbol.SetResourceManager(New VestLocalization.ResManager)
         Dim WorkFrm As New FAddSymbol("test", False)
         Dim dir As DirectoryInfo = SubDir
         Dim filesInDir As FileInfo()
@@ -108,7 +109,7 @@ Public Class FRmCreateImage
         ' GetFiles without a search option lists only this folder, not its subfolders.
         filesInDir = dir.GetFiles()
         For Each file In filesInDir
-            FileFullName = dir.FullName & "\" & file.Name
+            FileFullName = Path.Combine(dir.FullName, file.Name)
             ' The test is case-sensitive and matches anywhere in the path, so "A.DWG" is skipped.
             If FileFullName.Contains(".dwg") Then
                 Try

@@ -418,6 +418,7 @@ Partial Public Class PropertyManager
                     End If
                 End If
                 oSymbolProperty.SavelinkedData(oent, oSymbol.LinkedData)
+                tempTrans.Commit()
                 tempTrans.Dispose()
             End If
 

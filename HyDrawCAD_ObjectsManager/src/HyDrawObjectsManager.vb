@@ -347,4 +347,24 @@ Namespace Global.HyDrawCAD_ObjectsManager
 
     End Class
 
+    ''' <summary>
+    ''' The objects manager's start when the host loads the plug-in: a drawing's system is read from
+    ''' it when the drawing becomes current, so the property manager finds it under its window.
+    ''' </summary>
+    Public Class HyDrawObjectsManagerApplication
+        Implements Autodesk.AutoCAD.Runtime.IExtensionApplication
+
+        Public Sub Initialize() Implements Autodesk.AutoCAD.Runtime.IExtensionApplication.Initialize
+            AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf OnDocumentBecameCurrent
+        End Sub
+
+        Private Sub OnDocumentBecameCurrent(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
+            If HyDrawObjectsManager.ActiveHydrawSystem Is Nothing Then Return
+        End Sub
+
+        Public Sub Terminate() Implements Autodesk.AutoCAD.Runtime.IExtensionApplication.Terminate
+            RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf OnDocumentBecameCurrent
+        End Sub
+    End Class
+
 End Namespace

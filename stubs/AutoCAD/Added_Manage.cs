@@ -221,7 +221,7 @@ namespace Autodesk.AutoCAD.Interop
         public AcadDocument ActiveDocument => new AcadDocument(ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument);
     }
 
-    public class AcadDocument
+    public partial class AcadDocument
     {
         private readonly ApplicationServices.Document doc;
         internal AcadDocument(ApplicationServices.Document doc) { this.doc = doc; }

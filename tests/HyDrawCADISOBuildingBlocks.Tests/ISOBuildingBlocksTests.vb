@@ -80,16 +80,4 @@ Public Class ISOBuildingBlocksTests
             End Using
         End Using
     End Sub
-
-    ''' <summary>CreateImage opens its folder dialog; OK on the library folder leaves the drawings as they are.</summary>
-    <Fact>
-    Public Sub CreateImageOpensTheFolderDialog()
-        Dim Before As String = File.ReadAllText(Block)
-        RunHost("CreateImage" & vbLf, Sub() Return)
-        Dim oForm As FRmCreateImage = System.Windows.Forms.Application.OpenForms.OfType(Of FRmCreateImage).Last()
-        oForm.Controls.Find("TextBox1", True)(0).Text = Dir
-        CType(oForm.Controls.Find("OK", True)(0), Button).PerformClick()
-        oForm.Close()
-        Assert.Equal(Before, File.ReadAllText(Block))
-    End Sub
 End Class

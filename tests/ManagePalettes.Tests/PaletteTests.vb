@@ -16,8 +16,8 @@ Public Class PaletteTests
 
     ''' <summary>
     ''' Copies the shipped library and files the pump as this generation's palettes keep symbols: its
-    ''' row's Path names the category folder ("001"), whose drawings stand in Symbols\001\001dwg. The
-    ''' copy also lists the "Subsystems" library, whose menu holds one sub-system filed the same way.
+    ''' row's Path names the category folder ("001"), whose drawings stand in Symbols\001\001dwg, the
+    ''' way the shipped sub-system menu files its sub-system.
     ''' </summary>
     Shared Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Dir, "config"))
@@ -37,28 +37,6 @@ Public Class PaletteTests
                 cmd.ExecuteNonQuery()
             End Using
         End Using
-        Using cn As New SqliteConnection("Data Source=" & Path.Combine(Library, "Data", "HyDrawData.mdb"))
-            cn.Open()
-            Using cmd As New SqliteCommand("INSERT INTO Libraries VALUES(2, @Name, 0, 1, @Db, @Path, '', 0, 0, 1, 0)", cn)
-                cmd.Parameters.AddWithValue("@Name", "Subsystems")
-                cmd.Parameters.AddWithValue("@Db", "SubsystemData.mdb")
-                cmd.Parameters.AddWithValue("@Path", "MenuData\SubsystemData.mdb")
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
-        Using cn As New SqliteConnection("Data Source=" & Path.Combine(Library, "SubSystems", "MenuData", "SubsystemData.mdb"))
-            cn.Open()
-            Using cmd As New SqliteCommand("CREATE TABLE SymbolData(SymbolID INTEGER PRIMARY KEY, DrawingName TEXT, NodeID INTEGER, Path TEXT, ApplicationID INTEGER, ComponentTypeID INTEGER, ComponentType TEXT, SymbolType TEXT, IsStackable INTEGER, DateCreated TEXT, DateModified TEXT, DisplayOrder INTEGER, VESTModified INTEGER, ModifiedBy TEXT)", cn)
-                cmd.ExecuteNonQuery()
-            End Using
-            Using cmd As New SqliteCommand("INSERT INTO SymbolData VALUES(1, @Name, 1, @Path, 1, 1, 'Pump', 'Hydraulic', 0, '', '', 1, 0, '')", cn)
-                cmd.Parameters.AddWithValue("@Name", "PUMP_UNIT")
-                cmd.Parameters.AddWithValue("@Path", "001")
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
-        Directory.CreateDirectory(Path.Combine(Library, "SubSystems", "Symbols", "001", "001dwg"))
-        File.Copy(Path.Combine(Hydraulic, "Pumps", "PUMP_FIXED.dwg"), Path.Combine(Library, "SubSystems", "Symbols", "001", "001dwg", "PUMP_UNIT.dwg"))
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")

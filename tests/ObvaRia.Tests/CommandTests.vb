@@ -12,9 +12,9 @@ Imports Xunit
 Public Class CommandTests
     Private Shared ReadOnly PlugIn As String = Path.Combine(Path.GetDirectoryName(GetType(CommandTests).Assembly.Location), "ObvaRia.dll")
     Private Shared ReadOnly Library As String = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary")
-    Private ReadOnly DrawingPath As String = Path.Combine(Path.GetTempPath(), "obvaria-" & Guid.NewGuid.ToString("N") & ".dwg")
+    Friend ReadOnly DrawingPath As String = Path.Combine(Path.GetTempPath(), "obvaria-" & Guid.NewGuid.ToString("N") & ".dwg")
     ''' <summary>The handles of the two valves and of the connection.</summary>
-    Private ReadOnly Valve1, Valve2, Connection As String
+    Friend ReadOnly Valve1, Valve2, Connection As String
 
     ''' <summary>Points the library paths at the library built beside the tests, as a user sets them in
     ''' Options, and saves the drawing.</summary>
@@ -63,7 +63,7 @@ Public Class CommandTests
     End Function
 
     ''' <summary>Runs the host on the drawing with the typed lines, saves it and opens the saved drawing.</summary>
-    Private Function Run(ByVal Typed As String) As Document
+    Friend Function Run(ByVal Typed As String) As Document
         Dim Saved As String = DrawingPath & ".saved.dwg"
         Dim oHost As New AcadHost.Host(New StringReader(Typed & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
         oHost.Start({PlugIn}, DrawingPath)
@@ -72,7 +72,7 @@ Public Class CommandTests
         Return Application.DocumentManager.Open(Saved, False)
     End Function
 
-    Private Shared Function Read(Of T As DBObject)(ByVal tr As Transaction, ByVal oDoc As Document, ByVal Handle As String) As T
+    Friend Shared Function Read(Of T As DBObject)(ByVal tr As Transaction, ByVal oDoc As Document, ByVal Handle As String) As T
         Return CType(tr.GetObject(oDoc.Database.GetObjectId(False, New Handle(Convert.ToInt64(Handle, 16)), 0), OpenMode.ForRead), T)
     End Function
 

@@ -41,6 +41,18 @@ Namespace My
             End Set
         End Property
         
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property RememberLastPath() As String
+            Get
+                Return CType(Me("RememberLastPath"),String)
+            End Get
+            Set
+                Me("RememberLastPath") = value
+            End Set
+        End Property
+        
     End Class
 End Namespace
 

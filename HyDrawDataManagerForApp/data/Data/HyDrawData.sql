@@ -5,7 +5,8 @@ INSERT INTO Settings VALUES('CurrentUnitType','2'),('DataMigrated','1'),('DataMi
 CREATE TABLE Applications(ApplicationID INTEGER PRIMARY KEY, ApplicationName TEXT, InternalName TEXT);
 INSERT INTO Applications VALUES(1,'Hydraulic','Hydraulic'),(2,'Pneumatic','Pneumatic'),(3,'Electrical','Electrical');
 CREATE TABLE Libraries(LibraryID INTEGER PRIMARY KEY, LibraryName TEXT, ParentLibraryID INTEGER, ApplicationID INTEGER, DatabaseName TEXT, LibraryPath TEXT, SymbolLibraryPath TEXT, IsUserData INTEGER, IsDefaultData INTEGER, IsSubSystem INTEGER, IsEvalVersion INTEGER);
-INSERT INTO Libraries VALUES(1,'Hydraulic Symbols',0,1,'HydraulicGenericData.mdb','Hydraulic Symbols\MenuData\HydraulicGenericData.mdb','Hydraulic Symbols',0,1,0,0);
+INSERT INTO Libraries VALUES(1,'Hydraulic Symbols',0,1,'HydraulicGenericData.mdb','Hydraulic Symbols\MenuData\HydraulicGenericData.mdb','Hydraulic Symbols',0,1,0,0),
+ (2,'Subsystems',0,1,'SubsystemData.mdb','MenuData\SubsystemData.mdb','',0,0,1,0);
 CREATE TABLE UnitCategory(UnitCategoryID INTEGER PRIMARY KEY, InternalName TEXT, DisplayName TEXT, UnitIDMetric INTEGER, UnitIDImperial INTEGER);
 INSERT INTO UnitCategory VALUES(1,'Pressure','Pressure',1,2),(2,'Flow','Flow',3,4),(3,'Length','Length',5,6),(4,'Temperature','Temperature',7,8);
 CREATE TABLE Units(UnitID INTEGER PRIMARY KEY, InternalName TEXT, DisplayName TEXT, UnitCategoryID INTEGER, UnitPrecision INTEGER, UnitType INTEGER, IsDefault INTEGER);
@@ -15,9 +16,10 @@ INSERT INTO Units VALUES(1,'bar','bar',1,1,2,1),(2,'poundspersquareinch','psi',1
 CREATE TABLE UnitConversion(FromUnitID INTEGER, ToUnitID INTEGER, MultiplicationFactor REAL);
 INSERT INTO UnitConversion VALUES(1,2,14.5038),(2,1,0.0689476),(3,4,0.264172),(4,3,3.78541),(5,6,0.0393701),(6,5,25.4);
 CREATE TABLE ComponentTypeGroup(ComponentTypeGroupID INTEGER PRIMARY KEY, ComponentTypeGroup TEXT, InternalName TEXT);
-INSERT INTO ComponentTypeGroup VALUES(1,'Pumps','Pumps'),(2,'Valves','Valves'),(3,'Actuators','Actuators'),(4,'Accessories','Accessories');
+INSERT INTO ComponentTypeGroup VALUES(1,'Pumps','Pumps'),(2,'Valves','Valves'),(3,'Actuators','Actuators'),(4,'Accessories','Accessories'),(5,'Orifice','Orifice');
 CREATE TABLE ComponentType(ComponentTypeID INTEGER PRIMARY KEY, ComponentType TEXT, InternalName TEXT, ComponentCode TEXT, ComponentTypeGroupID INTEGER, ApplicationID INTEGER, IsAccessory INTEGER, IsSubSystem INTEGER, MediumCode TEXT);
-INSERT INTO ComponentType VALUES(1,'Pump','Pump','P',1,1,0,0,'H'),(2,'Valve','Valve','V',2,1,0,0,'H'),(3,'Cylinder','Cylinder','C',3,1,0,0,'H'),(4,'Filter','Filter','F',4,1,1,0,'H'),(5,'Power Unit','PowerUnit','HPU',1,1,0,1,'H');
+INSERT INTO ComponentType VALUES(1,'Pump','Pump','P',1,1,0,0,'H'),(2,'Valve','Valve','V',2,1,0,0,'H'),(3,'Cylinder','Cylinder','C',3,1,0,0,'H'),(4,'Filter','Filter','F',4,1,1,0,'H'),(5,'Power Unit','PowerUnit','HPU',1,1,0,1,'H'),
+ (6,'Orifice Disc','OrificeDisc','OD',5,1,0,0,'H');
 CREATE TABLE Manufacturer(ManufacturerID INTEGER PRIMARY KEY, Manufacturer TEXT);
 INSERT INTO Manufacturer VALUES(1,'Acme Hydraulics'),(2,'Valvco');
 -- Scope: Component, Connection or Port; IsDesign: a design property (the value a search is made with).
@@ -40,17 +42,19 @@ CREATE TABLE PropertyDataType(PropertyDataTypeID INTEGER PRIMARY KEY, DataType T
 -- The IDs are those of PropertySpec.EnumDataType.
 INSERT INTO PropertyDataType VALUES(0,'Text',0),(1,'YesNo',0),(2,'Number',1),(3,'Double',1),(4,'SelectList',0);
 CREATE TABLE CompTypeProperty(ComponentTypeID INTEGER, PropertyID INTEGER, IsPermanent INTEGER);
-INSERT INTO CompTypeProperty VALUES(1,1,1),(1,2,1),(1,3,1),(1,4,0),(1,6,0),(1,7,0),(2,1,1),(2,2,1),(2,3,1),(2,12,0),(2,6,0),(3,1,1),(3,3,1),(3,5,1),(3,7,0),(4,1,1),(4,2,1),(5,1,1),(5,2,1),(5,3,1);
+INSERT INTO CompTypeProperty VALUES(1,1,1),(1,2,1),(1,3,1),(1,4,0),(1,6,0),(1,7,0),(2,1,1),(2,2,1),(2,3,1),(2,12,0),(2,6,0),(3,1,1),(3,3,1),(3,5,1),(3,7,0),(4,1,1),(4,2,1),(5,1,1),(5,2,1),(5,3,1),(6,1,1);
 CREATE TABLE MasterSealMaterial(ID INTEGER PRIMARY KEY, SealMaterial TEXT, ComponentType TEXT, ModelFamily TEXT);
 INSERT INTO MasterSealMaterial VALUES(1,'NBR','Valve','V-10'),(2,'FKM','Valve','V-10');
 CREATE TABLE ModelCode(ModelCodeID INTEGER PRIMARY KEY, ModelCode TEXT, ComponentTypeID INTEGER, Manufacturer TEXT, BaseModel TEXT, PartNumber TEXT, ApplicationID INTEGER);
 INSERT INTO ModelCode VALUES(1,'P-100-A',1,'Acme Hydraulics','P-100','100200',1),(2,'P-200-A',1,'Acme Hydraulics','P-200','100300',1),(3,'P-100-B',1,'Valvco','P-100','200100',1),
- (4,'V-10-N',2,'Valvco','V-10','300100',1),(5,'C-40-250',3,'Acme Hydraulics','C-40','400100',1),(6,'F-10',4,'Valvco','F-10','500100',1);
+ (4,'V-10-N',2,'Valvco','V-10','300100',1),(5,'C-40-250',3,'Acme Hydraulics','C-40','400100',1),(6,'F-10',4,'Valvco','F-10','500100',1),
+ (7,'OD-0.8',6,'Valvco','OD','700100',1),(8,'OD-1.2',6,'Valvco','OD','700200',1);
 CREATE TABLE ModelPropertyValue(ModelCodeID INTEGER, PropertyID INTEGER, Value TEXT);
 INSERT INTO ModelPropertyValue VALUES(1,1,'Gear pump 100 lpm'),(1,2,'100'),(1,3,'250'),(1,4,'420'),(2,1,'Gear pump 200 lpm'),(2,2,'200'),(2,3,'210'),(2,4,'610'),
- (3,1,'Vane pump 100 lpm'),(3,2,'100'),(3,3,'160'),(4,1,'Relief valve'),(4,2,'60'),(4,3,'350'),(4,12,'NBR'),(5,1,'Cylinder 40 mm'),(5,3,'250'),(5,5,'40'),(6,1,'Return filter'),(6,2,'120');
+ (3,1,'Vane pump 100 lpm'),(3,2,'100'),(3,3,'160'),(4,1,'Relief valve'),(4,2,'60'),(4,3,'350'),(4,12,'NBR'),(5,1,'Cylinder 40 mm'),(5,3,'250'),(5,5,'40'),(6,1,'Return filter'),(6,2,'120'),
+ (7,1,'Orifice disc 0.8 mm'),(8,1,'Orifice disc 1.2 mm');
 CREATE TABLE ModelSymbol(ModelCodeID INTEGER, SymbolName TEXT, LibraryID INTEGER);
-INSERT INTO ModelSymbol VALUES(1,'PUMP_FIXED',1),(2,'PUMP_FIXED',1),(3,'PUMP_FIXED',1),(4,'RELIEF_VALVE',1),(5,'CYLINDER_DA',1);
+INSERT INTO ModelSymbol VALUES(1,'PUMP_FIXED',1),(2,'PUMP_FIXED',1),(3,'PUMP_FIXED',1),(4,'RELIEF_VALVE',1),(5,'CYLINDER_DA',1),(7,'ORIFICE_DISC',1),(8,'ORIFICE_DISC',1);
 CREATE TABLE ModelAccessory(ModelCodeID INTEGER, AccessoryModelCodeID INTEGER);
 INSERT INTO ModelAccessory VALUES(1,6),(2,6);
 CREATE TABLE Documents(DocumentID INTEGER PRIMARY KEY, Description TEXT, DocCategory TEXT, FileName TEXT, DocPath TEXT);
