@@ -658,8 +658,18 @@ Namespace Extensions.classes
             Return True
         End Function
 
-        Public Function CavityCenterModelCord(ByRef oPoint As MathPoint) As Boolean
+        ''' <summary>The stored centre; when none is stored (a cavity whose attribute was written before its centre was known), the profile sketch's first point, the profile origin, in model coordinates.</summary>
+        Private Function GetCenter() As Double()
             Dim dCenter() As Double = GetTriple("CavityCenterData")
+            Dim oSketch As Sketch = Nothing
+            If dCenter IsNot Nothing OrElse Not GetCavitySelectionSketch(oSketch) OrElse oSketch.GetSketchPointsCount2() = 0 Then Return dCenter
+            Dim oOrigin As SketchPoint = oSketch.GetSketchPoints2()(0)
+            Dim oTransform As MathTransform = CType(oSketch.ModelToSketchTransform, MathTransform).Inverse()
+            Return CType(oApp.GetMathUtility(), MathUtility).CreatePoint(New Double() {oOrigin.X, oOrigin.Y, oOrigin.Z}).MultiplyTransform(oTransform).ArrayData
+        End Function
+
+        Public Function CavityCenterModelCord(ByRef oPoint As MathPoint) As Boolean
+            Dim dCenter() As Double = GetCenter()
             If dCenter Is Nothing Then Return False
             oPoint = CType(oApp.GetMathUtility(), MathUtility).CreatePoint(dCenter)
             Return True
@@ -673,7 +683,7 @@ Namespace Extensions.classes
         End Function
 
         Public Function getCavityCenterPointOnFace(ByVal oMathUtility As MathUtility) As MathPoint
-            Dim dCenter() As Double = GetTriple("CavityCenterData")
+            Dim dCenter() As Double = GetCenter()
             If dCenter Is Nothing Then Return Nothing
             Return oMathUtility.CreatePoint(dCenter)
         End Function

@@ -1,6 +1,6 @@
 // Stand-in's own plain text format for a part document: one line a feature, indented one space a
 // level; fields are tab-separated: type, name, then key=value pairs (an attribute's definition and
-// parameters, a sketch's points and segments, a plane's point and normal, an axis's two points,
+// parameters, a sketch's placement, points and segments, a plane's point and normal, an axis's two points,
 // dimensions, a colour, a suppressed flag); custom
 // properties stand first as "property", name, value.
 using System;
@@ -36,6 +36,8 @@ namespace SolidWorks.Interop.sldworks
             var sketch = feature.Specific as Sketch;
             if (sketch != null)
                 fields.AddRange(sketch.Points.Select(p => string.Format(Invariant, "point={0:R},{1:R},{2:R}", p.X, p.Y, p.Z)));
+            if (sketch != null && !sketch.SketchToModel.Data.SequenceEqual(new MathTransform().Data))
+                fields.Add("transform=" + string.Join(",", sketch.SketchToModel.Data.Take(13).Select(v => v.ToString("R", Invariant))));
             if (sketch != null)
                 fields.AddRange(sketch.Segments.Select(g => "segment=" + string.Join(",", new[] { g.Start, g.End, (g as SketchArc)?.Center }.Where(p => p != null).Select(p => sketch.Points.IndexOf(p))) + (g.ConstructionGeometry ? ",c" : "")));
             var plane = feature.Specific as RefPlane;
@@ -73,6 +75,8 @@ namespace SolidWorks.Interop.sldworks
                 if (points.Count > 0 || fields[0].Contains("Profile"))
                 {
                     var sketch = new Sketch { Feature = feature };
+                    var transform = pairs.Where(p => p[0] == "transform").Select(p => p[1].Split(',').Select(v => double.Parse(v, Invariant))).FirstOrDefault();
+                    if (transform != null) sketch.SketchToModel.Data = transform.Concat(new double[] { 0, 0, 0 }).ToArray();
                     foreach (var p in points)
                     {
                         var xyz = p[1].Split(',').Select(v => double.Parse(v, Invariant)).ToArray();

@@ -83,10 +83,12 @@ Public Class EditCavityTests
     <Fact>
     Public Sub Copy_MakesTheCavityAgainAtThePickedPoint()
         RunHost(MakePart(1), "1000", "call e Copy Cut-Revolve0 false 0 0", "ray 0.02 0.01 0 0 -1 0", "set txtComponentID V2", "click cmdOK")
-        Dim oCopy As CavityData = Nothing
+        Dim oCopy As CavityData = Nothing, oCenter As MathPoint = Nothing
         Assert.NotNull(OpenOutput(oCopy, "V2-CV").FeatureByName("Cut-Revolve0"))
         Assert.True(oCopy.PrepareCavityForRead())
         Assert.Equal({"12", "30", "P"}, {oCopy.Circle1Dia, oCopy.GetCircleDepth(1), oCopy.Port1NetName})
+        Assert.True(oCopy.CavityCenterModelCord(oCenter))
+        Assert.Equal({0.02, 0, 0}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
     ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it (the tooling-library read fails under Mono, which lacks OleDb).</summary>
