@@ -244,7 +244,7 @@ Partial Public Class ComponentData
     End Function
 
     Public Function GetLinkDocs(ByVal ModelCodeID As Integer) As DataTable
-        Return oConn.Table("SELECT d.DocumentID, d.Description, d.DocCategory, d.FileName, d.DocPath FROM ModelDocument l JOIN Documents d ON d.DocumentID=l.DocumentID WHERE l.ModelCodeID=@p0", ModelCodeID)
+        Return oConn.Table("SELECT d.DocumentID, d.FileName, d.Description, d.DocPath, d.CommonPath, d.IsExternal, d.DocCategory FROM ModelDocument l JOIN Documents d ON d.DocumentID=l.DocumentID WHERE l.ModelCodeID=@p0", ModelCodeID)
     End Function
 
     Public Function GetDocPath(ByVal DocumentID As Integer) As String()
@@ -256,7 +256,8 @@ Partial Public Class ComponentData
     End Function
 
     Public Function GetDocuments(ByVal DocCategory As String, ByVal FileName As String) As DataTable
-        Return oConn.Table("SELECT DocumentID, Description, DocCategory, FileName, DocPath FROM Documents WHERE (@p0='' OR DocCategory=@p0) AND (@p1='' OR FileName=@p1)", If(DocCategory, ""), If(FileName, ""))
+        ' Callers pass a picked file's full path: the row is found by its file name.
+        Return oConn.Table("SELECT DocumentID, FileName, Description, DocPath, CommonPath, IsExternal, DocCategory FROM Documents WHERE (@p0='' OR DocCategory=@p0) AND (@p1='' OR FileName=@p1)", If(DocCategory, ""), If(FileName, "").Split("\"c, "/"c).Last)
     End Function
 #End Region
 End Class
