@@ -905,6 +905,7 @@ Public Class CNetList
                         InsertErrorDot(acPoly.EndPoint)
                     End If
                 End If
+                If Not (oConn.isStartContsToConnection OrElse oConn.isStartContsToSymbol) OrElse Not (oConn.isEndContsToConnection OrElse oConn.isEndContsToSymbol) Then UnconnectedConnLines += 1
             Next
             acTrans.Commit()
         Catch ex As System.Exception
@@ -1711,14 +1712,14 @@ Public Class CNetList
         For i As Integer = 0 To BufferCount
             If CurrentPos < NetInfoDataBuffer.Length - 127 Then
                 System.Array.Copy(NetInfoDataBuffer, CurrentPos, Compbytedata, 0, 127)
-                ResDataBuf.Add(New TypedValue(DxfCode.BinaryChunk, Compbytedata))
+                ResDataBuf.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, Compbytedata))
                 CurrentPos = CurrentPos + 127
             Else
                 If CurrentPos < NetInfoDataBuffer.Length Then
                     ActualLength = NetInfoDataBuffer.Length - CurrentPos
                     ReDim Compbytedata(ActualLength - 1)
                     System.Array.Copy(NetInfoDataBuffer, CurrentPos, Compbytedata, 0, ActualLength)
-                    ResDataBuf.Add(New TypedValue(DxfCode.BinaryChunk, Compbytedata))
+                    ResDataBuf.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, Compbytedata))
                     CurrentPos = CurrentPos + 127
                 End If
             End If

@@ -147,6 +147,7 @@ Public Class UpdateListTests
     <Theory>
     <InlineData("UpdateHoseList", "VESTHyDrawHoseList", "Hose", "_comp")>
     <InlineData("UpdatePortList", "VESTHyDrawPortsList", "Port", "_comp")>
+    <InlineData("UpdateConnectorList", "VESTHyDrawConnectorList", "Hose", "")>
     Public Sub UpdateList_DeletesTheRowOfErasedItems(ByVal Command As String, ByVal AppName As String, ByVal ComponentType As String, ByVal KeySuffix As String)
         Directory.CreateDirectory(Dir)
         Dim DrawingPath As String = Path.Combine(Dir, Command & ".dwg")

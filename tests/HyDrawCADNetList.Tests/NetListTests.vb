@@ -111,7 +111,33 @@ Public Class NetListTests
         oNets.SaveNetInfoInDrawing()
         oHost.Execute("SAVE " & Saved)
         oHost.Execute("OPEN " & Saved)
-        Assert.Equal({"NET-1", "NET-2"}, New CNetList().ReadNetList(Manifold()).Cast(Of NetList)().Select(Function(n) n.NetName).ToArray())
+        Assert.Equal({"NET-1: 1-P, 2-P, 3-B", "NET-2: 2-T, 3-A"}, NetStrings(New CNetList().ReadNetList(Manifold())))
+        oHost.Stop()
+    End Sub
+
+    ''' <summary>A hose joined to nothing stops the net building with its error, after an error dot is drawn at
+    ''' each of its free ends and at the pump's unconnected port (the dot's drawing beside the started program).</summary>
+    <Fact>
+    Public Sub NetList_RaisesAnErrorForAFreeHoseAndDrawsItsErrorDots()
+        Dim ErrorDot As String = Path.Combine(My.Application.Info.DirectoryPath, "ErrorDot.dwg")
+        File.Copy(Path.Combine(Path.GetDirectoryName(PlugIn), "ErrorDot.dwg"), ErrorDot, True)
+        Dim oHost As New AcadHost.Host(New StringReader(Envelope & vbLf & vbLf), New StringWriter())
+        oHost.Start({Core, PlugIn}, DrawingPath)
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            AddHose(tr, oDoc, 1, -0.8, 3, -0.8)
+            tr.Commit()
+        End Using
+        Try
+            Dim oError As CreateNetException = Assert.Throws(Of CreateNetException)(Sub() Call New CNetList().CreateNetList(Manifold()))
+            Assert.Equal(CNetList.NetListErrorID.UnconnectedConnector, oError.ErrorID)
+        Finally
+            File.Delete(ErrorDot)
+        End Try
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(3, ModelSpace(oDoc).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).
+                OfType(Of BlockReference)().Count(Function(b) b.Name = "HyDrawNetListErrorDot"))
+        End Using
         oHost.Stop()
     End Sub
 End Class
