@@ -13,7 +13,12 @@ Partial Public Class ComponentData
     ''' <summary>The model properties of the component type, with the values of the model (by model code or part number) when one is named.</summary>
     Private Function TypeProperties(ByVal ComponentTypeID As Integer, ByVal ModelCode As String, Optional ByVal PartNumber As String = "") As Properties
         Dim oModel As DataTable = ModelTable("m.ComponentTypeID=@p0 AND ((@p1<>'' AND m.ModelCode=@p1) OR (@p2<>'' AND m.PartNumber=@p2))", ComponentTypeID, If(ModelCode, ""), If(PartNumber, ""))
-        Return ToProperties(GetCompCustProperty(ComponentTypeID.ToString), If(oModel.Rows.Count > 0, oModel.Rows(0), Nothing))
+        Dim oProperties As Properties = ToProperties(GetCompCustProperty(ComponentTypeID.ToString), If(oModel.Rows.Count > 0, oModel.Rows(0), Nothing))
+        ' A named model also gives its own columns, which the callers read as properties (ModelCode).
+        For Each sName As String In If(oModel.Rows.Count > 0, New String() {"ModelCode", "Manufacturer", "BaseModel", "PartNumber"}, New String() {})
+            oProperties.AddProperty(New PropertySpec(sName, sName) With {.Value = oModel.Rows(0)(sName).ToString, .InitalValue = oModel.Rows(0)(sName).ToString})
+        Next
+        Return oProperties
     End Function
 
     Private Function TypeDesignProperties(ByVal ComponentTypeID As Integer) As Properties

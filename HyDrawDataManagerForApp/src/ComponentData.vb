@@ -20,7 +20,12 @@ Partial Public Class ComponentData
     ''' property (by internal name) and DataSheet last.
     ''' </summary>
     Protected Function ModelTable(ByVal Where As String, ParamArray Values() As Object) As DataTable
-        Dim oTable As DataTable = oConn.Table(ModelColumns & "WHERE " & Where & " ORDER BY m.ModelCode", Values)
+        Return ModelTable(ModelColumns, Where, Values)
+    End Function
+
+    ''' <summary>The same, with the leading columns (ModelCodeID among them) of the SELECT given.</summary>
+    Protected Function ModelTable(ByVal Columns As String, ByVal Where As String, ByVal Values() As Object) As DataTable
+        Dim oTable As DataTable = oConn.Table(Columns & "WHERE " & Where & " ORDER BY m.ModelCode", Values)
         Dim IDs As New List(Of Object)
         For Each oRow As DataRow In oTable.Rows
             IDs.Add(oRow("ModelCodeID"))
@@ -231,8 +236,13 @@ Partial Public Class ComponentData
         Return True
     End Function
 
+    ''' <summary>
+    ''' The accessories linked to a model, in the column order their callers read: ModelCode,
+    ''' Manufacturer, ComponentType, ModelCodeID, ComponentTypeID, Qty, then the properties.
+    ''' </summary>
     Public Function GetLinkAccessoryData(ByVal ModelCodeID As Integer) As DataTable
-        Return ModelTable("m.ModelCodeID IN (SELECT AccessoryModelCodeID FROM ModelAccessory WHERE ModelCodeID=@p0)", ModelCodeID)
+        Return ModelTable("SELECT m.ModelCode, m.Manufacturer, c.ComponentType, m.ModelCodeID, m.ComponentTypeID, a.Qty FROM ModelAccessory a JOIN ModelCode m ON m.ModelCodeID=a.AccessoryModelCodeID JOIN ComponentType c ON c.ComponentTypeID=m.ComponentTypeID ",
+                          "a.ModelCodeID=@p0", New Object() {ModelCodeID})
     End Function
 
     Public Function GetLinkedAccessory(ByVal ModelCodeID As Integer) As DataTable

@@ -26,8 +26,9 @@ Public Class GeometryData
         Return oConn.Table("SELECT g.GeometryID, c.Category, g.FileName, f.FolderPath, g.Description FROM Geometry g JOIN GeometryCategory c ON c.CategoryID=g.CategoryID LEFT JOIN GeometryFolder f ON f.FolderID=g.FolderID WHERE (@p0='' OR c.Category=@p0) AND (@p1='' OR g.FileName=@p1)", If(Category, ""), If(FileName, ""))
     End Function
 
+    ''' <summary>The geometries linked to a model, in the column order their callers read: ID, file name, description, category (the subfolder), folder and a 0 absolute-path flag.</summary>
     Public Function GetLinkDataByModelCodeID(ByVal ModelCodeID As Integer) As DataTable
-        Return oConn.Table("SELECT g.GeometryID, g.FileName, f.FolderPath, g.Description FROM ModelLinkedGeometry l JOIN Geometry g ON g.GeometryID=l.GeometryID LEFT JOIN GeometryFolder f ON f.FolderID=g.FolderID WHERE l.ModelCodeID=@p0", ModelCodeID)
+        Return oConn.Table("SELECT g.GeometryID, g.FileName, g.Description, c.Category, f.FolderPath, 0 AS IsExternal FROM ModelLinkedGeometry l JOIN Geometry g ON g.GeometryID=l.GeometryID JOIN GeometryCategory c ON c.CategoryID=g.CategoryID LEFT JOIN GeometryFolder f ON f.FolderID=g.FolderID WHERE l.ModelCodeID=@p0", ModelCodeID)
     End Function
 
     Public Function GetFileDataByID(ByVal ID As Integer) As DataTable

@@ -55,8 +55,8 @@ INSERT INTO ModelPropertyValue VALUES(1,1,'Gear pump 100 lpm'),(1,2,'100'),(1,3,
  (7,1,'Orifice disc 0.8 mm'),(8,1,'Orifice disc 1.2 mm');
 CREATE TABLE ModelSymbol(ModelCodeID INTEGER, SymbolName TEXT, LibraryID INTEGER);
 INSERT INTO ModelSymbol VALUES(1,'PUMP_FIXED',1),(2,'PUMP_FIXED',1),(3,'PUMP_FIXED',1),(4,'RELIEF_VALVE',1),(5,'CYLINDER_DA',1),(7,'ORIFICE_DISC',1),(8,'ORIFICE_DISC',1);
-CREATE TABLE ModelAccessory(ModelCodeID INTEGER, AccessoryModelCodeID INTEGER);
-INSERT INTO ModelAccessory VALUES(1,6),(2,6);
+CREATE TABLE ModelAccessory(ModelCodeID INTEGER, AccessoryModelCodeID INTEGER, Qty INTEGER);
+INSERT INTO ModelAccessory VALUES(1,6,1),(2,6,1),(4,6,1);
 -- A document's folder is CommonPath joined with DocPath; IsExternal: a web address (joined with '/').
 CREATE TABLE Documents(DocumentID INTEGER PRIMARY KEY, Description TEXT, DocCategory TEXT, FileName TEXT, DocPath TEXT, CommonPath TEXT, IsExternal INTEGER);
 INSERT INTO Documents VALUES(1,'Data sheet','DataSheet','P-100.pdf','Documents','Library',0);
