@@ -48,7 +48,7 @@ Public Class ItemIDTests
     End Sub
 
     ''' <summary>Opens the dialog on the symbols with the given settings, types the start ID and presses Generate.</summary>
-    Private Shared Function Assign(ByVal oIds As ObjectIdCollection, ByVal oSettings As Settings, ByVal StartWith As String) As String()
+    Friend Shared Function Assign(ByVal oIds As ObjectIdCollection, ByVal oSettings As Settings, ByVal StartWith As String) As String()
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
         GallaNo.FGenerateItem.SetResourceManager(New VestLocalization.ResManager)
         Dim oForm As New GallaNo.FGenerateItem(oIds, oSettings)
