@@ -106,7 +106,7 @@ namespace Autodesk.AutoCAD.Internal
 
     public static partial class AcAeUtilities
     {
-        /// <summary>The stand-in has no block editor (BLOCKEDITOR is 0).</summary>
+        /// <summary>True while the active drawing has a block open in the block editor (BLOCKEDITOR).</summary>
         public static bool IsInBlockEditor => Convert.ToInt32(ApplicationServices.Core.Application.GetSystemVariable("BLOCKEDITOR")) != 0;
     }
 }

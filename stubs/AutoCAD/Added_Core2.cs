@@ -151,6 +151,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             var owner = Get<BlockTableRecord>(id);
             foreach (ObjectId src in identifiers)
             {
+                if (mapping.Pairs.ContainsKey(src)) continue; // cloned already with this mapping
                 var cloner = new Cloner(src.Database, this, mapping, DuplicateRecordCloning.Ignore);
                 owner.Modifying();
                 owner.EntityIds.Add(cloner.CloneOwned(src, id, true));

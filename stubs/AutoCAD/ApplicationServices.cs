@@ -182,7 +182,6 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
 
         internal static readonly Dictionary<string, object> variables = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase)
         {
-            { "BLOCKEDITOR", (short)0 }, // the stand-in has no block editor
             { "CVPORT", (short)2 },      // model space's viewport
             { "CMDECHO", (short)1 },
             { "FILEDIA", (short)1 },
@@ -202,6 +201,7 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
             if (string.Equals(name, "LTSCALE", StringComparison.OrdinalIgnoreCase) && db != null) return db.Ltscale;
             if (string.Equals(name, "DWGNAME", StringComparison.OrdinalIgnoreCase)) return Path.GetFileName(DocumentManager.MdiActiveDocument?.Name ?? "");
             if (string.Equals(name, "DWGPREFIX", StringComparison.OrdinalIgnoreCase)) return (Path.GetDirectoryName(DocumentManager.MdiActiveDocument?.Name ?? "") ?? "") + Path.DirectorySeparatorChar;
+            if (string.Equals(name, "BLOCKEDITOR", StringComparison.OrdinalIgnoreCase)) return BlockEditor.Variable;
             if (variables.TryGetValue(name, out var v)) return v;
             throw new ArgumentException("Unknown system variable " + name);
         }

@@ -10,7 +10,7 @@ using System.Text;
 
 namespace Autodesk.AutoCAD.ApplicationServices
 {
-    internal static class CommandLine
+    internal static partial class CommandLine
     {
         internal static TextReader In = TextReader.Null;
         internal static TextWriter Out = Console.Out;
@@ -29,6 +29,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
             foreach (char c in text)
             {
                 if (c == '\x03') { Flush(); queued.Enqueue(Cancel); }
+                else if (TakeLisp(c)) { }
                 else if (c == '\r' || c == '\n' || c == ' ') { queued.Enqueue(partial.ToString()); partial.Clear(); }
                 else partial.Append(c);
             }

@@ -45,7 +45,7 @@ Public Class SymbolAuthoringTests
     End Sub
 
     ''' <summary>EditSymbol on a relief valve of the shipped library opens that valve's own block
-    ''' definition in the block editor (the stand-in's host has no block editor and shows the command).</summary>
+    ''' definition in the block editor.</summary>
     <Fact>
     Public Sub EditSymbolOpensTheSelectedSymbolsBlock()
         Dim Library As String = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary")
@@ -64,6 +64,6 @@ Public Class SymbolAuthoringTests
         oHost.Stop()
         Dim Output As New StringWriter()
         Run("EditSymbol" & vbLf & SymbolId.Handle.ToString() & vbLf, Valve, Output)
-        Assert.Contains("Command: _-bedit" & vbLf & "Unknown command ""_-BEDIT"".  Press F1 for help." & vbLf & "Command: " & BlockName, Output.ToString().Replace(vbCr, ""))
+        Assert.Contains("Command: _-bedit" & vbLf & "Enter block name: " & BlockName, Output.ToString().Replace(vbCr, ""))
     End Sub
 End Class

@@ -1,7 +1,8 @@
 // The host program of the AutoCAD stand-in: the start of every HyDrawCAD command. It loads plug-in
 // assemblies the way NETLOAD does, opens a drawing and raises the document events, then reads typed
 // lines (stdin or --script file): a command name runs that command, the following lines answer its
-// prompts; OPEN <file>, SAVE [file], PICK <handles> (the pickfirst set) and QUIT are its own lines.
+// prompts; OPEN <file>, SAVE [file], PICK <handles> (the pickfirst set) and QUIT are its own lines,
+// as are the block editor's BEDIT, -BEDIT, BCLOSE, BSAVE (Added_BlockEditor.cs) and AutoLISP lines (Lisp.cs).
 //   mono AcadHost.exe --load A.dll [--load B.dll] [--script session.txt] [drawing]
 // Not Autodesk's code.
 using System;
@@ -122,8 +123,10 @@ namespace AcadHost
         {
             if (line.Length == 0) return;
             if (line == CommandLine.Cancel) { CommandLine.Write("*Cancel*\n"); return; }
+            if (line.StartsWith("(")) { Lisp.Evaluate(line, Execute); return; }
             var name = line.Split(' ')[0].TrimStart('\'');
             var rest = line.Length > name.Length ? line.Substring(line.IndexOf(' ') + 1).Trim() : "";
+            name = name.TrimStart('_', '.'); // English, built-in
             var doc = Application.DocumentManager.MdiActiveDocument;
             switch (name.ToUpperInvariant())
             {
@@ -141,6 +144,9 @@ namespace AcadHost
                     doc.Database.SaveAs(save, DwgVersion.Current);
                     doc.Name = Path.GetFullPath(save);
                     CommandLine.Write("Saved " + save + "\n");
+                    return;
+                case "BEDIT": case "-BEDIT": case "BCLOSE": case "BSAVE":
+                    BlockEditor.Command(name.ToUpperInvariant(), rest, doc);
                     return;
                 case "PICK":
                     var ids = rest.Split(new[] { ' ', ',' }, StringSplitOptions.RemoveEmptyEntries)

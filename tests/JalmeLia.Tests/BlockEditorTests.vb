@@ -1,0 +1,146 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports Xunit
+Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Symbol authoring in the stand-in's block editor: the 036 commands typed in the host, a user's
+''' drawing between them done by code, and the result read back from the saved drawing.
+''' </summary>
+Public Class BlockEditorTests
+    Private Shared ReadOnly PlugIn As String = Path.Combine(Path.GetDirectoryName(GetType(BlockEditorTests).Assembly.Location), "JalmeLia.dll")
+    Private Shared ReadOnly Library As String = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary")
+    Private ValveBlock As String
+
+    ''' <summary>Points the library paths at the library built beside the tests, as a user sets them in Options.</summary>
+    Public Sub New()
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.DataPath = Path.Combine(Library, "Data")
+        oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
+        oUtility.SubSystemDataPath = Path.Combine(Library, "SubSystems")
+    End Sub
+
+    ''' <summary>Typed lines; a Func among them runs when the host reads that far and gives the line typed.</summary>
+    Private NotInheritable Class Typed
+        Inherits TextReader
+        Private ReadOnly Lines As Queue(Of Object)
+        Public Sub New(Lines As Object())
+            Me.Lines = New Queue(Of Object)(Lines)
+        End Sub
+        Public Overrides Function ReadLine() As String
+            If Lines.Count = 0 Then Return Nothing
+            Dim Line As Object = Lines.Dequeue()
+            Return If(TypeOf Line Is Func(Of String), CType(Line, Func(Of String))(), CStr(Line))
+        End Function
+    End Class
+
+    ''' <summary>Runs the host on a new drawing with the typed lines, then saves that drawing and
+    ''' returns the saved one, opened again; Output receives what the host printed.</summary>
+    Private Shared Function Run(Output As StringWriter, ParamArray Lines As Object()) As Database
+        Dim oHost As New AcadHost.Host(New Typed(Lines), Output)
+        Using Answer As New Timer With {.Interval = 200}
+            ' The user's answer to each dialog: OK in the save form, and closing a message box.
+            AddHandler Answer.Tick, Sub()
+                                        For Each oForm As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToArray()
+                                            If TypeOf oForm Is JalmeLia.SaveForm Then CType(oForm.Controls.Find("Btn_SaveChanges", True)(0), Button).PerformClick() Else oForm.Close()
+                                        Next
+                                    End Sub
+            Answer.Start()
+            oHost.Start({PlugIn}, Nothing)
+            oHost.Run()
+            oHost.Stop()
+        End Using
+        Dim Saved As String = Path.Combine(Path.GetTempPath(), "jalmelia-" & Guid.NewGuid.ToString("N") & ".dwg")
+        Application.DocumentManager.MdiActiveDocument.Database.SaveAs(Saved, DwgVersion.Current)
+        Return Application.DocumentManager.Open(Saved, False).Database
+    End Function
+
+    ''' <summary>A user drawing two lines in model space (in the block editor: in the edited block).</summary>
+    Private Shared Function DrawTwoLines() As String
+        Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
+            ms.AppendEntity(New Line(New Point3d(100, 100, 0), New Point3d(110, 100, 0)))
+            ms.AppendEntity(New Line(New Point3d(110, 100, 0), New Point3d(110, 110, 0)))
+            tr.Commit()
+        End Using
+        Return ""
+    End Function
+
+    ''' <summary>Inserts the shipped relief valve and picks it, as the Library Explorer's insert does.</summary>
+    Private Function InsertValve() As String
+        Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve",
+            .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Valves")}
+        Dim SymbolId As ObjectId, Message As String = ""
+        Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
+        Using tr As Transaction = SymbolId.Database.TransactionManager.StartTransaction()
+            ValveBlock = CType(tr.GetObject(SymbolId, OpenMode.ForRead), BlockReference).Name
+        End Using
+        Return "PICK " & SymbolId.Handle.ToString()
+    End Function
+
+    ''' <summary>The entities of the named block definition.</summary>
+    Private Shared Function BlockEntities(db As Database, Name As String) As List(Of Entity)
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim oBlock = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(Name), OpenMode.ForRead), BlockTableRecord)
+            Return oBlock.Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).ToList()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub BuildSymbolSaveChangesInsertsTheDrawnSymbol()
+        Dim Output As New StringWriter()
+        Dim db As Database = Run(Output, "BuildSymbol", New Func(Of String)(AddressOf DrawTwoLines), "SaveChanges", "50,20")
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+            Dim Symbol As BlockReference = ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().Single(Function(b) b.Position = New Point3d(50, 20, 0))
+            Assert.Equal(2, BlockEntities(db, Symbol.Name).OfType(Of Line)().Count())
+            ' Tagged with the library's item ID at the lower-right corner of the drawn lines.
+            Assert.Equal(New Point3d(110, 100, 0), BlockEntities(db, Symbol.Name).OfType(Of AttributeDefinition)().Single(Function(a) a.Tag = "ITEM#").Position)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditSymbolSaveChangesChangesTheBlock()
+        Dim Output As New StringWriter()
+        Dim db As Database = Run(Output, New Func(Of String)(AddressOf InsertValve), "EditSymbol", New Func(Of String)(AddressOf DrawTwoLines), "SaveChanges")
+        Assert.Equal(2, BlockEntities(db, ValveBlock).OfType(Of Line)().Count(Function(l) l.StartPoint.Y >= 100))
+    End Sub
+
+    <Fact>
+    Public Sub EditSymbolDiscardChangesKeepsTheBlock()
+        Dim Output As New StringWriter()
+        Dim db As Database = Run(Output, New Func(Of String)(AddressOf InsertValve), "EditSymbol", New Func(Of String)(AddressOf DrawTwoLines), "DiscardChanges")
+        Assert.Equal(0, BlockEntities(db, ValveBlock).OfType(Of Line)().Count(Function(l) l.StartPoint.Y >= 100))
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsNewIsRefusedOutsideAMasterEdit()
+        Dim Output As New StringWriter()
+        Run(Output, "SaveAsNew")
+        Assert.Contains("Command only allowed while editing master symbol.", Output.ToString())
+    End Sub
+
+    ''' <summary>While a block is open (BLOCKEDITOR 1) BuildSymbol is refused and the drawing's own
+    ''' entities are held aside; a typed AutoLISP bclose with discard gives them back and leaves the
+    ''' block empty; other AutoLISP is an error.</summary>
+    <Fact>
+    Public Sub TheBlockEditorHoldsTheDrawingAsideUntilClosed()
+        Dim Output As New StringWriter()
+        Dim db As Database = Run(Output, New Func(Of String)(AddressOf DrawTwoLines), "BuildSymbol", "BuildSymbol", New Func(Of String)(AddressOf DrawTwoLines),
+                                 "(command ""_.bclose"" ""_discard"")(princ)", "(setq a 1)")
+        Assert.Contains("Command not allowed in Block Editor", Output.ToString())
+        Assert.Contains("; error: unsupported AutoLISP: (setq a 1)", Output.ToString())
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+            Dim Entities As List(Of DBObject) = ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).ToList()
+            Assert.Equal(2, Entities.OfType(Of Line)().Count())
+            Assert.Empty(BlockEntities(db, Entities.OfType(Of BlockReference)().Single().Name))
+        End Using
+    End Sub
+End Class
