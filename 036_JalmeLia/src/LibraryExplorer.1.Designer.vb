@@ -4,6 +4,8 @@ Partial Class LibraryExplorer
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
+        Me.BackgroundWorker1 = New System.ComponentModel.BackgroundWorker()
+        Me.BgBringCompTypeTable = New System.ComponentModel.BackgroundWorker()
         Me.Panel20 = New Panel()
         Me.Btn_CloseEditorPort = New PictureBox()
         Me.Panel21 = New Panel()

@@ -562,7 +562,7 @@ Partial Public Class LibraryExplorer
             ElseIf RbtLocalDB.Checked Then
                 My.Settings.MCSelected = False
                 ComLibrary.Items.Clear()
-                For i = 0 To oLibList.GetCount
+                For i = 1 To oLibList.GetCount
                     ' Subsystem libraries are kept out of the combo box, but they can still supply
                     ' the default name below.
                     If Not oLibList.IsSubSystem(i) Then

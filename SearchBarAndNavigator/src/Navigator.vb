@@ -32,26 +32,25 @@ Public Class Navigator
     Public Event NavigatorBackButtonClick As EventHandler(Of ButtonEventArgs)
     Public Event ParentLabelClick As EventHandler(Of ButtonEventArgs)
 
-    Private ReadOnly txtSearch As New TextBox With {.VerticalContentAlignment = VerticalAlignment.Center}
-    Private ReadOnly lblWaterMark As New TextBlock With {.IsHitTestVisible = False, .Opacity = 0.5, .Margin = New Thickness(4, 0, 0, 0), .VerticalAlignment = VerticalAlignment.Center}
-    Private ReadOnly btnClear As New Button With {.Content = "X", .Width = 22}
-    Private ReadOnly btnBack As New Button With {.Content = "<", .Width = 22}
-    Private ReadOnly lblParent As New Button With {.BorderThickness = New Thickness(0), .Background = Media.Brushes.Transparent}
-    Private ReadOnly searchPanel As New Grid
-    Private ReadOnly navigatorPanel As New DockPanel With {.Visibility = Visibility.Collapsed}
+    Private ReadOnly txtSearch As New TextBox
+    Private ReadOnly lblWaterMark As New TextBlock
+    Private ReadOnly btnClear As New Button With {.Content = "X"}
+    Private ReadOnly btnBack As New Button With {.Content = "<"}
+    Private ReadOnly lblParent As New Button
+    Private ReadOnly searchPanel As New StackPanel With {.Orientation = Orientation.Horizontal}
+    Private ReadOnly navigatorPanel As New StackPanel With {.Orientation = Orientation.Horizontal, .Visibility = Visibility.Collapsed}
     Private oTreeView As System.Windows.Forms.TreeView
 
     Public Sub New()
-        searchPanel.ColumnDefinitions.Add(New ColumnDefinition)
-        searchPanel.ColumnDefinitions.Add(New ColumnDefinition With {.Width = GridLength.Auto})
-        searchPanel.Children.Add(txtSearch)
-        searchPanel.Children.Add(lblWaterMark)
-        Grid.SetColumn(btnClear, 1)
+        ' The water mark lies over the search box (a Grid's children share its one cell).
+        Dim oSearchBox As New Grid
+        oSearchBox.Children.Add(txtSearch)
+        oSearchBox.Children.Add(lblWaterMark)
+        searchPanel.Children.Add(oSearchBox)
         searchPanel.Children.Add(btnClear)
-        DockPanel.SetDock(btnBack, Dock.Left)
         navigatorPanel.Children.Add(btnBack)
         navigatorPanel.Children.Add(lblParent)
-        Dim oRoot As New Grid
+        Dim oRoot As New StackPanel
         oRoot.Children.Add(searchPanel)
         oRoot.Children.Add(navigatorPanel)
         Content = oRoot
