@@ -285,6 +285,11 @@ Partial Class LibraryExplorer
         InitializeComponentPart3()
         InitializeComponentPart4()
         InitializeComponentPart5()
+        ' The tab pages in the order the palette reads them: components, external ports, sub-systems.
+        Me.TabControl1.Controls.Add(Me.TabInsert)
+        Me.TabControl1.Controls.Add(Me.TabPort)
+        Me.TabControl1.Controls.Add(Me.TabSubstem)
+        Me.TabInsert.Controls.Add(Me.SplitContainerMain)
     End Sub
 
 End Class
