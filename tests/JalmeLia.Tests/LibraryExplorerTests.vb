@@ -62,4 +62,20 @@ Public Class LibraryExplorerTests
         Assert.Equal({"Pumps", "Valves", "Actuators"}, TreeTexts(oTree))
         oHost.Stop()
     End Sub
+
+    ''' <summary>Text typed in the component search bar narrows the tree to the matching component
+    ''' types; clearing it brings the whole tree back.</summary>
+    <Fact>
+    Public Sub SearchBarTextFiltersTheComponentTree()
+        Dim oHost As AcadHost.Host = StartHost("", New StringWriter)
+        Dim oPalette As LibraryExplorer = NewPalette()
+        Dim oTree As TreeView = Find(Of TreeView)(oPalette, "TreeViewComponent")
+        Dim oBar As Object = GetType(LibraryExplorer).GetField("SearchAndNavigatorCompType", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oPalette)
+        Dim oSearch As System.Windows.Controls.TextBox = CType(oBar.GetType().GetField("txtSearch", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oBar), System.Windows.Controls.TextBox)
+        oSearch.Text = "Valve"
+        Assert.Equal({"Valves"}, TreeTexts(oTree))
+        oSearch.Text = ""
+        Assert.Equal({"Pumps", "Valves", "Actuators"}, TreeTexts(oTree))
+        oHost.Stop()
+    End Sub
 End Class
