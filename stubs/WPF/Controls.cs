@@ -44,7 +44,7 @@ namespace System.Windows.Controls
 
     public abstract class ButtonBase : ContentControl
     {
-        public static readonly RoutedEvent ClickEvent = new RoutedEvent("Click");
+        public static readonly RoutedEvent ClickEvent = new RoutedEvent();
 
         public event RoutedEventHandler Click;
 

@@ -7,11 +7,7 @@ namespace System.Windows
 {
     public enum Visibility { Visible, Hidden, Collapsed }
 
-    public sealed class RoutedEvent
-    {
-        public RoutedEvent(string name) { Name = name; }
-        public string Name { get; }
-    }
+    public sealed class RoutedEvent { }
 
     public class RoutedEventArgs : EventArgs
     {
@@ -23,18 +19,10 @@ namespace System.Windows
 
     public class UIElement
     {
-        private static UIElement focused;
-
         public Visibility Visibility { get; set; }
 
-        public bool IsFocused => focused == this;
-
-        /// <summary>Makes this the one element with the keyboard focus.</summary>
-        public bool Focus()
-        {
-            focused = this;
-            return true;
-        }
+        /// <summary>There is no keyboard input to direct, so taking the focus always succeeds.</summary>
+        public bool Focus() => true;
 
         /// <summary>Delivers the event to this element's handlers of it.</summary>
         public virtual void RaiseEvent(RoutedEventArgs e) { }
