@@ -78,4 +78,24 @@ Public Class LibraryExplorerTests
         Assert.Equal({"Pumps", "Valves", "Actuators"}, TreeTexts(oTree))
         oHost.Stop()
     End Sub
+
+    ''' <summary>With a symbol and a port chosen in the palette, the four insert commands typed in the
+    ''' host each stop at their own licence check (refused here): no error, nothing inserted.</summary>
+    <Fact>
+    Public Sub InsertCommandsStopAtTheirLicenceCheck()
+        LibraryExplorer.SetResourceManager(New VestLocalization.ResManager) ' the palette has loaded, as these are sent from it
+        For Each Name As String In {"SelectedSymbolName", "ExternalPortSymbolName"}
+            GetType(LibraryExplorer).GetField(Name, BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, "Generic\Hydraulic\Valves\RELIEF_VALVE.dwg\Valve")
+        Next
+        Dim Output As New StringWriter
+        Dim oHost As AcadHost.Host = StartHost("InsertSymbol" & vbLf & "FindNInsertSymbol" & vbLf & "InsertSubSys" & vbLf & "InsertExtPort" & vbLf, Output)
+        oHost.Run()
+        oHost.Stop()
+        Assert.DoesNotContain("Error in command", Output.ToString())
+        Assert.Contains("Command: InsertExtPort", Output.ToString())
+        Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Assert.Empty(CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId))
+        End Using
+    End Sub
 End Class
