@@ -98,4 +98,40 @@ Public Class LibraryExplorerTests
             Assert.Empty(CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId))
         End Using
     End Sub
+    ''' <summary>Behind InsertExtPort's licence check: the port chosen in the palette (the library's circle port, item
+    ''' P1, design flow and pressure typed in), dropped beside an envelope's top edge, stands on that edge and
+    ''' carries the item number and the design values.</summary>
+    <Fact>
+    Public Sub InsertPortPutsThePortOnTheEnvelopeEdgeWithItsData()
+        Dim oHost As AcadHost.Host = StartHost("", New StringWriter)
+        Dim oPalette As LibraryExplorer = NewPalette()
+        Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim oRegApp As New RegAppTableRecord With {.Name = "VESTHyDrawEnv"}
+            CType(tr.GetObject(doc.Database.RegAppTableId, OpenMode.ForWrite), RegAppTable).Add(oRegApp)
+            tr.AddNewlyCreatedDBObject(oRegApp, True)
+            Dim oEnvelope As New Polyline With {.Closed = True}
+            For Each oCorner As Point2d In {New Point2d(0, 0), New Point2d(0, 10), New Point2d(10, 10), New Point2d(10, 0)}
+                oEnvelope.AddVertexAt(oEnvelope.NumberOfVertices, oCorner, 0, 0, 0)
+            Next
+            CType(tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oEnvelope)
+            tr.AddNewlyCreatedDBObject(oEnvelope, True)
+            oEnvelope.XData = New ResultBuffer(New TypedValue(1001, "VESTHyDrawEnv"), New TypedValue(1000, "Envelope"))
+            tr.Commit()
+        End Using
+        Dim Fields As New Dictionary(Of String, Object) From {{"ExternalPortSymbolName", Library.Replace("/", "\") & "\Symbols\Miscellaneous Symbols\dwg\00148Circle.dwg"},
+            {"AskForSymbolInsertionPoint", False}, {"SymbolInsertionPoint", New Point3d(5, 10.03, 0)}, {"ExternalPortItemID", "P1"}, {"ExternalPortFlow", "12"}, {"ExternalPortOpPressure", "3000"}}
+        For Each Field In Fields
+            GetType(LibraryExplorer).GetField(Field.Key, BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Field.Value)
+        Next
+        Dim PortId As ObjectId = CType(GetType(LibraryExplorer).GetMethod("InsertPort", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oPalette, Nothing), ObjectId)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim oPort As BlockReference = CType(tr.GetObject(PortId, OpenMode.ForRead), BlockReference)
+            Assert.Equal(New Point3d(5, 10, 0), oPort.Position)
+            Assert.Equal("P1", oPort.AttributeCollection.Cast(Of ObjectId).Select(Function(a) CType(tr.GetObject(a, OpenMode.ForRead), AttributeReference)).Single(Function(a) a.Tag = "ITEM#").TextString)
+            Dim oDesign As HyDrawSystem.Properties = New ObvaRia.SymbolProperty(doc).ReadSymbolProperties(oPort, "DesignData")
+            Assert.Equal({"12", "3000"}, {CStr(oDesign.Item("DesignFlow").Value), CStr(oDesign.Item("DesignPressure").Value)})
+        End Using
+        oHost.Stop()
+    End Sub
 End Class

@@ -36,7 +36,8 @@ INSERT INTO Properties VALUES
  (8,'LineSize','Line Size',3,3,'Connection',0,0,'',0,0,1,1,1,0,1,''),
  (9,'LinePressure','Line Pressure',3,1,'Connection',1,0,'>=',0,0,2,1,1,0,1,''),
  (10,'PortSize','Port Size',0,0,'Port',0,0,'',0,0,1,1,1,0,1,''),
- (11,'PortPressure','Port Pressure',3,1,'Port',1,0,'',0,0,2,1,1,0,1,''),
+ (11,'DesignPressure','Design Pressure',3,1,'Port',1,0,'',0,0,2,1,1,0,1,''),
+ (13,'DesignFlow','Design Flow',3,2,'Port',1,0,'',0,0,3,1,1,0,1,''),
  (12,'SealMaterial','Seal Material',4,0,'Component',0,0,'',0,0,8,1,1,0,1,'MasterSealMaterial');
 CREATE TABLE PropertyDataType(PropertyDataTypeID INTEGER PRIMARY KEY, DataType TEXT, IsNumeric INTEGER);
 -- The IDs are those of PropertySpec.EnumDataType.
