@@ -87,7 +87,7 @@ Public Class LibrariesData
             DeleteFolderAndSymbol(CInt(oChild(0)), SymbolLibraryPath, SymbolLibrary)
         Next
         For Each oSymbol As DataRow In GetSymbolListForNodeID(FolderID).Rows
-            Dim sFile As String = IO.Path.Combine(SymbolLibraryPath, oSymbol("Path").ToString).Replace("\"c, IO.Path.DirectorySeparatorChar)
+            Dim sFile As String = IO.Path.Combine(SymbolLibraryPath, oSymbol("Path").ToString, oSymbol("Path").ToString & "dwg", oSymbol("DrawingName").ToString & ".dwg").Replace("\"c, IO.Path.DirectorySeparatorChar)
             If IO.File.Exists(sFile) Then IO.File.Delete(sFile)
         Next
         oConn.Exec("DELETE FROM SymbolData WHERE NodeID=@p0", FolderID)

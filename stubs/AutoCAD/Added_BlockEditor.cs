@@ -2,8 +2,9 @@
 // BLOCKEDITOR), run as the host's own commands, and for the command line's keeping of a queued
 // AutoLISP expression as one line. While a block is open, the drawing's model space shows a copy of
 // the block's entities (its own entities are held aside); saving writes what model space then holds
-// back into the block definition; closing gives the drawing its own model space again. Not
-// Autodesk's code.
+// back into the block definition; closing gives the drawing its own model space again (asking
+// Save/Discard only when an object was added, changed or erased since the block was opened or saved).
+// Not Autodesk's code.
 using System.Collections.Generic;
 using System.Linq;
 using Autodesk.AutoCAD.DatabaseServices;
@@ -16,6 +17,9 @@ namespace Autodesk.AutoCAD.ApplicationServices
         {
             internal ObjectId Block;
             internal List<ObjectId> Held;
+            internal bool Changed;
+            internal ObjectEventHandler Change;
+            internal ObjectErasedEventHandler Erase;
         }
 
         private static readonly Dictionary<Document, Session> sessions = new Dictionary<Document, Session>();
@@ -38,6 +42,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
             }
             if (session == null) { CommandLine.Write("The block editor is not open.\n"); return; }
             if (name == "BSAVE") { Save(doc, session); return; }
+            if (rest.Length == 0 && !session.Changed) { Close(doc, session); return; }
             var answer = (rest.Length > 0 ? rest : CommandLine.ReadAnswer("Save changes to the block? [Save/Discard] <Save>: "))?.TrimStart('_');
             if (answer == null || answer == CommandLine.Cancel) return;
             bool save = answer.Length == 0 || "SAVE".StartsWith(answer.ToUpperInvariant());
@@ -54,9 +59,14 @@ namespace Autodesk.AutoCAD.ApplicationServices
             // Opening another block (a nested edit) keeps the open one's changes.
             if (session != null) { Save(doc, session); Close(doc, session); }
             var ms = db.ModelSpaceRecord;
-            sessions[doc] = new Session { Block = table[name], Held = ms.EntityIds.ToList() };
+            var opened = sessions[doc] = new Session { Block = table[name], Held = ms.EntityIds.ToList() };
             ms.EntityIds.Clear();
             db.DeepCloneObjects(new ObjectIdCollection(db.Get<BlockTableRecord>(table[name]).Live.ToArray()), ms.ObjectId, new IdMapping(), false);
+            opened.Change = (s, e) => opened.Changed = true;
+            opened.Erase = (s, e) => opened.Changed = true;
+            db.ObjectAppended += opened.Change;
+            db.ObjectModified += opened.Change;
+            db.ObjectErased += opened.Erase;
         }
 
         /// <summary>The block definition's entities become a copy of what model space holds.</summary>
@@ -67,6 +77,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
             foreach (var id in block.Live.ToList()) db.RemoveObject(id.Target);
             block.EntityIds.Clear();
             db.DeepCloneObjects(new ObjectIdCollection(db.ModelSpaceRecord.Live.ToArray()), session.Block, new IdMapping(), false);
+            session.Changed = false;
         }
 
         /// <summary>Drops the editing copy and gives model space its own entities back.</summary>
@@ -76,6 +87,9 @@ namespace Autodesk.AutoCAD.ApplicationServices
             foreach (var id in ms.Live.ToList()) doc.Database.RemoveObject(id.Target);
             ms.EntityIds.Clear();
             ms.EntityIds.AddRange(session.Held);
+            doc.Database.ObjectAppended -= session.Change;
+            doc.Database.ObjectModified -= session.Change;
+            doc.Database.ObjectErased -= session.Erase;
             sessions.Remove(doc);
         }
     }

@@ -237,7 +237,8 @@ namespace Autodesk.AutoCAD.Interop
         public void Export(string fileName, string extension, AcadSelectionSet selectionSet)
         {
             using (var bmp = ApplicationServices.DocumentExtension.CapturePreviewImage(doc, (uint)Math.Max(1, Width), (uint)Math.Max(1, Height)))
-                bmp.Save(fileName + "." + extension.ToLowerInvariant(), System.Drawing.Imaging.ImageFormat.Bmp);
+            using (var file = System.IO.File.Create(fileName + "." + extension.ToLowerInvariant()))
+                bmp.Save(file, System.Drawing.Imaging.ImageFormat.Bmp);
         }
     }
 

@@ -1,5 +1,5 @@
 // Stand-in for AutoCAD .NET API members the title block dialogs (020) and the port-name editor (071)
-// use: the application's preferences, a drawing's name state, fields, a layer's linetype, the
+// use (and 036's symbol previews: the model background colour): the application's preferences, a drawing's name state, fields, a layer's linetype, the
 // result-buffer enumerator and graphics refresh.
 // Not Autodesk's code.
 using System.Collections.Generic;
@@ -12,9 +12,17 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public string TemplateDwgPath { get; set; } = "";
     }
 
+    /// <summary>The application's display preferences.</summary>
+    public class PreferencesDisplay
+    {
+        /// <summary>Model space background as an OLE colour (black).</summary>
+        public uint GraphicsWinModelBackgrndColor { get; set; }
+    }
+
     public class Preferences
     {
         public PreferencesFiles Files { get; } = new PreferencesFiles();
+        public PreferencesDisplay Display { get; } = new PreferencesDisplay();
     }
 
     public static partial class Application

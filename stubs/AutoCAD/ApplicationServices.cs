@@ -202,6 +202,7 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
             if (string.Equals(name, "DWGNAME", StringComparison.OrdinalIgnoreCase)) return Path.GetFileName(DocumentManager.MdiActiveDocument?.Name ?? "");
             if (string.Equals(name, "DWGPREFIX", StringComparison.OrdinalIgnoreCase)) return (Path.GetDirectoryName(DocumentManager.MdiActiveDocument?.Name ?? "") ?? "") + Path.DirectorySeparatorChar;
             if (string.Equals(name, "BLOCKEDITOR", StringComparison.OrdinalIgnoreCase)) return BlockEditor.Variable;
+            if (string.Equals(name, "CMDACTIVE", StringComparison.OrdinalIgnoreCase)) return (short)(string.IsNullOrEmpty(DocumentManager.MdiActiveDocument?.CommandInProgress) ? 0 : 1);
             if (variables.TryGetValue(name, out var v)) return v;
             throw new ArgumentException("Unknown system variable " + name);
         }

@@ -42,7 +42,7 @@ Public Class OrificeDiscTests
         Dim oHost As AcadHost.Host = StartHost("0,0" & vbLf & "SAVE " & Saved & vbLf)
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .DataLibrary = "Generic", .SymbolType = "Hydraulic",
-            .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Valves")}
+            .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
         Dim ValveId As ObjectId, Message As String = "", PortX As Double
         Assert.True(oInsert.InsertSymbol(ValveId, Message), Message)
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()

@@ -33,7 +33,7 @@ Public Class DesignNoteListTests
         For Each Note As String In {"Set relief to 210 bar", "Torque 25 Nm"}
             Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 5 * Symbols.Count, .InsertPointY = 0,
                 .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
-                .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Valves")}
+                .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
             Dim SymbolId As ObjectId, Message As String = ""
             Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
             oProperty.SaveDesignNote(SymbolId, Note)

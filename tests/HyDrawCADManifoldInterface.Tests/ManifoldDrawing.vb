@@ -79,7 +79,7 @@ Public Class ManifoldDrawing
     Private Shared Function InsertLibrarySymbol(ByVal X As Double, ByVal CavityName As String) As ObjectId
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = X, .InsertPointY = 0,
             .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
-            .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Valves")}
+            .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
         Dim SymbolId As ObjectId, Message As String = ""
         Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument

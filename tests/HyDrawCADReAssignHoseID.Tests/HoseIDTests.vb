@@ -29,7 +29,7 @@ Public Class HoseIDTests
         For i As Integer = 0 To 2
             Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 5 * i, .InsertPointY = 0,
                 .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Hose", .DrawingName = "RELIEF_VALVE.dwg",
-                .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Valves")}
+                .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
             Dim SymbolId As ObjectId, Message As String = ""
             Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
             Hoses.Add(SymbolId)

@@ -31,7 +31,7 @@ Public Class ActuationChartTests
         oHost.Start({Path.Combine(Dir, "ObvaRia.dll"), Path.Combine(Dir, "HyDrawCADSolenoidActuationChart.dll")}, Nothing)
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 0, .InsertPointY = 0,
             .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
-            .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Valves")}
+            .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
         Dim SymbolId As ObjectId, Message As String = ""
         Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument

@@ -75,7 +75,7 @@ Public Class BlockEditorTests
     ''' <summary>Inserts the shipped relief valve and picks it, as the Library Explorer's insert does.</summary>
     Private Function InsertValve() As String
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve",
-            .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Valves")}
+            .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
         Dim SymbolId As ObjectId, Message As String = ""
         Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
         Using tr As Transaction = SymbolId.Database.TransactionManager.StartTransaction()
@@ -142,5 +142,37 @@ Public Class BlockEditorTests
             Assert.Equal(2, Entities.OfType(Of Line)().Count())
             Assert.Empty(BlockEntities(db, Entities.OfType(Of BlockReference)().Single().Name))
         End Using
+    End Sub
+    ''' <summary>The Library Explorer's Edit on the relief valve in Valves, Relief Valves, as a user clicks them.</summary>
+    Private Shared Function EditMasterValve() As String
+        JalmeLia.LibraryExplorer.SetResourceManager(New VestLocalization.ResManager)
+        Dim oPalette As New JalmeLia.LibraryExplorer()
+        Const Hidden As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim oTree As TreeView = CType(GetType(JalmeLia.LibraryExplorer).GetProperty("TreeViewComponent", Hidden).GetValue(oPalette), TreeView)
+        Dim oNode As TreeNode = oTree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Valves").Nodes(0)
+        GetType(JalmeLia.LibraryExplorer).GetMethod("TreeView1_NodeMouseClick", Hidden).Invoke(oPalette, {oTree, New TreeNodeMouseClickEventArgs(oNode, MouseButtons.Left, 1, 200, 0)})
+        Dim oList As Object = GetType(JalmeLia.LibraryExplorer).GetProperty("LSviewMenuSymbol", Hidden).GetValue(oPalette)
+        CType(oList.GetType().GetProperty("ListViewExplorer", Hidden).GetValue(oList), ListView).Items.Cast(Of ListViewItem).Single(Function(i) CStr(i.Tag).Contains("@RELIEF_VALVE@")).Selected = True
+        CType(oList.GetType().GetProperty("EditSymbolToolStripMenuItem", Hidden).GetValue(oList), ToolStripMenuItem).PerformClick()
+        Return ""
+    End Function
+
+    ''' <summary>A master symbol edited from the Library Explorer and saved with SaveChanges: the library's
+    ''' drawing (in a copy of the library) is written again with the lines drawn in the block editor.</summary>
+    <Fact>
+    Public Sub MasterSymbolEditSaveChangesRewritesTheLibraryDrawing()
+        Dim Copy As String = Path.Combine(Path.GetTempPath(), "jalmelia-lib-" & Guid.NewGuid.ToString("N"))
+        For Each f As String In Directory.GetFiles(Library, "*", SearchOption.AllDirectories)
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(Copy, f.Substring(Library.Length + 1))))
+            File.Copy(f, Path.Combine(Copy, f.Substring(Library.Length + 1)))
+        Next
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.SymbolLibraryPath = Path.Combine(Copy, "Symbols")
+        Run(New StringWriter(), New Func(Of String)(AddressOf EditMasterValve), New Func(Of String)(AddressOf DrawTwoLines), "SaveChanges")
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg", "RELIEF_VALVE.dwg"), FileShare.Read, True, "")
+            Assert.Equal(4, BlockEntities(db, BlockTableRecord.ModelSpace).OfType(Of Line)().Count())
+        End Using
+        oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
     End Sub
 End Class

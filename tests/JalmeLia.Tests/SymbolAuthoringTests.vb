@@ -53,7 +53,7 @@ Public Class SymbolAuthoringTests
         Dim oHost As New AcadHost.Host(New StringReader("SAVE " & Valve & vbLf), New StringWriter())
         oHost.Start({PlugIn}, Nothing)
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve",
-            .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Valves")}
+            .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
         Dim SymbolId As ObjectId, Message As String = ""
         Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
         Dim BlockName As String

@@ -26,7 +26,7 @@ Public Class AccessoryTests
             oHost.Start({Path.Combine(Path.GetDirectoryName(GetType(AccessoryTests).Assembly.Location), "ObvaRia.dll")}, Drawing.DrawingPath)
             Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 4, .InsertPointY = 0, .ModelCode = "V-10-N",
                 .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
-                .DrawingFolderPath = Path.Combine(Path.GetDirectoryName(GetType(AccessoryTests).Assembly.Location), "HyDrawLibrary", "Symbols", "Hydraulic Symbols", "Valves")}
+                .DrawingFolderPath = Path.Combine(Path.GetDirectoryName(GetType(AccessoryTests).Assembly.Location), "HyDrawLibrary", "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
             Dim ValveId As ObjectId, Message As String = ""
             Assert.True(oInsert.InsertSymbol(ValveId, Message), Message)
             oHost.Run()

@@ -2,7 +2,7 @@
 // assemblies the way NETLOAD does, opens a drawing and raises the document events, then reads typed
 // lines (stdin or --script file): a command name runs that command, the following lines answer its
 // prompts; OPEN <file>, SAVE [file], PICK <handles> (the pickfirst set) and QUIT are its own lines,
-// as are the block editor's BEDIT, -BEDIT, BCLOSE, BSAVE (Added_BlockEditor.cs) and AutoLISP lines (Lisp.cs).
+// as are ZOOM (no view: a no-op), the block editor's BEDIT, -BEDIT, BCLOSE, BSAVE (Added_BlockEditor.cs) and AutoLISP lines (Lisp.cs).
 //   mono AcadHost.exe --load A.dll [--load B.dll] [--script session.txt] [drawing]
 // Not Autodesk's code.
 using System;
@@ -144,6 +144,9 @@ namespace AcadHost
                     doc.Database.SaveAs(save, DwgVersion.Current);
                     doc.Name = Path.GetFullPath(save);
                     CommandLine.Write("Saved " + save + "\n");
+                    return;
+                case "ZOOM": // no view to zoom: the option is taken and nothing changes
+                    if (rest.Length == 0) CommandLine.ReadAnswer("Specify corner of window, enter a scale factor (nX or nXP), or [All/Center/Dynamic/Extents/Previous/Scale/Window/Object] <real time>: ");
                     return;
                 case "BEDIT": case "-BEDIT": case "BCLOSE": case "BSAVE":
                     BlockEditor.Command(name.ToUpperInvariant(), rest, doc);
