@@ -57,7 +57,7 @@ Public Class HyDrawGenData
     End Function
 
     Public Function GetLibraryDetail(ByVal LibraryID As Integer) As DataTable
-        Return oConn.Table("SELECT LibraryID, LibraryName, ParentLibraryID, ApplicationID, DatabaseName, LibraryPath FROM Libraries WHERE LibraryID=@p0", LibraryID)
+        Return oConn.Table("SELECT * FROM Libraries WHERE LibraryID=@p0", LibraryID)
     End Function
 
     ''' <summary>The library of that name, with its ID also under the column name ID.</summary>

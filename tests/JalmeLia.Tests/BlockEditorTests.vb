@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.IO
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.ApplicationServices
@@ -157,22 +158,50 @@ Public Class BlockEditorTests
         Return ""
     End Function
 
+    Private Shared Sub UseSymbolLibrary(ByVal Folder As String)
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.SymbolLibraryPath = Folder
+    End Sub
+
+    ''' <summary>A copy of the shipped symbol library in the temp folder, made the symbol library (Options).</summary>
+    Private Shared Function CopyOfTheLibrary() As String
+        Dim Copy As String = Path.Combine(Path.GetTempPath(), "jalmelia-lib-" & Guid.NewGuid.ToString("N"))
+        For Each f As String In Directory.GetFiles(Path.Combine(Library, "Symbols"), "*", SearchOption.AllDirectories)
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(Copy, f.Substring(Library.Length + 1))))
+            File.Copy(f, Path.Combine(Copy, f.Substring(Library.Length + 1)))
+        Next
+        UseSymbolLibrary(Path.Combine(Copy, "Symbols"))
+        Return Copy
+    End Function
+
     ''' <summary>A master symbol edited from the Library Explorer and saved with SaveChanges: the library's
     ''' drawing (in a copy of the library) is written again with the lines drawn in the block editor.</summary>
     <Fact>
     Public Sub MasterSymbolEditSaveChangesRewritesTheLibraryDrawing()
-        Dim Copy As String = Path.Combine(Path.GetTempPath(), "jalmelia-lib-" & Guid.NewGuid.ToString("N"))
-        For Each f As String In Directory.GetFiles(Library, "*", SearchOption.AllDirectories)
-            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(Copy, f.Substring(Library.Length + 1))))
-            File.Copy(f, Path.Combine(Copy, f.Substring(Library.Length + 1)))
-        Next
-        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
-        oUtility.SymbolLibraryPath = Path.Combine(Copy, "Symbols")
+        Dim Copy As String = CopyOfTheLibrary()
         Run(New StringWriter(), New Func(Of String)(AddressOf EditMasterValve), New Func(Of String)(AddressOf DrawTwoLines), "SaveChanges")
         Using db As New Database(False, True)
             db.ReadDwgFile(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg", "RELIEF_VALVE.dwg"), FileShare.Read, True, "")
             Assert.Equal(4, BlockEntities(db, BlockTableRecord.ModelSpace).OfType(Of Line)().Count())
         End Using
-        oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
+        UseSymbolLibrary(Path.Combine(Library, "Symbols"))
+    End Sub
+
+    ''' <summary>SaveAsNew in a master symbol edit (the relief valve, two lines drawn): the library gets a new
+    ''' symbol drawing in this year's folder holding the valve and the lines, and a row under the same menu folder.</summary>
+    <Fact>
+    Public Sub MasterSymbolEditSaveAsNewAddsALibrarySymbol()
+        Dim Copy As String = CopyOfTheLibrary()
+        Run(New StringWriter(), New Func(Of String)(AddressOf EditMasterValve), New Func(Of String)(AddressOf DrawTwoLines), "SaveAsNew")
+        Dim Year As String = Date.Now.Year.ToString()
+        Dim NewSymbol As String = Directory.GetFiles(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "Symbols", Year, Year & "dwg")).Single()
+        Using db As New Database(False, True)
+            db.ReadDwgFile(NewSymbol, FileShare.Read, True, "")
+            Assert.Equal(4, BlockEntities(db, BlockTableRecord.ModelSpace).OfType(Of Line)().Count())
+        End Using
+        Dim Rows As DataTable = New TalvaBex.SymbolLibraryData(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "MenuData", "HydraulicGenericData.mdb")).GetPageData(4)
+        Assert.Equal({"RELIEF_VALVE", Path.GetFileNameWithoutExtension(NewSymbol)}, Rows.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("DrawingName"))).ToArray())
+        Assert.Equal(Year, CStr(Rows.Rows(1)("Path")))
+        UseSymbolLibrary(Path.Combine(Library, "Symbols"))
     End Sub
 End Class

@@ -14,11 +14,7 @@ Public Class PaletteTests
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "manage-palettes-" & Guid.NewGuid.ToString("N"))
     Private Shared ReadOnly Library As String = Path.Combine(Dir, "HyDrawLibrary")
 
-    ''' <summary>
-    ''' Copies the shipped library and files the pump as this generation's palettes keep symbols: its
-    ''' row's Path names the category folder ("001"), whose drawings stand in Symbols\001\001dwg, the
-    ''' way the shipped sub-system menu files its sub-system.
-    ''' </summary>
+    ''' <summary>Copies the shipped library and makes it the library (Options).</summary>
     Shared Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Dir, "config"))
         Dim Shipped As String = Path.Combine(Path.GetDirectoryName(GetType(PaletteTests).Assembly.Location), "HyDrawLibrary")
@@ -26,17 +22,6 @@ Public Class PaletteTests
             Directory.CreateDirectory(Path.GetDirectoryName(Library & f.Substring(Shipped.Length)))
             File.Copy(f, Library & f.Substring(Shipped.Length))
         Next
-        Dim Hydraulic As String = Path.Combine(Library, "Symbols", "Hydraulic Symbols")
-        Directory.CreateDirectory(Path.Combine(Hydraulic, "Symbols", "001", "001dwg"))
-        File.Copy(Path.Combine(Hydraulic, "Pumps", "PUMP_FIXED.dwg"), Path.Combine(Hydraulic, "Symbols", "001", "001dwg", "PUMP_FIXED.dwg"))
-        Using cn As New SqliteConnection("Data Source=" & Path.Combine(Hydraulic, "MenuData", "HydraulicGenericData.mdb"))
-            cn.Open()
-            Using cmd As New SqliteCommand("UPDATE SymbolData SET Path = @Path WHERE DrawingName = @Name", cn)
-                cmd.Parameters.AddWithValue("@Path", "001")
-                cmd.Parameters.AddWithValue("@Name", "PUMP_FIXED")
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")

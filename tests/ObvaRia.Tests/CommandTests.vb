@@ -50,7 +50,7 @@ Public Class CommandTests
     Private Shared Function InsertLibrarySymbol(ByVal Name As String, ByVal Folder As String, ByVal ComponentType As String, ByVal X As Double, ByVal Y As Double) As ObjectId
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = X, .InsertPointY = Y,
             .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = ComponentType, .DrawingName = Name & ".dwg",
-            .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", Folder)}
+            .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", Folder, Folder & "dwg")}
         Dim SymbolId As ObjectId, Message As String = ""
         Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
         Return SymbolId
