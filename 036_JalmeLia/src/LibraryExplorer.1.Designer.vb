@@ -290,6 +290,21 @@ Partial Class LibraryExplorer
         Me.TabControl1.Controls.Add(Me.TabPort)
         Me.TabControl1.Controls.Add(Me.TabSubstem)
         Me.TabInsert.Controls.Add(Me.SplitContainerMain)
+        ' The tabs fill the palette above the help line; on the component tab the search criteria
+        ' (Panel1) stand over the library (Panel2), as the code collapses one or the other.
+        Me.TabControl1.Dock = DockStyle.Fill
+        Me.TabControl1.ImageList = Me.ImageTab
+        Me.Panel7.Dock = DockStyle.Bottom
+        Me.Panel7.Height = 24
+        Me.Panel7.Controls.Add(Me.LblHelp)
+        Me.LblHelp.Dock = DockStyle.Fill
+        Me.SplitContainerMain.Dock = DockStyle.Fill
+        Me.SplitContainerMain.Orientation = Orientation.Horizontal
+        Me.SplitContainerMain.Panel1.Controls.Add(Me.PanelSearch)
+        Me.SplitContainerMain.Panel1.Controls.Add(Me.PanelTopSearch)
+        Me.SplitContainerMain.Panel2.Controls.Add(Me.PanelLibrary)
+        Me.PanelTopSearch.Dock = DockStyle.Top
+        Me.PanelSearch.Dock = DockStyle.Fill
     End Sub
 
 End Class
