@@ -1,6 +1,6 @@
-// Stand-in for AutoCAD .NET API members the title block dialogs (020) and the port-name editor (071)
-// use (and 036's symbol previews: the model background colour): the application's preferences, a drawing's name state, fields, a layer's linetype, the
-// result-buffer enumerator and graphics refresh.
+// Stand-in for AutoCAD .NET API members the title block dialogs (020), the port-name editor (071)
+// and 036's symbol previews use: the application's preferences (files, model background colour), a
+// drawing's name state, fields, a layer's linetype, the result-buffer enumerator and graphics refresh.
 // Not Autodesk's code.
 using System.Collections.Generic;
 

@@ -146,7 +146,7 @@ namespace AcadHost
                     CommandLine.Write("Saved " + save + "\n");
                     return;
                 case "ZOOM": // no view to zoom: the option is taken and nothing changes
-                    if (rest.Length == 0) CommandLine.ReadAnswer("Specify corner of window, enter a scale factor (nX or nXP), or [All/Center/Dynamic/Extents/Previous/Scale/Window/Object] <real time>: ");
+                    if (rest.Length == 0) CommandLine.ReadAnswer("Zoom option: ");
                     return;
                 case "BEDIT": case "-BEDIT": case "BCLOSE": case "BSAVE":
                     BlockEditor.Command(name.ToUpperInvariant(), rest, doc);
