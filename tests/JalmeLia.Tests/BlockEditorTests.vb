@@ -144,33 +144,30 @@ Public Class BlockEditorTests
             Assert.Empty(BlockEntities(db, Entities.OfType(Of BlockReference)().Single().Name))
         End Using
     End Sub
+
     ''' <summary>The Library Explorer's Edit on the relief valve in Valves, Relief Valves, as a user clicks them.</summary>
     Private Shared Function EditMasterValve() As String
-        JalmeLia.LibraryExplorer.SetResourceManager(New VestLocalization.ResManager)
-        Dim oPalette As New JalmeLia.LibraryExplorer()
-        Const Hidden As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Dim oTree As TreeView = CType(GetType(JalmeLia.LibraryExplorer).GetProperty("TreeViewComponent", Hidden).GetValue(oPalette), TreeView)
+        Dim oPalette As JalmeLia.LibraryExplorer = LibraryExplorerTests.NewPalette()
+        Dim oTree As TreeView = LibraryExplorerTests.Find(Of TreeView)(oPalette, "TreeViewComponent")
         Dim oNode As TreeNode = oTree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Valves").Nodes(0)
-        GetType(JalmeLia.LibraryExplorer).GetMethod("TreeView1_NodeMouseClick", Hidden).Invoke(oPalette, {oTree, New TreeNodeMouseClickEventArgs(oNode, MouseButtons.Left, 1, 200, 0)})
-        Dim oList As Object = GetType(JalmeLia.LibraryExplorer).GetProperty("LSviewMenuSymbol", Hidden).GetValue(oPalette)
+        LibraryExplorerTests.Handle(oPalette, "TreeView1_NodeMouseClick", oTree, New TreeNodeMouseClickEventArgs(oNode, MouseButtons.Left, 1, 200, 0))
+        Dim oList As Control = LibraryExplorerTests.Find(Of Control)(oPalette, "LSviewMenuSymbol")
+        Const Hidden As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         CType(oList.GetType().GetProperty("ListViewExplorer", Hidden).GetValue(oList), ListView).Items.Cast(Of ListViewItem).Single(Function(i) CStr(i.Tag).Contains("@RELIEF_VALVE@")).Selected = True
         CType(oList.GetType().GetProperty("EditSymbolToolStripMenuItem", Hidden).GetValue(oList), ToolStripMenuItem).PerformClick()
         Return ""
     End Function
 
-    Private Shared Sub UseSymbolLibrary(ByVal Folder As String)
-        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
-        oUtility.SymbolLibraryPath = Folder
-    End Sub
-
-    ''' <summary>A copy of the shipped symbol library in the temp folder, made the symbol library (Options).</summary>
+    ''' <summary>A copy of the shipped symbol library in the temp folder, made the symbol library (Options)
+    ''' for this test (the next test's constructor points back at the shipped one).</summary>
     Private Shared Function CopyOfTheLibrary() As String
         Dim Copy As String = Path.Combine(Path.GetTempPath(), "jalmelia-lib-" & Guid.NewGuid.ToString("N"))
         For Each f As String In Directory.GetFiles(Path.Combine(Library, "Symbols"), "*", SearchOption.AllDirectories)
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(Copy, f.Substring(Library.Length + 1))))
             File.Copy(f, Path.Combine(Copy, f.Substring(Library.Length + 1)))
         Next
-        UseSymbolLibrary(Path.Combine(Copy, "Symbols"))
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.SymbolLibraryPath = Path.Combine(Copy, "Symbols")
         Return Copy
     End Function
 
@@ -184,7 +181,6 @@ Public Class BlockEditorTests
             db.ReadDwgFile(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg", "RELIEF_VALVE.dwg"), FileShare.Read, True, "")
             Assert.Equal(4, BlockEntities(db, BlockTableRecord.ModelSpace).OfType(Of Line)().Count())
         End Using
-        UseSymbolLibrary(Path.Combine(Library, "Symbols"))
     End Sub
 
     ''' <summary>SaveAsNew in a master symbol edit (the relief valve, two lines drawn): the library gets a new
@@ -202,6 +198,5 @@ Public Class BlockEditorTests
         Dim Rows As DataTable = New TalvaBex.SymbolLibraryData(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "MenuData", "HydraulicGenericData.mdb")).GetPageData(4)
         Assert.Equal({"RELIEF_VALVE", Path.GetFileNameWithoutExtension(NewSymbol)}, Rows.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("DrawingName"))).ToArray())
         Assert.Equal(Year, CStr(Rows.Rows(1)("Path")))
-        UseSymbolLibrary(Path.Combine(Library, "Symbols"))
     End Sub
 End Class

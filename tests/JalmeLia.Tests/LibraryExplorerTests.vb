@@ -17,7 +17,8 @@ Public Class LibraryExplorerTests
     Private Shared ReadOnly PlugIn As String = GetType(LibraryExplorer).Assembly.Location
     Private Shared ReadOnly Library As String = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary")
 
-    Shared Sub New()
+    ''' <summary>Points the library paths at the library built beside the tests, before each test.</summary>
+    Public Sub New()
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
@@ -32,18 +33,18 @@ Public Class LibraryExplorerTests
     End Function
 
     ''' <summary>The palette as LoadLibraryExplorer makes it once the licence passes (its constructor fills the tree).</summary>
-    Private Shared Function NewPalette() As LibraryExplorer
+    Friend Shared Function NewPalette() As LibraryExplorer
         LibraryExplorer.SetResourceManager(New VestLocalization.ResManager)
         Dim oPalette As New LibraryExplorer()
         Assert.True(LibraryExplorer.isInitialize)
         Return oPalette
     End Function
 
-    Private Shared Function Find(Of T As Control)(ByVal oPalette As LibraryExplorer, ByVal Name As String) As T
+    Friend Shared Function Find(Of T As Control)(ByVal oPalette As LibraryExplorer, ByVal Name As String) As T
         Return CType(GetType(LibraryExplorer).GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oPalette), T)
     End Function
 
-    Private Shared Sub Handle(ByVal Owner As Object, ByVal Name As String, ParamArray Args As Object())
+    Friend Shared Sub Handle(ByVal Owner As Object, ByVal Name As String, ParamArray Args As Object())
         Owner.GetType().GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Owner, Args)
     End Sub
 
@@ -98,6 +99,7 @@ Public Class LibraryExplorerTests
             Assert.Empty(CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId))
         End Using
     End Sub
+
     ''' <summary>Behind InsertExtPort's licence check: the port chosen in the palette (the library's circle port, item
     ''' P1, design flow and pressure typed in), dropped beside an envelope's top edge, stands on that edge and
     ''' carries the item number and the design values.</summary>
