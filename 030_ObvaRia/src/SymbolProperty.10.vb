@@ -400,9 +400,12 @@ Partial Public Class SymbolProperty
         For Each oSpec As HyDrawSystem.PropertySpec In ReadDesignProperties(oEntity)
             oItem.DesignData.AddProperty(oSpec)
         Next
-        For Each oSpec As HyDrawSystem.PropertySpec In ReadSymbolProperties(oEntity, strInternalProperties)
-            oItem.InternalProperties.AddProperty(oSpec)
-        Next
+        Dim oXml As New Xml.XmlDocument
+        Try
+            oXml.LoadXml(GetPropertiesXMLStringFromEntity(oEntity))
+            If oXml.DocumentElement(strInternalProperties) IsNot Nothing Then oItem.InternalProperties = GetInternalPropertyDataFromXMLNode(oXml.DocumentElement(strInternalProperties))
+        Catch ex As System.Exception
+        End Try
         ReadDisplayProp(oEntity, oItem)
         oItem.LinkedData = ReadLinkedData(oEntity)
         oItem.Accessories = ReadAccessory(oEntity)

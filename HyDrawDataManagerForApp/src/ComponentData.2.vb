@@ -113,10 +113,16 @@ Partial Public Class ComponentData
         Return oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE Scope='Component' AND IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.ApplicationID=@p0 GROUP BY PropertyID HAVING COUNT(*)=(SELECT COUNT(*) FROM ComponentType WHERE ApplicationID=@p0)) ORDER BY SortKey", ApplicationID)
     End Function
 
-    ''' <summary>The properties every accessory type (of an application, of the types in a table, or of one type) has.</summary>
+    ''' <summary>The properties every accessory type (of an application, of the types in a table, or of one type) has, after the model's own columns (as TypeProperties gives them).</summary>
     Private Function AccessoryCommon(ByVal TypeFilter As String, ParamArray Values() As Object) As DataTable
-        Return oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.IsAccessory=1 AND " & TypeFilter &
+        Dim oTable As DataTable = oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.IsAccessory=1 AND " & TypeFilter &
                            " GROUP BY PropertyID HAVING COUNT(*)=(SELECT COUNT(*) FROM ComponentType c WHERE c.IsAccessory=1 AND " & TypeFilter & ")) ORDER BY SortKey", Values)
+        For Each sName As String In {"PartNumber", "BaseModel", "Manufacturer", "ModelCode"}
+            Dim oRow As DataRow = oTable.NewRow()
+            oRow.ItemArray = {0, sName, sName, 0, 0, 0}
+            oTable.Rows.InsertAt(oRow, 0)
+        Next
+        Return oTable
     End Function
 
     Public Function GetAccesCommonProperties(ByVal ApplicationID As Integer) As DataTable
@@ -124,7 +130,7 @@ Partial Public Class ComponentData
     End Function
 
     Public Function GetAccesCommonProperties(ByVal CompIDTable As DataTable) As DataTable
-        Return AccessoryCommon("c.ComponentTypeID IN (@p0)", CObj(CompIDTable.AsEnumerable.Select(Function(r) r(0)).ToArray))
+        Return AccessoryCommon("c.ComponentTypeID IN (@p0)", CObj(CompIDTable.AsEnumerable.Select(Function(r) r("ComponentTypeID")).ToArray))
     End Function
 
     Public Function GetAccesCommonProperties(ByVal ComponentType As String) As DataTable
@@ -148,7 +154,7 @@ Partial Public Class ComponentData
     End Function
 
     Public Function GetDesignProperties(ByVal InternalName As String) As DataTable
-        Return oConn.Table("SELECT " & PropertyColumns & ", SearchOperator, SearchDeviation, LinkedModelPropertyID FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName)
+        Return oConn.Table("SELECT " & PropertyColumns & ", SearchOperator, SearchDeviation, LinkedModelPropertyID AS ModelPropertyID FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName)
     End Function
 
     Public Function GetPropertyDetailsByID(ByVal PropertyID As Integer) As DataTable

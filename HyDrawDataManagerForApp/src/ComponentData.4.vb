@@ -14,9 +14,10 @@ Partial Public Class ComponentData
     Private Function TypeProperties(ByVal ComponentTypeID As Integer, ByVal ModelCode As String, Optional ByVal PartNumber As String = "") As Properties
         Dim oModel As DataTable = ModelTable("m.ComponentTypeID=@p0 AND ((@p1<>'' AND m.ModelCode=@p1) OR (@p2<>'' AND m.PartNumber=@p2))", ComponentTypeID, If(ModelCode, ""), If(PartNumber, ""))
         Dim oProperties As Properties = ToProperties(GetCompCustProperty(ComponentTypeID.ToString), If(oModel.Rows.Count > 0, oModel.Rows(0), Nothing))
-        ' A named model also gives its own columns, which the callers read as properties (ModelCode).
-        For Each sName As String In If(oModel.Rows.Count > 0, New String() {"ModelCode", "Manufacturer", "BaseModel", "PartNumber"}, New String() {})
-            oProperties.AddProperty(New PropertySpec(sName, sName) With {.Value = oModel.Rows(0)(sName).ToString, .InitalValue = oModel.Rows(0)(sName).ToString})
+        ' The model's own columns, which the callers read as properties (ModelCode); empty when no model is named.
+        For Each sName As String In New String() {"ModelCode", "Manufacturer", "BaseModel", "PartNumber"}
+            Dim sValue As String = If(oModel.Rows.Count > 0, oModel.Rows(0)(sName).ToString, String.Empty)
+            oProperties.AddProperty(New PropertySpec(sName, sName) With {.Value = sValue, .InitalValue = sValue})
         Next
         Return oProperties
     End Function

@@ -55,7 +55,8 @@ Partial Public Class ComponentData
     ''' model code, the model family and a linked symbol, each left out when empty.
     ''' </summary>
     Protected Function SearchWhere(ByVal ComponentTypeIDs As Object, ByVal Manufacturers As Object, ByVal ModelCode As String, ByVal BaseModel As String, ByVal SymbolName As String, ByVal LibraryID As Integer, Optional ByVal PartNumber As String = "") As Object()
-        Dim Types() As Object = AsArray(ComponentTypeIDs), Makers() As Object = AsArray(Manufacturers)
+        ' Type ID 0 (all types) leaves the types out.
+        Dim Types() As Object = AsArray(ComponentTypeIDs).Where(Function(o) Val(o) <> 0).ToArray, Makers() As Object = AsArray(Manufacturers)
         Dim sWhere As String = "(@p0=0 OR m.ComponentTypeID IN (@p1)) AND (@p2=0 OR m.Manufacturer IN (@p3)) AND m.ModelCode LIKE @p4 AND (@p5='' OR m.BaseModel=@p5) AND m.PartNumber LIKE @p8" &
             " AND (@p6='' OR m.ModelCodeID IN (SELECT ModelCodeID FROM ModelSymbol WHERE SymbolName=@p6 AND (@p7=0 OR LibraryID=@p7)))"
         Return New Object() {sWhere, Types.Length, Types, Makers.Length, Makers, "%" & If(ModelCode, "").Trim & "%", If(BaseModel, "").Trim, If(SymbolName, "").Trim, LibraryID, "%" & If(PartNumber, "").Trim & "%"}
@@ -145,7 +146,10 @@ Partial Public Class ComponentData
     Public Function GetAccessories(ByVal ComponentTypeId As Object, ByVal Manufacturer As Object, ByVal ModelCode As String, ByVal SearchCriteria As String(), ByVal ApplicationID As Integer, ByVal UnitType As Integer, ByVal SearchCondition As String(), ByVal AsComponent As Boolean, ByVal ByModelCode As Boolean) As DataTable
         Dim Where() As Object = SearchWhere(ComponentTypeId, Manufacturer, If(ByModelCode, ModelCode, ""), "", "", 0, If(ByModelCode, "", ModelCode))
         Where(0) = CStr(Where(0)) & If(AsComponent, "", " AND c.IsAccessory=1")
-        Return Search(Where, SearchCriteria, SearchCondition)
+        ' The accessory dialog keeps each added row's ComponentTypeID.
+        Dim oTable As DataTable = ModelTable(ModelColumns.Replace(" FROM ", ", m.ComponentTypeID FROM "), CStr(Where(0)), Where.Skip(1).ToArray)
+        ApplySearchCriteria(oTable, SearchCriteria, SearchCondition)
+        Return oTable
     End Function
 
     Public Function GetAcessoryList(ByVal ApplicationID As Integer, ByVal CompTypeId As Integer, ByVal ModelCode As String, ByVal Manufacturer As String, ByVal SearchCriteria As String(), ByVal UnitType As Integer, ByVal SearchCondition As String()) As DataTable

@@ -60,12 +60,37 @@ End Class
 Public MustInherit Class ComponentBase
     Public Property Symbol As New SymbolInstance
     Public Property InternalProperties As New InternalProps
-    Public Property ModelData As New ModelData
-    Public Property DesignData As New DesignData
     Public Property LinkedData As New LinkedData
     Public Property Accessories As New Accessories
     Public Property ComponentType As String = String.Empty
     Public Property Application As String = String.Empty
+    Private oModelData As ModelData
+    Private oDesignData As DesignData
+
+    Public Sub New()
+        ModelData = New ModelData
+        DesignData = New DesignData
+    End Sub
+
+    Public Property ModelData As ModelData
+        Get
+            Return oModelData
+        End Get
+        Set(value As ModelData)
+            oModelData = value
+            If value IsNot Nothing Then value.Owner = Me
+        End Set
+    End Property
+
+    Public Property DesignData As DesignData
+        Get
+            Return oDesignData
+        End Get
+        Set(value As DesignData)
+            oDesignData = value
+            If value IsNot Nothing Then value.Owner = Me
+        End Set
+    End Property
 End Class
 
 Public Class Component

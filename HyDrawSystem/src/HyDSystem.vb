@@ -1,8 +1,8 @@
 ''' <summary>
 ''' The hydraulic system of one drawing: its components, ports, connection lines, envelopes and
-''' system accessories. Each item is found by the handle of the entity that shows it. Editors of
-''' the model (the property grids) report a change through the Notify methods, which raise the
-''' events the drawing side handles to write the change back.
+''' system accessories. Each item is found by the handle of the entity that shows it. A new value of
+''' an item's model or design property, and a change the property grids report through the Notify
+''' methods, raise the events the drawing side handles to write the change back.
 ''' </summary>
 Public Class HyDSystem
 
@@ -26,6 +26,27 @@ Public Class HyDSystem
     Public Event ObjectAccesryModelDataChanged As EventHandler(Of ObjectAccesryChangedEventArgs)
     Public Event SystemAccesryItemIDChanged As EventHandler(Of AccesryPropertyChangedEventArgs)
     Public Event SystemAccesryModelDataChanged As EventHandler(Of AccesryPropertyChangedEventArgs)
+
+    ''' <summary>The systems made so far, so a property's new value reaches the one that holds its item.</summary>
+    Private Shared ReadOnly oSystems As New List(Of WeakReference)
+
+    Public Sub New()
+        SyncLock oSystems
+            oSystems.RemoveAll(Function(w) Not w.IsAlive)
+            oSystems.Add(New WeakReference(Me))
+        End SyncLock
+    End Sub
+
+    ''' <summary>Reports a new model or design value of the item to each system that holds the item.</summary>
+    Friend Shared Sub NotifyValueChanged(ByVal oItem As ComponentBase, ByVal oSpec As PropertySpec, ByVal oldValue As Object)
+        Dim oHolders As HyDSystem()
+        SyncLock oSystems
+            oHolders = oSystems.Select(Function(w) TryCast(w.Target, HyDSystem)).Where(Function(o) o IsNot Nothing AndAlso o.GetItembyID(oItem.Symbol.ShapeID) Is oItem).ToArray()
+        End SyncLock
+        For Each oSystem As HyDSystem In oHolders
+            oSystem.NotifyObjectPropertyChanged(oItem, oSpec, oldValue)
+        Next
+    End Sub
 
     ''' <summary>The item shown by the entity of this handle value, or Nothing.</summary>
     Public Function GetItembyID(ByVal shapeID As String) As ComponentBase

@@ -341,11 +341,11 @@ Public Class HyDrawPropertyGrid
             Return If(oSpec.Value, String.Empty).ToString()
         End Function
 
-        ''' <summary>Sets the value and reports the change to the item's system, which writes it back.</summary>
+        ''' <summary>Sets the value; a model or design property reports it to its item's system itself, the symbol's own ones are reported here.</summary>
         Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
             Dim oldValue As Object = oSpec.Value
             oSpec.Value = value
-            If oItem IsNot Nothing AndAlso oLastSystem IsNot Nothing AndAlso oLastSystem.GetItembyID(oItem.Symbol.ShapeID) Is oItem Then
+            If oSpec.Owner Is Nothing AndAlso oItem IsNot Nothing AndAlso oLastSystem IsNot Nothing AndAlso oLastSystem.GetItembyID(oItem.Symbol.ShapeID) Is oItem Then
                 oLastSystem.NotifyObjectPropertyChanged(oItem, oSpec, oldValue)
             End If
         End Sub

@@ -3,6 +3,18 @@ Public Class Properties
     Implements IEnumerable
 
     Private ReadOnly oSpecs As New List(Of PropertySpec)
+    Private oOwner As ComponentBase
+
+    ''' <summary>The item whose model or design data this is; its properties report their new values to the item's system.</summary>
+    Friend Property Owner As ComponentBase
+        Get
+            Return oOwner
+        End Get
+        Set(value As ComponentBase)
+            oOwner = value
+            oSpecs.ForEach(Sub(s) s.Owner = value)
+        End Set
+    End Property
 
     Default Public ReadOnly Property Item(ByVal internalName As String) As PropertySpec
         Get
@@ -32,6 +44,7 @@ Public Class Properties
     Public Sub AddProperty(ByVal oSpec As PropertySpec)
         RemoveProperty(oSpec.InternalName)
         oSpecs.Add(oSpec)
+        oSpec.Owner = oOwner
     End Sub
 
     Public Sub RemoveProperty(ByVal internalName As String)

@@ -22,7 +22,21 @@ Public Class PropertySpec
 
     Public Property InternalName As String = String.Empty
     Public Property Name As String = String.Empty
-    Public Property Value As Object = String.Empty
+    Private oValue As Object = String.Empty
+    ''' <summary>The item whose model or design data holds the property.</summary>
+    Friend Owner As ComponentBase
+
+    ''' <summary>A new value of a property of an item is reported to the system that holds the item, which writes it back to the drawing.</summary>
+    Public Property Value As Object
+        Get
+            Return oValue
+        End Get
+        Set(value As Object)
+            Dim oldValue As Object = oValue
+            oValue = value
+            If Owner IsNot Nothing AndAlso Not Equals(oldValue, value) Then HyDSystem.NotifyValueChanged(Owner, Me, oldValue)
+        End Set
+    End Property
     Public Property InitalValue As Object = String.Empty
     Public Property Datatype As Integer = EnumDataType.Text
     Public Property UnitCategory As Integer

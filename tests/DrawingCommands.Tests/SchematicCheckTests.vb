@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Xunit
 
-''' <summary>021's schematic check, opened by its own public entry, on three valves whose ports are not connected.</summary>
+''' <summary>021's schematic check, opened by its own public entry, on three valves with no model whose ports are not connected.</summary>
 Public Class SchematicCheckTests
     <Fact>
     Public Sub Run_ReportsTheUnconnectedPorts()
@@ -12,7 +12,7 @@ Public Class SchematicCheckTests
         oForm.Show()
         CType(oForm.Controls.Find("BtnRun", True)(0), Button).PerformClick()
         Dim oReport As DataGridView = oForm.Controls.Find("ComponentsUC", True)(0).Controls.Find("ShowReportDatagrid", True)(0)
-        Assert.Equal("P Is not connected,T Is not connected", oReport.Rows(0).Cells(1).Value)
+        Assert.Equal("Model code missing,P Is not connected,T Is not connected", oReport.Rows(0).Cells(1).Value)
         oForm.Close()
     End Sub
 End Class
