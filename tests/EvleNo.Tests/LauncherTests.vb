@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 Imports Xunit
 
@@ -19,6 +20,36 @@ Public Class LauncherTests
         Assert.Contains("Install Library Manager", texts)
         Assert.Contains("Install VEST Desktop App", texts)
         menu.Close()
+    End Sub
+
+    ''' <summary>A click on the desktop app's tile: nothing visible while its setup is missing, the setup started once it is there.</summary>
+    <Fact>
+    Public Sub TileClick_StartsTheSetupBesideTheLauncherWhenItIsThere()
+        Dim menu = Shown("EvleNo.Form1")
+        Dim tile = menu.Controls.Find("lblDesktopAppInstall", True)(0)
+        Dim click = Sub() GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tile, {EventArgs.Empty})
+        ' The launcher's folder is My.Application.Info's: that of the started program (here the test runner's).
+        Dim setupFolder = Path.Combine(Path.GetDirectoryName(Assembly.GetEntryAssembly().Location), "VEST-Desktop-App-Update-Manager")
+        Dim started = Path.Combine(setupFolder, "started")
+        If Directory.Exists(setupFolder) Then Directory.Delete(setupFolder, True)
+        Dim openForms = Application.OpenForms.Count
+
+        click()
+        Assert.True(menu.Visible)
+        Assert.Equal(openForms, Application.OpenForms.Count)
+
+        Directory.CreateDirectory(setupFolder)
+        File.WriteAllText(Path.Combine(setupFolder, "Setup.exe"), "#!/bin/sh" & vbLf & "echo started > ""$(dirname ""$0"")/started""" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(setupFolder, "Setup.exe") & """").WaitForExit()
+        click()
+        Dim waited = Stopwatch.StartNew()
+        While Not File.Exists(started) AndAlso waited.ElapsedMilliseconds < 10000
+            Threading.Thread.Sleep(100)
+        End While
+        Assert.True(File.Exists(started))
+        Assert.True(menu.Visible)
+        menu.Close()
+        Directory.Delete(setupFolder, True)
     End Sub
 
     <Fact>
