@@ -1,7 +1,7 @@
 // Stand-in's own plain text format for a part document: one line a feature, indented one space a
 // level; fields are tab-separated: type, name, then key=value pairs (an attribute's definition and
 // parameters, a sketch's placement, points and segments, a plane's point and normal, an axis's two points,
-// dimensions, a colour, a suppressed flag); custom
+// dimensions, a colour, a suppressed and a hidden flag); custom
 // properties stand first as "property", name, value.
 using System;
 using System.Collections.Generic;
@@ -27,6 +27,7 @@ namespace SolidWorks.Interop.sldworks
         {
             var fields = new List<string> { new string(' ', depth) + feature.TypeName, Escape(feature.Name) };
             if (feature.Suppressed) fields.Add("suppressed=1");
+            if (feature.Hidden) fields.Add("hidden=1");
             var attribute = feature.Specific as Attribute;
             if (attribute != null)
             {
@@ -65,6 +66,7 @@ namespace SolidWorks.Interop.sldworks
                 var pairs = fields.Skip(2).Select(f => f.Split(new[] { '=' }, 2)).ToList();
                 var feature = doc.AddFeature(depth > 0 ? owners[depth - 1] : null, fields[0], Unescape(fields[1]), null);
                 feature.Suppressed = pairs.Any(p => p[0] == "suppressed");
+                feature.Hidden = pairs.Any(p => p[0] == "hidden");
                 foreach (var d in pairs.Where(p => p[0].StartsWith("dim.")))
                     feature.Dimensions.Add(new Dimension { Owner = feature, Name = Unescape(d[0].Substring(4)), SystemValue = double.Parse(d[1], Invariant) });
                 var color = pairs.Where(p => p[0] == "color").Select(p => p[1].Split(',').Select(v => double.Parse(v, Invariant))).FirstOrDefault();

@@ -56,6 +56,12 @@ Public Class EditCavityTests
     End Sub
 
     <Fact>
+    Public Sub HideUnHideCavitiesCenter_TypedLinesDriveTheModalDialog()
+        RunHost(MakePart(1), "1000", "call e HideUnHideCavitiesCenter", "set opthide 1", "click CMDOK")
+        Assert.Contains(File.ReadAllLines(Path.Combine(strFolder, "out.txt")), Function(l) l.StartsWith(" ProfileFeature") AndAlso l.Contains("hidden=1"))
+    End Sub
+
+    <Fact>
     Public Sub deleteCavity_RemovesThePickedCavity()
         RunHost(MakePart(2), "1000", "call e deleteCavity $c false false")
         Dim oDoc As ModelDoc2 = OpenOutput(Nothing)

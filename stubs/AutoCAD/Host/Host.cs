@@ -2,6 +2,7 @@
 // assemblies the way NETLOAD does, opens a drawing and raises the document events, then reads typed
 // lines (stdin or --script file): a command name runs that command, the following lines answer its
 // prompts; OPEN <file>, SAVE [file], PICK <handles> (the pickfirst set) and QUIT are its own lines,
+// as are set, click, choose and dblclick on the open dialog, form or palette (Dialogs.cs, which also prints message boxes),
 // as are ZOOM (no view: a no-op), the block editor's BEDIT, -BEDIT, BCLOSE, BSAVE (Added_BlockEditor.cs) and AutoLISP lines (Lisp.cs).
 //   mono AcadHost.exe --load A.dll [--load B.dll] [--script session.txt] [drawing]
 // Not Autodesk's code.
@@ -37,6 +38,14 @@ namespace AcadHost
             CommandLine.Transparent = RunTransparent;
         }
 
+        /// <summary>A typed line for an open dialog (text queued for the command line waits until it closes).</summary>
+        private static string ReadTyped()
+        {
+            var line = CommandLine.In.ReadLine();
+            CommandLine.Out.WriteLine(line ?? "");
+            return line?.Trim();
+        }
+
         public static int Main(string[] args)
         {
             var loads = new List<string>();
@@ -50,6 +59,8 @@ namespace AcadHost
             using (var input = script == null ? Console.In : File.OpenText(script))
             {
                 var host = new Host(input, Console.Out);
+                // Message boxes print; while a modal dialog is up its typed lines are read in it.
+                HostDialogs.Dialogs.Attach(ReadTyped, Console.Out, line => CommandLine.Write("A dialog is open: type set, click, choose or dblclick lines.\n"));
                 host.Start(loads, drawing);
                 host.Run();
                 host.Stop();
@@ -124,6 +135,7 @@ namespace AcadHost
             if (line.Length == 0) return;
             if (line == CommandLine.Cancel) { CommandLine.Write("*Cancel*\n"); return; }
             if (line.StartsWith("(")) { Lisp.Evaluate(line, Execute); return; }
+            if (HostDialogs.Dialogs.Execute(line)) return;
             var name = line.Split(' ')[0].TrimStart('\'');
             var rest = line.Length > name.Length ? line.Substring(line.IndexOf(' ') + 1).Trim() : "";
             name = name.TrimStart('_', '.'); // English, built-in

@@ -11,7 +11,8 @@
 //   ray X Y Z DX DY DZ         pick the face a ray meets, where it meets it (metres)
 //   collect NAME FEATURE...    the features as a Collection named NAME, as the add-in hands on
 //                              the cavities picked in its browser
-//   set CONTROL VALUE | click CONTROL      type into (1 checks a box) or click a dialog's control
+//   set, click, choose, dblclick           drive the open dialog (../../AutoCAD/Host/Dialogs.cs, shared
+//                              with the AutoCAD host), also while a modal dialog is up
 // Message boxes the code shows are printed and answered with their default button.
 // Start: mono VestHost.exe --load A.dll [--load B.dll] [part.txt] < session.txt
 using System;
@@ -50,28 +51,27 @@ namespace VestHost
                 else partPath = args[i];
             }
             Open(app, partPath, output);
-            using (var timer = new Timer { Interval = 50 })
+            Action<string> run = line =>
             {
-                timer.Tick += (s, e) => AnswerMessageBoxes(output);
-                timer.Start();
-                string line;
-                while ((line = input.ReadLine()) != null)
+                var words = Regex.Matches(line, "\"[^\"]*\"|\\S+").Cast<Match>().Select(m => m.Value).ToList();
+                if (words.Count == 0 || words[0].StartsWith("#")) return;
+                try
                 {
-                    var words = Regex.Matches(line, "\"[^\"]*\"|\\S+").Cast<Match>().Select(m => m.Value).ToList();
-                    if (words.Count == 0 || words[0].StartsWith("#")) continue;
-                    try
-                    {
-                        objects["doc"] = app.ActiveDoc;
-                        Execute(app, objects, words, output);
-                        Application.DoEvents();
-                    }
-                    catch (Exception ex)
-                    {
-                        if (ex is TargetInvocationException) ex = ex.InnerException;
-                        output.WriteLine("error: " + ex.GetType().Name + ": " + ex.Message);
-                    }
+                    objects["doc"] = app.ActiveDoc;
+                    Execute(app, objects, words, output);
+                    Application.DoEvents();
                 }
-            }
+                catch (Exception ex)
+                {
+                    if (ex is TargetInvocationException) ex = ex.InnerException;
+                    output.WriteLine("error: " + ex.GetType().Name + ": " + ex.Message);
+                }
+            };
+            // Message boxes are printed and answered; a modal dialog reads the typed lines while it is up.
+            HostDialogs.Dialogs.Attach(input.ReadLine, output, run);
+            string typed;
+            while ((typed = input.ReadLine()) != null)
+                if (!HostDialogs.Dialogs.Execute(typed)) run(typed);
             // The add-in unloads: dialogs still open are closed.
             foreach (var form in Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList()) form.Close();
             return 0;
@@ -110,31 +110,8 @@ namespace VestHost
                     foreach (var name in words.Skip(2)) features.Add(((ModelDoc2)app.ActiveDoc).FeatureByName(name));
                     objects[words[1]] = features;
                     break;
-                case "set": SetControl(FindControl(words[1]), words[2].Trim('"')); break;
-                case "click":
-                    var button = FindControl(words[1]);
-                    button.Focus();
-                    ((IButtonControl)button).PerformClick();
-                    break;
                 default: output.WriteLine("unknown command: " + words[0]); break;
             }
-        }
-
-        /// <summary>A control of an open dialog by its name, the newest dialog first.</summary>
-        static Control FindControl(string name)
-        {
-            var control = Application.OpenForms.Cast<Form>().Reverse().Select(f => f.Controls.Find(name, true).FirstOrDefault(c => c.Name == name)).FirstOrDefault(c => c != null);
-            if (control == null) throw new ArgumentException("no control " + name + " in an open dialog");
-            return control;
-        }
-
-        static void SetControl(Control control, string value)
-        {
-            var check = control as CheckBox;
-            var option = control as RadioButton;
-            if (check != null) check.Checked = value == "1";
-            else if (option != null) option.Checked = value == "1";
-            else control.Text = value;
         }
 
         static void Open(SldWorks app, string path, TextWriter output)
@@ -203,18 +180,5 @@ namespace VestHost
         }
 
         static string Show(object value) => value == null ? "(nothing)" : Convert.ToString(value, CultureInfo.InvariantCulture);
-
-        /// <summary>Prints each open message box and presses its default button.</summary>
-        static void AnswerMessageBoxes(TextWriter output)
-        {
-            foreach (var form in Application.OpenForms.Cast<Form>().ToList())
-            {
-                if (!form.GetType().FullName.Contains("MessageBox")) continue;
-                var text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance)?.GetValue(form);
-                output.WriteLine("message: " + form.Text + ": " + text);
-                var button = form.AcceptButton as Button;
-                if (button != null) button.PerformClick(); else form.Close();
-            }
-        }
     }
 }
