@@ -187,6 +187,7 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
             { "FILEDIA", (short)1 },
             { "OSMODE", (short)0 },
             { "PICKAUTO", (short)1 },
+            { "PICKADD", (short)2 },     // a pick adds to the selection
             { "HQGEOM", (short)1 },
             { "LINESMOOTHING", (short)0 },
             { "GRIDUNIT", new Point2d(10, 10) },

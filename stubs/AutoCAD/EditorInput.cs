@@ -166,17 +166,18 @@ namespace Autodesk.AutoCAD.EditorInput
     public partial class SelectedObject
     {
         public ObjectId ObjectId { get; }
-        internal SelectedObject(ObjectId id) { ObjectId = id; }
+        internal SelectedObject(ObjectId id, SelectionMethod method = SelectionMethod.NonGraphical) { ObjectId = id; SelectionMethod = method; }
     }
 
     public class SelectionSet : IEnumerable
     {
         private readonly List<ObjectId> ids;
+        internal SelectionMethod Method; // how the objects were selected: picked on the screen, or not
         internal SelectionSet(IEnumerable<ObjectId> ids) { this.ids = ids.Distinct().ToList(); }
         public int Count => ids.Count;
-        public SelectedObject this[int index] => new SelectedObject(ids[index]);
+        public SelectedObject this[int index] => new SelectedObject(ids[index], Method);
         public ObjectId[] GetObjectIds() => ids.ToArray();
-        public IEnumerator GetEnumerator() => ids.Select(i => new SelectedObject(i)).ToList().GetEnumerator();
+        public IEnumerator GetEnumerator() => ids.Select(i => new SelectedObject(i, Method)).ToList().GetEnumerator();
         public static SelectionSet FromObjectIds(ObjectId[] ids) => new SelectionSet(ids);
     }
 
@@ -365,9 +366,24 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptSelectionResult SelectAll() => SelectAll(null);
         public PromptSelectionResult SelectAll(SelectionFilter filter) => Selection(SpaceEntities().Where(i => Passes(i, filter)));
 
-        public PromptSelectionResult SelectImplied() => Selection(implied.Where(i => i.IsValid && !i.IsErased));
+        public PromptSelectionResult SelectImplied()
+        {
+            var result = Selection(implied.Where(i => i.IsValid && !i.IsErased));
+            if (result.Value != null && picked) result.Value.Method = SelectionMethod.PickPoint;
+            return result;
+        }
+
+        /// <summary>The pick-first set as the user picks it on the screen (the host's PICK line).</summary>
+        internal void Pick(ObjectId[] ids)
+        {
+            SetImpliedSelection(ids);
+            picked = true;
+        }
+        private bool picked;
+
         public void SetImpliedSelection(ObjectId[] selectedObjects)
         {
+            picked = false;
             var before = implied;
             implied = (selectedObjects ?? new ObjectId[0]).ToList();
             if (!before.SequenceEqual(implied)) document.RaiseImpliedSelectionChanged();

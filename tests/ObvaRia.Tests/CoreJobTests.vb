@@ -40,6 +40,15 @@ Public Class CoreJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub APickedSymbolShowsInThePropertyManagerWhereItsPropertyIsEdited()
+        Dim oDoc As Document = Drawing.Run("PropertyManager" & vbLf & "PICK " & Drawing.Valve1 & vbLf & "choose oGrid Description" & vbLf & "set oGrid Picked")
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oSymbols As New ObvaRia.SymbolProperty(oDoc)
+            Assert.Equal({"Picked", "Valve"}, {Drawing.Valve1, Drawing.Valve2}.Select(Function(h) oSymbols.GetPropertyValueFromInternalName(CommandTests.Read(Of Entity)(tr, oDoc, h), "Description", "ModelData")).ToArray())
+        End Using
+    End Sub
+
     Private Shared ReadOnly CuixPath As String = CStr(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("MENUNAME")) & ".cuix"
 
     <Fact>

@@ -2,14 +2,16 @@
 // each message box the code shows as "message: TITLE: TEXT" and presses its default button, and
 // drives the open dialogs, modeless forms and palettes from typed lines:
 //   set CONTROL VALUE            type VALUE into a control (1/0 checks a box or option; in a list or
-//                                combo box the item of that text, in a grid the current cell)
+//                                combo box the item of that text, in a grid the current cell, in a
+//                                property grid the chosen property)
 //   click CONTROL                click a button, a tool-strip item or any control
 //   choose CONTROL ITEM [COLUMN] click the item of a tree, list or grid whose text is ITEM, or the
 //                                N-th for #N (in a grid the cell of that text, or the row's cell in COLUMN)
 //   dblclick CONTROL ITEM [COLUMN]  the same, double-clicked
-// Control names are matched ignoring case, the newest modal dialog first. While a modal dialog is
-// up, the host's own loop waits inside it: the typed lines are then read here, on a timer, until it
-// closes; at the end of the input the dialogs still open are closed.
+// Control names (or the fields holding them, or a button's caption) are matched ignoring case, the
+// newest modal dialog first. While a modal dialog is up, the host's own loop waits inside it: the
+// typed lines are then read here, on a timer, until it closes; at the end of the input the dialogs
+// still open are closed.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -123,14 +125,15 @@ namespace HostDialogs
 
         private static bool Named(string a, string b) => string.Equals(a, b, StringComparison.OrdinalIgnoreCase);
 
-        /// <summary>A control or tool-strip item of an open form by its name, ignoring case, or by the
-        /// field its form or user control holds it in.</summary>
+        /// <summary>A control or tool-strip item of an open form by its name, ignoring case, by the
+        /// field its form or user control holds it in, or a shown button by its caption.</summary>
         private static object Find(string name)
         {
             var controls = Forms().SelectMany(f => new Control[] { f }.Concat(All(f))).ToList();
             var found = controls.FirstOrDefault(c => Named(c.Name, name))
                 ?? controls.OfType<ToolStrip>().SelectMany(s => Items(s.Items)).FirstOrDefault(i => Named(i.Name, name))
-                ?? controls.Select(c => Field(c, name)).FirstOrDefault(o => o != null);
+                ?? controls.Select(c => Field(c, name)).FirstOrDefault(o => o != null)
+                ?? controls.FirstOrDefault(c => c.Visible && c is ButtonBase && Named(c.Text.Replace("&", ""), name));
             return found ?? throw new ArgumentException("no control " + name + " in an open dialog");
         }
 
@@ -171,8 +174,20 @@ namespace HostDialogs
             else if (control is RadioButton option) option.Checked = value == "1";
             else if (control is NumericUpDown number) number.Value = decimal.Parse(value, System.Globalization.CultureInfo.InvariantCulture);
             else if (control is DataGridView grid) grid.CurrentCell.Value = value;
+            else if (control is PropertyGrid properties) SetProperty(properties, value);
             else if (list != null && index >= 0) list.SelectedIndex = index;
             else control.Text = value;
+        }
+
+        /// <summary>Types a value into the chosen row of a property grid, as into its cell.</summary>
+        private static void SetProperty(PropertyGrid grid, string value)
+        {
+            var item = grid.SelectedGridItem ?? throw new ArgumentException("choose a property first");
+            var old = item.Value;
+            var converted = item.PropertyDescriptor.Converter.ConvertFromInvariantString(value);
+            foreach (var owner in grid.SelectedObjects) item.PropertyDescriptor.SetValue(owner, converted);
+            grid.Refresh();
+            Raise(grid, "OnPropertyValueChanged", new PropertyValueChangedEventArgs(item, old));
         }
 
         /// <summary>Clicks (or double-clicks) an item as the mouse would: it is selected, then the
@@ -185,7 +200,7 @@ namespace HostDialogs
             switch (control)
             {
                 case TreeView tree:
-                    var node = Item(name, text, Nodes(tree.Nodes).ToList(), n => new[] { n.Text, n.FullPath }, n => n.Tag);
+                    var node = Item(name, text, Nodes(tree.Nodes).ToList(), n => new[] { n.Text, n.FullPath }, n => null);
                     node.EnsureVisible();
                     tree.SelectedNode = node;
                     place = node.Bounds;
@@ -201,7 +216,7 @@ namespace HostDialogs
                     place = item.Bounds;
                     break;
                 case DataGridView grid:
-                    var row = Item(name, text, grid.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow && r.Visible).ToList(), r => r.Cells.Cast<DataGridViewCell>().Select(c => Convert.ToString(c.FormattedValue)), r => r.Tag);
+                    var row = Item(name, text, grid.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow && r.Visible).ToList(), r => r.Cells.Cast<DataGridViewCell>().Select(c => Convert.ToString(c.FormattedValue)), r => null);
                     var cell = column != null ? row.Cells.Cast<DataGridViewCell>().FirstOrDefault(c => Named(c.OwningColumn.Name, column) || Named(c.OwningColumn.HeaderText, column)) ?? throw new ArgumentException("no column " + column + " in " + name)
                         : row.Cells.Cast<DataGridViewCell>().FirstOrDefault(c => Named(Convert.ToString(c.FormattedValue), text)) ?? row.Cells.Cast<DataGridViewCell>().First(c => c.Visible);
                     grid.CurrentCell = cell;
@@ -211,6 +226,10 @@ namespace HostDialogs
                     Raise(grid, twice ? "OnCellDoubleClick" : "OnCellClick", cellArgs);
                     Raise(grid, twice ? "OnCellContentDoubleClick" : "OnCellContentClick", cellArgs);
                     Raise(grid, twice ? "OnCellMouseDoubleClick" : "OnCellMouseClick", cellMouse);
+                    break;
+                case PropertyGrid properties:
+                    var property = Item(name, text, GridItems(properties.SelectedGridItem).Where(i => i.GridItemType == GridItemType.Property).ToList(), i => new[] { i.Label }, i => "= " + i.Value);
+                    properties.SelectedGridItem = property;
                     break;
                 case ListControl list:
                     var entries = (list is ComboBox combo ? (System.Collections.IList)combo.Items : ((ListBox)list).Items).Cast<object>().ToList();
@@ -224,13 +243,23 @@ namespace HostDialogs
         }
 
         /// <summary>The item whose text is text, or the N-th for #N (pictures without text); when
-        /// there is none, the error lists the items (a picture's by #N and its tag).</summary>
+        /// there is none, the error lists the items (a picture's by #N and its tag, a property with its value).</summary>
         private static T Item<T>(string name, string text, List<T> items, Func<T, IEnumerable<string>> texts, Func<T, object> tag) where T : class
         {
             if (text.StartsWith("#") && int.TryParse(text.Substring(1), out var n) && n >= 1 && n <= items.Count) return items[n - 1];
             return items.FirstOrDefault(i => texts(i).Any(t => Named(t, text))) ?? throw new ArgumentException("no item " + text + " in " + name + "; its items: " +
-                string.Join(", ", items.Take(30).Select((i, k) => texts(i).FirstOrDefault(t => !string.IsNullOrEmpty(t)) ?? "#" + (k + 1) + " " + tag(i))));
+                string.Join(", ", items.Take(40).Select((i, k) => ((texts(i).FirstOrDefault(t => !string.IsNullOrEmpty(t)) ?? "#" + (k + 1)) + " " + tag(i)).Trim())));
         }
+
+        /// <summary>The rows of a property grid, from the root of the given one.</summary>
+        private static IEnumerable<GridItem> GridItems(GridItem item)
+        {
+            while (item?.Parent != null) item = item.Parent;
+            return item == null ? Enumerable.Empty<GridItem>() : Rows(item.GridItems);
+        }
+
+        private static IEnumerable<GridItem> Rows(GridItemCollection items) =>
+            items.Cast<GridItem>().SelectMany(i => new[] { i }.Concat(Rows(i.GridItems)));
 
         private static IEnumerable<TreeNode> Nodes(TreeNodeCollection nodes) =>
             nodes.Cast<TreeNode>().SelectMany(n => new[] { n }.Concat(Nodes(n.Nodes)));

@@ -167,8 +167,9 @@ namespace AcadHost
                     var ids = rest.Split(new[] { ' ', ',' }, StringSplitOptions.RemoveEmptyEntries)
                         .Select(h => doc.Database.AllObjects.FirstOrDefault(o => o.Handle.ToString().Equals(h, StringComparison.OrdinalIgnoreCase)))
                         .Where(o => o is Entity && !o.IsErased).Select(o => o.ObjectId).ToArray();
-                    doc.Editor.SetImpliedSelection(ids);
+                    doc.Editor.Pick(ids);
                     CommandLine.Write(ids.Length + " picked\n");
+                    doc.Editor.RaiseQuiescent(); // the pick done, the editor waits for a command again
                     return;
             }
             if (!commands.TryGetValue(name, out var command))
