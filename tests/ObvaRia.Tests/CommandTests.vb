@@ -144,6 +144,21 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Public Sub EnvDrawsAnEnvelopeOnANewDrawing()
+        Dim Saved As String = DrawingPath & ".new.dwg"
+        Dim oHost As New AcadHost.Host(New StringReader("Env" & vbLf & "0,0" & vbLf & "10,5" & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
+        oHost.Start({PlugIn}, Nothing)
+        oHost.Run()
+        oHost.Stop()
+        Dim oDoc As Document = Application.DocumentManager.Open(Saved, False)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oSpace As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
+            Dim oEnvelope As Polyline = oSpace.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing)
+            Assert.Contains(New Point3d(10, 5, 0), Enumerable.Range(0, oEnvelope.NumberOfVertices).Select(Function(i) oEnvelope.GetPoint3dAt(i)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PortPlacesANamedPortBlock()
         Dim oDoc As Document = Run("Port" & vbLf & "P" & vbLf & "T" & vbLf & "5,5" & vbLf)
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()

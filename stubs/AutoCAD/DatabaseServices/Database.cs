@@ -181,10 +181,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal string NewAnonymousName(string prefix) => prefix + (++anonymousCount);
 
         /// <summary>Adds the linetype from a .lin file (lines "*NAME,description" then its
-        /// pattern line), looked up as given, then beside the drawing.</summary>
+        /// pattern line), looked up as given, then beside the drawing (a new drawing has no folder).</summary>
         public void LoadLineTypeFile(string ltName, string filename)
         {
-            var path = File.Exists(filename) ? filename : Path.Combine(Path.GetDirectoryName(Filename) ?? "", filename);
+            var path = File.Exists(filename) || string.IsNullOrEmpty(Filename) ? filename : Path.Combine(Path.GetDirectoryName(Filename) ?? "", filename);
             if (!File.Exists(path)) throw new Runtime.Exception(ErrorStatus.FileNotFound, "Linetype file not found: " + filename);
             var lines = File.ReadAllLines(path);
             int at = Array.FindIndex(lines, l => l.StartsWith("*" + ltName + ",", StringComparison.OrdinalIgnoreCase));
