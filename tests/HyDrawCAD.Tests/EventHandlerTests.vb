@@ -14,7 +14,7 @@ Imports Xunit
 Public Class EventHandlerTests
     Private ReadOnly Output As New StringWriter()
 
-    Private Shared Host As AcadHost.Host
+    Friend Shared Host As AcadHost.Host
 
     ''' <summary>
     ''' A new drawing in the host, which loads the core and HyDrawCAD once for the process, as AutoCAD

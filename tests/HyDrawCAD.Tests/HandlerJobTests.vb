@@ -5,10 +5,9 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Xunit
 
 ''' <summary>
-''' The handler's repairs after MOVE, COPY and ERASE of library symbols. The stand-in has no such
-''' commands, so each test raises the command's events on the document as the host does around a
-''' command, and makes the command's change in between. The licence gate at the command's start
-''' refuses here, so each test begins behind it: the cancel it queues is taken off.
+''' The handler's repairs after MOVE, COPY and ERASE of library symbols, typed in the host. The
+''' licence gate at the command's start refuses here, so each test begins behind it: the cancel it
+''' queues is taken off before the command's first prompt.
 ''' </summary>
 Public Class HandlerJobTests
     Private Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(HandlerJobTests).Assembly.Location)
@@ -43,20 +42,23 @@ Public Class HandlerJobTests
         Return SymbolId
     End Function
 
-    ''' <summary>Raises the command's start, takes off the licence gate's cancel, runs the change and ends the command.</summary>
-    Private Sub RunCommand(ByVal Name As String, ByVal Change As Action(Of Transaction))
-        oDoc.CommandInProgress = Name
-        oDoc.RaiseCommand("WillStart", Name)
+    ''' <summary>Types the lines in the host, the licence gate's cancel taken off as each command starts.</summary>
+    Private Sub Type(ByVal ParamArray Lines As String())
+        AddHandler oDoc.CommandWillStart, AddressOf TakeOffCancel
+        CommandLine.In = New StringReader(String.Join(vbLf, Lines) & vbLf)
+        EventHandlerTests.Host.Run()
+        RemoveHandler oDoc.CommandWillStart, AddressOf TakeOffCancel
+    End Sub
+
+    Private Shared Sub TakeOffCancel(ByVal sender As Object, ByVal e As CommandEventArgs)
         While CommandLine.HasQueued
             CommandLine.ReadLine()
         End While
-        Using tr As Transaction = oDoc.TransactionManager.StartTransaction()
-            Change(tr)
-            tr.Commit()
-        End Using
-        oDoc.CommandInProgress = ""
-        oDoc.RaiseCommand("Ended", Name)
     End Sub
+
+    Private Shared Function H(ByVal oId As ObjectId) As String
+        Return oId.Handle.ToString()
+    End Function
 
     Private Function Position(ByVal oId As ObjectId) As Point3d
         Using tr As Transaction = oDoc.TransactionManager.StartTransaction()
@@ -74,7 +76,7 @@ Public Class HandlerJobTests
 
     <Fact>
     Public Sub MovingAStackedSymbolMovesTheRestOfItsStack()
-        RunCommand("MOVE", Sub(tr) CType(tr.GetObject(Valve1, OpenMode.ForWrite), Entity).TransformBy(Matrix3d.Displacement(New Vector3d(5, 0, 0))))
+        Type("MOVE", H(Valve1), "", "0,0", "5,0")
         Assert.Equal(New Point3d(6, 1, 0), Position(Valve1))
         Assert.Equal(New Point3d(6, 3, 0), Position(Valve2))
     End Sub
@@ -90,7 +92,7 @@ Public Class HandlerJobTests
             Next
             tr.Commit()
         End Using
-        RunCommand("ERASE", Sub(tr) tr.GetObject(Valve2, OpenMode.ForWrite).Erase())
+        Type("ERASE", H(Valve2), "")
         Assert.Equal(New Point3d(1, 9, 0), Position(Valve3))
         Assert.True(Position(Valve1).Y > 1)
         Assert.Equal({Valve1.Handle.Value.ToString(), Valve3.Handle.Value.ToString()}, StackMembers(Valve1))
@@ -98,14 +100,11 @@ Public Class HandlerJobTests
 
     <Fact>
     Public Sub ACopyOfAStackedSymbolLeavesTheStack()
-        Dim Copies As New IdMapping
-        RunCommand("COPY", Sub(tr)
-                               oDoc.Database.DeepCloneObjects(New ObjectIdCollection({Valve1}), oDoc.Database.CurrentSpaceId, Copies, False)
-                               For Each oPair As IdPair In Copies
-                                   If oPair.Key = Valve1 Then CType(tr.GetObject(oPair.Value, OpenMode.ForWrite), Entity).TransformBy(Matrix3d.Displacement(New Vector3d(5, 0, 0)))
-                               Next
-                           End Sub)
-        Dim Copy As ObjectId = Copies(Valve1).Value
+        Type("COPY", H(Valve1), "", "0,0", "5,0", "")
+        Dim Copy As ObjectId
+        Using tr As Transaction = oDoc.TransactionManager.StartTransaction()
+            Copy = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Last(Function(id) TypeOf tr.GetObject(id, OpenMode.ForRead) Is BlockReference)
+        End Using
         Assert.Equal(New Point3d(6, 1, 0), Position(Copy))
         Assert.Null(StackMembers(Copy))
         Assert.Equal(2, StackMembers(Valve1).Length)

@@ -3,6 +3,7 @@
 // lines (stdin or --script file): a command name runs that command, the following lines answer its
 // prompts; OPEN <file>, SAVE [file], PICK <handles> (the pickfirst set) and QUIT are its own lines,
 // as are set, click, choose and dblclick on the open dialog, form or palette (Dialogs.cs, which also prints message boxes),
+// AutoCAD's MOVE, COPY and ERASE (BuiltIns.cs),
 // as are ZOOM (no view: a no-op), the block editor's BEDIT, -BEDIT, BCLOSE, BSAVE (Added_BlockEditor.cs) and AutoLISP lines (Lisp.cs).
 //   mono AcadHost.exe --load A.dll [--load B.dll] [--script session.txt] [drawing]
 // Not Autodesk's code.
@@ -60,7 +61,7 @@ namespace AcadHost
             {
                 var host = new Host(input, Console.Out);
                 // Message boxes print; while a modal dialog is up its typed lines are read in it.
-                HostDialogs.Dialogs.Attach(ReadTyped, Console.Out, line => CommandLine.Write("A dialog is open: type set, click, choose or dblclick lines.\n"));
+                HostDialogs.Dialogs.Attach(ReadTyped, Console.Out, line => CommandLine.Write("The dialog \"" + System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Last(f => f.Modal).Text + "\" is open: type set, click, choose or dblclick lines.\n"));
                 host.Start(loads, drawing);
                 host.Run();
                 host.Stop();
@@ -78,6 +79,7 @@ namespace AcadHost
                 CommandLine.Write("Cannot open " + drawing + ": " + e.Message + "\n");
                 doc = Application.DocumentManager.Open(null, false);
             }
+            Register(new[] { typeof(BuiltIns) }); // AutoCAD's own MOVE, COPY, ERASE
             foreach (var path in assemblies) Load(path);
             Autodesk.AutoCAD.ApplicationServices.Application.EventsStarted = true;
             Application.DocumentManager.Announce(doc);
@@ -103,6 +105,12 @@ namespace AcadHost
                 try { app.Initialize(); applications.Add(app); }
                 catch (System.Exception e) { CommandLine.Write("Initialize of " + type.FullName + " failed: " + e.Message + "\n"); }
             }
+            Register(types);
+        }
+
+        /// <summary>Registers every CommandMethod of the types under its global name with its flags.</summary>
+        private void Register(IEnumerable<Type> types)
+        {
             foreach (var type in types)
                 foreach (var method in type.GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.Instance | BindingFlags.DeclaredOnly))
                     foreach (CommandMethodAttribute a in method.GetCustomAttributes(typeof(CommandMethodAttribute), false))
