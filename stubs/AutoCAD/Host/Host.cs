@@ -49,6 +49,18 @@ namespace AcadHost
 
         public static int Main(string[] args)
         {
+            // AutoCAD's program is native, so a plug-in sees no entry assembly and its
+            // My.Application.Info.DirectoryPath (where it looks for its own files) is its own folder.
+            // The host runs likewise, in a domain with no entry assembly.
+            var domain = AppDomain.CreateDomain("AutoCAD", null, AppDomain.CurrentDomain.SetupInformation);
+            domain.SetData("args", args);
+            domain.DoCallBack(Session);
+            return 0;
+        }
+
+        private static void Session()
+        {
+            var args = (string[])AppDomain.CurrentDomain.GetData("args");
             var loads = new List<string>();
             string script = null, drawing = null;
             for (int i = 0; i < args.Length; i++)
@@ -66,7 +78,6 @@ namespace AcadHost
                 host.Run();
                 host.Stop();
             }
-            return 0;
         }
 
         /// <summary>Makes the first document, loads the plug-ins, then announces the document.</summary>
