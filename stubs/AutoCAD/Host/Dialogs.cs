@@ -1,9 +1,9 @@
 // Shared by the AutoCAD stand-in's host and the VEST host example (each compiles this file): prints
 // each message box the code shows as "message: TITLE: TEXT" and presses its default button, and
 // drives the open dialogs, modeless forms and palettes from typed lines:
-//   set CONTROL VALUE            type VALUE into a control (1/0 checks a box or option; in a list or
-//                                combo box the item of that text, in a grid the current cell, in a
-//                                property grid the chosen property)
+//   set CONTROL VALUE            type VALUE into a control (1/0 checks a box or option, or a grid's
+//                                check-box cell; in a list or combo box the item of that text, in a
+//                                grid the current cell, in a property grid the chosen property)
 //   click CONTROL                click a button, a tool-strip item or any control
 //   choose CONTROL ITEM [COLUMN] click the item of a tree, list or grid whose text is ITEM, or the
 //                                N-th for #N (in a grid the cell of that text, or the row's cell in COLUMN)
@@ -60,6 +60,8 @@ namespace HostDialogs
         private static void Tick(object sender, EventArgs e)
         {
             AnswerMessageBoxes();
+            // A dialog whose Load lets the loop run (DoEvents) gets its typed lines once it has loaded.
+            if (new System.Diagnostics.StackTrace().GetFrames().Any(f => f.GetMethod()?.Name == "OnLoad" && typeof(Form).IsAssignableFrom(f.GetMethod().DeclaringType))) return;
             var dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible && !IsMessageBox(f));
             if (dialog == null || busy.Contains(dialog)) return;
             if (ended) { dialog.Close(); return; }
@@ -173,7 +175,11 @@ namespace HostDialogs
             if (control is CheckBox check) check.Checked = value == "1";
             else if (control is RadioButton option) option.Checked = value == "1";
             else if (control is NumericUpDown number) number.Value = decimal.Parse(value, System.Globalization.CultureInfo.InvariantCulture);
-            else if (control is DataGridView grid) grid.CurrentCell.Value = value;
+            else if (control is DataGridView grid)
+            {
+                if (grid.CurrentCell is DataGridViewCheckBoxCell) grid.EndEdit();
+                grid.CurrentCell.Value = grid.CurrentCell is DataGridViewCheckBoxCell ? (object)(value == "1") : value;
+            }
             else if (control is PropertyGrid properties) SetProperty(properties, value);
             else if (list != null && index >= 0) list.SelectedIndex = index;
             else control.Text = value;
