@@ -247,7 +247,8 @@ Partial Public Class ComponentData
     End Function
 
     Public Function SelectPumpMotorAdaptor(ByVal FTFLength As Double, ByVal FrameSize As String, ByVal PumpMount As String, ByVal ApplicationID As Integer) As DataTable
-        Return oConn.Table("SELECT * FROM PumpMotorAdaptor WHERE FrameSize=@p0 AND PumpMount=@p1 AND (@p2<=0 OR FTFLength>=@p2) AND ApplicationID=@p3 ORDER BY FTFLength", FrameSize, PumpMount, FTFLength, ApplicationID)
+        ' No frame size or pump mount (no motor or pump beside the adaptor) leaves it out, as in the search below.
+        Return oConn.Table("SELECT * FROM PumpMotorAdaptor WHERE (@p0='' OR FrameSize=@p0) AND (@p1='' OR PumpMount=@p1) AND (@p2<=0 OR FTFLength>=@p2) AND ApplicationID=@p3 ORDER BY FTFLength", If(FrameSize, ""), If(PumpMount, ""), FTFLength, ApplicationID)
     End Function
 
     Public Function SelectPumpMotorAdaptor(ByVal Manufacturers As String(), ByVal ModelCodeOrPartNumber As String, ByVal FTFLength As Double, ByVal FrameSize As String, ByVal PumpMount As String, ByVal SearchCriteria As String(), ByVal SearchCondition As String(), ByVal IsModelCodeSearch As Boolean, ByVal ApplicationID As Integer, ByVal IsItalian As Boolean) As DataTable

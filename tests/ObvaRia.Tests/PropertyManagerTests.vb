@@ -11,12 +11,12 @@ Public Class PropertyManagerTests
     Private ReadOnly Drawing As New CommandTests
     Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(PropertyManagerTests).Assembly.Location)
 
-    ''' <summary>Inserts a pump of the library model (none: "") into the drawing and saves it; the model's linked accessories are offered and kept.</summary>
-    Private Function InsertPump(ByVal ModelCode As String) As String
+    ''' <summary>Inserts a pump (or another symbol of the library's Pumps folder) of the library model (none: "") into the drawing and saves it; the model's linked accessories are offered and kept.</summary>
+    Private Function InsertPump(ByVal ModelCode As String, Optional ByVal ComponentType As String = "Pump", Optional ByVal Symbol As String = "PUMP_FIXED") As String
         Dim oHost As New AcadHost.Host(New StringReader("SAVE " & Drawing.DrawingPath & vbLf), New StringWriter())
         oHost.Start({Path.Combine(Dir, "ObvaRia.dll")}, Drawing.DrawingPath)
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 0, .InsertPointY = 4, .ModelCode = ModelCode,
-            .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Pump", .DrawingName = "PUMP_FIXED.dwg",
+            .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = ComponentType, .DrawingName = Symbol & ".dwg",
             .DrawingFolderPath = Path.Combine(Dir, "HyDrawLibrary", "Symbols", "Hydraulic Symbols", "Symbols", "Pumps", "Pumpsdwg")}
         Dim SymbolId As ObjectId, Message As String = ""
         Dim Answerer As EventHandler = Sub(s, e) Windows.Forms.Application.OpenForms.OfType(Of HyDrawSystem.FLinkedAccessories)().ToList().ForEach(Sub(f) f.DialogResult = DialogResult.OK)
@@ -61,6 +61,17 @@ Public Class PropertyManagerTests
         Assert.Equal({"P-200-A", "Filter F-10"}, ReadBack(oDoc, Pump))
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Assert.Equal("200", New ObvaRia.SymbolProperty(oDoc).ReadModelProperties(CommandTests.Read(Of Entity)(tr, oDoc, Pump)).Item("MaxFlow").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SearchFromLibraryOnAMotorPumpAdaptorPutsTheChosenAdaptorOnIt()
+        Dim Adaptor As String = InsertPump("", "Pump Motor Adaptor", "PUMP_MOTOR_ADAPTOR")
+        ' No pump or motor beside it: every adaptor of the library is offered.
+        Dim oDoc As Document = RunSession("SearchFromLibrary", Adaptor, "", "choose GridAdaptors BH-132B", "click ButOK")
+        Assert.Equal({"BH-132B"}, ReadBack(oDoc, Adaptor))
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.Equal("600200", New ObvaRia.SymbolProperty(oDoc).ReadModelProperties(CommandTests.Read(Of Entity)(tr, oDoc, Adaptor)).Item("PartNumber").Value)
         End Using
     End Sub
 

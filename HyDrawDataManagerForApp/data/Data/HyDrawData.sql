@@ -106,3 +106,10 @@ CREATE TABLE Geometry(GeometryID INTEGER PRIMARY KEY, CategoryID INTEGER, FileNa
 INSERT INTO Geometry VALUES(1,1,'C-08-2.dwg',1,'Cavity C-08-2'),(2,2,'SAE6.dwg',1,'Port SAE 6');
 CREATE TABLE ModelLinkedGeometry(ModelCodeID INTEGER, GeometryID INTEGER);
 INSERT INTO ModelLinkedGeometry VALUES(4,1);
+-- A motor-pump adaptor (063 fetches an adaptor's model through TalvaBex's PumpMotorAdaptor dialog, which lists the PumpMotorAdaptor table).
+INSERT INTO ComponentTypeGroup VALUES(21,'Motor Pump Adapter','MotorPumpAdapter');
+INSERT INTO ComponentType VALUES(21,'Pump Motor Adaptor','PumpMotorAdaptor','PMA',21,1,0,0,'H');
+INSERT INTO CompTypeProperty VALUES(21,1,1);
+INSERT INTO ModelCode VALUES(21,'BH-100A',21,'Acme Hydraulics','BH','600100',1);
+INSERT INTO ModelPropertyValue VALUES(21,1,'Bell housing IEC 100 / SAE A');
+INSERT INTO ModelSymbol VALUES(21,'PUMP_MOTOR_ADAPTOR',1);
