@@ -40,6 +40,8 @@ Public Interface IOEMComponentService
     Function GetLinkedAccessoryData(ByVal databasename As String, ByVal modelCode As String) As DataTable
     <OperationContract(Action:="http://tempuri.org/IOEMDataService/GetModelDataNewOEM", ReplyAction:="http://tempuri.org/IOEMDataService/GetModelDataNewOEMResponse")>
     Function GetModelDataNewOEM(ByVal request As GetModelDataNewOEMRequest) As GetModelDataNewOEMResponse
+    <OperationContract(Action:="http://tempuri.org/IOEMDataService/GetModelDataAndLinkedDocsOEM", ReplyAction:="http://tempuri.org/IOEMDataService/GetModelDataAndLinkedDocsOEMResponse")>
+    Function GetModelDataAndLinkedDocsOEM(ByVal request As GetModelDataAndLinkedDocsOEMRequest) As GetModelDataAndLinkedDocsOEMResponse
 End Interface
 
 <ServiceBehavior(InstanceContextMode:=InstanceContextMode.Single, UseSynchronizationContext:=False)>
@@ -48,8 +50,11 @@ Public Class ComponentDataServices
     Private ReadOnly oData As HyDrawDataManagerForApp.ComponentData
 
     ''' <summary>Serves the library of the data folder (CUtility's library name in it).</summary>
+    Private ReadOnly oGeometry As HyDrawDataManagerForApp.GeometryData
+
     Public Sub New(ByVal DataPath As String)
         oData = New HyDrawDataManagerForApp.ComponentData(DataPath, New CUtility, 0)
+        oGeometry = New HyDrawDataManagerForApp.GeometryData(DataPath, New CUtility)
     End Sub
 
     ''' <summary>A table crosses the wire only with a name, and (under Mono) with no column of type Object: those carry their values as text.</summary>
@@ -148,6 +153,25 @@ Public Class ComponentDataServices
         With request
             Return New GetModelDataNewOEMResponse With {.GetModelDataNewOEMResult = Named(OfMaker(oData.GetModelDataForApp(0, request.modelCode, 0), request.database), "ModelData"), .UnitConverterCollection = request.UnitConverterCollection}
         End With
+    End Function
+
+    ''' <summary>The OEM's model with the documents and CAD files linked to it and its linked accessories.</summary>
+    Public Function GetModelDataAndLinkedDocsOEM(ByVal request As GetModelDataAndLinkedDocsOEMRequest) As GetModelDataAndLinkedDocsOEMResponse Implements IOEMComponentService.GetModelDataAndLinkedDocsOEM
+        Dim ModelCodeID As Integer = oData.getModelCodeIDbyModelCode(request.modelCode)
+        Dim oAccessories As DataTable = oData.GetLinkAccessoryData(ModelCodeID)
+        Return New GetModelDataAndLinkedDocsOEMResponse With {.GetModelDataAndLinkedDocsOEMResult = Named(OfMaker(oData.GetModelDataForApp(0, request.modelCode, 0), request.database), "ModelData"),
+            .linkeddoc = Linked(Of LinkedDocument)(oData.GetLinkDocs(ModelCodeID)), .linkedcadfile = Linked(Of LinkedGeometry)(oGeometry.GetLinkDataByModelCodeID(ModelCodeID)),
+            .LinkedAccssories = oAccessories.AsEnumerable.Select(Function(r) New DTOAccessories With {.ModelCode = r("ModelCode").ToString, .ComponentType = r("ComponentType").ToString, .Quantity = CInt(r("Qty"))}).ToArray, .UnitConverting = request.UnitConverting}
+    End Function
+
+    ''' <summary>Linked files from rows of ID, file name, description, folder, root and a web-address flag: the folder is the root joined with the folder.</summary>
+    Private Shared Function Linked(Of T As New)(ByVal oRows As DataTable) As T()
+        Return oRows.AsEnumerable.Select(Function(r)
+                                             Dim oFile As Object = New T
+                                             oFile.FileName = r(1).ToString : oFile.Discription = r(2).ToString
+                                             oFile.FolderPath = r(4).ToString & If(CInt(r(5)) = 0, "\", "/") & r(3).ToString
+                                             Return CType(oFile, T)
+                                         End Function).ToArray
     End Function
 End Class
 

@@ -12,7 +12,7 @@ Public Class PropertyManagerTests
     Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(PropertyManagerTests).Assembly.Location)
 
     ''' <summary>Inserts a pump (or another symbol of the library's Pumps folder) of the library model (none: "") into the drawing and saves it; the model's linked accessories are offered and kept.</summary>
-    Private Function InsertPump(ByVal ModelCode As String, Optional ByVal ComponentType As String = "Pump", Optional ByVal Symbol As String = "PUMP_FIXED") As String
+    Private Function InsertPump(ByVal ModelCode As String, Optional ByVal ComponentType As String = "Pump", Optional ByVal Symbol As String = "PUMP_FIXED", Optional ByVal OEM As String = "") As String
         Dim oHost As New AcadHost.Host(New StringReader("SAVE " & Drawing.DrawingPath & vbLf), New StringWriter())
         oHost.Start({Path.Combine(Dir, "ObvaRia.dll")}, Drawing.DrawingPath)
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 0, .InsertPointY = 4, .ModelCode = ModelCode,
@@ -22,7 +22,7 @@ Public Class PropertyManagerTests
         Dim Answerer As EventHandler = Sub(s, e) Windows.Forms.Application.OpenForms.OfType(Of HyDrawSystem.FLinkedAccessories)().ToList().ForEach(Sub(f) f.DialogResult = DialogResult.OK)
         AddHandler Windows.Forms.Application.Idle, Answerer
         Try
-            Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
+            Assert.True(If(OEM = "", oInsert.InsertSymbol(SymbolId, Message), oInsert.InsertSymbol(SymbolId, Message, HyDrawCAD2024_Utility.Settings.ESymbolSource.OEM, OEM)), Message)
         Finally
             RemoveHandler Windows.Forms.Application.Idle, Answerer
         End Try
@@ -61,6 +61,29 @@ Public Class PropertyManagerTests
         Assert.Equal({"P-200-A", "Filter F-10"}, ReadBack(oDoc, Pump))
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Assert.Equal("200", New ObvaRia.SymbolProperty(oDoc).ReadModelProperties(CommandTests.Read(Of Entity)(tr, oDoc, Pump)).Item("MaxFlow").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SearchFromLibraryOnAnOEMSymbolPutsTheOEMsModelWithItsLinkedDocumentsOnIt()
+        Dim Pump As String = InsertPump("", OEM:="Valvco")
+        ' The OEM service on a free port of 127.0.0.1, where TalvaBex's settings point the host program.
+        Dim oPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        oPort.Start()
+        Dim Address As String = "http://127.0.0.1:" & CType(oPort.LocalEndpoint, Net.IPEndPoint).Port & "/"
+        oPort.Stop()
+        File.WriteAllText(Path.Combine(Dir, "TalvaBex.dll.config"), Text.RegularExpressions.Regex.Replace(File.ReadAllText(Path.Combine(Dir, "TalvaBex.dll.config")), "http://127\.0\.0\.1:\d+/", Address))
+        Dim oService As ServiceModel.ServiceHost = ComponentServices.ComponentServicesHost.Start(Address, Path.Combine(Dir, "HyDrawLibrary", "Data"))
+        Dim oDoc As Document
+        Try
+            oDoc = RunSession("SearchFromLibrary", Pump, "", "click ButtSearch", "choose DGVModelProperties P-100-B", "click ButtOK")
+        Finally
+            oService.Close()
+        End Try
+        Assert.Equal({"P-100-B"}, ReadBack(oDoc, Pump))
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oLinked As HyDrawSystem.LinkedData = New ObvaRia.SymbolProperty(oDoc).ReadLinkedData(CommandTests.Read(Of Entity)(tr, oDoc, Pump))
+            Assert.Equal({"P-100.pdf"}, oLinked.LinkedDocuments.Cast(Of HyDrawSystem.LinkedDocument)().Select(Function(d) d.FileName).ToArray())
         End Using
     End Sub
 
