@@ -305,6 +305,9 @@ Partial Class LibraryExplorer
         Me.SplitContainerMain.Panel2.Controls.Add(Me.PanelLibrary)
         Me.PanelTopSearch.Dock = DockStyle.Top
         Me.PanelSearch.Dock = DockStyle.Fill
+        ' Mono's grid makes its columns anew when its window is made; the search result grid gets its
+        ' window now, so the column settings and the search mode the code puts on it after a search stay.
+        Dim GridWindow As IntPtr = Me.DGVBaseModels.Handle
     End Sub
 
 End Class

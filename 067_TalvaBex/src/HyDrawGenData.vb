@@ -27,8 +27,9 @@ Public Class HyDrawGenData
     End Function
 
 #Region "Applications and libraries"
+    ''' <summary>The applications, the name first (callers list column 0).</summary>
     Public Function GetApplications() As DataTable
-        Return oConn.Table("SELECT ApplicationID, ApplicationName, InternalName FROM Applications ORDER BY ApplicationID")
+        Return oConn.Table("SELECT ApplicationName, ApplicationID, InternalName FROM Applications ORDER BY ApplicationID")
     End Function
 
     Public Function GetApplicationID(ByVal ApplicationName As String) As Integer

@@ -20,8 +20,9 @@ Partial Public Class ComponentData
         Return oConn.Table(TypeColumns & "WHERE ApplicationID=@p0 AND IsAccessory=1 ORDER BY ComponentType", ApplicationID)
     End Function
 
+    ''' <summary>The names of the component types with these IDs (column 0), with their IDs (column 1).</summary>
     Public Function GetComponentTypeNames(ByVal ComponentTypeIDs As DataTable) As DataTable
-        Return oConn.Table(TypeColumns & "WHERE ComponentTypeID IN (@p0)", CObj(ComponentTypeIDs.AsEnumerable.Select(Function(r) r(0)).ToArray))
+        Return oConn.Table("SELECT ComponentType, ComponentTypeID FROM ComponentType WHERE ComponentTypeID IN (@p0) ORDER BY ComponentType", CObj(ComponentTypeIDs.AsEnumerable.Select(Function(r) r(0)).ToArray))
     End Function
 
     Public Function CompTypeExists(ByVal ComponentType As String, ByVal ApplicationID As Integer) As Boolean
@@ -56,8 +57,9 @@ Partial Public Class ComponentData
         Return oConn.Table("SELECT ComponentTypeGroupID, ComponentTypeGroup, InternalName FROM ComponentTypeGroup ORDER BY ComponentTypeGroup")
     End Function
 
+    ''' <summary>The groups of the application's types; the group's name (column 1) is also its GroupDisplayName, which the explorer sorts on.</summary>
     Public Function GetComponentTypeGroup(ByVal ApplicationID As Integer, ByVal IsAccessory As Boolean, ByVal IsSubSystem As Boolean) As DataTable
-        Return oConn.Table("SELECT ComponentTypeGroupID, ComponentTypeGroup, InternalName FROM ComponentTypeGroup WHERE ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentType WHERE ApplicationID=@p0 AND IsAccessory=@p1 AND IsSubSystem=@p2) ORDER BY ComponentTypeGroup", ApplicationID, If(IsAccessory, 1, 0), If(IsSubSystem, 1, 0))
+        Return oConn.Table("SELECT ComponentTypeGroupID, ComponentTypeGroup AS GroupDisplayName, InternalName FROM ComponentTypeGroup WHERE ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentType WHERE ApplicationID=@p0 AND IsAccessory=@p1 AND IsSubSystem=@p2) ORDER BY ComponentTypeGroup", ApplicationID, If(IsAccessory, 1, 0), If(IsSubSystem, 1, 0))
     End Function
 
     Public Function GetComponentTypeGroupName(ByVal CompType As String) As String
@@ -80,8 +82,9 @@ Partial Public Class ComponentData
         Return oConn.Table(TypeColumns & "WHERE ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentTypeGroup WHERE InternalName=@p0) ORDER BY ComponentType", GroupInternalName)
     End Function
 
+    ''' <summary>The application's types of the group: the type's name (column 0), its ID (column 1).</summary>
     Public Function GetCompTypeFromCompGroupAndAppID(ByVal GroupInternalName As String, ByVal ApplicationID As Integer) As DataTable
-        Return oConn.Table(TypeColumns & "WHERE ApplicationID=@p1 AND ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentTypeGroup WHERE InternalName=@p0) ORDER BY ComponentType", GroupInternalName, ApplicationID)
+        Return oConn.Table("SELECT ComponentType, ComponentTypeID, InternalName FROM ComponentType WHERE ApplicationID=@p1 AND ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentTypeGroup WHERE InternalName=@p0) ORDER BY ComponentType", GroupInternalName, ApplicationID)
     End Function
 
     Public Function GetCompTypeIdByCompTypeGroupId(ByVal GroupID As Integer) As DataTable

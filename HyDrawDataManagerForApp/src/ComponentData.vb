@@ -6,7 +6,8 @@ Imports HyDrawCAD2024_Utility
 ''' </summary>
 Partial Public Class ComponentData
     Inherits PropertyData
-    Protected Const ModelColumns As String = "SELECT m.ModelCodeID, m.ModelCode, m.Manufacturer, m.BaseModel, m.PartNumber, c.ComponentType FROM ModelCode m JOIN ComponentType c ON c.ComponentTypeID=m.ComponentTypeID "
+    ' The Library Explorer's result grid looks the type ID up as "componenttypeid"; Mono's grid matches column names by case.
+    Protected Const ModelColumns As String = "SELECT m.ModelCodeID, m.ModelCode, m.Manufacturer, m.BaseModel, m.PartNumber, c.ComponentType, m.ComponentTypeID AS componenttypeid FROM ModelCode m JOIN ComponentType c ON c.ComponentTypeID=m.ComponentTypeID "
     Protected Const TypeColumns As String = "SELECT ComponentTypeID, ComponentType, InternalName, ComponentCode, ComponentTypeGroupID, ApplicationID, IsAccessory, IsSubSystem FROM ComponentType "
 
     Public Sub New(ByVal DataPath As String, ByVal oUtility As CUtility, ByVal Mode As Integer)
@@ -16,7 +17,7 @@ Partial Public Class ComponentData
 #Region "Models and search"
     ''' <summary>
     ''' The models a WHERE clause over ModelCode m / ComponentType c selects, one row a model:
-    ''' ModelCodeID, ModelCode, Manufacturer, BaseModel, PartNumber, ComponentType, one column a
+    ''' ModelCodeID, ModelCode, Manufacturer, BaseModel, PartNumber, ComponentType, ComponentTypeID, one column a
     ''' property (by internal name) and DataSheet last.
     ''' </summary>
     Protected Function ModelTable(ByVal Where As String, ParamArray Values() As Object) As DataTable

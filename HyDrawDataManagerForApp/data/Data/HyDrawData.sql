@@ -86,8 +86,11 @@ CREATE TABLE Tubes(LineID INTEGER, Bending TEXT);
 INSERT INTO Tubes VALUES(1,'Cold bend'),(2,'Cold bend');
 CREATE TABLE PortType(PortTypeID INTEGER PRIMARY KEY, PortType TEXT);
 INSERT INTO PortType VALUES(1,'SAE'),(2,'BSPP');
-CREATE TABLE PortSize(PortSizeID INTEGER PRIMARY KEY, PortType TEXT, PortSize TEXT, MaxPressure REAL, MaxFlow REAL, IsPressureLine INTEGER);
-INSERT INTO PortSize VALUES(1,'SAE','SAE 6',350,40,1),(2,'SAE','SAE 8',350,80,1),(3,'SAE','SAE 12',250,160,0),(4,'BSPP','G 1/4',400,20,1),(5,'BSPP','G 1/2',400,60,1);
+CREATE TABLE PortSize(PortSizeID INTEGER PRIMARY KEY, PortType TEXT, PortSize TEXT, Description TEXT, RatedPressure REAL, PressureLineMaxFlow REAL, ReturnLineMaxFlow REAL, CavityName TEXT, Mounting TEXT,
+ NominalID TEXT, WithOring INTEGER, WithThroughBoltHoles INTEGER);
+INSERT INTO PortSize VALUES(1,'SAE','SAE 6','SAE 6 straight thread',350,40,25,'SAE-6','Threaded','7.9',1,0),(2,'SAE','SAE 8','SAE 8 straight thread',350,80,50,'SAE-8','Threaded','10.3',1,0),
+ (3,'SAE','SAE 12','SAE 12 straight thread',250,160,100,'SAE-12','Threaded','15.9',1,0),(4,'BSPP','G 1/4','G 1/4 parallel thread',400,20,12,'G1/4','Threaded','6',1,0),
+ (5,'BSPP','G 1/2','G 1/2 parallel thread',400,60,40,'G1/2','Threaded','12',1,0);
 CREATE TABLE Cavities(CavityID INTEGER PRIMARY KEY, Name TEXT, DefinedBy TEXT);
 INSERT INTO Cavities VALUES(1,'C-08-2','Manufacturer'),(2,'C-10-3','Manufacturer'),(3,'T-11A','ISO');
 CREATE TABLE PumpMount(PumpMountID INTEGER PRIMARY KEY, PumpMount TEXT);
@@ -106,3 +109,5 @@ CREATE TABLE Geometry(GeometryID INTEGER PRIMARY KEY, CategoryID INTEGER, FileNa
 INSERT INTO Geometry VALUES(1,1,'C-08-2.dwg',1,'Cavity C-08-2'),(2,2,'SAE6.dwg',1,'Port SAE 6');
 CREATE TABLE ModelLinkedGeometry(ModelCodeID INTEGER, GeometryID INTEGER);
 INSERT INTO ModelLinkedGeometry VALUES(4,1);
+-- The external port's library data that the Library Explorer's port insert writes on the port besides its size: its type and description.
+INSERT INTO Properties VALUES(40,'PortType','Port Type',0,0,'Port',0,0,'',0,0,4,1,1,0,1,''),(41,'Description','Description',0,0,'Port',0,0,'',0,0,5,1,1,0,1,'');
