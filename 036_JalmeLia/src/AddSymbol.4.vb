@@ -88,10 +88,10 @@ Partial Public Class AddSymbol
                 Dim bConvert As Boolean = False
                 Dim dConversionFactor As Double = 1
                 Dim oSettings As Settings = CUtility.ReadData(oActiveDocument)
-                ' Metric drawings get a factor of Round(1/25.4, 6) = 0.03937. The scaling matrix
-                ' below then uses Round(1/0.03937, 6) = 25.400051. Other units give factor 1 and
-                ' an identity scale.
-                If (oSettings.DrawingUnit = Settings.EnumUnitType.Metric) Then
+                ' Inch drawings get a factor of Round(1/25.4, 6) = 0.03937. The scaling matrix
+                ' below then uses Round(1/0.03937, 6) = 25.400051, back to the library's millimetre
+                ' size. Other units give factor 1 and an identity scale.
+                If (oSettings.DrawingUnit = Settings.EnumUnitType.Imperial) Then
                     bConvert = True
                     dConversionFactor = Math.Round(1 / 25.4, 6)
                 End If

@@ -136,9 +136,9 @@ Public Class EditSymbol
             End If
 
             Dim DocSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oAcDocs.CurrentDocument)
-            ' A DrawingUnit of 1 counts as metric; this is read before
-            ' CopyDrawingSettingsToEditedDrawing changes DocSettings, so it reflects the previous
-            ' drawing.
+            ' A DrawingUnit of 1 (inches) has the symbol scaled down by 1/25.4 for the edit; this is
+            ' read before CopyDrawingSettingsToEditedDrawing changes DocSettings, so it reflects the
+            ' previous drawing.
             If DocSettings.DrawingUnit = 1 Then
                 bIsDrgUnitMetric = True
             End If

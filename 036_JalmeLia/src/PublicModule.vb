@@ -1780,7 +1780,7 @@ Module PublicModule
                 GetDatabaseNamebyLibraryName(LibName, LibraryName, DatabasePath)
                 DatabasePath = _Utility.SymbolLibraryPath & DatabasePath
                 SymbolLibPath = _Utility.SymbolLibraryPath & LibraryExplorer.symbolLibPath
-                If oNodeData.GetSymbolDetailsByDrawingName(DatabasePath, oSplit(0), ComponentType, ApplicationType, SymbolName, DrawingName) = False Then
+                If oNodeData.GetSymbolDetailsByDrawingName(DatabasePath, oSplit(0), SymbolName, ApplicationType, ComponentType, DrawingName) = False Then
                     Exit Sub
                 End If
             ElseIf LibraryType.ToUpperInvariant.Equals("SUBSYSTEM") Then
@@ -1790,7 +1790,7 @@ Module PublicModule
                 DatabasePath = "\MenuData\" & DbName
                 DatabasePath = _Utility.SubSystemDataPath & DatabasePath
                 SymbolLibPath = _Utility.SubSystemDataPath & "\Symbols"
-                If oNodeData.GetSymbolDetailsByDrawingName(DatabasePath, oSplit(0), ComponentType, ApplicationType, SymbolName, DrawingName) = False Then
+                If oNodeData.GetSymbolDetailsByDrawingName(DatabasePath, oSplit(0), SymbolName, ApplicationType, ComponentType, DrawingName) = False Then
                     Exit Sub
                 End If
             End If

@@ -67,7 +67,7 @@ Public Class SaveChangesInLibrary
         Dim oSettingData As Settings
         oSettingData = CUtility.ReadData(oActiveDocument)
 
-        If oSettingData.DrawingUnit = Settings.EnumUnitType.Metric Then oMetricUnit = True
+        If oSettingData.DrawingUnit = Settings.EnumUnitType.Imperial Then oMetricUnit = True
 
         ChangeSolenoidLayer(oActiveDocument)
         UpdateDBTextXDataForSolenoid(oActiveDocument, False)
@@ -80,15 +80,16 @@ Public Class SaveChangesInLibrary
 
         Call CheckAndInsertItemID(oActiveDocument, Entires, oMetricUnit)
 
-        ' For non-subsystem metric drawings the geometry is converted to inch size and the
-        ' settings are flipped to Imperial, so LTS 4 becomes 101.6. Subsystem metric drawings keep
-        ' their geometry, and LTS 4 becomes about 0.157.
+        ' A symbol edited in an inch drawing was scaled down by 1/25.4 when it was opened (EditSymbol);
+        ' its geometry goes back to the library's millimetre size and the settings are flipped to
+        ' Metric, so LTS 4 becomes 101.6. Subsystem metric drawings keep their geometry, and LTS 4
+        ' becomes about 0.157.
         Dim oNeedToScale As Double = 1
         If Not LibraryType.ToUpperInvariant = "SUBSYSTEM" Then
-            If oSettingData.DrawingUnit = Settings.EnumUnitType.Metric Then
+            If oSettingData.DrawingUnit = Settings.EnumUnitType.Imperial Then
                 ScaleUpEntites(oActiveDocument)
 
-                oSettingData.DrawingUnit = Settings.EnumUnitType.Imperial
+                oSettingData.DrawingUnit = Settings.EnumUnitType.Metric
                 CUtility.SaveData(oSettingData, oActiveDocument)
                 LTS *= 25.4
                 InsertBasePoint = InsertBasePoint * 25.4
@@ -266,9 +267,9 @@ Public Class SaveChangesInLibrary
                 iWidth = Math.Abs(ImageSize(0) - InsPoint(0))
                 iHeight = Math.Abs(ImageSize(1) - InsPoint(1))
 
-                ' Metric drawings are converted to the inch-based sizes that CalculateImageSize
-                ' expects, so 50 mm becomes 1270.
-                If oSettingData.DrawingUnit = Settings.EnumUnitType.Metric Then
+                ' Inch drawings are converted to the millimetre sizes that CalculateImageSize
+                ' expects, so 2 inches become 50.8.
+                If oSettingData.DrawingUnit = Settings.EnumUnitType.Imperial Then
                     iWidth *= 25.4
                     iHeight *= 25.4
                 End If

@@ -20,10 +20,7 @@ Public Class BlockEditorTests
 
     ''' <summary>Points the library paths at the library built beside the tests, as a user sets them in Options.</summary>
     Public Sub New()
-        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
-        oUtility.DataPath = Path.Combine(Library, "Data")
-        oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
-        oUtility.SubSystemDataPath = Path.Combine(Library, "SubSystems")
+        LibraryExplorerTests.UseTheShippedLibrary()
     End Sub
 
     ''' <summary>Typed lines; a Func among them runs when the host reads that far and gives the line typed.</summary>
@@ -145,6 +142,14 @@ Public Class BlockEditorTests
         End Using
     End Sub
 
+    ''' <summary>The drawing set to inches, as in Options.</summary>
+    Private Shared Function InchDrawing() As String
+        Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(Application.DocumentManager.MdiActiveDocument)
+        oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial
+        HyDrawCAD2024_Utility.CUtility.SaveData(oSettings, Application.DocumentManager.MdiActiveDocument)
+        Return ""
+    End Function
+
     ''' <summary>The Library Explorer's Edit on the relief valve in Valves, Relief Valves, as a user clicks them.</summary>
     Private Shared Function EditMasterValve() As String
         Dim oPalette As JalmeLia.LibraryExplorer = LibraryExplorerTests.NewPalette()
@@ -171,29 +176,51 @@ Public Class BlockEditorTests
         Return Copy
     End Function
 
-    ''' <summary>A master symbol edited from the Library Explorer and saved with SaveChanges: the library's
-    ''' drawing (in a copy of the library) is written again with the lines drawn in the block editor.</summary>
+    ''' <summary>A library drawing's model space, one line an entity: its kind, its extents to 0.001 and a block
+    ''' reference's attribute texts.</summary>
+    Private Shared Function Described(ByVal Drawing As String) As List(Of String)
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Drawing, FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+                Return ms.Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).Select(Function(e) String.Format("{0} {1:F3},{2:F3} {3:F3},{4:F3} {5}", e.GetType().Name,
+                    e.GeometricExtents.MinPoint.X, e.GeometricExtents.MinPoint.Y, e.GeometricExtents.MaxPoint.X, e.GeometricExtents.MaxPoint.Y,
+                    If(TypeOf e Is BlockReference, String.Join("|", CType(e, BlockReference).AttributeCollection.Cast(Of ObjectId).Select(Function(a) CType(tr.GetObject(a, OpenMode.ForRead), AttributeReference).TextString)), ""))).ToList()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>A master symbol edited from the Library Explorer in an inch drawing (scaled down by 1/25.4 for the
+    ''' edit) and saved with SaveChanges: the library's drawing (in a copy of the library) is written again at its
+    ''' own size, its entities as they were (the ports with their names P and T) and the two lines drawn in the
+    ''' block editor; its library row keeps the valve's application and component type.</summary>
     <Fact>
     Public Sub MasterSymbolEditSaveChangesRewritesTheLibraryDrawing()
         Dim Copy As String = CopyOfTheLibrary()
-        Run(New StringWriter(), New Func(Of String)(AddressOf EditMasterValve), New Func(Of String)(AddressOf DrawTwoLines), "SaveChanges")
-        Using db As New Database(False, True)
-            db.ReadDwgFile(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg", "RELIEF_VALVE.dwg"), FileShare.Read, True, "")
-            Assert.Equal(4, BlockEntities(db, BlockTableRecord.ModelSpace).OfType(Of Line)().Count())
-        End Using
+        Dim Valve As String = Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg", "RELIEF_VALVE.dwg")
+        Dim Before As List(Of String) = Described(Valve)
+        Run(New StringWriter(), New Func(Of String)(AddressOf InchDrawing), New Func(Of String)(AddressOf EditMasterValve), New Func(Of String)(AddressOf DrawTwoLines), "SaveChanges")
+        Dim After As List(Of String) = Described(Valve)
+        Assert.Equal(Before, After.Take(Before.Count))
+        Assert.Equal({"Line 2540.000,2540.000 2794.000,2540.000 ", "Line 2794.000,2540.000 2794.000,2794.000 "}, After.Skip(Before.Count))
+        Dim Row As DataRow = New TalvaBex.SymbolLibraryData(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "MenuData", "HydraulicGenericData.mdb")).GetPageData(4).Rows(0)
+        Assert.Equal({"Hydraulic", "Valve", "2"}, {CStr(Row("SymbolType")), CStr(Row("ComponentType")), CStr(Row("ComponentTypeID"))})
     End Sub
 
-    ''' <summary>SaveAsNew in a master symbol edit (the relief valve, two lines drawn): the library gets a new
-    ''' symbol drawing in this year's folder holding the valve and the lines, and a row under the same menu folder.</summary>
+    ''' <summary>SaveAsNew in a master symbol edit in an inch drawing (the relief valve, two lines drawn): the library
+    ''' gets a new symbol drawing in this year's folder holding the valve, at the library's size, and the lines, and a
+    ''' row under the same menu folder.</summary>
     <Fact>
     Public Sub MasterSymbolEditSaveAsNewAddsALibrarySymbol()
         Dim Copy As String = CopyOfTheLibrary()
-        Run(New StringWriter(), New Func(Of String)(AddressOf EditMasterValve), New Func(Of String)(AddressOf DrawTwoLines), "SaveAsNew")
+        Run(New StringWriter(), New Func(Of String)(AddressOf InchDrawing), New Func(Of String)(AddressOf EditMasterValve), New Func(Of String)(AddressOf DrawTwoLines), "SaveAsNew")
         Dim Year As String = Date.Now.Year.ToString()
         Dim NewSymbol As String = Directory.GetFiles(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "Symbols", Year, Year & "dwg")).Single()
         Using db As New Database(False, True)
             db.ReadDwgFile(NewSymbol, FileShare.Read, True, "")
             Assert.Equal(4, BlockEntities(db, BlockTableRecord.ModelSpace).OfType(Of Line)().Count())
+            Dim Body As Extents3d = BlockEntities(db, BlockTableRecord.ModelSpace).OfType(Of Polyline)().Single().GeometricExtents
+            Assert.Equal(10, Body.MaxPoint.X - Body.MinPoint.X, 3) ' the valve's body at the library's size
         End Using
         Dim Rows As DataTable = New TalvaBex.SymbolLibraryData(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "MenuData", "HydraulicGenericData.mdb")).GetPageData(4)
         Assert.Equal({"RELIEF_VALVE", Path.GetFileNameWithoutExtension(NewSymbol)}, Rows.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("DrawingName"))).ToArray())

@@ -19,6 +19,14 @@ Public Class LibraryExplorerTests
 
     ''' <summary>Points the library paths at the library built beside the tests, before each test.</summary>
     Public Sub New()
+        UseTheShippedLibrary()
+    End Sub
+
+    ''' <summary>The settings in a folder of these tests (a master symbol's save writes its drawing unit into the
+    ''' settings file, which other test assemblies read) and the library paths at the library built beside the tests,
+    ''' as a user sets them in Options.</summary>
+    Friend Shared Sub UseTheShippedLibrary()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Path.GetTempPath(), "jalmelia-tests", "config"))
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
