@@ -928,6 +928,8 @@ Module PublicModule
             End If
         End If
         SetDisplayFormatAndSolenoidButtonVisibility(True, LibraryType, oResManager)
+        ' The symbol editor strip (075): the drawing edited, the edit mode, the library type and the blocks open.
+        HyDrawCAD_SymbolEditor.HyDrawSymbolEditor.PalleteShow(oDocs.Name, CInt(editmode).ToString(), LibraryType, nestedBlockListCount + 1)
     End Sub
 
     ''' <summary>

@@ -11,6 +11,10 @@ Public Class SymbolAuthoringTests
     Private Shared ReadOnly PlugIn As String = Path.Combine(Path.GetDirectoryName(GetType(SymbolAuthoringTests).Assembly.Location), "JalmeLia.dll")
     Private ReadOnly DrawingPath As String = Path.Combine(Path.GetTempPath(), "jalmelia-" & Guid.NewGuid.ToString("N") & ".dwg")
 
+    Public Sub New()
+        LibraryExplorerTests.UseTheShippedLibrary()
+    End Sub
+
     ''' <summary>Runs the host on the drawing (a new one when Nothing) with the typed lines, saves it and opens the saved drawing.</summary>
     Private Function Run(ByVal Typed As String, Optional ByVal Drawing As String = Nothing, Optional ByVal Output As StringWriter = Nothing) As Document
         Dim oHost As New AcadHost.Host(New StringReader(Typed & vbLf & "SAVE " & DrawingPath & vbLf), If(Output, New StringWriter()))
@@ -29,11 +33,14 @@ Public Class SymbolAuthoringTests
         End Using
     End Function
 
-    ''' <summary>BuildSymbol makes an empty block definition to draw the new symbol in and marks the
-    ''' drawing as building a component symbol.</summary>
+    ''' <summary>BuildSymbol makes an empty block definition to draw the new symbol in, marks the
+    ''' drawing as building a component symbol and shows the symbol editor strip (075) saying so.</summary>
     <Fact>
     Public Sub BuildSymbolStartsAnEmptyComponentSymbol()
         Dim oDoc As Document = Run("BuildSymbol")
+        Dim oStrip As System.Windows.Forms.Form = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Single(Function(f) f.Text = "Symbol Editor")
+        Assert.True(oStrip.Visible)
+        Assert.StartsWith("Build new symbol", oStrip.Controls.Find("LblLabel", True).Single().Text)
         Dim Values As TypedValue() = EditRecord(oDoc)
         Assert.Equal(4, CInt(Values(1).Value)) ' EditMode.IsBuildSymbol
         Assert.Equal("COMPONENT", Values(3).Value)
