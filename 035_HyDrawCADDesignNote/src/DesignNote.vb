@@ -42,6 +42,8 @@ Public Class DesignNote
 
         Dim ExcludedAttName As String = String.Empty
 
+        Dim oSelection As PromptSelectionResult = oDocument.Editor.GetSelection()
+        If oSelection.Status = PromptStatus.OK Then CreateDesignNote(New ObjectIdCollection(oSelection.Value.GetObjectIds()))
     End Sub
 
     ''' <summary>
@@ -113,6 +115,7 @@ Public Class DesignNote
 
                         sXML = oSymbolproperty.ReadDesignNote(acEnt)
                         If Not sXML.Trim Is String.Empty Then
+                            HyDrawCAD_PropertyManager.EditDesignNote.SetResourceManager(oResManager)
                             Dim oEditDesignNote As New HyDrawCAD_PropertyManager.EditDesignNote
                             oEditDesignNote.EditNote(sXML, oDocument, Position)
                             ' Writes sXML back to the same symbol after the editor returns.
@@ -137,6 +140,20 @@ Public Class DesignNote
         ' reuse it.
         ImpliedSelectedObjIDs = Nothing
 
+    End Sub
+
+    ''' <summary>
+    ''' The command of the block double-click macro: reads the pickfirst block as the idle handler
+    ''' does (or keeps the one it stored) and opens its note for editing.
+    ''' </summary>
+    <CommandMethod("OpenDesignnote", CommandFlags.UsePickSet)>
+    Public Sub OpenDesignnote()
+        onEnteringQuiescentState(oDocument, EventArgs.Empty)
+        If ImpliedSelectedObjIDs.IsNull Then Return
+        Using trans As Transaction = oDocument.Database.TransactionManager.StartTransaction()
+            OpenAndEditDesignNote(CType(trans.GetObject(ImpliedSelectedObjIDs, OpenMode.ForRead), BlockReference))
+            trans.Commit()
+        End Using
     End Sub
 
     <CommandMethod("ChangeMacroCUI")>

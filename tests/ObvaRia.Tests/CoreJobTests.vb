@@ -64,10 +64,65 @@ Public Class CoreJobTests
     End Sub
 
     <Fact>
-    Public Sub HyDrawDesignNotesLeavesTheDrawingAsItWas()
-        Dim oDoc As Document = Drawing.Run("HyDrawDesignNotes")
+    Public Sub HyDrawDesignNotesTagsTheItemNumberOfEachSelectedSymbol()
+        Dim oDoc As Document = Drawing.Run("HyDrawDesignNotes" & vbLf & Drawing.Valve1 & vbLf & Drawing.Valve2 & vbLf)
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
-            Assert.Equal(3, CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Count())
+            For Each Handle As String In {Drawing.Valve1, Drawing.Valve2}
+                Dim oValve As BlockReference = CommandTests.Read(Of BlockReference)(tr, oDoc, Handle)
+                Dim oItem As AttributeDefinition = CType(tr.GetObject(oValve.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+                    Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of AttributeDefinition)().Single(Function(a) a.Tag = "ITEM#")
+                Assert.Equal(oValve.Handle.Value.ToString(), oItem.GetXDataForApplication("HyDrawDesignNotesIcons").AsArray()(1).Value.ToString())
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>Saves a note on the first valve as the property manager's Note button does, with the core's
+    ''' DesignNote.dwg where the core looks for it, then types the lines made from the note block.</summary>
+    Private Function SaveNoteAndRun(ByVal Note As String, ByVal Typed As Func(Of BlockReference, String), ByVal Answerer As EventHandler) As Document
+        Dim DesignNote As String = Path.Combine(My.Application.Info.DirectoryPath, "DesignNote.dwg")
+        File.Copy(Path.Combine(Path.GetDirectoryName(GetType(CoreJobTests).Assembly.Location), "DesignNote.dwg"), DesignNote, True)
+        Try
+            Dim oDoc As Document = Application.DocumentManager.Open(Drawing.DrawingPath, False)
+            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+                Call New ObvaRia.SymbolProperty(oDoc).SaveDesignNote(CommandTests.Read(Of Entity)(tr, oDoc, Drawing.Valve1).ObjectId, Note)
+                tr.Commit()
+            End Using
+            oDoc.Database.SaveAs(Drawing.DrawingPath, DwgVersion.Current)
+            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+                Return RunAnswering(Typed(NoteBlock(tr, oDoc)), Answerer)
+            End Using
+        Finally
+            File.Delete(DesignNote)
+        End Try
+    End Function
+
+    ''' <summary>The design-note block in model space.</summary>
+    Private Shared Function NoteBlock(ByVal tr As Transaction, ByVal oDoc As Document) As BlockReference
+        Return CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+            Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().Single(Function(r) r.Name.StartsWith("HyDrawDesignNotes"))
+    End Function
+
+    <Fact>
+    Public Sub SavedDesignNoteInsertsItsBlockLinkedToTheSymbol()
+        Dim oDoc As Document = SaveNoteAndRun("Check the relief setting", Function(b) "", Sub(s, e)
+                                                                                         End Sub)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oValve As BlockReference = CommandTests.Read(Of BlockReference)(tr, oDoc, Drawing.Valve1)
+            Dim oNote As BlockReference = NoteBlock(tr, oDoc)
+            Assert.Equal("DesignNote", oNote.Layer)
+            Assert.True(oNote.Position.Y > oValve.Position.Y)
+            Assert.Equal(oNote.Handle.Value.ToString(), oValve.GetXDataForApplication("DesignNoteIconToEntity").AsArray()(1).Value)
+            Assert.Equal("Check the relief setting", New ObvaRia.SymbolProperty(oDoc).ReadDesignNote(oValve))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpenDesignnoteEditsTheNoteOfThePickedNoteBlock()
+        Dim oDoc As Document = SaveNoteAndRun("Check the relief setting", Function(b) "PICK " & b.Handle.ToString() & vbLf & "OpenDesignnote",
+            Answer(Of HyDrawCAD_PropertyManager.EditDesignNote)(Sub(f) f.Controls.Find("TextBox1", True).Single().Text = "Set to 210 bar"))
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.Equal("Set to 210 bar", New ObvaRia.SymbolProperty(oDoc).ReadDesignNote(CommandTests.Read(Of Entity)(tr, oDoc, Drawing.Valve1)))
+            NoteBlock(tr, oDoc)
         End Using
     End Sub
 End Class
