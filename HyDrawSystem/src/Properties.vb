@@ -64,6 +64,8 @@ End Class
 ''' <summary>The design properties of an item.</summary>
 Public Class DesignData
     Inherits Properties
+    ''' <summary>The item's design note, as the property manager edits it (the symbol keeps it in its XData).</summary>
+    Public Property DesignNote As String
 End Class
 
 ''' <summary>The properties the program keeps for itself on an item (IDs, handles, types).</summary>

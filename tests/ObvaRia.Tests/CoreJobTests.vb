@@ -85,24 +85,20 @@ Public Class CoreJobTests
         End Using
     End Sub
 
-    ''' <summary>Saves a note on the first valve as the property manager's Note button does, with the core's
-    ''' DesignNote.dwg where the core looks for it, then types the lines made from the note block.</summary>
-    Private Function SaveNoteAndRun(ByVal Note As String, ByVal Typed As Func(Of BlockReference, String), ByVal Answerer As EventHandler) As Document
+    ''' <summary>Saves a note on the first valve from the property manager palette (its Note button), with the
+    ''' core's DesignNote.dwg where the core looks for it.</summary>
+    Private Function SaveNoteFromPalette(ByVal Note As String) As Document
         Dim DesignNote As String = Path.Combine(My.Application.Info.DirectoryPath, "DesignNote.dwg")
         File.Copy(Path.Combine(Path.GetDirectoryName(GetType(CoreJobTests).Assembly.Location), "DesignNote.dwg"), DesignNote, True)
         Try
-            Dim oDoc As Document = Application.DocumentManager.Open(Drawing.DrawingPath, False)
-            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
-                Call New ObvaRia.SymbolProperty(oDoc).SaveDesignNote(CommandTests.Read(Of Entity)(tr, oDoc, Drawing.Valve1).ObjectId, Note)
-                tr.Commit()
-            End Using
-            oDoc.Database.SaveAs(Drawing.DrawingPath, DwgVersion.Current)
-            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
-                Return RunAnswering(Typed(NoteBlock(tr, oDoc)), Answerer)
-            End Using
+            Return RunAnswering("PropertyManager" & vbLf & "PICK " & Drawing.Valve1 & vbLf & "click btnNote", NoteAnswer(Note))
         Finally
             File.Delete(DesignNote)
         End Try
+    End Function
+
+    Private Shared Function NoteAnswer(ByVal Note As String) As EventHandler
+        Return Answer(Of HyDrawCAD_PropertyManager.EditDesignNote)(Sub(f) f.Controls.Find("TextBox1", True).Single().Text = Note)
     End Function
 
     ''' <summary>The design-note block in model space.</summary>
@@ -112,9 +108,8 @@ Public Class CoreJobTests
     End Function
 
     <Fact>
-    Public Sub SavedDesignNoteInsertsItsBlockLinkedToTheSymbol()
-        Dim oDoc As Document = SaveNoteAndRun("Check the relief setting", Function(b) "", Sub(s, e)
-                                                                                         End Sub)
+    Public Sub NoteSavedFromThePaletteInsertsItsBlockLinkedToTheSymbol()
+        Dim oDoc As Document = SaveNoteFromPalette("Check the relief setting")
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Dim oValve As BlockReference = CommandTests.Read(Of BlockReference)(tr, oDoc, Drawing.Valve1)
             Dim oNote As BlockReference = NoteBlock(tr, oDoc)
@@ -127,11 +122,16 @@ Public Class CoreJobTests
 
     <Fact>
     Public Sub OpenDesignnoteEditsTheNoteOfThePickedNoteBlock()
-        Dim oDoc As Document = SaveNoteAndRun("Check the relief setting", Function(b) "PICK " & b.Handle.ToString() & vbLf & "OpenDesignnote",
-            Answer(Of HyDrawCAD_PropertyManager.EditDesignNote)(Sub(f) f.Controls.Find("TextBox1", True).Single().Text = "Set to 210 bar"))
+        Dim oDoc As Document = SaveNoteFromPalette("Check the relief setting")
+        Dim Note As String
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Note = NoteBlock(tr, oDoc).Handle.ToString()
+        End Using
+        oDoc.Database.SaveAs(Drawing.DrawingPath, DwgVersion.Current)
+        oDoc = RunAnswering("PICK " & Note & vbLf & "OpenDesignnote", NoteAnswer("Set to 210 bar"))
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Assert.Equal("Set to 210 bar", New ObvaRia.SymbolProperty(oDoc).ReadDesignNote(CommandTests.Read(Of Entity)(tr, oDoc, Drawing.Valve1)))
-            NoteBlock(tr, oDoc)
+            Assert.Equal(Note, NoteBlock(tr, oDoc).Handle.ToString())
         End Using
     End Sub
 End Class
