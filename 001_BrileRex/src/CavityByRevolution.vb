@@ -25,7 +25,7 @@ Partial Public Class CavityByRevolution
     Private layoutVariables As VESTReadCavityData985.Extensions.classes.LayoutVariables
     Private NetNameColl As Collection
     Private tmpStructureToStoreAddedOP As VESTCavityStructure985.CCavityStructure
-    Private CavityVersion As String
+    Private CavityVersion As String = EnumAndConst.CavityVersion
 
     Private swMathUtil As MathUtility
     Private swSelMgr As SelectionMgr

@@ -1701,6 +1701,7 @@ Public Class frmInsertCavity
 
         ' Collect cavity data from library based on cavity name and library name.
         Call CollectCavDiameterData(lstCavityName.SelectedItem.ToString, lstLibraryName.SelectedItem.ToString)
+        cavityStruct.ComponentID = Trim(txtComponentID.Text)
 
         ' Collect construction port.
         If chkISConstruction.Checked = True Then

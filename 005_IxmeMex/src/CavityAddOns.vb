@@ -36,17 +36,17 @@ Public Class CavityAddOns
                 ' even when the metric library is opened. If it is missing under the current
                 ' DBExtension but present as .mdb, DBExtension switches to .mdb. DBExtension is
                 ' not a member of this class, so the switch outlives the instance.
-                If My.Computer.FileSystem.FileExists(DataBasePath & "InchDalmeDor" & DBExtension) = False Then
-                    If My.Computer.FileSystem.FileExists(DataBasePath & "InchDalmeDor.mdb") = False Then
+                If My.Computer.FileSystem.FileExists(DataBasePath & "InchVESTMDToolsLibrary" & DBExtension) = False Then
+                    If My.Computer.FileSystem.FileExists(DataBasePath & "InchVESTMDToolsLibrary.mdb") = False Then
                         Throw New FileNotFoundException("Cavity Library does not exist on specified path.")
                     Else
                         DBExtension = ".mdb"
                     End If
                 End If
                 If strUnit.ToLower = "Inch".ToLower Then
-                    DataBasePath = DataBasePath + "InchDalmeDor" + DBExtension
+                    DataBasePath = DataBasePath + "InchVESTMDToolsLibrary" + DBExtension
                 Else
-                    DataBasePath = DataBasePath + "MMDalmeDor" + DBExtension
+                    DataBasePath = DataBasePath + "MMVESTMDToolsLibrary" + DBExtension
                 End If
                 ' OLE DB Services = -4 turns off resource pooling and automatic transaction
                 ' enlistment, so Close really releases the database file.
@@ -76,17 +76,17 @@ Public Class CavityAddOns
         Try
             If Not UseSqlConnection Then
                 If Not (DataBasePath.EndsWith("\")) Then DataBasePath = DataBasePath + "\"
-                If My.Computer.FileSystem.FileExists(DataBasePath & "InchDalmeDor" & DBExtension) = False Then
-                    If My.Computer.FileSystem.FileExists(DataBasePath & "InchDalmeDor.mdb") = False Then
+                If My.Computer.FileSystem.FileExists(DataBasePath & "InchVESTMDToolsLibrary" & DBExtension) = False Then
+                    If My.Computer.FileSystem.FileExists(DataBasePath & "InchVESTMDToolsLibrary.mdb") = False Then
                         Throw New FileNotFoundException("Cavity Library does not exist on specified path.")
                     Else
                         DBExtension = ".mdb"
                     End If
                 End If
                 If strUnit.ToLower = "Inch".ToLower Then
-                    DataBasePath = DataBasePath + "InchDalmeDor" + DBExtension
+                    DataBasePath = DataBasePath + "InchVESTMDToolsLibrary" + DBExtension
                 Else
-                    DataBasePath = DataBasePath + "MMDalmeDor" + DBExtension
+                    DataBasePath = DataBasePath + "MMVESTMDToolsLibrary" + DBExtension
                 End If
                 oDatabaseconn = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.16.0;OLE DB Services = -4;Data Source=" + DataBasePath + ";")
             Else
@@ -112,17 +112,17 @@ Public Class CavityAddOns
         Try
             If Not UseSqlConnection Then
                 If Not (DataBasePath.EndsWith("\")) Then DataBasePath = DataBasePath + "\"
-                If My.Computer.FileSystem.FileExists(DataBasePath & "InchDalmeDor" & DBExtension) = False Then
-                    If My.Computer.FileSystem.FileExists(DataBasePath & "InchDalmeDor.mdb") = False Then
+                If My.Computer.FileSystem.FileExists(DataBasePath & "InchVESTMDToolsLibrary" & DBExtension) = False Then
+                    If My.Computer.FileSystem.FileExists(DataBasePath & "InchVESTMDToolsLibrary.mdb") = False Then
                         Throw New FileNotFoundException("Cavity Library does not exist on specified path.")
                     Else
                         DBExtension = ".mdb"
                     End If
                 End If
                 If strUnit.ToLower = "Inch".ToLower Then
-                    DataBasePath = DataBasePath + "InchDalmeDor" + DBExtension
+                    DataBasePath = DataBasePath + "InchVESTMDToolsLibrary" + DBExtension
                 Else
-                    DataBasePath = DataBasePath + "MMDalmeDor" + DBExtension
+                    DataBasePath = DataBasePath + "MMVESTMDToolsLibrary" + DBExtension
                 End If
                 oDatabaseconn = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.16.0;OLE DB Services = -4;Data Source=" + DataBasePath + ";")
             Else

@@ -23,17 +23,17 @@ Public Class MaterialLibrary
                 If Not DataBasePath.EndsWith("\") Then
                     DataBasePath = DataBasePath & "\"
                 End If
-                ' The file is looked for first as SoltaZo with the configured extension, and
-                ' SoltaZo.mdb is the fallback. The fallback rewrites Common_Data.DBExtension, so
+                ' The file is looked for first as VESTMDToolsMaterialLibrary with the configured extension, and
+                ' VESTMDToolsMaterialLibrary.mdb is the fallback. The fallback rewrites Common_Data.DBExtension, so
                 ' later code that reads it sees ".mdb".
-                If Not My.Computer.FileSystem.FileExists(DataBasePath & "SoltaZo" & Common_Data.DBExtension) Then
-                    If Not My.Computer.FileSystem.FileExists(DataBasePath & "SoltaZo.mdb") Then
+                If Not My.Computer.FileSystem.FileExists(DataBasePath & "VESTMDToolsMaterialLibrary" & Common_Data.DBExtension) Then
+                    If Not My.Computer.FileSystem.FileExists(DataBasePath & "VESTMDToolsMaterialLibrary.mdb") Then
                         Throw New System.IO.FileNotFoundException("Cavity Library does not exist on specified path")
                     Else
                         Common_Data.DBExtension = ".mdb"
                     End If
                 End If
-                DataBasePath = DataBasePath & "SoltaZo" & Common_Data.DBExtension
+                DataBasePath = DataBasePath & "VESTMDToolsMaterialLibrary" & Common_Data.DBExtension
                 ' OLE DB Services = -4 turns off resource pooling and transaction enlistment.
                 ' Close therefore ends the session instead of returning it to a pool.
                 oDatabaseconn = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.16.0;OLE DB Services = -4;Data Source=" & DataBasePath & ";")

@@ -34,10 +34,10 @@ Namespace Extensions.classes
             Return oNode.InnerText.Trim()
         End Function
 
-        ''' <summary>The folder of the tooling library.</summary>
+        ''' <summary>The folder of the tooling library; unset, the library shipped beside this assembly.</summary>
         Public Property LibraryPath() As String
             Get
-                Return GetSetting("LibraryPath", "")
+                Return GetSetting("LibraryPath", Path.Combine(Path.GetDirectoryName(GetType(LayoutVariables).Assembly.Location), "MDToolsLibrary"))
             End Get
             Set(ByVal value As String)
                 SetSetting("LibraryPath", value)

@@ -91,7 +91,17 @@ Public Class EditCavityTests
         Assert.Equal({0.02, 0, 0}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
-    ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it (the tooling-library read fails under Mono, which lacks OleDb).</summary>
+    ''' <summary>Insert Cavity: the dialog lists the shipped tooling library's cavities (005 over the Access engine's stand-in); the one chosen is cut at the picked point with its library steps and the typed ID.</summary>
+    <Fact>
+    Public Sub InsertNewCavity_CutsTheLibraryCavityChosenInTheDialog()
+        RunHost(MakePart(1), "1000", "call e InsertNewCavity", "set lstCavityName CVT-10-2", "set txtComponentID V1", "click cmdOK", "ray 0.03 0.01 0 0 -1 0", "click cmdOK")
+        Dim oCavity As CavityData = Nothing
+        OpenOutput(oCavity, "V1-CV")
+        Assert.True(oCavity.PrepareCavityForRead())
+        Assert.Equal({"CV", "12.7", "48"}, {oCavity.CavityType, oCavity.GetCircleDia(4), oCavity.GetCircleDepth(4)})
+    End Sub
+
+    ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it.</summary>
     <Fact>
     Public Sub InsertCavityNew_CutsTheStructuresCavityAtThePickedPoint()
         RunHost(MakePart(1), "1000", "new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 0 0 -1 0", "call l TakeLocation",
