@@ -65,6 +65,15 @@ Public Class SlotAndUndercutTests
 
     Private Const CREATESLOT As String = "call s CreateSlot" & vbLf & "set chkCavity 1" & vbLf & "select Cut-Revolve" & vbLf & "click CmdOK"
 
+    ''' <summary>The slot dialog lists the shipped tooling library's slots (005 over the Access engine's stand-in); the one chosen brings its machining steps.</summary>
+    <Fact>
+    Public Sub CreateSlot_TakesTheLibrarySlotChosenFromTheList()
+        RunHost(MakeCavityPart(), "call s CreateSlot", "set chkCavity 1", "select Cut-Revolve", "set LstBoxSlots SL-8X12", "click CmdOK")
+        Dim oDoc As ModelDoc2 = OpenOutput()
+        Dim oSlotData As New CavityData(Nothing, oDoc.FeatureByName("Cut-Revolve_SL"), oDoc, SolidWorks.Interop.swconst.swLengthUnit_e.swMM)
+        Assert.Equal({"EM-8", "8", "4"}, {oSlotData.GetMachineTool(1), oSlotData.GetMachineDia(1), oSlotData.GetMachineDepth(1)})
+    End Sub
+
     <Fact>
     Public Sub CreateSlot_CutsASlotIntoThePickedCavity()
         RunHost(MakeCavityPart(), CREATESLOT)
