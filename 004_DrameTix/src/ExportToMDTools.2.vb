@@ -40,7 +40,7 @@ Partial Public Class ExportToMDTools
             End If
         Catch
         End Try
-        MyBase.Dispose()
+        If Not IsDisposed Then MyBase.Dispose()
     End Sub
 
 

@@ -10,6 +10,9 @@ INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, Ci
   ThreadSize, ThreadPitch, ThreadCircle, MachineOperation1, MachineDia1, MachineDepth1, MachineTool1, PortApplicationName, IsDimensionedFromThisCav)
 VALUES (2, 'BH-TAP', 'BH', 0, '0.159', '0', '0.159', '0.5', '#10', '24', '1', 'Tap drill', '0.159', '0.5', 'DR-#21', 'BH', 1),
        (3, 'BH-THRU', 'BH', 0, '0.219', '0', '0.219', '1.5', NULL, NULL, NULL, 'Drill', '0.219', '1.5', 'DR-7/32', 'BH', 1);
+INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, Circle0Dia, Circle0Depth, Circle1Dia, Circle1Depth, Circle2Dia, Circle2Depth,
+  ThreadSize, ThreadPitch, ThreadCircle, MachineOperation1, MachineDia1, MachineDepth1, MachineTool1, PortApplicationName, IsDimensionedFromThisCav)
+VALUES (5, 'SAE-6', 'PORT', 1, '1', '0', '0.563', '0.04', '0.438', '0.71', '9/16-18', '18', '1', 'Drill', '0.438', '0.71', 'DR-7/16', 'PORT', 1);
 INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, IsFootPrint, FootPrintOEMName, PortApplicationName, IsDimensionedFromThisCav)
 VALUES (4, 'D03', 'CV', 4, 1, 'ISO 4401-03', 'D03', 1);
 INSERT INTO FootprintTable1 (FootprintIndex, CavityIndex, CavityType, PortApplicationName, CavityXDim, CavityYDim, Circle0Dia, Circle0Depth,

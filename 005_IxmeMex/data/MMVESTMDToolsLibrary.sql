@@ -1,5 +1,5 @@
 -- The millimetre cavity library's rows (its tables: CavityLibrary.sql). Library "Standard": the two-port cartridge
--- cavity CVT-10-2 (five steps, its O-ring step at circle 2), the bolt holes BH-TAP (tapped M5) and BH-THRU, and the
+-- cavity CVT-10-2 (five steps, its O-ring step at circle 2), the bolt holes BH-TAP (tapped M5) and BH-THRU, the port SAE-6, and the
 -- footprint D03 (a four-port valve pattern: P, A, B, T drilled holes with an O-ring groove each, four M5 bolt holes).
 INSERT INTO LibraryNameIndex VALUES (1, 'Standard', 'CavityTable1', 'FootprintTable1');
 INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, Circle0Dia, Circle0Depth, Circle1Dia, Circle1Depth,
@@ -12,6 +12,9 @@ INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, Ci
   ThreadSize, ThreadPitch, ThreadCircle, MachineOperation1, MachineDia1, MachineDepth1, MachineTool1, PortApplicationName, IsDimensionedFromThisCav)
 VALUES (2, 'BH-TAP', 'BH', 0, '4.2', '0', '4.2', '12', '5', '0.8', '1', 'Tap drill', '4.2', '12', 'DR-4.2', 'BH', 1),
        (3, 'BH-THRU', 'BH', 0, '5.5', '0', '5.5', '40', NULL, NULL, NULL, 'Drill', '5.5', '40', 'DR-5.5', 'BH', 1);
+INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, Circle0Dia, Circle0Depth, Circle1Dia, Circle1Depth, Circle2Dia, Circle2Depth,
+  ThreadSize, ThreadPitch, ThreadCircle, MachineOperation1, MachineDia1, MachineDepth1, MachineTool1, PortApplicationName, IsDimensionedFromThisCav)
+VALUES (5, 'SAE-6', 'PORT', 1, '25', '0', '14.3', '1', '11.1', '18', '9/16-18', '18', '1', 'Drill', '11.1', '18', 'DR-11.1', 'PORT', 1);
 INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, IsFootPrint, FootPrintOEMName, PortApplicationName, IsDimensionedFromThisCav)
 VALUES (4, 'D03', 'CV', 4, 1, 'ISO 4401-03', 'D03', 1);
 INSERT INTO FootprintTable1 (FootprintIndex, CavityIndex, CavityType, PortApplicationName, CavityXDim, CavityYDim, Circle0Dia, Circle0Depth,

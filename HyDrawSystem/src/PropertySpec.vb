@@ -22,7 +22,7 @@ Public Class PropertySpec
 
     Public Property InternalName As String = String.Empty
     Public Property Name As String = String.Empty
-    Public Property Value As Object = String.Empty
+    Public Property Value As String = String.Empty
     Public Property InitalValue As Object = String.Empty
     Public Property Datatype As Integer = EnumDataType.Text
     Public Property UnitCategory As Integer

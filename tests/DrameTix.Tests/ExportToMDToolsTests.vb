@@ -32,4 +32,25 @@ Public Class ExportToMDToolsTests
         Assert.Equal("INCH", oXml.Descendants("Design_Units").Single().Attribute("Length").Value)
     End Sub
 
+    ''' <summary>
+    ''' The export to MDTools on the same envelope with the shipped tooling library (005 over the Access engine's
+    ''' stand-in): the valves' cavity D03 is found there as a footprint, so both become valve patterns, and the
+    ''' library's materials and cross-drill libraries are offered.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportToMDToolsReadsTheEnvelopesCavitiesFromTheLibrary()
+        Dim oDrawing As New ManifoldDrawing("D03")
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility With {.MDToolLibraryPath = Path.Combine(ManifoldDrawing.Dir, "MDToolsLibrary")}
+        Dim oHost As AcadHost.Host = oDrawing.Start(oDrawing.Envelope & vbLf & vbLf, New StringWriter())
+        DrameTix.ExportToMDTools.SetResourceManager(New VestLocalization.ResManager)
+        Using oExport As New DrameTix.ExportToMDTools
+            oDrawing.Answering(Sub() Assert.True(oExport.ShowExportToMDTools(), String.Join(vbLf, oDrawing.Messages)))
+            Dim Items = Function(strCombo As String) CType(oExport.Controls.Find(strCombo, True).Single(), ComboBox).Items.Cast(Of Object)().Select(Function(o) o.ToString())
+            Assert.Contains("Aluminium 6061", Items("BlankSizeComb"))
+            Assert.Equal({"Standard"}, Items("XDrillComb"))
+            Assert.Equal(2, CType(oExport.Controls.Find("DataGridPattern", True).Single(), DataGridView).RowCount)
+        End Using
+        oHost.Stop()
+    End Sub
+
 End Class
