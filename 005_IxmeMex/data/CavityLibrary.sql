@@ -2,8 +2,9 @@
 -- LibraryNameIndex names each library's cavity and footprint tables (CavityTable<code>, FootprintTable<code>);
 -- a footprint's child cavities are rows of the footprint table under its CavityIndex; O-ring grooves, undercuts
 -- and slots, and the links of grooves and undercuts to cavities, are the add-on tables. Yes/No fields are BIT
--- (0/1). The rows are in InchVESTMDToolsLibrary.sql and MMVESTMDToolsLibrary.sql.
-CREATE TABLE LibraryNameIndex (LibraryCode INTEGER PRIMARY KEY, LibraryName TEXT, CavityDataTableName TEXT, FootprintDataTableName TEXT);
+-- (0/1). Library names compare as Access text does, trailing blanks ignored. The rows are in InchVESTMDToolsLibrary.sql
+-- and MMVESTMDToolsLibrary.sql.
+CREATE TABLE LibraryNameIndex (LibraryCode INTEGER PRIMARY KEY, LibraryName TEXT COLLATE RTRIM, CavityDataTableName TEXT, FootprintDataTableName TEXT);
 CREATE TABLE CavityTable1 (CavityIndex INTEGER PRIMARY KEY, CavityName TEXT, CavityType TEXT,
   Circle0Angle TEXT, Circle0Depth TEXT, Circle0Dia TEXT,
   Circle1Angle TEXT, Circle1Depth TEXT, Circle1Dia TEXT,

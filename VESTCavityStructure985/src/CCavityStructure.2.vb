@@ -24,6 +24,9 @@ Partial Public Class CCavityStructure
     Public OffsetDistance As String = ""
     Public PlugHeadHeight As String = ""
     Public PlugPort As String = ""
+    Public Step0Angle As String = ""
+    Public Step0Depth As String = ""
+    Public Step0Dia As String = ""
     Public ThreadCircle As String = ""
     Public ThreadCircle1 As String = ""
     Public ThreadClass As String = ""
@@ -239,30 +242,6 @@ Partial Public Class CCavityStructure
         End Get
         Set(ByVal value As String)
             CircleAngle(12) = value
-        End Set
-    End Property
-    <XmlIgnore> Public Property Step0Dia() As String
-        Get
-            Return CircleDia(0)
-        End Get
-        Set(ByVal value As String)
-            CircleDia(0) = value
-        End Set
-    End Property
-    <XmlIgnore> Public Property Step0Depth() As String
-        Get
-            Return CircleDepth(0)
-        End Get
-        Set(ByVal value As String)
-            CircleDepth(0) = value
-        End Set
-    End Property
-    <XmlIgnore> Public Property Step0Angle() As String
-        Get
-            Return CircleAngle(0)
-        End Get
-        Set(ByVal value As String)
-            CircleAngle(0) = value
         End Set
     End Property
     <XmlIgnore> Public Property Port1Depth() As String

@@ -30,7 +30,7 @@ Public Class EditCavityTests
     ''' <summary>Makes the command class with the access code, runs the lines in the host on the part, saves it as out.txt and gives what the host printed.</summary>
     Private Function RunHost(ByVal strPart As String, ByVal strAccessCode As String, ParamArray strLines() As String) As String
         Dim strBin As String = Path.GetDirectoryName(GetType(BrileRex.EditCavity).Assembly.Location)
-        Dim oStart As New ProcessStartInfo("mono", String.Format("""{0}"" --load ""{1}"" ""{2}""", Path.Combine(strBin, "VestHost.exe"), Path.Combine(strBin, "BrileRex.dll"), strPart)) With {
+        Dim oStart As New ProcessStartInfo("mono", String.Format("""{0}"" --load ""{1}"" --load ""{2}"" ""{3}""", Path.Combine(strBin, "VestHost.exe"), Path.Combine(strBin, "BrileRex.dll"), Path.Combine(strBin, "VelviNex.dll"), strPart)) With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
         Using oHost As Process = Process.Start(oStart)
             oHost.StandardInput.WriteLine("new e EditCavity_NET.EditCavity $app $doc """ & strAccessCode & """ false" & vbLf & "collect c Cut-Revolve0" & vbLf &
@@ -127,15 +127,37 @@ Public Class EditCavityTests
         Assert.Equal("90", oCavity.FPEnvelopeAngle)
     End Sub
 
-    ''' <summary>The O-ring groove dialog (frmMirrorCopy opens it from an O-ring cell): OK with no groove chosen clears the O-ring it was given. Its groove list comes from the tooling library through 005 (OleDb, empty under Mono).</summary>
+    ''' <summary>The O-ring groove dialog (frmMirrorCopy opens it from an O-ring cell) on a folder without the tooling library: the code's own message, and OK with no groove chosen clears the O-ring it was given.</summary>
     <Fact>
     Public Sub FrmOring_OKWithNoGrooveChosenClearsTheORing()
         Dim strOutput As String = RunHost(MakePart(1), "1000", "new o BrileRex.FrmOring nolib MM false 20 -010 6 9 1.5", "call o Show", "click cmdOK", "call o get_DashNumber", "call o get_isCancelClicked")
+        Assert.Contains("message: MDTools: Migrate your MDTools library to current version", strOutput)
         Assert.Contains("get_DashNumber -> " & vbLf, strOutput)
         Assert.Contains("get_isCancelClicked -> False", strOutput)
     End Sub
 
-    ''' <summary>Mirror Footprint (opened by the schematic insert of a mirrored footprint): with no bolt holes listed, as when the tooling library can't be read, OK makes nothing.</summary>
+    ''' <summary>The O-ring groove dialog lists the shipped library's grooves that fit the port's step (not the counterbore one) and gives back the one chosen.</summary>
+    <Fact>
+    Public Sub FrmOring_GivesTheGrooveChosenFromTheLibrary()
+        Dim strLibrary As String = Path.Combine(Path.GetDirectoryName(GetType(BrileRex.EditCavity).Assembly.Location), "MDToolsLibrary")
+        Dim strOutput As String = RunHost(MakePart(1), "1000", "new o BrileRex.FrmOring """ & strLibrary & """ MM false 7.5 """" """" """" """"", "call o Show", "choose DgvOringsData 013", "click cmdOK", "call o get_DashNumber", "call o get_ID")
+        Assert.Contains("get_DashNumber -> 013" & vbLf, strOutput)
+        Assert.Contains("get_ID -> 10.82" & vbLf, strOutput)
+    End Sub
+
+    ''' <summary>The schematic insert of a mirrored footprint: the library's D03 pattern comes through Mirror Footprint, whose bolt-hole list offers the library's through hole for the tapped ones; OK cuts the mirrored pattern with them.</summary>
+    <Fact>
+    Public Sub InsertCavityfromSchematic_MirrorsTheFootprintWithThroughBoltHoles()
+        RunHost(MakePart(1), "1000", "call e set_MirrorFPCallHydrawSchematic true", "new cav VelviNex.Cavity", "call cav set_CavityName D03", "call cav set_LibraryName Standard",
+                "call cav set_ComponentID M1", "call cav set_CavityID m1", "collect cavs $cav", "call e InsertCavityfromSchematic $cavs false true nothing false false",
+                "click cmdOK", "ray 0.03 0.01 0 0 -1 0", "click cmdOK")
+        Dim oBoltHole As CavityData = Nothing
+        OpenOutput(oBoltHole, "M1-BH1")
+        Assert.True(oBoltHole.PrepareCavityForRead())
+        Assert.Equal({"5.5", "ISO 4401-03-Mirrored"}, {oBoltHole.GetCircleDia(0), oBoltHole.FootPrintOEMName})
+    End Sub
+
+    ''' <summary>Mirror Footprint with no footprint handed to it: no bolt holes listed, and OK makes nothing.</summary>
     <Fact>
     Public Sub frmMirrorCopy_OKWithNoBoltHolesListedMakesNothing()
         Dim strOutput As String = RunHost(MakePart(1), "1000", "new m BrileRex.frmMirrorCopy $app $doc swMM", "call m Show", "click cmdOK", "call m get_DialogResult")

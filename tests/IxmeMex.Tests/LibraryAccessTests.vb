@@ -45,4 +45,20 @@ Public Class LibraryAccessTests
             If Directory.Exists(commonAside) Then Directory.Move(commonAside, common)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' 005's own queries on the shipped tooling library: a footprint child's library code, cavity index and
+    ''' footprint index (the library name is compared as Access text, its trailing blank ignored), and the
+    ''' library's bolt holes.
+    ''' </summary>
+    <Fact>
+    Public Sub ShippedLibraryAnswersFootprintAndBoltHoleQueries()
+        Dim oLibrary As New CavityLibrary(Path.Combine(Path.GetDirectoryName(GetType(CavityLibrary).Assembly.Location), "MDToolsLibrary"), "MM")
+        Try
+            Assert.Equal("1;4;2;", oLibrary.GetLibraryCodeCavityIndexAndFootPrintIndex("Standard", "D03", "A"))
+            Assert.Equal({"BH-TAP", "BH-THRU"}, oLibrary.GetCavitiesInALibrary("Standard", False, 0, False, "BH"))
+        Finally
+            oLibrary.CloseConn()
+        End Try
+    End Sub
 End Class

@@ -9,8 +9,8 @@
 //   part | open FILE | save FILE | tree     new part, open, save, print the feature tree
 //   select FEATURE             select a feature of the part, as a pick in the graphics area
 //   ray X Y Z DX DY DZ         pick the face a ray meets, where it meets it (metres)
-//   collect NAME FEATURE...    the features as a Collection named NAME, as the add-in hands on
-//                              the cavities picked in its browser
+//   collect NAME FEATURE...    the features (or $objects) as a Collection named NAME, as the add-in
+//                              hands on the cavities picked in its browser; an array argument takes it
 //   set, click, choose, dblclick           drive the open dialog (../../AutoCAD/Host/Dialogs.cs, shared
 //                              with the AutoCAD host), also while a modal dialog is up
 // Message boxes the code shows are printed and answered with their default button.
@@ -107,7 +107,7 @@ namespace VestHost
                     break;
                 case "collect":
                     var features = new Microsoft.VisualBasic.Collection();
-                    foreach (var name in words.Skip(2)) features.Add(((ModelDoc2)app.ActiveDoc).FeatureByName(name));
+                    foreach (var name in words.Skip(2)) features.Add(name.StartsWith("$") ? objects[name.Substring(1)] : ((ModelDoc2)app.ActiveDoc).FeatureByName(name));
                     objects[words[1]] = features;
                     break;
                 default: output.WriteLine("unknown command: " + words[0]); break;
@@ -171,6 +171,12 @@ namespace VestHost
         static object Argument(Dictionary<string, object> objects, string word, Type type)
         {
             if (word == "nothing") return null;
+            if (word.StartsWith("$") && type.IsArray && objects[word.Substring(1)] is Microsoft.VisualBasic.Collection items)
+            {
+                var array = Array.CreateInstance(type.GetElementType(), items.Count);
+                items.Cast<object>().ToArray().CopyTo(array, 0);
+                return array;
+            }
             if (word.StartsWith("$")) return objects[word.Substring(1)];
             if (word.StartsWith("\"")) word = word.Trim('"');
             if (type.IsEnum) return Enum.Parse(type, word, true);
