@@ -31,7 +31,7 @@ namespace System.Data.OleDb
                 var keys = new DbConnectionStringBuilder { ConnectionString = value };
                 connectionString = value;
                 dataSource = keys.ContainsKey("Data Source") ? (string)keys["Data Source"] : "";
-                Inner.ConnectionString = "Data Source=" + dataSource.Replace('\\', Path.DirectorySeparatorChar);
+                Inner.ConnectionString = "FailIfMissing=True;Data Source=" + dataSource.Replace('\\', Path.DirectorySeparatorChar);
             }
         }
 
