@@ -9,10 +9,9 @@ Public Class LibraryEditorTests
     Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(LibraryEditorTests).Assembly.Location)
     Private ReadOnly Copy As String = Path.Combine(Path.GetTempPath(), "zalbevan-" & Guid.NewGuid.ToString("N"))
 
-    ''' <summary>A copy of the library built beside the tests, made the library (Options); the settings in a folder of
-    ''' these tests, which the host program started by them reads too.</summary>
+    ''' <summary>A copy of the library built beside the tests, made the library (Options), as the host program started by
+    ''' these tests reads it too.</summary>
     Public Sub New()
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Path.GetTempPath(), "zalbevan-tests", "config"))
         Dim Shipped As String = Path.Combine(Dir, "HyDrawLibrary")
         For Each f As String In Directory.GetFiles(Shipped, "*", SearchOption.AllDirectories)
             Directory.CreateDirectory(Path.GetDirectoryName(Copy & f.Substring(Shipped.Length)))
@@ -28,7 +27,6 @@ Public Class LibraryEditorTests
     Private Shared Function RunHostProgram(ParamArray Lines As String()) As String
         Dim Start As New ProcessStartInfo("mono", String.Format("""{0}"" --load ""{1}""", Path.Combine(Dir, "AcadHost.exe"), Path.Combine(Dir, "ZalbeVan.dll"))) With
             {.RedirectStandardInput = True, .RedirectStandardOutput = True, .UseShellExecute = False}
-        Start.EnvironmentVariables("XDG_CONFIG_HOME") = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
         Using oHost As Process = Process.Start(Start)
             oHost.StandardInput.Write(String.Join(vbLf, Lines) & vbLf)
             oHost.StandardInput.Close()
