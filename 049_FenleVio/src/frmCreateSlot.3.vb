@@ -334,8 +334,8 @@ Partial Friend Class frmCreateSlot
         'Writing the Machining sequence format in settings file
         SaveMachiningSequenceFormatInSetting()
 
-        oCavity = Nothing
         Me.Close()
+        oCavity = Nothing
 
     End Sub
 

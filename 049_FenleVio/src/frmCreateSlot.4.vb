@@ -220,7 +220,7 @@ Partial Friend Class frmCreateSlot
         If c.GetType Is GetType(SplitContainer) Then
             ' If focus moves into a SplitContainer whose active child is a ListBox, no message is
             ' shown and the entry is left as typed.
-            If CType(c, SplitContainer).ActiveControl.GetType Is GetType(ListBox) Then
+            If TypeOf CType(c, SplitContainer).ActiveControl Is ListBox Then
                 Return
             End If
         End If
@@ -279,7 +279,7 @@ Partial Friend Class frmCreateSlot
         Dim c As Control = Me.ActiveControl
         ''skip validation if listbox is selected
         If c.GetType Is GetType(SplitContainer) Then
-            If CType(c, SplitContainer).ActiveControl.GetType Is GetType(ListBox) Then
+            If TypeOf CType(c, SplitContainer).ActiveControl Is ListBox Then
                 Return
             End If
         End If
@@ -331,7 +331,7 @@ Partial Friend Class frmCreateSlot
         If c.GetType Is GetType(SplitContainer) Then
             ' Unlike the depth and diameter handlers, this one replaces c with the control inside
             ' the SplitContainer.
-            If CType(c, SplitContainer).ActiveControl.GetType Is GetType(ListBox) Then
+            If TypeOf CType(c, SplitContainer).ActiveControl Is ListBox Then
                 Return
             Else
                 c = CType(c, SplitContainer).ActiveControl

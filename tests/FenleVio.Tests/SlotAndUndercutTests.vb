@@ -90,6 +90,20 @@ Public Class SlotAndUndercutTests
         Assert.Contains("get_Circle0Dia -> 10", strOutput)
     End Sub
 
+    ''' <summary>Closing the slot dialog after OK leaves it ready for the next slot (Mono validates every box on close).</summary>
+    <Fact>
+    Public Sub CreateSlot_ASecondSlotInTheSameSession()
+        RunHost(MakeCavityPart(), CREATESLOT, "new s2 Slots_NET.Slots $app $doc ""1000""", "call s2 CreateSlot", "set chkCavity 1", "select Cut-Revolve", "set TextSFName SL2", "click CmdOK")
+        Assert.Equal("Cut", OpenOutput().FeatureByName("SL2").GetTypeName2())
+    End Sub
+
+    <Fact>
+    Public Sub EditSlot_RefusesADepthOfZeroWithItsSentence()
+        Dim strOutput As String = RunHost(MakeCavityPart(), CREATESLOT, "call s EditSlot", "set chkCavity 1", "select Cut-Revolve_SL", "set TxtSlDepth 0", "click CmdOK")
+        Assert.Contains("message: MDTools: Depth should be greater than zero." & vbLf, strOutput)
+        Assert.Equal(0.042, DimensionValue(OpenOutput().FeatureByName("Cut-Revolve_SL"), "D1"), 6)
+    End Sub
+
     ''' <summary>
     ''' The undercut dialogs host the WPF cross-section control, which Mono cannot load; their OK
     ''' draws the undercut with DrawUndercutFeature, run here as they call it.
