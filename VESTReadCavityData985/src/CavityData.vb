@@ -675,8 +675,23 @@ Namespace Extensions.classes
             Return True
         End Function
 
-        Public Function CavityAxis(ByRef oVector As MathVector) As Boolean
+        ''' <summary>The stored axis; when none is stored (as for the centre), the profile sketch's first construction line, the revolve axis, from its start to its end in model coordinates.</summary>
+        Private Function GetAxis() As Double()
             Dim dAxis() As Double = GetTriple("CavityAxisData")
+            Dim oSketch As Sketch = Nothing
+            If dAxis IsNot Nothing OrElse Not GetCavitySelectionSketch(oSketch) Then Return dAxis
+            For Each oLine As SketchSegment In oSketch.GetSketchSegments()
+                If oLine.ConstructionGeometry Then
+                    Dim oStart As SketchPoint = oLine.GetStartPoint2(), oEnd As SketchPoint = oLine.GetEndPoint2()
+                    Dim oAxis As MathVector = CType(oApp.GetMathUtility(), MathUtility).CreateVector(New Double() {oEnd.X - oStart.X, oEnd.Y - oStart.Y, oEnd.Z - oStart.Z})
+                    Return CType(CType(oAxis.MultiplyTransform(CType(oSketch.ModelToSketchTransform, MathTransform).Inverse()), MathVector).Normalise(), MathVector).ArrayData
+                End If
+            Next
+            Return Nothing
+        End Function
+
+        Public Function CavityAxis(ByRef oVector As MathVector) As Boolean
+            Dim dAxis() As Double = GetAxis()
             If dAxis Is Nothing Then Return False
             oVector = CType(oApp.GetMathUtility(), MathUtility).CreateVector(dAxis)
             Return True
@@ -688,9 +703,22 @@ Namespace Extensions.classes
             Return oMathUtility.CreatePoint(dCenter)
         End Function
 
-        ''' <summary>Moves the cavity's centre to the point (in model coordinates).</summary>
+        ''' <summary>Moves the cavity to the point (in model coordinates): the points of its sketches by the offset from its centre, and its stored centre.</summary>
         Public Sub MoveCavity(ByVal oPoint As MathPoint, ByVal bUpdate As Boolean)
             Dim dPoint() As Double = oPoint.ArrayData
+            Dim dCenter() As Double = GetCenter()
+            Dim i As Integer = 0
+            Dim oSketchFeature As Feature = GetSketchFeature(0)
+            While dCenter IsNot Nothing AndAlso oSketchFeature IsNot Nothing
+                Dim oSketch As Sketch = oSketchFeature.GetSpecificFeature2()
+                Dim oOffset As MathVector = CType(oApp.GetMathUtility(), MathUtility).CreateVector(New Double() {dPoint(0) - dCenter(0), dPoint(1) - dCenter(1), dPoint(2) - dCenter(2)})
+                Dim d() As Double = CType(oOffset.MultiplyTransform(oSketch.ModelToSketchTransform), MathVector).ArrayData
+                For Each oSketchPoint As SketchPoint In oSketch.GetSketchPoints2()
+                    oSketchPoint.SetCoords(oSketchPoint.X + d(0), oSketchPoint.Y + d(1), oSketchPoint.Z + d(2))
+                Next
+                i += 1
+                oSketchFeature = GetSketchFeature(i)
+            End While
             Dim oParameter As Parameter = oAttset.GetParameter("CavityCenterData")
             If oParameter IsNot Nothing Then oParameter.SetStringValue2(String.Join(";", dPoint.Take(3).Select(Function(d) d.ToString(Globalization.CultureInfo.InvariantCulture))), swInConfigurationOpts_e.swAllConfiguration, "")
             If bUpdate Then Update(True)

@@ -143,5 +143,6 @@ namespace SolidWorks.Interop.sldworks
         public double X { get; set; }
         public double Y { get; set; }
         public double Z { get; set; }
+        public bool SetCoords(double X, double Y, double Z) { this.X = X; this.Y = Y; this.Z = Z; return true; }
     }
 }

@@ -35,16 +35,18 @@ namespace SolidWorks.Interop.sldworks
         /// <summary>
         /// The faces the feature made; null when it made none. A revolve cut opens on a face
         /// across its axis (its sketch's construction line) at the axis start, facing away from
-        /// the cut.
+        /// the cut; the face follows the sketch when it moves.
         /// </summary>
         public object GetFaces()
         {
             var axis = TypeName == "RevCut" ? Children.Select(f => f.Specific).OfType<Sketch>().SelectMany(k => k.Segments).FirstOrDefault(g => g.ConstructionGeometry) : null;
-            if (Faces.Count == 0 && axis != null)
+            if (axis != null)
             {
                 var outward = MathVector.Combine(axis.Start.Model, axis.End.Model, -1);
                 double length = Math.Sqrt(outward.Sum(v => v * v));
-                Faces.Add(new Face2 { Owner = this, PointData = axis.Start.Model, NormalData = outward.Select(v => v / length).ToArray() });
+                if (Faces.Count == 0) Faces.Add(new Face2 { Owner = this });
+                Faces[0].PointData = axis.Start.Model;
+                Faces[0].NormalData = outward.Select(v => v / length).ToArray();
             }
             return Faces.Count == 0 ? null : Faces.Cast<object>().ToArray();
         }
@@ -186,14 +188,14 @@ namespace SolidWorks.Interop.sldworks
             return plane;
         }
 
-        /// <summary>A plane through the selected line at the angle (radians, D1) to the selected plane.</summary>
+        /// <summary>A plane through the selected line at the angle (radians, D1) to the selected plane; it holds the line.</summary>
         public object CreatePlaneAtAngle3(double Val, bool FlipDir, bool PlaneAtAngle)
         {
             var basis = RefPlane.FromSelection(this);
             var line = SelectedObjects.OfType<SketchLine>().FirstOrDefault();
             var axis = line == null ? new double[] { 1, 0, 0 } : MathVector.Combine(line.End.Model, line.Start.Model, -1);
             var rotation = (MathTransform)new MathUtility().CreateTransformRotateAxis(new MathPoint { Data = basis.Origin }, new MathVector { Data = axis }, FlipDir ? -Val : Val);
-            var plane = new RefPlane { Origin = basis.Origin, Normal = rotation.Apply(basis.Normal, false), Selections = SelectedObjects.ToArray() };
+            var plane = new RefPlane { Origin = line == null ? basis.Origin : line.Start.Model, Normal = rotation.Apply(basis.Normal, false), Selections = SelectedObjects.ToArray() };
             plane.AddTo(this, Val);
             return plane;
         }

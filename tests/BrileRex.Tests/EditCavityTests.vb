@@ -72,12 +72,15 @@ Public Class EditCavityTests
     End Sub
 
     <Fact>
-    Public Sub MoveCavity_MovesTheCentreByTheTypedDistances()
+    Public Sub MoveCavity_MovesTheCutByTheTypedDistances()
         RunHost(MakePart(1), "1000", "call e MoveCavity $c", "set txtX 5", "set txtZ -2", "click cmdOK")
         Dim oCavity As CavityData = Nothing, oCenter As MathPoint = Nothing
         OpenOutput(oCavity)
         Assert.True(oCavity.CavityCenterModelCord(oCenter))
         Assert.Equal({0.005, 0, -0.002}, CType(oCenter.ArrayData, Double()))
+        Dim oFace As Face2 = Nothing
+        Assert.True(oCavity.GetCavityFace(oFace))
+        Assert.Equal({0.005, 0, -0.002}, CType(oFace.GetBox(), Double()).Take(3))
     End Sub
 
     <Fact>
@@ -92,11 +95,13 @@ Public Class EditCavityTests
     End Sub
 
     ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it (the tooling-library read fails under Mono, which lacks OleDb).</summary>
+    Private ReadOnly strInsertCavity() As String = {"new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 0 0 -1 0", "call l TakeLocation",
+        "new s VESTCavityStructure985.CCavityStructure", "call s set_CavityID c3", "call s set_FootPrintID c3", "call s set_CavityType CV", "call s set_ComponentID V3", "call s SetCircleDia 0 16",
+        "call s SetCircleDia 1 10", "call s SetCircleDepth 1 25", "new fp VESTCavityStructure985.CCavityStructs", "new cr CavityByRevolution_NET.CavityByRevolution $app $doc swMM", "call cr InsertCavityNew $s $fp CV3 0 0"}
+
     <Fact>
     Public Sub InsertCavityNew_CutsTheStructuresCavityAtThePickedPoint()
-        RunHost(MakePart(1), "1000", "new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 0 0 -1 0", "call l TakeLocation",
-                "new s VESTCavityStructure985.CCavityStructure", "call s set_CavityType CV", "call s set_ComponentID V3", "call s SetCircleDia 0 16", "call s SetCircleDia 1 10", "call s SetCircleDepth 1 25",
-                "new fp VESTCavityStructure985.CCavityStructs", "new cr CavityByRevolution_NET.CavityByRevolution $app $doc swMM", "call cr InsertCavityNew $s $fp CV3 0 0")
+        RunHost(MakePart(1), "1000", strInsertCavity)
         Dim oCavity As CavityData = Nothing
         OpenOutput(oCavity, "V3-CV")
         Assert.True(oCavity.PrepareCavityForRead())
@@ -109,6 +114,19 @@ Public Class EditCavityTests
         Dim oCavity As CavityData = Nothing
         OpenOutput(oCavity)
         Assert.Equal("90", oCavity.FPEnvelopeAngle)
+    End Sub
+
+    ''' <summary>A cavity the program inserted stores no axis: its revolve axis serves, so its footprint turns and an O-ring groove is cut around it.</summary>
+    <Fact>
+    Public Sub InsertedCavity_TurnsAndTakesAnORingGrooveAboutItsAxis()
+        RunHost(MakePart(1), "1000", strInsertCavity.Concat({"collect v V3-CV", "call e RotateFootprint $v ""90"""}).ToArray())
+        Dim oCavity As CavityData = Nothing, oAxis As MathVector = Nothing
+        Dim oDoc As ModelDoc2 = OpenOutput(oCavity, "V3-CV")
+        Assert.Equal("90", oCavity.FPEnvelopeAngle)
+        Assert.True(oCavity.CavityAxis(oAxis))
+        Assert.Equal({0, -1, 0}, CType(oAxis.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
+        Assert.True(New VESTORingGroove985.OringGroove(New SldWorks(), oDoc, swLengthUnit_e.swMM).CreateOringGroove(oCavity, 6, "14", 2, 1.5, "-010", False, 16, "", Nothing, False, "?"))
+        Assert.Equal("RevCut", oDoc.FeatureByName("V3-CV-ORing").GetTypeName2())
     End Sub
 
     ''' <summary>The O-ring groove dialog (frmMirrorCopy opens it from an O-ring cell): OK with no groove chosen clears the O-ring it was given. Its groove list comes from the tooling library through 005 (OleDb, empty under Mono).</summary>
