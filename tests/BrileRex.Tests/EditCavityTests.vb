@@ -116,6 +116,16 @@ Public Class EditCavityTests
         Assert.Equal("90", oCavity.FPEnvelopeAngle)
     End Sub
 
+    <Fact>
+    Public Sub InsertXDrillPlug_CutsTheDrillAtThePickedPoint()
+        RunHost(MakePart(1), "1000", "call e InsertXDrillPlug", "ray 0.02 0.01 0.005 0 -1 0", "set txtDiameter 6", "set txtDepth 20", "click cmdOK")
+        Dim oDrill As CavityData = Nothing, oFace As Face2 = Nothing
+        Assert.Equal("RevCut", OpenOutput(oDrill, "XD1").FeatureByName("XD1").GetTypeName2())
+        Assert.Equal({"XD", "6"}, {oDrill.CavityType, oDrill.Circle0Dia})
+        Assert.True(oDrill.GetCavityFace(oFace))
+        Assert.Equal({0.02, 0, 0.005}, CType(oFace.GetBox(), Double()).Take(3))
+    End Sub
+
     ''' <summary>A cavity the program inserted stores no axis: its revolve axis serves, so its footprint turns and an O-ring groove is cut around it.</summary>
     <Fact>
     Public Sub InsertedCavity_TurnsAndTakesAnORingGrooveAboutItsAxis()
