@@ -3,10 +3,10 @@ Imports SolidWorks.Interop.swconst
 Imports VESTReadCavityData985.Extensions.classes
 
 ''' <summary>
-''' The envelope of a cavity: a sketch on the cavity's plane, around its centre, of the arcs and
-''' lines of its envelope data ("A;x1;y1;x2;y2;xc;yc" arcs from point 2 to point 1 about the
-''' centre, "L;x1;y1;x2;y2" lines, offsets in the part's unit), turned by the footprint angle and
-''' named "cavity feature name-Envelope".
+''' The envelope of a cavity: a sketch on the cavity's face (square to its axis), around its
+''' centre, of the arcs and lines of its envelope data ("A;x1;y1;x2;y2;xc;yc" arcs from point 2 to
+''' point 1 about the centre, "L;x1;y1;x2;y2" lines, offsets in the part's unit), turned by the
+''' footprint angle and named "cavity feature name-Envelope".
 ''' </summary>
 Public Class CreateEnvelope
 
@@ -20,12 +20,12 @@ Public Class CreateEnvelope
         LengthUnit = nLengthUnit
     End Sub
 
-    ''' <summary>Draws the envelope (replacing an earlier one when bReplace); False when there is no data or no cavity centre.</summary>
+    ''' <summary>Draws the envelope (replacing an earlier one when bReplace); False when there is no data, no cavity centre or axis.</summary>
     Public Function CreateEnvelope(ByVal oCavity As Feature, ByVal strEnvelopeData As String, ByVal bReplace As Boolean, ByVal bShow As Boolean) As Boolean
         If oCavity Is Nothing OrElse String.IsNullOrWhiteSpace(strEnvelopeData) Then Return False
         Dim oData As New CavityData(oApp, oCavity, oPartDoc, LengthUnit)
-        Dim oCenter As MathPoint = Nothing
-        If Not oData.PrepareCavityForRead() OrElse Not oData.CavityCenterModelCord(oCenter) Then Return False
+        Dim oCenter As MathPoint = Nothing, oAxis As MathVector = Nothing
+        If Not oData.PrepareCavityForRead() OrElse Not oData.CavityCenterModelCord(oCenter) OrElse Not oData.CavityAxis(oAxis) Then Return False
         Dim strName As String = oCavity.Name & "-Envelope"
         Dim oOld As Feature = oPartDoc.FeatureByName(strName)
         If oOld IsNot Nothing Then
@@ -37,9 +37,16 @@ Public Class CreateEnvelope
         Dim oUtility As New Utility
         Dim c() As Double = oCenter.ArrayData
         Dim dAngle As Double = Val(oData.FPEnvelopeAngle) * Math.PI / 180
+        ' The face square to the axis: its x along the model X axis (Y for a cavity along X) laid on
+        ' the face, its y = x cross axis (for a cavity along -Z, the model X and Y).
+        oAxis = oAxis.Normalise()
+        Dim oX As MathVector = CType(oApp.GetMathUtility(), MathUtility).CreateVector(If(Math.Abs(oAxis.ArrayData(0)) < 0.9, New Double() {1, 0, 0}, New Double() {0, 1, 0}))
+        oX = CType(oX.Subtract(oAxis.Scale(oX.Dot(oAxis))), MathVector).Normalise()
+        Dim u() As Double = oX.ArrayData, v() As Double = CType(oX.Cross(oAxis), MathVector).ArrayData
         Dim ToModel = Function(dX As String, dY As String) As Double()
                           Dim x As Double = oUtility.ChangeValueInInternalUnit(Val(dX), LengthUnit), y As Double = oUtility.ChangeValueInInternalUnit(Val(dY), LengthUnit)
-                          Return {c(0) + x * Math.Cos(dAngle) - y * Math.Sin(dAngle), c(1) + x * Math.Sin(dAngle) + y * Math.Cos(dAngle), c(2)}
+                          Dim dU As Double = x * Math.Cos(dAngle) - y * Math.Sin(dAngle), dV As Double = x * Math.Sin(dAngle) + y * Math.Cos(dAngle)
+                          Return {c(0) + u(0) * dU + v(0) * dV, c(1) + u(1) * dU + v(1) * dV, c(2) + u(2) * dU + v(2) * dV}
                       End Function
         oPartDoc.ClearSelection2(True)
         oPartDoc.InsertSketch2(True)

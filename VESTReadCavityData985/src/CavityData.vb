@@ -47,6 +47,7 @@ Namespace Extensions.classes
         ''' <summary>The stored text of a parameter, without its dimension name; "" when there is none.</summary>
         Private Function GetValue(ByVal strName As String) As String
             Dim strValue As String = GetStored(strName)
+            If GetParamName(strName) = "" Then Return strValue.Trim()
             Return strValue.Substring(strValue.IndexOf(";"c) + 1).Trim()
         End Function
 
@@ -57,10 +58,10 @@ Namespace Extensions.classes
             Return oParameter.GetStringValue()
         End Function
 
-        ''' <summary>The dimension name stored before the value; "" when there is none.</summary>
+        ''' <summary>The dimension name (D and its number) stored before the value; "" when there is none, as in a value of several parts (envelope data).</summary>
         Private Function GetParamName(ByVal strName As String) As String
             Dim strValue As String = GetStored(strName)
-            If strValue.IndexOf(";"c) < 0 Then Return ""
+            If Not Text.RegularExpressions.Regex.IsMatch(strValue, "^\s*D\d+(@[^;]*)?;") Then Return ""
             Return strValue.Substring(0, strValue.IndexOf(";"c)).Trim()
         End Function
 

@@ -94,6 +94,19 @@ Public Class EditCavityTests
         Assert.Equal({0.02, 0, 0}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
+    ''' <summary>A copy of a cavity with envelope data (Free9) gets its envelope on the face it is cut into, square to its axis.</summary>
+    <Fact>
+    Public Sub Copy_DrawsTheEnvelopeOnTheCavityFace()
+        Dim strPart As String = MakePart(1)
+        File.WriteAllText(strPart, File.ReadAllText(strPart).Replace("param.CavityAxisData=3:0;-1;0", "param.CavityAxisData=3:0;-1;0" & vbTab & "param.Free9=3:L;-10;-10;10;-10;L;10;-10;10;10"))
+        RunHost(strPart, "1000", "call e Copy Cut-Revolve0 false 0 0", "ray 0.02 0.01 0 0 -1 0", "set txtComponentID V2", "click cmdOK")
+        Dim oSketch As Sketch = OpenOutput(Nothing).FeatureByName("V2-CV-Envelope").GetSpecificFeature2()
+        Dim oPoints As SketchPoint() = CType(oSketch.GetSketchPoints2(), Object()).Cast(Of SketchPoint)().ToArray()
+        Assert.Equal(4, oPoints.Length)
+        Assert.All(oPoints, Sub(p) Assert.Equal(0, p.Y, 6))
+        Assert.Equal({-0.01, 0.01}, oPoints.Select(Function(p) Math.Round(p.Z, 6)).Distinct().OrderBy(Function(d) d))
+    End Sub
+
     ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it (the tooling-library read fails under Mono, which lacks OleDb).</summary>
     Private ReadOnly strInsertCavity() As String = {"new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 0 0 -1 0", "call l TakeLocation",
         "new s VESTCavityStructure985.CCavityStructure", "call s set_CavityID c3", "call s set_FootPrintID c3", "call s set_CavityType CV", "call s set_ComponentID V3", "call s SetCircleDia 0 16",
