@@ -2,6 +2,8 @@
 // assemblies the way NETLOAD does, opens a drawing and raises the document events, then reads typed
 // lines (stdin or --script file): a command name runs that command, the following lines answer its
 // prompts; OPEN <file>, SAVE [file], PICK <handles> (the pickfirst set) and QUIT are its own lines,
+// as are set, click, choose and dblclick on the open dialog, form or palette (Dialogs.cs, which also prints message boxes),
+// AutoCAD's MOVE, COPY and ERASE (BuiltIns.cs),
 // as are ZOOM (no view: a no-op), the block editor's BEDIT, -BEDIT, BCLOSE, BSAVE (Added_BlockEditor.cs) and AutoLISP lines (Lisp.cs).
 //   mono AcadHost.exe --load A.dll [--load B.dll] [--script session.txt] [drawing]
 // Not Autodesk's code.
@@ -37,8 +39,28 @@ namespace AcadHost
             CommandLine.Transparent = RunTransparent;
         }
 
+        /// <summary>A typed line for an open dialog (text queued for the command line waits until it closes).</summary>
+        private static string ReadTyped()
+        {
+            var line = CommandLine.In.ReadLine();
+            CommandLine.Out.WriteLine(line ?? "");
+            return line?.Trim();
+        }
+
         public static int Main(string[] args)
         {
+            // AutoCAD's program is native, so a plug-in sees no entry assembly and its
+            // My.Application.Info.DirectoryPath (where it looks for its own files) is its own folder.
+            // The host runs likewise, in a domain with no entry assembly.
+            var domain = AppDomain.CreateDomain("AutoCAD", null, AppDomain.CurrentDomain.SetupInformation);
+            domain.SetData("args", args);
+            domain.DoCallBack(Session);
+            return 0;
+        }
+
+        private static void Session()
+        {
+            var args = (string[])AppDomain.CurrentDomain.GetData("args");
             var loads = new List<string>();
             string script = null, drawing = null;
             for (int i = 0; i < args.Length; i++)
@@ -50,11 +72,12 @@ namespace AcadHost
             using (var input = script == null ? Console.In : File.OpenText(script))
             {
                 var host = new Host(input, Console.Out);
+                // Message boxes print; while a modal dialog is up its typed lines are read in it.
+                HostDialogs.Dialogs.Attach(ReadTyped, Console.Out, line => CommandLine.Write("The dialog \"" + System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Last(f => f.Modal).Text + "\" is open: type set, click, choose or dblclick lines.\n"));
                 host.Start(loads, drawing);
                 host.Run();
                 host.Stop();
             }
-            return 0;
         }
 
         /// <summary>Makes the first document, loads the plug-ins, then announces the document.</summary>
@@ -67,6 +90,7 @@ namespace AcadHost
                 CommandLine.Write("Cannot open " + drawing + ": " + e.Message + "\n");
                 doc = Application.DocumentManager.Open(null, false);
             }
+            Register(new[] { typeof(BuiltIns) }); // AutoCAD's own MOVE, COPY, ERASE
             foreach (var path in assemblies) Load(path);
             Autodesk.AutoCAD.ApplicationServices.Application.EventsStarted = true;
             Application.DocumentManager.Announce(doc);
@@ -92,6 +116,12 @@ namespace AcadHost
                 try { app.Initialize(); applications.Add(app); }
                 catch (System.Exception e) { CommandLine.Write("Initialize of " + type.FullName + " failed: " + e.Message + "\n"); }
             }
+            Register(types);
+        }
+
+        /// <summary>Registers every CommandMethod of the types under its global name with its flags.</summary>
+        private void Register(IEnumerable<Type> types)
+        {
             foreach (var type in types)
                 foreach (var method in type.GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.Instance | BindingFlags.DeclaredOnly))
                     foreach (CommandMethodAttribute a in method.GetCustomAttributes(typeof(CommandMethodAttribute), false))
@@ -124,6 +154,7 @@ namespace AcadHost
             if (line.Length == 0) return;
             if (line == CommandLine.Cancel) { CommandLine.Write("*Cancel*\n"); return; }
             if (line.StartsWith("(")) { Lisp.Evaluate(line, Execute); return; }
+            if (HostDialogs.Dialogs.Execute(line)) return;
             var name = line.Split(' ')[0].TrimStart('\'');
             var rest = line.Length > name.Length ? line.Substring(line.IndexOf(' ') + 1).Trim() : "";
             name = name.TrimStart('_', '.'); // English, built-in
@@ -155,8 +186,9 @@ namespace AcadHost
                     var ids = rest.Split(new[] { ' ', ',' }, StringSplitOptions.RemoveEmptyEntries)
                         .Select(h => doc.Database.AllObjects.FirstOrDefault(o => o.Handle.ToString().Equals(h, StringComparison.OrdinalIgnoreCase)))
                         .Where(o => o is Entity && !o.IsErased).Select(o => o.ObjectId).ToArray();
-                    doc.Editor.SetImpliedSelection(ids);
+                    doc.Editor.Pick(ids);
                     CommandLine.Write(ids.Length + " picked\n");
+                    doc.Editor.RaiseQuiescent(); // the pick done, the editor waits for a command again
                     return;
             }
             if (!commands.TryGetValue(name, out var command))
