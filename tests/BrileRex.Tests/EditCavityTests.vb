@@ -62,6 +62,40 @@ Public Class EditCavityTests
     End Sub
 
     <Fact>
+    Public Sub ShowHideFPEnvelope_HidesTheFootprintEnvelopes()
+        Dim strPart As String = MakePart(1)
+        File.AppendAllText(strPart, "ProfileFeature" & vbTab & "Sketch9" & vbTab & "point=0,0,0" & vbLf & " Attribute" & vbTab & "EIDcv-0" & vbTab & "definition=VestMDTools" & vbTab & "param.REFFEATUREID=3:" & vbLf)
+        RunHost(strPart, "1000", "call e ShowHideFPEnvelope", "set chkFootprintEnvelope 0", "click cmdOK")
+        Assert.Contains(File.ReadAllLines(Path.Combine(strFolder, "out.txt")), Function(l) l.StartsWith("ProfileFeature" & vbTab & "Sketch9") AndAlso l.Contains("hidden=1"))
+    End Sub
+
+    <Fact>
+    Public Sub AlignCavities_BringsThePickedCavityOntoTheFirstAlongTheAxis()
+        RunHost(MakePart(2), "1000", "collect c1 Cut-Revolve1", "call e MoveCavity $c1", "set txtX 5", "set txtZ 10", "click cmdOK",
+                "call e AlignCavities Cut-Revolve0", "select Cut-Revolve1", "set optZ 1", "click cmdOK")
+        Dim oCavity As CavityData = Nothing, oFace As Face2 = Nothing
+        OpenOutput(oCavity, "Cut-Revolve1")
+        Assert.True(oCavity.GetCavityFace(oFace))
+        Assert.Equal({0.005, 0, 0}, CType(oFace.GetBox(), Double()).Take(3))
+    End Sub
+
+    ''' <summary>Mounting holes of the bolt-hole cavity the add-in hands on, at the corners of the picked manifold face (its size from the part's properties).</summary>
+    <Fact>
+    Public Sub InsertMountingHoles_CutsFourHolesInsetFromTheFaceCorners()
+        Dim strPart As String = MakePart(1)
+        File.WriteAllText(strPart, String.Join(vbLf, "property" & vbTab & "ManifoldLength" & vbTab & "100", "property" & vbTab & "ManifoldWidth" & vbTab & "80", "property" & vbTab & "ManifoldThickness" & vbTab & "60", File.ReadAllText(strPart)))
+        RunHost(strPart, "1000", "new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 -0.02 0 -1 0", "call l TakeLocation",
+                "new hc VelviNex.Cavity", "call hc set_ComponentID MH", "call hc set_CavityType BH", "call hc set_Step0Dia 8", "call hc set_Step0Depth 20",
+                "call e InsertMountingHolesHyDrawInterface $hc 4 false false 10", "click cmdOK")
+        Dim oHole As CavityData = Nothing, oCenter As MathPoint = Nothing
+        Dim oDoc As ModelDoc2 = OpenOutput(oHole, "MH4-BH")
+        Assert.Equal({"RevCut", "RevCut", "RevCut"}, {"MH1-BH", "MH2-BH", "MH3-BH"}.Select(Function(s) oDoc.FeatureByName(s).GetTypeName2()))
+        Assert.Equal("8", oHole.Circle0Dia)
+        Assert.True(oHole.CavityCenterModelCord(oCenter))
+        Assert.Equal({0.09, 0, -0.07}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
+    End Sub
+
+    <Fact>
     Public Sub deleteCavity_RemovesThePickedCavity()
         RunHost(MakePart(2), "1000", "call e deleteCavity $c false false")
         Dim oDoc As ModelDoc2 = OpenOutput(Nothing)
