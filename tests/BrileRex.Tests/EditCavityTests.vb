@@ -85,7 +85,7 @@ Public Class EditCavityTests
         Dim strPart As String = MakePart(1)
         File.WriteAllText(strPart, String.Join(vbLf, "property" & vbTab & "ManifoldLength" & vbTab & "100", "property" & vbTab & "ManifoldWidth" & vbTab & "80", "property" & vbTab & "ManifoldThickness" & vbTab & "60", File.ReadAllText(strPart)))
         RunHost(strPart, "1000", "new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 -0.02 0 -1 0", "call l TakeLocation",
-                "new hc VelviNex.Cavity", "call hc set_ComponentID MH", "call hc set_CavityType BH", "call hc set_Step0Dia 8", "call hc set_Step0Depth 20",
+                "new hc VelviNex.Cavity", "call hc set_ComponentID MH", "call hc set_CavityType BH", "call hc set_Circle0Dia 8", "call hc set_Circle0Depth 20",
                 "call e InsertMountingHolesHyDrawInterface $hc 4 false false 10", "click cmdOK")
         Dim oHole As CavityData = Nothing, oCenter As MathPoint = Nothing
         Dim oDoc As ModelDoc2 = OpenOutput(oHole, "MH4-BH")
