@@ -82,7 +82,8 @@ Partial Public Class frmCreateUnderCut
                    Optional ByRef oFeatObj As SolidWorks.Interop.sldworks.Feature = Nothing)
         MyBase.New()
         'One time set up work
-        System.Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.STA)
+        ' A thread already in the apartment is left as it is (Mono refuses the call on any running thread).
+        If System.Threading.Thread.CurrentThread.GetApartmentState() <> Threading.ApartmentState.STA Then System.Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.STA)
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()

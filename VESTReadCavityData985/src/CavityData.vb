@@ -625,7 +625,23 @@ Namespace Extensions.classes
             Return Nothing
         End Function
 
+        ''' <summary>The sketch of the cavity's centre point on its face, whose attribute Cavity-ID-... refers to the cavity (as
+        ''' the product draws a cavity); a cavity without one has its profile sketch.</summary>
         Public Function GetCavitySelectionSketch(ByRef oSketch As Sketch) As Boolean
+            Dim oFeature As Feature = oPartDoc.FirstFeature()
+            While oFeature IsNot Nothing
+                Dim oSub As Feature = oFeature.GetFirstSubFeature()
+                If oFeature.GetTypeName2() = "ProfileFeature" AndAlso oSub IsNot Nothing AndAlso oSub.Name.StartsWith("Cavity-ID") AndAlso
+                   CType(CType(oSub.GetSpecificFeature2(), SolidWorks.Interop.sldworks.Attribute).GetParameter("REFFEATUREID"), Parameter).GetStringValue() = CavityID Then
+                    oSketch = oFeature.GetSpecificFeature2()
+                    Return True
+                End If
+                oFeature = oFeature.GetNextFeature()
+            End While
+            Return GetProfileSketch(oSketch)
+        End Function
+
+        Private Function GetProfileSketch(ByRef oSketch As Sketch) As Boolean
             Dim oSketchFeature As Feature = GetSketchFeature(0)
             If oSketchFeature Is Nothing Then Return False
             oSketch = oSketchFeature.GetSpecificFeature2()
@@ -663,7 +679,7 @@ Namespace Extensions.classes
         Private Function GetCenter() As Double()
             Dim dCenter() As Double = GetTriple("CavityCenterData")
             Dim oSketch As Sketch = Nothing
-            If dCenter IsNot Nothing OrElse Not GetCavitySelectionSketch(oSketch) OrElse oSketch.GetSketchPointsCount2() = 0 Then Return dCenter
+            If dCenter IsNot Nothing OrElse Not GetProfileSketch(oSketch) OrElse oSketch.GetSketchPointsCount2() = 0 Then Return dCenter
             Dim oOrigin As SketchPoint = oSketch.GetSketchPoints2()(0)
             Dim oTransform As MathTransform = CType(oSketch.ModelToSketchTransform, MathTransform).Inverse()
             Return CType(oApp.GetMathUtility(), MathUtility).CreatePoint(New Double() {oOrigin.X, oOrigin.Y, oOrigin.Z}).MultiplyTransform(oTransform).ArrayData
@@ -680,7 +696,7 @@ Namespace Extensions.classes
         Private Function GetAxis() As Double()
             Dim dAxis() As Double = GetTriple("CavityAxisData")
             Dim oSketch As Sketch = Nothing
-            If dAxis IsNot Nothing OrElse Not GetCavitySelectionSketch(oSketch) Then Return dAxis
+            If dAxis IsNot Nothing OrElse Not GetProfileSketch(oSketch) Then Return dAxis
             For Each oLine As SketchSegment In oSketch.GetSketchSegments()
                 If oLine.ConstructionGeometry Then
                     Dim oStart As SketchPoint = oLine.GetStartPoint2(), oEnd As SketchPoint = oLine.GetEndPoint2()
@@ -739,12 +755,15 @@ Namespace Extensions.classes
         ''' <summary>The undercuts whose parent cavity (Free1) is this cavity, as mUndercutData.</summary>
         Public Function GetUndercutsAttachedWithThisCavity() As Collection
             Dim colUndercuts As New Collection
+            ' An undercut's attribute holds its sizes in metres and its radius (as Slots.DrawUndercutFeature writes it); they are
+            ' given in the cavity's unit, the diameter whole.
+            Dim InUnit = Function(strValue As String) CStr(Math.Round(New Utility().GetValueFromInternalUnit(Val(strValue), LengthUnit), 6))
             For Each oFeature As Feature In LayoutVariables.GetCavityFeatures(oApp, oPartDoc, LengthUnit)
                 Dim oUndercut As New CavityData(oApp, oFeature, oPartDoc, LengthUnit)
                 If oUndercut.oAttset.GetParameter("IsBuiltInCavity") IsNot Nothing AndAlso oUndercut.Free1 = CavityID Then
                     colUndercuts.Add(New mUndercutData With {
-                        .UndercutID = oUndercut.CavityID, .Diameter = oUndercut.Circle0Dia, .Depth = oUndercut.Circle0Depth,
-                        .Height = oUndercut.Circle0Angle, .Offset = oUndercut.GetValue("Centeroffset"), .Rotation = Val(oUndercut.AngleAlpha),
+                        .UndercutID = oUndercut.CavityID, .Diameter = InUnit(2 * Val(oUndercut.Circle0Dia)), .Depth = InUnit(oUndercut.Circle0Depth),
+                        .Height = InUnit(oUndercut.Circle0Angle), .Offset = InUnit(oUndercut.GetValue("Centeroffset")), .Rotation = Val(oUndercut.AngleAlpha),
                         .IsBuiltInCavity = oUndercut.IsBulitInUC, .ParentCavityPortIndex = CShort(Val(oUndercut.Free10))})
                 End If
             Next

@@ -81,7 +81,7 @@ namespace SolidWorks.Interop.sldworks
         public void InsertSketch2(bool UpdateEditRebuild)
         {
             if (activeSketch != null) { CloseSketch(); return; }
-            var sketch = new Sketch { Reference = Selection.Selected.Select(s => s.Key).FirstOrDefault(o => o is Face2 || o is RefPlane || (o as Feature)?.Specific is RefPlane) };
+            var sketch = new Sketch { Reference = Selection.Selected.Select(s => (s.Key as Feature)?.Specific as RefPlane ?? s.Key).FirstOrDefault(o => o is Face2 || o is RefPlane) };
             sketch.PlaceOn(RefPlane.FromSelection(this));
             activeSketch = AddFeature(null, "ProfileFeature", "Sketch", sketch);
         }

@@ -44,7 +44,7 @@ namespace SolidWorks.Interop.sldworks
             {
                 var outward = MathVector.Combine(axis.Start.Model, axis.End.Model, -1);
                 double length = Math.Sqrt(outward.Sum(v => v * v));
-                if (Faces.Count == 0) Faces.Add(new Face2 { Owner = this });
+                if (Faces.Count == 0) Faces.Add(new Face { Owner = this });
                 Faces[0].PointData = axis.Start.Model;
                 Faces[0].NormalData = outward.Select(v => v / length).ToArray();
             }
@@ -281,10 +281,11 @@ namespace SolidWorks.Interop.sldworks
         }
 
         public object IsSuppressed2(int Config_opt, object Config_names) => new[] { Suppressed };
-        /// <summary>The features this one was made from: the sketches it absorbed and the entities it was built on.</summary>
+        /// <summary>The features this one was made from: the sketches it absorbed and the planes they lie on, and the entities it was built on.</summary>
         public object GetParents()
         {
-            var parents = Children.Where(f => f.TypeName == "ProfileFeature").Concat(Parents).Cast<object>().ToArray();
+            var sketches = Children.Where(f => f.TypeName == "ProfileFeature").ToList();
+            var parents = sketches.Concat(sketches.Select(s => (((Sketch)s).Reference as RefPlane)?.Feature).Where(f => f != null)).Concat(Parents).Cast<object>().ToArray();
             return parents.Length == 0 ? null : parents;
         }
         public object GetChildren()
@@ -503,7 +504,7 @@ namespace SolidWorks.Interop.sldworks
         internal Feature AddTo(ModelDoc2 doc, double dimension)
         {
             Feature = doc.AddFeature(null, "RefPlane", "Plane", this);
-            Feature.Parents.AddRange(Selections.OfType<Feature>());
+            Feature.Parents.AddRange(Selections.OfType<Feature>().Concat(Selections.OfType<SketchSegment>().Select(l => l.Sketch.Feature)).Distinct());
             Feature.AddDimension(dimension);
             doc.Selection.Selected.Clear();
             return Feature;

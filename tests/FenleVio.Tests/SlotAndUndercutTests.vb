@@ -1,6 +1,8 @@
 Imports System.IO
 Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
 Imports VESTCavityStructure985
+Imports VESTReadCavityData985
 Imports VESTReadCavityData985.Extensions.classes
 Imports Xunit
 
@@ -44,7 +46,7 @@ Public Class SlotAndUndercutTests
     ''' <summary>Runs the lines in the host (a process of its own, as SolidWorks is) on the part, saves it as out.txt and gives what the host printed.</summary>
     Private Function RunHost(ByVal strPart As String, ParamArray strLines() As String) As String
         Dim strBin As String = Path.GetDirectoryName(GetType(Slots).Assembly.Location)
-        Dim oStart As New ProcessStartInfo("mono", String.Format("""{0}"" --load ""{1}"" ""{2}""", Path.Combine(strBin, "VestHost.exe"), Path.Combine(strBin, "FenleVio.dll"), strPart)) With {
+        Dim oStart As New ProcessStartInfo("mono", String.Format("""{0}"" --load ""{1}"" --load ""{2}"" ""{3}""", Path.Combine(strBin, "VestHost.exe"), Path.Combine(strBin, "FenleVio.dll"), Path.Combine(strBin, "BrileRex.dll"), strPart)) With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
         Using oHost As Process = Process.Start(oStart)
             oHost.StandardInput.WriteLine("new s Slots_NET.Slots $app $doc ""1000""" & vbLf & String.Join(vbLf, strLines) & vbLf & "save " & Path.Combine(strFolder, "out.txt"))
@@ -114,20 +116,36 @@ Public Class SlotAndUndercutTests
     End Sub
 
     ''' <summary>
-    ''' The undercut dialogs host the WPF cross-section control, which Mono cannot load; their OK
-    ''' draws the undercut with DrawUndercutFeature, run here as they call it.
+    ''' The add-in's insert (001) of a cavity as the product draws it (its centre sketch on the face): V3-CV, a 20 mm step
+    ''' and a 12 mm drill 30 mm deep, its port P of 8 mm at depth 20; then the undercut dialog on it, sizes typed into the
+    ''' cross-section control's dimension boxes, and OK.
     ''' </summary>
-    <Fact>
-    Public Sub Undercut_IsCutIntoTheCavityAndReadsBackItsGeometry()
-        Dim strOutput As String = RunHost(MakeCavityPart(), "call doc FeatureByName Cut-Revolve",
-                                          "call s DrawUndercutFeature $result UC1 0 0.004 0.012 0.006 0 P """" """" False nothing False False",
-                                          "call doc FeatureByName UC1", "new u UnderCutdata_NET.UnderCutdata $app $result $doc swMM",
-                                          "call u get_Circle0Depth", "call u get_Circle0Angle", "call u get_ParentCavityID")
+    Private ReadOnly strCreateUndercut() As String = {"new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 0 0 -1 0",
+        "call l TakeLocation", "new c VESTCavityStructure985.CCavityStructure", "call c set_CavityID c3", "call c set_FootPrintID c3", "call c set_CavityType CV",
+        "call c set_ComponentID V3", "call c set_NumberofPorts 1", "call c set_LSCircleNumber 0", "call c set_PreferredFaces 0", "call c SetCircleDia 0 20",
+        "call c SetCircleDepth 0 0", "call c SetCircleAngle 0 90", "call c SetCircleDia 1 12", "call c SetCircleDepth 1 30", "call c SetCircleAngle 1 118",
+        "call c SetPortDiameter 1 8", "call c SetPortDepth 1 20", "call c SetPortNetName 1 P", "new fp VESTCavityStructure985.CCavityStructs",
+        "new cr CavityByRevolution_NET.CavityByRevolution $app $doc swMM", "call cr InsertCavityNew $c $fp CV3 0 0",
+        "call s CreateUndercut", "set chkCavity 1", "select V3-CV", "set UndercutOffset 4", "set UndercutDiameter 7", "set UndercutHeight 5", "click cmdOK"}
 
-        Assert.Equal("RevCut", OpenOutput().FeatureByName("UC1").GetTypeName2())
-        Assert.Contains("get_Circle0Depth -> 12", strOutput)
-        Assert.Contains("get_Circle0Angle -> 4", strOutput)
-        Assert.Contains("get_ParentCavityID -> cv-1", strOutput)
+    ''' <summary>The undercut of V3-CV in the saved part, its sizes in mm: diameter, depth, height, offset.</summary>
+    Private Function UndercutSizes() As String()
+        Dim oDoc As ModelDoc2 = OpenOutput()
+        Dim oUndercut As mUndercutData = New CavityData(New SldWorks(), oDoc.FeatureByName("V3-CV"), oDoc, swLengthUnit_e.swMM).GetUndercutsAttachedWithThisCavity()(1)
+        Return {oUndercut.Diameter, oUndercut.Depth, oUndercut.Height, oUndercut.Offset}
+    End Function
+
+    <Fact>
+    Public Sub CreateUndercut_CutsTheUndercutOfTheSizesTypedInTheCrossSection()
+        RunHost(MakeCavityPart(), strCreateUndercut)
+        Assert.Equal("RevCut", OpenOutput().FeatureByName("V3-CV_UC").GetTypeName2())
+        Assert.Equal({"7", "16", "5", "4"}, UndercutSizes())
+    End Sub
+
+    <Fact>
+    Public Sub EditUnderCut_TakesTheSizesTypedInTheCrossSection()
+        RunHost(MakeCavityPart(), strCreateUndercut.Concat({"new s2 Slots_NET.Slots $app $doc ""1000""", "call s2 EditUnderCut V3-CV_UC", "set UndercutDiameter 8", "set UndercutHeight 3", "click cmdOK"}).ToArray())
+        Assert.Equal({"8", "16", "3", "4"}, UndercutSizes())
     End Sub
 
     <Fact>

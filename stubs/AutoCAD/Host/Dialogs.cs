@@ -3,7 +3,8 @@
 // drives the open dialogs, modeless forms and palettes from typed lines:
 //   set CONTROL VALUE            type VALUE into a control (1/0 checks a box or option; in a list or
 //                                combo box the item of that text, in a grid the current cell, in a
-//                                property grid the chosen property)
+//                                property grid the chosen property; a text box of the WPF element an
+//                                ElementHost shows takes the keyboard focus, the text, and loses the focus)
 //   click CONTROL                click a button, a tool-strip item or any control
 //   choose CONTROL ITEM [COLUMN] click the item of a tree, list or grid whose text is ITEM, or the
 //                                N-th for #N (in a grid the cell of that text, or the row's cell in COLUMN)
@@ -101,6 +102,7 @@ namespace HostDialogs
             {
                 if (verb == "click") Click(words[1]);
                 else if (words.Count < 3) throw new ArgumentException(verb + " " + words[1] + ": and what?");
+                else if (verb == "set" && Find(words[1]) is var element && !(element is Control)) TypeInto(element, words[2]);
                 else if (verb == "set") SetControl(FindControl(words[1]), words[2]);
                 else Choose(FindControl(words[1]), words[1], words[2], words.Count > 3 ? words[3] : null, verb == "dblclick");
             }
@@ -133,6 +135,7 @@ namespace HostDialogs
             var found = controls.FirstOrDefault(c => Named(c.Name, name))
                 ?? controls.OfType<ToolStrip>().SelectMany(s => Items(s.Items)).FirstOrDefault(i => Named(i.Name, name))
                 ?? controls.Select(c => Field(c, name)).FirstOrDefault(o => o != null)
+                ?? controls.Select(c => Element(c.GetType().GetProperty("Child")?.GetValue(c), name)).FirstOrDefault(o => o != null)
                 ?? controls.FirstOrDefault(c => c.Visible && c is ButtonBase && Named(c.Text.Replace("&", ""), name));
             return found ?? throw new ArgumentException("no control " + name + " in an open dialog");
         }
@@ -147,6 +150,26 @@ namespace HostDialogs
                 if (value is Control || value is ToolStripItem) return value;
             }
             return null;
+        }
+
+        /// <summary>A WPF element of that name in the tree of an ElementHost's child (its Content and Children),
+        /// by reflection, as the hosts don't build on WPF.</summary>
+        private static object Element(object element, string name)
+        {
+            var type = element?.GetType();
+            if (element == null || Named(type.GetProperty("Name")?.GetValue(element) as string, name)) return element;
+            var inner = new[] { type.GetProperty("Content")?.GetValue(element) }.Concat((type.GetProperty("Children")?.GetValue(element) as System.Collections.IEnumerable)?.Cast<object>() ?? Enumerable.Empty<object>());
+            return inner.Select(e => Element(e, name)).FirstOrDefault(e => e != null);
+        }
+
+        /// <summary>Types into a WPF text box as the user does: it takes the keyboard focus, gets the text,
+        /// and the focus leaves it (the element's own code takes the value then).</summary>
+        private static void TypeInto(object element, string value)
+        {
+            var type = element.GetType();
+            type.GetMethod("Focus", Type.EmptyTypes)?.Invoke(element, null);
+            (type.GetProperty("Text") ?? throw new ArgumentException(type.Name + " takes no text")).SetValue(element, value);
+            type.Assembly.GetType("System.Windows.Input.Keyboard")?.GetMethod("ClearFocus")?.Invoke(null, null);
         }
 
         private static Control FindControl(string name) =>
