@@ -29,19 +29,20 @@ Public Class OringGroove
     End Sub
 
     Public Function CreateOringGroove(ByVal oCavity As CavityData, ByVal dGrooveRadius As Double, ByVal strDia As String, ByVal dWidth As Double, ByVal dDepth As Double, ByVal strDashNumber As String,
-                                      ByVal bCounterbore As Boolean, ByVal dStep0Dia As Double, ByVal strComponentID As String, ByVal oCavityFeature As Feature, ByVal bSeparateID As Boolean,
+                                      ByVal bCounterbore As Boolean, ByVal dStep0Dia As Double, ByVal strComponentID As String, ByRef oCavityFeature As Feature, ByVal bSeparateID As Boolean,
                                       ByVal strMachiningID As String, Optional ByVal oLocation As Object = Nothing, Optional ByVal bColor As Boolean = True) As Boolean
-        Return Create(oCavity, dGrooveRadius, strDia, dWidth, dDepth, strComponentID, bSeparateID, strMachiningID, False)
+        Return Create(oCavity, dGrooveRadius, strDia, dWidth, dDepth, strComponentID, bSeparateID, strMachiningID, False, oCavityFeature)
     End Function
 
     Public Function CreateOringVirtualGroove(ByVal oCavity As CavityData, ByVal dGrooveRadius As Double, ByVal strDia As String, ByVal dWidth As Double, ByVal dDepth As Double, ByVal strDashNumber As String,
-                                             ByVal bCounterbore As Boolean, ByVal dStep0Dia As Double, ByVal strComponentID As String, ByVal oCavityFeature As Feature, ByVal oMachineData As Object,
+                                             ByVal bCounterbore As Boolean, ByVal dStep0Dia As Double, ByVal strComponentID As String, ByRef oCavityFeature As Feature, ByVal oMachineData As Object,
                                              ByVal bSeparateID As Boolean, ByVal strMachiningID As String, Optional ByVal oLocation As Object = Nothing, Optional ByVal bColor As Boolean = True) As Boolean
-        Return Create(oCavity, dGrooveRadius, strDia, dWidth, dDepth, strComponentID, bSeparateID, strMachiningID, True)
+        Return Create(oCavity, dGrooveRadius, strDia, dWidth, dDepth, strComponentID, bSeparateID, strMachiningID, True, oCavityFeature)
     End Function
 
+    ''' <summary>Makes the groove and hands back its feature (the cut, or in virtual mode its sketch) in oFeature.</summary>
     Private Function Create(ByVal oCavity As CavityData, ByVal dGrooveRadius As Double, ByVal strDia As String, ByVal dWidth As Double, ByVal dDepth As Double, ByVal strComponentID As String,
-                            ByVal bSeparateID As Boolean, ByVal strMachiningID As String, ByVal bVirtual As Boolean) As Boolean
+                            ByVal bSeparateID As Boolean, ByVal strMachiningID As String, ByVal bVirtual As Boolean, ByRef oFeature As Feature) As Boolean
         Dim oCenter As MathPoint = Nothing, oAxis As MathVector = Nothing
         If oCavity Is Nothing OrElse Not oCavity.CavityCenterModelCord(oCenter) OrElse Not oCavity.CavityAxis(oAxis) Then Return False
         Dim oUtility As New Utility
@@ -64,7 +65,7 @@ Public Class OringGroove
             Dim p1() As Double = corners(i), p2() As Double = corners((i + 1) Mod 4)
             oPartDoc.CreateLine2(p1(0), p1(1), p1(2), p2(0), p2(1), p2(2))
         Next
-        Dim oFeature As Feature = oPartDoc.Extension.GetLastFeatureAdded()
+        oFeature = oPartDoc.Extension.GetLastFeatureAdded()
         oPartDoc.InsertSketch2(True)
         If Not bVirtual Then
             oFeature = oPartDoc.FeatureManager.FeatureRevolveCut(2 * Math.PI, False, 0, 0, 0, True, True)
@@ -80,12 +81,12 @@ Public Class OringGroove
         oStructure.SetCircleAngle(0, CStr(dWidth))
         oStructure.CavityCenter = c.Clone()
         oStructure.CavityAxis = a.Clone()
+        oFeature.Name = oCavity.swFeature.Name & "-ORing"
         Dim oDefinition As AttributeDef = oApp.DefineAttribute("MDToolsS / WCCavityAttributes6_1")
         EnumAndConst.CreateAttributeFromCavityStructNew(oStructure, oDefinition)
         Dim oAttribute As SolidWorks.Interop.sldworks.Attribute = oDefinition.CreateInstance5(oPartDoc, oFeature, "ORing" & oFeature.Name, 0, swInConfigurationOpts_e.swAllConfiguration)
         If Not EnumAndConst.AddAttributeFromCavityStruct(oStructure, Nothing, oAttribute, "", "", "", "", "", Nothing, False) Then Return False
         If bIsBuiltInOR Then CType(oAttribute.GetParameter("IsBuiltInOR"), Parameter)?.SetStringValue2("1", swInConfigurationOpts_e.swAllConfiguration, "")
-        oFeature.Name = oCavity.swFeature.Name & "-ORing"
         Return True
     End Function
 

@@ -221,16 +221,19 @@ Public Class EditCavityTests
         Assert.Contains("get_ID -> 10.82" & vbLf, strOutput)
     End Sub
 
-    ''' <summary>The schematic insert of a mirrored footprint: the library's D03 pattern comes through Mirror Footprint, whose bolt-hole list offers the library's through hole for the tapped ones; OK cuts the mirrored pattern with them.</summary>
+    ''' <summary>The schematic insert of a mirrored footprint: the library's D03 pattern comes through Mirror Footprint, whose bolt-hole list offers the library's through hole for the tapped ones, and whose O-ring list takes a library groove for port A; OK cuts the mirrored pattern with them, the groove with its machining step.</summary>
     <Fact>
-    Public Sub InsertCavityfromSchematic_MirrorsTheFootprintWithThroughBoltHoles()
+    Public Sub InsertCavityfromSchematic_MirrorsTheFootprintWithThroughBoltHolesAndTheChosenGroove()
         RunHost(MakePart(1), "1000", "call e set_MirrorFPCallHydrawSchematic true", "new cav VelviNex.Cavity", "call cav set_CavityName D03", "call cav set_LibraryName Standard",
                 "call cav set_ComponentID M1", "call cav set_CavityID m1", "collect cavs $cav", "call e InsertCavityfromSchematic $cavs false true nothing false false",
-                "click cmdOK", "ray 0.03 0.01 0 0 -1 0", "click cmdOK")
-        Dim oBoltHole As CavityData = Nothing
+                "choose DgvOrings A ""Dash #""", "choose DgvOringsData 013", "click cmdOK", "click cmdOK", "ray 0.03 0.01 0 0 -1 0", "click cmdOK")
+        Dim oBoltHole As CavityData = Nothing, oGroove As CavityData = Nothing
         OpenOutput(oBoltHole, "M1-BH1")
         Assert.True(oBoltHole.PrepareCavityForRead())
         Assert.Equal({"5.5", "ISO 4401-03-Mirrored"}, {oBoltHole.GetCircleDia(0), oBoltHole.FootPrintOEMName})
+        OpenOutput(oGroove, "M1-A-ORing")
+        Assert.True(oGroove.PrepareCavityForRead())
+        Assert.Equal({"14.5", "Groove", "EM-2"}, {oGroove.GetCircleDia(0), oGroove.GetMachineOperation(1), oGroove.GetMachineTool(1)})
     End Sub
 
     ''' <summary>Mirror Footprint with no footprint handed to it: no bolt holes listed, and OK makes nothing.</summary>
