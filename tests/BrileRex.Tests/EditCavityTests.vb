@@ -95,6 +95,19 @@ Public Class EditCavityTests
         Assert.Equal({0.09, 0, -0.07}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
+    ''' <summary>Mounting holes from the menu: the dialog offers the tooling library's bolt-hole cavities; the one chosen is cut at the corners of the picked face under the typed ID.</summary>
+    <Fact>
+    Public Sub InsertMountingHoles_CutsTheLibraryBoltHoleChosenInTheDialog()
+        Dim strPart As String = MakePart(1)
+        File.WriteAllText(strPart, String.Join(vbLf, "property" & vbTab & "ManifoldLength" & vbTab & "100", "property" & vbTab & "ManifoldWidth" & vbTab & "80", "property" & vbTab & "ManifoldThickness" & vbTab & "60", File.ReadAllText(strPart)))
+        RunHost(strPart, "1000", "new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 -0.02 0 -1 0", "call l TakeLocation",
+                "call e InsertMountingHoles", "set txtDist 10", "set txtComponentID MH", "set lstLibraryName Standard", "set lstCavityName BH-THRU", "click cmdOK")
+        Dim oHole As CavityData = Nothing
+        OpenOutput(oHole, "MH4-BH")
+        Assert.True(oHole.PrepareCavityForRead())
+        Assert.Equal({"5.5", "40", "DR-5.5"}, {oHole.GetCircleDia(0), oHole.GetCircleDepth(1), oHole.GetMachineTool(1)})
+    End Sub
+
     <Fact>
     Public Sub deleteCavity_RemovesThePickedCavity()
         RunHost(MakePart(2), "1000", "call e deleteCavity $c false false")
