@@ -73,10 +73,65 @@ Public Class CoreJobTests
     End Sub
 
     <Fact>
-    Public Sub HyDrawDesignNotesLeavesTheDrawingAsItWas()
-        Dim oDoc As Document = Drawing.Run("HyDrawDesignNotes")
+    Public Sub HyDrawDesignNotesTagsTheItemNumberOfEachSelectedSymbol()
+        Dim oDoc As Document = Drawing.Run("HyDrawDesignNotes" & vbLf & Drawing.Valve1 & vbLf & Drawing.Valve2 & vbLf)
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
-            Assert.Equal(3, CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Count())
+            For Each Handle As String In {Drawing.Valve1, Drawing.Valve2}
+                Dim oValve As BlockReference = CommandTests.Read(Of BlockReference)(tr, oDoc, Handle)
+                Dim oItem As AttributeDefinition = CType(tr.GetObject(oValve.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+                    Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of AttributeDefinition)().Single(Function(a) a.Tag = "ITEM#")
+                Assert.Equal(oValve.Handle.Value.ToString(), oItem.GetXDataForApplication("HyDrawDesignNotesIcons").AsArray()(1).Value.ToString())
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>Saves a note on the first valve from the property manager palette (its Note button), with the
+    ''' core's DesignNote.dwg where the core looks for it.</summary>
+    Private Function SaveNoteFromPalette(ByVal Note As String) As Document
+        Dim DesignNote As String = Path.Combine(My.Application.Info.DirectoryPath, "DesignNote.dwg")
+        File.Copy(Path.Combine(Path.GetDirectoryName(GetType(CoreJobTests).Assembly.Location), "DesignNote.dwg"), DesignNote, True)
+        Try
+            Return RunAnswering("PropertyManager" & vbLf & "PICK " & Drawing.Valve1 & vbLf & "click btnNote", NoteAnswer(Note))
+        Finally
+            File.Delete(DesignNote)
+        End Try
+    End Function
+
+    Private Shared Function NoteAnswer(ByVal Note As String) As EventHandler
+        Return Answer(Of HyDrawCAD_PropertyManager.EditDesignNote)(Sub(f) f.Controls.Find("TextBox1", True).Single().Text = Note)
+    End Function
+
+    ''' <summary>The design-note block in model space.</summary>
+    Private Shared Function NoteBlock(ByVal tr As Transaction, ByVal oDoc As Document) As BlockReference
+        Return CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+            Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().Single(Function(r) r.Name.StartsWith("HyDrawDesignNotes"))
+    End Function
+
+    <Fact>
+    Public Sub NoteSavedFromThePaletteInsertsItsBlockLinkedToTheSymbol()
+        Dim oDoc As Document = SaveNoteFromPalette("Check the relief setting")
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oValve As BlockReference = CommandTests.Read(Of BlockReference)(tr, oDoc, Drawing.Valve1)
+            Dim oNote As BlockReference = NoteBlock(tr, oDoc)
+            Assert.Equal("DesignNote", oNote.Layer)
+            Assert.True(oNote.Position.Y > oValve.Position.Y)
+            Assert.Equal(oNote.Handle.Value.ToString(), oValve.GetXDataForApplication("DesignNoteIconToEntity").AsArray()(1).Value)
+            Assert.Equal("Check the relief setting", New ObvaRia.SymbolProperty(oDoc).ReadDesignNote(oValve))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpenDesignnoteEditsTheNoteOfThePickedNoteBlock()
+        Dim oDoc As Document = SaveNoteFromPalette("Check the relief setting")
+        Dim Note As String
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Note = NoteBlock(tr, oDoc).Handle.ToString()
+        End Using
+        oDoc.Database.SaveAs(Drawing.DrawingPath, DwgVersion.Current)
+        oDoc = RunAnswering("PICK " & Note & vbLf & "OpenDesignnote", NoteAnswer("Set to 210 bar"))
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.Equal("Set to 210 bar", New ObvaRia.SymbolProperty(oDoc).ReadDesignNote(CommandTests.Read(Of Entity)(tr, oDoc, Drawing.Valve1)))
+            Assert.Equal(Note, NoteBlock(tr, oDoc).Handle.ToString())
         End Using
     End Sub
 End Class
