@@ -1,4 +1,6 @@
 Imports HyDrawCAD2024_Utility
+Imports HyDrawSystem
+
 ''' <summary>
 ''' The component library: component types and groups, manufacturers, model codes with their
 ''' property values, linked symbols, accessories and documents, display formats and the master
@@ -273,6 +275,477 @@ Partial Public Class ComponentData
     Public Function GetDocuments(ByVal DocCategory As String, ByVal FileName As String) As DataTable
         ' Callers pass a picked file's full path: the row is found by its file name.
         Return oConn.Table("SELECT DocumentID, FileName, Description, DocPath, CommonPath, IsExternal, DocCategory FROM Documents WHERE (@p0='' OR DocCategory=@p0) AND (@p1='' OR FileName=@p1)", If(DocCategory, ""), If(FileName, "").Split("\"c, "/"c).Last)
+    End Function
+#End Region
+End Class
+
+Partial Public Class ComponentData
+#Region "Component types, groups and manufacturers"
+    Public Function GetComponentType(ByVal ApplicationID As Integer, ByVal IsSubSystem As Boolean, ByVal PartialName As String) As DataTable
+        Return oConn.Table(TypeColumns & "WHERE (@p0=0 OR ApplicationID=@p0) AND IsSubSystem=@p1 AND ComponentType LIKE @p2 ORDER BY ComponentType", ApplicationID, If(IsSubSystem, 1, 0), "%" & PartialName & "%")
+    End Function
+
+    Public Function GetComponentTypeWithPartialName(ByVal ApplicationID As Integer, ByVal IsSubSystem As Boolean, ByVal PartialCompType As String) As DataTable
+        Return GetComponentType(ApplicationID, IsSubSystem, PartialCompType)
+    End Function
+
+    Public Function GetComponentTypeWithPartialName(ByVal IsSubSystem As Boolean, ByVal PartialCompType As String) As DataTable
+        Return GetComponentType(0, IsSubSystem, PartialCompType)
+    End Function
+
+    Public Function GetComponentTypesWithSymbol(ByVal ApplicationID As Integer, ByVal IsSubSystem As Boolean) As DataTable
+        Return oConn.Table(TypeColumns & "WHERE ApplicationID=@p0 AND IsSubSystem=@p1 AND ComponentTypeID IN (SELECT m.ComponentTypeID FROM ModelCode m JOIN ModelSymbol s ON s.ModelCodeID=m.ModelCodeID) ORDER BY ComponentType", ApplicationID, If(IsSubSystem, 1, 0))
+    End Function
+
+    Public Function GetComponentTypeAcce(ByVal ApplicationID As Integer) As DataTable
+        Return oConn.Table(TypeColumns & "WHERE ApplicationID=@p0 AND IsAccessory=1 ORDER BY ComponentType", ApplicationID)
+    End Function
+
+    ''' <summary>The names of the component types with these IDs (column 0), with their IDs (column 1).</summary>
+    Public Function GetComponentTypeNames(ByVal ComponentTypeIDs As DataTable) As DataTable
+        Return oConn.Table("SELECT ComponentType, ComponentTypeID FROM ComponentType WHERE ComponentTypeID IN (@p0) ORDER BY ComponentType", CObj(ComponentTypeIDs.AsEnumerable.Select(Function(r) r(0)).ToArray))
+    End Function
+
+    Public Function CompTypeExists(ByVal ComponentType As String, ByVal ApplicationID As Integer) As Boolean
+        Return Exists("SELECT 1 FROM ComponentType WHERE ComponentType=@p0 AND ApplicationID=@p1", ComponentType, ApplicationID)
+    End Function
+
+    Public Function GetCompTypeIDFromCompType(ByVal CompType As Object, ByVal ApplicationID As Integer) As Integer
+        Return Number("SELECT ComponentTypeID FROM ComponentType WHERE (ComponentType IN (@p0) OR InternalName IN (@p0)) AND (@p1=0 OR ApplicationID=@p1)", AsArray(CompType), ApplicationID)
+    End Function
+
+    Public Function GetCompTypeFromCompTypeID(ByVal CompID As Integer) As String
+        Return Text("SELECT ComponentType FROM ComponentType WHERE ComponentTypeID=@p0", CompID)
+    End Function
+
+    Public Function GetComponentCode(ByVal ComponentTypeID As Integer) As String
+        Return Text("SELECT ComponentCode FROM ComponentType WHERE ComponentTypeID=@p0", ComponentTypeID)
+    End Function
+
+    Public Function GetComponentCodeFromComponentType(ByVal ComponentType As String) As String
+        Return Text("SELECT ComponentCode FROM ComponentType WHERE ComponentType=@p0 OR InternalName=@p0", ComponentType)
+    End Function
+
+    Public Function GetMediumCode(ByVal ComponentGroup As String) As String
+        Return Text("SELECT c.MediumCode FROM ComponentType c JOIN ComponentTypeGroup g ON g.ComponentTypeGroupID=c.ComponentTypeGroupID WHERE g.ComponentTypeGroup=@p0 OR g.InternalName=@p0", ComponentGroup)
+    End Function
+
+    Public Function GetComponentCategories() As DataTable
+        Return GetComponentTypeGroup()
+    End Function
+
+    Public Function GetComponentTypeGroup() As DataTable
+        Return oConn.Table("SELECT ComponentTypeGroupID, ComponentTypeGroup, InternalName FROM ComponentTypeGroup ORDER BY ComponentTypeGroup")
+    End Function
+
+    ''' <summary>The groups of the application's types; the group's name (column 1) is also its GroupDisplayName, which the explorer sorts on.</summary>
+    Public Function GetComponentTypeGroup(ByVal ApplicationID As Integer, ByVal IsAccessory As Boolean, ByVal IsSubSystem As Boolean) As DataTable
+        Return oConn.Table("SELECT ComponentTypeGroupID, ComponentTypeGroup AS GroupDisplayName, InternalName FROM ComponentTypeGroup WHERE ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentType WHERE ApplicationID=@p0 AND IsAccessory=@p1 AND IsSubSystem=@p2) ORDER BY ComponentTypeGroup", ApplicationID, If(IsAccessory, 1, 0), If(IsSubSystem, 1, 0))
+    End Function
+
+    Public Function GetComponentTypeGroupName(ByVal CompType As String) As String
+        Return Text("SELECT g.ComponentTypeGroup FROM ComponentTypeGroup g JOIN ComponentType c ON c.ComponentTypeGroupID=g.ComponentTypeGroupID WHERE c.ComponentType=@p0", CompType)
+    End Function
+
+    Public Function GetComponentTypeGroupInternalName(ByVal CompType As String) As String
+        Return Text("SELECT g.InternalName FROM ComponentTypeGroup g JOIN ComponentType c ON c.ComponentTypeGroupID=g.ComponentTypeGroupID WHERE c.ComponentType=@p0", CompType)
+    End Function
+
+    Public Function GetComponentTypeGroupFromCompGroupInternalName(ByVal CompGroupName As String) As String
+        Return Text("SELECT InternalName FROM ComponentTypeGroup WHERE ComponentTypeGroup=@p0", CompGroupName)
+    End Function
+
+    Public Function GetIdByComponentTypeGroupInternalName(ByVal InternalName As String) As String
+        Return Text("SELECT ComponentTypeGroupID FROM ComponentTypeGroup WHERE InternalName=@p0", InternalName)
+    End Function
+
+    Public Function GetComponentTypeFromComponentGroup(ByVal GroupInternalName As String) As DataTable
+        Return oConn.Table(TypeColumns & "WHERE ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentTypeGroup WHERE InternalName=@p0) ORDER BY ComponentType", GroupInternalName)
+    End Function
+
+    ''' <summary>The application's types of the group: the type's name (column 0), its ID (column 1).</summary>
+    Public Function GetCompTypeFromCompGroupAndAppID(ByVal GroupInternalName As String, ByVal ApplicationID As Integer) As DataTable
+        Return oConn.Table("SELECT ComponentType, ComponentTypeID, InternalName FROM ComponentType WHERE ApplicationID=@p1 AND ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentTypeGroup WHERE InternalName=@p0) ORDER BY ComponentType", GroupInternalName, ApplicationID)
+    End Function
+
+    Public Function GetCompTypeIdByCompTypeGroupId(ByVal GroupID As Integer) As DataTable
+        Return oConn.Table("SELECT ComponentTypeID FROM ComponentType WHERE ComponentTypeGroupID=@p0", GroupID)
+    End Function
+
+    Public Function GetManufacturers() As DataTable
+        Return oConn.Table("SELECT ManufacturerID, Manufacturer FROM Manufacturer ORDER BY Manufacturer")
+    End Function
+
+    Public Function GetManufacturersWithComponentData() As DataTable
+        Return oConn.Table("SELECT ManufacturerID, Manufacturer FROM Manufacturer WHERE Manufacturer IN (SELECT Manufacturer FROM ModelCode) ORDER BY Manufacturer")
+    End Function
+#End Region
+
+#Region "Properties of component types"
+    Private Const TypeProperty As String = "SELECT p.PropertyID, p.InternalName, p.DisplayName, p.PropertyDataType, p.UnitCategory, p.SortKey, p.IsDesign, t.IsPermanent FROM Properties p JOIN CompTypeProperty t ON t.PropertyID=p.PropertyID "
+
+    Public Function GetCompCustProperty(ByVal ComTypeID As String) As DataTable
+        Return oConn.Table(TypeProperty & "WHERE t.ComponentTypeID=@p0 AND p.IsDesign=0 ORDER BY p.SortKey", ComTypeID)
+    End Function
+
+    Public Function GetComponentModelProperties(ByVal ComTypeIDs As Integer()) As DataTable
+        Return oConn.Table("SELECT DISTINCT p.PropertyID, p.InternalName, p.DisplayName, p.PropertyDataType, p.UnitCategory, p.SortKey FROM Properties p JOIN CompTypeProperty t ON t.PropertyID=p.PropertyID WHERE t.ComponentTypeID IN (@p0) AND p.IsDesign=0 ORDER BY p.SortKey", ComTypeIDs)
+    End Function
+
+    ''' <summary>The properties that every component type of the application has.</summary>
+    Public Function GetCommonProperties(ByVal ApplicationID As Integer) As DataTable
+        Return oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE Scope='Component' AND IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.ApplicationID=@p0 GROUP BY PropertyID HAVING COUNT(*)=(SELECT COUNT(*) FROM ComponentType WHERE ApplicationID=@p0)) ORDER BY SortKey", ApplicationID)
+    End Function
+
+    ''' <summary>The properties every accessory type (of an application, of the types in a table, or of one type) has, after the model's own columns (as TypeProperties gives them).</summary>
+    Private Function AccessoryCommon(ByVal TypeFilter As String, ParamArray Values() As Object) As DataTable
+        Dim oTable As DataTable = oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.IsAccessory=1 AND " & TypeFilter &
+                           " GROUP BY PropertyID HAVING COUNT(*)=(SELECT COUNT(*) FROM ComponentType c WHERE c.IsAccessory=1 AND " & TypeFilter & ")) ORDER BY SortKey", Values)
+        For Each sName As String In {"PartNumber", "BaseModel", "Manufacturer", "ModelCode"}
+            Dim oRow As DataRow = oTable.NewRow()
+            oRow.ItemArray = {0, sName, sName, 0, 0, 0}
+            oTable.Rows.InsertAt(oRow, 0)
+        Next
+        Return oTable
+    End Function
+
+    Public Function GetAccesCommonProperties(ByVal ApplicationID As Integer) As DataTable
+        Return AccessoryCommon("c.ApplicationID=@p0", ApplicationID)
+    End Function
+
+    Public Function GetAccesCommonProperties(ByVal CompIDTable As DataTable) As DataTable
+        Return AccessoryCommon("c.ComponentTypeID IN (@p0)", CObj(CompIDTable.AsEnumerable.Select(Function(r) r("ComponentTypeID")).ToArray))
+    End Function
+
+    Public Function GetAccesCommonProperties(ByVal ComponentType As String) As DataTable
+        Return AccessoryCommon("c.ComponentType=@p0", ComponentType)
+    End Function
+
+    Public Function GetAllAccesCommonProperties() As DataTable
+        Return AccessoryCommon("1=1")
+    End Function
+
+    Public Function IsPropertyLinkedToComponentType(ByVal ComponentType As String, ByVal PropertyID As Integer, ByVal ApplicationID As Integer) As Boolean
+        Return Exists("SELECT 1 FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.ComponentType=@p0 AND t.PropertyID=@p1 AND c.ApplicationID=@p2", ComponentType, PropertyID, ApplicationID)
+    End Function
+
+    Public Overloads Function GetProperties() As DataTable
+        Return oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE Scope='Component' AND IsDesign=0 ORDER BY SortKey")
+    End Function
+
+    Public Function GetDesignProperties() As DataTable
+        Return oConn.Table("SELECT " & PropertyColumns & ", SearchOperator, SearchDeviation, LinkedModelPropertyID FROM Properties WHERE Scope='Component' AND IsDesign=1 ORDER BY SortKey")
+    End Function
+
+    Public Function GetDesignProperties(ByVal InternalName As String) As DataTable
+        Return oConn.Table("SELECT " & PropertyColumns & ", SearchOperator, SearchDeviation, LinkedModelPropertyID AS ModelPropertyID FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName)
+    End Function
+
+    Public Function GetPropertyDetailsByID(ByVal PropertyID As Integer) As DataTable
+        Return oConn.Table("SELECT * FROM Properties WHERE PropertyID=@p0", PropertyID)
+    End Function
+
+    Public Function GetPermanentProperty(ByVal ModelCodeID As Integer) As DataTable
+        Return oConn.Table(TypeProperty & "WHERE t.IsPermanent=1 AND t.ComponentTypeID=(SELECT ComponentTypeID FROM ModelCode WHERE ModelCodeID=@p0) ORDER BY p.SortKey", ModelCodeID)
+    End Function
+
+    Public Function GetPermanentProperty(ByVal CompType As String, ByVal ApplicationID As Integer) As DataTable
+        Return oConn.Table(TypeProperty & "JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE t.IsPermanent=1 AND c.ComponentType=@p0 AND c.ApplicationID=@p1 ORDER BY p.SortKey", CompType, ApplicationID)
+    End Function
+
+    Public Function GetDisplayableModelProperties(ByVal ComponentTypeID As Integer) As DataTable
+        Return oConn.Table(TypeProperty & "WHERE t.ComponentTypeID=@p0 AND p.IsDesign=0 AND p.IsDisplayable=1 ORDER BY p.SortKey", ComponentTypeID)
+    End Function
+
+    Public Function GetDisplayableDesignProperties(ByVal ComponentTypeID As Integer) As DataTable
+        Return oConn.Table(TypeProperty & "WHERE t.ComponentTypeID=@p0 AND p.IsDesign=1 AND p.IsDisplayable=1 ORDER BY p.SortKey", ComponentTypeID)
+    End Function
+
+    Public Function GetPropertiesDisplayNameAndInternalName() As DataTable
+        Return oConn.Table("SELECT DisplayName, InternalName FROM Properties WHERE Scope='Component' ORDER BY SortKey")
+    End Function
+
+    Public Function GetPropertyTypeAndInternalName() As DataTable
+        Return oConn.Table("SELECT PropertyDataType, InternalName FROM Properties WHERE Scope='Component'")
+    End Function
+
+    Public Function GetPropertyUnitTypeAndDisplayName() As DataTable
+        Return oConn.Table("SELECT UnitCategory, DisplayName, InternalName FROM Properties WHERE Scope='Component'")
+    End Function
+
+    Public Function IsPropertyCurencyType(ByVal InternalName As String) As Boolean
+        Return Exists("SELECT 1 FROM Properties WHERE IsCurrency=1 AND InternalName=@p0", InternalName)
+    End Function
+
+    Public Function GetDesignPropSearchOperator(ByVal InternalName As String) As String
+        Return Text("SELECT SearchOperator FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName)
+    End Function
+
+    Public Function GetDesignPropSearchDeviation(ByVal InternalName As String) As Double
+        Return CDbl(If(oConn.Scalar("SELECT SearchDeviation FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName), 0))
+    End Function
+
+    Public Function GetDesignPropLinkedModelPropertyID(ByVal InternalName As String) As Integer
+        Return Number("SELECT LinkedModelPropertyID FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName)
+    End Function
+#End Region
+
+#Region "Master tables"
+    Private Function MasterTableName(ByVal TableName As String) As String
+        Dim sName As String = Text("SELECT name FROM sqlite_master WHERE type='table' AND name=@p0", TableName)
+        If sName = String.Empty Then Throw New ArgumentException("No master table " & TableName)
+        Return sName
+    End Function
+
+    Public Function GetTableData(ByVal TableName As String) As DataTable
+        Return oConn.Table("SELECT * FROM [" & MasterTableName(TableName) & "]")
+    End Function
+
+    Public Function GetMasterTableByModelFamily(ByVal ModelFamily As String, ByVal TableName As String) As DataTable
+        Return oConn.Table("SELECT * FROM [" & MasterTableName(TableName) & "] WHERE ModelFamily=@p0", ModelFamily)
+    End Function
+
+    Public Function GetMasterTableByComponentType(ByVal CompType As String, ByVal TableName As String) As DataTable
+        Return oConn.Table("SELECT * FROM [" & MasterTableName(TableName) & "] WHERE ComponentType=@p0", CompType)
+    End Function
+
+    Public Function UpdateTableSize(ByVal TableName As String, ByVal ColumnName As String, ByVal DataType As String, ByVal Size As Double) As Boolean
+        ' SQLite columns have no declared size: a text column already takes any length.
+        Return oConn.Table("SELECT 1 FROM pragma_table_info(@p0) WHERE name=@p1", MasterTableName(TableName), ColumnName).Rows.Count > 0
+    End Function
+
+    Public Function GetCavities(Optional ByVal DefinedBy As String = "", Optional ByVal Name As String = "") As DataTable
+        Return oConn.Table("SELECT CavityID, Name, DefinedBy FROM Cavities WHERE (@p0='' OR DefinedBy=@p0) AND (@p1='' OR Name=@p1) ORDER BY Name", If(DefinedBy, ""), If(Name, ""))
+    End Function
+
+    Public Function GetCavitiesDefinedBy() As DataTable
+        Return oConn.Table("SELECT DISTINCT DefinedBy FROM Cavities ORDER BY DefinedBy")
+    End Function
+
+    Public Function GetPumpMount() As DataTable
+        Return oConn.Table("SELECT PumpMountID, PumpMount FROM PumpMount ORDER BY PumpMount")
+    End Function
+
+    Public Function GetMotorFrameSize() As DataTable
+        Return oConn.Table("SELECT FrameSizeID, FrameSize FROM MotorFrameSize ORDER BY FrameSize")
+    End Function
+
+    Public Function SelectPumpMotorAdaptor(ByVal FTFLength As Double, ByVal FrameSize As String, ByVal PumpMount As String, ByVal ApplicationID As Integer) As DataTable
+        ' No frame size or pump mount (no motor or pump beside the adaptor) leaves it out, as in the search below.
+        Return oConn.Table("SELECT * FROM PumpMotorAdaptor WHERE (@p0='' OR FrameSize=@p0) AND (@p1='' OR PumpMount=@p1) AND (@p2<=0 OR FTFLength>=@p2) AND ApplicationID=@p3 ORDER BY FTFLength", If(FrameSize, ""), If(PumpMount, ""), FTFLength, ApplicationID)
+    End Function
+
+    Public Function SelectPumpMotorAdaptor(ByVal Manufacturers As String(), ByVal ModelCodeOrPartNumber As String, ByVal FTFLength As Double, ByVal FrameSize As String, ByVal PumpMount As String, ByVal SearchCriteria As String(), ByVal SearchCondition As String(), ByVal IsModelCodeSearch As Boolean, ByVal ApplicationID As Integer, ByVal IsItalian As Boolean) As DataTable
+        Dim Makers() As Object = AsArray(Manufacturers)
+        Dim oTable As DataTable = oConn.Table("SELECT * FROM PumpMotorAdaptor WHERE (@p0='' OR FrameSize=@p0) AND (@p1='' OR PumpMount=@p1) AND (@p2<=0 OR FTFLength>=@p2) AND ApplicationID=@p3 AND (@p4=0 OR Manufacturer IN (@p5)) AND " &
+                                              If(IsModelCodeSearch, "ModelCode", "PartNumber") & " LIKE @p6 ORDER BY FTFLength", If(FrameSize, ""), If(PumpMount, ""), FTFLength, ApplicationID, Makers.Length, Makers, "%" & If(ModelCodeOrPartNumber, "") & "%")
+        ApplySearchCriteria(oTable, SearchCriteria, SearchCondition)
+        Return oTable
+    End Function
+
+    Public Function SelectOrificeData(ByVal ApplicationID As Integer, ByVal ComponentTypeID As Integer, ByVal UnitType As Integer) As DataTable
+        Return oConn.Table("SELECT OrificeID, Diameter, Description FROM Orifice WHERE ApplicationID=@p0 AND ComponentTypeID=@p1 ORDER BY Diameter", ApplicationID, ComponentTypeID)
+    End Function
+
+    Public Function isDataAlreadyMigrated() As Boolean
+        Return Text("SELECT Value FROM Settings WHERE Name='DataMigrated'") = "1"
+    End Function
+
+    Public Function isDataAlreadyMigratedIn700() As Boolean
+        Return Text("SELECT Value FROM Settings WHERE Name='DataMigratedIn700'") = "1"
+    End Function
+
+    ''' <summary>The shipped library is already in the current form, so there is nothing to bring up to date; a library file given by path must open.</summary>
+    Public Function UpdatetoCAD2018(Optional ByVal Path As String = "") As Boolean
+        Return Not ErrorInDataConnection AndAlso isDataAlreadyMigrated()
+    End Function
+
+    Public Function UpdatetoCAD2019(Optional ByVal Path As String = "") As Boolean
+        Return Not ErrorInDataConnection AndAlso isDataAlreadyMigratedIn700()
+    End Function
+#End Region
+End Class
+
+Partial Public Class ComponentData
+#Region "Display formats of component types"
+    Private Const TypeDisplay As String = "SELECT d.DisplayPropID, d.DisplayName, d.InternalName, l.IsVisible FROM DisplayProperty d JOIN CompTypeDisplayProperty l ON l.DisplayPropID=d.DisplayPropID "
+
+    Public Function GetComponentDisplayProperties(ByVal ComponentType As String, ByVal ApplicationID As Integer) As DataTable
+        Return oConn.Table(TypeDisplay & "JOIN ComponentType c ON c.ComponentTypeID=l.ComponentTypeID WHERE c.ComponentType=@p0 AND c.ApplicationID=@p1", ComponentType, ApplicationID)
+    End Function
+
+    Public Function GetComponentDisplayProperties(ByVal ComponentTypeID As Integer) As DataTable
+        Return oConn.Table(TypeDisplay & "WHERE l.ComponentTypeID=@p0", ComponentTypeID)
+    End Function
+
+    Public Function GetDisplayPropertyID(ByVal DisplayName As String) As Integer
+        Return Number("SELECT DisplayPropID FROM DisplayProperty WHERE DisplayName=@p0", DisplayName)
+    End Function
+
+    Public Function GetDisplayPropertyInternalName(ByVal DisplayName As String) As String
+        Return Text("SELECT InternalName FROM DisplayProperty WHERE DisplayName=@p0", DisplayName)
+    End Function
+
+    Public Function GetDisplayPropertyDisplayName(ByVal InternalName As String) As String
+        Return Text("SELECT DisplayName FROM DisplayProperty WHERE InternalName=@p0", InternalName)
+    End Function
+
+    Public Function AddDisplayProperty(ByVal Name As String, ByVal InternalName As String, Optional ByVal oTrans As Object = Nothing) As Integer
+        Dim ID As Integer = oConn.NewID("DisplayProperty", "DisplayPropID")
+        oConn.Exec("INSERT INTO DisplayProperty(DisplayPropID, DisplayName, InternalName, Scope) VALUES(@p0,@p1,@p2,'Component')", ID, Name, InternalName)
+        Return ID
+    End Function
+
+    Public Function UpdateDisplayProperty(ByVal Name As String, ByVal DisplayPropID As Integer) As Boolean
+        Return oConn.Exec("UPDATE DisplayProperty SET DisplayName=@p0 WHERE DisplayPropID=@p1", Name, DisplayPropID) = 1
+    End Function
+
+    Public Function LinkDisplayPropertyToComponent(ByVal ComponentTypeID As Integer, ByVal DisplayName As String, ByVal IsVisible As Boolean, ByVal oTrans As Object) As Boolean
+        Return LinkDisplayPropertyToComponent(GetDisplayPropertyID(DisplayName), ComponentTypeID, IsVisible, oTrans)
+    End Function
+
+    Public Function LinkDisplayPropertyToComponent(ByVal DisplayPropID As Integer, ByVal ComponentTypeID As Integer, ByVal IsVisible As Boolean, ByVal oTrans As Object) As Boolean
+        DeleteDisplayPropertyCompTypelink(ComponentTypeID, DisplayPropID)
+        Return oConn.Exec("INSERT INTO CompTypeDisplayProperty(ComponentTypeID, DisplayPropID, IsVisible) VALUES(@p0,@p1,@p2)", ComponentTypeID, DisplayPropID, If(IsVisible, 1, 0)) = 1
+    End Function
+
+    Public Function AddComponentDisplayProperty(ByVal DisplayPropID As Integer, ByVal ComponentTypeID As Integer, ByVal IsVisible As Boolean) As Boolean
+        Return LinkDisplayPropertyToComponent(DisplayPropID, ComponentTypeID, IsVisible, Nothing)
+    End Function
+
+    Public Function DeleteDisplayPropertyCompTypelink(ByVal ComponentTypeID As Integer, ByVal DisplayPropID As Integer) As Boolean
+        Return oConn.Exec("DELETE FROM CompTypeDisplayProperty WHERE ComponentTypeID=@p0 AND DisplayPropID=@p1", ComponentTypeID, DisplayPropID) > 0
+    End Function
+
+    Public Function IsDisplayPropertyLinkedToComponentType(ByVal ComponentTypeID As Integer, ByVal DisplayPropID As Integer) As Boolean
+        Return Exists("SELECT 1 FROM CompTypeDisplayProperty WHERE ComponentTypeID=@p0 AND DisplayPropID=@p1", ComponentTypeID, DisplayPropID)
+    End Function
+
+    Public Function AddDisplayPropertyInfo(ByVal DisplayPropID As Integer, ByVal PropertyID As Integer, ByVal IsDesignProp As Boolean, ByVal Prefix As String, ByVal Suffix As String, ByVal ShowUnit As Boolean, ByVal PropIndex As Integer, Optional ByVal oTrans As Object = Nothing) As Boolean
+        Return oConn.Exec("INSERT INTO DisplayPropertyInfo(DisplayPropID, PropertyID, IsDesignProp, Prefix, Suffix, ShowUnit, PropIndex) VALUES(@p0,@p1,@p2,@p3,@p4,@p5,@p6)", DisplayPropID, PropertyID, If(IsDesignProp, 1, 0), Prefix, Suffix, If(ShowUnit, 1, 0), PropIndex) = 1
+    End Function
+
+    Public Function UpdateDisplayPropertyInfo(ByVal DisplayPropID As Integer, ByVal PropertyID As Integer, ByVal IsDesignProp As Boolean, ByVal Prefix As String, ByVal Suffix As String, ByVal ShowUnit As Boolean, ByVal PropIndex As Integer) As Boolean
+        If Not DisplayPropertyInfoExist(DisplayPropID, PropIndex) Then Return AddDisplayPropertyInfo(DisplayPropID, PropertyID, IsDesignProp, Prefix, Suffix, ShowUnit, PropIndex)
+        Return oConn.Exec("UPDATE DisplayPropertyInfo SET PropertyID=@p1, IsDesignProp=@p2, Prefix=@p3, Suffix=@p4, ShowUnit=@p5 WHERE DisplayPropID=@p0 AND PropIndex=@p6", DisplayPropID, PropertyID, If(IsDesignProp, 1, 0), Prefix, Suffix, If(ShowUnit, 1, 0), PropIndex) = 1
+    End Function
+
+    Public Function DeleteDisplayPropertyInfo(ByVal DisplayPropID As Integer, ByVal PropIndex As Integer) As Boolean
+        Return oConn.Exec("DELETE FROM DisplayPropertyInfo WHERE DisplayPropID=@p0 AND PropIndex=@p1", DisplayPropID, PropIndex) > 0
+    End Function
+
+    Public Function DisplayPropertyInfoExist(ByVal DisplayPropID As Integer, ByVal PropIndex As Integer) As Boolean
+        Return Exists("SELECT 1 FROM DisplayPropertyInfo WHERE DisplayPropID=@p0 AND PropIndex=@p1", DisplayPropID, PropIndex)
+    End Function
+#End Region
+End Class
+
+Partial Public Class ComponentData
+#Region "Properties of a component type or model, and saving models"
+    Private Function ApplicationIDOf(ByVal Application As Object) As Integer
+        If IsNumeric(Application) Then Return CInt(Application)
+        Return Number("SELECT ApplicationID FROM Applications WHERE ApplicationName=@p0 OR InternalName=@p0", Application)
+    End Function
+
+    Private Function TypeIDOf(ByVal ComponentType As String, ByVal Application As Object) As Integer
+        Return GetCompTypeIDFromCompType(ComponentType, ApplicationIDOf(Application))
+    End Function
+
+    ''' <summary>The model properties of the component type, with the values of the model (by model code or part number) when one is named.</summary>
+    Private Function TypeProperties(ByVal ComponentTypeID As Integer, ByVal ModelCode As String, Optional ByVal PartNumber As String = "") As Properties
+        Dim oModel As DataTable = ModelTable("m.ComponentTypeID=@p0 AND ((@p1<>'' AND m.ModelCode=@p1) OR (@p2<>'' AND m.PartNumber=@p2))", ComponentTypeID, If(ModelCode, ""), If(PartNumber, ""))
+        Dim oProperties As Properties = ToProperties(GetCompCustProperty(ComponentTypeID.ToString), If(oModel.Rows.Count > 0, oModel.Rows(0), Nothing))
+        ' The model's own columns, which the callers read as properties (ModelCode); empty when no model is named.
+        For Each sName As String In New String() {"ModelCode", "Manufacturer", "BaseModel", "PartNumber"}
+            Dim sValue As String = If(oModel.Rows.Count > 0, oModel.Rows(0)(sName).ToString, String.Empty)
+            oProperties.AddProperty(New PropertySpec(sName, sName) With {.Value = sValue, .InitalValue = sValue})
+        Next
+        Return oProperties
+    End Function
+
+    Private Function TypeDesignProperties(ByVal ComponentTypeID As Integer) As Properties
+        Return ToProperties(oConn.Table(TypeProperty & "WHERE t.ComponentTypeID=@p0 AND p.IsDesign=1 ORDER BY p.SortKey", ComponentTypeID), Nothing, True)
+    End Function
+
+    Public Function GetPropertiesInsertSymbolByID(ByVal ComponentTypeID As Integer, ByVal ApplicationID As Integer, ByVal UnitType As Integer, Optional ByVal ModelCode As String = "") As Properties
+        Return TypeProperties(ComponentTypeID, ModelCode)
+    End Function
+
+    Public Function GetPropertiesInsertSymbol(ByVal ComponentType As String, ByVal Application As Object, ByVal UnitType As Integer, Optional ByVal ModelCode As String = "") As Properties
+        Return TypeProperties(TypeIDOf(ComponentType, Application), ModelCode)
+    End Function
+
+    Public Function GetPropertiesInsertSymbolByPartNumber(ByVal ComponentType As String, ByVal Application As Object, ByVal UnitType As Integer, ByVal PartNumber As String) As Properties
+        Return TypeProperties(TypeIDOf(ComponentType, Application), "", PartNumber)
+    End Function
+
+    Public Function GetComponentDesignPropertiesInsertSymbolByID(ByVal ComponentTypeID As Integer, ByVal ApplicationID As Integer, ByVal UnitType As Integer) As Properties
+        Return TypeDesignProperties(ComponentTypeID)
+    End Function
+
+    Public Function GetComponentDesignProperties(ByVal ComponentType As String, ByVal Application As Object, ByVal UnitType As Integer) As Properties
+        Return TypeDesignProperties(TypeIDOf(ComponentType, Application))
+    End Function
+
+    Public Function GetComponentDesignPropertiesInsertSymbol(ByVal ComponentType As String, ByVal Application As Object, ByVal UnitType As Integer) As Properties
+        Return TypeDesignProperties(TypeIDOf(ComponentType, Application))
+    End Function
+
+    Public Function GetModelPropertiesForApplicationNew(ByVal ModelCode As String, ByVal UnitType As Integer) As Properties
+        Return TypeProperties(Number("SELECT ComponentTypeID FROM ModelCode WHERE ModelCode=@p0", ModelCode), ModelCode)
+    End Function
+
+    ''' <summary>Writes the values of the model properties; ModelCode, Manufacturer, BaseModel and PartNumber go to the model's own columns.</summary>
+    Private Sub WriteModel(ByVal oCompData As Properties, ByVal ModelCodeID As Integer)
+        For Each oSpec As PropertySpec In oCompData
+            Dim sValue As String = If(oSpec.Value, String.Empty).ToString
+            Select Case oSpec.InternalName.ToUpperInvariant
+                Case "MODELCODE", "MANUFACTURER", "BASEMODEL", "PARTNUMBER"
+                    oConn.Exec("UPDATE ModelCode SET " & oSpec.InternalName & "=@p1 WHERE ModelCodeID=@p0", ModelCodeID, sValue)
+                Case Else
+                    Dim PropertyID As Integer = Number("SELECT PropertyID FROM Properties WHERE Scope='Component' AND IsDesign=0 AND InternalName=@p0", oSpec.InternalName)
+                    If PropertyID = 0 Then Continue For
+                    oConn.Exec("DELETE FROM ModelPropertyValue WHERE ModelCodeID=@p0 AND PropertyID=@p1", ModelCodeID, PropertyID)
+                    If sValue <> String.Empty Then oConn.Exec("INSERT INTO ModelPropertyValue(ModelCodeID, PropertyID, Value) VALUES(@p0,@p1,@p2)", ModelCodeID, PropertyID, sValue)
+            End Select
+        Next
+    End Sub
+
+    Public Function UpdateComponentData(ByVal oCompData As Properties, ByVal ModelCodeID As Integer, ByRef Message As String, ByVal UnitType As Integer, ByVal Overwrite As Boolean) As Boolean
+        If Number("SELECT COUNT(*) FROM ModelCode WHERE ModelCodeID=@p0", ModelCodeID) = 0 Then
+            Message = "Model " & ModelCodeID & " not found"
+            Return False
+        End If
+        WriteModel(oCompData, ModelCodeID)
+        Return True
+    End Function
+
+    ''' <summary>Adds a model of the component type; its ModelCode property must be set and new to the library.</summary>
+    Public Function InsertCompData(ByVal oCompData As Properties, ByVal ComponentTypeID As Integer, ByVal ApplicationID As Integer, ByVal UnitType As Integer, ByVal Overwrite As Boolean) As Boolean
+        Dim oCode As PropertySpec = oCompData("ModelCode")
+        If oCode Is Nothing OrElse If(oCode.Value, "").ToString.Trim = String.Empty Then Return False
+        Dim ModelCodeID As Integer = getModelCodeIDbyModelCode(oCode.Value.ToString)
+        If ModelCodeID > 0 And Not Overwrite Then Return False
+        If ModelCodeID = 0 Then
+            ModelCodeID = oConn.NewID("ModelCode", "ModelCodeID")
+            oConn.Exec("INSERT INTO ModelCode(ModelCodeID, ModelCode, ComponentTypeID, Manufacturer, BaseModel, PartNumber, ApplicationID) VALUES(@p0,@p1,@p2,'','','',@p3)", ModelCodeID, oCode.Value.ToString, ComponentTypeID, ApplicationID)
+        End If
+        WriteModel(oCompData, ModelCodeID)
+        Return True
+    End Function
+
+    ''' <summary>Saves the accessory as a model of its component type (added, or updated when its model code is known).</summary>
+    Public Function SaveAccessory(ByVal oAccessory As Accessory, ByVal Application As String, ByVal UnitType As Integer) As Boolean
+        Dim ApplicationID As Integer = ApplicationIDOf(Application)
+        Return InsertCompData(oAccessory.ModelData, GetCompTypeIDFromCompType(oAccessory.ComponentType, ApplicationID), ApplicationID, UnitType, True)
+    End Function
+
+    Public Function SaveAccessories(ByVal oAccessories As Accessories, ByVal Application As String, ByVal UnitType As Integer) As Boolean
+        Dim bSaved As Boolean = True
+        For Each oAccessory As Accessory In oAccessories
+            bSaved = SaveAccessory(oAccessory, Application, UnitType) And bSaved
+        Next
+        Return bSaved
     End Function
 #End Region
 End Class
