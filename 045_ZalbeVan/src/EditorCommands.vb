@@ -1,6 +1,7 @@
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
+Imports Autodesk.AutoCAD.ApplicationServices
 
 ''' <summary>
 ''' The starts of the library editor's forms, which the program that opened them (not in the repo) gave: each
@@ -57,4 +58,114 @@ Public Class EditorCommands
     Public Shared Sub EditPortSymbol()
         If AskLibraryDrawing() Then Call New ExternalPort().EditPortSymbol(MModifySymbol.mvrrGIFPath, MModifySymbol.mvrDwgPath)
     End Sub
+End Class
+
+Namespace Global.HyDrawCAD_BuildSymbol
+
+    ''' <summary>
+    ''' Starts symbol building from the library editor: it shows the ISO building-blocks palette
+    ''' (048), whose blocks the user places to build the symbol.
+    ''' </summary>
+    Public Class CBuildSymbol
+        Public Sub BuildSymbol()
+            HyDrawCAD_ISOBuildingBlocks.VESTCommands.LoadISOBuildingBlocks()
+        End Sub
+    End Class
+
+End Namespace
+
+Partial Friend Class FAddSymbol
+
+    ''' <summary>Starts on the first symbol type, with the component type asked only for components.</summary>
+    Private Sub FAddSymbol_Load(ByVal sender As Object, ByVal e As EventArgs)
+        If ComboSymbolType.Items.Count > 0 Then ComboSymbolType.SelectedIndex = 0
+        ComboSymbolType_SelectedIndexChanged(ComboSymbolType, EventArgs.Empty)
+    End Sub
+
+    Private Sub ComboSymbolType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+        ComboCompType.Enabled = Not SubSystem
+        chkStackable.Enabled = Not SubSystem
+    End Sub
+
+    Private Sub cmdOk_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Me.DialogResult = DialogResult.OK
+        Me.Close()
+    End Sub
+
+End Class
+
+Partial Class FModifyMaster
+
+    ''' <summary>
+    ''' Saves the edited symbol drawing over the library drawing (MModifySymbol.mvrDwgPath), makes
+    ''' its preview anew and closes the dialog. The symbol document is let go before it closes, so
+    ''' its close does not run this form's close handlers on it a second time.
+    ''' </summary>
+    Private Sub cmdSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSave.Click
+        Dim oSymbolDoc As Document = acDoc
+        acDoc = Nothing
+        If oSymbolDoc IsNot Nothing Then
+            If oSymbolDoc.CommandInProgress = "" Then
+                oSymbolDoc.CloseAndSave(mvrDwgPath)
+            Else
+                oSymbolDoc.SendStringToExecute(Chr(3) & Chr(3), True, False, False)
+                oSymbolDoc.SendStringToExecute("_CLOSE ", True, False, False)
+            End If
+        End If
+        Try
+            SaveImage()
+        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        End Try
+        acDoc = Nothing
+        Me.Close()
+    End Sub
+
+    ''' <summary>Fills listProps with the display names (column 2 of the display-property table).</summary>
+    Private Sub LocadDisplayProperty()
+        Dim oExtPort As New TalvaBex.ExternalPortData
+        oDisplayPropTable = oExtPort.GetDisplayProperties
+        oExtPort.Dispose()
+        For nRowIndex As Integer = 0 To oDisplayPropTable.Rows.Count - 1
+            listProps.Items.Add(oDisplayPropTable.Rows(nRowIndex).Item(2))
+        Next
+    End Sub
+
+End Class
+
+Partial Class FModifyMasterSubSys
+
+    ''' <summary>
+    ''' Saves the edited symbol drawing over the library drawing (MModifySymbol.mvrDwgPath), makes
+    ''' its preview anew and closes the dialog. The symbol document is let go before it closes, so
+    ''' its close does not run this form's close handlers on it a second time.
+    ''' </summary>
+    Private Sub cmdSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSave.Click
+        Dim oSymbolDoc As Document = acDoc
+        acDoc = Nothing
+        If oSymbolDoc IsNot Nothing Then
+            If oSymbolDoc.CommandInProgress = "" Then
+                oSymbolDoc.CloseAndSave(mvrDwgPath)
+            Else
+                oSymbolDoc.SendStringToExecute(Chr(3) & Chr(3), True, False, False)
+                oSymbolDoc.SendStringToExecute("_CLOSE ", True, False, False)
+            End If
+        End If
+        Try
+            SaveImage()
+        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        End Try
+        acDoc = Nothing
+        Me.Close()
+    End Sub
+
+    ''' <summary>Fills listProps with the display names (column 2 of the display-property table).</summary>
+    Private Sub LocadDisplayProperty()
+        Dim oExtPort As New TalvaBex.ExternalPortData
+        oDisplayPropTable = oExtPort.GetDisplayProperties
+        oExtPort.Dispose()
+        For nRowIndex As Integer = 0 To oDisplayPropTable.Rows.Count - 1
+            listProps.Items.Add(oDisplayPropTable.Rows(nRowIndex).Item(2))
+        Next
+    End Sub
+
 End Class
