@@ -8,7 +8,9 @@ Namespace Global.HyDrawCAD_Connections
 
         ''' <summary>
         ''' Gives the polyline the connection XData (type, empty DisplayText, its ends), the handle
-        ''' it is drawn with and its internal properties, then works out what its ends meet.
+        ''' it is drawn with and its internal properties (ConnectorTypeInternalName: the physical
+        ''' connection, pipe, tube or hose, that the connection-line settings give its type, or the
+        ''' type itself when the settings have no such type), then works out what its ends meet.
         ''' </summary>
         Public Sub ChangePolylineToConnector(ByVal acDoc As Document, ByVal acTrans As Transaction, ByVal oLine As Polyline, ByVal strConnType As String, ByVal strApplication As String)
             Dim db As Database = acDoc.Database
@@ -22,6 +24,8 @@ Namespace Global.HyDrawCAD_Connections
             oProperties.SetOriginalHandle(acTrans, oLine)
             oProperties.SaveInternalProperty(acTrans, oLine, New HyDrawSystem.PropertySpec("ConnectionType", "Connection Type", strConnType))
             oProperties.SaveInternalProperty(acTrans, oLine, New HyDrawSystem.PropertySpec("Application", "Application", strApplication))
+            Dim oType As HyDrawCAD2024_Utility.ConnectionConfig.ConnectionType = New HyDrawCAD2024_Utility.ConnectionConfig().ConnectionLines(strConnType)
+            oProperties.SaveInternalProperty(acTrans, oLine, New HyDrawSystem.PropertySpec("ConnectorTypeInternalName", "Connector Type", If(oType Is Nothing, strConnType, oType.PhysicalConnectionType)))
             ConnectionsManager.UpdateConnectionInfo(oLine, acDoc)
         End Sub
 

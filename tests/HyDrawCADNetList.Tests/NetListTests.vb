@@ -115,6 +115,37 @@ Public Class NetListTests
         oHost.Stop()
     End Sub
 
+    ''' <summary>An envelope drawn by Env across a hose from a valve inside to a cylinder outside: the hose is split at
+    ''' the envelope's new port (item "?", unnamed), and the valve's net ends at that port.</summary>
+    <Fact>
+    Public Sub NetList_OfAnEnvelopeDrawnAcrossAHoseEndsTheNetAtTheEnvelopePort()
+        Dim Drawn As String = DrawingPath & ".across.dwg"
+        Dim oHost As New AcadHost.Host(New StringReader("Env" & vbLf & "-2,-2" & vbLf & "7,2" & vbLf & "SAVE " & Drawn & vbLf), New StringWriter())
+        oHost.Start({Core, PlugIn}, Nothing)
+        InsertLibrarySymbol("RELIEF_VALVE", "Valves", "Valve", 5, 0)
+        InsertLibrarySymbol("CYLINDER_DA", "Actuators", "Cylinder", 10, 0)
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            AddHose(tr, oDoc, 5.3937, 0, 9.6063, 0, 9.6063, -0.3937)
+            tr.Commit()
+        End Using
+        oDoc.Database.SaveAs(Drawn, DwgVersion.Current)
+        oHost.Stop()
+        oHost.Start({Core, PlugIn}, Drawn)
+        oHost.Run()
+        oHost.Stop()
+        oDoc = Application.DocumentManager.MdiActiveDocument
+        Dim EnvelopeHandle As String
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            EnvelopeHandle = ModelSpace(oDoc).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).
+                OfType(Of Polyline)().Single(Function(e) New ObvaRia.SymbolProperty(oDoc).IsEnvelope(e)).Handle.ToString()
+        End Using
+        oHost = New AcadHost.Host(New StringReader(EnvelopeHandle & vbLf & vbLf), New StringWriter())
+        oHost.Start({Core, PlugIn}, Drawn)
+        Assert.Equal({"NET-1: 1-T, ?"}, NetStrings(New CNetList().CreateNetList(Manifold())))
+        oHost.Stop()
+    End Sub
+
     ''' <summary>A hose joined to nothing stops the net building with its error, after an error dot is drawn at
     ''' each of its free ends and at the pump's unconnected port (the dot's drawing beside the started program).</summary>
     <Fact>
