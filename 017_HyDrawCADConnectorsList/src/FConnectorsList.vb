@@ -84,6 +84,8 @@ Public Class FConnectorsList
     Dim TotalHoseConCount As Integer = 0
     Dim oCaption As String = "HyDrawCAD Connectors List"
     Dim oConnectorListName As String
+    ''' <summary>The XData application that marks the drawn tables as lists of their kind.</summary>
+    Private XDataAppName As String = "VESTHyDrawConnectorList"
     ''' <summary>
     ''' Must be called before the constructor or GetInstance, because the constructor and most
     ''' handlers read the shared resManager directly.
@@ -959,6 +961,28 @@ Public Class FConnectorsList
     End Function
 
     ''' <summary>
+    ''' Draws a list of another kind (the hose list) as Insert draws this one: its rows, whose last
+    ''' column "Name" holds each row's keys, with the format's column widths and alignments, as
+    ''' tables in the areas the user picks, tagged with that list's XData application and name.
+    ''' </summary>
+    Public Shared Sub InsertListTables(ByVal oList As System.Data.DataTable, ByVal oFormat As Formats, ByVal strXDataAppName As String, ByVal strListName As String)
+        Dim oForm As New FConnectorsList(New ObjectIdCollection) With {.CurrentFormat = oFormat, .XDataAppName = strXDataAppName, .oConnectorListName = strListName, .AlignmentHashTable = New Hashtable}
+        Dim oUnit As Utility.Settings.EnumUnitType = Utility.CUtility.ReadData(Application.DocumentManager.MdiActiveDocument).DrawingUnit
+        ReDim oForm.oArrayofWidth(oList.Columns.Count - 1)
+        For Each oColumn As System.Data.DataColumn In oList.Columns
+            oForm.DataGridConnectorList.Columns.Add(oColumn.ColumnName, oColumn.Caption)
+            Dim oFormatColumn As Columns = oFormat.Columns.FirstOrDefault(Function(c) c.InternalName = oColumn.ColumnName)
+            If oFormatColumn Is Nothing Then Continue For
+            oForm.oArrayofWidth(oColumn.Ordinal) = oFormatColumn.GetWidthinCurrentUnit(oUnit)
+            oForm.AlignmentHashTable("Key" & oColumn.ColumnName.ToUpperInvariant) = oFormatColumn.IntColAlignment
+        Next
+        For Each oRow As System.Data.DataRow In oList.Rows
+            oForm.DataGridConnectorList.Rows.Add(oRow.ItemArray.Select(Function(v) If(oFormat.UpperCase, v.ToString.ToUpperInvariant, v.ToString)).ToArray)
+        Next
+        oForm.ButtInsert_Click(Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>
     ''' Deletes only the grid row; the connector in the drawing is untouched. When no rows are left,
     ''' the actions that need rows are disabled.
     ''' </summary>
@@ -1337,8 +1361,8 @@ Public Class FConnectorsList
             trans.AddNewlyCreatedDBObject(AcTable, True)
             ' The application name must be registered before xdata naming it is attached; the
             ' xdata marks the table as a connector list.
-            RegisterXDataApp(dwg, trans, "VESTHyDrawConnectorList")
-            Dim rb As New ResultBuffer(New TypedValue(1001, "VESTHyDrawConnectorList"), _
+            RegisterXDataApp(dwg, trans, XDataAppName)
+            Dim rb As New ResultBuffer(New TypedValue(1001, XDataAppName), _
                      New TypedValue(1040, True))
             AcTable.XData = rb
 

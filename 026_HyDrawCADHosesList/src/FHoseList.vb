@@ -2,12 +2,13 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports HyDrawCAD2024_Utility
 Imports HyDrawCAD_PartsList
+Imports HyDrawCAD_ConnectorsList
 
 ''' <summary>
 ''' The hose assembly list of the selected hoses in the default HoseAssemblyList format, shown in a
 ''' grid. One row per hose, its Name "Key" + handle (grouped hoses' keys joined by ";"), identical
 ''' hoses grouped when the drawing's settings say so. Given no ids, it lists the system accessories,
-''' each named "Key" + NameID + "_SYSACCESSORY".
+''' each named "Key" + NameID + "_SYSACCESSORY". Insert draws it as hose list tables.
 ''' </summary>
 Public Class FHoseList
     Inherits Form
@@ -17,6 +18,7 @@ Public Class FHoseList
     Private Shared myInstance As FHoseList
     Private ReadOnly SelectedHosesId As ObjectIdCollection
     Private ReadOnly DataGridHoseList As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .Name = "DataGridHoseList"}
+    Private WithEvents ButtInsert As New Button With {.Dock = DockStyle.Bottom, .Text = "Insert", .Name = "ButtInsert"}
 
     ''' <summary>Must be called before the constructor or GetInstance, which read the texts from it.</summary>
     Public Shared Sub SetResourceManager(ByVal oResourceManager As VestLocalization.ResManager)
@@ -27,6 +29,7 @@ Public Class FHoseList
         SelectedHosesId = HosesId
         Text = resManager.GetString("HoseAssemblyList")
         Controls.Add(DataGridHoseList)
+        Controls.Add(ButtInsert)
         Size = New Size(600, 400)
     End Sub
 
@@ -47,6 +50,17 @@ Public Class FHoseList
             oColumn.HeaderText = oTable.Columns(oColumn.DataPropertyName).Caption
             oColumn.Visible = oColumn.DataPropertyName <> "Name"
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Draws the list, in the default HoseAssemblyList format, as tables marked as hose lists in
+    ''' the areas the user picks (017's insert of its connector list), then closes.
+    ''' </summary>
+    Private Sub ButtInsert_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtInsert.Click
+        Hide()
+        FConnectorsList.SetResourceManager(resManager)
+        FConnectorsList.InsertListTables(CType(DataGridHoseList.DataSource, DataTable), ListTable.ReadDefaultFormat("HoseAssemblyList"), "VESTHyDrawHoseList", "HoseAssemblyList")
+        Close()
     End Sub
 
     Public Function CreateHoseListForSelectedItems() As DataTable

@@ -747,11 +747,12 @@ Public Class ClsCreateConnectoristTable
                 Try
                     ' GetObjectId is asked not to create a missing handle. Text that does not
                     ' parse, or a handle not in the database, raises an error that is ignored, and
-                    ' no new id is taken from it.
+                    ' no new id is taken from it. An erased line, whose handle resolves until the
+                    ' drawing is saved, is passed over as well.
                     oConLineOid = acdoc.Database.GetObjectId(False, New Handle(CLng(myhand)), Nothing)
                 Catch ex As System.Exception
                 End Try
-                If Not oConLineOid.IsNull Then
+                If Not oConLineOid.IsNull AndAlso Not oConLineOid.IsErased Then
                     If Not mObjects.Contains(oConLineOid) Then
                         ' The id added is the one returned by FindMatchingHandle, not the id
                         ' resolved from the handle, while the Contains test above checks the

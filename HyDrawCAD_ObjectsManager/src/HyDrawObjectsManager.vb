@@ -76,6 +76,7 @@ Namespace Global.HyDrawCAD_ObjectsManager
             If oSymbolProperty Is Nothing Then oSymbolProperty = New SymbolProperty(acDoc)
             If oConnectionProperty Is Nothing Then oConnectionProperty = New ConnectionProperties(acDoc)
             ReadItem(ActiveHydrawSystem, oEntityID, oSymbolProperty, oConnectionProperty)
+            FlagListRows({oEntityID})
             RaiseEvent ActiveHyDrawSystemUpdated(Nothing, acDoc)
         End Sub
 
@@ -92,6 +93,7 @@ Namespace Global.HyDrawCAD_ObjectsManager
             For Each oId As ObjectId In oEntityIDs
                 ReadItem(ActiveHydrawSystem, oId, oSymbolProperty, oConnectionProperty)
             Next
+            FlagListRows(oEntityIDs.Cast(Of ObjectId)())
             If IncludeSystemAccessories Then UpdateSystsemAccessories()
             RaiseEvent ActiveHyDrawSystemUpdated(Nothing, acDoc)
         End Sub
@@ -224,11 +226,92 @@ Namespace Global.HyDrawCAD_ObjectsManager
             ElseIf Not String.IsNullOrEmpty(AccNameID) Then
                 oSystem.Accessories.RemoveAll(Function(a) a.NameID = AccNameID)
             End If
+            FlagListRows({}, If(String.IsNullOrEmpty(AccNameID), Nothing, strHandle))
             RefreshListTables("VESTHyDrawPartsList")
         End Sub
 
         Public Shared Sub UpdateHoseListTableForErased()
+            FlagListRows({})
             RefreshListTables("VESTHyDrawHoseList")
+        End Sub
+
+        ''' <summary>The range's custom data under the key as text; Nothing when it has none.</summary>
+        Private Shared Function CustomData(ByVal oRange As CellRange, ByVal strKey As String) As String
+            Try
+                Return Convert.ToString(oRange.GetCustomData(strKey))
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Return Nothing
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Whether the item of a row key (a handle or NameID, then COMP, ACCESSORY or SYSACCESSORY
+        ''' after "_", "KEY" taken off) is gone: a system accessory no longer in the active system,
+        ''' else a drawing item erased. The accessory rows of strAccessoriesOf (a handle) count as
+        ''' gone, as its accessories changed.
+        ''' </summary>
+        Private Shared Function IsErasedKey(ByVal strKey() As String, ByVal strAccessoriesOf As String, ByVal oConnectionProperty As ConnectionProperties) As Boolean
+            Dim strKind As String = If(strKey.Length > 1, strKey(1), String.Empty)
+            If strKind = "SYSACCESSORY" Then Return Not ActiveHydrawSystem.Accessories.Exists(Function(a) String.Equals(a.NameID, strKey(0), StringComparison.OrdinalIgnoreCase))
+            If strKind = "ACCESSORY" AndAlso strKey(0) = strAccessoriesOf Then Return True
+            Dim oId As ObjectId = oConnectionProperty.ConvertHandleToObjectID(strKey(0))
+            Return oId.IsNull OrElse oId.IsErased
+        End Function
+
+        ''' <summary>
+        ''' The property an item shows in a list column of that name: its item ID in ItemID, HoseID
+        ''' and LineID, else its model or design data of that internal name (Nothing when none).
+        ''' </summary>
+        Private Shared Function ListValue(ByVal oItem As HyDrawSystem.ComponentBase, ByVal strColumn As String) As HyDrawSystem.PropertySpec
+            Select Case strColumn.ToUpperInvariant()
+                Case "ITEMID", "HOSEID", "LINEID" : Return oItem.Symbol.ItemID
+            End Select
+            If oItem.ModelData.PropertyExists(strColumn) Then Return oItem.ModelData.Item(strColumn)
+            Return oItem.DesignData.Item(strColumn)
+        End Function
+
+        ''' <summary>
+        ''' Flags the rows of the drawing's list tables (parts, hoses, ports, connectors) for 060's
+        ''' Update*List commands by the items their Handle keys name: IsErased on a row one of whose
+        ''' items is gone; IsChanged on a row of a changed item (as the active system now reads it)
+        ''' that shows another value, each cell keeping the item's value under its column's name
+        ''' (upper case) and its data type under DATATYPE, as those commands read them.
+        ''' </summary>
+        Private Shared Sub FlagListRows(ByVal oChangedIDs As IEnumerable(Of ObjectId), Optional ByVal strAccessoriesOf As String = Nothing)
+            Dim acDoc As Document = ActiveDocument
+            Dim oChanged As List(Of String) = oChangedIDs.Select(Function(id) id.Handle.Value.ToString()).ToList()
+            Dim oConnectionProperty As New ConnectionProperties(acDoc)
+            Dim oTables As List(Of ObjectId) = ListTableCommands.Keys.SelectMany(Function(strApp) GetListTables(strApp)).ToList()
+            If oTables.Count = 0 Then Return
+            Using oLock As DocumentLock = acDoc.LockDocument(), acTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction()
+                For Each oTableID As ObjectId In oTables
+                    Dim oTable As Table = acTrans.GetObject(oTableID, OpenMode.ForWrite)
+                    For i As Integer = 0 To oTable.Rows.Count - 1
+                        Dim strKeys As String = CustomData(oTable.Rows(i), "Handle")
+                        If String.IsNullOrEmpty(strKeys) Then Continue For
+                        Dim oKeys As List(Of String()) = strKeys.ToUpperInvariant().Split({";"c, ","c}).Select(Function(k) k.Trim().Replace("KEY", "").Split("_"c)).ToList()
+                        If oKeys.Any(Function(k) IsErasedKey(k, strAccessoriesOf, oConnectionProperty)) Then
+                            oTable.Rows(i).SetCustomData("IsErased", "True")
+                            Continue For
+                        End If
+                        Dim strHandle As String = oKeys.Where(Function(k) k.Length = 1 OrElse k(1) = "COMP").Select(Function(k) k(0)).FirstOrDefault(Function(h) oChanged.Contains(h))
+                        Dim oItem As HyDrawSystem.ComponentBase = If(strHandle Is Nothing, Nothing, ActiveHydrawSystem.GetItembyID(strHandle))
+                        If oItem Is Nothing Then Continue For
+                        Dim bChanged As Boolean = False
+                        For j As Integer = 0 To oTable.Columns.Count - 1
+                            Dim strColumn As String = CustomData(oTable.Columns(j), "ColumnName")
+                            Dim oSpec As HyDrawSystem.PropertySpec = If(strColumn Is Nothing, Nothing, ListValue(oItem, strColumn))
+                            If oSpec Is Nothing Then Continue For
+                            Dim strValue As String = Convert.ToString(oSpec.Value)
+                            oTable.Cells(i, j).SetCustomData(strColumn.ToUpperInvariant(), strValue)
+                            oTable.Cells(i, j).SetCustomData("DATATYPE", CInt(oSpec.Datatype))
+                            bChanged = bChanged OrElse Convert.ToString(oTable.Cells(i, j).Value).ToUpperInvariant() <> strValue.ToUpperInvariant()
+                        Next
+                        If bChanged Then oTable.Rows(i).SetCustomData("IsChanged", "True")
+                    Next
+                Next
+                acTrans.Commit()
+            End Using
         End Sub
 
         ''' <summary>A replaced symbol: the old one leaves the system, the new one is read, and the lists of that kind are rebuilt.</summary>

@@ -32,4 +32,16 @@ Public Class ExportToMDToolsTests
         Assert.Equal("INCH", oXml.Descendants("Design_Units").Single().Attribute("Length").Value)
     End Sub
 
+    ''' <summary>Each command is registered and, the licence stand-in refusing, ends at its check before any prompt.</summary>
+    <Theory>
+    <InlineData("HyDrawCavityBrowser")>
+    <InlineData("HyDrawExportToMDTools")>
+    Public Sub Command_StopsAtTheLicenceCheck(ByVal Command As String)
+        Dim Output As New StringWriter()
+        Dim oHost As New AcadHost.Host(New StringReader(Command & vbLf), Output)
+        oHost.Start({GetType(DrameTix.DrameTixCommands).Assembly.Location}, Nothing)
+        oHost.Run()
+        oHost.Stop()
+        Assert.Equal("Command: " & Command & "|Command:", Output.ToString().Trim().Replace(Environment.NewLine, "|"))
+    End Sub
 End Class

@@ -1,16 +1,20 @@
 Imports System.IO
+Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
+Imports HyDrawCAD_ObjectsManager
 Imports Xunit
+Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
 ''' <summary>
-''' The Update*List commands typed in the AutoCAD host on a drawing of symbols and a list table whose
-''' rows are flagged as the drawing's event handler flags them: IsErased when a symbol of the row was
-''' erased, IsChanged with the new values kept in each cell's custom data when a symbol was changed.
+''' The Update*List commands typed in the AutoCAD host on a drawing of symbols and a list table,
+''' after an item of the list was erased and another changed: the objects manager flags the rows,
+''' as the event handler (012) calls it after an ERASE and the property manager after an edit.
 ''' </summary>
 Public Class UpdateListTests
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "autoupdatelist-tests")
     Private Shared ReadOnly PlugIn As String = GetType(HyDrawCAD_AutoUpdatePartList.ClsCreatePartListTable).Assembly.Location
+    Private Shared ReadOnly Core As String = Path.Combine(Path.GetDirectoryName(PlugIn), "ObvaRia.dll")
 
     Shared Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Dir, "config"))
@@ -28,7 +32,7 @@ Public Class UpdateListTests
         oRef.XData = New ResultBuffer(New TypedValue(1001, "VESTHyDraw"), New TypedValue(1004, Text.Encoding.UTF8.GetBytes(Xml)))
         oRef.CreateExtensionDictionary()
         Dim Record As String = "<Component><InternalProperties><Property InternalName=""IncludedinPartsList"" Value=""True"" /></InternalProperties>" &
-            "<ModelData><Property InternalName=""Description"" DisplayName=""Description"" SortKey=""1"" DataType=""0"" Value=""" & Description & """ /></ModelData></Component>"
+            "<ModelData><Property InternalName=""Description"" DisplayName=""Description"" SortKey=""1"" DataType=""0"" DisplayInDrawing=""False"" Value=""" & Description & """ /></ModelData></Component>"
         Dim oRecord As New Xrecord With {.Data = New ResultBuffer(New TypedValue(1001, "VESTHyDraw"), New TypedValue(1004, Text.Encoding.UTF8.GetBytes(Record)))}
         CType(tr.GetObject(oRef.ExtensionDictionary, OpenMode.ForWrite), DBDictionary).SetAt("VESTHyDraw", oRecord)
         Return oRef
@@ -80,12 +84,28 @@ Public Class UpdateListTests
         End Try
     End Function
 
-    ''' <summary>Runs the host on the drawing with the typed lines, saves it and returns the rows of the table (by its handle) read back.</summary>
-    Private Shared Function RunAndReadRows(ByVal DrawingPath As String, ByVal TableHandle As String, ByVal Typed As String, ByRef Output As String) As List(Of String())
+    ''' <summary>The drawing item of the handle (hex).</summary>
+    Private Shared Function Id(ByVal oDoc As Document, ByVal Handle As String) As ObjectId
+        Return oDoc.Database.GetObjectId(False, New Handle(Convert.ToInt64(Handle, 16)), 0)
+    End Function
+
+    Private Shared Sub EraseItem(ByVal oDoc As Document, ByVal Handle As String)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            tr.GetObject(Id(oDoc, Handle), OpenMode.ForWrite).Erase()
+            tr.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Runs the host, the core and the plug-ins loaded, on the drawing: Change first, then the typed lines;
+    ''' saves it and returns the rows of its list table of the application read back.
+    ''' </summary>
+    Private Shared Function RunAndReadRows(ByVal DrawingPath As String, ByVal AppName As String, ByVal Typed As String, ByRef Output As String, ByVal Change As Action(Of Document), ByVal ParamArray PlugIns As String()) As List(Of String())
         Dim Saved As String = DrawingPath & ".saved.dwg"
         Dim Writer As New StringWriter()
         Dim oHost As New AcadHost.Host(New StringReader(Typed & vbLf & "SAVE " & Saved & vbLf), Writer)
-        oHost.Start({PlugIn}, DrawingPath)
+        oHost.Start({Core, PlugIn}.Concat(PlugIns), DrawingPath)
+        Change(Application.DocumentManager.MdiActiveDocument)
         oHost.Run()
         oHost.Stop()
         Output = Writer.ToString()
@@ -93,7 +113,8 @@ Public Class UpdateListTests
         Using db As New Database(False, True)
             db.ReadDwgFile(Saved, FileShare.Read, True, "")
             Using tr As Transaction = db.TransactionManager.StartTransaction()
-                Dim oTable As Table = CType(tr.GetObject(db.GetObjectId(False, New Handle(Convert.ToInt64(TableHandle, 16)), 0), OpenMode.ForRead), Table)
+                Dim oTable As Table = CType(tr.GetObject(db.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+                    Select(Function(i) tr.GetObject(i, OpenMode.ForRead)).OfType(Of Table)().Single(Function(t) t.GetXDataForApplication(AppName) IsNot Nothing)
                 For i As Integer = 1 To oTable.Rows.Count - 1
                     Dim Row As New List(Of String)
                     For Each Key As String In {"Handle", "IsErased", "IsChanged"}
@@ -109,11 +130,26 @@ Public Class UpdateListTests
         Return Result
     End Function
 
+
+    ''' <summary>Gives the symbol another description, then has the objects manager read it again, as the property manager does.</summary>
+    Private Shared Sub EditDescription(ByVal oDoc As Document, ByVal Handle As String, ByVal Description As String)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oSymbol As Entity = CType(tr.GetObject(Id(oDoc, Handle), OpenMode.ForRead), Entity)
+            Dim oProperty As New ObvaRia.SymbolProperty(oDoc)
+            Dim oComp As Object = Nothing
+            oProperty.ReadData(oSymbol, oComp)
+            oComp.ModelData.Item("Description").Value = Description
+            oProperty.SaveSymbolProperties(oSymbol, oComp.ModelData, "ModelData")
+            tr.Commit()
+        End Using
+        HyDrawObjectsManager.UpdateActiveHyDrawSystem(Id(oDoc, Handle), Nothing, Nothing)
+    End Sub
+
     <Fact>
     Public Sub UpdatePartList_RegeneratesTheErasedRowAndRewritesTheChangedOne()
         Directory.CreateDirectory(Dir)
         Dim DrawingPath As String = Path.Combine(Dir, "partlist.dwg")
-        Dim TableHandle As String, Kept As String
+        Dim TableHandle, Kept, ErasedHandle, PumpHandle As String
         Using db As New Database(True, True)
             Using tr As Transaction = db.TransactionManager.StartTransaction()
                 RegApps(tr, db, "VESTHyDraw", "VESTHyDrawPartsList")
@@ -125,55 +161,147 @@ Public Class UpdateListTests
                 Dim oTable As Table = AddTable(tr, ms, "VESTHyDrawPartsList", {"ItemID", "Quantity", "Description"}, {
                     New String() {"key" & Erased.Handle.Value & "_comp;" & Kept, "1", "2", "CHECK VALVE"},
                     New String() {"key" & Pump.Handle.Value & "_comp", "2", "1", "GEAR PUMP"}})
-                oTable.Rows(1).SetCustomData("IsErased", "True")
-                oTable.Rows(2).SetCustomData("IsChanged", "True")
-                oTable.Cells(2, 2).SetCustomData("DESCRIPTION", "Vane pump")
-                oTable.Cells(2, 2).SetCustomData("DATATYPE", 0)
                 TableHandle = oTable.Handle.ToString()
-                Erased.Erase()
+                ErasedHandle = Erased.Handle.ToString()
+                PumpHandle = Pump.Handle.ToString()
                 tr.Commit()
             End Using
             db.SaveAs(DrawingPath, DwgVersion.Current)
         End Using
         Dim Output As String = Nothing
-        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath, TableHandle, "UpdatePartList" & vbLf & TableHandle & vbLf, Output)
+        ' The parts lists' update is sent after an erase, its table picked at the prompt.
+        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath, "VESTHyDrawPartsList", TableHandle & vbLf, Output,
+            Sub(oDoc)
+                EraseItem(oDoc, ErasedHandle)
+                HyDrawObjectsManager.UpdatePartListTableForErased()
+                EditDescription(oDoc, PumpHandle, "Vane pump")
+            End Sub)
         Assert.DoesNotContain("Error in command", Output)
         Assert.Equal(2, Rows.Count)
-        Assert.Equal({Kept, Nothing, "False", "1", "1"}, Rows(0).Take(5))
+        Assert.Equal({Kept, Nothing, "False", "1", "1", "CHECK VALVE"}, Rows(0))
         Assert.Equal("False", Rows(1)(2))
         Assert.Equal("VANE PUMP", Rows(1)(5))
     End Sub
-    ''' <summary>Each list's command deletes a flagged row whose items are all erased and keeps the others.</summary>
-    <Theory>
-    <InlineData("UpdateHoseList", "VESTHyDrawHoseList", "Hose", "_comp")>
-    <InlineData("UpdatePortList", "VESTHyDrawPortsList", "Port", "_comp")>
-    <InlineData("UpdateConnectorList", "VESTHyDrawConnectorList", "Hose", "")>
-    Public Sub UpdateList_DeletesTheRowOfErasedItems(ByVal Command As String, ByVal AppName As String, ByVal ComponentType As String, ByVal KeySuffix As String)
+
+    <Fact>
+    Public Sub UpdatePortList_DeletesTheRowOfAnErasedPort()
         Directory.CreateDirectory(Dir)
-        Dim DrawingPath As String = Path.Combine(Dir, Command & ".dwg")
-        Dim TableHandle As String, Kept As String
+        Dim DrawingPath As String = Path.Combine(Dir, "portlist.dwg")
+        Dim TableHandle, Kept, ErasedHandle As String
         Using db As New Database(True, True)
             Using tr As Transaction = db.TransactionManager.StartTransaction()
-                RegApps(tr, db, "VESTHyDraw", AppName)
+                RegApps(tr, db, "VESTHyDraw", "VESTHyDrawPortsList")
                 Dim ms As BlockTableRecord = ModelSpace(tr, db)
-                Dim Erased As BlockReference = AddSymbol(tr, ms, 0, ComponentType, "1", "First")
-                Dim Other As BlockReference = AddSymbol(tr, ms, 20, ComponentType, "2", "Second")
-                Kept = "key" & Other.Handle.Value & KeySuffix
-                Dim oTable As Table = AddTable(tr, ms, AppName, {"ItemID", "Quantity", "Description"}, {
-                    New String() {"key" & Erased.Handle.Value & KeySuffix, "1", "1", "FIRST"},
+                Dim Erased As BlockReference = AddSymbol(tr, ms, 0, "Port", "1", "First")
+                Dim Other As BlockReference = AddSymbol(tr, ms, 20, "Port", "2", "Second")
+                Kept = "key" & Other.Handle.Value & "_comp"
+                Dim oTable As Table = AddTable(tr, ms, "VESTHyDrawPortsList", {"ItemID", "Quantity", "Description"}, {
+                    New String() {"key" & Erased.Handle.Value & "_comp", "1", "1", "FIRST"},
                     New String() {Kept, "2", "1", "SECOND"}})
-                oTable.Rows(0).SetCustomData("TableType", "Connector")
-                oTable.Rows(1).SetCustomData("IsChanged", "False")
-                oTable.Rows(1).SetCustomData("IsErased", "True")
                 TableHandle = oTable.Handle.ToString()
-                Erased.Erase()
+                ErasedHandle = Erased.Handle.ToString()
                 tr.Commit()
             End Using
             db.SaveAs(DrawingPath, DwgVersion.Current)
         End Using
         Dim Output As String = Nothing
-        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath, TableHandle, Command & vbLf & TableHandle & vbLf, Output)
+        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath, "VESTHyDrawPortsList", "UpdatePortList" & vbLf & TableHandle & vbLf, Output,
+            Sub(oDoc)
+                EraseItem(oDoc, ErasedHandle)
+                HyDrawObjectsManager.UpdatePartListTableForErased()
+            End Sub)
         Assert.DoesNotContain("Error in command", Output)
         Assert.Equal({Kept}, Rows.Select(Function(r) r(0)))
+    End Sub
+
+    ''' <summary>
+    ''' Two hoses in a hose list drawn by the dialog of HyDrawHoseList (behind its licence check); one is erased
+    ''' and, on the saved drawing, the other's description edited: UpdateHoseList drops the one's row and
+    ''' rewrites the other's.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateHoseList_OfAListFromItsDialog_FollowsAnEraseAndAnEdit()
+        Directory.CreateDirectory(Dir)
+        Dim DrawingPath As String = Path.Combine(Dir, "hoselist.dwg")
+        Dim Hoses As String()
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                RegApps(tr, db, "VESTHyDraw")
+                Dim ms As BlockTableRecord = ModelSpace(tr, db)
+                Hoses = {AddSymbol(tr, ms, 0, "Hose", "1", "First").Handle.ToString(), AddSymbol(tr, ms, 20, "Hose", "2", "Second").Handle.ToString()}
+                tr.Commit()
+            End Using
+            db.SaveAs(DrawingPath, DwgVersion.Current)
+        End Using
+        Dim Output As String = Nothing
+        RunAndReadRows(DrawingPath, "VESTHyDrawHoseList", String.Join(vbLf, "click ButtInsert", "0,20", "60,0", "ERASE", Hoses(0), ""), Output,
+            Sub(oDoc)
+                HyDrawCAD_HosesList.FHoseList.SetResourceManager(New VestLocalization.ResManager)
+                Call New HyDrawCAD_HosesList.FHoseList(New ObjectIdCollection(Hoses.Select(Function(h) Id(oDoc, h)).ToArray())).Show()
+            End Sub)
+        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath & ".saved.dwg", "VESTHyDrawHoseList", "UpdateHoseList" & vbLf & "ALL" & vbLf, Output,
+            Sub(oDoc) EditDescription(oDoc, Hoses(1), "Braided"))
+        Assert.DoesNotContain("Error in command", Output)
+        Assert.Equal({"2", "1", "BRAIDED"}, Assert.Single(Rows).Skip(3))
+    End Sub
+
+    ''' <summary>
+    ''' Two hose connection lines, L1 and L2, in a connector list drawn by the dialog of HyDrawConnectorsList (behind
+    ''' its licence check); L1 is erased and, on the saved drawing, L2's item ID edited as the property manager does:
+    ''' UpdateConnectorList drops the one's row and rewrites the other's.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateConnectorList_OfAListFromItsDialog_FollowsAnEraseAndAnEdit()
+        Directory.CreateDirectory(Dir)
+        Dim DrawingPath As String = Path.Combine(Dir, "connectorlist.dwg")
+        ' The dialog reads the connection properties' unit categories from the library.
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.DataPath = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary", "Data")
+        Dim oHost As New AcadHost.Host(New StringReader(""), New StringWriter())
+        oHost.Start({Core}, Nothing)
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim Lines As New List(Of String)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            For Each Y As Double In {0, 10}
+                Dim oLine As New Polyline
+                oLine.AddVertexAt(0, New Point2d(0, Y), 0, 0, 0)
+                oLine.AddVertexAt(1, New Point2d(20, Y), 0, 0, 0)
+                CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oLine)
+                tr.AddNewlyCreatedDBObject(oLine, True)
+                Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+                Call New HyDrawCAD_Connections.ConnectionProperties(oDoc).UpadateInternalPropertyValue(oLine, New HyDrawSystem.PropertySpec("ItemID", "Item ID", "L" & (Lines.Count + 1)))
+                Lines.Add(oLine.Handle.ToString())
+            Next
+            tr.Commit()
+        End Using
+        oDoc.Database.SaveAs(DrawingPath, DwgVersion.Current)
+        oHost.Stop()
+        Dim Output As String = Nothing
+        RunAndReadRows(DrawingPath, "VESTHyDrawConnectorList", String.Join(vbLf, "set RbtnHose 1", "click ButtNext", "click ButtInsert", "0,20", "60,0", "ERASE", Lines(0), ""), Output,
+            Sub(oActive)
+                HyDrawCAD_ConnectorsList.FConnectorsList.SetResourceManager(New VestLocalization.ResManager)
+                HyDrawCAD_ConnectorsList.FConnectorsList.GetInstance(New ObjectIdCollection(Lines.Select(Function(h) Id(oActive, h)).ToArray())).Show()
+            End Sub, Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawCADConnectorsList.dll"))
+        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath & ".saved.dwg", "VESTHyDrawConnectorList", "UpdateConnectorList" & vbLf & "ALL" & vbLf, Output,
+            Sub(oActive)
+                Using tr As Transaction = oActive.Database.TransactionManager.StartTransaction()
+                    Call New HyDrawCAD_Connections.ConnectionProperties(oActive).UpadateInternalPropertyValue(CType(tr.GetObject(Id(oActive, Lines(1)), OpenMode.ForRead), Entity), New HyDrawSystem.PropertySpec("ItemID", "Item ID", "L9"))
+                    tr.Commit()
+                End Using
+                HyDrawObjectsManager.UpdateConnectorChange(Id(oActive, Lines(1)).Handle.Value.ToString())
+            End Sub)
+        Assert.DoesNotContain("Error in command", Output)
+        Assert.Equal("L9", Assert.Single(Rows)(3))
+    End Sub
+
+    ''' <summary>HyDrawConnectorsList is registered and, the licence stand-in refusing, ends at its check before any prompt.</summary>
+    <Fact>
+    Public Sub HyDrawConnectorsList_StopsAtTheLicenceCheck()
+        Dim Output As New StringWriter()
+        Dim oHost As New AcadHost.Host(New StringReader("HyDrawConnectorsList" & vbLf), Output)
+        oHost.Start({Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawCADConnectorsList.dll")}, Nothing)
+        oHost.Run()
+        oHost.Stop()
+        Assert.Equal("Command: HyDrawConnectorsList|Command:", Output.ToString().Trim().Replace(Environment.NewLine, "|"))
     End Sub
 End Class

@@ -93,4 +93,15 @@ Public Class DesignNoteListTests
             End If
         Next
     End Sub
+
+    ''' <summary>HyDrawDesignNoteList is registered and, the licence stand-in refusing, ends at its check before any prompt.</summary>
+    <Fact>
+    Public Sub HyDrawDesignNoteList_StopsAtTheLicenceCheck()
+        Dim Output As New StringWriter()
+        Dim oHost As New AcadHost.Host(New StringReader("HyDrawDesignNoteList" & vbLf), Output)
+        oHost.Start({Path.Combine(Path.GetDirectoryName(GetType(DesignNoteListTests).Assembly.Location), "HyDrawCADDesignNoteList.dll")}, Nothing)
+        oHost.Run()
+        oHost.Stop()
+        Assert.Equal("Command: HyDrawDesignNoteList|Command:", Output.ToString().Trim().Replace(Environment.NewLine, "|"))
+    End Sub
 End Class

@@ -74,8 +74,8 @@ Public Class ManifoldDrawing
         End Using
     End Sub
 
-    ''' <summary>Inserts a valve of the shipped library through CInsertSymbol and gives it the cavity name, as a user
-    ''' does in its properties.</summary>
+    ''' <summary>Inserts a valve of the shipped library through CInsertSymbol and gives its CavityName (a property of the
+    ''' library's valves) the cavity name, as a user does in its properties.</summary>
     Private Shared Function InsertLibrarySymbol(ByVal X As Double, ByVal CavityName As String) As ObjectId
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = X, .InsertPointY = 0,
             .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
@@ -88,7 +88,7 @@ Public Class ManifoldDrawing
             Dim oProperty As New ObvaRia.SymbolProperty(oDoc)
             Dim oComp As Object = Nothing
             oProperty.ReadData(oEntity, oComp)
-            oComp.ModelData.AddProperty(New HyDrawSystem.PropertySpec With {.InternalName = "CavityName", .Name = "CavityName", .Value = CavityName})
+            oComp.ModelData.Item("CavityName").Value = CavityName
             oProperty.SaveSymbolProperties(oEntity, oComp.ModelData, "ModelData")
             tr.Commit()
         End Using

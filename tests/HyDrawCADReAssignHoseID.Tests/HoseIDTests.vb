@@ -43,4 +43,15 @@ Public Class HoseIDTests
         Dim oProperty As New ObvaRia.SymbolProperty(oDoc)
         Assert.Equal({"H10", "H11", "H12"}, Hoses.Cast(Of ObjectId)().Select(Function(id) oProperty.GetItemID(id)).ToArray())
     End Sub
+
+    ''' <summary>HyDrawReAssignHoseID is registered and, the licence stand-in refusing, ends at its check before any prompt.</summary>
+    <Fact>
+    Public Sub HyDrawReAssignHoseID_StopsAtTheLicenceCheck()
+        Dim Output As New StringWriter()
+        Dim oHost As New AcadHost.Host(New StringReader("HyDrawReAssignHoseID" & vbLf), Output)
+        oHost.Start({Path.Combine(Path.GetDirectoryName(GetType(HoseIDTests).Assembly.Location), "HyDrawCADReAssignHoseID.dll")}, Nothing)
+        oHost.Run()
+        oHost.Stop()
+        Assert.Equal("Command: HyDrawReAssignHoseID|Command:", Output.ToString().Trim().Replace(Environment.NewLine, "|"))
+    End Sub
 End Class

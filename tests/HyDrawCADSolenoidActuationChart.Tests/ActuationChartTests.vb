@@ -106,4 +106,15 @@ Public Class ActuationChartTests
             End If
         Next
     End Sub
+
+    ''' <summary>HyDrawSolenoidActuationChart is registered and, the licence stand-in refusing, ends at its check before any prompt.</summary>
+    <Fact>
+    Public Sub HyDrawSolenoidActuationChart_StopsAtTheLicenceCheck()
+        Dim Output As New StringWriter()
+        Dim oHost As New AcadHost.Host(New StringReader("HyDrawSolenoidActuationChart" & vbLf), Output)
+        oHost.Start({Path.Combine(Path.GetDirectoryName(GetType(ActuationChartTests).Assembly.Location), "HyDrawCADSolenoidActuationChart.dll")}, Nothing)
+        oHost.Run()
+        oHost.Stop()
+        Assert.Equal("Command: HyDrawSolenoidActuationChart|Command:", Output.ToString().Trim().Replace(Environment.NewLine, "|"))
+    End Sub
 End Class

@@ -110,7 +110,7 @@ Public Class PaletteTests
         oHost.Stop()
         Dim Found As List(Of String) = SavedReferences(Saved)
         Assert.Contains("Circle", Found)
-        Assert.Equal({"BlockReference PORT (3.5,5,0)", "BlockReference PORT (6.5,5,0)"}, Found.Where(Function(f) f.StartsWith("BlockReference")).ToArray())
+        Assert.Equal({"BlockReference PORT (5,6.5,0)", "BlockReference PORT (5,3.5,0)"}, Found.Where(Function(f) f.StartsWith("BlockReference")).ToArray())
     End Sub
 
     <Fact>

@@ -39,11 +39,14 @@ INSERT INTO Properties VALUES
  (11,'DesignPressure','Design Pressure',3,1,'Port',1,0,'',0,0,2,1,1,0,1,''),
  (13,'DesignFlow','Design Flow',3,2,'Port',1,0,'',0,0,3,1,1,0,1,''),
  (12,'SealMaterial','Seal Material',4,0,'Component',0,0,'',0,0,8,1,1,0,1,'MasterSealMaterial');
+-- The cavity a valve or orifice disc is mounted in (a name of Cavities), which the manifold export reads.
+INSERT INTO Properties VALUES(30,'CavityName','Cavity Name',0,0,'Component',0,0,'',0,0,9,1,1,0,1,'');
 CREATE TABLE PropertyDataType(PropertyDataTypeID INTEGER PRIMARY KEY, DataType TEXT, IsNumeric INTEGER);
 -- The IDs are those of PropertySpec.EnumDataType.
 INSERT INTO PropertyDataType VALUES(0,'Text',0),(1,'YesNo',0),(2,'Number',1),(3,'Double',1),(4,'SelectList',0);
 CREATE TABLE CompTypeProperty(ComponentTypeID INTEGER, PropertyID INTEGER, IsPermanent INTEGER);
 INSERT INTO CompTypeProperty VALUES(1,1,1),(1,2,1),(1,3,1),(1,4,0),(1,6,0),(1,7,0),(2,1,1),(2,2,1),(2,3,1),(2,12,0),(2,6,0),(3,1,1),(3,3,1),(3,5,1),(3,7,0),(4,1,1),(4,2,1),(5,1,1),(5,2,1),(5,3,1),(6,1,1);
+INSERT INTO CompTypeProperty VALUES(2,30,1),(6,30,1);
 CREATE TABLE MasterSealMaterial(ID INTEGER PRIMARY KEY, SealMaterial TEXT, ComponentType TEXT, ModelFamily TEXT);
 INSERT INTO MasterSealMaterial VALUES(1,'NBR','Valve','V-10'),(2,'FKM','Valve','V-10');
 CREATE TABLE ModelCode(ModelCodeID INTEGER PRIMARY KEY, ModelCode TEXT, ComponentTypeID INTEGER, Manufacturer TEXT, BaseModel TEXT, PartNumber TEXT, ApplicationID INTEGER);
@@ -54,6 +57,7 @@ CREATE TABLE ModelPropertyValue(ModelCodeID INTEGER, PropertyID INTEGER, Value T
 INSERT INTO ModelPropertyValue VALUES(1,1,'Gear pump 100 lpm'),(1,2,'100'),(1,3,'250'),(1,4,'420'),(2,1,'Gear pump 200 lpm'),(2,2,'200'),(2,3,'210'),(2,4,'610'),
  (3,1,'Vane pump 100 lpm'),(3,2,'100'),(3,3,'160'),(4,1,'Relief valve'),(4,2,'60'),(4,3,'350'),(4,12,'NBR'),(5,1,'Cylinder 40 mm'),(5,3,'250'),(5,5,'40'),(6,1,'Return filter'),(6,2,'120'),
  (7,1,'Orifice disc 0.8 mm'),(8,1,'Orifice disc 1.2 mm');
+INSERT INTO ModelPropertyValue VALUES(4,30,'C-10-3'),(7,30,'C-08-2'),(8,30,'C-08-2');
 CREATE TABLE ModelSymbol(ModelCodeID INTEGER, SymbolName TEXT, LibraryID INTEGER);
 INSERT INTO ModelSymbol VALUES(1,'PUMP_FIXED',1),(2,'PUMP_FIXED',1),(3,'PUMP_FIXED',1),(4,'RELIEF_VALVE',1),(5,'CYLINDER_DA',1),(7,'ORIFICE_DISC',1),(8,'ORIFICE_DISC',1);
 CREATE TABLE ModelAccessory(ModelCodeID INTEGER, AccessoryModelCodeID INTEGER, Qty INTEGER);
