@@ -928,6 +928,8 @@ Module PublicModule
             End If
         End If
         SetDisplayFormatAndSolenoidButtonVisibility(True, LibraryType, oResManager)
+        ' The symbol editor strip (075): the drawing edited, the edit mode, the library type and the blocks open.
+        HyDrawCAD_SymbolEditor.HyDrawSymbolEditor.PalleteShow(oDocs.Name, CInt(editmode).ToString(), LibraryType, nestedBlockListCount + 1)
     End Sub
 
     ''' <summary>
@@ -1780,7 +1782,7 @@ Module PublicModule
                 GetDatabaseNamebyLibraryName(LibName, LibraryName, DatabasePath)
                 DatabasePath = _Utility.SymbolLibraryPath & DatabasePath
                 SymbolLibPath = _Utility.SymbolLibraryPath & LibraryExplorer.symbolLibPath
-                If oNodeData.GetSymbolDetailsByDrawingName(DatabasePath, oSplit(0), ComponentType, ApplicationType, SymbolName, DrawingName) = False Then
+                If oNodeData.GetSymbolDetailsByDrawingName(DatabasePath, oSplit(0), SymbolName, ApplicationType, ComponentType, DrawingName) = False Then
                     Exit Sub
                 End If
             ElseIf LibraryType.ToUpperInvariant.Equals("SUBSYSTEM") Then
@@ -1790,7 +1792,7 @@ Module PublicModule
                 DatabasePath = "\MenuData\" & DbName
                 DatabasePath = _Utility.SubSystemDataPath & DatabasePath
                 SymbolLibPath = _Utility.SubSystemDataPath & "\Symbols"
-                If oNodeData.GetSymbolDetailsByDrawingName(DatabasePath, oSplit(0), ComponentType, ApplicationType, SymbolName, DrawingName) = False Then
+                If oNodeData.GetSymbolDetailsByDrawingName(DatabasePath, oSplit(0), SymbolName, ApplicationType, ComponentType, DrawingName) = False Then
                     Exit Sub
                 End If
             End If
