@@ -116,10 +116,16 @@ Partial Public Class ComponentData
         Return oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE Scope='Component' AND IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.ApplicationID=@p0 GROUP BY PropertyID HAVING COUNT(*)=(SELECT COUNT(*) FROM ComponentType WHERE ApplicationID=@p0)) ORDER BY SortKey", ApplicationID)
     End Function
 
-    ''' <summary>The properties every accessory type (of an application, of the types in a table, or of one type) has.</summary>
+    ''' <summary>The properties every accessory type (of an application, of the types in a table, or of one type) has, after the model's own columns (as TypeProperties gives them).</summary>
     Private Function AccessoryCommon(ByVal TypeFilter As String, ParamArray Values() As Object) As DataTable
-        Return oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.IsAccessory=1 AND " & TypeFilter &
+        Dim oTable As DataTable = oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.IsAccessory=1 AND " & TypeFilter &
                            " GROUP BY PropertyID HAVING COUNT(*)=(SELECT COUNT(*) FROM ComponentType c WHERE c.IsAccessory=1 AND " & TypeFilter & ")) ORDER BY SortKey", Values)
+        For Each sName As String In {"PartNumber", "BaseModel", "Manufacturer", "ModelCode"}
+            Dim oRow As DataRow = oTable.NewRow()
+            oRow.ItemArray = {0, sName, sName, 0, 0, 0}
+            oTable.Rows.InsertAt(oRow, 0)
+        Next
+        Return oTable
     End Function
 
     Public Function GetAccesCommonProperties(ByVal ApplicationID As Integer) As DataTable
@@ -127,7 +133,7 @@ Partial Public Class ComponentData
     End Function
 
     Public Function GetAccesCommonProperties(ByVal CompIDTable As DataTable) As DataTable
-        Return AccessoryCommon("c.ComponentTypeID IN (@p0)", CObj(CompIDTable.AsEnumerable.Select(Function(r) r(0)).ToArray))
+        Return AccessoryCommon("c.ComponentTypeID IN (@p0)", CObj(CompIDTable.AsEnumerable.Select(Function(r) r("ComponentTypeID")).ToArray))
     End Function
 
     Public Function GetAccesCommonProperties(ByVal ComponentType As String) As DataTable
@@ -151,7 +157,7 @@ Partial Public Class ComponentData
     End Function
 
     Public Function GetDesignProperties(ByVal InternalName As String) As DataTable
-        Return oConn.Table("SELECT " & PropertyColumns & ", SearchOperator, SearchDeviation, LinkedModelPropertyID FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName)
+        Return oConn.Table("SELECT " & PropertyColumns & ", SearchOperator, SearchDeviation, LinkedModelPropertyID AS ModelPropertyID FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName)
     End Function
 
     Public Function GetPropertyDetailsByID(ByVal PropertyID As Integer) As DataTable
@@ -244,7 +250,8 @@ Partial Public Class ComponentData
     End Function
 
     Public Function SelectPumpMotorAdaptor(ByVal FTFLength As Double, ByVal FrameSize As String, ByVal PumpMount As String, ByVal ApplicationID As Integer) As DataTable
-        Return oConn.Table("SELECT * FROM PumpMotorAdaptor WHERE FrameSize=@p0 AND PumpMount=@p1 AND (@p2<=0 OR FTFLength>=@p2) AND ApplicationID=@p3 ORDER BY FTFLength", FrameSize, PumpMount, FTFLength, ApplicationID)
+        ' No frame size or pump mount (no motor or pump beside the adaptor) leaves it out, as in the search below.
+        Return oConn.Table("SELECT * FROM PumpMotorAdaptor WHERE (@p0='' OR FrameSize=@p0) AND (@p1='' OR PumpMount=@p1) AND (@p2<=0 OR FTFLength>=@p2) AND ApplicationID=@p3 ORDER BY FTFLength", If(FrameSize, ""), If(PumpMount, ""), FTFLength, ApplicationID)
     End Function
 
     Public Function SelectPumpMotorAdaptor(ByVal Manufacturers As String(), ByVal ModelCodeOrPartNumber As String, ByVal FTFLength As Double, ByVal FrameSize As String, ByVal PumpMount As String, ByVal SearchCriteria As String(), ByVal SearchCondition As String(), ByVal IsModelCodeSearch As Boolean, ByVal ApplicationID As Integer, ByVal IsItalian As Boolean) As DataTable

@@ -62,6 +62,53 @@ Public Class EditCavityTests
     End Sub
 
     <Fact>
+    Public Sub ShowHideFPEnvelope_HidesTheFootprintEnvelopes()
+        Dim strPart As String = MakePart(1)
+        File.AppendAllText(strPart, "ProfileFeature" & vbTab & "Sketch9" & vbTab & "point=0,0,0" & vbLf & " Attribute" & vbTab & "EIDcv-0" & vbTab & "definition=VestMDTools" & vbTab & "param.REFFEATUREID=3:" & vbLf)
+        RunHost(strPart, "1000", "call e ShowHideFPEnvelope", "set chkFootprintEnvelope 0", "click cmdOK")
+        Assert.Contains(File.ReadAllLines(Path.Combine(strFolder, "out.txt")), Function(l) l.StartsWith("ProfileFeature" & vbTab & "Sketch9") AndAlso l.Contains("hidden=1"))
+    End Sub
+
+    <Fact>
+    Public Sub AlignCavities_BringsThePickedCavityOntoTheFirstAlongTheAxis()
+        RunHost(MakePart(2), "1000", "collect c1 Cut-Revolve1", "call e MoveCavity $c1", "set txtX 5", "set txtZ 10", "click cmdOK",
+                "call e AlignCavities Cut-Revolve0", "select Cut-Revolve1", "set optZ 1", "click cmdOK")
+        Dim oCavity As CavityData = Nothing, oFace As Face2 = Nothing
+        OpenOutput(oCavity, "Cut-Revolve1")
+        Assert.True(oCavity.GetCavityFace(oFace))
+        Assert.Equal({0.005, 0, 0}, CType(oFace.GetBox(), Double()).Take(3))
+    End Sub
+
+    ''' <summary>Mounting holes of the bolt-hole cavity the add-in hands on, at the corners of the picked manifold face (its size from the part's properties).</summary>
+    <Fact>
+    Public Sub InsertMountingHoles_CutsFourHolesInsetFromTheFaceCorners()
+        Dim strPart As String = MakePart(1)
+        File.WriteAllText(strPart, String.Join(vbLf, "property" & vbTab & "ManifoldLength" & vbTab & "100", "property" & vbTab & "ManifoldWidth" & vbTab & "80", "property" & vbTab & "ManifoldThickness" & vbTab & "60", File.ReadAllText(strPart)))
+        RunHost(strPart, "1000", "new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 -0.02 0 -1 0", "call l TakeLocation",
+                "new hc VelviNex.Cavity", "call hc set_ComponentID MH", "call hc set_CavityType BH", "call hc set_Circle0Dia 8", "call hc set_Circle0Depth 20",
+                "call e InsertMountingHolesHyDrawInterface $hc 4 false false 10", "click cmdOK")
+        Dim oHole As CavityData = Nothing, oCenter As MathPoint = Nothing
+        Dim oDoc As ModelDoc2 = OpenOutput(oHole, "MH4-BH")
+        Assert.Equal({"RevCut", "RevCut", "RevCut"}, {"MH1-BH", "MH2-BH", "MH3-BH"}.Select(Function(s) oDoc.FeatureByName(s).GetTypeName2()))
+        Assert.Equal("8", oHole.Circle0Dia)
+        Assert.True(oHole.CavityCenterModelCord(oCenter))
+        Assert.Equal({0.09, 0, -0.07}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
+    End Sub
+
+    ''' <summary>Mounting holes from the menu: the dialog offers the tooling library's bolt-hole cavities; the one chosen is cut at the corners of the picked face under the typed ID.</summary>
+    <Fact>
+    Public Sub InsertMountingHoles_CutsTheLibraryBoltHoleChosenInTheDialog()
+        Dim strPart As String = MakePart(1)
+        File.WriteAllText(strPart, String.Join(vbLf, "property" & vbTab & "ManifoldLength" & vbTab & "100", "property" & vbTab & "ManifoldWidth" & vbTab & "80", "property" & vbTab & "ManifoldThickness" & vbTab & "60", File.ReadAllText(strPart)))
+        RunHost(strPart, "1000", "new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 -0.02 0 -1 0", "call l TakeLocation",
+                "call e InsertMountingHoles", "set txtDist 10", "set txtComponentID MH", "set lstLibraryName Standard", "set lstCavityName BH-THRU", "click cmdOK")
+        Dim oHole As CavityData = Nothing
+        OpenOutput(oHole, "MH4-BH")
+        Assert.True(oHole.PrepareCavityForRead())
+        Assert.Equal({"5.5", "40", "DR-5.5"}, {oHole.GetCircleDia(0), oHole.GetCircleDepth(1), oHole.GetMachineTool(1)})
+    End Sub
+
+    <Fact>
     Public Sub deleteCavity_RemovesThePickedCavity()
         RunHost(MakePart(2), "1000", "call e deleteCavity $c false false")
         Dim oDoc As ModelDoc2 = OpenOutput(Nothing)
@@ -78,12 +125,15 @@ Public Class EditCavityTests
     End Sub
 
     <Fact>
-    Public Sub MoveCavity_MovesTheCentreByTheTypedDistances()
+    Public Sub MoveCavity_MovesTheCutByTheTypedDistances()
         RunHost(MakePart(1), "1000", "call e MoveCavity $c", "set txtX 5", "set txtZ -2", "click cmdOK")
         Dim oCavity As CavityData = Nothing, oCenter As MathPoint = Nothing
         OpenOutput(oCavity)
         Assert.True(oCavity.CavityCenterModelCord(oCenter))
         Assert.Equal({0.005, 0, -0.002}, CType(oCenter.ArrayData, Double()))
+        Dim oFace As Face2 = Nothing
+        Assert.True(oCavity.GetCavityFace(oFace))
+        Assert.Equal({0.005, 0, -0.002}, CType(oFace.GetBox(), Double()).Take(3))
     End Sub
 
     <Fact>
@@ -96,6 +146,24 @@ Public Class EditCavityTests
         Assert.True(oCopy.CavityCenterModelCord(oCenter))
         Assert.Equal({0.02, 0, 0}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
+
+    ''' <summary>A copy of a cavity with envelope data (Free9) gets its envelope on the face it is cut into, square to its axis.</summary>
+    <Fact>
+    Public Sub Copy_DrawsTheEnvelopeOnTheCavityFace()
+        Dim strPart As String = MakePart(1)
+        File.WriteAllText(strPart, File.ReadAllText(strPart).Replace("param.CavityAxisData=3:0;-1;0", "param.CavityAxisData=3:0;-1;0" & vbTab & "param.Free9=3:L;-10;-10;10;-10;L;10;-10;10;10"))
+        RunHost(strPart, "1000", "call e Copy Cut-Revolve0 false 0 0", "ray 0.02 0.01 0 0 -1 0", "set txtComponentID V2", "click cmdOK")
+        Dim oSketch As Sketch = OpenOutput(Nothing).FeatureByName("V2-CV-Envelope").GetSpecificFeature2()
+        Dim oPoints As SketchPoint() = CType(oSketch.GetSketchPoints2(), Object()).Cast(Of SketchPoint)().ToArray()
+        Assert.Equal(4, oPoints.Length)
+        Assert.All(oPoints, Sub(p) Assert.Equal(0, p.Y, 6))
+        Assert.Equal({-0.01, 0.01}, oPoints.Select(Function(p) Math.Round(p.Z, 6)).Distinct().OrderBy(Function(d) d))
+    End Sub
+
+    ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it.</summary>
+    Private ReadOnly strInsertCavity() As String = {"new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 0 0 -1 0", "call l TakeLocation",
+        "new s VESTCavityStructure985.CCavityStructure", "call s set_CavityID c3", "call s set_FootPrintID c3", "call s set_CavityType CV", "call s set_ComponentID V3", "call s SetCircleDia 0 16",
+        "call s SetCircleDia 1 10", "call s SetCircleDepth 1 25", "new fp VESTCavityStructure985.CCavityStructs", "new cr CavityByRevolution_NET.CavityByRevolution $app $doc swMM", "call cr InsertCavityNew $s $fp CV3 0 0"}
 
     ''' <summary>Insert Cavity: the dialog lists the shipped tooling library's cavities (005 over the Access engine's stand-in); the one chosen is cut at the picked point with its library steps and the typed ID.</summary>
     <Fact>
@@ -110,9 +178,7 @@ Public Class EditCavityTests
     ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it.</summary>
     <Fact>
     Public Sub InsertCavityNew_CutsTheStructuresCavityAtThePickedPoint()
-        RunHost(MakePart(1), "1000", "new l BrileRex.frmSpecifyLocation $app $doc swMM nothing nothing nothing nothing nothing", "ray 0.03 0.01 0 0 -1 0", "call l TakeLocation",
-                "new s VESTCavityStructure985.CCavityStructure", "call s set_CavityType CV", "call s set_ComponentID V3", "call s SetCircleDia 0 16", "call s SetCircleDia 1 10", "call s SetCircleDepth 1 25",
-                "new fp VESTCavityStructure985.CCavityStructs", "new cr CavityByRevolution_NET.CavityByRevolution $app $doc swMM", "call cr InsertCavityNew $s $fp CV3 0 0")
+        RunHost(MakePart(1), "1000", strInsertCavity)
         Dim oCavity As CavityData = Nothing
         OpenOutput(oCavity, "V3-CV")
         Assert.True(oCavity.PrepareCavityForRead())
@@ -125,6 +191,29 @@ Public Class EditCavityTests
         Dim oCavity As CavityData = Nothing
         OpenOutput(oCavity)
         Assert.Equal("90", oCavity.FPEnvelopeAngle)
+    End Sub
+
+    <Fact>
+    Public Sub InsertXDrillPlug_CutsTheDrillAtThePickedPoint()
+        RunHost(MakePart(1), "1000", "call e InsertXDrillPlug", "ray 0.02 0.01 0.005 0 -1 0", "set txtDiameter 6", "set txtDepth 20", "click cmdOK")
+        Dim oDrill As CavityData = Nothing, oFace As Face2 = Nothing
+        Assert.Equal("RevCut", OpenOutput(oDrill, "XD1").FeatureByName("XD1").GetTypeName2())
+        Assert.Equal({"XD", "6"}, {oDrill.CavityType, oDrill.Circle0Dia})
+        Assert.True(oDrill.GetCavityFace(oFace))
+        Assert.Equal({0.02, 0, 0.005}, CType(oFace.GetBox(), Double()).Take(3))
+    End Sub
+
+    ''' <summary>A cavity the program inserted stores no axis: its revolve axis serves, so its footprint turns and an O-ring groove is cut around it.</summary>
+    <Fact>
+    Public Sub InsertedCavity_TurnsAndTakesAnORingGrooveAboutItsAxis()
+        RunHost(MakePart(1), "1000", strInsertCavity.Concat({"collect v V3-CV", "call e RotateFootprint $v ""90"""}).ToArray())
+        Dim oCavity As CavityData = Nothing, oAxis As MathVector = Nothing
+        Dim oDoc As ModelDoc2 = OpenOutput(oCavity, "V3-CV")
+        Assert.Equal("90", oCavity.FPEnvelopeAngle)
+        Assert.True(oCavity.CavityAxis(oAxis))
+        Assert.Equal({0, -1, 0}, CType(oAxis.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
+        Assert.True(New VESTORingGroove985.OringGroove(New SldWorks(), oDoc, swLengthUnit_e.swMM).CreateOringGroove(oCavity, 6, "14", 2, 1.5, "-010", False, 16, "", Nothing, False, "?"))
+        Assert.Equal("RevCut", oDoc.FeatureByName("V3-CV-ORing").GetTypeName2())
     End Sub
 
     ''' <summary>The O-ring groove dialog (frmMirrorCopy opens it from an O-ring cell) on a folder without the tooling library: the code's own message, and OK with no groove chosen clears the O-ring it was given.</summary>
@@ -145,16 +234,19 @@ Public Class EditCavityTests
         Assert.Contains("get_ID -> 10.82" & vbLf, strOutput)
     End Sub
 
-    ''' <summary>The schematic insert of a mirrored footprint: the library's D03 pattern comes through Mirror Footprint, whose bolt-hole list offers the library's through hole for the tapped ones; OK cuts the mirrored pattern with them.</summary>
+    ''' <summary>The schematic insert of a mirrored footprint: the library's D03 pattern comes through Mirror Footprint, whose bolt-hole list offers the library's through hole for the tapped ones, and whose O-ring list takes a library groove for port A; OK cuts the mirrored pattern with them, the groove with its machining step.</summary>
     <Fact>
-    Public Sub InsertCavityfromSchematic_MirrorsTheFootprintWithThroughBoltHoles()
+    Public Sub InsertCavityfromSchematic_MirrorsTheFootprintWithThroughBoltHolesAndTheChosenGroove()
         RunHost(MakePart(1), "1000", "call e set_MirrorFPCallHydrawSchematic true", "new cav VelviNex.Cavity", "call cav set_CavityName D03", "call cav set_LibraryName Standard",
                 "call cav set_ComponentID M1", "call cav set_CavityID m1", "collect cavs $cav", "call e InsertCavityfromSchematic $cavs false true nothing false false",
-                "click cmdOK", "ray 0.03 0.01 0 0 -1 0", "click cmdOK")
-        Dim oBoltHole As CavityData = Nothing
+                "choose DgvOrings A ""Dash #""", "choose DgvOringsData 013", "click cmdOK", "click cmdOK", "ray 0.03 0.01 0 0 -1 0", "click cmdOK")
+        Dim oBoltHole As CavityData = Nothing, oGroove As CavityData = Nothing
         OpenOutput(oBoltHole, "M1-BH1")
         Assert.True(oBoltHole.PrepareCavityForRead())
         Assert.Equal({"5.5", "ISO 4401-03-Mirrored"}, {oBoltHole.GetCircleDia(0), oBoltHole.FootPrintOEMName})
+        OpenOutput(oGroove, "M1-A-ORing")
+        Assert.True(oGroove.PrepareCavityForRead())
+        Assert.Equal({"14.5", "Groove", "EM-2"}, {oGroove.GetCircleDia(0), oGroove.GetMachineOperation(1), oGroove.GetMachineTool(1)})
     End Sub
 
     ''' <summary>Mirror Footprint with no footprint handed to it: no bolt holes listed, and OK makes nothing.</summary>

@@ -115,3 +115,10 @@ CREATE TABLE ModelLinkedGeometry(ModelCodeID INTEGER, GeometryID INTEGER);
 INSERT INTO ModelLinkedGeometry VALUES(4,1);
 -- The external port's library data that the Library Explorer's port insert writes on the port besides its size: its type and description.
 INSERT INTO Properties VALUES(40,'PortType','Port Type',0,0,'Port',0,0,'',0,0,4,1,1,0,1,''),(41,'Description','Description',0,0,'Port',0,0,'',0,0,5,1,1,0,1,'');
+-- A motor-pump adaptor (063 fetches an adaptor's model through TalvaBex's PumpMotorAdaptor dialog, which lists the PumpMotorAdaptor table).
+INSERT INTO ComponentTypeGroup VALUES(21,'Motor Pump Adapter','MotorPumpAdapter');
+INSERT INTO ComponentType VALUES(21,'Pump Motor Adaptor','PumpMotorAdaptor','PMA',21,1,0,0,'H');
+INSERT INTO CompTypeProperty VALUES(21,1,1);
+INSERT INTO ModelCode VALUES(21,'BH-100A',21,'Acme Hydraulics','BH','600100',1);
+INSERT INTO ModelPropertyValue VALUES(21,1,'Bell housing IEC 100 / SAE A');
+INSERT INTO ModelSymbol VALUES(21,'PUMP_MOTOR_ADAPTOR',1);
