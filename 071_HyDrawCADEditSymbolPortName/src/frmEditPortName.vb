@@ -172,9 +172,9 @@ Public Class frmEditPortName
 
     Private Sub DEditPortName_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Try
-            ' Column 6 is the delete button column; its width comes from a 40-pixel base scaled to
-            ' the screen DPI.
-            DataGridViewPorts.Columns(6).Width = ChangeDimValueAccordingToDPI(40, Me)
+            ' Column 6 is the delete button column; its width comes from a 50-pixel base (its
+            ' minimum width) scaled to the screen DPI.
+            DataGridViewPorts.Columns(6).Width = ChangeDimValueAccordingToDPI(50, Me)
             Dim str As String
             With DataGridViewPorts
                 ' Header height is scaled the same way so the headers keep their proportion at
@@ -302,6 +302,9 @@ Public Class frmEditPortName
             PageLoad = True
             ' Rows are sorted by the current name; the hidden ID column still holds each row's
             ' original position in the block definition.
+            ' The first row's name cell went into edit (EditOnEnter) before its value was set: the
+            ' edit is dropped so the sort doesn't commit its empty text over the name.
+            DataGridViewPorts.CancelEdit()
             DataGridViewPorts.Sort(DataGridViewPorts.Columns("CurrName"), ComponentModel.ListSortDirection.Ascending)
             ' Clearing the selection leaves no row highlighted when the dialog first appears.
             DataGridViewPorts.ClearSelection()

@@ -98,13 +98,8 @@ Public Class SymbolEditTests
         HyDrawCAD_EditSymbolPortName.frmEditPortName.SetResourceManager(New VestLocalization.ResManager)
         Using oForm As New HyDrawCAD_EditSymbolPortName.frmEditPortName(oSymbol.ObjectId)
             Dim oGrid As DataGridView = oForm.Controls.Find("DataGridViewPorts", True)(0)
-            ' Load sets the delete column 40 pixels wide at 96 DPI, under its minimum of 50: .NET raises the
-            ' width to the minimum, Mono throws instead.
-            oGrid.Columns(6).MinimumWidth = 40
             oForm.Show()
-            Assert.Equal("P", oGrid.Rows(0).Cells(1).Tag)
-            ' The user types both names (Mono's grid sort drops the loaded cell values).
-            oGrid.Rows(0).Cells(1).Value = "P"
+            Assert.Equal("P", oGrid.Rows(0).Cells(1).Value)
             oGrid.Rows(0).Cells(2).Value = "T"
             CType(oForm.Controls.Find("chkName", True)(0), CheckBox).Checked = True
             CType(oForm.Controls.Find("ChkOtherName", True)(0), CheckBox).Checked = True

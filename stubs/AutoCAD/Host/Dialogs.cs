@@ -173,7 +173,8 @@ namespace HostDialogs
             if (control is CheckBox check) check.Checked = value == "1";
             else if (control is RadioButton option) option.Checked = value == "1";
             else if (control is NumericUpDown number) number.Value = decimal.Parse(value, System.Globalization.CultureInfo.InvariantCulture);
-            else if (control is DataGridView grid) grid.CurrentCell.Value = value;
+            else if (control is DataGridView grid && grid.EditingControl != null) grid.EditingControl.Text = value; // typed into the cell's editor
+            else if (control is DataGridView grid2) grid2.CurrentCell.Value = value;
             else if (control is PropertyGrid properties) SetProperty(properties, value);
             else if (list != null && index >= 0) list.SelectedIndex = index;
             else control.Text = value;
