@@ -29,6 +29,15 @@ Public Class CSettings
     End Sub
 
     ''' <summary>
+    ''' Sent by UpdateFromExcel when no ERP path is set: opens the dialog on the application tab's
+    ''' "Update from excel" page.
+    ''' </summary>
+    <CommandMethod("UpdateFromExcelSetting")> _
+    Sub UpdateFromExcelSetting()
+        showOptions(1, "UpdateFromExcel")
+    End Sub
+
+    ''' <summary>
     ''' Returns Cancel if the licence check fails, if no drawing is active, if the dialog closes
     ''' any way but OK, or if an AutoCAD runtime exception occurs; otherwise it returns the
     ''' dialog's OK result.

@@ -369,11 +369,11 @@ Public Class ERPSettingsCtl
 
     End Sub
     ''' <summary>
-    ''' Swaps the file name for a fixed one in the same folder, e.g. "C:\Data\parts.xlsx" splits to
+    ''' Swaps the file name for a fixed one in the same folder (either slash), e.g. "C:\Data\parts.xlsx" splits to
     ''' "parts.xlsx" and yields "C:\Data\UpdateFromExcelConfiguration.xml".
     ''' </summary>
     Private Function GetXMLPath(ByVal ExcelPath As String) As String
-        Dim ExcelPathSplitArray() As String = ExcelPath.Split("\"c)
+        Dim ExcelPathSplitArray() As String = ExcelPath.Split("\"c, "/"c)
         Dim ExcelFileName As String = ExcelPathSplitArray(ExcelPathSplitArray.Length - 1)
         Dim XmlPath = ExcelPath.Replace(ExcelFileName, "UpdateFromExcelConfiguration.xml")
         Return XmlPath

@@ -701,11 +701,11 @@ Public Class FetchFromERP
 
     ''' <summary>
     ''' Swaps the last path segment for the configuration file name; for folder\Parts.xlsx the
-    ''' result is folder\UpdateFromExcelConfiguration.xml. A path with no backslash is treated as a
+    ''' result is folder\UpdateFromExcelConfiguration.xml (either slash). A path with no slash is treated as a
     ''' bare file name and replaced whole.
     ''' </summary>
     Private Function GetXMLPath(ByVal ExcelPath As String) As String
-        Dim Vals() As String = ExcelPath.Split("\")
+        Dim Vals() As String = ExcelPath.Split("\"c, "/"c)
         Dim ExcelName As String = Vals(Vals.Length - 1)
         Dim XmlFilePath As String = ExcelPath.Replace(ExcelName, "UpdateFromExcelConfiguration.xml")
         Return XmlFilePath

@@ -60,12 +60,13 @@ Public Class HyDrawERPServiceClientConfigurator
                                                                         endpointaddr)
         ' Walks the behaviors backward so RemoveAt does not shift entries not yet visited; with
         ' behaviors [A, ClientCredentials], index 1 is removed and then index 0 is checked. Only
-        ' this client loses its ClientCredentials behaviors.
+        ' this client has its ClientCredentials behaviors replaced by a fresh one.
         For i As Integer = client1.ChannelFactory.Endpoint.Behaviors.Count - 1 To 0 Step -1
             If TypeOf client1.ChannelFactory.Endpoint.Behaviors(i) Is System.ServiceModel.Description.ClientCredentials Then
                 client1.ChannelFactory.Endpoint.Behaviors.RemoveAt(i)
             End If
         Next i
+        client1.ChannelFactory.Endpoint.Behaviors.Add(New System.ServiceModel.Description.ClientCredentials)
         Return client1
     End Function
 

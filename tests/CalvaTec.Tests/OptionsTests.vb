@@ -57,13 +57,39 @@ Public Class OptionsTests
     Public Sub OpCommandStopsAtTheLicenceCheck()
         Dim output As New StringWriter()
         Dim opened As List(Of String) = FormsShownBy(Sub()
-                                                         Dim h As New AcadHost.Host(New StringReader("op" & vbLf), output)
+                                                         Dim h As New AcadHost.Host(New StringReader("op" & vbLf & "UpdateFromExcelSetting" & vbLf), output)
                                                          h.Start({GetType(CSettings).Assembly.Location}, Nothing)
                                                          h.Run()
                                                      End Sub)
         Assert.Empty(opened)
+        Assert.DoesNotContain("Unknown command", output.ToString())
         Assert.DoesNotContain("Error in command", output.ToString())
         Assert.Equal(DialogResult.Cancel, New CSettings().showOptions(0))
+    End Sub
+
+    ''' <summary>The page UpdateFromExcelSetting opens ("Update from excel") lists the sheets of the stored workbook and the first one's columns.</summary>
+    <Fact>
+    Public Sub UpdateFromExcelPageListsTheWorkbooksSheetsAndColumns()
+        Dim book As String = Path.Combine(Dir, "Parts.xlsx")
+        Using package As New OfficeOpenXml.ExcelPackage(New FileInfo(book))
+            package.Workbook.Worksheets.Add("Valves").Cells("A1").LoadFromArrays({New Object() {"ModelCode", "MaxPressure"}, New Object() {"RV-100", "250"}})
+            package.Workbook.Worksheets.Add("Notes").Cells("A1").Value = "Text"
+            package.Save()
+        End Using
+        Dim utility As New CUtility With {.ERPPath = book}
+        Using dialog As New NewfSettings(1, "UpdateFromExcel")
+            Dim shown As List(Of String) = FormsShownBy(Sub() dialog.Show(), dialog)
+            Dim columns As CheckedListBox = Find(Of CheckedListBox)(dialog, "ChkListBoxSelectColumn")
+            ' The page reads the workbook in the background.
+            Dim waited As Stopwatch = Stopwatch.StartNew()
+            Do While columns.Items.Count = 0 AndAlso waited.ElapsedMilliseconds < 20000
+                Application.DoEvents()
+            Loop
+            Assert.Empty(shown)
+            Assert.Equal("UpdateFromExcel", Find(Of TreeView)(dialog, "TreeAppSetting").SelectedNode.Name)
+            Assert.Equal({"Valves", "Notes"}, Find(Of ComboBox)(dialog, "CmbExcelSheet").Items.Cast(Of String))
+            Assert.Equal({"ModelCode", "MaxPressure"}, columns.Items.Cast(Of String))
+        End Using
     End Sub
 
     ''' <summary>Opens the dialog on the active drawing, lets change() set its pages, presses OK and returns the drawing's settings.</summary>

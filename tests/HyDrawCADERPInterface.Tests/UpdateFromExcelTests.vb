@@ -44,6 +44,11 @@ Public Class UpdateFromExcelTests
         Return Address
     End Function
 
+    ''' <summary>A form is answered once its Load (which fills the dialog, pumping events) has ended.</summary>
+    Private Shared Function Loaded(ByVal oForm As Form) As Boolean
+        Return Not False.Equals(GetType(Form).GetField("is_loaded", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(oForm))
+    End Function
+
     ''' <summary>Types the command on a valve of model P-200-A, clicks Update All in the dialog, and returns the valve's model data and what the host printed.</summary>
     Private Shared Function RunUpdateFromExcel(ByRef Output As String) As HyDrawSystem.Properties
         Dim oWriter As New StringWriter()
@@ -74,7 +79,7 @@ Public Class UpdateFromExcelTests
         ' The user's part once the dialog is up: Update All; a message box on the way is closed.
         Dim oTimer As New Timer With {.Interval = 300}, Used As New HashSet(Of Form)
         AddHandler oTimer.Tick, Sub()
-                                    For Each oForm As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso Used.Add(f)).ToArray
+                                    For Each oForm As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso Loaded(f) AndAlso Used.Add(f)).ToArray
                                         If TypeOf oForm Is ValidateUser Then
                                             oForm.Controls.Find("txtPassword", True)(0).Text = "secret"
                                             oForm.BeginInvoke(New Action(AddressOf CType(oForm.Controls.Find("ButLogin", True)(0), Button).PerformClick))
@@ -96,26 +101,25 @@ Public Class UpdateFromExcelTests
     <Fact>
     Public Sub UpdateFromExcel_FillsTheModelDataFromTheWorkbook()
         Dim oUtility As New CUtility With {.ERPIsOnline = False, .ERPSearchUsingModelCode = True}
-        oUtility.ERPPath = Book.Replace("/", "\")
+        ' As the file dialog of Options gives it (with '/').
+        oUtility.ERPPath = Book
         Dim Output As String = Nothing
         Dim oModel As HyDrawSystem.Properties = RunUpdateFromExcel(Output)
         Assert.DoesNotContain("message:", Output)
         Assert.Equal("210", oModel("MaxPressure").Value)
     End Sub
 
-    ''' <summary>The configured client of the plug-in (its .config's binding and address) reads a model's values and the property list from the replacement.
-    ''' (ERPInterfaceService itself can't open it under Mono: Mono's ClientBase gives no ClientCredentials once the configurator removed them.)</summary>
+    ''' <summary>Online: the login and the values go to the service replacement, at the address of the plug-in's .config.</summary>
     <Fact>
-    Public Sub ERPService_AnswersTheConfiguredClientFromTheWorkbook()
+    Public Sub UpdateFromExcel_Online_FillsTheModelDataFromTheService()
         Dim oService As ServiceModel.ServiceHost = ERPService.ERPServiceHost.Start(Address, Book)
         Try
-            Dim oClient As HyDrawERPInterfaceWebService.HyDrawERPInterfaceWebServiceClient = HyDrawERPServiceClientConfigurator.GetConfiguredClient()
-            Dim oRows As DataTable = oClient.GetProperiesValues({"P-200-A", "X-1"})
-            Assert.Equal("210", Assert.Single(oRows.Rows.Cast(Of DataRow))("MaxPressure"))
-            Assert.Equal({"ModelCode", "MaxPressure"}, oClient.GetPropertiesList().Select(Function(p) p.internalNameField).ToArray)
-            Assert.Equal(2, oClient.GetMatchingModelCodes("P-").Rows.Count)
-            Assert.True(oClient.isValidUser("secret"))
-            oClient.Close()
+            Dim oUtility As New CUtility With {.ERPIsOnline = True, .ERPSearchUsingModelCode = True}
+            oUtility.ERPPath = Address
+            Dim Output As String = Nothing
+            Dim oModel As HyDrawSystem.Properties = RunUpdateFromExcel(Output)
+            Assert.DoesNotContain("message:", Output)
+            Assert.Equal("210", oModel("MaxPressure").Value)
         Finally
             oService.Close()
         End Try

@@ -56,12 +56,15 @@ namespace HostDialogs
 
         private static bool IsMessageBox(Form form) => form.GetType().FullName.Contains("MessageBox");
 
+        // A dialog takes typed lines once its Load has ended (Mono's flag; a Load may pump events).
+        private static bool Loaded(Form form) => !(typeof(Form).GetField("is_loaded", BindingFlags.NonPublic | BindingFlags.Instance)?.GetValue(form) is false);
+
         // A timer doesn't tick again while its handler runs: each running line gets a new one.
         private static void Tick(object sender, EventArgs e)
         {
             AnswerMessageBoxes();
             var dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible && !IsMessageBox(f));
-            if (dialog == null || busy.Contains(dialog)) return;
+            if (dialog == null || busy.Contains(dialog) || !Loaded(dialog)) return;
             if (ended) { dialog.Close(); return; }
             busy.Add(dialog);
             var nested = NewTimer();
@@ -137,7 +140,11 @@ namespace HostDialogs
             return found ?? throw new ArgumentException("no control " + name + " in an open dialog");
         }
 
-        private static object Field(Control owner, string name)
+        private static object Field(Control owner, string name) => Field((object)owner, name) ??
+            // A file dialog's form (Mono's): its controls are held by the dialog it shows.
+            (owner.GetType().GetField("owner", BindingFlags.Instance | BindingFlags.NonPublic)?.GetValue(owner) is CommonDialog dialog ? Field((object)dialog, name) : null);
+
+        private static object Field(object owner, string name)
         {
             for (var type = owner.GetType(); type != typeof(Control) && type != null; type = type.BaseType)
             {
