@@ -13,6 +13,11 @@ Public Class DisplayPropertySpec
         Me.DispalyName = dispalyName
         Me.Visible = visible
     End Sub
+
+    ''' <summary>The name a list shows for the property.</summary>
+    Public Overrides Function ToString() As String
+        Return DispalyName
+    End Function
 End Class
 
 ' Callers compare a display property's Boolean Visible with these, so they carry False's and True's values.

@@ -46,4 +46,9 @@ Public Class PropertySpec
         Me.Value = value
     End Sub
 
+    ''' <summary>The name a list shows for the property.</summary>
+    Public Overrides Function ToString() As String
+        Return Name
+    End Function
+
 End Class

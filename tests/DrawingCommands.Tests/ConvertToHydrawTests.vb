@@ -6,7 +6,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Xunit
 Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
-''' <summary>037's convert dialog, opened by its own public entry in the host, on a plain polyline.</summary>
+''' <summary>037's convert dialog, opened by HyDrawConvertToHydraw behind its licence check, on a plain polyline.</summary>
 Public Class ConvertToHydrawTests
     <Fact>
     Public Sub ConvertConnection_TurnsTheSelectedPolylineIntoAConnectionLine()
@@ -24,8 +24,8 @@ Public Class ConvertToHydrawTests
         End Using
         Dim oHost As New AcadHost.Host(New StringReader(oLine.Handle.ToString() & vbLf & vbLf), New StringWriter())
         oHost.Start({GetType(HyDrawCAD_ConvertToHydraw.FConvertToHydraw).Assembly.Location}, Drawing)
-        Dim oForm As New HyDrawCAD_ConvertToHydraw.FConvertToHydraw()
-        oForm.Show()
+        PurgePropertiesTests.BehindTheCheck(GetType(HyDrawCAD_ConvertToHydraw.ConvertToHydrawCommand), "ShowConvertToHydraw")
+        Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_ConvertToHydraw.FConvertToHydraw).Single()
         CType(oForm.Controls.Find("Btn_SelCon", True)(0), Button).PerformClick()
         CType(oForm.Controls.Find("Btn_ConvertCon", True)(0), Button).PerformClick()
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument

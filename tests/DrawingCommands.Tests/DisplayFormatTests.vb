@@ -19,4 +19,17 @@ Public Class DisplayFormatTests
         oForm.Close()
         Assert.Equal({True, True, True}, oIds.Cast(Of ObjectId).Select(Function(id) oProps.DisplayTextExist(id, "ValveData")).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub PropertyPicker_ListsThePropertiesByTheirNames()
+        ItemIDTests.ThreeValves()
+        Dim oProps As New HyDrawSystem.Properties
+        oProps.AddProperty(New HyDrawSystem.PropertySpec("MaxPressure", "Max Pressure"))
+        HyDraw_AddNewDisplayFormat.SelectPropertyToDisplay.SetResourceManager(New VestLocalization.ResManager)
+        Using oForm As New HyDraw_AddNewDisplayFormat.SelectPropertyToDisplay(oProps, True, "", "", "")
+            oForm.Show()
+            Dim oList As ListBox = oForm.Controls.Find("lbProperties", True)(0)
+            Assert.Equal("Max Pressure", oList.GetItemText(oList.Items(0)))
+        End Using
+    End Sub
 End Class

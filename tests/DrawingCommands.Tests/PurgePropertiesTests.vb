@@ -1,31 +1,46 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Xunit
 Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
-''' <summary>062's purge dialog, opened on three library valves; the ticked property is confirmed away and
-''' read back from the saved drawing.</summary>
+''' <summary>062's purge dialog, opened by HyDrawPurgeProperties behind its licence check on three library valves and
+''' driven by typed lines as in the host: every listed model property is confirmed away, read back from the saved drawing.
+''' The part's commands typed stop at the check.</summary>
 Public Class PurgePropertiesTests
+    ''' <summary>What a command runs after its licence check (the stand-in refuses every check).</summary>
+    Friend Shared Sub BehindTheCheck(ByVal Commands As Type, ByVal Name As String)
+        Commands.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Activator.CreateInstance(Commands), Nothing)
+    End Sub
+
     <Fact>
-    Public Sub Purge_RemovesTheTickedModelProperty()
+    Public Sub Commands_TypedStopAtTheLicenceCheck()
+        Dim Output As New StringWriter
+        Dim oHost As New AcadHost.Host(New StringReader(String.Join(vbLf, {"HyDrawRefreshProperties", "HyDrawPurgeProperties", "HyDrawUpdateProperties", "HyDrawConvertToHydraw", "HyDrawSchematicCheck"}) & vbLf), Output)
+        oHost.Start({GetType(HyDrawCAD_RefreshProperties.RefreshPropertiesCommands), GetType(HyDrawCAD_ConvertToHydraw.ConvertToHydrawCommand), GetType(HyDrawCAD_SchematicCheck.SchematicCheckCommand)}.Select(Function(t) t.Assembly.Location), Nothing)
+        oHost.Run()
+        Assert.DoesNotContain("Unknown command", Output.ToString())
+        Assert.DoesNotContain("Error", Output.ToString())
+        Assert.DoesNotContain("Select", Output.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub Purge_RemovesTheListedModelProperties()
         Dim Saved As String = Path.Combine(Path.GetTempPath(), "purge-" & Guid.NewGuid.ToString("N") & ".dwg")
         Dim oIds As ObjectIdCollection = ItemIDTests.ThreeValves()
-        Dim oHost As New AcadHost.Host(New StringReader("SAVE " & Saved & vbLf), New StringWriter())
-        Dim oConfirm As EventHandler = Sub()
-                                           For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm").ToArray
-                                               f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
-                                           Next
-                                       End Sub
-        AddHandler System.Windows.Forms.Application.Idle, oConfirm
-        HyDrawCAD_RefreshProperties.frmPurgeProperties.SetResourceManager(New VestLocalization.ResManager)
-        Dim oForm As New HyDrawCAD_RefreshProperties.frmPurgeProperties(oIds, True, False, False, False)
-        oForm.Show()
-        Dim oList As CheckedListBox = oForm.Controls.Find("ChkBoxModelData", True)(0)
-        oList.SetItemChecked(oList.Items.Cast(Of Object).Select(Function(i) CStr(i.InternalName)).ToList().IndexOf("Description"), True)
-        CType(oForm.Controls.Find("ButtOK", True)(0), Button).PerformClick()
-        RemoveHandler System.Windows.Forms.Application.Idle, oConfirm
+        Dim Typed As New StringReader(String.Join(" ", oIds.Cast(Of ObjectId).Select(Function(id) id.Handle.ToString())) & vbLf & vbLf &
+            "click ButtSelectNext" & vbLf & "choose ChkBoxModelData Description" & vbLf & "click BtnMAll1" & vbLf & "click ButtOK" & vbLf & "SAVE " & Saved & vbLf)
+        Dim oHost As New AcadHost.Host(Typed, New StringWriter())
+        Dim Said As New StringWriter
+        HostDialogs.Dialogs.Attach(AddressOf Typed.ReadLine, Said, Sub(Line) Return)
+        Try
+            BehindTheCheck(GetType(HyDrawCAD_RefreshProperties.RefreshPropertiesCommands), "ShowPurgeProperties")
+        Finally
+            HostDialogs.Dialogs.Detach()
+        End Try
         oHost.Run()
+        Assert.DoesNotContain("error", Said.ToString())
         Application.DocumentManager.Open(Saved, False)
         Dim oProps As New ObvaRia.SymbolProperty(Application.DocumentManager.MdiActiveDocument)
         Dim oSaved = oIds.Cast(Of ObjectId).Select(Function(id) Application.DocumentManager.MdiActiveDocument.Database.GetObjectId(False, id.Handle, 0)).ToArray()

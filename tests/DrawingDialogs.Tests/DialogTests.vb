@@ -7,8 +7,8 @@ Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>058's copy-properties dialog, reached by its own entry (GetInstance), on two relief valves of
-''' the shipped library; the copied property is read back from the saved drawing.</summary>
+''' <summary>058's copy-properties dialog, opened by HyDrawCopyProperties, on two relief valves of the shipped
+''' library; the copied property is read back from the saved drawing. The commands typed stop at the licence check.</summary>
 Public Class DialogTests
     Private Shared ReadOnly Library As String = Path.Combine(Path.GetDirectoryName(GetType(DialogTests).Assembly.Location), "HyDrawLibrary")
     Private ReadOnly Saved As String = Path.Combine(Path.GetTempPath(), "dialogs-" & Guid.NewGuid.ToString("N") & ".dwg")
@@ -22,12 +22,28 @@ Public Class DialogTests
         Return SymbolId
     End Function
 
+    ''' <summary>What a command runs after its licence check (the stand-in refuses every check).</summary>
+    Friend Shared Sub BehindTheCheck(ByVal Commands As Type, ByVal Name As String)
+        Commands.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Activator.CreateInstance(Commands), Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub Commands_TypedStopAtTheLicenceCheck()
+        Dim Output As New StringWriter
+        Dim oHost As New AcadHost.Host(New StringReader(String.Join(vbLf, {"HyDrawCopyProperties", "HyDrawMatchConnectionProperties", "HyDrawRotateDisplayText", "HyDrawInsertFromBOM"}) & vbLf), Output)
+        oHost.Start({GetType(HyDrawCAD_CopyProperties.CopyPropertiesCommands), GetType(HyDrawCAD_RotateDisplayText.RotateDisplayTextCommand), GetType(HyDrawCAD_PartsList.InsertFromBOMCommand)}.Select(Function(t) t.Assembly.Location), Nothing)
+        oHost.Run()
+        Assert.DoesNotContain("Unknown command", Output.ToString())
+        Assert.DoesNotContain("Error", Output.ToString())
+        Assert.Empty(System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible))
+    End Sub
+
     <Fact>
     Public Sub CopyCompProperty_CopiesTheModelDataToTheTarget()
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
-        Dim oHost As New AcadHost.Host(New StringReader("SAVE " & Saved & vbLf), New StringWriter())
+        Dim oHost As New AcadHost.Host(New StringReader(""), New StringWriter())
         oHost.Start(New String() {}, Nothing)
         Dim Source As ObjectId = InsertValve(0), Target As ObjectId = InsertValve(3)
         Dim oProps As New ObvaRia.SymbolProperty(Application.DocumentManager.MdiActiveDocument)
@@ -38,9 +54,10 @@ Public Class DialogTests
             oProps.SaveModelProperties(oSymbol, oModel)
             tr.Commit()
         End Using
-        HyDrawCAD_CopyProperties.FCopyCompProperty.SetResourceManager(New VestLocalization.ResManager)
-        Dim oForm As Form = GetType(HyDrawCAD_CopyProperties.FCopyCompProperty).GetMethod("GetInstance", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {Source, New ObjectIdCollection({Target})})
-        oForm.Show()
+        ' HyDrawCopyProperties behind its licence check: the source, then the targets are selected.
+        oHost = New AcadHost.Host(New StringReader(Source.Handle.ToString() & vbLf & Target.Handle.ToString() & vbLf & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
+        BehindTheCheck(GetType(HyDrawCAD_CopyProperties.CopyPropertiesCommands), "ShowCopyProperties")
+        Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_CopyProperties.FCopyCompProperty).Single()
         CType(oForm.Controls.Find("CmdOk", True)(0), Button).PerformClick()
         oHost.Run()
         oHost.Stop()

@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Xunit
 Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
-''' <summary>058's match-connection dialog, opened on a pressure line; OK picks a drain line by its handle
+''' <summary>058's match-connection dialog, opened by HyDrawMatchConnectionProperties on a pilot line; OK picks a drain line by its handle
 ''' the line keeps its type and layer, and the copied size, pressure and flows are read back from the saved drawing.</summary>
 Public Class MatchConnectionPropTests
     Private ReadOnly Saved As String = Path.Combine(Path.GetTempPath(), "match-" & Guid.NewGuid.ToString("N") & ".dwg")
@@ -38,9 +38,10 @@ Public Class MatchConnectionPropTests
             Target = AddLine(tr, 5, New TypedValue(1001, "ConnIdentity"), New TypedValue(1000, "B2"), New TypedValue(1000, "Drain"))
             tr.Commit()
         End Using
-        oHost = New AcadHost.Host(New StringReader(Target.Handle.ToString() & vbLf & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
-        Dim oForm As New HyDrawCAD_CopyProperties.FMatchConnectionProp(Source.ObjectId, "Pilot Line")
-        oForm.Show()
+        ' HyDrawMatchConnectionProperties behind its licence check: the pilot line is picked, then OK asks for the targets.
+        oHost = New AcadHost.Host(New StringReader(Source.Handle.ToString() & vbLf & Target.Handle.ToString() & vbLf & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
+        DialogTests.BehindTheCheck(GetType(HyDrawCAD_CopyProperties.CopyPropertiesCommands), "ShowMatchConnectionProperties")
+        Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_CopyProperties.FMatchConnectionProp).Single()
         CType(oForm.Controls.Find("CheckConnType", True)(0), CheckBox).Checked = False
         Assert.False(CType(oForm.Controls.Find("CheckCPFTT", True)(0), CheckBox).Enabled)
         CType(oForm.Controls.Find("CmdOk", True)(0), Button).PerformClick()

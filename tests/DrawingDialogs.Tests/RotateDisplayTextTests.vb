@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Xunit
 Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
-''' <summary>074's rotate dialog, reached by its entry (GetInstance), on a valve symbol that shows its Pressure, as
+''' <summary>074's rotate dialog, opened by HyDrawRotateDisplayText, on a valve symbol that shows its Pressure, as
 ''' 003's show/hide dialog leaves it; the turned text is read back from the saved drawing.</summary>
 Public Class RotateDisplayTextTests
     Private ReadOnly Saved As String = Path.Combine(Path.GetTempPath(), "rotate-" & Guid.NewGuid.ToString("N") & ".dwg")
@@ -37,10 +37,13 @@ Public Class RotateDisplayTextTests
             tr.AddNewlyCreatedDBObject(oXrec, True)
             tr.Commit()
         End Using
-        HyDrawCAD_RotateDisplayText.frmRotateDisplayText.SetResourceManager(New VestLocalization.ResManager)
-        Dim oForm As Form = HyDrawCAD_RotateDisplayText.frmRotateDisplayText.GetInstance(New ObjectIdCollection({oValve.ObjectId}))
-        oForm.Show()
-        CType(oForm.Controls.Find("listProperties", True)(0), ListBox).SelectedIndex = 0
+        ' HyDrawRotateDisplayText behind its licence check: the valve is selected.
+        oHost = New AcadHost.Host(New StringReader(oValve.Handle.ToString() & vbLf & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
+        DialogTests.BehindTheCheck(GetType(HyDrawCAD_RotateDisplayText.RotateDisplayTextCommand), "ShowRotateDisplayText")
+        Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_RotateDisplayText.frmRotateDisplayText).Single()
+        Dim oList As ListBox = CType(oForm.Controls.Find("listProperties", True)(0), ListBox)
+        Assert.Equal("Pressure", oList.GetItemText(oList.Items(0)))
+        oList.SelectedIndex = 0
         CType(oForm.Controls.Find("butRotateLeft", True)(0), Button).PerformClick()
         CType(oForm.Controls.Find("butOK", True)(0), Button).PerformClick()
         oHost.Run()

@@ -7,9 +7,8 @@ Imports HyDrawCAD2024_Utility
 Imports Xunit
 
 ''' <summary>
-''' The title block dialogs (no command opens them: each is reached by its own public entry) used
-''' under Xvfb on a drawing open in the AutoCAD stand-in's host, the result read from the saved
-''' drawing.
+''' The title block dialogs (opened by HyDrawInsertTitleBlock and HyDrawEditTitleBlock) used under Xvfb
+''' on a drawing open in the AutoCAD stand-in's host, the result read from the saved drawing.
 ''' </summary>
 Public Class TitleBlockTests
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "titleblock-tests")
@@ -55,8 +54,8 @@ Public Class TitleBlockTests
 
     ''' <summary>Starts the host on an empty drawing, with the template folder and A3 file set in
     ''' the options as a user does.</summary>
-    Private Shared Function StartHost(ByVal input As String, ByVal drawing As String) As AcadHost.Host
-        Dim host As New AcadHost.Host(New StringReader(input), New StringWriter())
+    Private Shared Function StartHost(ByVal input As TextReader, ByVal drawing As String) As AcadHost.Host
+        Dim host As New AcadHost.Host(input, New StringWriter())
         host.Start(New String() {}, drawing)
         Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim oSettings As Settings = CUtility.ReadData(doc)
@@ -83,36 +82,43 @@ Public Class TitleBlockTests
         Return CType(form.Controls.Find(name, True)(0), T)
     End Function
 
-    ''' <summary>Inserts the A3 template in an empty drawing, then edits two attributes in the edit
-    ''' dialog and saves.</summary>
+    ''' <summary>What a command runs after its licence check (the stand-in refuses every check).</summary>
+    Private Shared Sub BehindTheCheck(ByVal Name As String)
+        GetType(TitleBlockCommands).GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(New TitleBlockCommands, Nothing)
+    End Sub
+
+    ''' <summary>Inserts the A3 template in an empty drawing (HyDrawInsertTitleBlock), then edits two attributes
+    ''' (HyDrawEditTitleBlock) and saves: behind the commands' licence check, the dialogs driven by typed lines as in the host.</summary>
     Private Shared Function InsertAndEdit(ByVal saved As String) As Database
-        Dim host = StartHost("SAVE " & saved & vbLf, Nothing)
-        Using oInsert As New FInsertTitleBlock()
-            oInsert.Show()
-            Dim grid = Control(Of DataGridView)(oInsert, "dgvSheetSizes")
-            Assert.Equal("A3.dwg", grid.Rows(3).Cells(1).Value)
-            grid.CurrentCell = grid.Rows(3).Cells(0)
-            Control(Of Button)(oInsert, "CmdOk").PerformClick()
-            Assert.False(oInsert.Visible)
-        End Using
-        Dim loaded As Boolean
-        Using oEdit As New EditTitleBlock(loaded)
-            Assert.True(loaded)
-            oEdit.Show()
-            Dim grid = Control(Of DataGridView)(oEdit, "DGVTitleBlock")
-            Assert.Equal("title prompt", grid.Rows(0).Cells(0).Value)
-            grid.CurrentCell = grid.Rows(0).Cells(1)
-            grid.BeginEdit(True)
-            grid.EndEdit()
-            grid.Rows(0).Cells(1).Value = "Pump station hydraulic schematic"
-            grid.Rows(1).Cells(1).Value = Nothing
-            Control(Of Button)(oEdit, "CmdOk").PerformClick()
-        End Using
+        Dim typed As New StringReader(String.Join(vbLf, {"choose dgvSheetSizes A3.dwg", "click CmdOk", "choose DGVTitleBlock ""title prompt"" PropertyValue",
+            "set DGVTitleBlock ""Pump station hydraulic schematic""", "choose DGVTitleBlock ""drawnby prompt"" PropertyValue", "set DGVTitleBlock """"",
+            "click CmdOk", "SAVE " & saved}) & vbLf)
+        Dim host = StartHost(typed, Nothing)
+        Dim said As New StringWriter
+        HostDialogs.Dialogs.Attach(AddressOf typed.ReadLine, said, Sub(line) Return)
+        Try
+            BehindTheCheck("ShowInsertTitleBlock")
+            BehindTheCheck("ShowEditTitleBlock")
+        Finally
+            HostDialogs.Dialogs.Detach()
+        End Try
         host.Run()
+        Assert.DoesNotContain("error", said.ToString())
         Dim db As New Database(False, True)
         db.ReadDwgFile(saved, FileShare.Read, True, "")
         Return db
     End Function
+
+    <Fact>
+    Public Sub Commands_TypedStopAtTheLicenceCheck()
+        Dim output As New StringWriter
+        Dim host As New AcadHost.Host(New StringReader("HyDrawInsertTitleBlock" & vbLf & "HyDrawEditTitleBlock" & vbLf), output)
+        host.Start({GetType(TitleBlockCommands).Assembly.Location}, Nothing)
+        host.Run()
+        Assert.DoesNotContain("Unknown command", output.ToString())
+        Assert.DoesNotContain("message", output.ToString())
+        Assert.Empty(Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible))
+    End Sub
 
     <Fact>
     Public Sub InsertThenEdit_TemplateIsClonedAndEditedValuesGoToAttributesAndXData()
@@ -146,7 +152,7 @@ Public Class TitleBlockTests
         Dim saved As String = Path.Combine(Dir, "imported.dwg")
         Using InsertAndEdit(saved)
         End Using
-        Dim host = StartHost("SAVE " & saved & vbLf, saved)
+        Dim host = StartHost(New StringReader("SAVE " & saved & vbLf), saved)
         Dim file As String = Path.Combine(Dir, "attributes.txt")
         IO.File.WriteAllLines(file, {"", "Block Name" & vbTab & "drawnby prompt" & vbTab & "unknown", "HyDraw Title Block" & vbTab & "J. Doe" & vbTab & "x"})
         Dim loaded As Boolean

@@ -46,6 +46,13 @@ namespace HostDialogs
                 timer = NewTimer();
         }
 
+        /// <summary>Stops answering (a test that typed into dialogs leaves the others to theirs).</summary>
+        public static void Detach()
+        {
+            timer?.Dispose();
+            timer = null;
+        }
+
         private static Timer NewTimer()
         {
             var t = new Timer { Interval = 20 };
@@ -180,7 +187,7 @@ namespace HostDialogs
             if (control is CheckBox check) check.Checked = value == "1";
             else if (control is RadioButton option) option.Checked = value == "1";
             else if (control is NumericUpDown number) number.Value = decimal.Parse(value, System.Globalization.CultureInfo.InvariantCulture);
-            else if (control is DataGridView grid && grid.EditingControl != null) grid.EditingControl.Text = value; // typed into the cell's editor
+            else if (control is DataGridView grid && (grid.IsCurrentCellInEditMode || grid.BeginEdit(true)) && grid.EditingControl != null) grid.EditingControl.Text = value; // typed into the cell
             else if (control is DataGridView grid2) grid2.CurrentCell.Value = value;
             else if (control is PropertyGrid properties) SetProperty(properties, value);
             else if (list != null && index >= 0) list.SelectedIndex = index;

@@ -1,0 +1,37 @@
+Imports System.IO
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Xunit
+Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
+
+''' <summary>024's insert-from-BOM dialog, opened by HyDrawInsertFromBOM behind its licence check and driven by typed lines
+''' as in the host: a parts list chosen in the file dialog, its P-200-A row (quantity 2) inserted from the shipped library.</summary>
+Public Class InsertFromBOMTests
+    <Fact>
+    Public Sub Insert_PlacesTheRowsSymbolOncePerUnit()
+        Dim Dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "bom-" & Guid.NewGuid.ToString("N"))).FullName
+        Dim Book As String = Path.Combine(Dir, "BOM.xlsx"), Saved As String = Path.Combine(Dir, "bom.dwg")
+        Using oPackage As New OfficeOpenXml.ExcelPackage(New FileInfo(Book))
+            oPackage.Workbook.Worksheets.Add("BOM").Cells("A1").LoadFromArrays({New Object() {"Item", "Model Code", "Qty"}, New Object() {"1", "P-200-A", "2"}})
+            oPackage.Save()
+        End Using
+        Dim Library As String = Path.Combine(Path.GetDirectoryName(GetType(InsertFromBOMTests).Assembly.Location), "HyDrawLibrary")
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility With {.DataPath = Path.Combine(Library, "Data"), .SymbolLibraryPath = Path.Combine(Library, "Symbols")}
+        Dim Typed As New StringReader(String.Join(vbLf, {"set TxtStartingRowNo 1", "click ButtBrowse", "set fileNameComboBox " & Book, "click Open",
+            "choose LVBOM P-200-A", "click ButtInsert", "0,0", "click OK", "10,0", "click OK", "click ButtCancel", "SAVE " & Saved}) & vbLf)
+        Dim oHost As New AcadHost.Host(Typed, New StringWriter())
+        oHost.Start(New String() {}, Nothing)
+        HostDialogs.Dialogs.Attach(AddressOf Typed.ReadLine, New StringWriter(), Sub(Line) Return)
+        Try
+            DialogTests.BehindTheCheck(GetType(HyDrawCAD_PartsList.InsertFromBOMCommand), "ShowInsertFromBOM")
+        Finally
+            HostDialogs.Dialogs.Detach()
+        End Try
+        oHost.Run()
+        Dim oDoc = Application.DocumentManager.Open(Saved, False)
+        Dim oProps As New ObvaRia.SymbolProperty(oDoc)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead)
+            Assert.Equal({"P-200-A", "P-200-A"}, ms.Cast(Of ObjectId).Where(Function(id) TypeOf tr.GetObject(id, OpenMode.ForRead) Is BlockReference).Select(Function(id) oProps.GetPropertyStoredInXRecord(id, "ModelCode")).ToArray())
+        End Using
+    End Sub
+End Class
