@@ -20,8 +20,9 @@ Partial Public Class ComponentData
         Return oConn.Table(TypeColumns & "WHERE ApplicationID=@p0 AND IsAccessory=1 ORDER BY ComponentType", ApplicationID)
     End Function
 
+    ''' <summary>The names of the component types with these IDs (column 0), with their IDs (column 1).</summary>
     Public Function GetComponentTypeNames(ByVal ComponentTypeIDs As DataTable) As DataTable
-        Return oConn.Table(TypeColumns & "WHERE ComponentTypeID IN (@p0)", CObj(ComponentTypeIDs.AsEnumerable.Select(Function(r) r(0)).ToArray))
+        Return oConn.Table("SELECT ComponentType, ComponentTypeID FROM ComponentType WHERE ComponentTypeID IN (@p0) ORDER BY ComponentType", CObj(ComponentTypeIDs.AsEnumerable.Select(Function(r) r(0)).ToArray))
     End Function
 
     Public Function CompTypeExists(ByVal ComponentType As String, ByVal ApplicationID As Integer) As Boolean
@@ -56,8 +57,9 @@ Partial Public Class ComponentData
         Return oConn.Table("SELECT ComponentTypeGroupID, ComponentTypeGroup, InternalName FROM ComponentTypeGroup ORDER BY ComponentTypeGroup")
     End Function
 
+    ''' <summary>The groups of the application's types; the group's name (column 1) is also its GroupDisplayName, which the explorer sorts on.</summary>
     Public Function GetComponentTypeGroup(ByVal ApplicationID As Integer, ByVal IsAccessory As Boolean, ByVal IsSubSystem As Boolean) As DataTable
-        Return oConn.Table("SELECT ComponentTypeGroupID, ComponentTypeGroup, InternalName FROM ComponentTypeGroup WHERE ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentType WHERE ApplicationID=@p0 AND IsAccessory=@p1 AND IsSubSystem=@p2) ORDER BY ComponentTypeGroup", ApplicationID, If(IsAccessory, 1, 0), If(IsSubSystem, 1, 0))
+        Return oConn.Table("SELECT ComponentTypeGroupID, ComponentTypeGroup AS GroupDisplayName, InternalName FROM ComponentTypeGroup WHERE ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentType WHERE ApplicationID=@p0 AND IsAccessory=@p1 AND IsSubSystem=@p2) ORDER BY ComponentTypeGroup", ApplicationID, If(IsAccessory, 1, 0), If(IsSubSystem, 1, 0))
     End Function
 
     Public Function GetComponentTypeGroupName(ByVal CompType As String) As String
@@ -80,8 +82,9 @@ Partial Public Class ComponentData
         Return oConn.Table(TypeColumns & "WHERE ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentTypeGroup WHERE InternalName=@p0) ORDER BY ComponentType", GroupInternalName)
     End Function
 
+    ''' <summary>The application's types of the group: the type's name (column 0), its ID (column 1).</summary>
     Public Function GetCompTypeFromCompGroupAndAppID(ByVal GroupInternalName As String, ByVal ApplicationID As Integer) As DataTable
-        Return oConn.Table(TypeColumns & "WHERE ApplicationID=@p1 AND ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentTypeGroup WHERE InternalName=@p0) ORDER BY ComponentType", GroupInternalName, ApplicationID)
+        Return oConn.Table("SELECT ComponentType, ComponentTypeID, InternalName FROM ComponentType WHERE ApplicationID=@p1 AND ComponentTypeGroupID IN (SELECT ComponentTypeGroupID FROM ComponentTypeGroup WHERE InternalName=@p0) ORDER BY ComponentType", GroupInternalName, ApplicationID)
     End Function
 
     Public Function GetCompTypeIdByCompTypeGroupId(ByVal GroupID As Integer) As DataTable
@@ -113,10 +116,16 @@ Partial Public Class ComponentData
         Return oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE Scope='Component' AND IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.ApplicationID=@p0 GROUP BY PropertyID HAVING COUNT(*)=(SELECT COUNT(*) FROM ComponentType WHERE ApplicationID=@p0)) ORDER BY SortKey", ApplicationID)
     End Function
 
-    ''' <summary>The properties every accessory type (of an application, of the types in a table, or of one type) has.</summary>
+    ''' <summary>The properties every accessory type (of an application, of the types in a table, or of one type) has, after the model's own columns (as TypeProperties gives them).</summary>
     Private Function AccessoryCommon(ByVal TypeFilter As String, ParamArray Values() As Object) As DataTable
-        Return oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.IsAccessory=1 AND " & TypeFilter &
+        Dim oTable As DataTable = oConn.Table("SELECT " & PropertyColumns & " FROM Properties WHERE IsDesign=0 AND PropertyID IN (SELECT PropertyID FROM CompTypeProperty t JOIN ComponentType c ON c.ComponentTypeID=t.ComponentTypeID WHERE c.IsAccessory=1 AND " & TypeFilter &
                            " GROUP BY PropertyID HAVING COUNT(*)=(SELECT COUNT(*) FROM ComponentType c WHERE c.IsAccessory=1 AND " & TypeFilter & ")) ORDER BY SortKey", Values)
+        For Each sName As String In {"PartNumber", "BaseModel", "Manufacturer", "ModelCode"}
+            Dim oRow As DataRow = oTable.NewRow()
+            oRow.ItemArray = {0, sName, sName, 0, 0, 0}
+            oTable.Rows.InsertAt(oRow, 0)
+        Next
+        Return oTable
     End Function
 
     Public Function GetAccesCommonProperties(ByVal ApplicationID As Integer) As DataTable
@@ -124,7 +133,7 @@ Partial Public Class ComponentData
     End Function
 
     Public Function GetAccesCommonProperties(ByVal CompIDTable As DataTable) As DataTable
-        Return AccessoryCommon("c.ComponentTypeID IN (@p0)", CObj(CompIDTable.AsEnumerable.Select(Function(r) r(0)).ToArray))
+        Return AccessoryCommon("c.ComponentTypeID IN (@p0)", CObj(CompIDTable.AsEnumerable.Select(Function(r) r("ComponentTypeID")).ToArray))
     End Function
 
     Public Function GetAccesCommonProperties(ByVal ComponentType As String) As DataTable
@@ -148,7 +157,7 @@ Partial Public Class ComponentData
     End Function
 
     Public Function GetDesignProperties(ByVal InternalName As String) As DataTable
-        Return oConn.Table("SELECT " & PropertyColumns & ", SearchOperator, SearchDeviation, LinkedModelPropertyID FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName)
+        Return oConn.Table("SELECT " & PropertyColumns & ", SearchOperator, SearchDeviation, LinkedModelPropertyID AS ModelPropertyID FROM Properties WHERE IsDesign=1 AND InternalName=@p0", InternalName)
     End Function
 
     Public Function GetPropertyDetailsByID(ByVal PropertyID As Integer) As DataTable
@@ -241,7 +250,8 @@ Partial Public Class ComponentData
     End Function
 
     Public Function SelectPumpMotorAdaptor(ByVal FTFLength As Double, ByVal FrameSize As String, ByVal PumpMount As String, ByVal ApplicationID As Integer) As DataTable
-        Return oConn.Table("SELECT * FROM PumpMotorAdaptor WHERE FrameSize=@p0 AND PumpMount=@p1 AND (@p2<=0 OR FTFLength>=@p2) AND ApplicationID=@p3 ORDER BY FTFLength", FrameSize, PumpMount, FTFLength, ApplicationID)
+        ' No frame size or pump mount (no motor or pump beside the adaptor) leaves it out, as in the search below.
+        Return oConn.Table("SELECT * FROM PumpMotorAdaptor WHERE (@p0='' OR FrameSize=@p0) AND (@p1='' OR PumpMount=@p1) AND (@p2<=0 OR FTFLength>=@p2) AND ApplicationID=@p3 ORDER BY FTFLength", If(FrameSize, ""), If(PumpMount, ""), FTFLength, ApplicationID)
     End Function
 
     Public Function SelectPumpMotorAdaptor(ByVal Manufacturers As String(), ByVal ModelCodeOrPartNumber As String, ByVal FTFLength As Double, ByVal FrameSize As String, ByVal PumpMount As String, ByVal SearchCriteria As String(), ByVal SearchCondition As String(), ByVal IsModelCodeSearch As Boolean, ByVal ApplicationID As Integer, ByVal IsItalian As Boolean) As DataTable

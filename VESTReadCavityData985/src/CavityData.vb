@@ -47,6 +47,7 @@ Namespace Extensions.classes
         ''' <summary>The stored text of a parameter, without its dimension name; "" when there is none.</summary>
         Private Function GetValue(ByVal strName As String) As String
             Dim strValue As String = GetStored(strName)
+            If GetParamName(strName) = "" Then Return strValue.Trim()
             Return strValue.Substring(strValue.IndexOf(";"c) + 1).Trim()
         End Function
 
@@ -57,10 +58,10 @@ Namespace Extensions.classes
             Return oParameter.GetStringValue()
         End Function
 
-        ''' <summary>The dimension name stored before the value; "" when there is none.</summary>
+        ''' <summary>The dimension name (D and its number) stored before the value; "" when there is none, as in a value of several parts (envelope data).</summary>
         Private Function GetParamName(ByVal strName As String) As String
             Dim strValue As String = GetStored(strName)
-            If strValue.IndexOf(";"c) < 0 Then Return ""
+            If Not Text.RegularExpressions.Regex.IsMatch(strValue, "^\s*D\d+(@[^;]*)?;") Then Return ""
             Return strValue.Substring(0, strValue.IndexOf(";"c)).Trim()
         End Function
 
@@ -624,7 +625,23 @@ Namespace Extensions.classes
             Return Nothing
         End Function
 
+        ''' <summary>The sketch of the cavity's centre point on its face, whose attribute Cavity-ID-... refers to the cavity (as
+        ''' the product draws a cavity); a cavity without one has its profile sketch.</summary>
         Public Function GetCavitySelectionSketch(ByRef oSketch As Sketch) As Boolean
+            Dim oFeature As Feature = oPartDoc.FirstFeature()
+            While oFeature IsNot Nothing
+                Dim oSub As Feature = oFeature.GetFirstSubFeature()
+                If oFeature.GetTypeName2() = "ProfileFeature" AndAlso oSub IsNot Nothing AndAlso oSub.Name.StartsWith("Cavity-ID") AndAlso
+                   CType(CType(oSub.GetSpecificFeature2(), SolidWorks.Interop.sldworks.Attribute).GetParameter("REFFEATUREID"), Parameter).GetStringValue() = CavityID Then
+                    oSketch = oFeature.GetSpecificFeature2()
+                    Return True
+                End If
+                oFeature = oFeature.GetNextFeature()
+            End While
+            Return GetProfileSketch(oSketch)
+        End Function
+
+        Private Function GetProfileSketch(ByRef oSketch As Sketch) As Boolean
             Dim oSketchFeature As Feature = GetSketchFeature(0)
             If oSketchFeature Is Nothing Then Return False
             oSketch = oSketchFeature.GetSpecificFeature2()
@@ -662,7 +679,7 @@ Namespace Extensions.classes
         Private Function GetCenter() As Double()
             Dim dCenter() As Double = GetTriple("CavityCenterData")
             Dim oSketch As Sketch = Nothing
-            If dCenter IsNot Nothing OrElse Not GetCavitySelectionSketch(oSketch) OrElse oSketch.GetSketchPointsCount2() = 0 Then Return dCenter
+            If dCenter IsNot Nothing OrElse Not GetProfileSketch(oSketch) OrElse oSketch.GetSketchPointsCount2() = 0 Then Return dCenter
             Dim oOrigin As SketchPoint = oSketch.GetSketchPoints2()(0)
             Dim oTransform As MathTransform = CType(oSketch.ModelToSketchTransform, MathTransform).Inverse()
             Return CType(oApp.GetMathUtility(), MathUtility).CreatePoint(New Double() {oOrigin.X, oOrigin.Y, oOrigin.Z}).MultiplyTransform(oTransform).ArrayData
@@ -675,8 +692,23 @@ Namespace Extensions.classes
             Return True
         End Function
 
-        Public Function CavityAxis(ByRef oVector As MathVector) As Boolean
+        ''' <summary>The stored axis; when none is stored (as for the centre), the profile sketch's first construction line, the revolve axis, from its start to its end in model coordinates.</summary>
+        Private Function GetAxis() As Double()
             Dim dAxis() As Double = GetTriple("CavityAxisData")
+            Dim oSketch As Sketch = Nothing
+            If dAxis IsNot Nothing OrElse Not GetProfileSketch(oSketch) Then Return dAxis
+            For Each oLine As SketchSegment In oSketch.GetSketchSegments()
+                If oLine.ConstructionGeometry Then
+                    Dim oStart As SketchPoint = oLine.GetStartPoint2(), oEnd As SketchPoint = oLine.GetEndPoint2()
+                    Dim oAxis As MathVector = CType(oApp.GetMathUtility(), MathUtility).CreateVector(New Double() {oEnd.X - oStart.X, oEnd.Y - oStart.Y, oEnd.Z - oStart.Z})
+                    Return CType(CType(oAxis.MultiplyTransform(CType(oSketch.ModelToSketchTransform, MathTransform).Inverse()), MathVector).Normalise(), MathVector).ArrayData
+                End If
+            Next
+            Return Nothing
+        End Function
+
+        Public Function CavityAxis(ByRef oVector As MathVector) As Boolean
+            Dim dAxis() As Double = GetAxis()
             If dAxis Is Nothing Then Return False
             oVector = CType(oApp.GetMathUtility(), MathUtility).CreateVector(dAxis)
             Return True
@@ -688,9 +720,22 @@ Namespace Extensions.classes
             Return oMathUtility.CreatePoint(dCenter)
         End Function
 
-        ''' <summary>Moves the cavity's centre to the point (in model coordinates).</summary>
+        ''' <summary>Moves the cavity to the point (in model coordinates): the points of its sketches by the offset from its centre, and its stored centre.</summary>
         Public Sub MoveCavity(ByVal oPoint As MathPoint, ByVal bUpdate As Boolean)
             Dim dPoint() As Double = oPoint.ArrayData
+            Dim dCenter() As Double = GetCenter()
+            Dim i As Integer = 0
+            Dim oSketchFeature As Feature = GetSketchFeature(0)
+            While dCenter IsNot Nothing AndAlso oSketchFeature IsNot Nothing
+                Dim oSketch As Sketch = oSketchFeature.GetSpecificFeature2()
+                Dim oOffset As MathVector = CType(oApp.GetMathUtility(), MathUtility).CreateVector(New Double() {dPoint(0) - dCenter(0), dPoint(1) - dCenter(1), dPoint(2) - dCenter(2)})
+                Dim d() As Double = CType(oOffset.MultiplyTransform(oSketch.ModelToSketchTransform), MathVector).ArrayData
+                For Each oSketchPoint As SketchPoint In oSketch.GetSketchPoints2()
+                    oSketchPoint.SetCoords(oSketchPoint.X + d(0), oSketchPoint.Y + d(1), oSketchPoint.Z + d(2))
+                Next
+                i += 1
+                oSketchFeature = GetSketchFeature(i)
+            End While
             Dim oParameter As Parameter = oAttset.GetParameter("CavityCenterData")
             If oParameter IsNot Nothing Then oParameter.SetStringValue2(String.Join(";", dPoint.Take(3).Select(Function(d) d.ToString(Globalization.CultureInfo.InvariantCulture))), swInConfigurationOpts_e.swAllConfiguration, "")
             If bUpdate Then Update(True)
@@ -710,12 +755,15 @@ Namespace Extensions.classes
         ''' <summary>The undercuts whose parent cavity (Free1) is this cavity, as mUndercutData.</summary>
         Public Function GetUndercutsAttachedWithThisCavity() As Collection
             Dim colUndercuts As New Collection
+            ' An undercut's attribute holds its sizes in metres and its radius (as Slots.DrawUndercutFeature writes it); they are
+            ' given in the cavity's unit, the diameter whole.
+            Dim InUnit = Function(strValue As String) CStr(Math.Round(New Utility().GetValueFromInternalUnit(Val(strValue), LengthUnit), 6))
             For Each oFeature As Feature In LayoutVariables.GetCavityFeatures(oApp, oPartDoc, LengthUnit)
                 Dim oUndercut As New CavityData(oApp, oFeature, oPartDoc, LengthUnit)
                 If oUndercut.oAttset.GetParameter("IsBuiltInCavity") IsNot Nothing AndAlso oUndercut.Free1 = CavityID Then
                     colUndercuts.Add(New mUndercutData With {
-                        .UndercutID = oUndercut.CavityID, .Diameter = oUndercut.Circle0Dia, .Depth = oUndercut.Circle0Depth,
-                        .Height = oUndercut.Circle0Angle, .Offset = oUndercut.GetValue("Centeroffset"), .Rotation = Val(oUndercut.AngleAlpha),
+                        .UndercutID = oUndercut.CavityID, .Diameter = InUnit(2 * Val(oUndercut.Circle0Dia)), .Depth = InUnit(oUndercut.Circle0Depth),
+                        .Height = InUnit(oUndercut.Circle0Angle), .Offset = InUnit(oUndercut.GetValue("Centeroffset")), .Rotation = Val(oUndercut.AngleAlpha),
                         .IsBuiltInCavity = oUndercut.IsBulitInUC, .ParentCavityPortIndex = CShort(Val(oUndercut.Free10))})
                 End If
             Next
