@@ -48,6 +48,13 @@ namespace HostDialogs
                 timer = NewTimer();
         }
 
+        /// <summary>Stops answering (a test that typed into dialogs leaves the others to theirs).</summary>
+        public static void Detach()
+        {
+            timer?.Dispose();
+            timer = null;
+        }
+
         private static Timer NewTimer()
         {
             var t = new Timer { Interval = 20 };
@@ -143,7 +150,11 @@ namespace HostDialogs
             return found ?? throw new ArgumentException("no control " + name + " in an open dialog");
         }
 
-        private static object Field(Control owner, string name)
+        private static object Field(Control owner, string name) => Field((object)owner, name) ??
+            // A file dialog's form (Mono's): its controls are held by the dialog it shows.
+            (owner.GetType().GetField("owner", BindingFlags.Instance | BindingFlags.NonPublic)?.GetValue(owner) is CommonDialog dialog ? Field((object)dialog, name) : null);
+
+        private static object Field(object owner, string name)
         {
             for (var type = owner.GetType(); type != typeof(Control) && type != null; type = type.BaseType)
             {
@@ -199,10 +210,12 @@ namespace HostDialogs
             if (control is CheckBox check) check.Checked = value == "1";
             else if (control is RadioButton option) option.Checked = value == "1";
             else if (control is NumericUpDown number) number.Value = decimal.Parse(value, System.Globalization.CultureInfo.InvariantCulture);
-            else if (control is DataGridView grid)
+            else if (control is DataGridView grid && !(grid.CurrentCell is DataGridViewCheckBoxCell) && (grid.IsCurrentCellInEditMode || grid.BeginEdit(true)) && grid.EditingControl != null)
+                grid.EditingControl.Text = value; // typed into the cell
+            else if (control is DataGridView grid2)
             {
-                if (grid.CurrentCell is DataGridViewCheckBoxCell) grid.EndEdit();
-                grid.CurrentCell.Value = grid.CurrentCell is DataGridViewCheckBoxCell ? (object)(value == "1") : value;
+                if (grid2.CurrentCell is DataGridViewCheckBoxCell) grid2.EndEdit();
+                grid2.CurrentCell.Value = grid2.CurrentCell is DataGridViewCheckBoxCell ? (object)(value == "1") : value;
             }
             else if (control is PropertyGrid properties) SetProperty(properties, value);
             else if (list != null && index >= 0) list.SelectedIndex = index;
