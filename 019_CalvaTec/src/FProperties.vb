@@ -30,7 +30,15 @@ Public Class FProperties
         Text = resManager.GetString("Properties")
         OK_Button.Text = resManager.GetString("OK")
         Cancel_Button.Text = resManager.GetString("Cancel")
-        LstProperties.DataSource = CommonFunc.GetComponentDataObject().GetProperties()
+        Dim oProperties As DataTable = CommonFunc.GetComponentDataObject().GetProperties()
+        ' The model's own columns (the ERP key ModelCode or PartNumber among them) come first, named as the library names them.
+        For Each sName As String In {"PartNumber", "BaseModel", "Manufacturer", "ModelCode"}
+            Dim oRow As DataRow = oProperties.NewRow()
+            oRow("InternalName") = sName
+            oRow("DisplayName") = sName
+            oProperties.Rows.InsertAt(oRow, 0)
+        Next
+        LstProperties.DataSource = oProperties
         LstProperties.DisplayMember = "DisplayName"
         LstProperties.ValueMember = "InternalName"
     End Sub

@@ -13,6 +13,9 @@ Public Class InsertFromBOMCommand
     Private Sub ShowInsertFromBOM()
         fInsertfromBOM.SetResourceManager(New VestLocalization.ResManager)
         Dim oDialog As fInsertfromBOM = fInsertfromBOM.GetInstance()
-        If oDialog IsNot Nothing Then Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(oDialog)
+        If oDialog Is Nothing Then Exit Sub
+        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(oDialog)
+        ' A closed dialog is let go, so that the next start makes a new one.
+        oDialog.Dispose()
     End Sub
 End Class

@@ -67,7 +67,8 @@ Public Class OptionsTests
         Assert.Equal(DialogResult.Cancel, New CSettings().showOptions(0))
     End Sub
 
-    ''' <summary>The page UpdateFromExcelSetting opens ("Update from excel") lists the sheets of the stored workbook and the first one's columns.</summary>
+    ''' <summary>The page UpdateFromExcelSetting opens ("Update from excel") lists the sheets of the stored workbook and the first one's
+    ''' columns, and maps the columns to library properties (the model code among them) into the XML beside the workbook.</summary>
     <Fact>
     Public Sub UpdateFromExcelPageListsTheWorkbooksSheetsAndColumns()
         Dim book As String = Path.Combine(Dir, "Parts.xlsx")
@@ -89,6 +90,22 @@ Public Class OptionsTests
             Assert.Equal("UpdateFromExcel", Find(Of TreeView)(dialog, "TreeAppSetting").SelectedNode.Name)
             Assert.Equal({"Valves", "Notes"}, Find(Of ComboBox)(dialog, "CmbExcelSheet").Items.Cast(Of String))
             Assert.Equal({"ModelCode", "MaxPressure"}, columns.Items.Cast(Of String))
+            ' Both columns are mapped (MaxPressure by its name, ModelCode picked in the property list) into the XML beside the workbook.
+            Dim page As ERPSettingsCtl = Find(Of ERPSettingsCtl)(dialog, "ErpSettingsCtl1")
+            Click(Find(Of Button)(page, "BtnSelection"))
+            Click(Find(Of Button)(page, "Button1"))
+            Find(Of DataGridView)(page, "DataGridViewMapProp").CurrentCell = Find(Of DataGridView)(page, "DataGridViewMapProp").Rows(0).Cells(1)
+            Dim typed As New StringReader("set LstProperties ModelCode" & vbLf & "click OK" & vbLf)
+            HostDialogs.Dialogs.Attach(AddressOf typed.ReadLine, New StringWriter(), Sub(line) Return)
+            Try
+                Click(Find(Of Button)(page, "BtnMapProperty"))
+            Finally
+                HostDialogs.Dialogs.Detach()
+            End Try
+            Click(Find(Of Button)(page, "BtnOK"))
+            Dim mapping As String = File.ReadAllText(Path.Combine(Dir, "UpdateFromExcelConfiguration.xml"))
+            Assert.Contains("InternalName=""ModelCode"" ColumnName=""ModelCode""", mapping)
+            Assert.Contains("InternalName=""MaxPressure"" ColumnName=""MaxPressure""", mapping)
         End Using
     End Sub
 

@@ -85,6 +85,16 @@ namespace HostDialogs
             catch (Exception ex) { Report(ex); }
             finally
             {
+                // A dialog that disposed itself inside its modal loop: .NET's loop ends then, Mono's waits for a quit
+                // message that the loop's context posts to the dialog's window, which is gone (with no form it goes to
+                // a window that lives).
+                var thread = typeof(Application).GetNestedType("MWFThread", BindingFlags.NonPublic)?.GetProperty("Current")?.GetValue(null);
+                if (dialog.IsDisposed && thread?.GetType().GetProperty("Context")?.GetValue(thread) is ApplicationContext loop && loop.MainForm == dialog)
+                {
+                    loop.MainForm = null;
+                    loop.ExitThread();
+                    loop.MainForm = dialog;
+                }
                 nested.Dispose();
                 busy.Remove(dialog);
             }
