@@ -247,9 +247,9 @@ Partial Public Class CavityByRevolution
 
             If oCavityStruct.IsFootPrint = True Then
 
-                ' featureColl and oCavityStructColl are both indexed from 1 and matched by
-                ' position. When the first feature is a hole-wizard feature, "BH" entries have no
-                ' matching feature, so a separate counter skips over them.
+                ' Revolve-cut cavities are found by their CavityID. When the first feature is a
+                ' hole-wizard feature, "BH" entries have no matching feature, so a separate counter
+                ' skips over them.
                 If featureColl IsNot Nothing Then
 
 
@@ -263,7 +263,7 @@ Partial Public Class CavityByRevolution
                                 bUnderCutExist = True
                             End If
                             If oCavityStructColl(i).CavityType.ToLowerInvariant = "CV".ToLowerInvariant Then
-                                CheckAndInsertUnderCutForCavity(oCavityStructColl(i), featureColl(i), oCavityLibrary, oCavityAddon)
+                                CheckAndInsertUnderCutForCavity(oCavityStructColl(i), oLayOut.GetCavityDataWithGUID(swApp, partDoc, oCavityStructColl(i).CavityID).swFeature, oCavityLibrary, oCavityAddon)
                             End If
                         Next
 
@@ -468,7 +468,7 @@ Partial Public Class CavityByRevolution
                                 bOringExist = True
                             End If
                             If oCavityStructColl(i).CavityType.ToLowerInvariant = "DH".ToLowerInvariant Then
-                                CheckAndInsertORingForCavityStructure(oCavityStructColl(i), featureColl(i), oCavityLibrary, oCavityAddon)
+                                CheckAndInsertORingForCavityStructure(oCavityStructColl(i), oLayOut.GetCavityDataWithGUID(swApp, partDoc, oCavityStructColl(i).CavityID).swFeature, oCavityLibrary, oCavityAddon)
                             End If
                         Next
                     Else

@@ -725,8 +725,8 @@ Public Class frmSpecifyLocation
         Public Ydim As String
     End Class
 
-    ''' <summary>What the mirror-copy dialog decided for a mirrored footprint.</summary>
-    Public Class MirrorFootprintInfo
+    ''' <summary>What the mirror-copy dialog decided for a mirrored footprint; a value, so an insert that is not mirrored reads it empty.</summary>
+    Public Structure MirrorFootprintInfo
         Public oCounterBoreColl As CCavityStructs
         Public IsThroughCntboreChecked As Boolean
         Public IsDrillFromBothEnds As Boolean
@@ -734,7 +734,7 @@ Public Class frmSpecifyLocation
         Public ChildCavityLocationMap As Dictionary(Of String, CavityLocation)
         Public AssemblyEnvelopeDimensions As String
         Public ThroughBoltHoleColl As List(Of CCavityStructure)
-    End Class
+    End Structure
 
     Private Shared myInstance As frmSpecifyLocation
     Private Shared resManager As ResManager

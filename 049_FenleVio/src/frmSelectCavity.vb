@@ -216,7 +216,7 @@ Public Class frmSelectCavity
     End Sub
     Private Sub frmSelectCavity_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         Try
-            myInstance.Dispose()
+            If Not myInstance.IsDisposed Then myInstance.Dispose()
             myInstance = Nothing
         Catch ex As Exception
             Exit Sub

@@ -99,8 +99,10 @@ Partial Public Class CCavityStructure
         Return CircleDia(Math.Max(0, NumberOfSteps - 1))
     End Function
 
+    ''' <summary>The drill's depth; "0" when there is no drill (a footprint's own structure), as its callers take it as a number.</summary>
     Public Function GetDrillDepth() As String
-        Return CircleDepth(Math.Max(0, NumberOfSteps - 1))
+        If NumberOfSteps = 0 Then Return "0"
+        Return CircleDepth(NumberOfSteps - 1)
     End Function
 
     Public Sub SetDrillDia(ByVal strValue As String)

@@ -171,9 +171,22 @@ Public Class EditCavityTests
     Public Sub InsertNewCavity_CutsTheLibraryCavityChosenInTheDialog()
         RunHost(MakePart(1), "1000", "call e InsertNewCavity", "set lstCavityName CVT-10-2", "set txtComponentID V1", "click cmdOK", "ray 0.03 0.01 0 0 -1 0", "click cmdOK")
         Dim oCavity As CavityData = Nothing
-        OpenOutput(oCavity, "V1-CV")
+        Dim oSketch As Sketch = OpenOutput(oCavity, "V1-CV").FeatureByName("V1-CV").GetFirstSubFeature().GetSpecificFeature2()
         Assert.True(oCavity.PrepareCavityForRead())
         Assert.Equal({"CV", "12.7", "48"}, {oCavity.CavityType, oCavity.GetCircleDia(4), oCavity.GetCircleDepth(4)})
+        ' The library's step angles shape the profile: flat shoulders, and the drill's point (59° to the axis) below its 48 mm.
+        Assert.Equal(-0.048 - 0.00635 / Math.Tan(59 * Math.PI / 180), CType(oSketch.GetSketchPoints2(), Object()).Cast(Of SketchPoint)().Min(Function(p) p.Y), 6)
+    End Sub
+
+    ''' <summary>A footprint from the library, from the insert dialog and from the schematic (not mirrored): its pattern is cut with the library's mandatory O-ring grooves on P and T.</summary>
+    <Theory>
+    <InlineData("call e InsertNewCavity", "set lstCavityName D03", "set txtComponentID M1", "click cmdOK")>
+    <InlineData("new cav VelviNex.Cavity", "call cav set_CavityName D03", "call cav set_LibraryName Standard", "call cav set_ComponentID M1", "call cav set_CavityID m1", "collect cavs $cav", "call e InsertCavityfromSchematic $cavs false true nothing false false")>
+    Public Sub InsertFootprint_CutsThePatternWithItsMandatoryGrooves(ParamArray strLines() As String)
+        RunHost(MakePart(1), "1000", strLines.Concat({"ray 0.03 0.01 0 0 -1 0", "click cmdOK"}).ToArray())
+        Dim oDoc As ModelDoc2 = OpenOutput(Nothing)
+        Assert.All({"M1-P", "M1-T", "M1-BH4", "M1-P-ORing", "M1-T-ORing"}, Sub(s) Assert.NotNull(oDoc.FeatureByName(s)))
+        Assert.Null(oDoc.FeatureByName("M1-BH3-ORing"))
     End Sub
 
     ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it.</summary>
@@ -245,7 +258,10 @@ Public Class EditCavityTests
         OpenOutput(oBoltHole, "M1-BH1")
         Assert.True(oBoltHole.PrepareCavityForRead())
         Assert.Equal({"5.5", "ISO 4401-03-Mirrored"}, {oBoltHole.GetCircleDia(0), oBoltHole.FootPrintOEMName})
-        OpenOutput(oGroove, "M1-A-ORing")
+        ' The library's mandatory grooves go on P and T, not on the bolt holes listed before them.
+        Dim oDoc As ModelDoc2 = OpenOutput(oGroove, "M1-A-ORing")
+        Assert.All({"M1-P-ORing", "M1-T-ORing"}, Sub(s) Assert.NotNull(oDoc.FeatureByName(s)))
+        Assert.Null(oDoc.FeatureByName("M1-BH3-ORing"))
         Assert.True(oGroove.PrepareCavityForRead())
         Assert.Equal({"14.5", "Groove", "EM-2"}, {oGroove.GetCircleDia(0), oGroove.GetMachineOperation(1), oGroove.GetMachineTool(1)})
     End Sub
