@@ -6,7 +6,7 @@ Imports VESTReadCavityData985.Extensions.classes
 ''' The envelope of a cavity: a sketch on the cavity's face (square to its axis), around its
 ''' centre, of the arcs and lines of its envelope data ("A;x1;y1;x2;y2;xc;yc" arcs from point 2 to
 ''' point 1 about the centre, "L;x1;y1;x2;y2" lines, offsets in the part's unit), turned by the
-''' footprint angle and named "cavity feature name-Envelope".
+''' footprint angle and named "cavity feature name-Envelope", with the reference "ENVELOPESKETCHID-..." to the cavity's ID.
 ''' </summary>
 Public Class CreateEnvelope
 
@@ -63,6 +63,11 @@ Public Class CreateEnvelope
         Dim oSketch As Feature = oPartDoc.Extension.GetLastFeatureAdded()
         oPartDoc.InsertSketch2(True)
         oSketch.Name = strName
+        ' The reference by which the cavity commands (Show/Hide Envelope, EditCavity's GetEnvelopeSketch) find the cavity's envelope.
+        Dim oDefinition As AttributeDef = oApp.DefineAttribute("VestMDTools")
+        oDefinition.AddParameter("REFFEATUREID", swParamType_e.swParamTypeString, 0, 0)
+        oDefinition.Register()
+        oDefinition.CreateInstance5(oPartDoc, oSketch, "ENVELOPESKETCHID-" & strName, 1, swInConfigurationOpts_e.swThisConfiguration).GetParameter("REFFEATUREID").SetStringValue2(oData.CavityID, swInConfigurationOpts_e.swThisConfiguration, "")
         If Not bShow Then
             oSketch.Select2(False, 0)
             oPartDoc.BlankSketch()

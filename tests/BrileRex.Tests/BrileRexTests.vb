@@ -62,12 +62,15 @@ Public Class EditCavityTests
         Assert.Contains(File.ReadAllLines(Path.Combine(strFolder, "out.txt")), Function(l) l.StartsWith(" ProfileFeature") AndAlso l.Contains("hidden=1"))
     End Sub
 
+    ''' <summary>Show/Hide Envelope hides the footprint envelopes and the assembly envelopes (as a copied cavity's envelope data draws them).</summary>
     <Fact>
-    Public Sub ShowHideFPEnvelope_HidesTheFootprintEnvelopes()
+    Public Sub ShowHideFPEnvelope_HidesTheFootprintAndAssemblyEnvelopes()
         Dim strPart As String = MakePart(1)
+        File.WriteAllText(strPart, File.ReadAllText(strPart).Replace("param.CavityAxisData=3:0;-1;0", "param.CavityAxisData=3:0;-1;0" & vbTab & "param.Free9=3:L;-10;-10;10;-10"))
         File.AppendAllText(strPart, "ProfileFeature" & vbTab & "Sketch9" & vbTab & "point=0,0,0" & vbLf & " Attribute" & vbTab & "EIDcv-0" & vbTab & "definition=VestMDTools" & vbTab & "param.REFFEATUREID=3:" & vbLf)
-        RunHost(strPart, "1000", "call e ShowHideFPEnvelope", "set chkFootprintEnvelope 0", "click cmdOK")
-        Assert.Contains(File.ReadAllLines(Path.Combine(strFolder, "out.txt")), Function(l) l.StartsWith("ProfileFeature" & vbTab & "Sketch9") AndAlso l.Contains("hidden=1"))
+        RunHost(strPart, "1000", "call e Copy Cut-Revolve0 false 0 0", "ray 0.02 0.01 0 0 -1 0", "set txtComponentID V2", "click cmdOK",
+                "call e ShowHideFPEnvelope", "set chkFootprintEnvelope 0", "set chkAssemblyEnvelope 0", "click cmdOK")
+        Assert.All({"Sketch9", "V2-CV-Envelope"}, Sub(s) Assert.Contains(File.ReadAllLines(Path.Combine(strFolder, "out.txt")), Function(l) l.StartsWith("ProfileFeature" & vbTab & s & vbTab) AndAlso l.Contains("hidden=1")))
     End Sub
 
     <Fact>
