@@ -55,7 +55,7 @@ Partial Public Class ExportToMDTools
         Dim isValidated As Boolean
 
         Dim mdtoolsValidation As Boolean
-        Dim xmlDataPopulator As Object
+        Dim xmlDataPopulator As Object = New IxmeMex.XmlDataPopulator
 
         ' Disabling the control keeps a second click from starting another run while this one is
         ' still going.

@@ -45,7 +45,11 @@ namespace System.Data.OleDb
         public override void Open()
         {
             string file = dataSource.Replace('\\', Path.DirectorySeparatorChar);
+            // Windows file names ignore case: the export's mmVESTMDToolsLibrary.mdb is the library's MMVESTMDToolsLibrary.mdb.
+            if (!File.Exists(file) && file.Length > 0 && Directory.Exists(Path.GetDirectoryName(file)))
+                file = Array.Find(Directory.GetFiles(Path.GetDirectoryName(file)), f => string.Equals(f, file, StringComparison.OrdinalIgnoreCase)) ?? file;
             if (!File.Exists(file)) throw new OleDbException("Could not find file '" + dataSource + "'.", null);
+            Inner.ConnectionString = "FailIfMissing=True;Data Source=" + file;
             OleDbException.Run(() => { Inner.Open(); return 0; });
         }
 

@@ -53,6 +53,37 @@ Public Class ExportToMDToolsTests
         oHost.Stop()
     End Sub
 
+    ''' <summary>
+    ''' The export's MDTools step on the same envelope: the partial XML that ShowExportToMDTools writes from the drawing
+    ''' is completed, through the connection string the Export button builds, from the shipped inch library: each D03
+    ''' cavity gets the steps of the footprint's cavity of its port. A cavity the library lacks stops it with its name.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportToMDToolsFillsThePartialXmlFromTheLibrary()
+        Dim oDrawing As New ManifoldDrawing("D03")
+        Dim Library As String = Path.Combine(ManifoldDrawing.Dir, "MDToolsLibrary")
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility With {.MDToolLibraryPath = Library}
+        Dim oHost As AcadHost.Host = oDrawing.Start(oDrawing.Envelope & vbLf & vbLf, New StringWriter())
+        DrameTix.ExportToMDTools.SetResourceManager(New VestLocalization.ResManager)
+        Using oExport As New DrameTix.ExportToMDTools
+            oDrawing.Answering(Sub() Assert.True(oExport.ShowExportToMDTools(), String.Join(vbLf, oDrawing.Messages)))
+        End Using
+        oHost.Stop()
+        Dim XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "_Rev1.xml")
+        Dim Connection As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source =  " & Library & "\InchVESTMDToolsLibrary.mdb"
+        Dim ErrMsg As String = String.Empty
+        Assert.True(New IxmeMex.XmlDataPopulator().AddDataToPartialXml(XmlPath, ErrMsg, Connection), ErrMsg)
+        Dim oXml As XElement = XElement.Load(XmlPath)
+        Dim oCavities = oXml.Descendants("Footprint").Elements("Cavity")
+        Assert.Equal({"P", "T", "P", "T"}, oCavities.Select(Function(c) c.Attribute("Port_Application_Name").Value))
+        Assert.All(oCavities, Sub(c) Assert.Equal({"0.295|0", "0.295|0.47"}, c.Descendants("Step").Select(Function(s) s.Attribute("Diameter").Value & "|" & s.Attribute("Depth").Value)))
+        Assert.Equal("0.846", oCavities.First().Attribute("X_Dim").Value)
+        oXml.Descendants("Footprint").First().SetAttributeValue("Footprint_Name", "D05")
+        oXml.Save(XmlPath)
+        Assert.False(New IxmeMex.XmlDataPopulator().AddDataToPartialXml(XmlPath, ErrMsg, Connection))
+        Assert.Contains("D05", ErrMsg)
+    End Sub
+
     ''' <summary>Each command is registered and, the licence stand-in refusing, ends at its check before any prompt.</summary>
     <Theory>
     <InlineData("HyDrawCavityBrowser")>
