@@ -259,7 +259,9 @@ namespace HostDialogs
                     place = item.Bounds;
                     break;
                 case DataGridView grid:
-                    var row = Item(name, text, grid.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow && r.Visible).ToList(), r => r.Cells.Cast<DataGridViewCell>().Select(c => Convert.ToString(c.FormattedValue)), r => null);
+                    // A row is listed by the texts of its shown cells (pictures left out).
+                    Func<DataGridViewRow, IEnumerable<string>> shown = r => r.Cells.Cast<DataGridViewCell>().Where(c => c.Visible && !(c.FormattedValue is Image)).Select(c => Convert.ToString(c.FormattedValue)).Where(t => t.Length > 0);
+                    var row = Item(name, text, grid.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow && r.Visible).ToList(), r => shown(r).Concat(r.Cells.Cast<DataGridViewCell>().Select(c => Convert.ToString(c.FormattedValue))), r => string.Join(" ", shown(r).Skip(1)));
                     var cell = column != null ? row.Cells.Cast<DataGridViewCell>().FirstOrDefault(c => Named(c.OwningColumn.Name, column) || Named(c.OwningColumn.HeaderText, column)) ?? throw new ArgumentException("no column " + column + " in " + name)
                         : row.Cells.Cast<DataGridViewCell>().FirstOrDefault(c => Named(Convert.ToString(c.FormattedValue), text)) ?? row.Cells.Cast<DataGridViewCell>().First(c => c.Visible);
                     grid.CurrentCell = cell;
