@@ -40,8 +40,9 @@ Public Class DrameTixCommands
         If Not IsLicensed() Then Exit Sub
         ExportToMDTools.SetResourceManager(New ResManager)
         Dim oExport As New ExportToMDTools
-        ExportToMDToolsPaletteSet = ShowInPalette(ExportToMDToolsPaletteSet, oExport, "HyDrawExportToMDTools", New Guid("0FAE097F-04A7-405A-AB59-E074C5B14DF6"))
+        ' Filled before it is shown: a shown grid raises RowEnter while its rows are still empty.
         oExport.ShowExportToMDTools()
+        ExportToMDToolsPaletteSet = ShowInPalette(ExportToMDToolsPaletteSet, oExport, "HyDrawExportToMDTools", New Guid("0FAE097F-04A7-405A-AB59-E074C5B14DF6"))
     End Sub
 
 End Class
