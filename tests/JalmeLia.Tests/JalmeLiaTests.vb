@@ -306,6 +306,20 @@ Public Class LibraryExplorerTests
         Return SymbolId
     End Function
 
+    ''' <summary>Behind InsertSubSys's licence check: the chosen drawing's row in the sub-system menu data gives its folder
+    ''' and types, and the core inserts it at the origin as a sub-system.</summary>
+    Private Shared Function InsertChosenSubSystem() As ObjectId
+        Dim Drawing As String = CStr(Chosen("SelectedSymbolName")).Split("\"c).Last()
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        Dim Folder As String = "", SymbolType As String = "", ComponentType As String = "", Message As String = ""
+        Assert.True(New CNodeData().GetSymbolDetailsByDrawingName(oUtility.SubSystemDataPath & "\MenuData\SubsystemData.mdb", Path.GetFileNameWithoutExtension(Drawing), Folder, SymbolType, ComponentType, Message))
+        Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .DataLibrary = "Subsystems", .SymbolType = SymbolType, .ComponentType = ComponentType,
+            .IsSubSystem = True, .DrawingName = Drawing, .DrawingFolderPath = oUtility.SubSystemDataPath & "\Symbols\" & Folder & "\" & Folder & "dwg"}
+        Dim SymbolId As ObjectId
+        Assert.True(oInsert.InsertSymbol(SymbolId, Message, False), Message)
+        Return SymbolId
+    End Function
+
     Private Shared Function TreeTexts(ByVal oTree As TreeView) As String()
         Return oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
     End Function
@@ -340,7 +354,7 @@ Public Class LibraryExplorerTests
 
     ''' <summary>Double-clicks on a library symbol, a sub-system and an external port in the palette queue InsertSymbol,
     ''' InsertSubSys and InsertExtPort; the host runs them and each stops at its licence check (refused here): no error,
-    ''' nothing inserted. Behind the check, the symbol double-clicked is inserted from its library folder.</summary>
+    ''' nothing inserted. Behind the check, the symbol and the sub-system double-clicked are inserted from their library folders.</summary>
     <Fact>
     Public Sub DoubleClicksQueueTheInsertsWhichStopAtTheirLicenceCheck()
         Dim Output As New StringWriter
@@ -354,7 +368,7 @@ Public Class LibraryExplorerTests
         Dim oSubSystems As TreeView = Find(Of TreeView)(oPalette, "TreeViewSubSystem")
         Handle(oPalette, "TreeViewSubSystem_NodeMouseClick", oSubSystems, New TreeNodeMouseClickEventArgs(oSubSystems.Nodes(0), MouseButtons.Left, 1, 10, 0))
         DoubleClick(oPalette, "ListViewSusSystem", "HPU_SMALL")
-        Assert.True(File.Exists(CStr(Chosen("SelectedSymbolName")).Replace("\", "/")))
+        Dim SubSystem As String = CStr(Chosen("SelectedSymbolName"))
         DoubleClick(oPalette, "ListViewPort", "00148Circle")
         oHost.Run()
         For Each Name As String In {"InsertSymbol", "InsertSubSys", "InsertExtPort"}
@@ -370,6 +384,8 @@ Public Class LibraryExplorerTests
             Dim oValve As BlockReference = CType(tr.GetObject(InsertChosenSymbol(), OpenMode.ForRead), BlockReference)
             Assert.Equal(2, CType(tr.GetObject(oValve.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId).Count(Function(id) TypeOf tr.GetObject(id, OpenMode.ForRead) Is BlockReference))
         End Using
+        GetType(LibraryExplorer).GetField("SelectedSymbolName", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, SubSystem)
+        Assert.True(New ObvaRia.SymbolProperty(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument).IsValidSubSystem(InsertChosenSubSystem()))
         oHost.Stop()
     End Sub
 
