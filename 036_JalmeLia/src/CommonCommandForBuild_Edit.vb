@@ -81,6 +81,7 @@ Public Class CommonCommandForBuild_Edit
         If isOpenInEditMode <> PublicModule.EditMode.None Then
             Dim oSaveForm As New SaveForm(False)
             If (oSaveForm.Discard() = System.Windows.Forms.DialogResult.OK) Then
+                HyDrawSymbolEditor.PalleteHide()
                 ' Master symbols, whether edited or being added, are closed the same way. The
                 ' library-editor branch differs only in the flag passed to SendCommand and in
                 ' skipping the reset of the type controls from the master symbol's database id.
@@ -281,6 +282,7 @@ Public Class CommonCommandForBuild_Edit
         ' Saving as new is allowed only for an edited master. The solenoid text XData is written
         ' first, so the library copy carries it.
         If isOpenInEditMode = PublicModule.EditMode.IsEditMaster Then
+            HyDrawSymbolEditor.PalleteHide()
             UpdateDBTextXDataForSolenoid(EditingDocument, True)
             AddSymbolObj = New AddSymbol(False)
 

@@ -117,6 +117,7 @@ Public Class BlockEditorTests
         Dim Output As New StringWriter()
         Dim db As Database = Run(Output, New Func(Of String)(AddressOf InsertValve), "EditSymbol", New Func(Of String)(AddressOf DrawTwoLines), "DiscardChanges")
         Assert.Equal(0, BlockEntities(db, ValveBlock).OfType(Of Line)().Count(Function(l) l.StartPoint.Y >= 100))
+        Assert.DoesNotContain(System.Windows.Forms.Application.OpenForms.Cast(Of Form)(), Function(f) f.Text = "Symbol Editor" AndAlso f.Visible) ' the editor strip (075)
     End Sub
 
     <Fact>
@@ -211,7 +212,7 @@ Public Class BlockEditorTests
 
     ''' <summary>SaveAsNew in a master symbol edit in an inch drawing (the relief valve, two lines drawn): the library
     ''' gets a new symbol drawing in this year's folder holding the valve, at the library's size, and the lines, and a
-    ''' row under the same menu folder.</summary>
+    ''' row under the same menu folder; the editor strip is hidden.</summary>
     <Fact>
     Public Sub MasterSymbolEditSaveAsNewAddsALibrarySymbol()
         Dim Copy As String = CopyOfTheLibrary()
@@ -227,6 +228,7 @@ Public Class BlockEditorTests
         Dim Rows As DataTable = New TalvaBex.SymbolLibraryData(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "MenuData", "HydraulicGenericData.mdb")).GetPageData(4)
         Assert.Equal({"RELIEF_VALVE", Path.GetFileNameWithoutExtension(NewSymbol)}, Rows.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("DrawingName"))).ToArray())
         Assert.Equal(Year, CStr(Rows.Rows(1)("Path")))
+        Assert.DoesNotContain(System.Windows.Forms.Application.OpenForms.Cast(Of Form)(), Function(f) f.Text = "Symbol Editor" AndAlso f.Visible) ' the editor strip (075)
     End Sub
 End Class
 
