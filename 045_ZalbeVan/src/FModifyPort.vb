@@ -468,6 +468,9 @@ Friend Class FModifyPort
             End If
             ' Each row keeps its block handle in Tag, so reordering rows does not break the link
             ' between a row and its block.
+            ' The first row's name cell went into edit (EditOnEnter) before its value was set: the
+            ' edit is dropped so the sort doesn't commit its empty text over the name.
+            DataGridViewPorts.CancelEdit()
             DataGridViewPorts.Sort(DataGridViewPorts.Columns("NewName"), System.ComponentModel.ListSortDirection.Ascending)
             PageLoad = True
 

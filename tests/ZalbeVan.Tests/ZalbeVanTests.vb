@@ -96,40 +96,56 @@ Public Class LibraryEditorTests
         Return oHost
     End Function
 
-    ''' <summary>LibraryEditPort in an open symbol drawing lists the drawing's ports by name.</summary>
+    ''' <summary>The names of a drawing's PORT references, in drawing order.</summary>
+    Private Shared Function PortNames(ByVal Drawing As String) As String()
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Drawing, FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+                Return ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference).Where(Function(b) b.Name = "PORT").
+                    Select(Function(b) b.AttributeCollection.Cast(Of ObjectId).Select(Function(a) CType(tr.GetObject(a, OpenMode.ForRead), AttributeReference)).Single(Function(a) a.Tag = "PORT_NAME").TextString).ToArray()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>LibraryEditPort in an open symbol drawing lists the drawing's ports by name; a name typed in its grid
+    ''' and Save rename that port, and the drawing saved holds the new name.</summary>
     <Fact>
-    Public Sub LibraryEditPortListsTheDrawingsPorts()
+    Public Sub LibraryEditPortRenamesAPortOfTheDrawing()
+        Dim Valve As String = Path.Combine(Copy, "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg")
         Dim oHost As AcadHost.Host = StartHost()
-        oHost.Execute("OPEN " & Path.Combine(Copy, "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg"))
-        oHost.Execute("LibraryEditPort")
-        Dim oForm As ZalbeVan.LibraryEditPort = Application.OpenForms.OfType(Of ZalbeVan.LibraryEditPort)().Single()
-        Assert.Equal({"P", "T"}, oForm.DGVPorts.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("NewName").Value)).ToArray())
-        oForm.Close()
+        For Each Line As String In {"OPEN " & Valve, "LibraryEditPort", "choose DGVPorts P NewName", "set DGVPorts PIN", "click cmdSave", "SAVE"}
+            oHost.Execute(Line)
+        Next
         oHost.Stop()
+        Assert.Equal({"PIN", "T"}, PortNames(Valve))
     End Sub
 
     ''' <summary>EditPortSymbol stops at ExternalPort's licence check (refused here): no form. Behind it, FModifyPort
-    ''' opens the library's port drawing and Save writes it back.</summary>
+    ''' opens the library's port drawing, names typed in its port grid are written and Save saves the drawing; opened
+    ''' again it lists the saved names, and renaming one port keeps the other's name.</summary>
     <Fact>
-    Public Sub EditPortSymbolStopsAtTheLicenceCheckAndBehindItFModifyPortSavesThePort()
+    Public Sub EditPortSymbolStopsAtTheLicenceCheckAndBehindItFModifyPortRenamesThePorts()
         Dim Port As String = Path.Combine(Copy, "Symbols/Miscellaneous Symbols/dwg/00148Circle.dwg")
         Dim oHost As AcadHost.Host = StartHost("EditPortSymbol" & vbLf & Port & vbLf)
         oHost.Run()
         Assert.Empty(Application.OpenForms.OfType(Of ZalbeVan.FModifyPort)())
-        File.SetLastWriteTimeUtc(Port, New DateTime(2000, 1, 1))
-        EditAndSavePort(Port)
+        EditAndSavePort(Port, "choose DataGridViewPorts #1 NewName", "set DataGridViewPorts A", "choose DataGridViewPorts #2 NewName", "set DataGridViewPorts B")
+        EditAndSavePort(Port, "choose DataGridViewPorts B NewName", "set DataGridViewPorts C")
         oHost.Stop()
-        Assert.True(File.GetLastWriteTimeUtc(Port).Year > 2000)
+        Assert.Equal({"A", "C"}, PortNames(Port))
     End Sub
 
-    ''' <summary>What EditPortSymbol does once the licence passes, and Save in FModifyPort. (A method of its own: the
-    ''' editor's module takes the active document when first used, so the host starts first.)</summary>
-    Private Shared Sub EditAndSavePort(ByVal Port As String)
+    ''' <summary>What EditPortSymbol does once the licence passes, the lines typed in FModifyPort, and its Save. (A method
+    ''' of its own: the editor's module takes the active document when first used, so the host starts first.)</summary>
+    Private Shared Sub EditAndSavePort(ByVal Port As String, ParamArray Typed As String())
         ZalbeVan.MModifySymbol.mvrDwgPath = Port
         ZalbeVan.MModifySymbol.mvrrGIFPath = Port.Replace("dwg", "gif")
         ZalbeVan.FModifyPort.SetResourceManager(New VestLocalization.ResManager)
         Dim oForm As New ZalbeVan.FModifyPort
         oForm.Show()
-        oForm.cmdSave.PerformClick()
+        For Each Line As String In Typed.Concat({"click cmdSave"})
+            HostDialogs.Dialogs.Execute(Line)
+        Next
     End Sub
 End Class
