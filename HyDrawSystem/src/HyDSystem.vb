@@ -37,11 +37,13 @@ Public Class HyDSystem
         End SyncLock
     End Sub
 
-    ''' <summary>Reports a new model or design value of the item to each system that holds the item.</summary>
-    Friend Shared Sub NotifyValueChanged(ByVal oItem As ComponentBase, ByVal oSpec As PropertySpec, ByVal oldValue As Object)
+    ''' <summary>Reports a new model or design value of the item to each system that holds the item; with ReadAgain, to
+    ''' each system that holds another item of its entity (the drawing was read again since the item was shown).</summary>
+    Friend Shared Sub NotifyValueChanged(ByVal oItem As ComponentBase, ByVal oSpec As PropertySpec, ByVal oldValue As Object, Optional ByVal ReadAgain As Boolean = False)
         Dim oHolders As HyDSystem()
         SyncLock oSystems
-            oHolders = oSystems.Select(Function(w) TryCast(w.Target, HyDSystem)).Where(Function(o) o IsNot Nothing AndAlso o.GetItembyID(oItem.Symbol.ShapeID) Is oItem).ToArray()
+            oHolders = oSystems.Select(Function(w) TryCast(w.Target, HyDSystem)).Where(Function(o) o IsNot Nothing AndAlso o.GetItembyID(oItem.Symbol.ShapeID) IsNot Nothing AndAlso
+                                                                                            (o.GetItembyID(oItem.Symbol.ShapeID) Is oItem) <> ReadAgain).ToArray()
         End SyncLock
         For Each oSystem As HyDSystem In oHolders
             oSystem.NotifyObjectPropertyChanged(oItem, oSpec, oldValue)

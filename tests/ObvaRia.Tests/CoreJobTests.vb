@@ -42,7 +42,8 @@ Public Class CoreJobTests
 
     <Fact>
     Public Sub APickedSymbolShowsInThePropertyManagerWhereItsPropertyIsEdited()
-        Dim oDoc As Document = Drawing.Run("PropertyManager" & vbLf & "PICK " & Drawing.Valve1 & vbLf & "choose oGrid Description" & vbLf & "set oGrid Picked")
+        ' The first edit has the symbol read again into the drawing's system; the second edit is written too.
+        Dim oDoc As Document = Drawing.Run("PropertyManager" & vbLf & "PICK " & Drawing.Valve1 & vbLf & "choose oGrid Description" & vbLf & "set oGrid First" & vbLf & "choose oGrid Description" & vbLf & "set oGrid Picked")
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Dim oSymbols As New ObvaRia.SymbolProperty(oDoc)
             Assert.Equal({"Picked", "Valve"}, {Drawing.Valve1, Drawing.Valve2}.Select(Function(h) oSymbols.GetPropertyValueFromInternalName(CommandTests.Read(Of Entity)(tr, oDoc, h), "Description", "ModelData")).ToArray())

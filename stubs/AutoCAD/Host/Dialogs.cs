@@ -8,7 +8,8 @@
 //                                the text, and loses the focus)
 //   click CONTROL                click a button, a tool-strip item or any control
 //   choose CONTROL ITEM [COLUMN] click the item of a tree, list or grid whose text is ITEM, or the
-//                                N-th for #N (in a grid the cell of that text, or the row's cell in COLUMN)
+//                                N-th for #N (in a grid the cell of that text, or the row's cell in COLUMN;
+//                                in a checked list that checks on click, it ticks or unticks the item)
 //   dblclick CONTROL ITEM [COLUMN]  the same, double-clicked
 // Control names (or the fields holding them, or a button's caption) are matched ignoring case, the
 // newest modal dialog first. While a modal dialog is up, the host's own loop waits inside it: the
@@ -228,7 +229,8 @@ namespace HostDialogs
             var item = grid.SelectedGridItem ?? throw new ArgumentException("choose a property first");
             var old = item.Value;
             var converted = item.PropertyDescriptor.Converter.ConvertFromInvariantString(value);
-            foreach (var owner in grid.SelectedObjects) item.PropertyDescriptor.SetValue(owner, converted);
+            // Each object through its own descriptor of the property, as the grid sets several objects.
+            foreach (var owner in grid.SelectedObjects) (System.ComponentModel.TypeDescriptor.GetProperties(owner)[item.PropertyDescriptor.Name] ?? item.PropertyDescriptor).SetValue(owner, converted);
             grid.Refresh();
             Raise(grid, "OnPropertyValueChanged", new PropertyValueChangedEventArgs(item, old));
         }
@@ -277,6 +279,8 @@ namespace HostDialogs
                 case ListControl list:
                     var entries = (list is ComboBox combo ? (System.Collections.IList)combo.Items : ((ListBox)list).Items).Cast<object>().ToList();
                     list.SelectedIndex = entries.IndexOf(Item(name, text, entries, o => new[] { list.GetItemText(o) }, o => null));
+                    // A click on an item of a checked list that checks on click ticks or unticks it.
+                    if (list is CheckedListBox checkedList && checkedList.CheckOnClick) checkedList.SetItemChecked(list.SelectedIndex, !checkedList.GetItemChecked(list.SelectedIndex));
                     break;
                 default:
                     throw new ArgumentException(name + " has no items");
