@@ -342,12 +342,12 @@ Public Class HyDrawPropertyGrid
         End Function
 
         ''' <summary>Sets the value; a model or design property reports it to its item's system itself (here when the system has read
-        ''' the item again since it was shown), the symbol's own ones are reported here.</summary>
+        ''' the item again since it was shown), the symbol's own ones are reported here to the system that holds its entity.</summary>
         Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
             Dim oldValue As Object = oSpec.Value
             oSpec.Value = value
             If oSpec.Owner IsNot Nothing AndAlso oItem IsNot Nothing AndAlso Not String.Equals(oldValue, oSpec.Value) Then HyDSystem.NotifyValueChanged(oItem, oSpec, oldValue, True)
-            If oSpec.Owner Is Nothing AndAlso oItem IsNot Nothing AndAlso oLastSystem IsNot Nothing AndAlso oLastSystem.GetItembyID(oItem.Symbol.ShapeID) Is oItem Then
+            If oSpec.Owner Is Nothing AndAlso oItem IsNot Nothing AndAlso oLastSystem IsNot Nothing AndAlso oLastSystem.GetItembyID(oItem.Symbol.ShapeID) IsNot Nothing Then
                 oLastSystem.NotifyObjectPropertyChanged(oItem, oSpec, oldValue)
             End If
         End Sub

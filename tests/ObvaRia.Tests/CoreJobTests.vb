@@ -42,11 +42,13 @@ Public Class CoreJobTests
 
     <Fact>
     Public Sub APickedSymbolShowsInThePropertyManagerWhereItsPropertyIsEdited()
-        ' The first edit has the symbol read again into the drawing's system; the second edit is written too.
-        Dim oDoc As Document = Drawing.Run("PropertyManager" & vbLf & "PICK " & Drawing.Valve1 & vbLf & "choose oGrid Description" & vbLf & "set oGrid First" & vbLf & "choose oGrid Description" & vbLf & "set oGrid Picked")
+        ' Each edit has the symbol read again into the drawing's system; the later edits are written too.
+        Dim oDoc As Document = Drawing.Run(String.Join(vbLf, "PropertyManager", "PICK " & Drawing.Valve1, "choose oGrid Description", "set oGrid First",
+            "choose oGrid Description", "set oGrid Picked", "choose oGrid ""Item ID""", "set oGrid 7", "choose oGrid ""Item ID""", "set oGrid 8"))
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Dim oSymbols As New ObvaRia.SymbolProperty(oDoc)
             Assert.Equal({"Picked", "Valve"}, {Drawing.Valve1, Drawing.Valve2}.Select(Function(h) oSymbols.GetPropertyValueFromInternalName(CommandTests.Read(Of Entity)(tr, oDoc, h), "Description", "ModelData")).ToArray())
+            Assert.Equal("8", oSymbols.GetItemID(CommandTests.Read(Of Entity)(tr, oDoc, Drawing.Valve1).ObjectId))
         End Using
     End Sub
 
