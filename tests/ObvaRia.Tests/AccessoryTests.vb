@@ -24,11 +24,7 @@ Public Class AccessoryTests
         Try
             Dim oHost As New AcadHost.Host(New StringReader("SAVE " & Drawing.DrawingPath & vbLf), New StringWriter())
             oHost.Start({Path.Combine(Path.GetDirectoryName(GetType(AccessoryTests).Assembly.Location), "ObvaRia.dll")}, Drawing.DrawingPath)
-            Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 4, .InsertPointY = 0, .ModelCode = "V-10-N",
-                .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
-                .DrawingFolderPath = Path.Combine(Path.GetDirectoryName(GetType(AccessoryTests).Assembly.Location), "HyDrawLibrary", "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
-            Dim ValveId As ObjectId, Message As String = ""
-            Assert.True(oInsert.InsertSymbol(ValveId, Message), Message)
+            Dim ValveId As ObjectId = InsertValve()
             oHost.Run()
             oHost.Stop()
             Drawing.Run("EditAccessories" & vbLf & ValveId.Handle.ToString() & vbLf & vbLf)
@@ -37,5 +33,34 @@ Public Class AccessoryTests
         Finally
             RemoveHandler Windows.Forms.Application.Idle, Answerer
         End Try
+    End Sub
+
+    ''' <summary>Inserts a relief valve of model V-10-N from the library, as the library explorer does.</summary>
+    Private Shared Function InsertValve() As ObjectId
+        Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 4, .InsertPointY = 0, .ModelCode = "V-10-N",
+            .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
+            .DrawingFolderPath = Path.Combine(Path.GetDirectoryName(GetType(AccessoryTests).Assembly.Location), "HyDrawLibrary", "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
+        Dim ValveId As ObjectId, Message As String = ""
+        Assert.True(oInsert.InsertSymbol(ValveId, Message), Message)
+        Return ValveId
+    End Function
+
+    ''' <summary>The linked-accessories dialog the insert opens, driven by typed lines: the filter unticked there is left out.</summary>
+    <Fact>
+    Public Sub AnAccessoryUntickedInTheLinkedAccessoriesDialogIsLeftOutOnInsert()
+        Dim oHost As New AcadHost.Host(New StringReader(""), New StringWriter())
+        oHost.Start({Path.Combine(Path.GetDirectoryName(GetType(AccessoryTests).Assembly.Location), "ObvaRia.dll")}, Drawing.DrawingPath)
+        Dim Typed As New StringReader("choose lstAccessories Filter" & vbLf & "click OK" & vbLf), Said As New StringWriter
+        HostDialogs.Dialogs.Attach(AddressOf Typed.ReadLine, Said, Sub(Line) Return)
+        Try
+            Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+                Assert.Empty(New ObvaRia.SymbolProperty(oDoc).ReadAccessory(tr.GetObject(InsertValve(), OpenMode.ForRead)))
+            End Using
+        Finally
+            HostDialogs.Dialogs.Detach()
+            oHost.Stop()
+        End Try
+        Assert.Equal("", Said.ToString())
     End Sub
 End Class
