@@ -215,24 +215,31 @@ Public Class UpdateListTests
     End Sub
 
     ''' <summary>
-    ''' Two hoses in a hose list drawn by the dialog of HyDrawHoseList (behind its licence check); one is erased
-    ''' and, on the saved drawing, the other's description edited: UpdateHoseList drops the one's row and
-    ''' rewrites the other's.
+    ''' Two hoses of the shipped library (its HOSE symbol, inserted as the Library Explorer inserts it) in a hose list
+    ''' drawn by the dialog of HyDrawHoseList (behind its licence check); one is erased and, on the saved drawing, the
+    ''' other's description edited: UpdateHoseList drops the one's row and rewrites the other's.
     ''' </summary>
     <Fact>
     Public Sub UpdateHoseList_OfAListFromItsDialog_FollowsAnEraseAndAnEdit()
         Directory.CreateDirectory(Dir)
         Dim DrawingPath As String = Path.Combine(Dir, "hoselist.dwg")
-        Dim Hoses As String()
-        Using db As New Database(True, True)
-            Using tr As Transaction = db.TransactionManager.StartTransaction()
-                RegApps(tr, db, "VESTHyDraw")
-                Dim ms As BlockTableRecord = ModelSpace(tr, db)
-                Hoses = {AddSymbol(tr, ms, 0, "Hose", "1", "First").Handle.ToString(), AddSymbol(tr, ms, 20, "Hose", "2", "Second").Handle.ToString()}
-                tr.Commit()
-            End Using
-            db.SaveAs(DrawingPath, DwgVersion.Current)
-        End Using
+        Dim Library As String = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary")
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.DataPath = Path.Combine(Library, "Data")
+        oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
+        Dim oHost As New AcadHost.Host(New StringReader(""), New StringWriter())
+        oHost.Start({Core}, Nothing)
+        Dim Hoses As New List(Of String)
+        For Each X As Double In {0, 30}
+            Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = X, .InsertPointY = 0,
+                .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Hose", .DrawingName = "HOSE.dwg",
+                .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Hoses", "Hosesdwg")}
+            Dim SymbolId As ObjectId, Message As String = ""
+            Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
+            Hoses.Add(SymbolId.Handle.ToString())
+        Next
+        Application.DocumentManager.MdiActiveDocument.Database.SaveAs(DrawingPath, DwgVersion.Current)
+        oHost.Stop()
         Dim Output As String = Nothing
         RunAndReadRows(DrawingPath, "VESTHyDrawHoseList", String.Join(vbLf, "click ButtInsert", "0,20", "60,0", "ERASE", Hoses(0), ""), Output,
             Sub(oDoc)

@@ -318,7 +318,7 @@ Public Class LibraryExplorerTests
         Assert.Null(VESTCommands.LibraryExplorerPaletteSet)
         Dim oPalette As LibraryExplorer = NewPalette()
         Dim oTree As TreeView = Find(Of TreeView)(oPalette, "TreeViewComponent")
-        Assert.Equal({"Pumps", "Valves", "Actuators"}, TreeTexts(oTree))
+        Assert.Equal({"Pumps", "Valves", "Actuators", "Hoses"}, TreeTexts(oTree))
         oHost.Stop()
     End Sub
 
@@ -334,7 +334,7 @@ Public Class LibraryExplorerTests
         oSearch.Text = "Valve"
         Assert.Equal({"Valves"}, TreeTexts(oTree))
         oSearch.Text = ""
-        Assert.Equal({"Pumps", "Valves", "Actuators"}, TreeTexts(oTree))
+        Assert.Equal({"Pumps", "Valves", "Actuators", "Hoses"}, TreeTexts(oTree))
         oHost.Stop()
     End Sub
 

@@ -72,7 +72,7 @@ Public Class PaletteTests
         Assert.Equal("Hydraulic Symbols", Field(Of ComboBox)(oPalette, "ComLibrary").Text)
         Assert.Contains("Valve", Field(Of ComboBox)(oPalette, "ComboBoxCompType").Items.Cast(Of Object).Select(Function(i) i.ToString())) ' the type filter lists names
         Dim oTree As TreeView = Field(Of TreeView)(oPalette, "TreeViewComponent")
-        Assert.Equal({"Pumps", "Valves", "Actuators"}, oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+        Assert.Equal({"Pumps", "Valves", "Actuators", "Hoses"}, oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
         Handle(oPalette, "TreeView1_NodeMouseClick", oTree, New TreeNodeMouseClickEventArgs(oTree.Nodes(0), MouseButtons.Left, 1, 200, 5))
         Dim oList As ListView = Field(Of ListView)(oPalette, "ListViewExplorer")
         oList.Items(0).Selected = True

@@ -122,3 +122,10 @@ INSERT INTO CompTypeProperty VALUES(21,1,1);
 INSERT INTO ModelCode VALUES(21,'BH-100A',21,'Acme Hydraulics','BH','600100',1);
 INSERT INTO ModelPropertyValue VALUES(21,1,'Bell housing IEC 100 / SAE A');
 INSERT INTO ModelSymbol VALUES(21,'PUMP_MOTOR_ADAPTOR',1);
+-- Hose assemblies: a symbol of the group whose internal name is "Hose" is a hose (SymbolProperty.IsHose), listed by the hose list.
+INSERT INTO ComponentTypeGroup VALUES(6,'Hoses','Hose');
+INSERT INTO ComponentType VALUES(7,'Hose','Hose','HA',6,1,0,0,'H');
+INSERT INTO CompTypeProperty VALUES(7,1,1);
+INSERT INTO ModelCode VALUES(9,'HA-08-1000',7,'Acme Hydraulics','HA-08','800100',1);
+INSERT INTO ModelPropertyValue VALUES(9,1,'Hose assembly DN8 1000 mm');
+INSERT INTO ModelSymbol VALUES(9,'HOSE',1);
