@@ -54,34 +54,49 @@ Public Class ExportToMDToolsTests
     End Sub
 
     ''' <summary>
-    ''' The export's MDTools step on the same envelope: the partial XML that ShowExportToMDTools writes from the drawing
-    ''' is completed, through the connection string the Export button builds, from the shipped inch library: each D03
-    ''' cavity gets the steps of the footprint's cavity of its port. A cavity the library lacks stops it with its name.
+    ''' The Export button on an envelope drawn by Env across a hose, its two envelope ports given the cavity SAE-6,
+    ''' driven by typed lines as in the host: the design page filled, P1 kept to the left face and P2 to the right, the
+    ''' save dialog answered. The chosen file holds each port's cavity completed from the shipped inch library (steps,
+    ''' machining, thread) with its face, the net between them, and the library's drills and material sections.
     ''' </summary>
     <Fact>
-    Public Sub ExportToMDToolsFillsThePartialXmlFromTheLibrary()
-        Dim oDrawing As New ManifoldDrawing("D03")
-        Dim Library As String = Path.Combine(ManifoldDrawing.Dir, "MDToolsLibrary")
-        Dim oUtility As New HyDrawCAD2024_Utility.CUtility With {.MDToolLibraryPath = Library}
-        Dim oHost As AcadHost.Host = oDrawing.Start(oDrawing.Envelope & vbLf & vbLf, New StringWriter())
+    Public Sub ExportWritesTheEnvelopesCavitiesCompletedFromTheLibrary()
+        Dim oDrawing As New ManifoldDrawing(Nothing, "SAE-6")
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility With {.MDToolLibraryPath = Path.Combine(ManifoldDrawing.Dir, "MDToolsLibrary")}
+        Dim Typed As New StringReader(String.Join(vbLf, {oDrawing.Envelope, "",
+            "set WallThickTxtBox 0.2", "set ClearanceTxtBox 0.06", "set SlenderTxtBox 50",
+            "set BlankSizeComb ""Aluminium 6061""", "set XDrillComb Standard", "set DrillDiaComb Custom",
+                        "click TabPageConstraints", "set TopPChk 1", "set FrntPChk 1", "set BtmPChk 1", "set BckPChk 1", "choose LftpChkList P2", "choose RghtPChkList P1",
+            "click TabPageSubmit", "click BtnExport", "set fileNameComboBox " & oDrawing.XmlPath, "click openSaveButton"}) & vbLf)
+        Dim Said As New StringWriter
+        Dim oHost As AcadHost.Host = oDrawing.Start("", New StringWriter())
+        Dim oTyped As New AcadHost.Host(Typed, Said)
+        HostDialogs.Dialogs.Attach(AddressOf Typed.ReadLine, Said, Sub(Line) Return)
         DrameTix.ExportToMDTools.SetResourceManager(New VestLocalization.ResManager)
-        Using oExport As New DrameTix.ExportToMDTools
-            oDrawing.Answering(Sub() Assert.True(oExport.ShowExportToMDTools(), String.Join(vbLf, oDrawing.Messages)))
-        End Using
-        oHost.Stop()
-        Dim XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "_Rev1.xml")
-        Dim Connection As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source =  " & Library & "\InchVESTMDToolsLibrary.mdb"
-        Dim ErrMsg As String = String.Empty
-        Assert.True(New IxmeMex.XmlDataPopulator().AddDataToPartialXml(XmlPath, ErrMsg, Connection), ErrMsg)
-        Dim oXml As XElement = XElement.Load(XmlPath)
-        Dim oCavities = oXml.Descendants("Footprint").Elements("Cavity")
-        Assert.Equal({"P", "T", "P", "T"}, oCavities.Select(Function(c) c.Attribute("Port_Application_Name").Value))
-        Assert.All(oCavities, Sub(c) Assert.Equal({"0.295|0", "0.295|0.47"}, c.Descendants("Step").Select(Function(s) s.Attribute("Diameter").Value & "|" & s.Attribute("Depth").Value)))
-        Assert.Equal("0.846", oCavities.First().Attribute("X_Dim").Value)
-        oXml.Descendants("Footprint").First().SetAttributeValue("Footprint_Name", "D05")
-        oXml.Save(XmlPath)
-        Assert.False(New IxmeMex.XmlDataPopulator().AddDataToPartialXml(XmlPath, ErrMsg, Connection))
-        Assert.Contains("D05", ErrMsg)
+        Try
+            Using oExport As New DrameTix.ExportToMDTools With {.Dock = DockStyle.Fill}, oForm As New Form
+                Assert.True(oExport.ShowExportToMDTools(), Said.ToString())
+                oForm.Controls.Add(oExport)
+                oForm.Show()
+                oTyped.Run()
+            End Using
+        Finally
+            HostDialogs.Dialogs.Detach()
+            oHost.Stop()
+        End Try
+        Assert.DoesNotContain("message:", Said.ToString())
+        Assert.DoesNotContain("error:", Said.ToString())
+        Dim oXml As XElement = XElement.Load(oDrawing.XmlPath)
+        Dim oPorts = oXml.Descendants("Footprint").ToArray()
+        Assert.Equal({"P1 SAE-6 8", "P2 SAE-6 16"}, oPorts.Select(Function(f) f.Attribute("Component_ID").Value & " " & f.Attribute("Footprint_Name").Value & " " & f.Attribute("Placement_Option").Value))
+        Assert.All(oPorts, Sub(f)
+                               Assert.Equal({"1|0", "0.563|0.04", "0.438|0.71"}, f.Descendants("Step").Select(Function(t) t.Attribute("Diameter").Value & "|" & t.Attribute("Depth").Value))
+                               Assert.Equal("Drill DR-7/16", f.Descendants("Row").Select(Function(r) r.Attribute("Operation")?.Value & " " & r.Attribute("Tool")?.Value).First())
+                               Assert.Equal("9/16-18", f.Descendants("Thread").Single().Attribute("Thread_Size_1").Value)
+                           End Sub)
+        Assert.Equal({"NET-1"}, oXml.Descendants("Net").Select(Function(n) n.Attribute("Net_Name").Value))
+        Assert.Equal(3, oXml.Descendants("Drill").Count())
+        Assert.Equal(2, oXml.Descendants("XSection").Count())
     End Sub
 
     ''' <summary>Each command is registered and, the licence stand-in refusing, ends at its check before any prompt.</summary>

@@ -11,6 +11,9 @@ Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 ''' A saved drawing of two relief valves from the shipped symbol library, at 0,0 and 2,0, with the given cavity
 ''' name, joined by a connection and inside a manifold envelope; then a host on it whose dialogs are answered
 ''' as a user does: each message box with its default button (its text noted), each save dialog with XmlPath.
+''' The envelope is drawn by the core's Env. With a port cavity, each valve's free port (with no cavity name, no valves:
+''' one hose across) has a hose leaving the envelope: Env splits it at the edge and puts an envelope port there, which
+''' the user names P1, P2 and gives the port cavity.
 ''' </summary>
 Public Class ManifoldDrawing
     Public Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(ManifoldDrawing).Assembly.Location)
@@ -23,38 +26,44 @@ Public Class ManifoldDrawing
     ''' <summary>The handle of the envelope.</summary>
     Public ReadOnly Envelope As String
 
-    Public Sub New(ByVal CavityName As String)
+    Public Sub New(ByVal CavityName As String, Optional ByVal PortCavityName As String = Nothing)
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
         oUtility.SubSystemDataPath = Path.Combine(Library, "SubSystems")
-        Dim oHost As New AcadHost.Host(New StringReader("SAVE " & DrawingPath & vbLf), New StringWriter())
+        Dim oHost As New AcadHost.Host(New StringReader("Env" & vbLf & "-2,-2" & vbLf & "4,2" & vbLf), New StringWriter())
         oHost.Start({Path.Combine(Dir, "ObvaRia.dll")}, Nothing)
-        Dim oValves As ObjectId() = {InsertLibrarySymbol(0, CavityName), InsertLibrarySymbol(2, CavityName)}
+        Dim oValves As ObjectId() = If(CavityName Is Nothing, {}, {InsertLibrarySymbol(0, CavityName), InsertLibrarySymbol(2, CavityName)})
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
-            Dim oLine As New Polyline
-            oLine.AddVertexAt(0, New Point2d(PortX(tr, oValves(0)).Max(), 0), 0, 0, 0)
-            oLine.AddVertexAt(1, New Point2d(PortX(tr, oValves(1)).Min(), 0), 0, 0, 0)
+            ' The hoses along y = 0 (from, to): between the valves and, with a port cavity, from each one's free port out
+            ' of the envelope; with no valves one hose across the envelope.
+            Dim Hoses As New List(Of Double())
+            If oValves.Length = 0 Then Hoses.Add({-3, 5}) Else Hoses.Add({PortX(tr, oValves(0)).Max(), PortX(tr, oValves(1)).Min()})
+            If oValves.Length > 0 AndAlso PortCavityName IsNot Nothing Then Hoses.AddRange({New Double() {PortX(tr, oValves(0)).Min(), -3}, New Double() {PortX(tr, oValves(1)).Max(), 5}})
             Dim ms As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
-            ms.AppendEntity(oLine)
-            tr.AddNewlyCreatedDBObject(oLine, True)
-            Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
-            Dim oEnvelope As New Polyline With {.Closed = True}
-            For Each oCorner As Point2d In {New Point2d(-2, -2), New Point2d(4, -2), New Point2d(4, 2), New Point2d(-2, 2)}
-                oEnvelope.AddVertexAt(oEnvelope.NumberOfVertices, oCorner, 0, 0, 0)
+            For Each oEnds As Double() In Hoses
+                Dim oLine As New Polyline
+                oLine.AddVertexAt(0, New Point2d(oEnds(0), 0), 0, 0, 0)
+                oLine.AddVertexAt(1, New Point2d(oEnds(1), 0), 0, 0, 0)
+                ms.AppendEntity(oLine)
+                tr.AddNewlyCreatedDBObject(oLine, True)
+                Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
             Next
-            Dim oRegApps As RegAppTable = CType(tr.GetObject(oDoc.Database.RegAppTableId, OpenMode.ForWrite), RegAppTable)
-            Dim oRegApp As New RegAppTableRecord With {.Name = "VESTHyDrawEnv"}
-            oRegApps.Add(oRegApp)
-            tr.AddNewlyCreatedDBObject(oRegApp, True)
-            ms.AppendEntity(oEnvelope)
-            tr.AddNewlyCreatedDBObject(oEnvelope, True)
-            oEnvelope.XData = New ResultBuffer(New TypedValue(1001, "VESTHyDrawEnv"), New TypedValue(1000, "Envelope"))
-            Envelope = oEnvelope.Handle.ToString()
             tr.Commit()
         End Using
         oHost.Run()
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oSpace As IEnumerable(Of DBObject) = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead))
+            Envelope = oSpace.OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing).Handle.ToString()
+            Dim oPorts As BlockReference() = oSpace.OfType(Of BlockReference)().Where(Function(r) r.GetXDataForApplication("EnvelopeData") IsNot Nothing).ToArray()
+            For n As Integer = 1 To If(PortCavityName Is Nothing, 0, oPorts.Length)
+                SetCavityName(oPorts(n - 1), PortCavityName)
+                Call New ObvaRia.SymbolProperty(oDoc).UpadateItemID(oPorts(n - 1), "P" & n)
+            Next
+            tr.Commit()
+        End Using
+        oDoc.Database.SaveAs(DrawingPath, DwgVersion.Current)
         oHost.Stop()
     End Sub
 
@@ -75,7 +84,7 @@ Public Class ManifoldDrawing
     End Sub
 
     ''' <summary>Inserts a valve of the shipped library through CInsertSymbol and gives its CavityName (a property of the
-    ''' library's valves) the cavity name, as a user does in its properties.</summary>
+    ''' library's valves) the cavity name.</summary>
     Private Shared Function InsertLibrarySymbol(ByVal X As Double, ByVal CavityName As String) As ObjectId
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = X, .InsertPointY = 0,
             .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
@@ -84,16 +93,20 @@ Public Class ManifoldDrawing
         Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
-            Dim oEntity As Entity = CType(tr.GetObject(SymbolId, OpenMode.ForRead), Entity)
-            Dim oProperty As New ObvaRia.SymbolProperty(oDoc)
-            Dim oComp As Object = Nothing
-            oProperty.ReadData(oEntity, oComp)
-            oComp.ModelData.Item("CavityName").Value = CavityName
-            oProperty.SaveSymbolProperties(oEntity, oComp.ModelData, "ModelData")
+            SetCavityName(CType(tr.GetObject(SymbolId, OpenMode.ForRead), Entity), CavityName)
             tr.Commit()
         End Using
         Return SymbolId
     End Function
+
+    ''' <summary>Gives a symbol's CavityName the cavity name, as a user does in its properties.</summary>
+    Private Shared Sub SetCavityName(ByVal oEntity As Entity, ByVal CavityName As String)
+        Dim oProperty As New ObvaRia.SymbolProperty(Application.DocumentManager.MdiActiveDocument)
+        Dim oSymbol As Object = Nothing
+        oProperty.ReadData(oEntity, oSymbol)
+        oSymbol.ModelData.Item("CavityName").Value = CavityName
+        oProperty.SaveSymbolProperties(oEntity, oSymbol.ModelData, "ModelData")
+    End Sub
 
     ''' <summary>Where the PORT blocks of a symbol stand along X.</summary>
     Private Shared Function PortX(ByVal tr As Transaction, ByVal SymbolId As ObjectId) As Double()

@@ -404,7 +404,7 @@ Public Class LibraryExplorerTests
     ''' <summary>Behind InsertExtPort's licence check: the port chosen in the palette (item P1, pressure 300 and flow 12
     ''' typed in, type SAE picked, which offers the SAE sizes rated for 300 and picks the smallest that carries 12; the
     ''' library's circle port double-clicked), dropped beside an envelope's top edge, stands on that edge and carries
-    ''' the item number, the design values and the port's type, size and description.</summary>
+    ''' the item number, the design values and the port's type, size, description and cavity.</summary>
     <Fact>
     Public Sub InsertPortPutsThePortOnTheEnvelopeEdgeWithItsData()
         Dim oHost As AcadHost.Host = StartHost("", New StringWriter)
@@ -448,7 +448,7 @@ Public Class LibraryExplorerTests
             Dim oDesign As HyDrawSystem.Properties = New ObvaRia.SymbolProperty(doc).ReadSymbolProperties(oPort, "DesignData")
             Assert.Equal({"12", "300"}, {CStr(oDesign.Item("DesignFlow").Value), CStr(oDesign.Item("DesignPressure").Value)})
             Dim oModel As HyDrawSystem.Properties = New ObvaRia.SymbolProperty(doc).ReadSymbolProperties(oPort, "ModelData")
-            Assert.Equal({"SAE", "SAE 6", "SAE 6 straight thread"}, {CStr(oModel.Item("PortType").Value), CStr(oModel.Item("PortSize").Value), CStr(oModel.Item("Description").Value)})
+            Assert.Equal({"SAE", "SAE 6", "SAE 6 straight thread", "SAE-6"}, {CStr(oModel.Item("PortType").Value), CStr(oModel.Item("PortSize").Value), CStr(oModel.Item("Description").Value), CStr(oModel.Item("CavityName").Value)})
         End Using
         oHost.Stop()
     End Sub

@@ -122,3 +122,5 @@ INSERT INTO CompTypeProperty VALUES(21,1,1);
 INSERT INTO ModelCode VALUES(21,'BH-100A',21,'Acme Hydraulics','BH','600100',1);
 INSERT INTO ModelPropertyValue VALUES(21,1,'Bell housing IEC 100 / SAE A');
 INSERT INTO ModelSymbol VALUES(21,'PUMP_MOTOR_ADAPTOR',1);
+-- An external port's cavity (PortSize.CavityName, a name of the MDTools library), which the Library Explorer's port insert writes and the manifold export reads.
+INSERT INTO Properties VALUES(42,'CavityName','Cavity Name',0,0,'Port',0,0,'',0,0,6,1,1,0,1,'');

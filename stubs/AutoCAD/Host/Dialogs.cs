@@ -6,9 +6,10 @@
 //                                grid the current cell, in a property grid the chosen property; a text
 //                                box of the WPF element an ElementHost shows takes the keyboard focus,
 //                                the text, and loses the focus)
-//   click CONTROL                click a button, a tool-strip item or any control
+//   click CONTROL                click a button, a tool-strip item, a tab or any control
 //   choose CONTROL ITEM [COLUMN] click the item of a tree, list or grid whose text is ITEM, or the
-//                                N-th for #N (in a grid the cell of that text, or the row's cell in COLUMN)
+//                                N-th for #N (in a grid the cell of that text, or the row's cell in COLUMN;
+//                                in a checked list it ticks or clears the item as a click does)
 //   dblclick CONTROL ITEM [COLUMN]  the same, double-clicked
 // Control names (or the fields holding them, or a button's caption) are matched ignoring case, the
 // newest modal dialog first. While a modal dialog is up, the host's own loop waits inside it: the
@@ -197,6 +198,7 @@ namespace HostDialogs
             var found = Find(name);
             if (found is ToolStripItem item) { item.PerformClick(); return; }
             var control = (Control)found;
+            if (control is TabPage page && page.Parent is TabControl tabs) { tabs.SelectedTab = page; return; } // a tab clicked shows its page
             control.Focus();
             if (control is IButtonControl button) { button.PerformClick(); return; }
             Raise(control, "OnClick", EventArgs.Empty);
@@ -278,7 +280,11 @@ namespace HostDialogs
                     break;
                 case ListControl list:
                     var entries = (list is ComboBox combo ? (System.Collections.IList)combo.Items : ((ListBox)list).Items).Cast<object>().ToList();
-                    list.SelectedIndex = entries.IndexOf(Item(name, text, entries, o => new[] { list.GetItemText(o) }, o => null));
+                    var index = entries.IndexOf(Item(name, text, entries, o => new[] { list.GetItemText(o) }, o => null));
+                    var again = list.SelectedIndex == index;
+                    list.SelectedIndex = index;
+                    // A click ticks or clears an item of a checked list (the first click only selects it, unless CheckOnClick).
+                    if (list is CheckedListBox checks && (checks.CheckOnClick || again)) checks.SetItemChecked(index, !checks.GetItemChecked(index));
                     break;
                 default:
                     throw new ArgumentException(name + " has no items");
