@@ -62,11 +62,39 @@ Public Class ExportToMDToolsTests
     <Fact>
     Public Sub ExportWritesTheEnvelopesCavitiesCompletedFromTheLibrary()
         Dim oDrawing As New ManifoldDrawing(Nothing, "SAE-6")
+        Dim Said As String = ExportTyped(oDrawing)
+        Assert.DoesNotContain("message:", Said)
+        Assert.DoesNotContain("error:", Said)
+        Dim oXml As XElement = XElement.Load(oDrawing.XmlPath)
+        Dim oPorts = oXml.Descendants("Footprint").ToArray()
+        Assert.Equal({"P1 SAE-6 8", "P2 SAE-6 16"}, oPorts.Select(Function(f) f.Attribute("Component_ID").Value & " " & f.Attribute("Footprint_Name").Value & " " & f.Attribute("Placement_Option").Value))
+        Assert.All(oPorts, Sub(f)
+                               Assert.Equal({"1|0", "0.563|0.04", "0.438|0.71"}, f.Descendants("Step").Select(Function(t) t.Attribute("Diameter").Value & "|" & t.Attribute("Depth").Value))
+                               Assert.Equal("Drill DR-7/16", f.Descendants("Row").Select(Function(r) r.Attribute("Operation")?.Value & " " & r.Attribute("Tool")?.Value).First())
+                               Assert.Equal("9/16-18", f.Descendants("Thread").Single().Attribute("Thread_Size_1").Value)
+                           End Sub)
+        Assert.Equal({"NET-1"}, oXml.Descendants("Net").Select(Function(n) n.Attribute("Net_Name").Value))
+        Assert.Equal(3, oXml.Descendants("Drill").Count())
+        Assert.Equal(2, oXml.Descendants("XSection").Count())
+    End Sub
+
+    ''' <summary>The same Export on ports whose cavity (SAE-8) the MDTools library lacks: the panel marks them unavailable
+    ''' and the Export stops at its validation message, writing no file.</summary>
+    <Fact>
+    Public Sub ExportStopsAtACavityTheLibraryLacks()
+        Dim oDrawing As New ManifoldDrawing(Nothing, "SAE-8")
+        Assert.Contains("Port cavity name is missing unavailable", ExportTyped(oDrawing))
+        Assert.False(File.Exists(oDrawing.XmlPath))
+    End Sub
+
+    ''' <summary>Behind the licence check, what HyDrawExportToMDTools shows on the drawing's envelope, then the typed lines of
+    ''' a user on it up to the Export button and its save dialog; gives what the session printed.</summary>
+    Private Shared Function ExportTyped(ByVal oDrawing As ManifoldDrawing) As String
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility With {.MDToolLibraryPath = Path.Combine(ManifoldDrawing.Dir, "MDToolsLibrary")}
         Dim Typed As New StringReader(String.Join(vbLf, {oDrawing.Envelope, "",
             "set WallThickTxtBox 0.2", "set ClearanceTxtBox 0.06", "set SlenderTxtBox 50",
             "set BlankSizeComb ""Aluminium 6061""", "set XDrillComb Standard", "set DrillDiaComb Custom",
-                        "click TabPageConstraints", "set TopPChk 1", "set FrntPChk 1", "set BtmPChk 1", "set BckPChk 1", "choose LftpChkList P2", "choose RghtPChkList P1",
+            "click TabPageConstraints", "set TopPChk 1", "set FrntPChk 1", "set BtmPChk 1", "set BckPChk 1", "choose LftpChkList P2", "choose RghtPChkList P1",
             "click TabPageSubmit", "click BtnExport", "set fileNameComboBox " & oDrawing.XmlPath, "click openSaveButton"}) & vbLf)
         Dim Said As New StringWriter
         Dim oHost As AcadHost.Host = oDrawing.Start("", New StringWriter())
@@ -84,20 +112,8 @@ Public Class ExportToMDToolsTests
             HostDialogs.Dialogs.Detach()
             oHost.Stop()
         End Try
-        Assert.DoesNotContain("message:", Said.ToString())
-        Assert.DoesNotContain("error:", Said.ToString())
-        Dim oXml As XElement = XElement.Load(oDrawing.XmlPath)
-        Dim oPorts = oXml.Descendants("Footprint").ToArray()
-        Assert.Equal({"P1 SAE-6 8", "P2 SAE-6 16"}, oPorts.Select(Function(f) f.Attribute("Component_ID").Value & " " & f.Attribute("Footprint_Name").Value & " " & f.Attribute("Placement_Option").Value))
-        Assert.All(oPorts, Sub(f)
-                               Assert.Equal({"1|0", "0.563|0.04", "0.438|0.71"}, f.Descendants("Step").Select(Function(t) t.Attribute("Diameter").Value & "|" & t.Attribute("Depth").Value))
-                               Assert.Equal("Drill DR-7/16", f.Descendants("Row").Select(Function(r) r.Attribute("Operation")?.Value & " " & r.Attribute("Tool")?.Value).First())
-                               Assert.Equal("9/16-18", f.Descendants("Thread").Single().Attribute("Thread_Size_1").Value)
-                           End Sub)
-        Assert.Equal({"NET-1"}, oXml.Descendants("Net").Select(Function(n) n.Attribute("Net_Name").Value))
-        Assert.Equal(3, oXml.Descendants("Drill").Count())
-        Assert.Equal(2, oXml.Descendants("XSection").Count())
-    End Sub
+        Return Said.ToString()
+    End Function
 
     ''' <summary>Each command is registered and, the licence stand-in refusing, ends at its check before any prompt.</summary>
     <Theory>
