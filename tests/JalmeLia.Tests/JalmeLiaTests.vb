@@ -117,6 +117,7 @@ Public Class BlockEditorTests
         Dim Output As New StringWriter()
         Dim db As Database = Run(Output, New Func(Of String)(AddressOf InsertValve), "EditSymbol", New Func(Of String)(AddressOf DrawTwoLines), "DiscardChanges")
         Assert.Equal(0, BlockEntities(db, ValveBlock).OfType(Of Line)().Count(Function(l) l.StartPoint.Y >= 100))
+        Assert.DoesNotContain(System.Windows.Forms.Application.OpenForms.Cast(Of Form)(), Function(f) f.Text = "Symbol Editor" AndAlso f.Visible) ' the editor strip (075)
     End Sub
 
     <Fact>
@@ -211,7 +212,7 @@ Public Class BlockEditorTests
 
     ''' <summary>SaveAsNew in a master symbol edit in an inch drawing (the relief valve, two lines drawn): the library
     ''' gets a new symbol drawing in this year's folder holding the valve, at the library's size, and the lines, and a
-    ''' row under the same menu folder.</summary>
+    ''' row under the same menu folder; the editor strip is hidden.</summary>
     <Fact>
     Public Sub MasterSymbolEditSaveAsNewAddsALibrarySymbol()
         Dim Copy As String = CopyOfTheLibrary()
@@ -227,6 +228,7 @@ Public Class BlockEditorTests
         Dim Rows As DataTable = New TalvaBex.SymbolLibraryData(Path.Combine(Copy, "Symbols", "Hydraulic Symbols", "MenuData", "HydraulicGenericData.mdb")).GetPageData(4)
         Assert.Equal({"RELIEF_VALVE", Path.GetFileNameWithoutExtension(NewSymbol)}, Rows.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("DrawingName"))).ToArray())
         Assert.Equal(Year, CStr(Rows.Rows(1)("Path")))
+        Assert.DoesNotContain(System.Windows.Forms.Application.OpenForms.Cast(Of Form)(), Function(f) f.Text = "Symbol Editor" AndAlso f.Visible) ' the editor strip (075)
     End Sub
 End Class
 
@@ -306,6 +308,20 @@ Public Class LibraryExplorerTests
         Return SymbolId
     End Function
 
+    ''' <summary>Behind InsertSubSys's licence check: the chosen drawing's row in the sub-system menu data gives its folder
+    ''' and types, and the core inserts it at the origin as a sub-system.</summary>
+    Private Shared Function InsertChosenSubSystem() As ObjectId
+        Dim Drawing As String = CStr(Chosen("SelectedSymbolName")).Split("\"c).Last()
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        Dim Folder As String = "", SymbolType As String = "", ComponentType As String = "", Message As String = ""
+        Assert.True(New CNodeData().GetSymbolDetailsByDrawingName(oUtility.SubSystemDataPath & "\MenuData\SubsystemData.mdb", Path.GetFileNameWithoutExtension(Drawing), Folder, SymbolType, ComponentType, Message))
+        Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .DataLibrary = "Subsystems", .SymbolType = SymbolType, .ComponentType = ComponentType,
+            .IsSubSystem = True, .DrawingName = Drawing, .DrawingFolderPath = oUtility.SubSystemDataPath & "\Symbols\" & Folder & "\" & Folder & "dwg"}
+        Dim SymbolId As ObjectId
+        Assert.True(oInsert.InsertSymbol(SymbolId, Message, False), Message)
+        Return SymbolId
+    End Function
+
     Private Shared Function TreeTexts(ByVal oTree As TreeView) As String()
         Return oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
     End Function
@@ -318,7 +334,7 @@ Public Class LibraryExplorerTests
         Assert.Null(VESTCommands.LibraryExplorerPaletteSet)
         Dim oPalette As LibraryExplorer = NewPalette()
         Dim oTree As TreeView = Find(Of TreeView)(oPalette, "TreeViewComponent")
-        Assert.Equal({"Pumps", "Valves", "Actuators"}, TreeTexts(oTree))
+        Assert.Equal({"Pumps", "Valves", "Actuators", "Hoses"}, TreeTexts(oTree))
         oHost.Stop()
     End Sub
 
@@ -334,13 +350,13 @@ Public Class LibraryExplorerTests
         oSearch.Text = "Valve"
         Assert.Equal({"Valves"}, TreeTexts(oTree))
         oSearch.Text = ""
-        Assert.Equal({"Pumps", "Valves", "Actuators"}, TreeTexts(oTree))
+        Assert.Equal({"Pumps", "Valves", "Actuators", "Hoses"}, TreeTexts(oTree))
         oHost.Stop()
     End Sub
 
     ''' <summary>Double-clicks on a library symbol, a sub-system and an external port in the palette queue InsertSymbol,
     ''' InsertSubSys and InsertExtPort; the host runs them and each stops at its licence check (refused here): no error,
-    ''' nothing inserted. Behind the check, the symbol double-clicked is inserted from its library folder.</summary>
+    ''' nothing inserted. Behind the check, the symbol and the sub-system double-clicked are inserted from their library folders.</summary>
     <Fact>
     Public Sub DoubleClicksQueueTheInsertsWhichStopAtTheirLicenceCheck()
         Dim Output As New StringWriter
@@ -354,7 +370,7 @@ Public Class LibraryExplorerTests
         Dim oSubSystems As TreeView = Find(Of TreeView)(oPalette, "TreeViewSubSystem")
         Handle(oPalette, "TreeViewSubSystem_NodeMouseClick", oSubSystems, New TreeNodeMouseClickEventArgs(oSubSystems.Nodes(0), MouseButtons.Left, 1, 10, 0))
         DoubleClick(oPalette, "ListViewSusSystem", "HPU_SMALL")
-        Assert.True(File.Exists(CStr(Chosen("SelectedSymbolName")).Replace("\", "/")))
+        Dim SubSystem As String = CStr(Chosen("SelectedSymbolName"))
         DoubleClick(oPalette, "ListViewPort", "00148Circle")
         oHost.Run()
         For Each Name As String In {"InsertSymbol", "InsertSubSys", "InsertExtPort"}
@@ -370,6 +386,8 @@ Public Class LibraryExplorerTests
             Dim oValve As BlockReference = CType(tr.GetObject(InsertChosenSymbol(), OpenMode.ForRead), BlockReference)
             Assert.Equal(2, CType(tr.GetObject(oValve.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId).Count(Function(id) TypeOf tr.GetObject(id, OpenMode.ForRead) Is BlockReference))
         End Using
+        GetType(LibraryExplorer).GetField("SelectedSymbolName", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, SubSystem)
+        Assert.True(New ObvaRia.SymbolProperty(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument).IsValidSubSystem(InsertChosenSubSystem()))
         oHost.Stop()
     End Sub
 
