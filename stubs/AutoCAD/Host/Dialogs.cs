@@ -6,7 +6,7 @@
 //                                grid the current cell, in a property grid the chosen property; a text
 //                                box of the WPF element an ElementHost shows takes the keyboard focus,
 //                                the text, and loses the focus)
-//   click CONTROL                click a button, a tool-strip item or any control
+//   click CONTROL                click a button, a tool-strip item, a tab or any control
 //   choose CONTROL ITEM [COLUMN] click the item of a tree, list or grid whose text is ITEM, or the
 //                                N-th for #N (in a grid the cell of that text, or the row's cell in COLUMN;
 //                                in a checked list that checks on click, it ticks or unticks the item)
@@ -208,6 +208,7 @@ namespace HostDialogs
             var found = Find(name);
             if (found is ToolStripItem item) { item.PerformClick(); return; }
             var control = (Control)found;
+            if (control is TabPage page && page.Parent is TabControl tabs) { tabs.SelectedTab = page; return; } // a tab clicked shows its page
             control.Focus();
             if (control is IButtonControl button) { button.PerformClick(); return; }
             Raise(control, "OnClick", EventArgs.Empty);
