@@ -66,6 +66,11 @@ namespace HostDialogs
 
         private static bool IsMessageBox(Form form) => form.GetType().FullName.Contains("MessageBox");
 
+        private static bool Listing(Control control) =>
+            control.GetType().Name == "MWFFileView" && control.GetType().GetField("vfs", BindingFlags.NonPublic | BindingFlags.Instance)?.GetValue(control) is object vfs
+                && vfs.GetType().GetField("worker", BindingFlags.NonPublic | BindingFlags.Instance)?.GetValue(vfs) is System.Threading.Thread worker && worker.IsAlive
+            || control.Controls.Cast<Control>().Any(Listing);
+
         // A timer doesn't tick again while its handler runs: each running line gets a new one.
         private static void Tick(object sender, EventArgs e)
         {
@@ -74,6 +79,9 @@ namespace HostDialogs
             if (new System.Diagnostics.StackTrace().GetFrames().Any(f => f.GetMethod()?.Name == "OnLoad" && typeof(Form).IsAssignableFrom(f.GetMethod().DeclaringType))) return;
             var dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible && !IsMessageBox(f));
             if (dialog == null || busy.Contains(dialog)) return;
+            // Mono's file dialog lists its folder on a worker thread that then calls back into the dialog: a line waits
+            // until the listing has ended (a dialog closed before that leaves the callback no window, which ends the process).
+            if (Listing(dialog)) return;
             if (ended) { dialog.Close(); return; }
             busy.Add(dialog);
             var nested = NewTimer();
