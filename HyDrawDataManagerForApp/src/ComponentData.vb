@@ -174,8 +174,16 @@ Partial Public Class ComponentData
         Return GetComponentData(ApplicationID, CompTypeId, Manufacturer, ModelCode, "", UnitType, ExactMatch)
     End Function
 
+    ''' <summary>The model's row; for an accessory (whose readers make a property of every column after the first) without
+    ''' the search grid's type and data-sheet columns, as GetModelPropertiesForApplicationNew gives a model's properties.</summary>
     Public Function GetModelDataForApp(ByVal CompTypeId As Integer, ByVal ModelCode As String, ByVal UnitType As Integer, Optional ByVal IsAccessory As Boolean = False) As DataTable
-        Return ModelTable("(@p0=0 OR m.ComponentTypeID=@p0) AND m.ModelCode=@p1", CompTypeId, ModelCode)
+        Dim oTable As DataTable = ModelTable("(@p0=0 OR m.ComponentTypeID=@p0) AND m.ModelCode=@p1", CompTypeId, ModelCode)
+        If IsAccessory Then
+            For Each sName As String In {"ComponentType", "componenttypeid", "DataSheet"}
+                oTable.Columns.Remove(sName)
+            Next
+        End If
+        Return oTable
     End Function
 
     Public Function GetModelDataLinkedToSymbol(ByVal SymbolName As String, ByVal LibraryID As Integer) As DataTable

@@ -52,7 +52,10 @@ Public MustInherit Class PropertyData
     End Function
 
     Public Function GetPropertyDisplayName(ByVal InternalName As String, Optional ByVal UnitType As Integer = -1) As String
-        Return WithUnit(Text("SELECT DisplayName FROM Properties WHERE InternalName=@p0", InternalName), GetPropertyUnitCategoryID(InternalName), UnitType)
+        Dim sName As String = Text("SELECT DisplayName FROM Properties WHERE InternalName=@p0", InternalName)
+        ' The model's own columns are named as the library names them (as a model's properties name them).
+        If sName = String.Empty AndAlso {"MODELCODE", "MANUFACTURER", "BASEMODEL", "PARTNUMBER"}.Contains(InternalName.ToUpperInvariant) Then sName = InternalName
+        Return WithUnit(sName, GetPropertyUnitCategoryID(InternalName), UnitType)
     End Function
 
     Public Function GetPortPropertyDisplayName(ByVal InternalName As String) As String

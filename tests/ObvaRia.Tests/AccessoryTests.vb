@@ -30,6 +30,8 @@ Public Class AccessoryTests
             Drawing.Run("EditAccessories" & vbLf & ValveId.Handle.ToString() & vbLf & vbLf)
             Dim oAccessory As HyDrawSystem.Accessory = oSystem.GetItembyID(CStr(ValveId.Handle.Value)).Accessories.Cast(Of HyDrawSystem.Accessory)().Single()
             Assert.Equal({"Filter", "F-10", "F-7"}, {oAccessory.ComponentType, oAccessory.ModelData.Item("ModelCode").Value, oAccessory.ItemID.Value})
+            ' The linked accessory's model data holds named properties only (no search-grid columns).
+            Assert.All(oAccessory.ModelData.Cast(Of HyDrawSystem.PropertySpec)(), Sub(p) Assert.NotEqual("", p.Name))
         Finally
             RemoveHandler Windows.Forms.Application.Idle, Answerer
         End Try
