@@ -1120,8 +1120,8 @@ namespace SolidWorks.Interop.sldworks
 
         /// <summary>
         /// The faces the feature made; null when it made none. A revolve cut opens on a face
-        /// across its axis (its sketch's construction line) at the axis start, facing away from
-        /// the cut; the face follows the sketch when it moves.
+        /// across its axis (its sketch's construction line) level with the profile's origin (its
+        /// first point, the cavity's centre), facing away from the cut; the face follows the sketch when it moves.
         /// </summary>
         public object GetFaces()
         {
@@ -1131,8 +1131,9 @@ namespace SolidWorks.Interop.sldworks
                 var outward = MathVector.Combine(axis.Start.Model, axis.End.Model, -1);
                 double length = Math.Sqrt(outward.Sum(v => v * v));
                 if (Faces.Count == 0) Faces.Add(new Face { Owner = this });
-                Faces[0].PointData = axis.Start.Model;
                 Faces[0].NormalData = outward.Select(v => v / length).ToArray();
+                var along = MathVector.Combine(axis.Sketch.Points[0].Model, axis.Start.Model, -1);
+                Faces[0].PointData = MathVector.Combine(axis.Start.Model, Faces[0].NormalData, along.Zip(Faces[0].NormalData, (a, n) => a * n).Sum());
             }
             return Faces.Count == 0 ? null : Faces.Cast<object>().ToArray();
         }

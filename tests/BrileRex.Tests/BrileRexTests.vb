@@ -192,14 +192,16 @@ Public Class EditCavityTests
         Assert.Null(oDoc.FeatureByName("M1-BH3-ORing"))
     End Sub
 
-    ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it.</summary>
+    ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it; the cut opens on the picked face.</summary>
     <Fact>
     Public Sub InsertCavityNew_CutsTheStructuresCavityAtThePickedPoint()
         RunHost(MakePart(1), "1000", strInsertCavity)
-        Dim oCavity As CavityData = Nothing
+        Dim oCavity As CavityData = Nothing, oFace As Face2 = Nothing
         OpenOutput(oCavity, "V3-CV")
         Assert.True(oCavity.PrepareCavityForRead())
         Assert.Equal({"10", "25"}, {oCavity.Circle1Dia, oCavity.GetCircleDepth(1)})
+        Assert.True(oCavity.GetCavityFace(oFace))
+        Assert.Equal({0.03, 0, 0}, CType(oFace.GetBox(), Double()).Take(3).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
     <Fact>
