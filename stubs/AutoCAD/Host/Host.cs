@@ -90,6 +90,9 @@ namespace AcadHost
                 CommandLine.Write("Cannot open " + drawing + ": " + e.Message + "\n");
                 doc = Application.DocumentManager.Open(null, false);
             }
+            // The .NET Framework under AutoCAD opens any number of connections to a service on this machine (loopback);
+            // Mono allows two per address, and the plug-ins leave their service clients to the collector.
+            System.Net.ServicePointManager.DefaultConnectionLimit = int.MaxValue;
             Register(new[] { typeof(BuiltIns) }); // AutoCAD's own MOVE, COPY, ERASE
             foreach (var path in assemblies) Load(path);
             Autodesk.AutoCAD.ApplicationServices.Application.EventsStarted = true;
