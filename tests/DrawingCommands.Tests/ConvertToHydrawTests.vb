@@ -24,7 +24,7 @@ Public Class ConvertToHydrawTests
         End Using
         Dim oHost As New AcadHost.Host(New StringReader(oLine.Handle.ToString() & vbLf & vbLf), New StringWriter())
         oHost.Start({GetType(HyDrawCAD_ConvertToHydraw.FConvertToHydraw).Assembly.Location}, Drawing)
-        PurgePropertiesTests.BehindTheCheck(GetType(HyDrawCAD_ConvertToHydraw.ConvertToHydrawCommand), "ShowConvertToHydraw")
+        BehindTheCheck(GetType(HyDrawCAD_ConvertToHydraw.ConvertToHydrawCommand), "ShowConvertToHydraw")
         Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_ConvertToHydraw.FConvertToHydraw).Single()
         CType(oForm.Controls.Find("Btn_SelCon", True)(0), Button).PerformClick()
         CType(oForm.Controls.Find("Btn_ConvertCon", True)(0), Button).PerformClick()

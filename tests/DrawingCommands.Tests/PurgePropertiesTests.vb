@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Xunit
@@ -9,11 +8,6 @@ Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 ''' driven by typed lines as in the host: every listed model property is confirmed away, read back from the saved drawing.
 ''' The part's commands typed stop at the check.</summary>
 Public Class PurgePropertiesTests
-    ''' <summary>What a command runs after its licence check (the stand-in refuses every check).</summary>
-    Friend Shared Sub BehindTheCheck(ByVal Commands As Type, ByVal Name As String)
-        Commands.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Activator.CreateInstance(Commands), Nothing)
-    End Sub
-
     <Fact>
     Public Sub Commands_TypedStopAtTheLicenceCheck()
         Dim Output As New StringWriter

@@ -7,7 +7,7 @@ Public Class SchematicCheckTests
     <Fact>
     Public Sub Run_ReportsTheUnconnectedPorts()
         ItemIDTests.ThreeValves()
-        PurgePropertiesTests.BehindTheCheck(GetType(HyDrawCAD_SchematicCheck.SchematicCheckCommand), "ShowSchematicCheck")
+        BehindTheCheck(GetType(HyDrawCAD_SchematicCheck.SchematicCheckCommand), "ShowSchematicCheck")
         Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_SchematicCheck.SchematicCheck).Single()
         CType(oForm.Controls.Find("BtnRun", True)(0), Button).PerformClick()
         Dim oReport As DataGridView = oForm.Controls.Find("ComponentsUC", True)(0).Controls.Find("ShowReportDatagrid", True)(0)

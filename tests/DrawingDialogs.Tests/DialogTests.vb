@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Xunit
@@ -21,11 +20,6 @@ Public Class DialogTests
         Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)
         Return SymbolId
     End Function
-
-    ''' <summary>What a command runs after its licence check (the stand-in refuses every check).</summary>
-    Friend Shared Sub BehindTheCheck(ByVal Commands As Type, ByVal Name As String)
-        Commands.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Activator.CreateInstance(Commands), Nothing)
-    End Sub
 
     <Fact>
     Public Sub Commands_TypedStopAtTheLicenceCheck()

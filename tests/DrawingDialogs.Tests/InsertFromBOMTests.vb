@@ -22,7 +22,7 @@ Public Class InsertFromBOMTests
         oHost.Start(New String() {}, Nothing)
         HostDialogs.Dialogs.Attach(AddressOf Typed.ReadLine, New StringWriter(), Sub(Line) Return)
         Try
-            DialogTests.BehindTheCheck(GetType(HyDrawCAD_PartsList.InsertFromBOMCommand), "ShowInsertFromBOM")
+            BehindTheCheck(GetType(HyDrawCAD_PartsList.InsertFromBOMCommand), "ShowInsertFromBOM")
         Finally
             HostDialogs.Dialogs.Detach()
         End Try

@@ -40,7 +40,7 @@ Public Class MatchConnectionPropTests
         End Using
         ' HyDrawMatchConnectionProperties behind its licence check: the pilot line is picked, then OK asks for the targets.
         oHost = New AcadHost.Host(New StringReader(Source.Handle.ToString() & vbLf & Target.Handle.ToString() & vbLf & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
-        DialogTests.BehindTheCheck(GetType(HyDrawCAD_CopyProperties.CopyPropertiesCommands), "ShowMatchConnectionProperties")
+        BehindTheCheck(GetType(HyDrawCAD_CopyProperties.CopyPropertiesCommands), "ShowMatchConnectionProperties")
         Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_CopyProperties.FMatchConnectionProp).Single()
         CType(oForm.Controls.Find("CheckConnType", True)(0), CheckBox).Checked = False
         Assert.False(CType(oForm.Controls.Find("CheckCPFTT", True)(0), CheckBox).Enabled)

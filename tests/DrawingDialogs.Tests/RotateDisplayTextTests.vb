@@ -39,7 +39,7 @@ Public Class RotateDisplayTextTests
         End Using
         ' HyDrawRotateDisplayText behind its licence check: the valve is selected.
         oHost = New AcadHost.Host(New StringReader(oValve.Handle.ToString() & vbLf & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
-        DialogTests.BehindTheCheck(GetType(HyDrawCAD_RotateDisplayText.RotateDisplayTextCommand), "ShowRotateDisplayText")
+        BehindTheCheck(GetType(HyDrawCAD_RotateDisplayText.RotateDisplayTextCommand), "ShowRotateDisplayText")
         Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_RotateDisplayText.frmRotateDisplayText).Single()
         Dim oList As ListBox = CType(oForm.Controls.Find("listProperties", True)(0), ListBox)
         Assert.Equal("Pressure", oList.GetItemText(oList.Items(0)))

@@ -82,11 +82,6 @@ Public Class TitleBlockTests
         Return CType(form.Controls.Find(name, True)(0), T)
     End Function
 
-    ''' <summary>What a command runs after its licence check (the stand-in refuses every check).</summary>
-    Private Shared Sub BehindTheCheck(ByVal Name As String)
-        GetType(TitleBlockCommands).GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(New TitleBlockCommands, Nothing)
-    End Sub
-
     ''' <summary>Inserts the A3 template in an empty drawing (HyDrawInsertTitleBlock), then edits two attributes
     ''' (HyDrawEditTitleBlock) and saves: behind the commands' licence check, the dialogs driven by typed lines as in the host.</summary>
     Private Shared Function InsertAndEdit(ByVal saved As String) As Database
@@ -97,8 +92,8 @@ Public Class TitleBlockTests
         Dim said As New StringWriter
         HostDialogs.Dialogs.Attach(AddressOf typed.ReadLine, said, Sub(line) Return)
         Try
-            BehindTheCheck("ShowInsertTitleBlock")
-            BehindTheCheck("ShowEditTitleBlock")
+            BehindTheCheck(GetType(TitleBlockCommands), "ShowInsertTitleBlock")
+            BehindTheCheck(GetType(TitleBlockCommands), "ShowEditTitleBlock")
         Finally
             HostDialogs.Dialogs.Detach()
         End Try
