@@ -12,13 +12,23 @@ Public Class LauncherTests
     End Function
 
     <Fact>
-    Public Sub Menu_ShowsItsSetupTilesOverTheInstallationImage()
+    Public Sub Menu_ShowsItsSetupTilesAndLinksSeenOverTheInstallationImage()
         Dim menu = Shown("EvleNo.Form1")
         Assert.NotNull(menu.BackgroundImage)
         Dim texts = menu.Controls.Cast(Of Control)().Where(Function(c) c.Visible).Select(Function(c) c.Text).ToList()
         Assert.Contains("Install MDTools 985", texts)
         Assert.Contains("Install Library Manager", texts)
         Assert.Contains("Install VEST Desktop App", texts)
+        ' Each item's text stands out from what is drawn behind it: its own back colour, or the form's background.
+        Dim back As New Bitmap(menu.ClientSize.Width, menu.ClientSize.Height)
+        Using g = Graphics.FromImage(back)
+            GetType(Control).GetMethod("OnPaintBackground", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(menu, {New PaintEventArgs(g, menu.ClientRectangle)})
+        End Using
+        For Each item In menu.Controls.OfType(Of Label)().Where(Function(l) l.Visible AndAlso l.Text <> "")
+            Dim textColour = If(TypeOf item Is LinkLabel, DirectCast(item, LinkLabel).LinkColor, item.ForeColor)
+            Dim behind = If(item.BackColor.A = 255, item.BackColor, back.GetPixel(item.Left + item.Width \ 2, item.Top + item.Height \ 2))
+            Assert.True(Math.Abs(textColour.GetBrightness() - behind.GetBrightness()) > 0.4, item.Text & ": " & textColour.ToString & " on " & behind.ToString)
+        Next
         menu.Close()
     End Sub
 
