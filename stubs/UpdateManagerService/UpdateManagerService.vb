@@ -1,7 +1,9 @@
 ' Stand-in for the update manager's SOAP service that 029 DalriRio calls (WELRITOUpdateManagerServiceRefrenceSoap,
 ' a server that can't be had here): a small working replacement on 127.0.0.1 that serves a folder of updates laid out
 ' as <folder>/<product>/<version>/<update file>. GetProductXML answers the folder's catalogue in 053 ProductXML's
-' format; GetUpdatepath answers where the folder holds the update at the given path.
+' format; GetUpdatepath answers where the folder holds the update at the given path. An update's BuildNumber,
+' UpdateInstallInfo and RegistryPath, and a version's RegistryPath, are NAME=VALUE lines of the file
+' <update file>.properties beside the update, or <version>.properties beside the version's folder.
 ' Start: mono UpdateManagerService.exe http://127.0.0.1:PORT/UpdateManagerService.asmx FOLDER ; the client's address
 ' is the endpoint in 029's App.config.
 Imports System.IO
@@ -40,7 +42,8 @@ Public Class UpdateManagerWebService
         Return Message.CreateMessage(Request.Version, Request.Headers.Action & "Response", oReply.CreateReader())
     End Function
 
-    ''' <summary>One Product per folder, one ProductVersion per folder in it (VersionName: product and version), one Update per file in that.</summary>
+    ''' <summary>One Product per folder, one ProductVersion per folder in it (VersionName: product and version), one Update per file in that
+    ''' (its .properties file aside).</summary>
     Public Function GetProductXML() As String
         Dim nUpdate As Integer = 0
         Dim oSetting As New ProductSetting With {.Products = New Products With {.Product =
@@ -48,11 +51,13 @@ Public Class UpdateManagerWebService
                 .ProductName = Path.GetFileName(sProduct), .FullName = Path.GetFileName(sProduct),
                 .ProductVersion = Directory.GetDirectories(sProduct).OrderBy(Function(d) d).Select(Function(sVersion) New ProductVersion With {
                     .Version = Path.GetFileName(sVersion), .VersionName = Path.GetFileName(sProduct) & Path.GetFileName(sVersion),
-                    .Updates = New Updates With {.Update = Directory.GetFiles(sVersion).OrderBy(Function(f) f).Select(Function(sFile)
+                    .RegistryPath = Setting(sVersion, "RegistryPath"),
+                    .Updates = New Updates With {.Update = Directory.GetFiles(sVersion).Where(Function(f) Not f.EndsWith(".properties")).OrderBy(Function(f) f).Select(Function(sFile)
                         nUpdate += 1
                         Return New Update With {.UpdateID = "U" & nUpdate, .UpdateName = Path.GetFileNameWithoutExtension(sFile),
                             .Size = New FileInfo(sFile).Length.ToString, .ReleaseDate = File.GetLastWriteTime(sFile).Date,
-                            .Detail = GetUpdatepath(sFile.Substring(Folder.Length + 1))}
+                            .Detail = GetUpdatepath(sFile.Substring(Folder.Length + 1)), .Buildnumber = Setting(sFile, "BuildNumber"),
+                            .UpdateInstallInfo = Setting(sFile, "UpdateInstallInfo"), .RegistryPath = Setting(sFile, "RegistryPath")}
                     End Function).ToArray}}).ToArray}).ToArray}}
         Using oWriter As New StringWriter
             Call New XmlSerializer(GetType(ProductSetting)).Serialize(oWriter, oSetting)
@@ -60,10 +65,17 @@ Public Class UpdateManagerWebService
         End Using
     End Function
 
-    ''' <summary>The address (file URI) of the update at a path in the folder, as the client downloads it; empty when the folder holds none there.</summary>
+    ''' <summary>The value of NAME=VALUE in the file PATH.properties; Nothing where there is none.</summary>
+    Private Shared Function Setting(ByVal sPath As String, ByVal sName As String) As String
+        If Not File.Exists(sPath & ".properties") Then Return Nothing
+        Return File.ReadLines(sPath & ".properties").Where(Function(l) l.StartsWith(sName & "=")).Select(Function(l) l.Substring(sName.Length + 1).Trim).FirstOrDefault
+    End Function
+
+    ''' <summary>The address (file URI) of the update at a path in the folder, as the client downloads it, unescaped: the client saves
+    ''' the download under its last part and later opens it as &lt;update name&gt;.exe. Empty when the folder holds none there.</summary>
     Public Function GetUpdatepath(ByVal FromPath As String) As String
         Dim sFile As String = Path.Combine(Folder, FromPath.Replace("\"c, "/"c))
-        Return If(File.Exists(sFile), New Uri(sFile).AbsoluteUri, "")
+        Return If(File.Exists(sFile), Uri.UnescapeDataString(New Uri(sFile).AbsoluteUri), "")
     End Function
 End Class
 
