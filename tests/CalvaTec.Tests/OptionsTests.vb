@@ -118,7 +118,8 @@ Public Class OptionsTests
                                                             Application.DoEvents()
                                                         End Sub, dialog)
             change(dialog)
-            shown.AddRange(FormsShownBy(Sub() Click(DirectCast(dialog.Controls.Find("BtnOK", True).Single(Function(b) b.Parent Is dialog OrElse b.Parent.Parent Is dialog), Button)), dialog))
+            ' OK typed as in the host: the dialog's own, not the hidden "Update from excel" page's button of that name.
+            shown.AddRange(FormsShownBy(Sub() HostDialogs.Dialogs.Execute("click BtnOK"), dialog))
         End Using
         Return CUtility.ReadData(doc)
     End Function

@@ -95,7 +95,7 @@ Public Class BlockEditorTests
     <Fact>
     Public Sub BuildSymbolSaveChangesInsertsTheDrawnSymbol()
         Dim Output As New StringWriter()
-        Dim db As Database = Run(Output, "BuildSymbol", New Func(Of String)(AddressOf DrawTwoLines), "SaveChanges", "50,20")
+        Dim db As Database = Run(Output, "BuildSymbol", "LINE", "100,100", "110,100", "110,110", "", "SaveChanges", "50,20") ' two lines typed, as a user draws
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
             Dim Symbol As BlockReference = ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().Single(Function(b) b.Position = New Point3d(50, 20, 0))
@@ -416,6 +416,36 @@ Public Class LibraryExplorerTests
         Assert.Contains("Command: FindNInsertSymbol", Output.ToString())
         Assert.Equal("V-10-N", Chosen("SelectedModelCode"))
         Assert.False(InsertChosenSymbol().IsNull)
+        oHost.Stop()
+    End Sub
+
+    ''' <summary>The palette shown as the command shows it behind its licence check, driven by typed lines in the host: a
+    ''' search typed into its box filters the tree; the group Pumps chosen and its first symbol double-clicked queue
+    ''' InsertSymbol (refused here), behind whose check the pump goes into the drawing with its component data.</summary>
+    <Fact>
+    Public Sub TypedLinesReachTheShownPalette()
+        Dim Output As New StringWriter
+        Dim oHost As AcadHost.Host = StartHost("set txtSearch Pump" & vbLf & "choose TreeViewComponent Pumps" & vbLf & "dblclick ListViewExplorer #1" & vbLf, Output)
+        HostDialogs.Dialogs.Attach(Function() Nothing, Output, Sub(Line) Return)
+        Dim oPalette As LibraryExplorer = NewPalette()
+        Dim oSet As New HyDrawPaletteSet("HyDraw Library Explorer", "LibraryExplorer", New Guid("52E011C5-2801-495E-9085-46097F799F33"))
+        oSet.Add("HyDraw Library Explorer", oPalette)
+        oSet.Visible = True
+        oPalette.PopulateLibraryExplorer()
+        Try
+            oHost.Run()
+        Finally
+            HostDialogs.Dialogs.Detach()
+            oSet.Visible = False
+        End Try
+        Assert.Equal({"Pumps"}, TreeTexts(Find(Of TreeView)(oPalette, "TreeViewComponent")))
+        Assert.DoesNotContain("error:", Output.ToString())
+        Assert.Contains("Command: InsertSymbol", Output.ToString())
+        Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim oPump As BlockReference = CType(tr.GetObject(InsertChosenSymbol(), OpenMode.ForRead), BlockReference)
+            Assert.Equal("Pump", New ObvaRia.SymbolProperty(doc).GetComponentType(oPump))
+        End Using
         oHost.Stop()
     End Sub
 

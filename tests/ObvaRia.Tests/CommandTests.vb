@@ -137,6 +137,7 @@ Public Class CommandTests
             Dim oEntities As Entity() = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).ToArray()
             Dim oEnvelope As Polyline() = oEntities.OfType(Of Polyline)().Where(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing).ToArray()
             Assert.Contains(New Point3d(3, -1, 0), oEnvelope.SelectMany(Function(p) Enumerable.Range(0, p.NumberOfVertices).Select(Function(i) p.GetPoint3dAt(i))))
+            Assert.All(oEnvelope, Sub(p) Assert.Equal("HIDDEN", p.Linetype)) ' the settings' envelope line type, from the product's HyDrawiso.lin
             ' The connection now ends short of the envelope's left side, where an envelope port stands.
             Assert.True(Read(Of Polyline)(tr, oDoc, Connection).EndPoint.X < 1)
             Assert.Contains(oEntities.OfType(Of BlockReference)().Where(Function(r) r.GetXDataForApplication("EnvelopeData") IsNot Nothing), Function(r) Math.Abs(r.Position.X - 1) < 0.1 AndAlso Math.Abs(r.Position.Y) < 0.1)
@@ -155,6 +156,7 @@ Public Class CommandTests
             Dim oSpace As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
             Dim oEnvelope As Polyline = oSpace.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing)
             Assert.Contains(New Point3d(10, 5, 0), Enumerable.Range(0, oEnvelope.NumberOfVertices).Select(Function(i) oEnvelope.GetPoint3dAt(i)))
+            Assert.Equal("HIDDEN", oEnvelope.Linetype)
         End Using
     End Sub
 

@@ -181,11 +181,13 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal string NewAnonymousName(string prefix) => prefix + (++anonymousCount);
 
         /// <summary>Adds the linetype from a .lin file (lines "*NAME,description" then its
-        /// pattern line), looked up as given, then beside the drawing (a new drawing has no folder).</summary>
+        /// pattern line), looked up as given, then beside the drawing (a new drawing has no folder), then in
+        /// the folders of the loaded plug-ins (AutoCAD's support path holds the product's folder).</summary>
         public void LoadLineTypeFile(string ltName, string filename)
         {
-            var path = File.Exists(filename) || string.IsNullOrEmpty(Filename) ? filename : Path.Combine(Path.GetDirectoryName(Filename) ?? "", filename);
-            if (!File.Exists(path)) throw new Runtime.Exception(ErrorStatus.FileNotFound, "Linetype file not found: " + filename);
+            var path = new[] { filename, string.IsNullOrEmpty(Filename) ? filename : Path.Combine(Path.GetDirectoryName(Filename) ?? "", filename) }
+                .Concat(AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic && !a.GlobalAssemblyCache && a.Location != "").Select(a => Path.Combine(Path.GetDirectoryName(a.Location), filename)))
+                .FirstOrDefault(File.Exists) ?? throw new Runtime.Exception(ErrorStatus.FileNotFound, "Linetype file not found: " + filename);
             var lines = File.ReadAllLines(path);
             int at = Array.FindIndex(lines, l => l.StartsWith("*" + ltName + ",", StringComparison.OrdinalIgnoreCase));
             if (at < 0) throw new Runtime.Exception(ErrorStatus.KeyNotFound, "Linetype " + ltName + " is not in " + filename);

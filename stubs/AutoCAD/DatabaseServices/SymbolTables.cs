@@ -92,6 +92,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             var w = base.WriteFields();
             w.Add("Off", isOff); w.Add("Frozen", isFrozen); w.Add("Locked", isLocked);
             w.Add("Color", color.ToString()); w.Add("LineWeight", lineWeight.ToString());
+            if (!linetypeId.IsNull) w.Id("Linetype", linetypeId);
             return w;
         }
         internal override void ReadFields(FieldReader r)
@@ -100,6 +101,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             isOff = r.Bool("Off"); isFrozen = r.Bool("Frozen"); isLocked = r.Bool("Locked");
             color = Color.Parse(r.Str("Color", "ByAci:7:0"));
             lineWeight = (LineWeight)Enum.Parse(typeof(LineWeight), r.Str("LineWeight", "ByLineWeightDefault"));
+            linetypeId = r.Id("Linetype");
         }
     }
 

@@ -1,7 +1,8 @@
-// AutoCAD's own MOVE, COPY and ERASE, run by the stand-in's host as any command: CommandWillStart,
+// AutoCAD's own MOVE, COPY, ERASE and LINE, run by the stand-in's host as any command: CommandWillStart,
 // the database's object events as the change is made in a transaction, then CommandEnded. The
 // objects are the pick-first set when there is one, else a selection; MOVE and COPY then ask the
-// base point and the second point (COPY again until an empty answer). Not Autodesk's code.
+// base point and the second point (COPY again until an empty answer). LINE asks a first point, then
+// next points, each one a line from the last, until an empty answer. Not Autodesk's code.
 using System.Linq;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
@@ -31,6 +32,9 @@ namespace AcadHost
                 tr.Commit();
             }
         }
+
+        [CommandMethod("LINE")]
+        public static void DrawLine() => Application.DocumentManager.MdiActiveDocument.Editor.Command("LINE");
 
         /// <summary>The pick-first set (then cleared), else the objects selected at the prompt.</summary>
         private static ObjectId[] Select()

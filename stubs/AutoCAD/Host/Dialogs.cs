@@ -12,9 +12,9 @@
 //                                in a checked list that checks on click, it ticks or unticks the item)
 //   dblclick CONTROL ITEM [COLUMN]  the same, double-clicked
 // Control names (or the fields holding them, or a button's caption) are matched ignoring case, the
-// newest modal dialog first. While a modal dialog is up, the host's own loop waits inside it: the
-// typed lines are then read here, on a timer, until it closes; at the end of the input the dialogs
-// still open are closed.
+// newest modal dialog first, in each form a shown control before a hidden one of the same name.
+// While a modal dialog is up, the host's own loop waits inside it: the typed lines are then read
+// here, on a timer, until it closes; at the end of the input the dialogs still open are closed.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -157,13 +157,14 @@ namespace HostDialogs
         private static bool Named(string a, string b) => string.Equals(a, b, StringComparison.OrdinalIgnoreCase);
 
         /// <summary>A control or tool-strip item of an open form by its name, ignoring case, by the
-        /// field its form or user control holds it in, or a shown button by its caption.</summary>
+        /// field its form or user control holds it in, or a shown button by its caption; where a name
+        /// repeats, the one the user sees (a form's shown controls first).</summary>
         private static object Find(string name)
         {
-            var controls = Forms().SelectMany(f => new Control[] { f }.Concat(All(f))).ToList();
+            var controls = Forms().SelectMany(f => new Control[] { f }.Concat(All(f)).OrderBy(c => c.Visible ? 0 : 1)).ToList();
             var found = controls.FirstOrDefault(c => Named(c.Name, name))
                 ?? controls.OfType<ToolStrip>().SelectMany(s => Items(s.Items)).FirstOrDefault(i => Named(i.Name, name))
-                ?? controls.Select(c => Field(c, name)).FirstOrDefault(o => o != null)
+                ?? controls.Select(c => Field(c, name)).Where(o => o != null).OrderBy(o => o is Control c && !c.Visible ? 1 : 0).FirstOrDefault()
                 ?? controls.Select(c => Element(c.GetType().GetProperty("Child")?.GetValue(c), name)).FirstOrDefault(o => o != null)
                 ?? controls.FirstOrDefault(c => c.Visible && c is ButtonBase && Named(c.Text.Replace("&", ""), name));
             return found ?? throw new ArgumentException("no control " + name + " in an open dialog");
@@ -185,12 +186,14 @@ namespace HostDialogs
             return null;
         }
 
-        /// <summary>A WPF element of that name in the tree of an ElementHost's child (its Content and Children),
-        /// by reflection, as the hosts don't build on WPF.</summary>
+        /// <summary>A WPF element of that name, or held in a field of that name by a control of the program's own,
+        /// in the tree of an ElementHost's child (its Content and Children), by reflection, as the hosts don't build on WPF.</summary>
         private static object Element(object element, string name)
         {
             var type = element?.GetType();
             if (element == null || Named(type.GetProperty("Name")?.GetValue(element) as string, name)) return element;
+            var held = !(type.Namespace ?? "").StartsWith("System.Windows") ? type.GetField(name, BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.IgnoreCase)?.GetValue(element) : null;
+            if (held != null) return held;
             var inner = new[] { type.GetProperty("Content")?.GetValue(element) }.Concat((type.GetProperty("Children")?.GetValue(element) as System.Collections.IEnumerable)?.Cast<object>() ?? Enumerable.Empty<object>());
             return inner.Select(e => Element(e, name)).FirstOrDefault(e => e != null);
         }

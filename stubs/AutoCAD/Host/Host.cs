@@ -3,7 +3,7 @@
 // lines (stdin or --script file): a command name runs that command, the following lines answer its
 // prompts; OPEN <file>, SAVE [file], PICK <handles> (the pickfirst set) and QUIT are its own lines,
 // as are set, click, choose and dblclick on the open dialog, form or palette (Dialogs.cs, which also prints message boxes),
-// AutoCAD's MOVE, COPY and ERASE (BuiltIns.cs),
+// AutoCAD's MOVE, COPY, ERASE and LINE (BuiltIns.cs),
 // as are ZOOM (no view: a no-op), the block editor's BEDIT, -BEDIT, BCLOSE, BSAVE (Added_BlockEditor.cs) and AutoLISP lines (Lisp.cs).
 //   mono AcadHost.exe --load A.dll [--load B.dll] [--script session.txt] [drawing]
 // Not Autodesk's code.
@@ -93,7 +93,7 @@ namespace AcadHost
             // The .NET Framework under AutoCAD opens any number of connections to a service on this machine (loopback);
             // Mono allows two per address, and the plug-ins leave their service clients to the collector.
             System.Net.ServicePointManager.DefaultConnectionLimit = int.MaxValue;
-            Register(new[] { typeof(BuiltIns) }); // AutoCAD's own MOVE, COPY, ERASE
+            Register(new[] { typeof(BuiltIns) }); // AutoCAD's own MOVE, COPY, ERASE, LINE
             foreach (var path in assemblies) Load(path);
             Autodesk.AutoCAD.ApplicationServices.Application.EventsStarted = true;
             Application.DocumentManager.Announce(doc);
