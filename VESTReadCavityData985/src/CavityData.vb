@@ -692,19 +692,19 @@ Namespace Extensions.classes
             Return True
         End Function
 
-        ''' <summary>The stored axis; when none is stored (as for the centre), the profile sketch's first construction line, the revolve axis, from its start to its end in model coordinates.</summary>
+        ''' <summary>The stored axis; when none is stored (as for the centre), the line the cut is revolved about, in model coordinates, pointing into the block (away from the face the cavity opens on).</summary>
         Private Function GetAxis() As Double()
             Dim dAxis() As Double = GetTriple("CavityAxisData")
-            Dim oSketch As Sketch = Nothing
-            If dAxis IsNot Nothing OrElse Not GetProfileSketch(oSketch) Then Return dAxis
-            For Each oLine As SketchSegment In oSketch.GetSketchSegments()
-                If oLine.ConstructionGeometry Then
-                    Dim oStart As SketchPoint = oLine.GetStartPoint2(), oEnd As SketchPoint = oLine.GetEndPoint2()
-                    Dim oAxis As MathVector = CType(oApp.GetMathUtility(), MathUtility).CreateVector(New Double() {oEnd.X - oStart.X, oEnd.Y - oStart.Y, oEnd.Z - oStart.Z})
-                    Return CType(CType(oAxis.MultiplyTransform(CType(oSketch.ModelToSketchTransform, MathTransform).Inverse()), MathVector).Normalise(), MathVector).ArrayData
-                End If
-            Next
-            Return Nothing
+            Dim oDefinition As RevolveFeatureData2 = TryCast(oCavity.GetDefinition(), RevolveFeatureData2)
+            Dim oFace As Face2 = Nothing
+            If dAxis IsNot Nothing OrElse oDefinition Is Nothing OrElse Not GetCavityFace(oFace) OrElse Not oDefinition.AccessSelections(oPartDoc, Nothing) Then Return dAxis
+            Dim oLine As SketchSegment = If(oDefinition.GetAxisType() = 10, oDefinition.Axis, Nothing)
+            oDefinition.ReleaseSelectionAccess()
+            If oLine Is Nothing Then Return Nothing
+            Dim oStart As SketchPoint = oLine.GetStartPoint2(), oEnd As SketchPoint = oLine.GetEndPoint2()
+            Dim oMath As MathUtility = oApp.GetMathUtility()
+            Dim oAxis As MathVector = CType(oMath.CreateVector(New Double() {oEnd.X - oStart.X, oEnd.Y - oStart.Y, oEnd.Z - oStart.Z}).MultiplyTransform(CType(CType(oLine.GetSketch(), Sketch).ModelToSketchTransform, MathTransform).Inverse()), MathVector).Normalise()
+            Return CType(oAxis.Scale(If(oAxis.Dot(oMath.CreateVector(oFace.Normal)) > 0, -1, 1)), MathVector).ArrayData
         End Function
 
         Public Function CavityAxis(ByRef oVector As MathVector) As Boolean

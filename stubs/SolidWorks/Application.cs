@@ -310,6 +310,8 @@ namespace SolidWorks.Interop.sldworks
         public int GetErrorCode() => 0;
         public int GetErrorCode2(out bool IsWarning) { IsWarning = false; return 0; }
         public int GetFaceCount() => (GetFaces() as object[])?.Length ?? 0;
+        /// <summary>A revolve cut's axis: "Line1" of its sketch, its first line, as the program selects it for the cut (and draws a centreline first).</summary>
+        internal SketchSegment RevolveAxis => TypeName == "RevCut" ? Children.Select(f => f.Specific).OfType<Sketch>().SelectMany(k => k.Segments).OfType<SketchLine>().FirstOrDefault() : null;
 
         /// <summary>Takes a changed definition back: an advanced hole's elements, a revolve's angle.</summary>
         public bool ModifyDefinition(object Definition, object TopDoc, object Component)
@@ -1119,21 +1121,23 @@ namespace SolidWorks.Interop.sldworks
         internal readonly List<Face2> Faces = new List<Face2>();
 
         /// <summary>
-        /// The faces the feature made; null when it made none. A revolve cut opens on a face
-        /// across its axis (its sketch's construction line) level with the profile's origin (its
-        /// first point, the cavity's centre), facing away from the cut; the face follows the sketch when it moves.
+        /// The faces the feature made; null when it made none. A revolve cut opens on a face across its
+        /// axis level with the profile's origin (its first point, the cavity's centre), facing away from
+        /// the cut: the program draws the profile with the cut toward sketch -Y, so the face looks toward
+        /// sketch +Y (an axis square to sketch Y, drawn in model coordinates from the mouth inward: toward
+        /// the axis's start). The face follows the sketch when it moves.
         /// </summary>
         public object GetFaces()
         {
-            var axis = TypeName == "RevCut" ? Children.Select(f => f.Specific).OfType<Sketch>().SelectMany(k => k.Segments).FirstOrDefault(g => g.ConstructionGeometry) : null;
+            var axis = RevolveAxis;
             if (axis != null)
             {
-                var outward = MathVector.Combine(axis.Start.Model, axis.End.Model, -1);
-                double length = Math.Sqrt(outward.Sum(v => v * v));
+                var along = MathVector.Combine(axis.End.Position, axis.Start.Position, -1);
+                double length = Math.Sqrt(along.Sum(v => v * v)), side = Math.Abs(along[1]) < 1e-9 * length ? -1 : Math.Sign(along[1]);
                 if (Faces.Count == 0) Faces.Add(new Face { Owner = this });
-                Faces[0].NormalData = outward.Select(v => v / length).ToArray();
-                var along = MathVector.Combine(axis.Sketch.Points[0].Model, axis.Start.Model, -1);
-                Faces[0].PointData = MathVector.Combine(axis.Start.Model, Faces[0].NormalData, along.Zip(Faces[0].NormalData, (a, n) => a * n).Sum());
+                Faces[0].NormalData = axis.Sketch.SketchToModel.Apply(along.Select(v => v * side / length).ToArray(), false);
+                var offset = MathVector.Combine(axis.Sketch.Points[0].Model, axis.Start.Model, -1);
+                Faces[0].PointData = MathVector.Combine(axis.Start.Model, Faces[0].NormalData, offset.Zip(Faces[0].NormalData, (a, n) => a * n).Sum());
             }
             return Faces.Count == 0 ? null : Faces.Cast<object>().ToArray();
         }
@@ -1290,20 +1294,18 @@ namespace SolidWorks.Interop.sldworks
         /// <summary>The sketch the sketch tools act on: the open one, else the selected one.</summary>
         Sketch ModifiedSketch => ActiveSketch ?? SelectedObjects.OfType<Feature>().Select(f => f.Specific).OfType<Sketch>().FirstOrDefault();
 
-        public void SketchModifyFlip(int Axis) { foreach (var p in ModifiedSketch.Points) { if (Axis == 0) p.Y = -p.Y; else p.X = -p.X; } }
-        public bool SketchModifyTranslate(double StartX, double StartY, double EndX, double EndY)
+        /// <summary>
+        /// The sketch tools move the sketch's coordinate system, its points keeping their sketch coordinates:
+        /// a flip turns it half round its Y axis (1, X reversed) or its X axis (2, Y reversed).
+        /// </summary>
+        public void SketchModifyFlip(int Axis) => MoveSketchFrame(new MathUtility().CreateTransformRotateAxis(new MathPoint(), new MathVector { Data = new double[] { Axis == 1 ? 0 : 1, Axis == 1 ? 1 : 0, 0 } }, Math.PI));
+        public bool SketchModifyTranslate(double StartX, double StartY, double EndX, double EndY) => MoveSketchFrame(new MathTransform { Data = new double[] { 1, 0, 0, 0, 1, 0, 0, 0, 1, EndX - StartX, EndY - StartY, 0, 1, 0, 0, 0 } });
+        public bool SketchModifyRotate(double CenterX, double CenterY, double Angle) => MoveSketchFrame(new MathUtility().CreateTransformRotateAxis(new MathPoint { Data = new[] { CenterX, CenterY, 0 } }, new MathVector { Data = new double[] { 0, 0, 1 } }, Angle));
+
+        bool MoveSketchFrame(object move)
         {
-            foreach (var p in ModifiedSketch.Points) { p.X += EndX - StartX; p.Y += EndY - StartY; }
-            return true;
-        }
-        public bool SketchModifyRotate(double CenterX, double CenterY, double Angle)
-        {
-            double c = Math.Cos(Angle), s = Math.Sin(Angle);
-            foreach (var p in ModifiedSketch.Points)
-            {
-                double x = p.X - CenterX, y = p.Y - CenterY;
-                p.X = CenterX + x * c - y * s; p.Y = CenterY + x * s + y * c;
-            }
+            var sketch = ModifiedSketch;
+            sketch.SketchToModel = (MathTransform)((MathTransform)move).Multiply(sketch.SketchToModel);
             return true;
         }
 
@@ -1400,7 +1402,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    /// <summary>The definition of a revolve cut: its angle and its axis, the first construction line of its sketch.</summary>
+    /// <summary>The definition of a revolve cut: its angle and its axis, the line it is revolved about.</summary>
     public partial class RevolveFeatureData2
     {
         internal Feature Feature;
@@ -1409,7 +1411,7 @@ namespace SolidWorks.Interop.sldworks
         public void ReleaseSelectionAccess() { }
         /// <summary>10: the axis is a sketch line; 0 when the sketch has none.</summary>
         public int GetAxisType() => Axis == null ? 0 : 10;
-        public object Axis => Feature.Children.Select(f => f.Specific).OfType<Sketch>().SelectMany(k => k.Segments).FirstOrDefault(g => g.ConstructionGeometry);
+        public object Axis => Feature.RevolveAxis;
     }
 
     /// <summary>An axis or edge of a feature; selecting one selects it in its feature's part.</summary>
@@ -1560,6 +1562,15 @@ namespace SolidWorks.Interop.sldworks
                 var p = ((MathTransform)sketch.SketchToModel.Inverse()).Apply(points[0].Model, true);
                 points[1].X = p[0]; points[1].Y = p[1]; points[1].Z = p[2];
             }
+            // A line made parallel to a line of another sketch turns about its start onto that line's direction.
+            var lines = relation.Entities.OfType<SketchSegment>().OrderBy(l => l.Sketch == sketch).ToArray();
+            if (RelationType == (int)swconst.swConstraintType_e.swConstraintType_PARALLEL && lines.Length == 2 && lines[0].Sketch != sketch && lines[1].Sketch == sketch)
+            {
+                var along = ((MathTransform)sketch.SketchToModel.Inverse()).Apply(MathVector.Combine(lines[0].End.Model, lines[0].Start.Model, -1), false);
+                var line = MathVector.Combine(lines[1].End.Position, lines[1].Start.Position, -1);
+                double scale = Math.Sqrt(line.Sum(v => v * v) / along.Sum(v => v * v)) * (line.Zip(along, (a, b) => a * b).Sum() < 0 ? -1 : 1);
+                lines[1].End.SetCoords(lines[1].Start.X + along[0] * scale, lines[1].Start.Y + along[1] * scale, lines[1].Start.Z + along[2] * scale);
+            }
             return relation;
         }
     }
@@ -1628,11 +1639,14 @@ namespace SolidWorks.Interop.sldworks
 
     public partial class FeatureManager
     {
-        /// <summary>A plane from the selection (a plane or face, through a selected point).</summary>
+        /// <summary>A plane from the selection (a plane or face, or square to a line selected first, through a selected point).</summary>
         public object InsertRefPlane(int FirstConstraint, double FirstConstraintValue, int SecondConstraint, double SecondConstraintValue, int ThirdConstraint, double ThirdConstraintValue)
         {
             var plane = RefPlane.FromSelection(doc);
             plane.Selections = doc.Selection.Selected.Select(s => s.Key).ToArray();
+            var line = plane.Selections.FirstOrDefault() as SketchSegment;
+            if (line != null && FirstConstraint == (int)swRefPlaneReferenceConstraints_e.swRefPlaneReferenceConstraint_Perpendicular)
+                plane.Normal = ((MathVector)new MathVector { Data = MathVector.Combine(line.End.Model, line.Start.Model, -1) }.Normalise()).Data;
             plane.AddTo(doc, FirstConstraintValue);
             return plane;
         }

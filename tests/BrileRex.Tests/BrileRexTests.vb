@@ -50,6 +50,12 @@ Public Class EditCavityTests
         Return oDoc
     End Function
 
+    ''' <summary>The points of the sketch in model coordinates.</summary>
+    Private Shared Function ModelPoints(ByVal oSketch As Sketch) As Double()()
+        Dim oToModel As MathTransform = CType(oSketch.ModelToSketchTransform, MathTransform).Inverse()
+        Return CType(oSketch.GetSketchPoints2(), Object()).Cast(Of SketchPoint)().Select(Function(p) CType(CType(CType(New MathUtility().CreatePoint(New Double() {p.X, p.Y, p.Z}), MathPoint).MultiplyTransform(oToModel), MathPoint).ArrayData, Double())).ToArray()
+    End Function
+
     <Fact>
     Public Sub ShowHideCavityID_PutsANoteOnEachCavity()
         RunHost(MakePart(1), "1000", "call e ShowHideCavityID", "click cmdOK")
@@ -151,6 +157,15 @@ Public Class EditCavityTests
         Assert.Equal({0.02, 0, 0}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
+    <Fact>
+    Public Sub CutAndPaste_MovesTheCavityToThePickedPoint()
+        RunHost(MakePart(1), "1000", "call e CutAndPaste Cut-Revolve0", "ray 0.02 0.01 0 0 -1 0", "set txtComponentID V2", "click cmdOK")
+        Dim oPasted As CavityData = Nothing, oCenter As MathPoint = Nothing
+        Assert.Null(OpenOutput(oPasted, "V2-CV").FeatureByName("Cut-Revolve0"))
+        Assert.True(oPasted.CavityCenterModelCord(oCenter))
+        Assert.Equal({0.02, 0, 0}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
+    End Sub
+
     ''' <summary>A copy of a cavity with envelope data (Free9) gets its envelope on the face it is cut into, square to its axis.</summary>
     <Fact>
     Public Sub Copy_DrawsTheEnvelopeOnTheCavityFace()
@@ -177,8 +192,10 @@ Public Class EditCavityTests
         Dim oSketch As Sketch = OpenOutput(oCavity, "V1-CV").FeatureByName("V1-CV").GetFirstSubFeature().GetSpecificFeature2()
         Assert.True(oCavity.PrepareCavityForRead())
         Assert.Equal({"CV", "12.7", "48"}, {oCavity.CavityType, oCavity.GetCircleDia(4), oCavity.GetCircleDepth(4)})
-        ' The library's step angles shape the profile: flat shoulders, and the drill's point (59° to the axis) below its 48 mm.
-        Assert.Equal(-0.048 - 0.00635 / Math.Tan(59 * Math.PI / 180), CType(oSketch.GetSketchPoints2(), Object()).Cast(Of SketchPoint)().Min(Function(p) p.Y), 6)
+        ' It bores into the block from the picked point along the face's normal; the library's step angles shape it: flat shoulders,
+        ' and the drill's point (59° to the axis) below its 48 mm.
+        Dim dTip() As Double = ModelPoints(oSketch).OrderBy(Function(d) d(1)).First()
+        Assert.Equal({0.03, Math.Round(-0.048 - 0.00635 / Math.Tan(59 * Math.PI / 180), 6), 0}, dTip.Select(Function(d) Math.Round(d, 6)))
     End Sub
 
     ''' <summary>A footprint from the library, from the insert dialog and from the schematic (not mirrored): its pattern is cut with the library's mandatory O-ring grooves on P and T.</summary>
@@ -202,6 +219,7 @@ Public Class EditCavityTests
         Assert.Equal({"10", "25"}, {oCavity.Circle1Dia, oCavity.GetCircleDepth(1)})
         Assert.True(oCavity.GetCavityFace(oFace))
         Assert.Equal({0.03, 0, 0}, CType(oFace.GetBox(), Double()).Take(3).Select(Function(d) Math.Round(d, 6)))
+        Assert.Equal({0, 1, 0}, CType(oFace.Normal, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
     <Fact>

@@ -135,11 +135,27 @@ Public Class SlotAndUndercutTests
         Return {oUndercut.Diameter, oUndercut.Depth, oUndercut.Height, oUndercut.Offset}
     End Function
 
+    ''' <summary>The undercut is revolved along V3-CV's axis (-Y from its picked centre (0.03, 0, 0)) about a line 4 mm off it (its offset), from 16 to 21 mm deep, 3.5 mm round.</summary>
     <Fact>
     Public Sub CreateUndercut_CutsTheUndercutOfTheSizesTypedInTheCrossSection()
         RunHost(MakeCavityPart(), strCreateUndercut)
-        Assert.Equal("RevCut", OpenOutput().FeatureByName("V3-CV_UC").GetTypeName2())
+        Dim oUndercut As Feature = OpenOutput().FeatureByName("V3-CV_UC")
+        Assert.Equal("RevCut", oUndercut.GetTypeName2())
         Assert.Equal({"7", "16", "5", "4"}, UndercutSizes())
+        Dim oSketch As Sketch = oUndercut.GetFirstSubFeature().GetSpecificFeature2()
+        Dim oToModel As MathTransform = CType(oSketch.ModelToSketchTransform, MathTransform).Inverse()
+        Dim dPoints()() As Double = CType(oSketch.GetSketchPoints2(), Object()).Cast(Of SketchPoint)().Select(Function(p) CType(CType(CType(New MathUtility().CreatePoint(New Double() {p.X, p.Y, p.Z}), MathPoint).MultiplyTransform(oToModel), MathPoint).ArrayData, Double())).ToArray()
+        Dim Across = Function(d() As Double, dX As Double, dZ As Double) Math.Round(Math.Sqrt((d(0) - dX) ^ 2 + (d(2) - dZ) ^ 2), 6)
+        Assert.Equal(0.004, Across(dPoints(0), 0.03, 0))
+        Assert.Equal({-0.021, -0.016, 0}, dPoints.Select(Function(d) Math.Round(d(1), 6) + 0).Distinct().OrderBy(Function(d) d))
+        Assert.All(dPoints, Sub(d) Assert.Contains(Across(d, dPoints(0)(0), dPoints(0)(2)), {0, 0.0035}))
+    End Sub
+
+    <Fact>
+    Public Sub CreateUndercut_RefusesADiameterOfZeroWithItsSentence()
+        Dim strOutput As String = RunHost(MakeCavityPart(), strCreateUndercut.Select(Function(s) s.Replace("UndercutDiameter 7", "UndercutDiameter 0")).ToArray())
+        Assert.Contains("message: MDTools: Enter a numeric value greater than zero" & vbLf, strOutput)
+        Assert.Null(OpenOutput().FeatureByName("V3-CV_UC"))
     End Sub
 
     <Fact>
