@@ -53,6 +53,22 @@ Public Class PropertyManagerTests
         End Using
     End Function
 
+    ''' <summary>An inserted pump's Max Flow and Max Pressure carry a flow and a pressure unit: the component library's
+    ''' unit categories are numbered as the units settings number them.</summary>
+    <Fact>
+    Public Sub InsertedPumpsFlowAndPressureCarryFlowAndPressureUnits()
+        Dim Pump As String = InsertPump("")
+        Dim oDoc As Document = Application.DocumentManager.Open(Drawing.DrawingPath, False)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oDictionary As DBDictionary = CType(tr.GetObject(CommandTests.Read(Of Entity)(tr, oDoc, Pump).ExtensionDictionary, OpenMode.ForRead), DBDictionary)
+            Dim oData As ResultBuffer = CType(tr.GetObject(oDictionary.GetAt("VESTHyDraw"), OpenMode.ForRead), Xrecord).Data
+            Dim oXml As Xml.Linq.XElement = Xml.Linq.XElement.Parse(Text.Encoding.UTF8.GetString(oData.AsArray().Where(Function(v) v.TypeCode = 1004).SelectMany(Function(v) CType(v.Value, Byte())).ToArray()))
+            Dim Unit = Function(Name As String) oXml.Element("ModelData").Elements("Property").Single(Function(p) p.Attribute("InternalName").Value = Name).Attribute("PrimaryUnit").Value
+            Assert.Contains(Unit("MaxFlow"), {"lpm", "gpm"})
+            Assert.Contains(Unit("MaxPressure"), {"bar", "psi"})
+        End Using
+    End Sub
+
     <Fact>
     Public Sub SearchFromLibraryPutsTheChosenModelOnThePump()
         Dim Pump As String = InsertPump("")
