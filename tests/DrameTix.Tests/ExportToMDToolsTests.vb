@@ -87,6 +87,17 @@ Public Class ExportToMDToolsTests
         Assert.False(File.Exists(oDrawing.XmlPath))
     End Sub
 
+    ''' <summary>The same Export on an envelope holding two cartridge valves of the shipped library (CHECK_VALVE: port names
+    ''' 1 and 2; the cavity CVT-10-2, which its model CK-10-2 carries) between the envelope ports: the file holds the valves'
+    ''' cavities and the ports'.</summary>
+    <Fact>
+    Public Sub ExportWritesTheLibraryCartridgeValvesWithTheirCavity()
+        Dim oDrawing As New ManifoldDrawing("CVT-10-2", "SAE-6", "CHECK_VALVE")
+        Dim Said As String = ExportTyped(oDrawing)
+        Assert.True(File.Exists(oDrawing.XmlPath), Said)
+        Assert.Equal({"1 CVT-10-2", "2 CVT-10-2", "P1 SAE-6", "P2 SAE-6"}, XElement.Load(oDrawing.XmlPath).Descendants("Footprint").Select(Function(f) f.Attribute("Component_ID").Value & " " & f.Attribute("Footprint_Name").Value).OrderBy(Function(f) f))
+    End Sub
+
     ''' <summary>Behind the licence check, what HyDrawExportToMDTools shows on the drawing's envelope, then the typed lines of
     ''' a user on it up to the Export button and its save dialog; gives what the session printed.</summary>
     Private Shared Function ExportTyped(ByVal oDrawing As ManifoldDrawing) As String

@@ -8,7 +8,7 @@ Imports Xunit
 Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
 ''' <summary>
-''' A saved drawing of two relief valves from the shipped symbol library, at 0,0 and 2,0, with the given cavity
+''' A saved drawing of two valves from the shipped symbol library (relief valves, or the given symbol), at 0,0 and 2,0, with the given cavity
 ''' name, joined by a connection and inside a manifold envelope; then a host on it whose dialogs are answered
 ''' as a user does: each message box with its default button (its text noted), each save dialog with XmlPath.
 ''' The envelope is drawn by the core's Env. With a port cavity, each valve's free port (with no cavity name, no valves:
@@ -26,14 +26,14 @@ Public Class ManifoldDrawing
     ''' <summary>The handle of the envelope.</summary>
     Public ReadOnly Envelope As String
 
-    Public Sub New(ByVal CavityName As String, Optional ByVal PortCavityName As String = Nothing)
+    Public Sub New(ByVal CavityName As String, Optional ByVal PortCavityName As String = Nothing, Optional ByVal Valve As String = "RELIEF_VALVE")
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
         oUtility.SubSystemDataPath = Path.Combine(Library, "SubSystems")
         Dim oHost As New AcadHost.Host(New StringReader("Env" & vbLf & "-2,-2" & vbLf & "4,2" & vbLf), New StringWriter())
         oHost.Start({Path.Combine(Dir, "ObvaRia.dll")}, Nothing)
-        Dim oValves As ObjectId() = If(CavityName Is Nothing, {}, {InsertLibrarySymbol(0, CavityName), InsertLibrarySymbol(2, CavityName)})
+        Dim oValves As ObjectId() = If(CavityName Is Nothing, {}, {InsertLibrarySymbol(0, CavityName, Valve), InsertLibrarySymbol(2, CavityName, Valve)})
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             ' The hoses along y = 0 (from, to): between the valves and, with a port cavity, from each one's free port out
@@ -85,9 +85,9 @@ Public Class ManifoldDrawing
 
     ''' <summary>Inserts a valve of the shipped library through CInsertSymbol and gives its CavityName (a property of the
     ''' library's valves) the cavity name.</summary>
-    Private Shared Function InsertLibrarySymbol(ByVal X As Double, ByVal CavityName As String) As ObjectId
+    Private Shared Function InsertLibrarySymbol(ByVal X As Double, ByVal CavityName As String, ByVal Valve As String) As ObjectId
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = X, .InsertPointY = 0,
-            .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = "RELIEF_VALVE.dwg",
+            .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .DrawingName = Valve & ".dwg",
             .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
         Dim SymbolId As ObjectId, Message As String = ""
         Assert.True(oInsert.InsertSymbol(SymbolId, Message), Message)

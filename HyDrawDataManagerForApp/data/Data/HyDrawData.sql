@@ -131,3 +131,8 @@ INSERT INTO ModelPropertyValue VALUES(9,1,'Hose assembly DN8 1000 mm');
 INSERT INTO ModelSymbol VALUES(9,'HOSE',1);
 -- An external port's cavity (PortSize.CavityName, a name of the MDTools library), which the Library Explorer's port insert writes and the manifold export reads.
 INSERT INTO Properties VALUES(42,'CavityName','Cavity Name',0,0,'Port',0,0,'',0,0,6,1,1,0,1,'');
+-- A two-port cartridge valve whose cavity (CVT-10-2) and symbol port names (1, 2) are those of the shipped MDTools library, so 004's export takes it with its cavity.
+INSERT INTO Cavities VALUES(4,'CVT-10-2','Manufacturer');
+INSERT INTO ModelCode VALUES(10,'CK-10-2',2,'Valvco','CK-10','300200',1);
+INSERT INTO ModelPropertyValue VALUES(10,1,'Check valve cartridge'),(10,2,'40'),(10,3,'350'),(10,30,'CVT-10-2');
+INSERT INTO ModelSymbol VALUES(10,'CHECK_VALVE',1);
