@@ -24,6 +24,15 @@ Public Class ExportManifoldTests
         Assert.Equal({"NET-1"}, oXml.Descendants("Net").Select(Function(n) n.Attribute("Net_Name").Value).ToArray())
     End Sub
 
+    ''' <summary>The envelope ports that Env put where the hoses leave the envelope, given a Cavity Name (SAE-6) and an
+    ''' item number: each is written with its cavity.</summary>
+    <Fact>
+    Public Sub EXpManifoldWritesTheEnvelopePortsWithTheirCavity()
+        Dim oDrawing As New ManifoldDrawing(Nothing, "SAE-6")
+        Run(oDrawing)
+        Assert.Equal({"P1 SAE-6", "P2 SAE-6"}, XElement.Load(oDrawing.XmlPath).Descendants("Footprint").Select(Function(f) f.Attribute("Component_ID").Value & " " & f.Attribute("Footprint_Name").Value).OrderBy(Function(f) f))
+    End Sub
+
     <Fact>
     Public Sub EXpManifoldStopsWhenAValveHasNoCavity()
         Dim oDrawing As New ManifoldDrawing("")
