@@ -121,6 +121,7 @@ Partial Public Class PropertyManager
                         ' Written back even when nothing was added, in which case it reassigns the
                         ' same collection or a new empty one.
                         oComponent.LinkedData.LinkedDocuments = loc_oLinkedDocuments
+                        oSymbolProperty.SavelinkedData(oEntity, oComponent.LinkedData)
 
                     End If
                 End If
