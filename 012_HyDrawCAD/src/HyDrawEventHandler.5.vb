@@ -482,13 +482,16 @@ Partial Public Class HyDrawEventHandler
                                 End If
                             End If
                         Else
-                            ' For objects that are not block references, only an envelope erasure
-                            ' has an effect: its handle value is removed from the system tab.
-                            ' Restoring an envelope changes nothing here.
+                            ' For objects that are not block references, an envelope erasure
+                            ' removes its handle value from the system tab, and an erased
+                            ' connection line is noted as erased symbols are, so the list tables
+                            ' are flagged when the command ends. Restoring changes nothing here.
                             If symbProp.IsEnvelope(e.DBObject) Then
                                 If e.Erased Then
                                     DeleteFromHyDrawSystemTab("Envelope", e.DBObject.Handle.Value)
                                 End If
+                            ElseIf e.Erased AndAlso symbProp.IsHyDrawConnector(e.DBObject) Then
+                                ErasedSymbols.Add(e.DBObject.Handle.Value)
                             End If
                         End If
                         log("OnObjectErased finished")

@@ -109,5 +109,29 @@ Public Class HandlerJobTests
         Assert.Null(StackMembers(Copy))
         Assert.Equal(2, StackMembers(Valve1).Length)
     End Sub
+
+    ''' <summary>A connection line listed in a connector list (its row's Handle the line's key) is erased: the row is flagged for UpdateConnectorList.</summary>
+    <Fact>
+    Public Sub ErasingAConnectionLineFlagsItsConnectorListRow()
+        Dim oLine As New Polyline, oTable As New Table
+        Using tr As Transaction = oDoc.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            oLine.AddVertexAt(0, New Point2d(0, 5), 0, 0, 0)
+            oLine.AddVertexAt(1, New Point2d(20, 5), 0, 0, 0)
+            ms.AppendEntity(oLine)
+            tr.AddNewlyCreatedDBObject(oLine, True)
+            Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+            oTable.InsertRows(1, 5, 1)
+            ms.AppendEntity(oTable)
+            tr.AddNewlyCreatedDBObject(oTable, True)
+            oTable.XData = New ResultBuffer(New TypedValue(1001, "VESTHyDrawConnectorList"), New TypedValue(1070, 1))
+            oTable.Rows(1).SetCustomData("Handle", "Key" & oLine.Handle.Value)
+            tr.Commit()
+        End Using
+        Type("ERASE", H(oLine.ObjectId), "")
+        Using tr As Transaction = oDoc.TransactionManager.StartTransaction()
+            Assert.Equal("True", CType(tr.GetObject(oTable.ObjectId, OpenMode.ForRead), Table).Rows(1).GetCustomData("IsErased"))
+        End Using
+    End Sub
 End Class
 
