@@ -8,7 +8,8 @@ Namespace Global.HyDrawCAD_Connections
 
         ''' <summary>
         ''' Gives the polyline the connection XData (type, empty DisplayText, its ends), the handle
-        ''' it is drawn with and its internal properties (ConnectorTypeInternalName: the physical
+        ''' it is drawn with and its internal properties (AppVersion, the program's version, as symbols
+        ''' carry it; ConnectorTypeInternalName: the physical
         ''' connection, pipe, tube or hose, that the connection-line settings give its type, or the
         ''' type itself when the settings have no such type), then works out what its ends meet.
         ''' </summary>
@@ -24,6 +25,7 @@ Namespace Global.HyDrawCAD_Connections
             oProperties.SetOriginalHandle(acTrans, oLine)
             oProperties.SaveInternalProperty(acTrans, oLine, New HyDrawSystem.PropertySpec("ConnectionType", "Connection Type", strConnType))
             oProperties.SaveInternalProperty(acTrans, oLine, New HyDrawSystem.PropertySpec("Application", "Application", strApplication))
+            oProperties.SaveInternalProperty(acTrans, oLine, New HyDrawSystem.PropertySpec("AppVersion", "Application Version", New HyDrawCAD2024_Utility.Settings().GetApplicationVersion))
             Dim oType As HyDrawCAD2024_Utility.ConnectionConfig.ConnectionType = New HyDrawCAD2024_Utility.ConnectionConfig().ConnectionLines(strConnType)
             oProperties.SaveInternalProperty(acTrans, oLine, New HyDrawSystem.PropertySpec("ConnectorTypeInternalName", "Connector Type", If(oType Is Nothing, strConnType, oType.PhysicalConnectionType)))
             ConnectionsManager.UpdateConnectionInfo(oLine, acDoc)

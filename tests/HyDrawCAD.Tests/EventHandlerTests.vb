@@ -47,6 +47,34 @@ Public Class EventHandlerTests
         End Using
     End Sub
 
+    ''' <summary>A drawing of a connection line the connections part made, opened as the host starts, shows no older-version message.</summary>
+    <Fact>
+    Public Sub ADrawingOfANewConnectionLineOpensWithoutTheUpdateMessage()
+        NewDrawing("", Output)
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.TransactionManager.StartTransaction()
+            Dim oLine As New Polyline
+            oLine.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(0, 0), 0, 0, 0)
+            oLine.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(20, 0), 0, 0, 0)
+            CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oLine)
+            tr.AddNewlyCreatedDBObject(oLine, True)
+            Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+            tr.Commit()
+        End Using
+        Dim Saved As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".dwg")
+        oDoc.Database.SaveAs(Saved, DwgVersion.Current)
+        Dim Folder As String = Path.GetDirectoryName(GetType(EventHandlerTests).Assembly.Location)
+        Dim Arguments As String = String.Join(" ", {Path.Combine(Folder, "AcadHost.exe"), "--load", Path.Combine(Folder, "ObvaRia.dll"), "--load", Path.Combine(Folder, "HyDrawCAD.dll"), Saved}.Select(Function(a) """" & a & """"))
+        Using oProcess As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", Arguments) With {.RedirectStandardInput = True, .RedirectStandardOutput = True, .UseShellExecute = False})
+            oProcess.StandardInput.Write(vbLf)
+            oProcess.StandardInput.Close()
+            Dim strOutput As String = oProcess.StandardOutput.ReadToEnd()
+            oProcess.WaitForExit()
+            Assert.Contains("Command:", strOutput)
+            Assert.DoesNotContain("The dialog ""HyDrawCAD"" is open", strOutput)
+        End Using
+    End Sub
+
     ''' <summary>The edit record the Library Explorer writes when a symbol is opened for editing.</summary>
     <Fact>
     Public Sub EditRecordGivesModeAndEditorTypeAndTakesANewType()
