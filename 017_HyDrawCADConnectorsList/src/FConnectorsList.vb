@@ -961,8 +961,8 @@ Public Class FConnectorsList
     End Function
 
     ''' <summary>
-    ''' Draws a list of another kind (the hose list) as Insert draws this one: its rows, whose last
-    ''' column "Name" holds each row's keys, with the format's column widths and alignments, as
+    ''' Draws a list of another kind (the hose list) as Insert draws this one: its rows, in its columns
+    ''' up to "Name", which holds each row's keys, with the format's column widths and alignments, as
     ''' tables in the areas the user picks, tagged with that list's XData application and name.
     ''' </summary>
     Public Shared Sub InsertListTables(ByVal oList As System.Data.DataTable, ByVal oFormat As Formats, ByVal strXDataAppName As String, ByVal strListName As String)
@@ -970,6 +970,7 @@ Public Class FConnectorsList
         Dim oUnit As Utility.Settings.EnumUnitType = Utility.CUtility.ReadData(Application.DocumentManager.MdiActiveDocument).DrawingUnit
         ReDim oForm.oArrayofWidth(oList.Columns.Count - 1)
         For Each oColumn As System.Data.DataColumn In oList.Columns
+            If oColumn.Ordinal > oList.Columns("Name").Ordinal Then Exit For
             oForm.DataGridConnectorList.Columns.Add(oColumn.ColumnName, oColumn.Caption)
             Dim oFormatColumn As Columns = oFormat.Columns.FirstOrDefault(Function(c) c.InternalName = oColumn.ColumnName)
             If oFormatColumn Is Nothing Then Continue For
@@ -977,7 +978,7 @@ Public Class FConnectorsList
             oForm.AlignmentHashTable("Key" & oColumn.ColumnName.ToUpperInvariant) = oFormatColumn.IntColAlignment
         Next
         For Each oRow As System.Data.DataRow In oList.Rows
-            oForm.DataGridConnectorList.Rows.Add(oRow.ItemArray.Select(Function(v) If(oFormat.UpperCase, v.ToString.ToUpperInvariant, v.ToString)).ToArray)
+            oForm.DataGridConnectorList.Rows.Add(oRow.ItemArray.Take(oForm.DataGridConnectorList.ColumnCount).Select(Function(v) If(oFormat.UpperCase, v.ToString.ToUpperInvariant, v.ToString)).ToArray)
         Next
         oForm.ButtInsert_Click(Nothing, EventArgs.Empty)
     End Sub

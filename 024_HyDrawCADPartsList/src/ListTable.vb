@@ -4,9 +4,11 @@ Imports HyDrawCAD2024_Utility
 ''' <summary>
 ''' The rows of a list (parts, ports, hoses) as the list builders hand them to the list tables: one
 ''' column per column of the list's default format, named by its internal name, then "Name", which
-''' holds the keys of the drawing items a row stands for, joined by ";". Values come from the item
-''' ID and the item's properties; lengths are shown in the drawing's unit. Finish groups identical
-''' rows, multiplies per-piece numbers by the quantity and orders the rows by item ID.
+''' holds the keys of the drawing items a row stands for, joined by ";", then "Spare", left empty, as
+''' the list tables' updaters (060) copy a list's columns but its last and take Name among them.
+''' Values come from the item ID and the item's properties; lengths are shown in the drawing's unit.
+''' Finish groups identical rows, multiplies per-piece numbers by the quantity and orders the rows by
+''' item ID.
 ''' </summary>
 Public Class ListTable
     Public ReadOnly Property Table As New DataTable
@@ -41,6 +43,7 @@ Public Class ListTable
             Next
         End If
         Table.Columns.Add("Name")
+        Table.Columns.Add("Spare")
     End Sub
 
     Private Shared Function IsLength(ByVal InternalName As String) As Boolean

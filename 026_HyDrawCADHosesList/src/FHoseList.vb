@@ -42,13 +42,13 @@ Public Class FHoseList
         myInstance = Nothing
     End Sub
 
-    ''' <summary>The grid shows the list with the format's column names; the Name column (the keys) is hidden.</summary>
+    ''' <summary>The grid shows the list with the format's column names; the Name column (the keys) and the spare one after it are hidden.</summary>
     Private Sub FHoseList_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         Dim oTable As DataTable = CreateHoseListForSelectedItems()
         DataGridHoseList.DataSource = oTable
         For Each oColumn As DataGridViewColumn In DataGridHoseList.Columns
             oColumn.HeaderText = oTable.Columns(oColumn.DataPropertyName).Caption
-            oColumn.Visible = oColumn.DataPropertyName <> "Name"
+            oColumn.Visible = oTable.Columns(oColumn.DataPropertyName).Ordinal < oTable.Columns("Name").Ordinal
         Next
     End Sub
 

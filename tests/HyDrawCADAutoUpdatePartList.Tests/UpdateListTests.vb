@@ -214,6 +214,36 @@ Public Class UpdateListTests
         Assert.Equal({Kept}, Rows.Select(Function(r) r(0)))
     End Sub
 
+    ''' <summary>A port list's erased system-accessory row is rebuilt from the drawing's system accessories, the new row keyed by its Handle.</summary>
+    <Fact>
+    Public Sub UpdatePortList_RebuildsAnErasedSystemAccessoryRowWithItsKey()
+        Directory.CreateDirectory(Dir)
+        Dim DrawingPath As String = Path.Combine(Dir, "portaccessories.dwg")
+        ' The system accessories are kept with their component codes, read from the library.
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.DataPath = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary", "Data")
+        Dim TableHandle As String
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim oTable As Table = AddTable(tr, ModelSpace(tr, db), "VESTHyDrawPortsList", {"ItemID", "Description"}, {New String() {"KEYACCESSORYID0_SYSACCESSORY", "A1", "OLD"}})
+                oTable.Rows(1).SetCustomData("IsErased", "True")
+                TableHandle = oTable.Handle.ToString()
+                tr.Commit()
+            End Using
+            db.SaveAs(DrawingPath, DwgVersion.Current)
+        End Using
+        Dim Output As String = Nothing
+        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath, "VESTHyDrawPortsList", "UpdatePortList" & vbLf & TableHandle & vbLf, Output,
+            Sub(oDoc)
+                Dim oAccessory As New HyDrawSystem.Accessory With {.ComponentType = "Filter", .Application = "Hydraulic"}
+                oAccessory.ItemID.Value = "A1"
+                oAccessory.ModelData.AddProperty(New HyDrawSystem.PropertySpec("Description", "Description", "Filter"))
+                Call New ObvaRia.SymbolProperty(oDoc).SaveSystemAccessory(New HyDrawSystem.Accessories From {oAccessory})
+            End Sub)
+        Assert.DoesNotContain("Error in command", Output)
+        Assert.Equal({"KEYACCESSORYID0_SYSACCESSORY", Nothing, "False", "A1", "FILTER"}, Assert.Single(Rows))
+    End Sub
+
     ''' <summary>
     ''' Two hoses of the shipped library (its HOSE symbol, inserted as the Library Explorer inserts it) in a hose list
     ''' drawn by the dialog of HyDrawHoseList (behind its licence check); one is erased and, on the saved drawing, the
