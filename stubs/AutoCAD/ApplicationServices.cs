@@ -126,8 +126,11 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public Document Open(string fileName) => Open(fileName, false);
         public Document Add(string templateFileName) => Open(null, false);
 
+        /// <summary>As in AutoCAD, the new document is already the current one while DocumentCreated runs.</summary>
         internal void Announce(Document doc)
         {
+            if (active != null && active != doc) RaiseToBeDeactivated(active);
+            active = doc;
             DocumentCreated?.Invoke(this, new DocumentCollectionEventArgs(doc));
             Activate(doc);
         }

@@ -47,11 +47,14 @@ Public Class EventHandlerTests
         End Using
     End Sub
 
-    ''' <summary>A drawing of a connection line the connections part made, opened as the host starts, shows no older-version message.</summary>
+    ''' <summary>A drawing of a connection line the connections part made, opened by a typed OPEN, shows no older-version
+    ''' message; the same drawing with the line's AppVersion taken out (a line of an older version) shows it.</summary>
     <Fact>
     Public Sub ADrawingOfANewConnectionLineOpensWithoutTheUpdateMessage()
         NewDrawing("", Output)
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim Saved As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".dwg")
+        Dim Old As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".dwg")
         Using tr As Transaction = oDoc.TransactionManager.StartTransaction()
             Dim oLine As New Polyline
             oLine.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(0, 0), 0, 0, 0)
@@ -59,19 +62,25 @@ Public Class EventHandlerTests
             CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oLine)
             tr.AddNewlyCreatedDBObject(oLine, True)
             Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+            oDoc.Database.SaveAs(Saved, DwgVersion.Current)
+            Dim oRecord As Xrecord = tr.GetObject(CType(tr.GetObject(oLine.ExtensionDictionary, OpenMode.ForRead), DBDictionary).GetAt("VESTHyDraw"), OpenMode.ForWrite)
+            Dim strXml As String = String.Concat(oRecord.Data.AsArray().Where(Function(v) TypeOf v.Value Is Byte()).Select(Function(v) Text.Encoding.UTF8.GetString(CType(v.Value, Byte()))))
+            strXml = Text.RegularExpressions.Regex.Replace(strXml, "<Property InternalName=""AppVersion""[^>]*/>", "")
+            oRecord.Data = New ResultBuffer(oRecord.Data.AsArray()(0), New TypedValue(1004, Text.Encoding.UTF8.GetBytes(strXml)))
+            oDoc.Database.SaveAs(Old, DwgVersion.Current)
             tr.Commit()
         End Using
-        Dim Saved As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".dwg")
-        oDoc.Database.SaveAs(Saved, DwgVersion.Current)
         Dim Folder As String = Path.GetDirectoryName(GetType(EventHandlerTests).Assembly.Location)
-        Dim Arguments As String = String.Join(" ", {Path.Combine(Folder, "AcadHost.exe"), "--load", Path.Combine(Folder, "ObvaRia.dll"), "--load", Path.Combine(Folder, "HyDrawCAD.dll"), Saved}.Select(Function(a) """" & a & """"))
+        Dim Arguments As String = String.Join(" ", {Path.Combine(Folder, "AcadHost.exe"), "--load", Path.Combine(Folder, "ObvaRia.dll"), "--load", Path.Combine(Folder, "HyDrawCAD.dll")}.Select(Function(a) """" & a & """"))
         Using oProcess As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", Arguments) With {.RedirectStandardInput = True, .RedirectStandardOutput = True, .UseShellExecute = False})
-            oProcess.StandardInput.Write(vbLf)
+            oProcess.StandardInput.Write("OPEN " & Saved & vbLf & "OPEN " & Old & vbLf & "QUIT" & vbLf)
             oProcess.StandardInput.Close()
             Dim strOutput As String = oProcess.StandardOutput.ReadToEnd()
             oProcess.WaitForExit()
-            Assert.Contains("Command:", strOutput)
-            Assert.DoesNotContain("The dialog ""HyDrawCAD"" is open", strOutput)
+            Dim nOld As Integer = strOutput.IndexOf("OPEN " & Old)
+            Assert.True(nOld > 0, strOutput)
+            Assert.DoesNotContain("The dialog ""HyDrawCAD"" is open", strOutput.Substring(0, nOld))
+            Assert.Contains("The dialog ""HyDrawCAD"" is open", strOutput.Substring(nOld))
         End Using
     End Sub
 
