@@ -158,7 +158,7 @@ Public Module EnumAndConst
         Return False
     End Function
 
-    ''' <summary>Turns a footprint by the angle (degrees) about its parent cavity's centre: its cavities' centres and its envelope angle.</summary>
+    ''' <summary>Turns a footprint (a cavity that is none: itself) by the angle (degrees) about its parent cavity's centre: its cavities' centres and its envelope angle.</summary>
     Public Sub RotateFootprintByAngle(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal dAngle As Double)
         Dim oParent As New CavityData(swApp, oFeature, oDoc, swLengthUnit_e.swMM)
         Dim oCenter As MathPoint = Nothing, oAxis As MathVector = Nothing
@@ -166,7 +166,7 @@ Public Module EnumAndConst
         Dim oMath As MathUtility = swApp.GetMathUtility()
         Dim oRotation As MathTransform = oMath.CreateTransformRotateAxis(oCenter, oAxis, dAngle * Math.PI / 180)
         Dim colCavities As New Collection
-        oParent.GetAllCavitiesOfFootprint(colCavities)
+        If oParent.IsFootPrint Then oParent.GetAllCavitiesOfFootprint(colCavities) Else colCavities.Add(oFeature)
         For Each oMember As Feature In colCavities
             Dim oCavity As New CavityData(swApp, oMember, oDoc, swLengthUnit_e.swMM)
             Dim oPoint As MathPoint = Nothing

@@ -123,9 +123,10 @@ Namespace Extensions.classes
         ''' <summary>Deletes a cavity feature (with a footprint's other cavities when asked); True when deleted.</summary>
         Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal bWholeFootprint As Boolean, ByVal bSilent As Boolean, ByVal bKeepUndercuts As Boolean) As Boolean
             oDoc.ClearSelection2(True)
-            If bWholeFootprint Then
+            Dim oData As New CavityData(swApp, oFeature, oDoc, swLengthUnit_e.swMM)
+            If bWholeFootprint AndAlso oData.PrepareCavityForRead() AndAlso oData.IsFootPrint Then
                 Dim colCavities As New Collection
-                Call New CavityData(swApp, oFeature, oDoc, swLengthUnit_e.swMM).GetAllCavitiesOfFootprint(colCavities)
+                oData.GetAllCavitiesOfFootprint(colCavities)
                 For Each oCavity As Feature In colCavities
                     oCavity.Select2(True, 0)
                 Next

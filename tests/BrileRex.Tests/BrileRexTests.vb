@@ -230,6 +230,19 @@ Public Class EditCavityTests
         Assert.Equal("90", oCavity.FPEnvelopeAngle)
     End Sub
 
+    ''' <summary>Two library cavities from the insert dialog (no footprint, their footprint IDs blank): turning one, then cutting and pasting it, leaves the other as it was.</summary>
+    <Fact>
+    Public Sub RotateFootprintAndCutAndPaste_LeaveAnotherSingleCavity()
+        Dim Insert = Function(strID As String, strRay As String) {"call e InsertNewCavity", "set lstCavityName CVT-10-2", "set txtComponentID " & strID, "click cmdOK", strRay, "click cmdOK"}
+        RunHost(MakePart(1), "1000", Insert("V1", "ray 0.03 0.01 0 0 -1 0").Concat(Insert("V5", "ray 0.06 0.01 0.02 0 -1 0")).Concat(
+                {"collect v V1-CV", "call e RotateFootprint $v ""90""", "call e CutAndPaste V1-CV", "ray 0.02 0.01 0.04 0 -1 0", "set txtComponentID V2", "click cmdOK"}).ToArray())
+        Dim oCavity As CavityData = Nothing, oCenter As MathPoint = Nothing
+        OpenOutput(oCavity, "V5-CV")
+        Assert.True(oCavity.PrepareCavityForRead() AndAlso oCavity.CavityCenterModelCord(oCenter))
+        Assert.Equal({0.06, 0, 0.02}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6) + 0))
+        Assert.NotEqual("90", oCavity.FPEnvelopeAngle)
+    End Sub
+
     <Fact>
     Public Sub InsertXDrillPlug_CutsTheDrillAtThePickedPoint()
         RunHost(MakePart(1), "1000", "call e InsertXDrillPlug", "ray 0.02 0.01 0.005 0 -1 0", "set txtDiameter 6", "set txtDepth 20", "click cmdOK")
