@@ -266,7 +266,7 @@ Partial Public Class CCommand
             ObjsettingsUtility = CUtility.ReadData(acDoc)
         End If
 
-        If ObjsettingsUtility.DrawingUnit = Settings.EnumUnitType.Metric Then
+        If ObjsettingsUtility.DrawingUnit = Settings.EnumUnitType.Imperial Then
             OffSet = OffSet / 25.4
         End If
 

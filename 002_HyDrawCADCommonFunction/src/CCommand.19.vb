@@ -288,10 +288,10 @@ Partial Public Class CCommand
             If ObjsettingsUtility Is Nothing Then
                 ObjsettingsUtility = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
             End If
-            ' The vertical gap depends on the drawing unit: 0.152 in metric drawings and 3.4
-            ' otherwise. For a label point at (10, 20, 0) in a metric drawing, the note point is
+            ' The vertical gap depends on the drawing unit: 0.152 in imperial drawings and 3.4
+            ' otherwise. For a label point at (10, 20, 0) in an imperial drawing, the note point is
             ' (10, 20.152, 0).
-            If ObjsettingsUtility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
+            If ObjsettingsUtility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
                 oNotePoint = New Point3d(oblkPoint.X, oblkPoint.Y + 0.152, oblkPoint.Z)
             Else
                 oNotePoint = New Point3d(oblkPoint.X, oblkPoint.Y + 3.4, oblkPoint.Z)

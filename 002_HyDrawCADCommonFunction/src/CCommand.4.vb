@@ -149,8 +149,8 @@ Partial Public Class CCommand
                         ObjsettingsUtility = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
                     End If
                     Dim SymScaleFactor As Double = 1
-                    'check drawing unit is metric and symbol is not exploded then matrix should be changed
-                    If ObjsettingsUtility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric And SymbolblkRef.ScaleFactors = New Scale3d(1, 1, 1) Then
+                    'check drawing unit is imperial and symbol is not exploded then matrix should be changed
+                    If ObjsettingsUtility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial And SymbolblkRef.ScaleFactors = New Scale3d(1, 1, 1) Then
                         SymScaleFactor = 1 / 25.4 'to milimeter scale factor
                     End If
                     Dim scaleMatrix As Matrix3d = Matrix3d.Scaling(SymScaleFactor, pt)

@@ -366,9 +366,9 @@ Partial Public Class CCommand
                     If ObjsettingsUtility Is Nothing Then ObjsettingsUtility = CUtility.ReadData(acDoc)
                     Dim strUnits As Settings = ObjsettingsUtility
                     Dim DefaultScaleFactor As Double = 1.0
-                    ' Metric drawings get a uniform scale of 0.03937; all other unit settings keep
+                    ' Imperial drawings get a uniform scale of 0.03937; all other unit settings keep
                     ' 1.0.
-                    If strUnits.DrawingUnit = Settings.EnumUnitType.Metric Then
+                    If strUnits.DrawingUnit = Settings.EnumUnitType.Imperial Then
                         DefaultScaleFactor = 0.03937
                     End If
 

@@ -740,10 +740,10 @@ Public Class AddSymbol
                                     End If
                                 End If
                             End While
-                            ' For metric drawings without ports, geometry at most 2 units wide and
+                            ' For imperial drawings without ports, geometry at most 2 units wide and
                             ' tall gets the factor round(1/25.4, 6) = 0.03937; anything larger
                             ' keeps 1. Drawings in other units without ports keep the initial 1.
-                            If oSettings.DrawingUnit = Settings.EnumUnitType.E_Metric_MM AndAlso Not PortHasScale Then
+                            If oSettings.DrawingUnit = Settings.EnumUnitType.eImperial AndAlso Not PortHasScale Then
                                 If (ptMax(0) - ptMin(0)) <= 2 And (ptMax(1) - ptMin(1)) <= 2 Then
                                     intScaleFactor = System.Math.Round(1 / 25.4, 6)
                                 Else

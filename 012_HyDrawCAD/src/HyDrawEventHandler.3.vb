@@ -383,7 +383,7 @@ Partial Public Class HyDrawEventHandler
                 Dim objsetting As HyDrawCAD2024_Utility.Settings = objsettingsutility
                 Dim defaultlength As Double
                 ' The length passed on depends on the drawing unit set in the settings.
-                If (objsetting.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.inch) Then
+                If (objsetting.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.mm) Then
                     defaultlength = 1.76
                 Else
                     defaultlength = 0.08

@@ -65,7 +65,7 @@ Partial Public Class CInsertSymbol
 
         Dim mobjSetting As HyDrawCAD2024_Utility.Settings = ObjSettingsutility
         With mobjSetting
-            If .DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
+            If .DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
                 ScaleFactor = Math.Round(1 / 25.4, 6)
             Else
                 ScaleFactor = 1
@@ -215,7 +215,7 @@ Partial Public Class CInsertSymbol
 
                     dDisplayPropertyYDistance = 5
                     With mobjSetting
-                        If .DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
+                        If .DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
                             dDisplayPropertyYDistance = 5 / 25.4
                         End If
                     End With

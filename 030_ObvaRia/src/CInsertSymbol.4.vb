@@ -61,10 +61,10 @@ Partial Public Class CInsertSymbol
         ObjSettings = ObjSettingsutility
         ScaleFactor = 1
 
-        ' Outside sub-system mode a metric setting always scales by 1/25.4 rounded to six places
+        ' Outside sub-system mode an imperial setting always scales by 1/25.4 rounded to six places
         ' (0.03937), whatever unit the symbol uses. A length of 25.4 becomes about 0.999998.
         If Not IsSubSystem Then
-            If ObjSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
+            If ObjSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
                 ScaleFactor = Math.Round(1 / 25.4, 6)
             End If
         End If
@@ -103,16 +103,16 @@ Partial Public Class CInsertSymbol
             drawingUnit = ReadSymbolDrawingUnit(extDB)
 
 
-            ' In sub-system mode the scale depends on both units. A metric drawing with an
-            ' imperial symbol gives 0.03937, and an imperial drawing with a metric symbol gives
+            ' In sub-system mode the scale depends on both units. An imperial drawing with a
+            ' metric symbol gives 0.03937, and a metric drawing with an imperial symbol gives
             ' 25.4. Matching units keep 1.
             If Me.IsSubSystem Then
-                If ObjSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
-                    If drawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
+                If ObjSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
+                    If drawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
                         ScaleFactor = Math.Round(1 / 25.4, 6)
                     End If
                 Else
-                    If drawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
+                    If drawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
                         ScaleFactor = 25.4
                     End If
                 End If

@@ -55,7 +55,7 @@ Partial Public Class CInsertSymbol
         ' For millimetre drawings, 1/25.4 = 0.0393700787 rounded to six places gives 0.03937. This
         ' value goes to the preview and to the reference's scale.
         ScaleFactor = 1
-        If objSettingsObj.DrawingUnit = Settings.EnumUnitType.kMetric Then
+        If objSettingsObj.DrawingUnit = Settings.EnumUnitType.kImperial Then
             ScaleFactor = Math.Round(1 / 25.4, 6)
         End If
         Dim result As Boolean = False
@@ -263,7 +263,7 @@ Partial Public Class CInsertSymbol
                                 If displayIndex <> 0 Then
                                     textVertical = 5
                                 End If
-                                If objSettingsObj.DrawingUnit = Settings.EnumUnitType.kMetric Then
+                                If objSettingsObj.DrawingUnit = Settings.EnumUnitType.kImperial Then
                                     textVertical = textVertical * (1 / 25.4)
                                 End If
                                 symbolProp.AddDisplayProperties(acBlkRef.ObjectId, symbolDisplayTable.Rows(rowIndex)(1), AppID, ComponentType, txtHeight, textVertical, isVisible, "", False, isSolinoidExist, False, Nothing)
@@ -275,7 +275,7 @@ Partial Public Class CInsertSymbol
                                 If displayIndex <> 0 Then
                                     textVertical = 5
                                 End If
-                                If objSettingsObj.DrawingUnit = Settings.EnumUnitType.kMetric Then
+                                If objSettingsObj.DrawingUnit = Settings.EnumUnitType.kImperial Then
                                     textVertical = textVertical * (1 / 25.4)
                                 End If
                                 symbolProp.AddDisplayProperties(acBlkRef.ObjectId, symbolDisplayTable.Rows(rowIndex)(1), AppID, ComponentType, txtHeight, textVertical, isVisible, "", False, isSolinoidExist, False, Nothing)

@@ -32,14 +32,14 @@ Partial Public Class SymbolProperty
             ObjSettingsutility = HyDrawCAD2024_Utility.CUtility.ReadData(acDocument)
         End If
         Dim intUnitOffset As Double
-        ' The pad added on every side depends on the drawing's unit setting: 0.04 for metric
+        ' The pad added on every side depends on the drawing's unit setting: 0.04 for imperial
         ' drawings, 1 otherwise.
-        If ObjSettingsutility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
+        If ObjSettingsutility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
             intUnitOffset = 0.04
         Else
             intUnitOffset = 1
         End If
-        ' With metric units, min (10,20) becomes (9.96,19.96) and max (14,24) becomes
+        ' With imperial units, min (10,20) becomes (9.96,19.96) and max (14,24) becomes
         ' (14.04,24.04).
         Dim pt3dRelocatedBalloonMin As New Point3d(RelocatedBalloonminPt.X - intUnitOffset, RelocatedBalloonminPt.Y - intUnitOffset, 0)
         Dim pt3dRelocatedBalloonMax As New Point3d(RelocatedBalloonmaxPt.X + intUnitOffset, RelocatedBalloonmaxPt.Y + intUnitOffset, 0) ' changed on 05/05/2014 to detect balloon crossing
@@ -267,7 +267,7 @@ Partial Public Class SymbolProperty
             ObjSettingsutility = HyDrawCAD2024_Utility.CUtility.ReadData(acDocument)
         End If
         Dim intUnitOffset As Double
-        If ObjSettingsutility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
+        If ObjSettingsutility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
             intUnitOffset = 0.04
         Else
             intUnitOffset = 1

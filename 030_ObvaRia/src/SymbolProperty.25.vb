@@ -189,11 +189,11 @@ Partial Public Class SymbolProperty
         If ObjSettingsutility Is Nothing Then
             ObjSettingsutility = CUtility.ReadData(acDocument)
         End If
-        ' Text-only accessories get a gap: 0.09 on each size for metric drawings, 2.5 otherwise.
+        ' Text-only accessories get a gap: 0.09 on each size for imperial drawings, 2.5 otherwise.
         ' Because the new midpoint is offset by half the padded size, a 0.09 pad shifts the text
         ' 0.045 farther from the target, and the padding also widens the overlap checks.
         If AccryBalloonObjID.Handle.Value = 0 Then
-            If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.kMetric Then
+            If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.kImperial Then
                 AccBalloonHeight = AccBalloonHeight + 0.09
                 AccBalloonWidth = AccBalloonWidth + 0.09
             Else

@@ -158,10 +158,10 @@ Partial Public Class SymbolProperty
         If ObjSettingsutility Is Nothing Then
             ObjSettingsutility = HyDrawCAD2024_Utility.CUtility.ReadData(acDocument)
         End If
-        ' Bare text with no balloon is padded by 0.09 in metric drawings and 2.5 otherwise, so it
-        ' keeps a gap from its neighbour; e.g. a metric text 3 wide is treated as 3.09.
+        ' Bare text with no balloon is padded by 0.09 in imperial drawings and 2.5 otherwise, so it
+        ' keeps a gap from its neighbour; e.g. an imperial text 3 wide is treated as 3.09.
         If AccryBalloonObjID.Handle.Value = 0 Then
-            If ObjSettingsutility.DrawingUnit = EnumUnitType.Metric Then
+            If ObjSettingsutility.DrawingUnit = EnumUnitType.Imperial Then
                 ExpectActualDisY += 0.09
                 ExpectActualDist += 0.09
             Else

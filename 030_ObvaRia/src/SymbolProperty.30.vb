@@ -140,7 +140,7 @@ Partial Public Class SymbolProperty
         ObjCutility = New CUtility
         ObjSettingsutility = CUtility.ReadData(acDocument)
         ObjhyDrawUnits = New HyDrawCAD2024_Utility.HyDrawUnits(acDocument, False)
-        If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.MilliMeter Then
+        If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.Inch Then
             BalloonAlignmentTolerance = 0.02
         Else
             BalloonAlignmentTolerance = 0.5
@@ -170,7 +170,7 @@ Partial Public Class SymbolProperty
         ObjSettingsutility = SettingsutilityObject
         ObjhyDrawUnits = HyDrawUnitsObject
 
-        If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.MilliMeter Then
+        If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.Inch Then
             BalloonAlignmentTolerance = 0.02
         Else
             BalloonAlignmentTolerance = 0.5

@@ -220,9 +220,9 @@ Partial Public Class SymbolProperty
         If ObjSettingsutility Is Nothing Then ObjSettingsutility = CUtility.ReadData(acDocument)
         Dim height As Double = ObjSettingsutility.DisplayTextSize
         ' The gap is 5 and is replaced by the smaller value below when the drawing unit is
-        ' Metric. The text height always comes from DisplayTextSize.
+        ' Imperial. The text height always comes from DisplayTextSize.
         Dim gap As Double = 5
-        If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.Metric Then
+        If ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.Imperial Then
             gap = 0.19685039370078738
         End If
         Dim strType As String = GetComponentType(oEntity)

@@ -267,8 +267,8 @@ Public Class HelperClass
                 GetDesignNoteGeometryData(oSymbolIDPnt, "ITEM#", oEntity, acTrans)
                 Dim PortBalloonCenterPoint As Point3d
                 ' Uses the same offsets as DrawItemIDDesignNote: 0.152 above the label center for
-                ' SI drawings and 3.4 otherwise.
-                If oUtility.DrawingUnit = Settings.EnumUnitType.kMetric Then
+                ' inch drawings and 3.4 otherwise.
+                If oUtility.DrawingUnit = Settings.EnumUnitType.kImperial Then
                     PortBalloonCenterPoint = New Point3d(oSymbolIDPnt.X, oSymbolIDPnt.Y + 0.152, oSymbolIDPnt.Z)
                 Else
                     PortBalloonCenterPoint = New Point3d(oSymbolIDPnt.X, oSymbolIDPnt.Y + 3.4, oSymbolIDPnt.Z)
@@ -309,8 +309,8 @@ Public Class HelperClass
         Dim scaleFct As Double
         Dim cntlnPoints As New Point3dCollection
 
-        If utility.DrawingUnit = Settings.EnumUnitType.kMetric Then
-            ' SI drawings scale the block by 0.1 / 2.54 = 0.0393700787..., rounded to 0.03937;
+        If utility.DrawingUnit = Settings.EnumUnitType.kImperial Then
+            ' Inch drawings scale the block by 0.1 / 2.54 = 0.0393700787..., rounded to 0.03937;
             ' other drawings use it at full size. The label offset follows the unit the same way:
             ' 0.152 or 3.4.
             scaleFct = Math.Round(0.1 / 2.54, 6)
@@ -505,7 +505,7 @@ Public Class HelperClass
         Else
             Dim offSet As Double = 0
             Dim utility As Settings = CUtility.ReadData(acDoc)
-            If utility.DrawingUnit = Settings.EnumUnitType.kMetric Then
+            If utility.DrawingUnit = Settings.EnumUnitType.kImperial Then
                 offSet = 0.152
             Else
                 offSet = 3.4

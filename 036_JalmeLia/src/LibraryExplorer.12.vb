@@ -57,9 +57,9 @@ Partial Public Class LibraryExplorer
 
 
                 Dim ScaleFactor As Double = 1.0
-                If DrawingSettings.DrawingUnit = Settings.EnumUnitType.Metric Then
-                    ' A metric drawing scales the preview by Math.Round(1 / 25.4, 6) = 0.03937; an
-                    ' imperial drawing keeps 1.0.
+                If DrawingSettings.DrawingUnit = Settings.EnumUnitType.Imperial Then
+                    ' An imperial drawing scales the preview by Math.Round(1 / 25.4, 6) = 0.03937; a
+                    ' metric drawing keeps 1.0.
                     ScaleFactor = Math.Round(1 / 25.4, 6)
                 End If
                 Dim SymbolLibPath As String = ExternalPortSymbolName
@@ -100,11 +100,11 @@ Partial Public Class LibraryExplorer
                 Dim oPt1 As Point3d
                 Dim oPt2 As Point3d
                 Dim Tol As Double
-                ' Half-width of the search window around the insertion point, 0.1 in metric and
-                ' 2.0 in imperial; for a point at (100, 50) in imperial the window runs from (98,
+                ' Half-width of the search window around the insertion point, 0.1 in imperial and
+                ' 2.0 in metric; for a point at (100, 50) in metric the window runs from (98,
                 ' 48) to (102, 52).
                 Tol = 0.1
-                If DrawingSettings.DrawingUnit = Settings.EnumUnitType.Imperial Then
+                If DrawingSettings.DrawingUnit = Settings.EnumUnitType.Metric Then
                     Tol = 2.0
                 End If
                 oPt1 = New Point3d(SymbolInsertionPoint.X - Tol, SymbolInsertionPoint.Y - Tol, 0)

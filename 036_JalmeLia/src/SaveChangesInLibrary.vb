@@ -82,7 +82,7 @@ Public Class SaveChangesInLibrary
 
         ' A symbol edited in an inch drawing was scaled down by 1/25.4 when it was opened (EditSymbol);
         ' its geometry goes back to the library's millimetre size and the settings are flipped to
-        ' Metric, so LTS 4 becomes 101.6. Subsystem metric drawings keep their geometry, and LTS 4
+        ' Metric, so LTS 4 becomes 101.6. Subsystem imperial drawings keep their geometry, and LTS 4
         ' becomes about 0.157.
         Dim oNeedToScale As Double = 1
         If Not LibraryType.ToUpperInvariant = "SUBSYSTEM" Then
@@ -95,7 +95,7 @@ Public Class SaveChangesInLibrary
                 InsertBasePoint = InsertBasePoint * 25.4
             End If
         Else
-            If oSettingData.DrawingUnit = Settings.EnumUnitType.Metric Then
+            If oSettingData.DrawingUnit = Settings.EnumUnitType.Imperial Then
                 LTS = LTS / 25.4
             End If
         End If

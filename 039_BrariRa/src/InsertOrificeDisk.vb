@@ -436,8 +436,8 @@ Public Class InsertOrificeDisk
         Dim oGap As Double
         ' oGap is passed to GetConnectedLineWithAllignment as the distance by which the base point
         ' is moved along the connected line away from the port end; its value depends on whether
-        ' the drawing uses English units.
-        If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.English Then
+        ' the drawing uses metric units.
+        If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
             oGap = 1.76
         Else
             oGap = 0.08
@@ -593,7 +593,7 @@ Public Class InsertOrificeDisk
             Dim newsymbolwidth As Double = (oMaxXY.X - oMinXY.X)
             Dim newsymbolLength As Double = (oMaxXY.Y - oMinXY.Y)
             Dim GapVal As Double = newsymbolwidth
-            If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.English Then
+            If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then
                 GapVal = GapVal - 2
             Else
                 GapVal = GapVal - 0.08

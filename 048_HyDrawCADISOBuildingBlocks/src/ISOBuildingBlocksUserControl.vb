@@ -187,10 +187,10 @@ Public Class ISOBuildingBlocksUserControl
 
         Dim scale As Double = 1.0
 
-        ' Scale stays 1 unless the drawing settings say millimetres. Then it becomes
+        ' Scale stays 1 unless the drawing settings say inches. Then it becomes
         ' Math.Round(1/25.4, 6) = 0.03937, so a 25.4-unit symbol ends up about 1 unit across.
         Dim settings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
-        If settings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Millimeter Then
+        If settings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Inch Then
             scale = Math.Round(1 / 25.4, 6)
         End If
 

@@ -411,10 +411,10 @@ Public Class AutoStack
             Dim sComponentGroup2 As String = SlsymProp.GetComponentTypeGroup(blkref2)
             Dim bSlipCover As Boolean = False
             Dim sUnit As Settings = CUtility.ReadData(acdoc)
-            ' Otol is 4.5, or 4.5 / 25.4 (about 0.177) in millimetre drawings. Only the slip-in
+            ' Otol is 4.5, or 4.5 / 25.4 (about 0.177) in inch drawings. Only the slip-in
             ' routines use it, and they divide it by 15 for their edge tests.
             Dim Otol As Double = 4.5
-            If sUnit.DrawingUnit = Settings.EnumUnitType.kMetric Then Otol = 4.5 / 25.4
+            If sUnit.DrawingUnit = Settings.EnumUnitType.kImperial Then Otol = 4.5 / 25.4
             ' If either symbol lacks a facing port, both reference points are replaced. A pair is
             ' therefore never aligned by one port and one centre point.
             If IsPortOnHorizontal1 = False Or IsPortOnHorizontal2 = False Then 'Get port if single ported component
@@ -1029,12 +1029,12 @@ PortNamedonce:
 
     ''' <summary>
     ''' Tests whether the line, moved to world space, passes through a small square around any
-    ''' corner of the extents. The square's half-size is 5, or 5 / 25.4 in millimetre drawings.
+    ''' corner of the extents. The square's half-size is 5, or 5 / 25.4 in inch drawings.
     ''' </summary>
     Private Shared Function IsLinecrossedWithBlock(ByVal oline As Line, ByVal blkref As BlockReference, ByVal MaxPoint As Point3d, ByVal MinPoint As Point3d) As Boolean
         Dim sUnit As Settings = CUtility.ReadData(acdoc)
         Dim otol As Double = 5.0
-        If sUnit.DrawingUnit = Settings.EnumUnitType.kMetric Then otol = 5 / 25.4
+        If sUnit.DrawingUnit = Settings.EnumUnitType.kImperial Then otol = 5 / 25.4
         Dim newP1 As New Point3d(MinPoint.X, MaxPoint.Y, 0)
         Dim newP2 As New Point3d(MaxPoint.X, MinPoint.Y, 0)
         ' Copies the line, so the TransformBy below changes only the copy and never the
@@ -1511,12 +1511,12 @@ PortNamedonce:
 
         Dim oUnit As Settings = CUtility.ReadData(acdoc)
         Dim oTol As Double
-        ' The tolerance is 0.1 for millimetre drawings and 2.54 for inch drawings. Any other unit
+        ' The tolerance is 2.54 for millimetre drawings and 0.1 for inch drawings. Any other unit
         ' leaves it at 0, so only an exact hit counts.
         If oUnit.DrawingUnit = Settings.EnumUnitType.kMetric Then 'Millimeters
-            oTol = 0.1
-        ElseIf oUnit.DrawingUnit = Settings.EnumUnitType.kImperial Then  'Inches
             oTol = 2.54
+        ElseIf oUnit.DrawingUnit = Settings.EnumUnitType.kImperial Then  'Inches
+            oTol = 0.1
         End If
         oUnit = Nothing
         ' Extents with zero height make the distance 0/0, which is NaN. The comparison is then
@@ -1548,9 +1548,9 @@ PortNamedonce:
         Dim oUnit As Settings = CUtility.ReadData(acdoc)
         Dim oTol As Double
         If oUnit.DrawingUnit = Settings.EnumUnitType.kMetric Then 'Millimeters
-            oTol = 0.1
-        ElseIf oUnit.DrawingUnit = Settings.EnumUnitType.kImperial Then  'Inches
             oTol = 2.54
+        ElseIf oUnit.DrawingUnit = Settings.EnumUnitType.kImperial Then  'Inches
+            oTol = 0.1
         End If
         oUnit = Nothing
         If oTol >= Distance1 Then Return True

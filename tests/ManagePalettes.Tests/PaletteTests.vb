@@ -81,7 +81,7 @@ Public Class PaletteTests
         oHost.Stop()
         Dim Found As List(Of String) = SavedReferences(Saved)
         Assert.Contains("Circle", Found)
-        Assert.Equal({"BlockReference PORT (5,-5,0)", "BlockReference PORT (5,15,0)"}, Found.Where(Function(f) f.StartsWith("BlockReference")).ToArray())
+        Assert.Equal({"BlockReference PORT (5,4.6063,0)", "BlockReference PORT (5,5.3937,0)"}, Found.Where(Function(f) f.StartsWith("BlockReference")).ToArray()) ' a new drawing is in inches: 1/25.4 of the library's size
 
         ' A folder renamed through the palette's edit dialog is saved in the library's menu.
         ZalroRia.FEditUserMenuItem.SetResourceManager(New VestLocalization.ResManager)
@@ -111,7 +111,7 @@ Public Class PaletteTests
         oHost.Stop()
         Dim Found As List(Of String) = SavedReferences(Saved)
         Assert.Contains("Circle", Found)
-        Assert.Equal({"BlockReference PORT (5,6.5,0)", "BlockReference PORT (5,3.5,0)"}, Found.Where(Function(f) f.StartsWith("BlockReference")).ToArray())
+        Assert.Equal({"BlockReference PORT (5,5.059055,0)", "BlockReference PORT (5,4.940945,0)"}, Found.Where(Function(f) f.StartsWith("BlockReference")).ToArray())
     End Sub
 
     <Fact>
