@@ -55,7 +55,7 @@ Public Class UpdateManagerWebService
                     .Updates = New Updates With {.Update = Directory.GetFiles(sVersion).Where(Function(f) Not f.EndsWith(".properties")).OrderBy(Function(f) f).Select(Function(sFile)
                         nUpdate += 1
                         Return New Update With {.UpdateID = "U" & nUpdate, .UpdateName = Path.GetFileNameWithoutExtension(sFile),
-                            .Size = New FileInfo(sFile).Length.ToString, .ReleaseDate = File.GetLastWriteTime(sFile).Date,
+                            .Size = SizeText(New FileInfo(sFile).Length), .ReleaseDate = File.GetLastWriteTime(sFile).Date,
                             .Detail = GetUpdatepath(sFile.Substring(Folder.Length + 1)), .Buildnumber = Setting(sFile, "BuildNumber"),
                             .UpdateInstallInfo = Setting(sFile, "UpdateInstallInfo"), .RegistryPath = Setting(sFile, "RegistryPath")}
                     End Function).ToArray}}).ToArray}).ToArray}}
@@ -63,6 +63,12 @@ Public Class UpdateManagerWebService
             Call New XmlSerializer(GetType(ProductSetting)).Serialize(oWriter, oSetting)
             Return oWriter.ToString
         End Using
+    End Function
+
+    ''' <summary>A size as 029 reads it (CheckfileIsOk) and shows it: a number with a decimal point and its unit, KB under a megabyte, else MB.</summary>
+    Private Shared Function SizeText(ByVal nLength As Long) As String
+        Dim bKB As Boolean = nLength < 1048576
+        Return (nLength / If(bKB, 1024, 1048576)).ToString("0.##", Globalization.CultureInfo.InvariantCulture) & If(bKB, " KB", " MB")
     End Function
 
     ''' <summary>The value of NAME=VALUE in the file PATH.properties; Nothing where there is none.</summary>

@@ -1,5 +1,6 @@
 using System;
 using System.Configuration;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -74,6 +75,32 @@ namespace DalriRio.Tests
             Func<string, double> digits = b => double.Parse(Regex.Replace(b, "[^0-9]", ""));
             var version = setting.Products.Product.Single(p => p.ProductName.ToLowerInvariant() == "dalririo").ProductVersion.Single(v => v.Version == (string)client.GetData("Version"));
             Assert.True(digits(version.Updates.Update.Single().Buildnumber) > digits((string)client.GetData("Build")));
+            Directory.Delete(root, true);
+        }
+
+        /// <summary>The install step's check of a download against its catalogue Size (MainWindow.CheckfileIsOk, repeated here: 029 is WPF):
+        /// a small and a 3 MB update downloaded whole pass, each cut short is refused.</summary>
+        [Fact]
+        public void InstallCheckFindsEachDownloadWholeAndRefusesOneCutShort()
+        {
+            var root = NewFolder();
+            var versionFolder = Directory.CreateDirectory(Path.Combine(root, "updates", "MDTools", "985")).FullName;
+            File.WriteAllBytes(Path.Combine(versionFolder, "MDTools985 SP1.exe"), new byte[50000]);
+            File.WriteAllBytes(Path.Combine(versionFolder, "MDTools985 SP2.exe"), new byte[3300000]);
+            Func<string, long, bool> fileIsOk = (size, length) =>
+            {
+                double value = Convert.ToDouble(Regex.Replace(size, "[^0-9.]", ""), CultureInfo.GetCultureInfo("en-US"));
+                bool kb = Regex.Replace(size, "[^A-Za-z]", "").ToLowerInvariant().Contains("kb");
+                double download = kb ? Math.Round(length / 1024.0f, 2) : Math.Round(length / 1048576.0f, 2), within = kb ? 20 : 0.1;
+                return download >= value - within && download <= value + within;
+            };
+            foreach (var update in Catalogue(AskTheService(root)).Products.Product.Single().ProductVersion.Single().Updates.Update)
+            {
+                var saved = Path.Combine(root, update.Detail.Split('/').Last());
+                new WebClient().DownloadFile(new Uri(update.Detail), saved);
+                Assert.True(fileIsOk(update.Size, new FileInfo(saved).Length), update.Size);
+                Assert.False(fileIsOk(update.Size, new FileInfo(saved).Length / 2), update.Size);
+            }
             Directory.Delete(root, true);
         }
 
