@@ -2021,6 +2021,13 @@ Public Class frmInsertCavity
 
             Else
 
+                ' A footprint's ID is its CavityID, and each member gets the same, as on the schematic paths.
+                If cavityStruct.IsFootPrint Then
+                    cavityStruct.FootPrintID = cavityStruct.CavityID
+                    For Each item As CCavityStructure In cavityStructures
+                        item.FootPrintID = cavityStruct.FootPrintID
+                    Next
+                End If
                 rslt = cavInsert.InsertCavity(cavityStruct, cavityStructures, _
                                       Trim(lstCavityName.Text), 0, 0, Nothing)
 

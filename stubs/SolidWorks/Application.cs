@@ -1555,9 +1555,9 @@ namespace SolidWorks.Interop.sldworks
         {
             var relation = new SketchRelation { Type = RelationType, Entities = ((Array)Entities).Cast<object>().ToArray() };
             sketch.Relations.Add(relation);
-            // A point made coincident with a point of another sketch moves onto it.
-            var points = relation.Entities.OfType<SketchPoint>().ToArray();
-            if (RelationType == (int)swconst.swConstraintType_e.swConstraintType_COINCIDENT && points.Length == 2 && points[0].Sketch != points[1].Sketch && points[1].Sketch == sketch)
+            // A point of this sketch made coincident with a point of another sketch moves onto it, whichever is listed first.
+            var points = relation.Entities.OfType<SketchPoint>().OrderBy(p => p.Sketch == sketch).ToArray();
+            if (RelationType == (int)swconst.swConstraintType_e.swConstraintType_COINCIDENT && points.Length == 2 && points[0].Sketch != sketch && points[1].Sketch == sketch)
             {
                 var p = ((MathTransform)sketch.SketchToModel.Inverse()).Apply(points[0].Model, true);
                 points[1].X = p[0]; points[1].Y = p[1]; points[1].Z = p[2];

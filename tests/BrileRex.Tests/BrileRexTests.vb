@@ -56,6 +56,15 @@ Public Class EditCavityTests
         Return CType(oSketch.GetSketchPoints2(), Object()).Cast(Of SketchPoint)().Select(Function(p) CType(CType(CType(New MathUtility().CreatePoint(New Double() {p.X, p.Y, p.Z}), MathPoint).MultiplyTransform(oToModel), MathPoint).ArrayData, Double())).ToArray()
     End Function
 
+    ''' <summary>Footprint M1 of the saved part: its cavities carry its ID, and its bolt holes BH1 and BH2 are bored at its pattern points, 40.5 mm apart.</summary>
+    Private Sub AssertFootprintM1(ByVal oDoc As ModelDoc2)
+        Dim Read = Function(s As String) New CavityData(New SldWorks(), oDoc.FeatureByName(s), oDoc, swLengthUnit_e.swMM)
+        Dim oBH1 As MathPoint = Nothing, oBH2 As MathPoint = Nothing
+        Assert.All({"M1-P", "M1-BH1", "M1-BH2"}, Sub(s) Assert.Equal(Read("M1-D03").CavityID, Read(s).FootPrintID))
+        Assert.True(Read("M1-BH1").CavityCenterModelCord(oBH1) AndAlso Read("M1-BH2").CavityCenterModelCord(oBH2))
+        Assert.Equal(40.5, Math.Round(1000 * Math.Sqrt(CType(oBH1.ArrayData, Double()).Zip(CType(oBH2.ArrayData, Double()), Function(a, b) (a - b) ^ 2).Sum()), 6))
+    End Sub
+
     <Fact>
     Public Sub ShowHideCavityID_PutsANoteOnEachCavity()
         RunHost(MakePart(1), "1000", "call e ShowHideCavityID", "click cmdOK")
@@ -198,7 +207,7 @@ Public Class EditCavityTests
         Assert.Equal({0.03, Math.Round(-0.048 - 0.00635 / Math.Tan(59 * Math.PI / 180), 6), 0}, dTip.Select(Function(d) Math.Round(d, 6)))
     End Sub
 
-    ''' <summary>A footprint from the library, from the insert dialog and from the schematic (not mirrored): its pattern is cut with the library's mandatory O-ring grooves on P and T.</summary>
+    ''' <summary>A footprint from the library, from the insert dialog and from the schematic (not mirrored): its pattern is cut at its points under its ID, with the library's mandatory O-ring grooves on P and T.</summary>
     <Theory>
     <InlineData("call e InsertNewCavity", "set lstCavityName D03", "set txtComponentID M1", "click cmdOK")>
     <InlineData("new cav VelviNex.Cavity", "call cav set_CavityName D03", "call cav set_LibraryName Standard", "call cav set_ComponentID M1", "call cav set_CavityID m1", "collect cavs $cav", "call e InsertCavityfromSchematic $cavs false true nothing false false")>
@@ -207,6 +216,7 @@ Public Class EditCavityTests
         Dim oDoc As ModelDoc2 = OpenOutput(Nothing)
         Assert.All({"M1-P", "M1-T", "M1-BH4", "M1-P-ORing", "M1-T-ORing"}, Sub(s) Assert.NotNull(oDoc.FeatureByName(s)))
         Assert.Null(oDoc.FeatureByName("M1-BH3-ORing"))
+        AssertFootprintM1(oDoc)
     End Sub
 
     ''' <summary>The add-in's insert: a cavity structure cut at the face and point picked for it; the cut opens on the picked face.</summary>
@@ -230,14 +240,15 @@ Public Class EditCavityTests
         Assert.Equal("90", oCavity.FPEnvelopeAngle)
     End Sub
 
-    ''' <summary>Two library cavities from the insert dialog (no footprint, their footprint IDs blank): turning one, then cutting and pasting it, leaves the other as it was.</summary>
+    ''' <summary>Two library cavities and footprint D03 from the insert dialog (the single cavities' footprint IDs blank): turning one cavity, then the footprint, deleting the footprint, and cutting and pasting the cavity leave the other cavity as it was.</summary>
     <Fact>
-    Public Sub RotateFootprintAndCutAndPaste_LeaveAnotherSingleCavity()
-        Dim Insert = Function(strID As String, strRay As String) {"call e InsertNewCavity", "set lstCavityName CVT-10-2", "set txtComponentID " & strID, "click cmdOK", strRay, "click cmdOK"}
-        RunHost(MakePart(1), "1000", Insert("V1", "ray 0.03 0.01 0 0 -1 0").Concat(Insert("V5", "ray 0.06 0.01 0.02 0 -1 0")).Concat(
-                {"collect v V1-CV", "call e RotateFootprint $v ""90""", "call e CutAndPaste V1-CV", "ray 0.02 0.01 0.04 0 -1 0", "set txtComponentID V2", "click cmdOK"}).ToArray())
+    Public Sub RotateDeleteAndCutAndPaste_TouchOnlyTheirOwnCavities()
+        Dim Insert = Function(strName As String, strID As String, strRay As String) {"call e InsertNewCavity", "set lstCavityName " & strName, "set txtComponentID " & strID, "click cmdOK", strRay, "click cmdOK"}
+        RunHost(MakePart(1), "1000", Insert("CVT-10-2", "V1", "ray 0.03 0.01 0 0 -1 0").Concat(Insert("CVT-10-2", "V5", "ray 0.06 0.01 0.02 0 -1 0")).Concat(Insert("D03", "M1", "ray 0.1 0.01 0.05 0 -1 0")).Concat(
+                {"collect v V1-CV", "call e RotateFootprint $v ""90""", "collect m M1-D03", "call e RotateFootprint $m ""90""", "call e deleteCavity $m true false",
+                 "call e CutAndPaste V1-CV", "ray 0.02 0.01 0.04 0 -1 0", "set txtComponentID V2", "click cmdOK"}).ToArray())
         Dim oCavity As CavityData = Nothing, oCenter As MathPoint = Nothing
-        OpenOutput(oCavity, "V5-CV")
+        Assert.Null(OpenOutput(oCavity, "V5-CV").FeatureByName("M1-BH1"))
         Assert.True(oCavity.PrepareCavityForRead() AndAlso oCavity.CavityCenterModelCord(oCenter))
         Assert.Equal({0.06, 0, 0.02}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6) + 0))
         Assert.NotEqual("90", oCavity.FPEnvelopeAngle)
@@ -300,6 +311,7 @@ Public Class EditCavityTests
         Assert.Null(oDoc.FeatureByName("M1-BH3-ORing"))
         Assert.True(oGroove.PrepareCavityForRead())
         Assert.Equal({"14.5", "Groove", "EM-2"}, {oGroove.GetCircleDia(0), oGroove.GetMachineOperation(1), oGroove.GetMachineTool(1)})
+        AssertFootprintM1(oDoc)
     End Sub
 
     ''' <summary>Mirror Footprint with no footprint handed to it: no bolt holes listed, and OK makes nothing.</summary>
