@@ -13,8 +13,8 @@ VALUES (2, 'BH-TAP', 'BH', 0, '0.159', '0', '0.159', '0.5', '#10-24', '24', '1',
 INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, Circle0Dia, Circle0Depth, Circle1Dia, Circle1Depth, Circle2Dia, Circle2Depth,
   ThreadSize, ThreadPitch, ThreadCircle, MachineOperation1, MachineDia1, MachineDepth1, MachineTool1, PortApplicationName, IsDimensionedFromThisCav, Circle0Angle, Circle1Angle, Circle2Angle)
 VALUES (5, 'SAE-6', 'PORT', 1, '1', '0', '0.563', '0.04', '0.438', '0.71', '9/16-18', '18', '1', 'Drill', '0.438', '0.71', 'DR-7/16', 'PORT', 1, '90', '90', '59');
-INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, IsFootPrint, FootPrintOEMName, PortApplicationName, IsDimensionedFromThisCav)
-VALUES (4, 'D03', 'CV', 4, 1, 'ISO 4401-03', 'D03', 1);
+INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, IsFootPrint, FootPrintOEMName, PortApplicationName, IsDimensionedFromThisCav, Circle0Dia, Circle0Depth, Circle0Angle)
+VALUES (4, 'D03', 'CV', 4, 1, 'ISO 4401-03', 'D03', 1, '0.159', '0', '90');
 INSERT INTO FootprintTable1 (FootprintIndex, CavityIndex, CavityType, PortApplicationName, CavityXDim, CavityYDim, Circle0Dia, Circle0Depth,
   Circle1Dia, Circle1Depth, ThreadSize, ThreadPitch, ThreadCircle, MachineOperation1, MachineDia1, MachineDepth1, MachineTool1, EnvelopDimensions, IsDimensionedFromThisCav, Circle0Angle, Circle1Angle)
 VALUES (1, 4, 'DH', 'P', '0.846', '1.02', '0.295', '0', '0.295', '0.47', NULL, NULL, NULL, 'Drill', '0.295', '0.47', 'DR-0.295', NULL, 1, '90', '59'),

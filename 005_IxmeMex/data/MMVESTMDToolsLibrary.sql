@@ -1,6 +1,7 @@
 -- The millimetre cavity library's rows (its tables: CavityLibrary.sql). Library "Standard": the two-port cartridge
 -- cavity CVT-10-2 (five steps, its O-ring step at circle 2), the bolt holes BH-TAP (tapped M5) and BH-THRU, the port SAE-6, and the
--- footprint D03 (a four-port valve pattern: P, A, B, T drilled holes, O-ring grooves at P and T, four M5 bolt holes).
+-- footprint D03 (a four-port valve pattern: P, A, B, T drilled holes, O-ring grooves at P and T, four M5 bolt holes; its own
+-- cut, at the pattern's origin, only a circle 0 of depth 0, which gives the insert the size it draws its placement lines by).
 INSERT INTO LibraryNameIndex VALUES (1, 'Standard', 'CavityTable1', 'FootprintTable1');
 INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, Circle0Dia, Circle0Depth, Circle1Dia, Circle1Depth,
   Circle2Dia, Circle2Depth, Circle3Dia, Circle3Depth, Circle4Dia, Circle4Depth, Step0Dia, Step0Depth, Step0Angle,
@@ -15,8 +16,8 @@ VALUES (2, 'BH-TAP', 'BH', 0, '4.2', '0', '4.2', '12', 'M5', '0.8', '1', 'Tap dr
 INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, Circle0Dia, Circle0Depth, Circle1Dia, Circle1Depth, Circle2Dia, Circle2Depth,
   ThreadSize, ThreadPitch, ThreadCircle, MachineOperation1, MachineDia1, MachineDepth1, MachineTool1, PortApplicationName, IsDimensionedFromThisCav, Circle0Angle, Circle1Angle, Circle2Angle)
 VALUES (5, 'SAE-6', 'PORT', 1, '25', '0', '14.3', '1', '11.1', '18', '9/16-18', '18', '1', 'Drill', '11.1', '18', 'DR-11.1', 'PORT', 1, '90', '90', '59');
-INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, IsFootPrint, FootPrintOEMName, PortApplicationName, IsDimensionedFromThisCav)
-VALUES (4, 'D03', 'CV', 4, 1, 'ISO 4401-03', 'D03', 1);
+INSERT INTO CavityTable1 (CavityIndex, CavityName, CavityType, NumberofPorts, IsFootPrint, FootPrintOEMName, PortApplicationName, IsDimensionedFromThisCav, Circle0Dia, Circle0Depth, Circle0Angle)
+VALUES (4, 'D03', 'CV', 4, 1, 'ISO 4401-03', 'D03', 1, '4.2', '0', '90');
 INSERT INTO FootprintTable1 (FootprintIndex, CavityIndex, CavityType, PortApplicationName, CavityXDim, CavityYDim, Circle0Dia, Circle0Depth,
   Circle1Dia, Circle1Depth, ThreadSize, ThreadPitch, ThreadCircle, MachineOperation1, MachineDia1, MachineDepth1, MachineTool1, EnvelopDimensions, IsDimensionedFromThisCav, Circle0Angle, Circle1Angle)
 VALUES (1, 4, 'DH', 'P', '21.5', '25.9', '7.5', '0', '7.5', '12', NULL, NULL, NULL, 'Drill', '7.5', '12', 'DR-7.5', NULL, 1, '90', '59'),

@@ -232,12 +232,16 @@ Public Class EditCavityTests
         Assert.Equal({0, 1, 0}, CType(oFace.Normal, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
+    ''' <summary>Footprint D03 from the insert dialog reads its centre at the picked point, and RotateFootprint turns its cavities about it by the angle.</summary>
     <Fact>
     Public Sub RotateFootprint_TurnsTheFootprintByTheAngle()
-        RunHost(MakePart(1), "1000", "call e RotateFootprint $c ""90""")
-        Dim oCavity As CavityData = Nothing
-        OpenOutput(oCavity)
-        Assert.Equal("90", oCavity.FPEnvelopeAngle)
+        RunHost(MakePart(1), "1000", "call e InsertNewCavity", "set lstCavityName D03", "set txtComponentID M1", "click cmdOK", "ray 0.1 0.01 0.05 0 -1 0", "click cmdOK", "collect m M1-D03", "call e RotateFootprint $m ""90""")
+        Dim oFootprint As CavityData = Nothing, oCenter As MathPoint = Nothing, oBH2 As MathPoint = Nothing
+        Dim oDoc As ModelDoc2 = OpenOutput(oFootprint, "M1-D03")
+        Assert.True(oFootprint.CavityCenterModelCord(oCenter) AndAlso New CavityData(New SldWorks(), oDoc.FeatureByName("M1-BH2"), oDoc, swLengthUnit_e.swMM).CavityCenterModelCord(oBH2))
+        ' BH2, 40.5 mm along X from the pattern's origin at the picked point, lies 40.5 mm along Z after the quarter turn.
+        Assert.Equal({0.1, 0, 0.05, 0.1, 0, 0.0905}, CType(oCenter.ArrayData, Double()).Concat(CType(oBH2.ArrayData, Double())).Select(Function(d) Math.Round(d, 6) + 0))
+        Assert.Equal("90", oFootprint.FPEnvelopeAngle)
     End Sub
 
     ''' <summary>Two library cavities and footprint D03 from the insert dialog (the single cavities' footprint IDs blank): turning one cavity, then the footprint, deleting the footprint, and cutting and pasting the cavity leave the other cavity as it was.</summary>
