@@ -66,7 +66,7 @@ Public Class UtilityTests
     Public Sub UnitsAreLookedUpByCategoryInTheDrawing()
         Dim units As New HyDrawUnits(NewDrawing(), False)
         Dim pressure As HyDrawUnits.UnitCategory = units.Categories.UnitByInternalName("Pressure")
-        Assert.Equal("psi", pressure.PrimaryUnitImperial)
+        Assert.Equal("poundspersquareinch", pressure.PrimaryUnitImperial)
         Assert.Equal("bar", pressure.UnitByInternalName("bar").DisplayName)
         Assert.Null(units.Categories.UnitCategory(99))
     End Sub

@@ -75,8 +75,10 @@ Public Class PropertyManagerTests
         Dim oDoc As Document = RunSession("SearchFromLibrary", Pump, "", "set rbAllModels 1", "click ButtSearch", "choose DGVModelProperties P-200-A", "click ButtOK", "click OK")
         ' The model's linked filter is offered and taken.
         Assert.Equal({"P-200-A", "Filter F-10"}, ReadBack(oDoc, Pump))
+        ' The library's 200 lpm and 210 bar, in the units of the (inch) drawing.
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
-            Assert.Equal("200", New ObvaRia.SymbolProperty(oDoc).ReadModelProperties(CommandTests.Read(Of Entity)(tr, oDoc, Pump)).Item("MaxFlow").Value)
+            Dim oModel As HyDrawSystem.Properties = New ObvaRia.SymbolProperty(oDoc).ReadModelProperties(CommandTests.Read(Of Entity)(tr, oDoc, Pump))
+            Assert.Equal({"52.8", "3046"}, {oModel.Item("MaxFlow").Value, oModel.Item("MaxPressure").Value})
         End Using
     End Sub
 
