@@ -328,9 +328,9 @@ Partial Public Class CCommand
 
                 resiveBlk = New BlockReference(InsertionPoint, blkId)
                 Dim FactorSF As Double = 1
-                If unit = EnumUnitType.Metric Then
-                    ' In metric drawings the reference is scaled uniformly to about 0.0394 of its
-                    ' library size; in other units it stays at 1.
+                If unit = EnumUnitType.Imperial Then
+                    ' The library's port is drawn in millimetres: in inch drawings the reference is
+                    ' scaled uniformly to about 0.0394 of its library size; in metric ones it stays at 1.
                     FactorSF = 0.03937007874015748
                 End If
                 resiveBlk.ScaleFactors = New Scale3d(FactorSF)

@@ -114,6 +114,42 @@ Public Class PaletteTests
         Assert.Equal({"BlockReference PORT (5,5.059055,0)", "BlockReference PORT (5,4.940945,0)"}, Found.Where(Function(f) f.StartsWith("BlockReference")).ToArray())
     End Sub
 
+    ''' <summary>The core's Port (030), typed before and after a port of this palette, comes in at the size of the
+    ''' palette's ports (the library's mm port, x0.03937 in an inch drawing), whichever first brought the PORT block.</summary>
+    <Theory>
+    <InlineData(HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial, 0.019685)>
+    <InlineData(HyDrawCAD2024_Utility.Settings.EnumUnitType.kMetric, 0.5)>
+    Public Sub TheCoresPortComesInAtTheSizeOfThePalettesPort(ByVal Unit As HyDrawCAD2024_Utility.Settings.EnumUnitType, ByVal Radius As Double)
+        Dim Before As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(Nothing)
+        Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(Nothing) ' the unit of new drawings
+        oSettings.DrawingUnit = Unit
+        HyDrawCAD2024_Utility.CUtility.SaveData(oSettings, Nothing)
+        Dim Saved As String = Path.Combine(Dir, "core-port-" & Unit.ToString() & ".dwg")
+        ' Typed in the host program of its own (this process's host has shown the palette already).
+        Dim Bin As String = Path.GetDirectoryName(GetType(PaletteTests).Assembly.Location)
+        Dim Arguments As String = String.Format("""{0}"" --load ""{1}"" --load ""{2}""", Path.Combine(Bin, "AcadHost.exe"), Path.Combine(Bin, "ObvaRia.dll"), Path.Combine(Bin, "ValneVik.dll"))
+        Try
+            Using oProcess As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", Arguments) With {.RedirectStandardInput = True, .RedirectStandardOutput = True, .UseShellExecute = False})
+                oProcess.StandardInput.Write(String.Join(vbLf, "Port", "P", "", "20,5", "HyDrawManagePorts", "dblclick ListViewPort #1", "5,5", "Port", "T", "", "30,5", "SAVE " & Saved, ""))
+                oProcess.StandardInput.Close()
+                oProcess.StandardOutput.ReadToEnd()
+                oProcess.WaitForExit()
+            End Using
+        Finally
+            HyDrawCAD2024_Utility.CUtility.SaveData(Before, Nothing)
+        End Try
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Saved, FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+                Dim Radii As Double() = ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().Select(Function(r) r.ScaleFactors.X *
+                    CType(tr.GetObject(r.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Circle)().Single().Radius).ToArray()
+                Assert.Equal(4, Radii.Length) ' the core's two ports and the palette port's two
+                Assert.All(Radii, Sub(r) Assert.Equal(Radius, r, 6))
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ManageSubSystems_ListsTheFoldersAndADoubleClickedSubSystemIsInserted()
         Dim Saved As String = Path.Combine(Dir, "subsystem.dwg")
