@@ -356,7 +356,8 @@ Public Class LibraryExplorerTests
 
     ''' <summary>Double-clicks on a library symbol, a sub-system and an external port in the palette queue InsertSymbol,
     ''' InsertSubSys and InsertExtPort; the host runs them and each stops at its licence check (refused here): no error,
-    ''' nothing inserted. Behind the check, the symbol and the sub-system double-clicked are inserted from their library folders.</summary>
+    ''' nothing inserted. Behind the check, the symbol (the check valve, in Valves' group Check Valves) and the sub-system
+    ''' double-clicked are inserted from their library folders.</summary>
     <Fact>
     Public Sub DoubleClicksQueueTheInsertsWhichStopAtTheirLicenceCheck()
         Dim Output As New StringWriter
@@ -364,8 +365,8 @@ Public Class LibraryExplorerTests
         Dim oPalette As LibraryExplorer = NewPalette()
         oPalette.PopulateLibraryExplorer()
         Dim oTree As TreeView = Find(Of TreeView)(oPalette, "TreeViewComponent")
-        Handle(oPalette, "TreeView1_NodeMouseClick", oTree, New TreeNodeMouseClickEventArgs(oTree.Nodes(1).Nodes(0), MouseButtons.Left, 1, 200, 0))
-        DoubleClick(oPalette, "LSviewMenuSymbol", "RELIEF_VALVE")
+        Handle(oPalette, "TreeView1_NodeMouseClick", oTree, New TreeNodeMouseClickEventArgs(oTree.Nodes(1).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Check Valves"), MouseButtons.Left, 1, 200, 0))
+        DoubleClick(oPalette, "LSviewMenuSymbol", "CHECK_VALVE")
         Dim Valve As String = CStr(Chosen("SelectedSymbolName"))
         Dim oSubSystems As TreeView = Find(Of TreeView)(oPalette, "TreeViewSubSystem")
         Handle(oPalette, "TreeViewSubSystem_NodeMouseClick", oSubSystems, New TreeNodeMouseClickEventArgs(oSubSystems.Nodes(0), MouseButtons.Left, 1, 10, 0))

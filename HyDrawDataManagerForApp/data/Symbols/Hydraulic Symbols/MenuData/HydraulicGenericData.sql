@@ -11,4 +11,5 @@ INSERT INTO SymbolData VALUES(1,'PUMP_FIXED',1,'Pumps',1,1,'Pump','Hydraulic',0,
 INSERT INTO SymbolData VALUES(21,'PUMP_MOTOR_ADAPTOR',1,'Pumps',1,21,'Pump Motor Adaptor','Hydraulic',0,'2024-01-01','2024-01-01',2,0,'');
 INSERT INTO MenuData VALUES(5,'Hoses',0,4);
 INSERT INTO SymbolData VALUES(5,'HOSE',5,'Hoses',1,7,'Hose','Hydraulic',0,'2024-01-01','2024-01-01',1,0,'');
-INSERT INTO SymbolData VALUES(6,'CHECK_VALVE',2,'Valves',1,2,'Valve','Hydraulic',0,'2024-01-01','2024-01-01',3,0,'');
+INSERT INTO MenuData VALUES(6,'Check Valves',2,2);
+INSERT INTO SymbolData VALUES(6,'CHECK_VALVE',6,'Valves',1,2,'Valve','Hydraulic',0,'2024-01-01','2024-01-01',3,0,'');
