@@ -260,7 +260,8 @@ Partial Public Class CCommand
     ''' <summary>
     ''' Records on the port block which envelope it belongs to, its side code, the alignment flag
     ''' and a rotation angle, stored as XData under the EnvelopeData application name in a
-    ''' transaction of its own. On an exception nothing is written.
+    ''' transaction of its own; the port, now complete, is then read into the drawing's system as an
+    ''' inserted symbol is. On an exception nothing is written.
     ''' </summary>
     Private Sub AddEnvInfoInPort(ByVal SymbolBlockRef As BlockReference, ByVal oEnvelopeID As ObjectId, Positon As String, PortAlignment As Boolean)
         Dim aTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction
@@ -300,6 +301,7 @@ Partial Public Class CCommand
             ' values.
             SymbolBlockRef.XData = rb
             aTrans.Commit()
+            HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdateActiveHyDrawSystem(SymbolBlockRef.ObjectId, Nothing, Nothing)
         Catch ex As System.Exception
             aTrans.Abort()
         Finally

@@ -1,5 +1,7 @@
 Imports System.IO
 Imports System.Xml.Linq
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 Imports Xunit
 
 ''' <summary>EXpManifold typed in the AutoCAD stand-in's host on a ManifoldDrawing, its envelope picked.</summary>
@@ -24,14 +26,50 @@ Public Class ExportManifoldTests
         Assert.Equal({"NET-1"}, oXml.Descendants("Net").Select(Function(n) n.Attribute("Net_Name").Value).ToArray())
     End Sub
 
-    ''' <summary>The envelope ports that Env put where the hoses leave the envelope, given a Cavity Name (SAE-6) and an
-    ''' item number: each is written with its cavity.</summary>
+    ''' <summary>In one session on a hose: Env across it (two ports), the property manager opened after it (then, on the drawing
+    ''' opened again, before it), PICK of each envelope port, SAE-6 typed as its Cavity Name in the palette and a unique Item ID,
+    ''' then EXpManifold: the ports are written with that cavity.</summary>
     <Fact>
-    Public Sub EXpManifoldWritesTheEnvelopePortsWithTheirCavity()
-        Dim oDrawing As New ManifoldDrawing(Nothing, "SAE-6")
-        Run(oDrawing)
-        Assert.Equal({"P1 SAE-6", "P2 SAE-6"}, XElement.Load(oDrawing.XmlPath).Descendants("Footprint").Select(Function(f) f.Attribute("Component_ID").Value & " " & f.Attribute("Footprint_Name").Value).OrderBy(Function(f) f))
+    Public Sub EXpManifoldWritesTheCavityTypedForEnvPortsInThePropertyManager()
+        Dim oDrawing As New ManifoldDrawing(Nothing, Typed:="")
+        Dim oTyped As New TypedLines
+        Dim oHost As New AcadHost.Host(oTyped, New StringWriter())
+        oHost.Start({"ObvaRia.dll", "HyDrawCADManifoldInterface.dll"}.Select(Function(f) Path.Combine(ManifoldDrawing.Dir, f)), oDrawing.DrawingPath)
+        For Each Typed As String() In {New String() {"Env", "-2,-2", "4,2", "PropertyManager"}, New String() {"OPEN " & oDrawing.DrawingPath, "Env", "-2,-2", "4,2"}}
+            oTyped.Lines.AddRange(Typed)
+            oHost.Run()
+            Dim oDoc As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
+            Dim Ports As String(), Envelope As String
+            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+                Dim oSpace As DBObject() = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).ToArray()
+                Ports = oSpace.OfType(Of BlockReference)().Where(Function(r) r.GetXDataForApplication("EnvelopeData") IsNot Nothing).Select(Function(r) r.Handle.ToString()).ToArray()
+                Envelope = oSpace.OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing).Handle.ToString()
+            End Using
+            For n As Integer = 1 To Ports.Length
+                ' The palette shows what was picked last (first the envelope, which Env leaves picked): PICK alone clears it,
+                ' after the half second the palette takes to follow a pick.
+                Threading.Thread.Sleep(600)
+                oTyped.Lines.AddRange({"PICK", "PICK " & Ports(n - 1), "choose oGrid ""Cavity Name""", "set oGrid SAE-6", "choose oGrid ""Item ID""", "set oGrid P" & n})
+                oHost.Run()
+            Next
+            oTyped.Lines.AddRange({"EXpManifold", Envelope, ""})
+            oDrawing.Answering(AddressOf oHost.Run)
+            Assert.Equal({"P1 SAE-6", "P2 SAE-6"}, XElement.Load(oDrawing.XmlPath).Descendants("Footprint").Select(Function(f) f.Attribute("Component_ID").Value & " " & f.Attribute("Footprint_Name").Value).OrderBy(Function(f) f))
+            File.Delete(oDrawing.XmlPath)
+        Next
+        oHost.Stop()
     End Sub
+
+    ''' <summary>Lines typed as the session goes on: each Run of the host reads those added since.</summary>
+    Private Class TypedLines
+        Inherits TextReader
+        Public ReadOnly Lines As New List(Of String)
+        Public Overrides Function ReadLine() As String
+            If Lines.Count = 0 Then Return Nothing
+            ReadLine = Lines(0)
+            Lines.RemoveAt(0)
+        End Function
+    End Class
 
     <Fact>
     Public Sub EXpManifoldStopsWhenAValveHasNoCavity()

@@ -13,7 +13,7 @@ Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 ''' as a user does: each message box with its default button (its text noted), each save dialog with XmlPath.
 ''' The envelope is drawn by the core's Env. With a port cavity, each valve's free port (with no cavity name, no valves:
 ''' one hose across) has a hose leaving the envelope: Env splits it at the edge and puts an envelope port there, which
-''' the user names P1, P2 and gives the port cavity.
+''' the user names P1, P2 and gives the port cavity. Typed: the lines of that session (none: no envelope).
 ''' </summary>
 Public Class ManifoldDrawing
     Public Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(ManifoldDrawing).Assembly.Location)
@@ -26,12 +26,12 @@ Public Class ManifoldDrawing
     ''' <summary>The handle of the envelope.</summary>
     Public ReadOnly Envelope As String
 
-    Public Sub New(ByVal CavityName As String, Optional ByVal PortCavityName As String = Nothing, Optional ByVal Valve As String = "RELIEF_VALVE")
+    Public Sub New(ByVal CavityName As String, Optional ByVal PortCavityName As String = Nothing, Optional ByVal Valve As String = "RELIEF_VALVE", Optional ByVal Typed As String = "Env" & vbLf & "-2,-2" & vbLf & "4,2" & vbLf)
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
         oUtility.SubSystemDataPath = Path.Combine(Library, "SubSystems")
-        Dim oHost As New AcadHost.Host(New StringReader("Env" & vbLf & "-2,-2" & vbLf & "4,2" & vbLf), New StringWriter())
+        Dim oHost As New AcadHost.Host(New StringReader(Typed), New StringWriter())
         oHost.Start({Path.Combine(Dir, "ObvaRia.dll")}, Nothing)
         Dim oValves As ObjectId() = If(CavityName Is Nothing, {}, {InsertLibrarySymbol(0, CavityName, Valve), InsertLibrarySymbol(2, CavityName, Valve)})
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
@@ -55,7 +55,7 @@ Public Class ManifoldDrawing
         oHost.Run()
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Dim oSpace As IEnumerable(Of DBObject) = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead))
-            Envelope = oSpace.OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing).Handle.ToString()
+            Envelope = oSpace.OfType(Of Polyline)().SingleOrDefault(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing)?.Handle.ToString()
             Dim oPorts As BlockReference() = oSpace.OfType(Of BlockReference)().Where(Function(r) r.GetXDataForApplication("EnvelopeData") IsNot Nothing).ToArray()
             For n As Integer = 1 To If(PortCavityName Is Nothing, 0, oPorts.Length)
                 SetCavityName(oPorts(n - 1), PortCavityName)
