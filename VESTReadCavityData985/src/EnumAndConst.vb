@@ -167,6 +167,12 @@ Public Module EnumAndConst
         Dim oRotation As MathTransform = oMath.CreateTransformRotateAxis(oCenter, oAxis, dAngle * Math.PI / 180)
         Dim colCavities As New Collection
         If oParent.IsFootPrint Then oParent.GetAllCavitiesOfFootprint(colCavities) Else colCavities.Add(oFeature)
+        ' Each cavity's O-ring grooves (their Free1 its ID) turn with it.
+        For Each oMember As Feature In colCavities.Cast(Of Feature)().ToList()
+            For Each oGroove As CavityData In New CavityData(swApp, oMember, oDoc, swLengthUnit_e.swMM).GetAllORingGroovesAttachedToCavity()
+                colCavities.Add(oGroove.swFeature)
+            Next
+        Next
         For Each oMember As Feature In colCavities
             Dim oCavity As New CavityData(swApp, oMember, oDoc, swLengthUnit_e.swMM)
             Dim oPoint As MathPoint = Nothing

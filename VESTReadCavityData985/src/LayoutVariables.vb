@@ -120,18 +120,19 @@ Namespace Extensions.classes
             Return Nothing
         End Function
 
-        ''' <summary>Deletes a cavity feature (with a footprint's other cavities when asked); True when deleted.</summary>
+        ''' <summary>Deletes a cavity feature (with a footprint's other cavities when asked), each with its O-ring grooves (their Free1 its ID); True when deleted.</summary>
         Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal bWholeFootprint As Boolean, ByVal bSilent As Boolean, ByVal bKeepUndercuts As Boolean) As Boolean
             oDoc.ClearSelection2(True)
             Dim oData As New CavityData(swApp, oFeature, oDoc, swLengthUnit_e.swMM)
-            If bWholeFootprint AndAlso oData.PrepareCavityForRead() AndAlso oData.IsFootPrint Then
-                Dim colCavities As New Collection
-                oData.GetAllCavitiesOfFootprint(colCavities)
-                For Each oCavity As Feature In colCavities
-                    oCavity.Select2(True, 0)
+            Dim colCavities As New Collection
+            If bWholeFootprint AndAlso oData.PrepareCavityForRead() AndAlso oData.IsFootPrint Then oData.GetAllCavitiesOfFootprint(colCavities)
+            colCavities.Add(oFeature)
+            For Each oCavity As Feature In colCavities
+                oCavity.Select2(True, 0)
+                For Each oGroove As CavityData In New CavityData(swApp, oCavity, oDoc, swLengthUnit_e.swMM).GetAllORingGroovesAttachedToCavity()
+                    oGroove.swFeature.Select2(True, 0)
                 Next
-            End If
-            oFeature.Select2(True, 0)
+            Next
             Return oDoc.Extension.DeleteSelection2(0)
         End Function
 

@@ -232,7 +232,7 @@ Public Class EditCavityTests
         Assert.Equal({0, 1, 0}, CType(oFace.Normal, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
-    ''' <summary>Footprint D03 from the insert dialog reads its centre at the picked point, and RotateFootprint turns its cavities about it by the angle.</summary>
+    ''' <summary>Footprint D03 from the insert dialog reads its centre at the picked point, and RotateFootprint turns its cavities, with their O-ring grooves, about it by the angle.</summary>
     <Fact>
     Public Sub RotateFootprint_TurnsTheFootprintByTheAngle()
         RunHost(MakePart(1), "1000", "call e InsertNewCavity", "set lstCavityName D03", "set txtComponentID M1", "click cmdOK", "ray 0.1 0.01 0.05 0 -1 0", "click cmdOK", "collect m M1-D03", "call e RotateFootprint $m ""90""")
@@ -242,9 +242,11 @@ Public Class EditCavityTests
         ' BH2, 40.5 mm along X from the pattern's origin at the picked point, lies 40.5 mm along Z after the quarter turn.
         Assert.Equal({0.1, 0, 0.05, 0.1, 0, 0.0905}, CType(oCenter.ArrayData, Double()).Concat(CType(oBH2.ArrayData, Double())).Select(Function(d) Math.Round(d, 6) + 0))
         Assert.Equal("90", oFootprint.FPEnvelopeAngle)
+        ' P's mandatory groove turns with P, from (121.5, 0, 24.1) mm: its profile's axis starts at P's new centre.
+        Assert.Equal({0.1259, 0, 0.0715}, ModelPoints(oDoc.FeatureByName("M1-P-ORing").GetFirstSubFeature().GetSpecificFeature2())(0).Select(Function(d) Math.Round(d, 6) + 0))
     End Sub
 
-    ''' <summary>Two library cavities and footprint D03 from the insert dialog (the single cavities' footprint IDs blank): turning one cavity, then the footprint, deleting the footprint, and cutting and pasting the cavity leave the other cavity as it was.</summary>
+    ''' <summary>Two library cavities and footprint D03 from the insert dialog (the single cavities' footprint IDs blank): turning one cavity, then the footprint, deleting the footprint (with its grooves), and cutting and pasting the cavity leave the other cavity as it was.</summary>
     <Fact>
     Public Sub RotateDeleteAndCutAndPaste_TouchOnlyTheirOwnCavities()
         Dim Insert = Function(strName As String, strID As String, strRay As String) {"call e InsertNewCavity", "set lstCavityName " & strName, "set txtComponentID " & strID, "click cmdOK", strRay, "click cmdOK"}
@@ -252,7 +254,8 @@ Public Class EditCavityTests
                 {"collect v V1-CV", "call e RotateFootprint $v ""90""", "collect m M1-D03", "call e RotateFootprint $m ""90""", "call e deleteCavity $m true false",
                  "call e CutAndPaste V1-CV", "ray 0.02 0.01 0.04 0 -1 0", "set txtComponentID V2", "click cmdOK"}).ToArray())
         Dim oCavity As CavityData = Nothing, oCenter As MathPoint = Nothing
-        Assert.Null(OpenOutput(oCavity, "V5-CV").FeatureByName("M1-BH1"))
+        Dim oDoc As ModelDoc2 = OpenOutput(oCavity, "V5-CV")
+        Assert.All({"M1-BH1", "M1-P-ORing"}, Sub(s) Assert.Null(oDoc.FeatureByName(s)))
         Assert.True(oCavity.PrepareCavityForRead() AndAlso oCavity.CavityCenterModelCord(oCenter))
         Assert.Equal({0.06, 0, 0.02}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6) + 0))
         Assert.NotEqual("90", oCavity.FPEnvelopeAngle)
