@@ -17,7 +17,7 @@ public class CHWLockCheckTests
     public void InitializeReportsThatNoKeyIsFound()
     {
         var lines = Run("call key InitializeHWLockSettings \"\" 0 false \"\"\ncall key CheckHWLock\n");
-        Assert.Equal(new[] { "InitializeHWLockSettings -> False", "ErrorMsg = First unit read error returncodeis3.", "retCode = 3" }, lines.Skip(2).Take(3));
+        Assert.Equal(new[] { "InitializeHWLockSettings -> False", "ErrorMsg = First unit read error return code is 3.", "retCode = 3" }, lines.Skip(2).Take(3));
         Assert.Contains("CheckHWLock -> False", lines);
     }
 
