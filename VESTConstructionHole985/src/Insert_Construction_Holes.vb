@@ -45,7 +45,9 @@ Public Class Insert_Construction_Holes
                 oPick = oSelection.GetSelectionPoint2(i, -1)
             End If
         Next
-        If oFace Is Nothing OrElse oPick Is Nothing OrElse Val(txtDiameter.Text) <= 0 OrElse Val(txtDepth.Text) <= 0 Then Exit Sub
+        If oFace Is Nothing OrElse oPick Is Nothing Then MsgBox(resManager.GetString("NoFaceSelected"), MsgBoxStyle.Information, "MDTools") : Exit Sub
+        If Val(txtDiameter.Text) <= 0 Then MsgBox(resManager.GetString("DiameterShouldBeNumericValueGreaterThanZero"), MsgBoxStyle.Information, "MDTools") : Exit Sub
+        If Val(txtDepth.Text) <= 0 Then MsgBox(resManager.GetString("DepthShouldBeGreaterThanZero"), MsgBoxStyle.Information, "MDTools") : Exit Sub
         Dim oLayout As New LayoutVariables(oApp, oPartDoc)
         Dim nIndex As Integer = CInt(Val(oLayout.LastXDrillIndex)) + 1
         Dim oStructure As New CCavityStructure With {.CavityID = EnumAndConst.GetGUID(), .CavityType = "XD", .ComponentID = oLayout.XDrillDefaultID & nIndex, .PortApplicationName = "XD"}

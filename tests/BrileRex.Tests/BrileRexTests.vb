@@ -260,7 +260,8 @@ Public Class EditCavityTests
 
     <Fact>
     Public Sub InsertXDrillPlug_CutsTheDrillAtThePickedPoint()
-        RunHost(MakePart(1), "1000", "call e InsertXDrillPlug", "ray 0.02 0.01 0.005 0 -1 0", "set txtDiameter 6", "set txtDepth 20", "click cmdOK")
+        ' OK with no depth says so and leaves the dialog open for it.
+        Assert.Contains("message: MDTools: Depth should be greater than zero", RunHost(MakePart(1), "1000", "call e InsertXDrillPlug", "ray 0.02 0.01 0.005 0 -1 0", "set txtDiameter 6", "click cmdOK", "set txtDepth 20", "click cmdOK"))
         Dim oDrill As CavityData = Nothing, oFace As Face2 = Nothing
         Assert.Equal("RevCut", OpenOutput(oDrill, "XD1").FeatureByName("XD1").GetTypeName2())
         Assert.Equal({"XD", "6"}, {oDrill.CavityType, oDrill.Circle0Dia})
