@@ -366,7 +366,7 @@ Partial Public Class ManifoldInterface
     ''' </summary>
     Private Function GetName() As String
         Dim filen As String = Me.acDoc.Name
-        Dim fileA1() As String = filen.Split("\")
+        Dim fileA1() As String = filen.Split("\"c, "/"c)
         filen = fileA1(fileA1.Length - 1)
         Dim fileA2() As String = filen.Split(".")
         Return fileA2(0)

@@ -20,6 +20,7 @@ Public Class ExportManifoldTests
         ' Each valve keeps one free port: the export names them and goes on.
         Assert.All(oDrawing.Messages, Sub(m) Assert.StartsWith("ExportToMdtools: Following items are not connected", m))
         Dim oXml As XElement = XElement.Load(oDrawing.XmlPath)
+        Assert.Equal(Path.GetFileNameWithoutExtension(oDrawing.DrawingPath), oXml.Attribute("Manifold_Name").Value) ' the drawing's name, without its folder
         Dim oFootprints = oXml.Descendants("Footprint").ToList()
         Assert.Equal({"1", "2"}, oFootprints.Select(Function(f) f.Attribute("Component_ID").Value).ToArray())
         Assert.All(oFootprints, Sub(f) Assert.Equal("CVT-10-2", f.Attribute("Footprint_Name").Value))
