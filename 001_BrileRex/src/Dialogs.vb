@@ -530,18 +530,33 @@ Public Class frmMove
         Show(New SolidWorksWindow(CLng(swApp.Frame.GetHWnd())))
     End Sub
 
-    ''' <summary>Moves the cavity by the typed distances; False when it has no centre or a value is no number.</summary>
+    ''' <summary>Moves the cavity by the typed distances, a footprint's cavity with its whole footprint (as 049 moves a footprint's
+    ''' cavity through the footprint), each with its O-ring grooves and undercuts (their Free1 its ID); False when it has no centre or a value is no number.</summary>
     Public Function MoveByOffsets() As Boolean
         If Not (IsNumeric(txtX.Text) AndAlso IsNumeric(txtY.Text) AndAlso IsNumeric(txtZ.Text)) Then Return False
         Dim oData As New CavityData(swApp, oCavityFeature, partDoc, lengthUnit)
         Dim oCenter As MathPoint = Nothing
         If Not oData.PrepareCavityForRead() OrElse Not oData.CavityCenterModelCord(oCenter) Then Return False
         Dim oUtil As New Utility
-        Dim arrData() As Double = {oCenter.ArrayData(0) + oUtil.ChangeValueInInternalUnit(CDbl(txtX.Text), lengthUnit),
-                                   oCenter.ArrayData(1) + oUtil.ChangeValueInInternalUnit(CDbl(txtY.Text), lengthUnit),
-                                   oCenter.ArrayData(2) + oUtil.ChangeValueInInternalUnit(CDbl(txtZ.Text), lengthUnit)}
+        Dim arrData() As Double = {oUtil.ChangeValueInInternalUnit(CDbl(txtX.Text), lengthUnit), oUtil.ChangeValueInInternalUnit(CDbl(txtY.Text), lengthUnit),
+                                   oUtil.ChangeValueInInternalUnit(CDbl(txtZ.Text), lengthUnit)}
         Dim oMathUtil As MathUtility = swApp.GetMathUtility()
-        oData.MoveCavity(oMathUtil.CreatePoint(arrData), True)
+        Dim colMoved As New Collection
+        If oData.IsFootPrint Then oData.GetAllCavitiesOfFootprint(colMoved) Else colMoved.Add(oCavityFeature)
+        For Each oMember As Feature In colMoved.Cast(Of Feature)().ToList()
+            Dim oMemberData As New CavityData(swApp, oMember, partDoc, lengthUnit)
+            For Each oGroove As CavityData In oMemberData.GetAllORingGroovesAttachedToCavity()
+                colMoved.Add(oGroove.swFeature)
+            Next
+            For Each oUndercut As Feature In oMemberData.GetAllUnderCutsAttachedToCavity()
+                colMoved.Add(oUndercut)
+            Next
+        Next
+        For Each oMember As Feature In colMoved
+            Dim oMemberData As New CavityData(swApp, oMember, partDoc, lengthUnit)
+            If oMemberData.CavityCenterModelCord(oCenter) Then oMemberData.MoveCavity(oCenter.AddVector(oMathUtil.CreateVector(arrData)), False)
+        Next
+        oData.Update(True)
         Return True
     End Function
 

@@ -120,7 +120,7 @@ Namespace Extensions.classes
             Return Nothing
         End Function
 
-        ''' <summary>Deletes a cavity feature (with a footprint's other cavities when asked), each with its O-ring grooves (their Free1 its ID); True when deleted.</summary>
+        ''' <summary>Deletes a cavity feature (with a footprint's other cavities when asked), each with its O-ring grooves and, unless they are kept, its undercuts (their Free1 its ID); True when deleted.</summary>
         Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal bWholeFootprint As Boolean, ByVal bSilent As Boolean, ByVal bKeepUndercuts As Boolean) As Boolean
             oDoc.ClearSelection2(True)
             Dim oData As New CavityData(swApp, oFeature, oDoc, swLengthUnit_e.swMM)
@@ -131,6 +131,9 @@ Namespace Extensions.classes
                 oCavity.Select2(True, 0)
                 For Each oGroove As CavityData In New CavityData(swApp, oCavity, oDoc, swLengthUnit_e.swMM).GetAllORingGroovesAttachedToCavity()
                     oGroove.swFeature.Select2(True, 0)
+                Next
+                For Each oUndercut As Feature In If(bKeepUndercuts, New Collection, New CavityData(swApp, oCavity, oDoc, swLengthUnit_e.swMM).GetAllUnderCutsAttachedToCavity())
+                    oUndercut.Select2(True, 0)
                 Next
             Next
             Return oDoc.Extension.DeleteSelection2(0)

@@ -28,6 +28,13 @@ Public Class EditCavityTests
         Return Path.Combine(strFolder, "part.txt")
     End Function
 
+    ''' <summary>Gives the part an undercut of Cut-Revolve0 as 049 draws one (its attribute's Free1 the cavity's ID, no stored centre: its profile's start), 4 mm off the cavity's axis.</summary>
+    Private Shared Function AddUndercut(ByVal strPart As String) As String
+        File.AppendAllText(strPart, String.Join(vbTab, "RevCut", "Cut-Revolve0_UC") & vbLf & String.Join(vbTab, " ProfileFeature", "Sketch", "point=0.004,-0.016,0", "point=0.004,-0.021,0", "segment=0,1,c") & vbLf &
+                           String.Join(vbTab, " Attribute", "AttUC", "definition=MDToolsUnderCutAttributes940", "param.CavityID=3:uc-0", "param.CavityType=3:UNDERCUT", "param.Free1=3:cv-0", "param.IsBuiltInCavity=3:0") & vbLf)
+        Return strPart
+    End Function
+
     ''' <summary>Makes the command class with the access code, runs the lines in the host on the part, saves it as out.txt and gives what the host printed.</summary>
     Private Function RunHost(ByVal strPart As String, ByVal strAccessCode As String, ParamArray strLines() As String) As String
         Dim strBin As String = Path.GetDirectoryName(GetType(BrileRex.EditCavity).Assembly.Location)
@@ -127,11 +134,13 @@ Public Class EditCavityTests
         Assert.Equal({"5.5", "40", "DR-5.5"}, {oHole.GetCircleDia(0), oHole.GetCircleDepth(1), oHole.GetMachineTool(1)})
     End Sub
 
+    ''' <summary>Delete takes the picked cavity with its undercut.</summary>
     <Fact>
     Public Sub deleteCavity_RemovesThePickedCavity()
-        RunHost(MakePart(2), "1000", "call e deleteCavity $c false false")
+        RunHost(AddUndercut(MakePart(2)), "1000", "call e deleteCavity $c false false")
         Dim oDoc As ModelDoc2 = OpenOutput(Nothing)
         Assert.Null(oDoc.FeatureByName("Cut-Revolve0"))
+        Assert.Null(oDoc.FeatureByName("Cut-Revolve0_UC"))
         Assert.NotNull(oDoc.FeatureByName("Cut-Revolve1"))
     End Sub
 
@@ -143,16 +152,24 @@ Public Class EditCavityTests
         Assert.False(OpenOutput(Nothing).FeatureByName("Cut-Revolve0").IsSuppressed2(1, Nothing)(0))
     End Sub
 
+    ''' <summary>Move takes the cavity with its undercut, and a footprint's cavity with the whole footprint and their O-ring grooves, by the typed distances.</summary>
     <Fact>
     Public Sub MoveCavity_MovesTheCutByTheTypedDistances()
-        RunHost(MakePart(1), "1000", "call e MoveCavity $c", "set txtX 5", "set txtZ -2", "click cmdOK")
+        RunHost(AddUndercut(MakePart(1)), "1000", "call e MoveCavity $c", "set txtX 5", "set txtZ -2", "click cmdOK", "call e InsertNewCavity", "set lstCavityName D03", "set txtComponentID M1",
+                "click cmdOK", "ray 0.1 0.01 0.05 0 -1 0", "click cmdOK", "collect m M1-D03", "call e MoveCavity $m", "set txtX 5", "set txtZ -2", "click cmdOK")
         Dim oCavity As CavityData = Nothing, oCenter As MathPoint = Nothing
-        OpenOutput(oCavity)
+        Dim oDoc As ModelDoc2 = OpenOutput(oCavity)
         Assert.True(oCavity.CavityCenterModelCord(oCenter))
         Assert.Equal({0.005, 0, -0.002}, CType(oCenter.ArrayData, Double()))
         Dim oFace As Face2 = Nothing
         Assert.True(oCavity.GetCavityFace(oFace))
         Assert.Equal({0.005, 0, -0.002}, CType(oFace.GetBox(), Double()).Take(3))
+        ' The undercut from (4, -16, 0) mm, BH2 from (140.5, 0, 50) and P's groove from P's (121.5, 0, 24.1).
+        Dim Center = Function(s As String)
+                         Call New CavityData(New SldWorks(), oDoc.FeatureByName(s), oDoc, swLengthUnit_e.swMM).CavityCenterModelCord(oCenter)
+                         Return CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6) + 0)
+                     End Function
+        Assert.Equal({0.009, -0.016, -0.002, 0.1455, 0, 0.048, 0.1265, 0, 0.0221}, {"Cut-Revolve0_UC", "M1-BH2", "M1-P-ORing"}.SelectMany(Center))
     End Sub
 
     <Fact>
