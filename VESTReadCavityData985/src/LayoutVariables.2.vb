@@ -297,8 +297,8 @@ Namespace Extensions.classes
         End Sub
 
         ''' <summary>Deletes a cavity; True when deleted.</summary>
-        Public Function DeleteCavity(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal bWholeFootprint As Boolean, ByVal bSilent As Boolean, ByVal oCavity As CavityData, ByVal bKeepUndercuts As Boolean) As Boolean
-            Return DeleteCavityOrFootPrint(swApp, oDoc, oFeature, bWholeFootprint AndAlso oCavity IsNot Nothing AndAlso oCavity.IsFootPrint, bSilent, bKeepUndercuts)
+        Public Function DeleteCavity(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal bWholeFootprint As Boolean, ByVal bSilent As Boolean, ByVal oCavity As CavityData, ByVal bWithUndercuts As Boolean) As Boolean
+            Return DeleteCavityOrFootPrint(swApp, oDoc, oFeature, bWholeFootprint AndAlso oCavity IsNot Nothing AndAlso oCavity.IsFootPrint, bSilent, bWithUndercuts)
         End Function
 
         ''' <summary>Deletes every cavity (CavityData or feature) of the collection; True when all were deleted.</summary>
@@ -306,7 +306,7 @@ Namespace Extensions.classes
             Dim bAll As Boolean = True
             For Each oItem As Object In colCavities
                 Dim oFeature As Feature = If(TypeOf oItem Is CavityData, CType(oItem, CavityData).swFeature, CType(oItem, Feature))
-                bAll = DeleteCavityOrFootPrint(swApp, oDoc, oFeature, bWholeFootprint, bSilent, False) AndAlso bAll
+                bAll = DeleteCavityOrFootPrint(swApp, oDoc, oFeature, bWholeFootprint, bSilent, True) AndAlso bAll
             Next
             Return bAll
         End Function

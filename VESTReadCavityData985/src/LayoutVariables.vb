@@ -120,8 +120,8 @@ Namespace Extensions.classes
             Return Nothing
         End Function
 
-        ''' <summary>Deletes a cavity feature (with a footprint's other cavities when asked), each with its O-ring grooves and, unless they are kept, its undercuts (their Free1 its ID); True when deleted.</summary>
-        Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal bWholeFootprint As Boolean, ByVal bSilent As Boolean, ByVal bKeepUndercuts As Boolean) As Boolean
+        ''' <summary>Deletes a cavity feature (with a footprint's other cavities when asked), each with its O-ring grooves and, when asked (as a cut or swap re-creates them elsewhere), its undercuts (their Free1 its ID); True when deleted.</summary>
+        Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal bWholeFootprint As Boolean, ByVal bSilent As Boolean, ByVal bWithUndercuts As Boolean) As Boolean
             oDoc.ClearSelection2(True)
             Dim oData As New CavityData(swApp, oFeature, oDoc, swLengthUnit_e.swMM)
             Dim colCavities As New Collection
@@ -132,7 +132,7 @@ Namespace Extensions.classes
                 For Each oGroove As CavityData In New CavityData(swApp, oCavity, oDoc, swLengthUnit_e.swMM).GetAllORingGroovesAttachedToCavity()
                     oGroove.swFeature.Select2(True, 0)
                 Next
-                For Each oUndercut As Feature In If(bKeepUndercuts, New Collection, New CavityData(swApp, oCavity, oDoc, swLengthUnit_e.swMM).GetAllUnderCutsAttachedToCavity())
+                For Each oUndercut As Feature In If(bWithUndercuts, New CavityData(swApp, oCavity, oDoc, swLengthUnit_e.swMM).GetAllUnderCutsAttachedToCavity(), New Collection)
                     oUndercut.Select2(True, 0)
                 Next
             Next
