@@ -231,10 +231,10 @@ Namespace Extensions.classes
             oUndercut.UnderCutID = CavityID
             oUndercut.ComponentID = ComponentID
             oUndercut.ParentCavityID = Free1
-            oUndercut.Diameter = Val(Circle0Dia)
-            oUndercut.Depth = Val(Circle0Depth)
-            oUndercut.Height = Val(Circle0Angle)
-            oUndercut.OffsetDistance = Val(OffsetDistance)
+            oUndercut.Diameter = UndercutSizeInUnit(2 * Val(Circle0Dia))
+            oUndercut.Depth = UndercutSizeInUnit(Circle0Depth)
+            oUndercut.Height = UndercutSizeInUnit(Circle0Angle)
+            oUndercut.OffsetDistance = UndercutSizeInUnit(GetValue("Centeroffset"))
             oUndercut.Rotation = Val(AngleAlpha)
             oUndercut.AngleBeta = Val(AngleBeta)
             oUndercut.NetName = Port1NetName

@@ -755,9 +755,7 @@ Namespace Extensions.classes
         ''' <summary>The undercuts whose parent cavity (Free1) is this cavity, as mUndercutData.</summary>
         Public Function GetUndercutsAttachedWithThisCavity() As Collection
             Dim colUndercuts As New Collection
-            ' An undercut's attribute holds its sizes in metres and its radius (as Slots.DrawUndercutFeature writes it); they are
-            ' given in the cavity's unit, the diameter whole.
-            Dim InUnit = Function(strValue As String) CStr(Math.Round(New Utility().GetValueFromInternalUnit(Val(strValue), LengthUnit), 6))
+            Dim InUnit = Function(strValue As String) CStr(UndercutSizeInUnit(strValue))
             For Each oFeature As Feature In LayoutVariables.GetCavityFeatures(oApp, oPartDoc, LengthUnit)
                 Dim oUndercut As New CavityData(oApp, oFeature, oPartDoc, LengthUnit)
                 If oUndercut.oAttset.GetParameter("IsBuiltInCavity") IsNot Nothing AndAlso oUndercut.Free1 = CavityID Then
@@ -768,6 +766,12 @@ Namespace Extensions.classes
                 End If
             Next
             Return colUndercuts
+        End Function
+
+        ''' <summary>An undercut's attribute holds its sizes in metres and its radius (as Slots.DrawUndercutFeature writes it);
+        ''' its readers take them in the cavity's unit, the diameter whole.</summary>
+        Private Function UndercutSizeInUnit(ByVal strValue As String) As Double
+            Return Math.Round(New Utility().GetValueFromInternalUnit(Val(strValue), LengthUnit), 6)
         End Function
 
         ''' <summary>Copies the cavity's data into a cavity structure.</summary>

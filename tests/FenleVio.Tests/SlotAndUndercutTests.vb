@@ -128,10 +128,10 @@ Public Class SlotAndUndercutTests
         "new cr CavityByRevolution_NET.CavityByRevolution $app $doc swMM", "call cr InsertCavityNew $c $fp CV3 0 0",
         "call s CreateUndercut", "set chkCavity 1", "select V3-CV", "set UndercutOffset 4", "set UndercutDiameter 7", "set UndercutHeight 5", "click cmdOK"}
 
-    ''' <summary>The undercut of V3-CV in the saved part, its sizes in mm: diameter, depth, height, offset.</summary>
-    Private Function UndercutSizes() As String()
+    ''' <summary>The undercut of the cavity (V3-CV) in the saved part, its sizes in mm: diameter, depth, height, offset.</summary>
+    Private Function UndercutSizes(Optional ByVal strCavity As String = "V3-CV") As String()
         Dim oDoc As ModelDoc2 = OpenOutput()
-        Dim oUndercut As mUndercutData = New CavityData(New SldWorks(), oDoc.FeatureByName("V3-CV"), oDoc, swLengthUnit_e.swMM).GetUndercutsAttachedWithThisCavity()(1)
+        Dim oUndercut As mUndercutData = New CavityData(New SldWorks(), oDoc.FeatureByName(strCavity), oDoc, swLengthUnit_e.swMM).GetUndercutsAttachedWithThisCavity()(1)
         Return {oUndercut.Diameter, oUndercut.Depth, oUndercut.Height, oUndercut.Offset}
     End Function
 
@@ -158,10 +158,15 @@ Public Class SlotAndUndercutTests
         Assert.Null(OpenOutput().FeatureByName("V3-CV_UC"))
     End Sub
 
+    ''' <summary>Then 001's cut and paste of V3-CV as V4 re-creates the undercut with those sizes on V4-CV.</summary>
     <Fact>
     Public Sub EditUnderCut_TakesTheSizesTypedInTheCrossSection()
-        RunHost(MakeCavityPart(), strCreateUndercut.Concat({"new s2 Slots_NET.Slots $app $doc ""1000""", "call s2 EditUnderCut V3-CV_UC", "set UndercutDiameter 8", "set UndercutHeight 3", "click cmdOK"}).ToArray())
+        Dim strEdit() As String = {"new s2 Slots_NET.Slots $app $doc ""1000""", "call s2 EditUnderCut V3-CV_UC", "set UndercutDiameter 8", "set UndercutHeight 3", "click cmdOK"}
+        RunHost(MakeCavityPart(), strCreateUndercut.Concat(strEdit).ToArray())
         Assert.Equal({"8", "16", "3", "4"}, UndercutSizes())
+        RunHost(MakeCavityPart(), strCreateUndercut.Concat(strEdit).Concat({"new e EditCavity_NET.EditCavity $app $doc ""1000"" false", "call e CutAndPaste V3-CV",
+            "ray 0.06 0.01 0.02 0 -1 0", "set txtComponentID V4", "click cmdOK"}).ToArray())
+        Assert.Equal({"8", "16", "3", "4"}, UndercutSizes("V4-CV"))
     End Sub
 
     <Fact>
