@@ -526,9 +526,9 @@ Partial Public Class SchematicCheck
         Dim oCurrentDocLock As DocumentLock = oDoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
         Dim oSettings As HyDrawCAD2024_Utility.Settings = CUtility.ReadData(oDoc)
         Dim dScalingFactor As Double
-        ' Metric drawings get a scale of Math.Round(1/25.4, 6), which is 0.03937; other unit
-        ' settings get 1.
-        If (oSettings.DrawingUnit = Settings.EnumUnitType.Metric) Then
+        ' The dot is drawn in millimetres: inch drawings get a scale of Math.Round(1/25.4, 6), which
+        ' is 0.03937; metric ones get 1.
+        If (oSettings.DrawingUnit = Settings.EnumUnitType.Imperial) Then
             dScalingFactor = Math.Round((1 / 25.4), 6)
 
         Else

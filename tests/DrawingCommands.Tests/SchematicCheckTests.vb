@@ -1,17 +1,42 @@
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
 Imports Xunit
 
 ''' <summary>021's schematic check, opened by HyDrawSchematicCheck behind its licence check, on three valves with no model whose ports are not connected.</summary>
 Public Class SchematicCheckTests
+    ''' <summary>A loose connection beside them gets error dots at its ends, at the size of the ports' dots (the
+    ''' millimetre dot scaled as the valves are, 0.03937 in a new, inch drawing).</summary>
     <Fact>
     Public Sub Run_ReportsTheUnconnectedPorts()
-        ItemIDTests.ThreeValves()
+        Dim oIds As ObjectIdCollection = ItemIDTests.ThreeValves()
+        Dim oDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oLine As New Polyline
+            oLine.AddVertexAt(0, New Point2d(0, 5), 0, 0, 0)
+            oLine.AddVertexAt(1, New Point2d(2, 5), 0, 0, 0)
+            CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oLine)
+            tr.AddNewlyCreatedDBObject(oLine, True)
+            Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+            tr.Commit()
+        End Using
         BehindTheCheck(GetType(HyDrawCAD_SchematicCheck.SchematicCheckCommand), "ShowSchematicCheck")
         Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_SchematicCheck.SchematicCheck).Single()
-        CType(oForm.Controls.Find("BtnRun", True)(0), Button).PerformClick()
+        Dim ErrorDot As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "ErrorDot.dwg") ' beside the started program
+        IO.File.Copy(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(SchematicCheckTests).Assembly.Location), "ErrorDot.dwg"), ErrorDot, True)
+        Try
+            CType(oForm.Controls.Find("BtnRun", True)(0), Button).PerformClick()
+        Finally
+            IO.File.Delete(ErrorDot)
+        End Try
         Dim oReport As DataGridView = oForm.Controls.Find("ComponentsUC", True)(0).Controls.Find("ShowReportDatagrid", True)(0)
         Assert.Equal("Model code missing,P Is not connected,T Is not connected", oReport.Rows(0).Cells(1).Value)
         oForm.Close()
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim Dots As BlockReference() = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+                Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().Where(Function(r) r.Name = "SchematicCheckErrorDot").ToArray()
+            Assert.Contains(Dots, Function(d) d.Position = New Point3d(2, 5, 0))
+            Assert.All(Dots, Sub(d) Assert.Equal(CType(tr.GetObject(oIds(0), OpenMode.ForRead), BlockReference).ScaleFactors.X, d.ScaleFactors.X, 6))
+        End Using
     End Sub
 End Class
