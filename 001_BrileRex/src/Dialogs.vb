@@ -290,7 +290,7 @@ End Class
 
 ''' <summary>
 ''' Align Cavities: the first cavity is handed in (or picked), the second is picked in the part;
-''' OK moves the second cavity's centre onto the first's along the chosen model axis.
+''' OK moves the second cavity's centre onto the first's along the chosen model axis, with what Move takes along.
 ''' </summary>
 Public Class frmAllignCavity
     Inherits System.Windows.Forms.Form
@@ -348,12 +348,10 @@ Public Class frmAllignCavity
         Dim oFirstCenter As MathPoint = Nothing, oSecondCenter As MathPoint = Nothing
         If Not (oFirstData.PrepareCavityForRead() AndAlso oSecondData.PrepareCavityForRead() AndAlso
                 oFirstData.CavityCenterModelCord(oFirstCenter) AndAlso oSecondData.CavityCenterModelCord(oSecondCenter)) Then Return False
-        Dim arrData() As Double = CType(oSecondCenter.ArrayData, Double()).Clone()
+        Dim arrData() As Double = {0, 0, 0}
         Dim nAxis As Integer = If(optX.Checked, 0, If(optY.Checked, 1, 2))
-        arrData(nAxis) = oFirstCenter.ArrayData(nAxis)
-        Dim oMathUtil As MathUtility = swApp.GetMathUtility()
-        oSecondData.MoveCavity(oMathUtil.CreatePoint(arrData), True)
-        Return True
+        arrData(nAxis) = oFirstCenter.ArrayData(nAxis) - oSecondCenter.ArrayData(nAxis)
+        Return frmMove.MoveWithAttached(swApp, partDoc, lengthUnit, oSecond, arrData)
     End Function
 
     Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOK.Click
@@ -530,16 +528,21 @@ Public Class frmMove
         Show(New SolidWorksWindow(CLng(swApp.Frame.GetHWnd())))
     End Sub
 
-    ''' <summary>Moves the cavity by the typed distances, a footprint's cavity with its whole footprint (as 049 moves a footprint's
-    ''' cavity through the footprint), each with its O-ring grooves and undercuts (their Free1 its ID); False when it has no centre or a value is no number.</summary>
+    ''' <summary>Moves the cavity by the typed distances; False when it has no centre or a value is no number.</summary>
     Public Function MoveByOffsets() As Boolean
         If Not (IsNumeric(txtX.Text) AndAlso IsNumeric(txtY.Text) AndAlso IsNumeric(txtZ.Text)) Then Return False
+        Dim oUtil As New Utility
+        Return MoveWithAttached(swApp, partDoc, lengthUnit, oCavityFeature, {oUtil.ChangeValueInInternalUnit(CDbl(txtX.Text), lengthUnit),
+                                oUtil.ChangeValueInInternalUnit(CDbl(txtY.Text), lengthUnit), oUtil.ChangeValueInInternalUnit(CDbl(txtZ.Text), lengthUnit)})
+    End Function
+
+    ''' <summary>Moves the cavity by the offset (metres), a footprint's cavity with its whole footprint (as 049 moves a footprint's
+    ''' cavity through the footprint), each with its O-ring grooves and undercuts (their Free1 its ID; 049 ties an undercut's sketch to its
+    ''' cavity's centre), for Move and Align Cavities; False when it has no centre.</summary>
+    Friend Shared Function MoveWithAttached(ByVal swApp As SldWorks, ByVal partDoc As ModelDoc2, ByVal lengthUnit As swLengthUnit_e, ByVal oCavityFeature As Feature, ByVal arrData() As Double) As Boolean
         Dim oData As New CavityData(swApp, oCavityFeature, partDoc, lengthUnit)
         Dim oCenter As MathPoint = Nothing
         If Not oData.PrepareCavityForRead() OrElse Not oData.CavityCenterModelCord(oCenter) Then Return False
-        Dim oUtil As New Utility
-        Dim arrData() As Double = {oUtil.ChangeValueInInternalUnit(CDbl(txtX.Text), lengthUnit), oUtil.ChangeValueInInternalUnit(CDbl(txtY.Text), lengthUnit),
-                                   oUtil.ChangeValueInInternalUnit(CDbl(txtZ.Text), lengthUnit)}
         Dim oMathUtil As MathUtility = swApp.GetMathUtility()
         Dim colMoved As New Collection
         If oData.IsFootPrint Then oData.GetAllCavitiesOfFootprint(colMoved) Else colMoved.Add(oCavityFeature)

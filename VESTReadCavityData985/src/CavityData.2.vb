@@ -226,7 +226,7 @@ Namespace Extensions.classes
             Next
         End Sub
 
-        ''' <summary>An undercut's data in the cavity model's undercut.</summary>
+        ''' <summary>An undercut's data in the cavity model's undercut, with its machining ID and steps.</summary>
         Public Sub PopulateCavityObject(ByRef oUndercut As VelviNex.CUnderCut)
             oUndercut.UnderCutID = CavityID
             oUndercut.ComponentID = ComponentID
@@ -240,6 +240,13 @@ Namespace Extensions.classes
             oUndercut.NetName = Port1NetName
             oUndercut.IsBuiltInCavity = IsBulitInUC
             oUndercut.IsActive = IsActiveCavity
+            oUndercut.MachiningID = CavityIDMachining
+            For i As Short = 1 To 7
+                oUndercut.SetMachineOperation(i, GetMachineOperation(i))
+                oUndercut.SetMachineTool(i, GetMachineTool(i))
+                oUndercut.SetMachineDia(i, GetMachineDia(i))
+                oUndercut.SetMachineDepth(i, GetMachineDepth(i))
+            Next
         End Sub
 
         ''' <summary>A slot's data in the cavity model's slot.</summary>

@@ -95,14 +95,17 @@ Public Class EditCavityTests
         Assert.All({"Sketch9", "V2-CV-Envelope"}, Sub(s) Assert.Contains(File.ReadAllLines(Path.Combine(strFolder, "out.txt")), Function(l) l.StartsWith("ProfileFeature" & vbTab & s & vbTab) AndAlso l.Contains("hidden=1")))
     End Sub
 
+    ''' <summary>Align takes the picked cavity with its undercut, as Move does.</summary>
     <Fact>
     Public Sub AlignCavities_BringsThePickedCavityOntoTheFirstAlongTheAxis()
-        RunHost(MakePart(2), "1000", "collect c1 Cut-Revolve1", "call e MoveCavity $c1", "set txtX 5", "set txtZ 10", "click cmdOK",
-                "call e AlignCavities Cut-Revolve0", "select Cut-Revolve1", "set optZ 1", "click cmdOK")
-        Dim oCavity As CavityData = Nothing, oFace As Face2 = Nothing
-        OpenOutput(oCavity, "Cut-Revolve1")
+        RunHost(AddUndercut(MakePart(2)), "1000", "collect c1 Cut-Revolve1", "call e MoveCavity $c1", "set txtX 5", "set txtZ 10", "click cmdOK",
+                "call e AlignCavities Cut-Revolve1", "select Cut-Revolve0", "set optZ 1", "click cmdOK")
+        Dim oCavity As CavityData = Nothing, oFace As Face2 = Nothing, oCenter As MathPoint = Nothing
+        Dim oDoc As ModelDoc2 = OpenOutput(oCavity)
         Assert.True(oCavity.GetCavityFace(oFace))
-        Assert.Equal({0.005, 0, 0}, CType(oFace.GetBox(), Double()).Take(3))
+        Assert.Equal({0, 0, 0.01}, CType(oFace.GetBox(), Double()).Take(3))
+        Assert.True(New CavityData(New SldWorks(), oDoc.FeatureByName("Cut-Revolve0_UC"), oDoc, swLengthUnit_e.swMM).CavityCenterModelCord(oCenter))
+        Assert.Equal({0.004, -0.016, 0.01}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6) + 0))
     End Sub
 
     ''' <summary>Mounting holes of the bolt-hole cavity the add-in hands on, at the corners of the picked manifold face (its size from the part's properties).</summary>

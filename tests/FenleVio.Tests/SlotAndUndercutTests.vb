@@ -158,15 +158,20 @@ Public Class SlotAndUndercutTests
         Assert.Null(OpenOutput().FeatureByName("V3-CV_UC"))
     End Sub
 
-    ''' <summary>Then 001's cut and paste of V3-CV as V4 re-creates the undercut with those sizes on V4-CV.</summary>
+    ''' <summary>Then 001's copy of V3-CV as V5 gives V5-CV its own undercut, and its cut and paste as V4 re-creates the undercut on V4-CV,
+    ''' each with those sizes and the undercut's machining steps (the cut one with its machining ID, the copy's "?").</summary>
     <Fact>
     Public Sub EditUnderCut_TakesTheSizesTypedInTheCrossSection()
-        Dim strEdit() As String = {"new s2 Slots_NET.Slots $app $doc ""1000""", "call s2 EditUnderCut V3-CV_UC", "set UndercutDiameter 8", "set UndercutHeight 3", "click cmdOK"}
+        Dim strEdit() As String = {"new s2 Slots_NET.Slots $app $doc ""1000""", "call s2 EditUnderCut V3-CV_UC", "set UndercutDiameter 8", "set UndercutHeight 3",
+            "set TxtMachiningID UC-7", "choose DataGridView1 #1 Operation", "set DataGridView1 GROOVE", "click cmdOK"}
         RunHost(MakeCavityPart(), strCreateUndercut.Concat(strEdit).ToArray())
         Assert.Equal({"8", "16", "3", "4"}, UndercutSizes())
-        RunHost(MakeCavityPart(), strCreateUndercut.Concat(strEdit).Concat({"new e EditCavity_NET.EditCavity $app $doc ""1000"" false", "call e CutAndPaste V3-CV",
-            "ray 0.06 0.01 0.02 0 -1 0", "set txtComponentID V4", "click cmdOK"}).ToArray())
-        Assert.Equal({"8", "16", "3", "4"}, UndercutSizes("V4-CV"))
+        RunHost(MakeCavityPart(), strCreateUndercut.Concat(strEdit).Concat({"new e EditCavity_NET.EditCavity $app $doc ""1000"" false", "call e Copy V3-CV false 0 0",
+            "ray 0.06 0.01 -0.02 0 -1 0", "set txtComponentID V5", "click cmdOK", "call e CutAndPaste V3-CV", "ray 0.06 0.01 0.02 0 -1 0", "set txtComponentID V4", "click cmdOK"}).ToArray())
+        Assert.Equal({"8", "16", "3", "4", "8", "16", "3", "4"}, UndercutSizes("V4-CV").Concat(UndercutSizes("V5-CV")))
+        Dim oDoc As ModelDoc2 = OpenOutput()
+        Dim Machining = Function(s As String) New CavityData(New SldWorks(), oDoc.FeatureByName(s), oDoc, swLengthUnit_e.swMM)
+        Assert.Equal({"UC-7", "GROOVE", "?", "GROOVE"}, {"V3-CV_UC", "V5-CV_UC_0"}.SelectMany(Function(s) {Machining(s).CavityIDMachining, Machining(s).GetMachineOperation(1)}))
     End Sub
 
     <Fact>
