@@ -48,25 +48,18 @@ Public MustInherit Class PropertyData
     End Function
 
     Public Function GetPropertyDisplayName(ByVal PropertyID As Integer, Optional ByVal UnitType As Integer = -1) As String
-        Return WithUnit(Text("SELECT DisplayName FROM Properties WHERE PropertyID=@p0", PropertyID), GetPropertyUnitCategoryID(PropertyID), UnitType)
+        Return Text("SELECT DisplayName FROM Properties WHERE PropertyID=@p0", PropertyID)
     End Function
 
     Public Function GetPropertyDisplayName(ByVal InternalName As String, Optional ByVal UnitType As Integer = -1) As String
         Dim sName As String = Text("SELECT DisplayName FROM Properties WHERE InternalName=@p0", InternalName)
         ' The model's own columns are named as the library names them (as a model's properties name them).
         If sName = String.Empty AndAlso {"MODELCODE", "MANUFACTURER", "BASEMODEL", "PARTNUMBER"}.Contains(InternalName.ToUpperInvariant) Then sName = InternalName
-        Return WithUnit(sName, GetPropertyUnitCategoryID(InternalName), UnitType)
+        Return sName
     End Function
 
     Public Function GetPortPropertyDisplayName(ByVal InternalName As String) As String
         Return GetPropertyDisplayName(InternalName)
-    End Function
-
-    ''' <summary>Adds " {unit}" for a numeric property when a unit system is given.</summary>
-    Private Function WithUnit(ByVal Name As String, ByVal UnitCategoryID As Integer, ByVal UnitType As Integer) As String
-        If UnitType < 0 Or UnitCategoryID <= 0 Then Return Name
-        Dim sUnit As String = Text("SELECT DisplayName FROM Units WHERE UnitCategoryID=@p0 AND UnitType=@p1 AND IsDefault=1", UnitCategoryID, UnitType)
-        Return If(sUnit = String.Empty, Name, Name & " {" & sUnit & "}")
     End Function
 
     Public Function GetPropertyInternalName(ByVal PropertyID As Integer) As String

@@ -13,7 +13,7 @@ Public Class PropertySpec
         UnitData = 5
         StockLength = 6
         Dual = 7
-        Physical = 8
+        Physical = [Double]
         YesNo = [Boolean]
         NumericInteger = Number
         NumericReal = [Double]

@@ -78,6 +78,42 @@ Public Class ComponentDataServices
         Return oTable
     End Function
 
+    ''' <summary>The factor (and target precision) from the library's unit of the property's unit category to the unit the client names for
+    ''' that category (category internal name to unit internal name); the inverse when ToLibrary. Nothing when there is no conversion.</summary>
+    Private Function UnitFactor(ByVal PropertyName As String, ByVal Units As Dictionary(Of String, String), ByVal ToLibrary As Boolean) As Double()
+        Dim sCategory As Object = oData.oConn.Scalar("SELECT c.InternalName FROM Properties p JOIN UnitCategory c ON c.UnitCategoryID=p.UnitCategory WHERE p.InternalName=@p0", PropertyName)
+        If Units Is Nothing OrElse sCategory Is Nothing OrElse Not Units.ContainsKey(sCategory.ToString) Then Return Nothing
+        Dim oRows As DataTable = oData.oConn.Table("SELECT k.MultiplicationFactor, CASE WHEN @p2=1 THEN f.UnitPrecision ELSE t.UnitPrecision END FROM UnitCategory c JOIN Units f ON f.UnitID=CASE (SELECT Value FROM Settings WHERE Name='CurrentUnitType') WHEN '1' THEN c.UnitIDImperial ELSE c.UnitIDMetric END " &
+            "JOIN Units t ON t.UnitCategoryID=c.UnitCategoryID AND t.InternalName=@p1 JOIN UnitConversion k ON k.FromUnitID=CASE WHEN @p2=1 THEN t.UnitID ELSE f.UnitID END AND k.ToUnitID=CASE WHEN @p2=1 THEN f.UnitID ELSE t.UnitID END WHERE c.InternalName=@p0", sCategory, Units(sCategory.ToString), If(ToLibrary, 1, 0))
+        Return If(oRows.Rows.Count = 0, Nothing, {CDbl(oRows.Rows(0)(0)), CDbl(oRows.Rows(0)(1))})
+    End Function
+
+    ''' <summary>The table's values in the client's units (UnitConverting), from the library's.</summary>
+    Private Function InUnits(ByVal oTable As DataTable, ByVal Units As Dictionary(Of String, String)) As DataTable
+        For Each oColumn As DataColumn In oTable.Columns
+            Dim Factor() As Double = UnitFactor(oColumn.ColumnName, Units, False), Value As Double
+            If Factor IsNot Nothing Then
+                For Each oRow As DataRow In oTable.Rows
+                    If Double.TryParse(oRow(oColumn).ToString, Value) Then oRow(oColumn) = Math.Round(Value * Factor(0), CInt(Factor(1))).ToString
+                Next
+            End If
+        Next
+        Return oTable
+    End Function
+
+    ''' <summary>Search criteria (name, lower and upper value triples) given in the client's units, in the library's.</summary>
+    Private Function InLibraryUnits(ByVal Criteria() As String, ByVal Units As Dictionary(Of String, String)) As String()
+        If Criteria Is Nothing Then Return Nothing
+        Dim oCopy() As String = CType(Criteria.Clone(), String()), Value As Double
+        For i As Integer = 0 To oCopy.Length - 3 Step 3
+            Dim Factor() As Double = UnitFactor(oCopy(i), Units, True)
+            For j As Integer = i + 1 To i + 2
+                If Factor IsNot Nothing AndAlso Double.TryParse(oCopy(j), Value) Then oCopy(j) = Math.Round(Value * Factor(0), CInt(Factor(1))).ToString
+            Next
+        Next
+        Return oCopy
+    End Function
+
     ''' <summary>The online data subscription: this stand-in holds none, so every serial number is refused.</summary>
     Public Function ValidateUserBySerialNumber(ByVal request As ValidateUserBySerialNumberRequest) As ValidateUserBySerialNumberResponse Implements IHyDrawComponentService.ValidateUserBySerialNumber
         Return New ValidateUserBySerialNumberResponse With {.ValidateUserBySerialNumberResult = False, .IsError = False, .SubscriptionExpired = True}
@@ -131,8 +167,8 @@ Public Class ComponentDataServices
 
     Public Function GetLinkedSymbolData2022OEM(ByVal request As GetLinkedSymbolData2022OEMRequest) As GetLinkedSymbolData2022OEMResponse Implements IOEMComponentService.GetLinkedSymbolData2022OEM
         With request
-            Dim oTable As DataTable = oData.GetLinkedCompData(Nothing, .manufacturer, .modelCode, .symbolName, 0, .SearchCriteria, .SearchCondition, 0)
-            Return New GetLinkedSymbolData2022OEMResponse With {.GetLinkedSymbolData2022OEMResult = Named(OfMaker(oTable, request.database), "LinkedSymbolData"), .UnitConverting = request.UnitConverting}
+            Dim oTable As DataTable = oData.GetLinkedCompData(Nothing, .manufacturer, .modelCode, .symbolName, 0, InLibraryUnits(.SearchCriteria, .UnitConverting), .SearchCondition, 0)
+            Return New GetLinkedSymbolData2022OEMResponse With {.GetLinkedSymbolData2022OEMResult = InUnits(Named(OfMaker(oTable, request.database), "LinkedSymbolData"), request.UnitConverting), .UnitConverting = request.UnitConverting}
         End With
     End Function
 
@@ -140,8 +176,8 @@ Public Class ComponentDataServices
     Public Function GetAccessories(ByVal request As GetAccessoriesRequest) As GetAccessoriesResponse Implements IOEMComponentService.GetAccessories
         With request
             Dim TypeID As Integer = oData.GetCompTypeIDFromCompType(.ComponentType, .ApplicationID)
-            Dim oTable As DataTable = oData.GetAccessories(If(TypeID = 0, Nothing, CObj(TypeID)), New String() {.databaseName}, .modelCode, .SearchCriteria, .ApplicationID, 0, .SearchCondition, .AsComponent, .ByModelCode)
-            Return New GetAccessoriesResponse With {.GetAccessoriesResult = Named(oTable, "Accessories"), .UnitConverting = request.UnitConverting}
+            Dim oTable As DataTable = oData.GetAccessories(If(TypeID = 0, Nothing, CObj(TypeID)), New String() {.databaseName}, .modelCode, InLibraryUnits(.SearchCriteria, .UnitConverting), .ApplicationID, 0, .SearchCondition, .AsComponent, .ByModelCode)
+            Return New GetAccessoriesResponse With {.GetAccessoriesResult = InUnits(Named(oTable, "Accessories"), request.UnitConverting), .UnitConverting = request.UnitConverting}
         End With
     End Function
 
@@ -151,7 +187,7 @@ Public Class ComponentDataServices
 
     Public Function GetModelDataNewOEM(ByVal request As GetModelDataNewOEMRequest) As GetModelDataNewOEMResponse Implements IOEMComponentService.GetModelDataNewOEM
         With request
-            Return New GetModelDataNewOEMResponse With {.GetModelDataNewOEMResult = Named(OfMaker(oData.GetModelDataForApp(0, request.modelCode, 0), request.database), "ModelData"), .UnitConverterCollection = request.UnitConverterCollection}
+            Return New GetModelDataNewOEMResponse With {.GetModelDataNewOEMResult = InUnits(Named(OfMaker(oData.GetModelDataForApp(0, request.modelCode, 0), request.database), "ModelData"), request.UnitConverterCollection), .UnitConverterCollection = request.UnitConverterCollection}
         End With
     End Function
 
@@ -159,7 +195,7 @@ Public Class ComponentDataServices
     Public Function GetModelDataAndLinkedDocsOEM(ByVal request As GetModelDataAndLinkedDocsOEMRequest) As GetModelDataAndLinkedDocsOEMResponse Implements IOEMComponentService.GetModelDataAndLinkedDocsOEM
         Dim ModelCodeID As Integer = oData.getModelCodeIDbyModelCode(request.modelCode)
         Dim oAccessories As DataTable = oData.GetLinkAccessoryData(ModelCodeID)
-        Return New GetModelDataAndLinkedDocsOEMResponse With {.GetModelDataAndLinkedDocsOEMResult = Named(OfMaker(oData.GetModelDataForApp(0, request.modelCode, 0), request.database), "ModelData"),
+        Return New GetModelDataAndLinkedDocsOEMResponse With {.GetModelDataAndLinkedDocsOEMResult = InUnits(Named(OfMaker(oData.GetModelDataForApp(0, request.modelCode, 0), request.database), "ModelData"), request.UnitConverting),
             .linkeddoc = Linked(Of LinkedDocument)(oData.GetLinkDocs(ModelCodeID)), .linkedcadfile = Linked(Of LinkedGeometry)(oGeometry.GetLinkDataByModelCodeID(ModelCodeID)),
             .LinkedAccssories = oAccessories.AsEnumerable.Select(Function(r) New DTOAccessories With {.ModelCode = r("ModelCode").ToString, .ComponentType = r("ComponentType").ToString, .Quantity = CInt(r("Qty"))}).ToArray, .UnitConverting = request.UnitConverting}
     End Function

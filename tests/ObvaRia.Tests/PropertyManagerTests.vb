@@ -54,10 +54,11 @@ Public Class PropertyManagerTests
     End Function
 
     ''' <summary>An inserted pump's Max Flow and Max Pressure carry a flow and a pressure unit: the component library's
-    ''' unit categories are numbered as the units settings number them.</summary>
+    ''' unit categories are numbered as the units settings number them; the model's and its linked filter's values come
+    ''' in the (inch) drawing's units, named once.</summary>
     <Fact>
     Public Sub InsertedPumpsFlowAndPressureCarryFlowAndPressureUnits()
-        Dim Pump As String = InsertPump("")
+        Dim Pump As String = InsertPump("P-100-A")
         Dim oDoc As Document = Application.DocumentManager.Open(Drawing.DrawingPath, False)
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Dim oDictionary As DBDictionary = CType(tr.GetObject(CommandTests.Read(Of Entity)(tr, oDoc, Pump).ExtensionDictionary, OpenMode.ForRead), DBDictionary)
@@ -66,6 +67,8 @@ Public Class PropertyManagerTests
             Dim Unit = Function(Name As String) oXml.Element("ModelData").Elements("Property").Single(Function(p) p.Attribute("InternalName").Value = Name).Attribute("PrimaryUnit").Value
             Assert.Contains(Unit("MaxFlow"), {"lpm", "gpm"})
             Assert.Contains(Unit("MaxPressure"), {"bar", "psi"})
+            Dim MaxFlows = oXml.Descendants("Property").Where(Function(p) p.Attribute("InternalName").Value = "MaxFlow").Select(Function(p) p.Attribute("DisplayName").Value & " " & p.Attribute("Value").Value)
+            Assert.Equal({"Max Flow {gpm} 26.42", "Max Flow {gpm} 31.7"}, MaxFlows.ToArray())
         End Using
     End Sub
 
@@ -100,6 +103,8 @@ Public Class PropertyManagerTests
         End Try
         Assert.Equal({"P-100-B"}, ReadBack(oDoc, Pump))
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            ' The OEM's 100 lpm in the units of the (inch) drawing.
+            Assert.Equal("26.42", New ObvaRia.SymbolProperty(oDoc).ReadModelProperties(CommandTests.Read(Of Entity)(tr, oDoc, Pump)).Item("MaxFlow").Value)
             Dim oLinked As HyDrawSystem.LinkedData = New ObvaRia.SymbolProperty(oDoc).ReadLinkedData(CommandTests.Read(Of Entity)(tr, oDoc, Pump))
             Assert.Equal({"P-100.pdf"}, oLinked.LinkedDocuments.Cast(Of HyDrawSystem.LinkedDocument)().Select(Function(d) d.FileName).ToArray())
         End Using
