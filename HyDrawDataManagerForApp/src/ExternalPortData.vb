@@ -15,17 +15,31 @@ Partial Public Class ExternalPortData
         Return oConn.Table("SELECT PortType, PortTypeID FROM PortType ORDER BY PortType")
     End Function
 
+    ''' <summary>The port sizes of the type, their pressure and flows in the default units of the unit system (UnitType, 1 imperial; any other: the library's).</summary>
     Public Function GetPortSizeForPortType(ByVal PortType As String, ByVal UnitType As Integer) As DataTable
-        Return oConn.Table(SizeColumns & "WHERE PortType=@p0 ORDER BY PressureLineMaxFlow", PortType)
+        Dim oTable As DataTable = oConn.Table(SizeColumns & "WHERE PortType=@p0 ORDER BY PressureLineMaxFlow", PortType)
+        For Each oLimit In {("RatedPressure", 1), ("PressureLineMaxFlow", 2), ("ReturnLineMaxFlow", 2)}
+            Dim oUnit As DataTable = oConn.Table("SELECT k.MultiplicationFactor, t.UnitPrecision FROM UnitCategory c JOIN Units t ON t.UnitCategoryID=c.UnitCategoryID AND t.UnitType=@p1 AND t.IsDefault=1 " &
+                "JOIN UnitConversion k ON k.ToUnitID=t.UnitID AND k.FromUnitID=CASE (SELECT Value FROM Settings WHERE Name='CurrentUnitType') WHEN '1' THEN c.UnitIDImperial ELSE c.UnitIDMetric END WHERE c.UnitCategoryID=@p0", oLimit.Item2, UnitType)
+            For Each oRow As DataRow In If(oUnit.Rows.Count = 0, New DataRow() {}, oTable.Select())
+                oRow(oLimit.Item1) = Math.Round(CDbl(oRow(oLimit.Item1)) * CDbl(oUnit.Rows(0)(0)), CInt(oUnit.Rows(0)(1)))
+            Next
+        Next
+        Return oTable
     End Function
 
     Public Function GetPortSizeData(ByVal PortType As String, ByVal PortSize As String) As DataTable
         Return oConn.Table(SizeColumns & "WHERE PortType=@p0 AND PortSize=@p1", PortType, PortSize)
     End Function
 
-    ''' <summary>The port sizes of the type rated for the pressure that carry the flow on a pressure or a return line (blank = any), smallest flow first.</summary>
+    ''' <summary>The port sizes of the type rated for the pressure that carry the flow on a pressure or a return line (blank = any), smallest flow first;
+    ''' the pressure and flow given and answered in the units of the unit system.</summary>
     Public Function GetPortSizeData(ByVal PressureLine As Boolean, ByVal PortType As String, ByVal MaxPressure As String, ByVal MaxFlow As String, ByVal UnitType As Integer) As DataTable
-        Return oConn.Table(SizeColumns & "WHERE PortType=@p0 AND RatedPressure>=@p2 AND (CASE WHEN @p1=1 THEN PressureLineMaxFlow ELSE ReturnLineMaxFlow END)>=@p3 ORDER BY PressureLineMaxFlow, RatedPressure", PortType, If(PressureLine, 1, 0), Val(MaxPressure), Val(MaxFlow))
+        Dim oTable As DataTable = GetPortSizeForPortType(PortType, UnitType)
+        For Each oRow As DataRow In oTable.Select().Where(Function(r) CDbl(r("RatedPressure")) < Val(MaxPressure) OrElse CDbl(r(If(PressureLine, "PressureLineMaxFlow", "ReturnLineMaxFlow"))) < Val(MaxFlow))
+            oTable.Rows.Remove(oRow)
+        Next
+        Return oTable
     End Function
 
     Public Function isPortExists(ByVal PortSize As String) As Boolean

@@ -146,7 +146,7 @@ Public Class BlockEditorTests
     End Sub
 
     ''' <summary>The drawing set to inches, as in Options.</summary>
-    Private Shared Function InchDrawing() As String
+    Friend Shared Function InchDrawing() As String
         Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(Application.DocumentManager.MdiActiveDocument)
         oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial
         HyDrawCAD2024_Utility.CUtility.SaveData(oSettings, Application.DocumentManager.MdiActiveDocument)
@@ -450,18 +450,20 @@ Public Class LibraryExplorerTests
         oHost.Stop()
     End Sub
 
-    ''' <summary>Behind InsertExtPort's licence check: the port chosen in the palette (item P1, pressure 300 and flow 12
-    ''' typed in, type SAE picked, which offers the SAE sizes rated for 300 and picks the smallest that carries 12; the
+    ''' <summary>Behind InsertExtPort's licence check: the port chosen in the palette (item P1, pressure 4000 psi and flow 10 gpm
+    ''' typed in the inch drawing, type SAE picked, which offers the SAE sizes rated for it (the library's 350 bar, not 250) and picks
+    ''' the smallest that carries 10 gpm (the library's 40 lpm); the
     ''' library's circle port double-clicked), dropped beside an envelope's top edge, stands on that edge and carries
     ''' the item number, the design values and the port's type, size, description and cavity.</summary>
     <Fact>
     Public Sub InsertPortPutsThePortOnTheEnvelopeEdgeWithItsData()
         Dim oHost As AcadHost.Host = StartHost("", New StringWriter)
+        BlockEditorTests.InchDrawing()
         Dim oPalette As LibraryExplorer = NewPalette()
         oPalette.PopulateLibraryExplorer()
         Dim oPortData As DataGridView = Find(Of DataGridView)(oPalette, "DataGridPort")
-        oPortData.Rows(0).Cells(1).Value = "300"
-        oPortData.Rows(1).Cells(1).Value = "12"
+        oPortData.Rows(0).Cells(1).Value = "4000"
+        oPortData.Rows(1).Cells(1).Value = "10"
         Find(Of TextBox)(oPalette, "TxtPortName").Text = "P1"
         Find(Of CheckBox)(oPalette, "ChkMiddleAligned").Checked = False ' the port's insertion point, not its middle, on the edge
         Dim oTypes As ComboBox = Find(Of ComboBox)(oPalette, "ComboPortType")
@@ -495,7 +497,7 @@ Public Class LibraryExplorerTests
             Assert.Equal(New Point3d(5, 10, 0), oPort.Position)
             Assert.Equal("P1", oPort.AttributeCollection.Cast(Of ObjectId).Select(Function(a) CType(tr.GetObject(a, OpenMode.ForRead), AttributeReference)).Single(Function(a) a.Tag = "ITEM#").TextString)
             Dim oDesign As HyDrawSystem.Properties = New ObvaRia.SymbolProperty(doc).ReadSymbolProperties(oPort, "DesignData")
-            Assert.Equal({"12", "300"}, {CStr(oDesign.Item("DesignFlow").Value), CStr(oDesign.Item("DesignPressure").Value)})
+            Assert.Equal({"10", "4000"}, {CStr(oDesign.Item("DesignFlow").Value), CStr(oDesign.Item("DesignPressure").Value)})
             Dim oModel As HyDrawSystem.Properties = New ObvaRia.SymbolProperty(doc).ReadSymbolProperties(oPort, "ModelData")
             Assert.Equal({"SAE", "SAE 6", "SAE 6 straight thread", "SAE-6"}, {CStr(oModel.Item("PortType").Value), CStr(oModel.Item("PortSize").Value), CStr(oModel.Item("Description").Value), CStr(oModel.Item("CavityName").Value)})
         End Using
