@@ -1,7 +1,8 @@
 ' Stand-in for the online and OEM component data services that 067 TalvaBex's HyDrawComponentDataService
 ' and OEMComponentDataService call (IHyDrawDataService, IOEMDataService: servers that can't be had here):
 ' a small working replacement on 127.0.0.1 that answers from the shipped component library through the
-' data manager's ComponentData. Each OEM's "database" is its manufacturer's part of the library. The
+' data manager's ComponentData. Each OEM's "database" is its manufacturer's part of the library, its values and search
+' criteria in the units the client names (UnitConverting: unit category to unit). The
 ' online subscription and data-access checks always refuse.
 ' Start: mono ComponentServices.exe http://127.0.0.1:PORT DATAFOLDER ; the client addresses are the first
 ' (BASE/HyDrawDataService) and second (BASE/OEMDataService) endpoints in TalvaBex.dll.config.
