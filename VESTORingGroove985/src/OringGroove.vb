@@ -8,7 +8,9 @@ Imports VESTReadCavityData985.Extensions.classes
 ''' An O-ring groove of a cavity: a rectangle of the groove's depth and width, at the groove's
 ''' radius from the cavity axis, revolved as a cut about the axis (in virtual mode only a sketch of
 ''' it), with the cavity attribute (CavityType "ORing", Free1 the cavity's ID, CircleDia0 the
-''' O-ring diameter, CircleDepth0 the groove depth, CircleAngle0 its width).
+''' O-ring diameter, CircleDepth0 the groove depth, CircleAngle0 its width, CavityName the dash number,
+''' Free2 the groove radius, Free3 1 for a counterbore, Free4 to Free6 the O-ring's inner and outer
+''' diameter and width).
 ''' </summary>
 Public Class OringGroove
 
@@ -31,17 +33,17 @@ Public Class OringGroove
     Public Function CreateOringGroove(ByVal oCavity As CavityData, ByVal dGrooveRadius As Double, ByVal strDia As String, ByVal dWidth As Double, ByVal dDepth As Double, ByVal strDashNumber As String,
                                       ByVal bCounterbore As Boolean, ByVal dStep0Dia As Double, ByVal strComponentID As String, ByRef oCavityFeature As Feature, ByVal bSeparateID As Boolean,
                                       ByVal strMachiningID As String, Optional ByVal oLocation As Object = Nothing, Optional ByVal bColor As Boolean = True) As Boolean
-        Return Create(oCavity, dGrooveRadius, strDia, dWidth, dDepth, strComponentID, bSeparateID, strMachiningID, False, oCavityFeature)
+        Return Create(oCavity, dGrooveRadius, strDia, dWidth, dDepth, strDashNumber, bCounterbore, strComponentID, bSeparateID, strMachiningID, False, oCavityFeature)
     End Function
 
     Public Function CreateOringVirtualGroove(ByVal oCavity As CavityData, ByVal dGrooveRadius As Double, ByVal strDia As String, ByVal dWidth As Double, ByVal dDepth As Double, ByVal strDashNumber As String,
                                              ByVal bCounterbore As Boolean, ByVal dStep0Dia As Double, ByVal strComponentID As String, ByRef oCavityFeature As Feature, ByVal oMachineData As Object,
                                              ByVal bSeparateID As Boolean, ByVal strMachiningID As String, Optional ByVal oLocation As Object = Nothing, Optional ByVal bColor As Boolean = True) As Boolean
-        Return Create(oCavity, dGrooveRadius, strDia, dWidth, dDepth, strComponentID, bSeparateID, strMachiningID, True, oCavityFeature)
+        Return Create(oCavity, dGrooveRadius, strDia, dWidth, dDepth, strDashNumber, bCounterbore, strComponentID, bSeparateID, strMachiningID, True, oCavityFeature)
     End Function
 
     ''' <summary>Makes the groove and hands back its feature (the cut, or in virtual mode its sketch) in oFeature.</summary>
-    Private Function Create(ByVal oCavity As CavityData, ByVal dGrooveRadius As Double, ByVal strDia As String, ByVal dWidth As Double, ByVal dDepth As Double, ByVal strComponentID As String,
+    Private Function Create(ByVal oCavity As CavityData, ByVal dGrooveRadius As Double, ByVal strDia As String, ByVal dWidth As Double, ByVal dDepth As Double, ByVal strDashNumber As String, ByVal bCounterbore As Boolean, ByVal strComponentID As String,
                             ByVal bSeparateID As Boolean, ByVal strMachiningID As String, ByVal bVirtual As Boolean, ByRef oFeature As Feature) As Boolean
         Dim oCenter As MathPoint = Nothing, oAxis As MathVector = Nothing
         If oCavity Is Nothing OrElse Not oCavity.CavityCenterModelCord(oCenter) OrElse Not oCavity.CavityAxis(oAxis) Then Return False
@@ -71,11 +73,9 @@ Public Class OringGroove
             oFeature = oPartDoc.FeatureManager.FeatureRevolveCut(2 * Math.PI, False, 0, 0, 0, True, True)
             If oFeature Is Nothing Then Return False
         End If
-        OringOuterDia = Val(strDia)
-        OringInnerDia = Val(strDia) - 2 * dDepth
-        OringWidth = dWidth
         Dim oStructure As New CCavityStructure With {.CavityID = If(bSeparateID, EnumAndConst.GetGUID(), oCavity.CavityID & "-OR"), .CavityType = "ORing", .Free1 = oCavity.CavityID,
-                                                     .CavityIDMachining = strMachiningID, .ComponentID = strComponentID, .FaceLocation = oCavity.FaceLocation}
+                                                     .CavityIDMachining = strMachiningID, .ComponentID = strComponentID, .FaceLocation = oCavity.FaceLocation, .CavityName = strDashNumber,
+                                                     .Free2 = CStr(dGrooveRadius), .Free3 = If(bCounterbore, "1", "0"), .Free4 = CStr(OringInnerDia), .Free5 = CStr(OringOuterDia), .Free6 = CStr(OringWidth)}
         oStructure.SetCircleDia(0, strDia)
         oStructure.SetCircleDepth(0, CStr(dDepth))
         oStructure.SetCircleAngle(0, CStr(dWidth))

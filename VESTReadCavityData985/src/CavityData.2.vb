@@ -262,7 +262,7 @@ Namespace Extensions.classes
             oSlot.IsActive = IsActiveCavity
         End Sub
 
-        ''' <summary>An O-ring groove's data in the cavity model's O-ring.</summary>
+        ''' <summary>An O-ring groove's data in the cavity model's O-ring (its sizes in the cavity's unit, as OringGroove stores them), with its machining ID and steps.</summary>
         Public Sub PopulateCavityObject(ByRef oOring As VelviNex.CORing)
             oOring.OringID = CavityID
             oOring.ComponentID = ComponentID
@@ -275,6 +275,19 @@ Namespace Extensions.classes
             oOring.NetName = Port1NetName
             oOring.IsBuiltInOR = IsBulitInOR
             oOring.IsActive = IsActiveCavity
+            oOring.OringDashNumber = CavityName
+            oOring.GrooveRadius = Val(Free2)
+            oOring.IsCounterbore = Free3 = "1"
+            oOring.OringInnerDia = Free4
+            oOring.OringOuterDia = Free5
+            oOring.OringWidth = Free6
+            oOring.MachiningID = CavityIDMachining
+            For i As Short = 1 To 7
+                oOring.SetMachineOperation(i, GetMachineOperation(i))
+                oOring.SetMachineTool(i, GetMachineTool(i))
+                oOring.SetMachineDia(i, GetMachineDia(i))
+                oOring.SetMachineDepth(i, GetMachineDepth(i))
+            Next
         End Sub
 
         ''' <summary>The footprint's parent cavity: the cavity whose CavityID is this one's FootPrintID.</summary>

@@ -747,6 +747,7 @@ Namespace Extensions.classes
 
         ''' <summary>Every cavity feature of the part with the footprint ID of this one.</summary>
         Public Sub GetAllCavitiesOfFootprint(ByRef colCavities As Collection)
+            If colCavities Is Nothing Then colCavities = New Collection
             For Each oFeature As Feature In LayoutVariables.GetCavityFeatures(oApp, oPartDoc, LengthUnit)
                 If New CavityData(oApp, oFeature, oPartDoc, LengthUnit).FootPrintID = FootPrintID Then colCavities.Add(oFeature)
             Next

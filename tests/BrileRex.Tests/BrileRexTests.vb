@@ -186,13 +186,20 @@ Public Class EditCavityTests
         Assert.Equal({0.02, 0, 0}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
+    ''' <summary>Cut and Paste moves a cavity, and footprint D03 with its library groove on P whole: its dash number, machining step and radius from the axis.</summary>
     <Fact>
     Public Sub CutAndPaste_MovesTheCavityToThePickedPoint()
-        RunHost(MakePart(1), "1000", "call e CutAndPaste Cut-Revolve0", "ray 0.02 0.01 0 0 -1 0", "set txtComponentID V2", "click cmdOK")
+        RunHost(MakePart(1), "1000", "call e CutAndPaste Cut-Revolve0", "ray 0.02 0.01 0 0 -1 0", "set txtComponentID V2", "click cmdOK", "call e InsertNewCavity", "set lstCavityName D03",
+                "set txtComponentID M1", "click cmdOK", "ray 0.1 0.01 0.05 0 -1 0", "click cmdOK", "call e CutAndPaste M1-D03", "ray 0.02 0.01 0.04 0 -1 0", "set txtComponentID M2", "click cmdOK")
         Dim oPasted As CavityData = Nothing, oCenter As MathPoint = Nothing
-        Assert.Null(OpenOutput(oPasted, "V2-CV").FeatureByName("Cut-Revolve0"))
+        Dim oDoc As ModelDoc2 = OpenOutput(oPasted, "V2-CV")
+        Assert.Null(oDoc.FeatureByName("Cut-Revolve0"))
         Assert.True(oPasted.CavityCenterModelCord(oCenter))
         Assert.Equal({0.02, 0, 0}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
+        Dim oGroove As New CavityData(New SldWorks(), oDoc.FeatureByName("M2-P-ORing"), oDoc, swLengthUnit_e.swMM)
+        Assert.Equal({"012", "EM-2"}, {oGroove.CavityName, oGroove.GetMachineTool(1)})
+        ' P's new centre is (41.5, 0, 14.1) mm; the groove's profile begins 0.2 mm (its radius) off the axis, 2.4 mm (its width) down it.
+        Assert.Equal({0.0417, -0.0024, 0.0141}, ModelPoints(oDoc.FeatureByName("M2-P-ORing").GetFirstSubFeature().GetSpecificFeature2())(3).Select(Function(d) Math.Round(d, 6) + 0))
     End Sub
 
     ''' <summary>A copy of a cavity with envelope data (Free9) gets its envelope on the face it is cut into, square to its axis.</summary>
