@@ -5,11 +5,11 @@ Imports VESTReadCavityData985
 Imports VESTReadCavityData985.Extensions.classes
 
 ''' <summary>
-''' An O-ring groove of a cavity: a rectangle of the groove's depth and width, at the groove's
-''' radius from the cavity axis, revolved as a cut about the axis (in virtual mode only a sketch of
-''' it), with the cavity attribute (CavityType "ORing", Free1 the cavity's ID, CircleDia0 the
-''' O-ring diameter, CircleDepth0 the groove depth, CircleAngle0 its width, CavityName the dash number,
-''' Free2 the groove radius, Free3 1 for a counterbore, Free4 to Free6 the O-ring's inner and outer
+''' An O-ring groove of a cavity: a rectangle in the cavity's face, the groove's width inward from its
+''' outer diameter and its depth (length) along the axis, revolved as a cut about the axis (in virtual mode only a sketch of
+''' it), with the cavity attribute (CavityType "ORing", Free1 the cavity's ID, CircleDia0 the groove's outer
+''' diameter, CircleDepth0 the groove depth, CircleAngle0 its width, CavityName the dash number,
+''' Free2 the groove's corner radius, Free3 1 for a counterbore, Free4 to Free6 the O-ring's inner and outer
 ''' diameter and width).
 ''' </summary>
 Public Class OringGroove
@@ -49,7 +49,7 @@ Public Class OringGroove
         If oCavity Is Nothing OrElse Not oCavity.CavityCenterModelCord(oCenter) OrElse Not oCavity.CavityAxis(oAxis) Then Return False
         Dim oUtility As New Utility
         Dim c() As Double = oCenter.ArrayData, a() As Double = oAxis.ArrayData
-        Dim dRadius As Double = oUtility.ChangeValueInInternalUnit(dGrooveRadius, LengthUnit)
+        Dim dOuter As Double = oUtility.ChangeValueInInternalUnit(Val(strDia), LengthUnit) / 2
         Dim dW As Double = oUtility.ChangeValueInInternalUnit(dWidth, LengthUnit), dD As Double = oUtility.ChangeValueInInternalUnit(dDepth, LengthUnit)
         ' The profile lies in the plane through the axis; the radial direction is any one square to the axis.
         Dim r() As Double = If(Math.Abs(a(0)) < 0.9, New Double() {1, 0, 0}, New Double() {0, 1, 0})
@@ -62,7 +62,7 @@ Public Class OringGroove
         oPartDoc.InsertSketch2(True)
         Dim oAxisLine As SketchSegment = oPartDoc.CreateLine2(c(0), c(1), c(2), c(0) + a(0) * 0.01, c(1) + a(1) * 0.01, c(2) + a(2) * 0.01)
         oAxisLine.ConstructionGeometry = True
-        Dim corners()() As Double = {P(0, dRadius), P(dW, dRadius), P(dW, dRadius + dD), P(0, dRadius + dD)}
+        Dim corners()() As Double = {P(0, dOuter - dW), P(dD, dOuter - dW), P(dD, dOuter), P(0, dOuter)}
         For i As Integer = 0 To 3
             Dim p1() As Double = corners(i), p2() As Double = corners((i + 1) Mod 4)
             oPartDoc.CreateLine2(p1(0), p1(1), p1(2), p2(0), p2(1), p2(2))

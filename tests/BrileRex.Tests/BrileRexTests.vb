@@ -198,8 +198,8 @@ Public Class EditCavityTests
         Assert.Equal({0.02, 0, 0}, CType(oCenter.ArrayData, Double()).Select(Function(d) Math.Round(d, 6)))
         Dim oGroove As New CavityData(New SldWorks(), oDoc.FeatureByName("M2-P-ORing"), oDoc, swLengthUnit_e.swMM)
         Assert.Equal({"012", "EM-2"}, {oGroove.CavityName, oGroove.GetMachineTool(1)})
-        ' P's new centre is (41.5, 0, 14.1) mm; the groove's profile begins 0.2 mm (its radius) off the axis, 2.4 mm (its width) down it.
-        Assert.Equal({0.0417, -0.0024, 0.0141}, ModelPoints(oDoc.FeatureByName("M2-P-ORing").GetFirstSubFeature().GetSpecificFeature2())(3).Select(Function(d) Math.Round(d, 6) + 0))
+        ' P's new centre is (41.5, 0, 14.1) mm; the face groove runs from its outer diameter 12.9 mm 2.4 mm (its width) inward, 1.4 mm (its length) down the axis.
+        Assert.Equal({0.04555, -0.0014, 0.0141}, ModelPoints(oDoc.FeatureByName("M2-P-ORing").GetFirstSubFeature().GetSpecificFeature2())(3).Select(Function(d) Math.Round(d, 6) + 0))
     End Sub
 
     ''' <summary>A copy of a cavity with envelope data (Free9) gets its envelope on the face it is cut into, square to its axis.</summary>
