@@ -971,7 +971,7 @@ Public Class FConnectorsList
         ReDim oForm.oArrayofWidth(oList.Columns.Count - 1)
         For Each oColumn As System.Data.DataColumn In oList.Columns
             If oColumn.Ordinal > oList.Columns("Name").Ordinal Then Exit For
-            oForm.DataGridConnectorList.Columns.Add(oColumn.ColumnName, oColumn.Caption)
+            oForm.DataGridConnectorList.Columns.Add(oColumn.ColumnName, If(oFormat.UpperCase, oColumn.Caption.ToUpperInvariant, oColumn.Caption))
             Dim oFormatColumn As Columns = oFormat.Columns.FirstOrDefault(Function(c) c.InternalName = oColumn.ColumnName)
             If oFormatColumn Is Nothing Then Continue For
             oForm.oArrayofWidth(oColumn.Ordinal) = oFormatColumn.GetWidthinCurrentUnit(oUnit)

@@ -276,6 +276,14 @@ Public Class UpdateListTests
                 HyDrawCAD_HosesList.FHoseList.SetResourceManager(New VestLocalization.ResManager)
                 Call New HyDrawCAD_HosesList.FHoseList(New ObjectIdCollection(Hoses.Select(Function(h) Id(oDoc, h)).ToArray())).Show()
             End Sub)
+        ' The format is upper case, its headings too.
+        Using db As New Database(False, True)
+            db.ReadDwgFile(DrawingPath & ".saved.dwg", FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim oTable As Table = CType(tr.GetObject(db.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(i) tr.GetObject(i, OpenMode.ForRead)).OfType(Of Table)().Single()
+                Assert.Equal("HOSE ID|QUANTITY|DESCRIPTION", String.Join("|", Enumerable.Range(0, oTable.Columns.Count).Select(Function(c) oTable.Cells(0, c).TextString)))
+            End Using
+        End Using
         Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath & ".saved.dwg", "VESTHyDrawHoseList", "UpdateHoseList" & vbLf & "ALL" & vbLf, Output,
             Sub(oDoc) EditDescription(oDoc, Hoses(1), "Braided"))
         Assert.DoesNotContain("Error in command", Output)
