@@ -72,7 +72,12 @@ Public Class frmPopulateProperty
                 Using acTrans As Transaction = acDoc.Database.TransactionManager.StartOpenCloseTransaction()
                     ent = acTrans.GetObject(oItem.Key, OpenMode.ForRead)
                 End Using
-                If TypeOf ent Is BlockReference Then
+                If TypeOf ent Is BlockReference AndAlso Visible AndAlso Not objPropSymbol.DisplayTextExist(oItem.Key, InternalName) Then
+                    ' A property never shown has no text yet: it is added as the property manager adds it.
+                    Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
+                    objPropSymbol.AddDisplayProperties(oItem.Key, InternalName, objPropSymbol.GetApplicationTypeID(ent), objPropSymbol.GetComponentType(ent), oSettings.DisplayTextSize,
+                        If(oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Inch, 5 / 25.4, 5), True, String.Empty, False, False, False, oSettings)
+                ElseIf TypeOf ent Is BlockReference Then
                     objPropSymbol.ShowHideDisplayText(oItem.Key, InternalName, Visible)
                 ElseIf objPropSymbol.IsEnvelope(ent) Then
                     objPropSymbol.ShowHideEnvelopeDisplayText(oItem.Key, InternalName, Visible)

@@ -576,7 +576,7 @@ End Class
 
 Partial Public Class ComponentData
 #Region "Display formats of component types"
-    Private Const TypeDisplay As String = "SELECT d.DisplayPropID, d.DisplayName, d.InternalName, l.IsVisible FROM DisplayProperty d JOIN CompTypeDisplayProperty l ON l.DisplayPropID=d.DisplayPropID "
+    Private Const TypeDisplay As String = "SELECT d.DisplayPropID, d.InternalName, d.DisplayName, l.IsVisible FROM DisplayProperty d JOIN CompTypeDisplayProperty l ON l.DisplayPropID=d.DisplayPropID "
 
     Public Function GetComponentDisplayProperties(ByVal ComponentType As String, ByVal ApplicationID As Integer) As DataTable
         Return oConn.Table(TypeDisplay & "JOIN ComponentType c ON c.ComponentTypeID=l.ComponentTypeID WHERE c.ComponentType=@p0 AND c.ApplicationID=@p1", ComponentType, ApplicationID)

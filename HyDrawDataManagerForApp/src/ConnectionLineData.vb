@@ -13,7 +13,7 @@ End Enum
 Partial Public Class ConnectionLineData
     Inherits PropertyData
     Private Const TypeColumns As String = "SELECT ConnectionTypeID, InternalName, DisplayName, Color, LineType, LineWeight, Layer, ApplicationType FROM ConnectionType "
-    Private Const LinkedDisplay As String = "SELECT d.DisplayPropID, d.DisplayName, d.InternalName FROM DisplayProperty d JOIN ConnTypeDisplayProperty l ON l.DisplayPropID=d.DisplayPropID "
+    Private Const LinkedDisplay As String = "SELECT d.DisplayPropID, d.InternalName, d.DisplayName FROM DisplayProperty d JOIN ConnTypeDisplayProperty l ON l.DisplayPropID=d.DisplayPropID "
 
     Public Sub New(ByVal DataPath As String, ByVal oUtility As CUtility, ByVal ReadOnlyData As Boolean)
         MyBase.New(DataPath & "\" & oUtility.LibraryName, "Connection")
@@ -84,7 +84,7 @@ Partial Public Class ConnectionLineData
     End Function
 
     Public Function GetConnectionDisplayPropertiesPhysicalConnectionChanged(ByVal LineType As String) As DataTable
-        Return oConn.Table("SELECT DISTINCT d.DisplayPropID, d.DisplayName, d.InternalName FROM DisplayProperty d JOIN ConnTypeDisplayProperty l ON l.DisplayPropID=d.DisplayPropID WHERE l.LineTypeID=@p0", GetLineTypeID(LineType))
+        Return oConn.Table("SELECT DISTINCT d.DisplayPropID, d.InternalName, d.DisplayName FROM DisplayProperty d JOIN ConnTypeDisplayProperty l ON l.DisplayPropID=d.DisplayPropID WHERE l.LineTypeID=@p0", GetLineTypeID(LineType))
     End Function
 
 #Region "Pipes and tubes"

@@ -149,7 +149,7 @@ Public MustInherit Class PropertyData
     End Function
 
     Public Function GetDisplayProperties() As DataTable
-        Return oConn.Table("SELECT DisplayPropID, DisplayName, InternalName FROM DisplayProperty WHERE Scope=@p0", Scope)
+        Return oConn.Table("SELECT DisplayPropID, InternalName, DisplayName FROM DisplayProperty WHERE Scope=@p0", Scope)
     End Function
 
     Public Function GetDisplayPropertyIDByInternalName(ByVal InternalName As String) As Integer
@@ -160,7 +160,7 @@ Public MustInherit Class PropertyData
         Return oConn.Table("SELECT DisplayPropID, PropertyID, IsDesignProp AS isDesignProperty, Prefix, Suffix, ShowUnit, PropIndex FROM DisplayPropertyInfo WHERE DisplayPropID=@p0 ORDER BY PropIndex", DisplayPropID)
     End Function
 
-    ''' <summary>The format lines of the display properties in the first column of the given table, with each property's names and unit category
+    ''' <summary>The format lines of the display properties in the first column of the given table, with each property's names and unit category and the display property's internal name
     ''' (design properties stand in Properties too, so their Design* columns name the same row).</summary>
     Public Function GetDisplayPropertyInfoWithPropDetails(ByVal DisplayPropIDs As DataTable) As DataTable
         Dim IDs As New List(Of Object)
@@ -168,8 +168,8 @@ Public MustInherit Class PropertyData
             IDs.Add(oRow(0))
         Next
         Return oConn.Table("SELECT i.DisplayPropID, i.PropertyID, i.IsDesignProp AS isDesignProperty, i.Prefix, i.Suffix, i.ShowUnit, i.PropIndex, p.InternalName, p.DisplayName, p.UnitCategory, p.PropertyDataType, " &
-                           "p.InternalName AS DesignInternalName, p.DisplayName AS DesignDispName, p.UnitCategory AS DesignUnitCat " &
-                           "FROM DisplayPropertyInfo i JOIN Properties p ON p.PropertyID=i.PropertyID WHERE i.DisplayPropID IN (@p0) ORDER BY i.DisplayPropID, i.PropIndex", CObj(IDs.ToArray))
+                           "p.InternalName AS DesignInternalName, p.DisplayName AS DesignDispName, p.UnitCategory AS DesignUnitCat, d.InternalName AS DisplayPropInternalName " &
+                           "FROM DisplayPropertyInfo i JOIN Properties p ON p.PropertyID=i.PropertyID JOIN DisplayProperty d ON d.DisplayPropID=i.DisplayPropID WHERE i.DisplayPropID IN (@p0) ORDER BY i.DisplayPropID, i.PropIndex", CObj(IDs.ToArray))
     End Function
 
     Public Function GetDisplayPropertyWithUnitCategory() As DataTable

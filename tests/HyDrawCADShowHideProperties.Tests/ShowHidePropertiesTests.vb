@@ -43,4 +43,28 @@ Public Class ShowHidePropertiesTests
         oForm.Controls.OfType(Of Button).Single().PerformClick()
         Assert.False(New ObvaRia.SymbolProperty(oDoc).IsPropertyVisible("Pressure", oValve.ObjectId))
     End Sub
+
+    ''' <summary>A library valve in a new (inch) drawing, whose "Flow and pressure" was never shown: ticking it adds the text,
+    ''' tagged with its internal name, at the drawing's display text size.</summary>
+    <Fact>
+    Public Sub TickingAPropertyNeverShownAddsItsText()
+        Dim Library As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ShowHidePropertiesTests).Assembly.Location), "HyDrawLibrary")
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility With {.DataPath = IO.Path.Combine(Library, "Data"), .SymbolLibraryPath = IO.Path.Combine(Library, "Symbols")}
+        Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
+        Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve",
+            .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = IO.Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
+        Dim ValveId As ObjectId, Message As String = ""
+        Assert.True(oInsert.InsertSymbol(ValveId, Message), Message)
+        frmPopulateProperty.SetResourceManager(New VestLocalization.ResManager)
+        Dim oForm As New frmPopulateProperty(New ObjectIdCollection({ValveId}), New ObvaRia.SymbolProperty(oDoc), New HyDrawCAD_Connections.ConnectionProperties(oDoc))
+        oForm.Show()
+        Dim oList As CheckedListBox = oForm.Controls.OfType(Of CheckedListBox).Single()
+        oList.SetItemChecked(oList.FindStringExact("Flow and pressure"), True)
+        oForm.Controls.OfType(Of Button).Single().PerformClick()
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oText As AttributeReference = CType(tr.GetObject(ValveId, OpenMode.ForRead), BlockReference).AttributeCollection.Cast(Of ObjectId).
+                Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), AttributeReference)).Single(Function(a) a.Tag = "FlowPressure")
+            Assert.Equal(HyDrawCAD2024_Utility.CUtility.ReadData(oDoc).DisplayTextSize, oText.Height)
+        End Using
+    End Sub
 End Class
