@@ -8,7 +8,7 @@ Public Class PropertySpec
         Text = 0
         [Boolean] = 1
         Number = 2
-        [Double] = 3
+        [Double] = Number
         SelectList = 4
         UnitData = 5
         StockLength = 6

@@ -45,13 +45,13 @@ Public Class ShowHidePropertiesTests
     End Sub
 
     ''' <summary>A library valve in a new (inch) drawing, whose "Flow and pressure" was never shown: ticking it adds the text,
-    ''' tagged with its internal name, at the drawing's display text size.</summary>
+    ''' tagged with its internal name, at the drawing's display text size, its model's 40 lpm and 350 bar with their units.</summary>
     <Fact>
     Public Sub TickingAPropertyNeverShownAddsItsText()
         Dim Library As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ShowHidePropertiesTests).Assembly.Location), "HyDrawLibrary")
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility With {.DataPath = IO.Path.Combine(Library, "Data"), .SymbolLibraryPath = IO.Path.Combine(Library, "Symbols")}
         Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
-        Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve",
+        Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve", .ModelCode = "CK-10-2",
             .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = IO.Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
         Dim ValveId As ObjectId, Message As String = ""
         Assert.True(oInsert.InsertSymbol(ValveId, Message), Message)
@@ -65,6 +65,7 @@ Public Class ShowHidePropertiesTests
             Dim oText As AttributeReference = CType(tr.GetObject(ValveId, OpenMode.ForRead), BlockReference).AttributeCollection.Cast(Of ObjectId).
                 Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), AttributeReference)).Single(Function(a) a.Tag = "FlowPressure")
             Assert.Equal(HyDrawCAD2024_Utility.CUtility.ReadData(oDoc).DisplayTextSize, oText.Height)
+            Assert.Equal("Q=10.57 gpm p=5076 psi", oText.TextString)
         End Using
     End Sub
 End Class

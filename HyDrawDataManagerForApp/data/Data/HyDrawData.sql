@@ -27,17 +27,17 @@ CREATE TABLE Properties(PropertyID INTEGER PRIMARY KEY, InternalName TEXT, Displ
  SearchOperator TEXT, SearchDeviation REAL, LinkedModelPropertyID INTEGER, SortKey INTEGER, UsedWithHydraulic INTEGER, UsedWithPneumatic INTEGER, UsedWithElectrical INTEGER, IsDisplayable INTEGER, TableName TEXT);
 INSERT INTO Properties VALUES
  (1,'Description','Description',0,0,'Component',0,0,'',0,0,1,1,1,1,1,''),
- (2,'MaxFlow','Max Flow',3,2,'Component',0,0,'',0,0,2,1,1,0,1,''),
- (3,'MaxPressure','Max Pressure',3,1,'Component',0,0,'',0,0,3,1,1,0,1,''),
+ (2,'MaxFlow','Max Flow',2,2,'Component',0,0,'',0,0,2,1,1,0,1,''),
+ (3,'MaxPressure','Max Pressure',2,1,'Component',0,0,'',0,0,3,1,1,0,1,''),
  (4,'Price','Price',2,0,'Component',0,1,'',0,0,4,1,1,1,0,''),
- (5,'Bore','Bore',3,3,'Component',0,0,'',0,0,5,1,1,0,1,''),
- (6,'DesignFlow','Design Flow',3,2,'Component',1,0,'>=',10,2,6,1,1,0,1,''),
- (7,'DesignPressure','Design Pressure',3,1,'Component',1,0,'>=',10,3,7,1,1,0,1,''),
- (8,'LineSize','Line Size',3,3,'Connection',0,0,'',0,0,1,1,1,0,1,''),
- (9,'LinePressure','Line Pressure',3,1,'Connection',1,0,'>=',0,0,2,1,1,0,1,''),
+ (5,'Bore','Bore',2,3,'Component',0,0,'',0,0,5,1,1,0,1,''),
+ (6,'DesignFlow','Design Flow',2,2,'Component',1,0,'>=',10,2,6,1,1,0,1,''),
+ (7,'DesignPressure','Design Pressure',2,1,'Component',1,0,'>=',10,3,7,1,1,0,1,''),
+ (8,'LineSize','Line Size',2,3,'Connection',0,0,'',0,0,1,1,1,0,1,''),
+ (9,'LinePressure','Line Pressure',2,1,'Connection',1,0,'>=',0,0,2,1,1,0,1,''),
  (10,'PortSize','Port Size',0,0,'Port',0,0,'',0,0,1,1,1,0,1,''),
- (11,'DesignPressure','Design Pressure',3,1,'Port',1,0,'',0,0,2,1,1,0,1,''),
- (13,'DesignFlow','Design Flow',3,2,'Port',1,0,'',0,0,3,1,1,0,1,''),
+ (11,'DesignPressure','Design Pressure',2,1,'Port',1,0,'',0,0,2,1,1,0,1,''),
+ (13,'DesignFlow','Design Flow',2,2,'Port',1,0,'',0,0,3,1,1,0,1,''),
  (12,'SealMaterial','Seal Material',4,0,'Component',0,0,'',0,0,8,1,1,0,1,'MasterSealMaterial');
 -- The cavity a valve or orifice disc is mounted in (a name of Cavities), which the manifold export reads.
 INSERT INTO Properties VALUES(30,'CavityName','Cavity Name',0,0,'Component',0,0,'',0,0,9,1,1,0,1,'');
