@@ -467,10 +467,10 @@ Public Class LibraryExplorerTests
         Find(Of TextBox)(oPalette, "TxtPortName").Text = "P1"
         Find(Of CheckBox)(oPalette, "ChkMiddleAligned").Checked = False ' the port's insertion point, not its middle, on the edge
         Dim oTypes As ComboBox = Find(Of ComboBox)(oPalette, "ComboPortType")
-        Assert.Equal({"BSPP", "SAE"}, oTypes.Items.Cast(Of Object).Select(Function(i) i.ToString()).ToArray())
-        oTypes.SelectedItem = "SAE"
-        Assert.Equal({"SAE 6", "SAE 8"}, Find(Of ComboBox)(oPalette, "ComboPortSize").Items.Cast(Of Object).Select(Function(i) i.ToString()).ToArray())
-        Assert.Equal("SAE 6", oPortData.Rows(3).Cells(1).Value)
+        Assert.Equal({"BSPP", "SAE O-ring"}, oTypes.Items.Cast(Of Object).Select(Function(i) i.ToString()).ToArray())
+        oTypes.SelectedItem = "SAE O-ring"
+        Assert.Equal({"#4 SAE", "#6 SAE", "#8 SAE"}, Find(Of ComboBox)(oPalette, "ComboPortSize").Items.Cast(Of Object).Select(Function(i) i.ToString()).ToArray())
+        Assert.Equal("#6 SAE", oPortData.Rows(3).Cells(1).Value)
         DoubleClick(oPalette, "ListViewPort", "00148Circle")
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -499,7 +499,7 @@ Public Class LibraryExplorerTests
             Dim oDesign As HyDrawSystem.Properties = New ObvaRia.SymbolProperty(doc).ReadSymbolProperties(oPort, "DesignData")
             Assert.Equal({"10", "4000"}, {CStr(oDesign.Item("DesignFlow").Value), CStr(oDesign.Item("DesignPressure").Value)})
             Dim oModel As HyDrawSystem.Properties = New ObvaRia.SymbolProperty(doc).ReadSymbolProperties(oPort, "ModelData")
-            Assert.Equal({"SAE", "SAE 6", "SAE 6 straight thread", "SAE-6"}, {CStr(oModel.Item("PortType").Value), CStr(oModel.Item("PortSize").Value), CStr(oModel.Item("Description").Value), CStr(oModel.Item("CavityName").Value)})
+            Assert.Equal({"SAE O-ring", "#6 SAE", "SAE 6 straight thread", "SAE-6"}, {CStr(oModel.Item("PortType").Value), CStr(oModel.Item("PortSize").Value), CStr(oModel.Item("Description").Value), CStr(oModel.Item("CavityName").Value)})
         End Using
         oHost.Stop()
     End Sub

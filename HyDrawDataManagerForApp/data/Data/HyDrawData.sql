@@ -89,11 +89,11 @@ INSERT INTO PipeTube VALUES(1,'Tube','Steel','12x1.5',12,9,1.5,400),(2,'Tube','S
 CREATE TABLE Tubes(LineID INTEGER, Bending TEXT);
 INSERT INTO Tubes VALUES(1,'Cold bend'),(2,'Cold bend');
 CREATE TABLE PortType(PortTypeID INTEGER PRIMARY KEY, PortType TEXT);
-INSERT INTO PortType VALUES(1,'SAE'),(2,'BSPP');
+INSERT INTO PortType VALUES(1,'SAE O-ring'),(2,'BSPP');
 CREATE TABLE PortSize(PortSizeID INTEGER PRIMARY KEY, PortType TEXT, PortSize TEXT, Description TEXT, RatedPressure REAL, PressureLineMaxFlow REAL, ReturnLineMaxFlow REAL, CavityName TEXT, Mounting TEXT,
  NominalID TEXT, WithOring INTEGER, WithThroughBoltHoles INTEGER);
-INSERT INTO PortSize VALUES(1,'SAE','SAE 6','SAE 6 straight thread',350,40,25,'SAE-6','Threaded','7.9',1,0),(2,'SAE','SAE 8','SAE 8 straight thread',350,80,50,'SAE-8','Threaded','10.3',1,0),
- (3,'SAE','SAE 12','SAE 12 straight thread',250,160,100,'SAE-12','Threaded','15.9',1,0),(4,'BSPP','G 1/4','G 1/4 parallel thread',400,20,12,'G1/4','Threaded','6',1,0),
+INSERT INTO PortSize VALUES(1,'SAE O-ring','#6 SAE','SAE 6 straight thread',350,40,25,'SAE-6','Threaded','7.9',1,0),(2,'SAE O-ring','#8 SAE','SAE 8 straight thread',350,80,50,'SAE-8','Threaded','10.3',1,0),
+ (3,'SAE O-ring','#12 SAE','SAE 12 straight thread',250,160,100,'SAE-12','Threaded','15.9',1,0),(6,'SAE O-ring','#4 SAE','SAE 4 straight thread',350,15,10,'SAE-4','Threaded','5.6',1,0),(4,'BSPP','G 1/4','G 1/4 parallel thread',400,20,12,'G1/4','Threaded','6',1,0),
  (5,'BSPP','G 1/2','G 1/2 parallel thread',400,60,40,'G1/2','Threaded','12',1,0);
 CREATE TABLE Cavities(CavityID INTEGER PRIMARY KEY, Name TEXT, DefinedBy TEXT);
 INSERT INTO Cavities VALUES(1,'C-08-2','Manufacturer'),(2,'C-10-3','Manufacturer'),(3,'T-11A','ISO');
