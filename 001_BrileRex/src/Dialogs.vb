@@ -544,18 +544,7 @@ Public Class frmMove
         Dim oCenter As MathPoint = Nothing
         If Not oData.PrepareCavityForRead() OrElse Not oData.CavityCenterModelCord(oCenter) Then Return False
         Dim oMathUtil As MathUtility = swApp.GetMathUtility()
-        Dim colMoved As New Collection
-        If oData.IsFootPrint Then oData.GetAllCavitiesOfFootprint(colMoved) Else colMoved.Add(oCavityFeature)
-        For Each oMember As Feature In colMoved.Cast(Of Feature)().ToList()
-            Dim oMemberData As New CavityData(swApp, oMember, partDoc, lengthUnit)
-            For Each oGroove As CavityData In oMemberData.GetAllORingGroovesAttachedToCavity()
-                colMoved.Add(oGroove.swFeature)
-            Next
-            For Each oUndercut As Feature In oMemberData.GetAllUnderCutsAttachedToCavity()
-                colMoved.Add(oUndercut)
-            Next
-        Next
-        For Each oMember As Feature In colMoved
+        For Each oMember As Feature In oData.GetCavitiesWithAttached(True, True)
             Dim oMemberData As New CavityData(swApp, oMember, partDoc, lengthUnit)
             If oMemberData.CavityCenterModelCord(oCenter) Then oMemberData.MoveCavity(oCenter.AddVector(oMathUtil.CreateVector(arrData)), False)
         Next

@@ -753,6 +753,24 @@ Namespace Extensions.classes
             Next
         End Sub
 
+        ''' <summary>This cavity, with bWholeFootprint every cavity of its footprint when it is one, each followed by its O-ring
+        ''' grooves (their Free1 its ID) and, with bWithUndercuts, its undercuts: what a delete, move or turn takes along.</summary>
+        Public Function GetCavitiesWithAttached(ByVal bWholeFootprint As Boolean, ByVal bWithUndercuts As Boolean) As Collection
+            Dim colCavities As New Collection
+            If bWholeFootprint AndAlso IsFootPrint Then GetAllCavitiesOfFootprint(colCavities)
+            If Not colCavities.Cast(Of Feature)().Contains(swFeature) Then colCavities.Add(swFeature)
+            For Each oMember As Feature In colCavities.Cast(Of Feature)().ToList()
+                Dim oMemberData As New CavityData(oApp, oMember, oPartDoc, LengthUnit)
+                For Each oGroove As CavityData In oMemberData.GetAllORingGroovesAttachedToCavity()
+                    colCavities.Add(oGroove.swFeature)
+                Next
+                For Each oUndercut As Feature In If(bWithUndercuts, oMemberData.GetAllUnderCutsAttachedToCavity(), New Collection)
+                    colCavities.Add(oUndercut)
+                Next
+            Next
+            Return colCavities
+        End Function
+
         ''' <summary>The undercuts whose parent cavity (Free1) is this cavity, as mUndercutData.</summary>
         Public Function GetUndercutsAttachedWithThisCavity() As Collection
             Dim colUndercuts As New Collection

@@ -165,15 +165,8 @@ Public Module EnumAndConst
         If Not oParent.PrepareCavityForRead() OrElse Not oParent.CavityCenterModelCord(oCenter) OrElse Not oParent.CavityAxis(oAxis) Then Exit Sub
         Dim oMath As MathUtility = swApp.GetMathUtility()
         Dim oRotation As MathTransform = oMath.CreateTransformRotateAxis(oCenter, oAxis, dAngle * Math.PI / 180)
-        Dim colCavities As New Collection
-        If oParent.IsFootPrint Then oParent.GetAllCavitiesOfFootprint(colCavities) Else colCavities.Add(oFeature)
-        ' Each cavity's O-ring grooves (their Free1 its ID) turn with it.
-        For Each oMember As Feature In colCavities.Cast(Of Feature)().ToList()
-            For Each oGroove As CavityData In New CavityData(swApp, oMember, oDoc, swLengthUnit_e.swMM).GetAllORingGroovesAttachedToCavity()
-                colCavities.Add(oGroove.swFeature)
-            Next
-        Next
-        For Each oMember As Feature In colCavities
+        ' Each cavity's O-ring grooves turn with it.
+        For Each oMember As Feature In oParent.GetCavitiesWithAttached(True, False)
             Dim oCavity As New CavityData(swApp, oMember, oDoc, swLengthUnit_e.swMM)
             Dim oPoint As MathPoint = Nothing
             If oMember IsNot oFeature AndAlso oCavity.CavityCenterModelCord(oPoint) Then oCavity.MoveCavity(oPoint.MultiplyTransform(oRotation), False)

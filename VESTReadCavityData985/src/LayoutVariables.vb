@@ -124,17 +124,8 @@ Namespace Extensions.classes
         Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal oDoc As ModelDoc2, ByVal oFeature As Feature, ByVal bWholeFootprint As Boolean, ByVal bSilent As Boolean, ByVal bWithUndercuts As Boolean) As Boolean
             oDoc.ClearSelection2(True)
             Dim oData As New CavityData(swApp, oFeature, oDoc, swLengthUnit_e.swMM)
-            Dim colCavities As New Collection
-            If bWholeFootprint AndAlso oData.PrepareCavityForRead() AndAlso oData.IsFootPrint Then oData.GetAllCavitiesOfFootprint(colCavities)
-            colCavities.Add(oFeature)
-            For Each oCavity As Feature In colCavities
+            For Each oCavity As Feature In oData.GetCavitiesWithAttached(bWholeFootprint AndAlso oData.PrepareCavityForRead(), bWithUndercuts)
                 oCavity.Select2(True, 0)
-                For Each oGroove As CavityData In New CavityData(swApp, oCavity, oDoc, swLengthUnit_e.swMM).GetAllORingGroovesAttachedToCavity()
-                    oGroove.swFeature.Select2(True, 0)
-                Next
-                For Each oUndercut As Feature In If(bWithUndercuts, New CavityData(swApp, oCavity, oDoc, swLengthUnit_e.swMM).GetAllUnderCutsAttachedToCavity(), New Collection)
-                    oUndercut.Select2(True, 0)
-                Next
             Next
             Return oDoc.Extension.DeleteSelection2(0)
         End Function
