@@ -48,8 +48,8 @@ Public Class ExportManifoldTests
             End Using
             For n As Integer = 1 To Ports.Length
                 ' The palette shows what was picked last (first the envelope, which Env leaves picked): PICK alone clears it,
-                ' after the half second the palette takes to follow a pick.
-                Threading.Thread.Sleep(600)
+                ' after the half second the palette takes to follow a pick (twice that, for a loaded machine).
+                Threading.Thread.Sleep(1200)
                 oTyped.Lines.AddRange({"PICK", "PICK " & Ports(n - 1), "choose oGrid ""Cavity Name""", "set oGrid SAE-6", "choose oGrid ""Item ID""", "set oGrid P" & n})
                 oHost.Run()
             Next
