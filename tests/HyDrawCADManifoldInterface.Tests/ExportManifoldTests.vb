@@ -27,8 +27,8 @@ Public Class ExportManifoldTests
         Assert.Equal({"NET-1"}, oXml.Descendants("Net").Select(Function(n) n.Attribute("Net_Name").Value).ToArray())
     End Sub
 
-    ''' <summary>In one session on a hose: Env across it (two ports), the property manager opened after it (then, on the drawing
-    ''' opened again, before it), PICK of each envelope port, SAE-6 typed as its Cavity Name in the palette and a unique Item ID,
+    ''' <summary>In one session on a hose: Env across it (two ports) with the property manager opened before it on the drawing the
+    ''' host started with (then on the drawing opened again), PICK of each envelope port, SAE-6 typed as its Cavity Name in the palette and a unique Item ID,
     ''' then EXpManifold: the ports are written with that cavity.</summary>
     <Fact>
     Public Sub EXpManifoldWritesTheCavityTypedForEnvPortsInThePropertyManager()
@@ -36,7 +36,7 @@ Public Class ExportManifoldTests
         Dim oTyped As New TypedLines
         Dim oHost As New AcadHost.Host(oTyped, New StringWriter())
         oHost.Start({"ObvaRia.dll", "HyDrawCADManifoldInterface.dll"}.Select(Function(f) Path.Combine(ManifoldDrawing.Dir, f)), oDrawing.DrawingPath)
-        For Each Typed As String() In {New String() {"Env", "-2,-2", "4,2", "PropertyManager"}, New String() {"OPEN " & oDrawing.DrawingPath, "Env", "-2,-2", "4,2"}}
+        For Each Typed As String() In {New String() {"PropertyManager", "Env", "-2,-2", "4,2"}, New String() {"OPEN " & oDrawing.DrawingPath, "Env", "-2,-2", "4,2"}}
             oTyped.Lines.AddRange(Typed)
             oHost.Run()
             Dim oDoc As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
