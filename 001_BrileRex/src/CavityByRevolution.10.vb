@@ -96,7 +96,7 @@ Partial Public Class CavityByRevolution
         End If
         ' Keeps the plug's original depth, so the increase applied below can be passed to
         ' UpdateLastStepDepth.
-        iDepth = orificePlugCavity.Circle0Depth
+        iDepth = evaluateCircleDia(orificePlugCavity.Circle0Depth)
         dDia = 0
         iCnt = 1
         ' Finds the plug's first non-zero step diameter from circle 1 upward. The only exit is a
@@ -259,7 +259,7 @@ Partial Public Class CavityByRevolution
             ' remap circle 12 operations.
             iCavityCircleDefCound = iPartSketchDataCount
             '========================================
-            MOrificePlug.UpdateLastStepDepth(orificePlugCavity, CDbl(orificePlugCavity.Circle0Depth) - iDepth)
+            MOrificePlug.UpdateLastStepDepth(orificePlugCavity, evaluateCircleDia(orificePlugCavity.Circle0Depth) - iDepth)
             ' From here on, iDepth is the plug depth after any increase above.
             iDepth = evaluateCircleDia(orificePlugCavity.Circle0Depth)
 
@@ -344,7 +344,9 @@ Partial Public Class CavityByRevolution
 
             ' Cancelling returns before anything in the part is deleted. The in-memory plug data
             ' updated above stays changed.
-            If MachiningSeqForm.ShowDialog(oOrificePlugFormObj) = Windows.Forms.DialogResult.OK Then
+            Dim MachiningSeqResult As Windows.Forms.DialogResult = MachiningSeqForm.ShowDialog(oOrificePlugFormObj)
+            MachiningSeqForm.Dispose()
+            If MachiningSeqResult = Windows.Forms.DialogResult.OK Then
                 alignEntity = oFace
                 ' The face is kept as a safe entity so it survives the host deletion and rebuild
                 ' below. It is turned back into oFace before the plug is created.
@@ -501,10 +503,11 @@ Partial Public Class CavityByRevolution
                         If dhCavityData.PrepareCavityForRead = True Then
 
 
-                            ' Collection keys must be unique. Two footprint cavities with the same
-                            ' PortApplicationName make Add throw, and that throw is not caught
-                            ' here.
-                            orificeSlotGrooveColl.Add(dhCavityData.CavityID, "k-" & dhCavityData.PortApplicationName)
+                            ' Collection keys must be unique, so only the first footprint cavity
+                            ' with a given PortApplicationName is added.
+                            If Not orificeSlotGrooveColl.Contains("k-" & dhCavityData.PortApplicationName) Then
+                                orificeSlotGrooveColl.Add(dhCavityData.CavityID, "k-" & dhCavityData.PortApplicationName)
+                            End If
 
                             orificeUCOpCollColl = dhCavityData.GetAllUnderCutsAttachedToCavity
 
