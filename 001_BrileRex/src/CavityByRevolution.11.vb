@@ -309,8 +309,10 @@ Partial Public Class CavityByRevolution
             smForm.SWHandle = swApp.ActiveDoc.ActiveView.GetViewHWnd()
             smForm.SWApp = swApp
 
+            Dim smResult As System.Windows.Forms.DialogResult = smForm.ShowDialog(oOrificePlugFormObj)
+            smForm.Dispose()
             ' Cancelling returns True before anything in the model is changed.
-            If (smForm.ShowDialog(oOrificePlugFormObj) = System.Windows.Forms.DialogResult.OK) Then
+            If (smResult = System.Windows.Forms.DialogResult.OK) Then
                 swTmpEnt = CType(swTmpFace, Entity)
                 ' A safe entity keeps the face reference usable across the deletions and
                 ' rebuild below. It is turned back into swTmpFace before the plug is created.
@@ -443,16 +445,8 @@ Partial Public Class CavityByRevolution
 
             ' Tree and graphics updates stay off during the bulk reads and deletions, and are
             ' switched back on before the plug is created.
-            partDoc.FeatureManager.EnableFeatureTree = False
-            partDoc.FeatureManager.EnableFeatureTreeWindow = False
-            partDoc.ActiveView.EnableGraphicsUpdate = False
-
             Dim dPreviousLength As Double
             Dim dPreviousWid As Double
-
-            ' Read before the parent is deleted, then passed to CreateOrificePlugOnCavityHI.
-            dPreviousLength = evaluateCircleDia(selectedCavityData.CavityXDim)      'dPreviousLength is X coord of selected feature
-            dPreviousWid = evaluateCircleDia(selectedCavityData.CavityYDim)         'dPreviousWid is y coord of selected feature
 
             Dim allORingsGrooveCFeat As Collection = New Collection
             Dim allUnderCutsCFeat As Collection = New Collection
@@ -460,6 +454,15 @@ Partial Public Class CavityByRevolution
             Dim allUnderCutsData As Collection = New Collection
             Dim allCavitiesOfFootprintCFeat As Collection = New Collection
             Dim allCavityNames As Collection = New Collection
+
+            partDoc.FeatureManager.EnableFeatureTree = False
+            partDoc.FeatureManager.EnableFeatureTreeWindow = False
+            partDoc.ActiveView.EnableGraphicsUpdate = False
+            Try
+
+            ' Read before the parent is deleted, then passed to CreateOrificePlugOnCavityHI.
+            dPreviousLength = evaluateCircleDia(selectedCavityData.CavityXDim)      'dPreviousLength is X coord of selected feature
+            dPreviousWid = evaluateCircleDia(selectedCavityData.CavityYDim)         'dPreviousWid is y coord of selected feature
 
             ' Undercut and O-ring data is read now because the parent's features are deleted
             ' below, and it is passed to CopyUCAndOrings afterwards. Built-in undercuts of
@@ -617,9 +620,11 @@ Partial Public Class CavityByRevolution
                 Next
             End If
 
+            Finally
             partDoc.FeatureManager.EnableFeatureTree = True
             partDoc.FeatureManager.EnableFeatureTreeWindow = True
             partDoc.ActiveView.EnableGraphicsUpdate = True
+            End Try
 
             swTmpFace = swTmpEnt
             swTmpEnt = Nothing
