@@ -31,6 +31,7 @@ Partial Public Class CavityByRevolution
         If Not CreateOrificeDataNode Then
             xmlAssyMainElem = xmlDoc.DocumentElement
         Else
+            xmlDoc.RemoveAll()
             xmlAssyMainElem = xmlDoc.CreateElement("OrificeData")
             xmlDoc.AppendChild(xmlAssyMainElem)
         End If
