@@ -35,6 +35,8 @@ Partial Public Class CavityByRevolution
                                       Optional ByRef CavityXDim As Double = 0, _
                                       Optional ByRef CavityYDim As Double = 0)
 
+        Dim bRecordingUndo As Boolean = False
+        Dim bRestoreAutoDim As Boolean = False, bSavedAutoDim As Boolean = False
         Try
             ' Both branches set the same trimmed ID. It prefixes the new feature names as
             ' "<ID>-<application name>".
@@ -74,6 +76,7 @@ Partial Public Class CavityByRevolution
                 ' From here every exit must finish the undo recording. Each failure branch
                 ' below first restores the display flags, then finishes the recording.
                 partDoc.Extension.StartRecordingUndoObject()
+                bRecordingUndo = True
                 If MOrificePlug.selectedCavityData.IsVirtual Then
                     ' Free1 carries the ID of the cavity the plug sits in, here and on the
                     ' non-virtual path.
@@ -89,6 +92,7 @@ Partial Public Class CavityByRevolution
                     SetVirtualCavAttribute(swApp, partDoc, swFeatCav, "VirtualParentFeatureID", CStr(MOrificePlug.selectedCavityData.swFeature.GetID))
                     vf.UpdateChildInfoInParent(CStr(MOrificePlug.selectedCavityData.swFeature.GetID), CStr(swFeatCav.GetID))
                     partDoc.Extension.FinishRecordingUndoObject2(resManager.GetString("InsertOrificePlug"), True)
+                    bRecordingUndo = False
                     ' The whole undo list is cleared, including the step just recorded, so a
                     ' virtual insertion leaves nothing to undo.
                     partDoc.ClearUndoList()
@@ -165,6 +169,8 @@ Partial Public Class CavityByRevolution
                     ' The current state of toggle 196 is saved, switched off for the sketch
                     ' edits, and restored after them.
                     Dim isAutoDimEnable As Boolean = swApp.GetUserPreferenceToggle(196)
+                    bSavedAutoDim = isAutoDimEnable
+                    bRestoreAutoDim = True
                     swApp.SetUserPreferenceToggle(196, False)
 
                     oModelView.SuppressWaitCursorDuringRedraw = False
@@ -262,10 +268,12 @@ Partial Public Class CavityByRevolution
                     oModelView.SuppressWaitCursorDuringRedraw = True
                     ' Restores toggle 196 to the value saved before the sketch edits.
                     swApp.SetUserPreferenceToggle(196, isAutoDimEnable)
+                    bRestoreAutoDim = False
                     partDoc.EditRebuild3()
                     oSketchpoint = Nothing : oSketchMainPoint = Nothing : oProfileSketch = Nothing : ocylindersketch = Nothing : swSelData = Nothing
                     ' The rebuild above runs inside the recorded undo step.
                     partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
+                    bRecordingUndo = False
                 End If
             Else
 
@@ -450,6 +458,7 @@ Partial Public Class CavityByRevolution
                 ' Recording for the merged path starts only here, so the structure preparation
                 ' above is not part of the undo step.
                 partDoc.Extension.StartRecordingUndoObject()
+                bRecordingUndo = True
                 oModelView.SuppressWaitCursorDuringRedraw = False
                 partDoc.SetAddToDB(True)
                 partDoc.SetDisplayWhenAdded(False)
@@ -524,6 +533,7 @@ Partial Public Class CavityByRevolution
                     oModelView.SuppressWaitCursorDuringRedraw = True
 
                     partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
+                    bRecordingUndo = False
                     ' As on the separate path, a virtual merge clears the undo list after
                     ' recording.
                     partDoc.ClearUndoList()
@@ -777,10 +787,21 @@ Partial Public Class CavityByRevolution
                 ' A single undo step covers building, rotating and colouring on the merged
                 ' path.
                 partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
+                bRecordingUndo = False
 
             End If
             sCavityData = Nothing : CavStrucCol = Nothing : oSketchpoint = Nothing : oSketchMainPoint = Nothing : oProfileSketch = Nothing : ocylindersketch = Nothing : transform = Nothing
         Catch ex As Exception
+            If bRecordingUndo Then
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                oModelView.EnableGraphicsUpdate = True
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                oModelView.SuppressWaitCursorDuringRedraw = True
+                partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
+            End If
+            If bRestoreAutoDim Then swApp.SetUserPreferenceToggle(196, bSavedAutoDim)
             MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
         End Try
     End Sub
