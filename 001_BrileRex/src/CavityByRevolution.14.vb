@@ -49,6 +49,8 @@ Partial Public Class CavityByRevolution
         '*                            EmbossText - Stamping text for the cavity
         '*                                       
         '* ***********************************************************
+        Dim bUndoStarted As Boolean = False
+        Dim oSavedToggle As Object = Nothing
         Try
 
             'Get the name of the component and store it in ComponentFootprintID 
@@ -112,6 +114,7 @@ Partial Public Class CavityByRevolution
 
                 'Start recording undo object
                 partDoc.Extension.StartRecordingUndoObject()
+                bUndoStarted = True
 
                 'Emboss Text
                 If Not (EmbossText Is Nothing) Then
@@ -424,6 +427,7 @@ Partial Public Class CavityByRevolution
 
                     'For Pasting Cavity Make screen repaintable
                     bSelect = swApp.GetUserPreferenceToggle(196)
+                    oSavedToggle = bSelect
                     ' The preference is saved in bSelect and switched off while the sketch points
                     ' are constrained. It is put back to the saved value at the end of this
                     ' branch.
@@ -741,6 +745,7 @@ Partial Public Class CavityByRevolution
                 ' Undo recording starts only after the data is prepared, so exceptions above reach
                 ' the outer handler with no step open.
                 partDoc.Extension.StartRecordingUndoObject()
+                bUndoStarted = True
 
                 'Make Screen Non repaintable
                 oModelView.SuppressWaitCursorDuringRedraw = False
@@ -1284,6 +1289,16 @@ Partial Public Class CavityByRevolution
             skFPSketchSelection = Nothing
             mTransform = Nothing
         Catch ex As Exception
+            If bUndoStarted Then
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                oModelView.EnableGraphicsUpdate = True
+                oModelView.SuppressWaitCursorDuringRedraw = True
+                If Not (oSavedToggle Is Nothing) Then swApp.SetUserPreferenceToggle(196, CBool(oSavedToggle))
+                partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
+            End If
             MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
         End Try
     End Sub
