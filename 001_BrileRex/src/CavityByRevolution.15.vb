@@ -263,6 +263,7 @@ Partial Public Class CavityByRevolution
             Else
                 MsgBox(resManager.GetString("APartDocumentShouldBeOpenedForThisCommandToRunProperly"),
                                        MsgBoxStyle.Critical, "MDTools")
+                Exit Function
             End If
         End If
         Randomize()
