@@ -150,7 +150,7 @@ Partial Public Class CavityByRevolution
         If swDisplayDimension Is Nothing Then
             swDisplayDimension = CreateDimensionNew(P0, P1, P1.X - 0.0127, OneVal, 0, InvTransform, False)
         End If
-        If swDisplayDimension Is Nothing Then Return False
+        If swDisplayDimension Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
         Dim6 = swDisplayDimension.GetDimension
         ' Half of circle 0's diameter, since only one side of the axis is sketched.
         oLineDia = partDoc.CreateLine2(P1.X, P1.Y, 0, P1.X + PortDimData(0, 0) / 2, P1.Y, 0)
@@ -232,6 +232,8 @@ Partial Public Class CavityByRevolution
                     ' Port edges are rounded with arcs built from this radius. Footprint cavities
                     ' use twice the size.
                     Dim FilletRadius As Double = 1.0E-07 * IIf(oCavityStruct.IsFootPrint, 2, 1)
+                    ' Row 0 ports are measured from oline3 until the wall-end line exists.
+                    If iCounter = 0 Then oline2 = oline3
                     For iCounter3 = 1 To iNrPorts
                         ' The port lies entirely on this row's cylindrical wall, between SinMax
                         ' and PortDistMax, ends included.
@@ -264,7 +266,7 @@ Partial Public Class CavityByRevolution
                             If oDim Is Nothing Then
                                 oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (oPoint.Y + P1.Y) / 2, 0, InvTransform, False)
                             End If
-                            If oDim Is Nothing Then Return False
+                            If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                             Dim1 = oDim.GetDimension()
                             ' Records the port start depth, measured from oline2, in column 1 of
                             ' the port's row.
@@ -309,7 +311,7 @@ Partial Public Class CavityByRevolution
                             If oDim Is Nothing Then
                                 oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (oPoint.Y + P1.Y) / 2, 0, InvTransform, False)
                             End If
-                            If oDim Is Nothing Then Return False
+                            If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                             Dim2 = oDim.GetDimension()
                             oPortDimParametersName(PortData(iCounter3, 2), 2) = Dim2.Name
                             ' When the port ends at the wall's end depth, its end dimension also
@@ -359,7 +361,7 @@ Partial Public Class CavityByRevolution
                                     If oDim Is Nothing Then
                                         oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (oPoint.Y + P1.Y) / 2, 0, InvTransform, False)
                                     End If
-                                    If oDim Is Nothing Then Return False
+                                    If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                                     Dim1 = oDim.GetDimension()
                                     oPortDimParametersName(PortData(iCounter3, 2), 1) = Dim1.Name
                                     Dim oArc1 As SolidWorks.Interop.sldworks.SketchSegment = partDoc.CreateArc2(P1.X + FilletRadius * 10, -PDMin, 0, P1.X, -PDMin + FilletRadius, 0, P1.X, -PDMin - FilletRadius, 0, 1)
@@ -406,7 +408,7 @@ Partial Public Class CavityByRevolution
                                             oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (oPoint.Y + P1.Y) / 2, 0, InvTransform, False)
                                         End If
                                     End If
-                                    If oDim Is Nothing Then Return False
+                                    If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                                     Dim4 = oDim.GetDimension()
                                     oParametersName.Add(Dim4.Name & ";" & "CircleDepth_" & CStr(iCounter))
                                     ' The depth was recorded here, so no port dimension is left to
@@ -430,7 +432,7 @@ Partial Public Class CavityByRevolution
                                         If oDim Is Nothing Then
                                             oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (oPoint.Y + P1.Y) / 2, 0, InvTransform, False)
                                         End If
-                                        If oDim Is Nothing Then Return False
+                                        If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                                         Dim1 = oDim.GetDimension()
                                         oPortDimParametersName(PortData(iCounter3, 2), 1) = Dim1.Name
 
@@ -473,7 +475,7 @@ Partial Public Class CavityByRevolution
                                                 oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (oPoint.Y + P1.Y) / 2, 0, InvTransform, False)
                                             End If
                                         End If
-                                        If oDim Is Nothing Then Return False
+                                        If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                                         Dim4 = oDim.GetDimension()
                                         oParametersName.Add(Dim4.Name & ";" & "CircleDepth_" & CStr(iCounter))
                                         DimTotal = Nothing
@@ -550,7 +552,7 @@ Partial Public Class CavityByRevolution
                                     If oDim Is Nothing Then
                                         oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (oPoint.Y + P1.Y) / 2, 0, InvTransform, False)
                                     End If
-                                    If oDim Is Nothing Then Return False
+                                    If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                                     Dim2 = oDim.GetDimension()
                                     oPortDimParametersName(PortData(iCounter3, 2), 2) = Dim2.Name
                                     If IsTendsToZero(PortDistMax - PortData(iCounter3, 1)) Then
@@ -575,6 +577,7 @@ Partial Public Class CavityByRevolution
                         End If
 
                     Next iCounter3
+                    If iCounter = 0 Then oline2 = Nothing
                     ' The wall has not reached its end depth yet, so the remaining segment is
                     ' drawn and dimensioned as this row's depth. The fourth attempt swaps the
                     ' argument order before giving up.
@@ -612,7 +615,7 @@ Partial Public Class CavityByRevolution
                                 oDim = CreateDimensionNew(P1, oline2, DeltaDim * 0.0254, (oPoint.Y + P1.Y) / 2, 0, InvTransform, False)
                             End If
                         End If
-                        If oDim Is Nothing Then Return False
+                        If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                         Dim4 = oDim.GetDimension()
                         oParametersName.Add(Dim4.Name & ";" & "CircleDepth_" & CStr(iCounter))
                     Else
@@ -654,7 +657,7 @@ Partial Public Class CavityByRevolution
                     If Dim3 Is Nothing Then
                         Dim3 = CreateAngularDimension(oline1, oline, InvTransform)
                     End If
-                    If Dim3 Is Nothing Then Return False
+                    If Dim3 Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                     oParametersName.Add(Dim3.Name & ";" & "CircleAngle_" & CStr(iCounter))
                     P0 = oline.GetStartPoint2
                     P1 = oline.GetEndPoint2
@@ -666,7 +669,7 @@ Partial Public Class CavityByRevolution
                         If swDisplayDimension Is Nothing Then
                             swDisplayDimension = CreateDimensionNew(P1, oline1, 0.0127, P0.Y, 0, InvTransform, True)
                         End If
-                        If swDisplayDimension Is Nothing Then Return False
+                        If swDisplayDimension Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                         Dim5 = swDisplayDimension.GetDimension()
                         oParametersName.Add(Dim5.Name & ";" & "CircleDia_" & CStr(iCounter2))
                     Else
@@ -697,14 +700,14 @@ Partial Public Class CavityByRevolution
                             If oDim Is Nothing Then
                                 oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (P0.Y + P1.Y) / 2, 0, InvTransform, False)
                             End If
-                            If oDim Is Nothing Then Return False
+                            If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                             Dim1 = oDim.GetDimension()
                             oPortDimParametersName(PortData(iCounter3, 2), 1) = Dim1.Name
                             swDisplayDimension = CreateDimensionNew(P1, oline1, 0.0127, P0.Y, 0, InvTransform, True)
                             If swDisplayDimension Is Nothing Then
                                 swDisplayDimension = CreateDimensionNew(P1, oline1, 0.0127, P0.Y, 0, InvTransform, True)
                             End If
-                            If swDisplayDimension Is Nothing Then Return False
+                            If swDisplayDimension Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                             PortDiaMax = RadMin + 2 * (PortDepthMin - PDMax1) * Tan(PortDimData(iCounter, 2))
                             oline = partDoc.CreateLine2(P1.X, P1.Y, 0, Rad0n + PortDiaMax / 2 + 0, -PDMax1, 0)
                             P0 = oline.GetStartPoint2()
@@ -715,14 +718,14 @@ Partial Public Class CavityByRevolution
                             If oDim Is Nothing Then
                                 oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (P0.Y + P1.Y) / 2, 0, InvTransform, False)
                             End If
-                            If oDim Is Nothing Then Return False
+                            If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                             Dim2 = oDim.GetDimension()
                             oPortDimParametersName(PortData(iCounter3, 2), 2) = Dim2.Name
                             swDisplayDimension = CreateDimensionNew(P1, oline1, 0.0127, P0.Y, 0, InvTransform, True)
                             If swDisplayDimension Is Nothing Then
                                 swDisplayDimension = CreateDimensionNew(P1, oline1, 0.0127, P0.Y, 0, InvTransform, True)
                             End If
-                            If swDisplayDimension Is Nothing Then Return False
+                            If swDisplayDimension Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                             DimTotal = swDisplayDimension.GetDimension()
                         Else
                             ' The port starts inside the cone and reaches or passes its end depth,
@@ -740,7 +743,7 @@ Partial Public Class CavityByRevolution
                                 If oDim Is Nothing Then
                                     oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (P0.Y + P1.Y) / 2, 0, InvTransform, False)
                                 End If
-                                If oDim Is Nothing Then Return False
+                                If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                                 Dim1 = oDim.GetDimension()
                                 oPortDimParametersName(PortData(iCounter3, 2), 1) = Dim1.Name
                                 PortDmeterMin = Abs(P1.Y)
@@ -748,7 +751,7 @@ Partial Public Class CavityByRevolution
                                 If swDisplayDimension Is Nothing Then
                                     swDisplayDimension = CreateDimensionNew(P1, oline1, 0.0127, P0.Y, 0, InvTransform, True)
                                 End If
-                                If swDisplayDimension Is Nothing Then Return False
+                                If swDisplayDimension Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                                 DimTotal = swDisplayDimension.GetDimension()
                             Else
                                 ' The port begins at or above the wall end and ends inside the
@@ -765,14 +768,14 @@ Partial Public Class CavityByRevolution
                                     If oDim Is Nothing Then
                                         oDim = CreateDimensionNew(oline2, P1, DeltaDim * 0.0254, (P0.Y + P1.Y) / 2, 0, InvTransform, False)
                                     End If
-                                    If oDim Is Nothing Then Return False
+                                    If oDim Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                                     Dim2 = oDim.GetDimension()
                                     oPortDimParametersName(PortData(iCounter3, 2), 2) = Dim2.Name
                                     swDisplayDimension = CreateDimensionNew(P1, oline1, 0.0127, P0.Y, 0, InvTransform, True)
                                     If swDisplayDimension Is Nothing Then
                                         swDisplayDimension = CreateDimensionNew(P1, oline1, 0.0127, P0.Y, 0, InvTransform, True)
                                     End If
-                                    If swDisplayDimension Is Nothing Then Return False
+                                    If swDisplayDimension Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                                     DimTotal = swDisplayDimension.GetDimension()
                                 End If
                             End If
@@ -789,7 +792,7 @@ Partial Public Class CavityByRevolution
                         If Dim3 Is Nothing Then
                             Dim3 = CreateAngularDimension(oline1, oline, InvTransform)
                         End If
-                        If Dim3 Is Nothing Then Return False
+                        If Dim3 Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                         oParametersName.Add(Dim3.Name & ";" & "CircleAngle_" & CStr(iCounter))
                         P0 = oline.GetStartPoint2
                         P1 = oline.GetEndPoint2
@@ -798,7 +801,7 @@ Partial Public Class CavityByRevolution
                             If swDisplayDimension Is Nothing Then
                                 swDisplayDimension = CreateDimensionNew(P1, oline1, 0.0127, P0.Y, 0, InvTransform, True)
                             End If
-                            If swDisplayDimension Is Nothing Then Return False
+                            If swDisplayDimension Is Nothing Then Return EndCavityWithParamFailed(bUseHiddenLines)
                             Dim5 = swDisplayDimension.GetDimension()
                             oParametersName.Add(Dim5.Name & ";" & "CircleDia_" & CStr(iCounter2))
                         End If
@@ -851,6 +854,13 @@ Partial Public Class CavityByRevolution
         swApp.SetUserPreferenceToggle(9, bUseHiddenLines)
         ' Clears any error left behind by Resume Next, so the caller does not find it in Err.
         If Err.Number Then Call Err.Clear()
+    End Function
+
+    ' Closes the active sketch and puts back toggle 9 before CreateCavityWithParam gives up.
+    Private Function EndCavityWithParamFailed(ByVal bUseHiddenLines As Integer) As Boolean
+        Call partDoc.InsertSketch2(True)
+        swApp.SetUserPreferenceToggle(9, bUseHiddenLines)
+        Return False
     End Function
 
 End Class
