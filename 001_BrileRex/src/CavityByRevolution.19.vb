@@ -451,7 +451,7 @@ Partial Public Class CavityByRevolution
                         End If
                     Next
                     If Not IsTendsToZero(prevZbefore - xProjection) Then
-                        ' This is a single-diameter cavity. One cylinder for the whole depth
+                        ' This is a single-diameter cavity. One cylinder up to the depth
                         ' lDia(0, 1) finishes the hole, the feature is created here, and the
                         ' method returns without reaching the end of the loop.
                         If i = 0 And thetatendofElement1 = 0 Then
@@ -460,7 +460,7 @@ Partial Public Class CavityByRevolution
                                 advHoleArr(0) = CreateCylinderUsingAdvancedHole(partDoc, lDia(i, 0), lDia(i, 1), lDia(i, 2), False, LengthUnit)
                             Else
                                 ReDim Preserve advHoleArr(advHoleArr.Length)
-                                advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, lDia(i, 0), lDia(i, 1), lDia(i, 2), False, LengthUnit)
+                                advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, lDia(i, 0), lDia(i, 1) - prevZbefore, lDia(i, 2), False, LengthUnit)
                             End If
                             prevZbefore = xProjection
                             If foredit = False Then
@@ -736,11 +736,11 @@ Partial Public Class CavityByRevolution
                                             ' halfDiaDiff is half of DiaTolerance, about
                                             ' 0.0000001, so this frustum narrows the diameter by
                                             ' DiaTolerance over its length. Over a length of 0.5
-                                            ' that is atan(0.0000002) ≈ 0.0000002 rad, and
-                                            ' 57.29577951308232 is 180/π.
+                                            ' that is atan(0.0000002) ≈ 0.0000002 rad, passed
+                                            ' in radians like the other angles.
                                             halfDiaDiff = (lDia(i, 0) - (lDia(i, 0) - DiaTolerance)) / 2
                                             ReDim Preserve advHoleArr(advHoleArr.Length)
-                                            advHoleArr(advHoleArr.Length - 1) = CreateConeFrustumUsingAdvancedHole(partDoc, lDia(i, 0), zLen - prevZbefore, Math.Atan(halfDiaDiff / (zLen - prevZbefore)) * 57.29577951308232, LengthUnit)
+                                            advHoleArr(advHoleArr.Length - 1) = CreateConeFrustumUsingAdvancedHole(partDoc, lDia(i, 0), zLen - prevZbefore, Math.Atan(halfDiaDiff / (zLen - prevZbefore)), LengthUnit)
                                         End If
                                     End If
                                 End If
@@ -806,9 +806,9 @@ Partial Public Class CavityByRevolution
                                 Else
                                     ReDim Preserve advHoleArr(advHoleArr.Length)
                                     If i = 12 Then
-                                        advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, lDia(i, 0), xlen2 - prevZbefore, lDia(i, 2), False, LengthUnit)
+                                        advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, ConeFrustumAngleofZ, xlen2 - prevZbefore, lDia(i, 2), False, LengthUnit)
                                     Else
-                                        advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, lDia(i, 0), xlen2 - prevZbefore, lDia(i, 2), True, LengthUnit)
+                                        advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, ConeFrustumAngleofZ, xlen2 - prevZbefore, lDia(i, 2), True, LengthUnit)
                                     End If
                                 End If
                             End If
