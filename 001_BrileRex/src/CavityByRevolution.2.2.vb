@@ -38,6 +38,7 @@ Partial Public Class CavityByRevolution
             swApp.ActiveDoc.SetAddToDB(True)
             swApp.ActiveDoc.SetDisplayWhenAdded(False)
 
+            Try
             If Not oSketch Is Nothing Then
                 Dim oCstamping As New VESTEmbossText985.Stamping(swApp, partDoc, partDoc, LengthUnit)
                 Dim oLayoutVariables As New VESTReadCavityData985.Extensions.classes.LayoutVariables(swApp, partDoc)
@@ -131,14 +132,15 @@ Partial Public Class CavityByRevolution
                 oCstamping = Nothing
                 EmbossText = Nothing
                 oPoint1 = Nothing
-
+            End If
+            Finally
                 swApp.ActiveDoc.SetDisplayWhenAdded(True)
                 swApp.ActiveDoc.SetAddToDB(False)
                 swApp.ActiveDoc.FeatureManager.EnableFeatureTreeWindow = True
 
                 swApp.ActiveDoc.FeatureManager.EnableFeatureTree = True
                 swApp.ActiveDoc.ActiveView.EnableGraphicsUpdate = True
-            End If
+            End Try
         End If
     End Sub
 
