@@ -125,6 +125,13 @@ Partial Public Class CavityByRevolution
             partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOffsetHole"))
             cavstructarr = Nothing
         Catch ex As Exception
+            partDoc.SetDisplayWhenAdded(True)
+            partDoc.SetAddToDB(False)
+            partDoc.FeatureManager.EnableFeatureTree = True
+            partDoc.FeatureManager.EnableFeatureTreeWindow = True
+            oModelView.EnableGraphicsUpdate = True
+            oModelView.SuppressWaitCursorDuringRedraw = True
+            partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOffsetHole"))
             MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
         End Try
 
@@ -379,7 +386,7 @@ Partial Public Class CavityByRevolution
             ' Only the first segment carrying a horizontal relation is collected; the outer loop
             ' exits at once, so oSkSegs holds at most one element.
             For Each oSketchSeg As SketchSegment In oSketch.GetSketchSegments
-                For Each SketchRelation As SketchRelation In oSketchSeg.GetRelations
+                For Each SketchRelation As SketchRelation In If(oSketchSeg.GetRelations, New Object() {})
                     If SketchRelation.GetRelationType = swConstraintType_e.swConstraintType_HORIZONTAL Then
                         ReDim Preserve oSkSegs(i)
                         oSkSegs(i) = oSketchSeg
