@@ -325,6 +325,7 @@ Partial Public Class CavityByRevolution
                 bIsAdvHole_AngleBeta = True
                 If CreateIntoRevolveIfAdvancefailed(oSelectionFace, oSelectionPoint, cavityStructure, strComponentFootprintID, Attname, oSketchPoint, oPlanefeature, swOffsetPlane, oFaceNormal, otempSkSegm, sPortApplicationName, ifeatureCount, oCCRFeature, oWorkPlaneFeature, scaCavID, bIsFootPrint, oCavityStructColl, False, Nothing, "", False, False) = False Then
                     CreateCavityFromStructureDataHole = False
+                    Exit Function
                 End If
             Else
                 ' The code that follows treats oAdvHolefeature as the hole just created. Its first
@@ -1087,7 +1088,7 @@ Partial Public Class CavityByRevolution
                             If Not CreateCavityWithParamHole(bhPnts.CavityStructures.Item(bhPnts.CavityID), oBHMathPnt, otempSkSegm, SkSegBH, oWorkPlaneFeature, oFaceNormalInverse, False, Nothing, 0, Nothing) Then
                                 bBHFailed = True
                                 'Insert all bolt holes as single cavities
-                                For iBHGrp = LBound(varBH) To UBound(varBH)
+                                For iBHGrp = BHIndex To UBound(varBH)
                                     oBHGroup = varBH(iBHGrp)
                                     oBHGroupPnts = varBHPoints(iBHGrp)
                                     If oBHGroup.CavityID IsNot Nothing Then
@@ -1244,8 +1245,11 @@ Partial Public Class CavityByRevolution
                     cavityStructure.FPEnvelopeAngle = CStr(MOrificePlug.evaluateCircleDia(oCavityStructStoreCon.FPEnvelopeAngle))
 
                     If IsDataFromXML Then
-                        If strFPcavitiesNames(i - 1) <> "" Then
-                            strOldFPID = strFPcavitiesNames(i - 1)
+                        For iPnt = 1 To oCavityStructColl.Count
+                            If oCavityStructColl.Item(iPnt).CavityID = cavityStructure.CavityID Then Exit For
+                        Next
+                        If strFPcavitiesNames(iPnt - 1) <> "" Then
+                            strOldFPID = strFPcavitiesNames(iPnt - 1)
                             sFPIDNmVsn = "Att" & strOldFPID
                         Else
                             strOldFPID = strComponentFootprintID & "-" & cavityStructure.PortApplicationName
@@ -1311,6 +1315,7 @@ Partial Public Class CavityByRevolution
                         ' from here on it no longer holds the picked point.
                         ConvertSketchPointtoMathPoint(FpPontExStex, oSelectionPoint)
 
+                        Transform = oFPFeature.GetSpecificFeature2.ModelToSketchTransform
                         oSelectionPoint = oSelectionPoint.MultiplyTransform(Transform.Inverse)
                         partDoc.InsertSketch2(True)
                         tmpEntity = oSelectionFace
@@ -1739,6 +1744,7 @@ Partial Public Class CavityByRevolution
                             oRevfeature = swfeatmngr.FeatureRevolveCut(2 * dPI, False, 0.0#, 0, 0, True, True)
 
                             If oRevfeature Is Nothing Then
+                                swApp.AllowFailedFeatureCreation(False)
                                 If Not SuppressCavityFailureMsg Then
                                     MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
                                 End If
@@ -1808,6 +1814,10 @@ Partial Public Class CavityByRevolution
                                         MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
                                     End If
                                 End If
+                            ElseIf Not AddAttributeFromCavityStruct(cavityStructure, oParametersName, Instance, scaCavID, strAngAlphaParamName, strAngBetaParamName, sunCavLSRef, strFPConLn, oPortDimParametersName, bIsFootPrint) Then
+                                If Not SuppressCavityFailureMsg Then
+                                    MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
+                                End If
                             End If
                         End If
                         Instance = Nothing
@@ -1853,6 +1863,7 @@ Partial Public Class CavityByRevolution
                     Catch exf As Exception
                         ' An error in one revolve cavity only skips that cavity, and features
                         ' already made for it stay in the part.
+                        swApp.AllowFailedFeatureCreation(False)
                         oWorkPlaneFeature = Nothing
                         SkSegBH = Nothing
                         otempSkSegm = Nothing
