@@ -21,7 +21,7 @@ Partial Public Class CavityByRevolution
         ' Get first subfeature
         oFeat = oFeat.GetFirstSubFeature
         ' Get the profile
-        Dim oProfileSketch As SolidWorks.Interop.sldworks.Sketch = oFeat.GetSpecificFeature2
+        Dim oProfileSketch As SolidWorks.Interop.sldworks.Sketch = TryCast(oFeat.GetSpecificFeature2, SolidWorks.Interop.sldworks.Sketch)
 
         ' Only the first sub-feature is checked, and the search then goes into its children,
         ' not its siblings.
