@@ -524,7 +524,7 @@ Partial Public Class CavityByRevolution
                 swfeatmngr = partDoc.FeatureManager
                 partDoc.ClearSelection2(True)
                 ' Failed-feature creation is switched on only for the revolve and switched
-                ' back off after a successful one at 469.
+                ' back off after it, whether or not the revolve succeeds.
                 swApp.AllowFailedFeatureCreation(True)
                 swSelMgr.EnableContourSelection = True
                 AObj = partDoc.Extension.SelectByID2(oSketchPlaneLineFeatureName, "SKETCH", 0, 0, 0, False, 0, Nothing, 0)
@@ -538,6 +538,7 @@ Partial Public Class CavityByRevolution
                     If SuppressCavityFailureMsg = False Then
                         MsgBox(resManager.GetString("UnableToCreateCavity") & vbNewLine & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
                     End If
+                    swApp.AllowFailedFeatureCreation(False)
                     CreateCavityFromStructureData = False
                     Exit Function
                 End If
@@ -591,7 +592,7 @@ Partial Public Class CavityByRevolution
             ' A Nothing instance means the definition still needs its parameters. They are
             ' registered and the instance is made again. An instance without a CavityID
             ' parameter is deleted and rebuilt the same way. An instance that already has
-            ' CavityID is kept without AddAttributeFromCavityStruct.
+            ' CavityID gets the cavity data written to it.
             swAtt = swAttDef.CreateInstance5(partDoc, oRevfeature, Attname, 1, 1)
 
             If swAtt Is Nothing Then
@@ -612,6 +613,10 @@ Partial Public Class CavityByRevolution
                         If SuppressCavityFailureMsg = False Then
                             MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
                         End If
+                    End If
+                ElseIf EnumAndConst.AddAttributeFromCavityStruct(cavityStructure, oParametersName, swAtt, CavityName, strAngAlphaParamName, strAngBetaParamName, strName, strFPConLn, oPortDimParametersName, Is_A_FootPrint) = False Then
+                    If SuppressCavityFailureMsg = False Then
+                        MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
                     End If
                 End If
             End If
@@ -1229,6 +1234,7 @@ Partial Public Class CavityByRevolution
                         If SuppressCavityFailureMsg = False Then
                             MsgBox(resManager.GetString("UnableToCreateCavity") & vbNewLine & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
                         End If
+                        swApp.AllowFailedFeatureCreation(False)
                         CreateCavityFromStructureData = False
                         Exit Function
                     End If
@@ -1352,13 +1358,17 @@ Partial Public Class CavityByRevolution
                                 MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
                             End If
                         End If
+                    ElseIf EnumAndConst.AddAttributeFromCavityStruct(cavityStructure, oParametersName, swAtt, CavityName, strAngAlphaParamName, strAngBetaParamName, strName, strFPConLn, oPortDimParametersName, Is_A_FootPrint) = False Then
+                        If SuppressCavityFailureMsg = False Then
+                            MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
+                        End If
                     End If
                 End If
 
                 swAtt = Nothing
                 swAttDef = Nothing
 
-                Transform = swSketch.ModelToSketchTransform
+                Transform = CType(partDoc.FeatureByName(oSketchPlaneLineFeatureName), Feature).GetSpecificFeature2().ModelToSketchTransform
                 Transform = Transform.Inverse
                 arr(0) = swSkPt.X
                 arr(1) = swSkPt.Y
