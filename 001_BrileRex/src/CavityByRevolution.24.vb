@@ -253,8 +253,9 @@ ErrorHandler:
         oNormalisedVector = oNormVect.Normalise()
 
         oPoint1Vect = swMathUtil.CreateVector(oStartPoint.ArrayData)
-        ' The end point is the start point plus the unit normal, so it lies one model unit along
-        ' it. For example, start (0,0,0) and normal (0,0,2) give (0,0,1).
+        ' The end point is the start point plus the unit normal scaled by dLength, so it lies
+        ' dLength model units along it. For example, start (0,0,0), normal (0,0,2) and length 1 give (0,0,1).
+        oNormalisedVector = oNormalisedVector.Scale(Pointspacing)
         oPoint1VectAdd = oPoint1Vect.Add(oNormalisedVector)
 
         oEndPoint = oPoint1VectAdd.ConvertToPoint()
