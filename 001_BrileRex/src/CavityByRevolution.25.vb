@@ -81,14 +81,16 @@ Partial Public Class CavityByRevolution
 
         For iCtr = 0 To UBound(sAreaDim)
             ' A marker in a value slot means a record had fewer values than its marker requires.
-            ' The message is shown once per occurrence, and drawing still goes ahead.
+            ' The message is shown once, and the method exits without drawing.
             If sAreaDim(iCtr) = "A" Or sAreaDim(iCtr) = "L" Then
                 MsgBox(resManager.GetString("InvalidEnvelopeData"), MsgBoxStyle.Critical, "MDTools")
+                GoTo ExitFunction
             End If
         Next
         For iCtr = 0 To UBound(sLineDim)
             If sLineDim(iCtr) = "A" Or sLineDim(iCtr) = "L" Then
                 MsgBox(resManager.GetString("InvalidEnvelopeData"), MsgBoxStyle.Critical, "MDTools")
+                GoTo ExitFunction
             End If
         Next
 
@@ -215,6 +217,7 @@ Partial Public Class CavityByRevolution
             End If
         Next
 
+        CreateEnvelope = True
         oLine = Nothing
         oArc = Nothing
         Dispdim = Nothing
@@ -285,11 +288,13 @@ ExitFunction:
         For iCtr = 0 To UBound(sAreaDim)
             If sAreaDim(iCtr) = "A" Or sAreaDim(iCtr) = "L" Then
                 MsgBox(resManager.GetString("InvalidEnvelopeData"), MsgBoxStyle.Critical, "MDTools")
+                GoTo ExitFunction
             End If
         Next
         For iCtr = 0 To UBound(sLineDim)
             If sLineDim(iCtr) = "A" Or sLineDim(iCtr) = "L" Then
                 MsgBox(resManager.GetString("InvalidEnvelopeData"), MsgBoxStyle.Critical, "MDTools")
+                GoTo ExitFunction
             End If
         Next
 
@@ -401,6 +406,7 @@ ExitFunction:
             End If
         Next
 
+        CreateEnvelope = True
         oLine = Nothing
         oArc = Nothing
         Dispdim = Nothing
