@@ -260,6 +260,7 @@ Partial Public Class CavityByRevolution
                 End If
                 ' Reset here so a failed cavity leaves the flag as it was at the start.
                 SkipColoringOnInsert = False
+                IsCallFromConvert = False
                 UpgradePrvCavityForConvert = False
                 Exit Function
             End If
@@ -280,7 +281,7 @@ Partial Public Class CavityByRevolution
             ' GetErrorCode2 returns the error code and writes its ByRef flag, which is True when
             ' the problem is only a warning. So this step runs only for a real error, not a
             ' warning. The True set just above is overwritten by the call.
-            If oCavFeat.GetErrorCode2(IsCavityWithEmptyFeatures) <> 0 Then
+            If oCavFeat IsNot Nothing AndAlso oCavFeat.GetErrorCode2(IsCavityWithEmptyFeatures) <> 0 Then
                 If IsCavityWithEmptyFeatures = False Then
                     Dim oVESTLayoutVar As VESTReadCavityData985.Extensions.classes.LayoutVariables = New VESTReadCavityData985.Extensions.classes.LayoutVariables(swApp, partDoc)
                     oVESTLayoutVar.ShiftCavityCenterPointToResolveFeatureErrorOnConvert(oCavFeat, LengthUnit)
@@ -298,7 +299,7 @@ Partial Public Class CavityByRevolution
 
             End Try
 
-            If oCavFeat.GetErrorCode2(IsCavityWithEmptyFeatures) <> 0 Then
+            If oCavFeat IsNot Nothing AndAlso oCavFeat.GetErrorCode2(IsCavityWithEmptyFeatures) <> 0 Then
                 If IsCavityWithEmptyFeatures = False Then
                     Dim oVESTLayoutVar As VESTReadCavityData985.Extensions.classes.LayoutVariables = New VESTReadCavityData985.Extensions.classes.LayoutVariables(swApp, partDoc)
                     ' Second attempt, reached only if the first shift left an error. It repeats
@@ -320,7 +321,7 @@ Partial Public Class CavityByRevolution
 
             End Try
 
-            If oCavFeat.GetErrorCode2(IsCavityWithEmptyFeatures) <> 0 Then
+            If oCavFeat IsNot Nothing AndAlso oCavFeat.GetErrorCode2(IsCavityWithEmptyFeatures) <> 0 Then
                 If IsCavityWithEmptyFeatures = False Then
                     Dim oVESTLayoutVar As VESTReadCavityData985.Extensions.classes.LayoutVariables = New VESTReadCavityData985.Extensions.classes.LayoutVariables(swApp, partDoc)
                     oVESTLayoutVar.ShiftCavityCenterPointToResolveFeatureErrorByMultipler(oCavFeat, LengthUnit, 100)
@@ -332,7 +333,7 @@ Partial Public Class CavityByRevolution
                 End If
             End If
 
-            If oCavFeat.GetErrorCode2(IsCavityWithEmptyFeatures) <> 0 Then
+            If oCavFeat IsNot Nothing AndAlso oCavFeat.GetErrorCode2(IsCavityWithEmptyFeatures) <> 0 Then
                 If IsCavityWithEmptyFeatures = False Then
                     Dim oVESTLayoutVar As VESTReadCavityData985.Extensions.classes.LayoutVariables = New VESTReadCavityData985.Extensions.classes.LayoutVariables(swApp, partDoc)
                     ' Last attempt: the center point goes back to its original position. The
@@ -446,6 +447,7 @@ Partial Public Class CavityByRevolution
                 ' conversion still reports success.
                 UpgradePrvCavityForConvert = True
                 SkipColoringOnInsert = False
+                IsCallFromConvert = False
                 Exit Function
             End If
 
