@@ -20,6 +20,7 @@ Partial Public Class CavityByRevolution
         End If
 
         oModelView.EnableGraphicsUpdate = False
+        Try
 
         If Not swFeat Is Nothing Then
             Dim oEmb As New VESTEmbossText985.Stamping(swApp, partDoc, partDoc, LengthUnit)
@@ -112,6 +113,9 @@ Partial Public Class CavityByRevolution
             TextPoint = Nothing
             oModelView.EnableGraphicsUpdate = True
         End If
+        Finally
+            oModelView.EnableGraphicsUpdate = True
+        End Try
 
     End Sub
 
