@@ -169,9 +169,16 @@ Partial Public Class CavityByRevolution
                 Dim SlotIDMachining As String = oSlotCavityColl.Item(oSlotIndexInColl).CavityID
                 Dim isBuiltInUC As Boolean = oSlotCavityColl.Item(oSlotIndexInColl).IsBuiltInUC
                 If CutAndPaste = False Then
-                    ' CompCounter starts at 0 on each call, so a copied slot's component ID always
-                    ' ends in "_SL_0".
-                    CompID = oCavityStruct.ComponentID & "_SL_" & CompCounter.ToString
+                    ' CompCounter counts the earlier slots in the collection that belong to the
+                    ' same cavity, so each copied slot gets its own component ID suffix. A
+                    ' footprint's cavities share the component ID, so their slots also carry the
+                    ' port application name, e.g. M1_A_SL_0.
+                    For prevIndex As Integer = 1 To oSlotIndexInColl - 1
+                        If oSlotCavityColl.Item(prevIndex).Free1.ToUpperInvariant = attachedToCavityID.ToUpperInvariant Then
+                            CompCounter += 1
+                        End If
+                    Next
+                    CompID = oCavityStruct.ComponentID & IIf(oCavityStruct.IsFootPrint, "_" & oCavityStruct.PortApplicationName, "") & "_SL_" & CompCounter.ToString
                     CompCounter += 1
                     SlotIDMachining = GetGUID()
                 End If
@@ -189,7 +196,7 @@ Partial Public Class CavityByRevolution
                 DrawSlot(CP, attachedToCavityID, oSlotCavityColl.Item(oSlotIndexInColl).Circle0Dia, oSlotCavityColl.Item(oSlotIndexInColl).Circle0Depth, _
                          oSlotCavityColl.Item(oSlotIndexInColl).Circle0Angle, oSlotCavityColl.Item(oSlotIndexInColl).AngleAlpha, _
                          oSlotCavityColl.Item(oSlotIndexInColl).Port1NetName, CompID, GetMachiInfoInArray(oSlotCavityColl.Item(oSlotIndexInColl)), _
-                         oSlotCavityColl.Item(oSlotIndexInColl).CavityIDMachining, oSlotCavityColl.Item(oSlotIndexInColl).CavityID)
+                         oSlotCavityColl.Item(oSlotIndexInColl).CavityIDMachining, SlotIDMachining)
 
             End If
         Catch ex As Exception
@@ -248,7 +255,7 @@ Partial Public Class CavityByRevolution
             newSlot = Nothing
             parentCavity = Nothing
         Catch ex As Exception
-
+            MsgBox("The following error occurred while creating the Cavity Slot" & ControlChars.NewLine & Err.Description & ".", MsgBoxStyle.OkOnly, "MDTools")
         End Try
     End Sub
 
