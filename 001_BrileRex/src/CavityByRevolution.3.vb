@@ -313,10 +313,14 @@ Partial Public Class CavityByRevolution
             MsgBox(ex.Message)
         Finally
             ' Both library connections are opened at the start of the Try block and closed here on
-            ' every path.
-            oCavityLibrary.CloseConn()
+            ' every path where they were opened.
+            If oCavityLibrary IsNot Nothing Then
+                oCavityLibrary.CloseConn()
+            End If
             oCavityLibrary = Nothing
-            oCavityAddon.CloseConn()
+            If oCavityAddon IsNot Nothing Then
+                oCavityAddon.CloseConn()
+            End If
             oCavityAddon = Nothing
 
 
@@ -523,11 +527,15 @@ Partial Public Class CavityByRevolution
         Catch ex As Exception
 
         Finally
-            oCavityLibrary.CloseConn()
+            If oCavityLibrary IsNot Nothing Then
+                oCavityLibrary.CloseConn()
+            End If
             oCavityLibrary = Nothing
 
 
-            oCavityAddon.CloseConn()
+            If oCavityAddon IsNot Nothing Then
+                oCavityAddon.CloseConn()
+            End If
             oCavityAddon = Nothing
         End Try
     End Sub
