@@ -354,9 +354,10 @@ CloseApp:
             partDoc.FeatureManager.EnableFeatureTreeWindow = False
             oModelView.EnableGraphicsUpdate = False
             ' AttachedStampings pairs sketch names (keys) with cavity GUIDs (values); Keys(i) and
-            ' Values(i) line up because both enumerate in the same order. An exception anywhere in
-            ' the loop ends all remaining stampings, since the only handler is outside it.
+            ' Values(i) line up because both enumerate in the same order. An exception while
+            ' handling one stamping ends only that stamping; the loop goes on with the next.
             For i = 0 To AttachedStampings.Count - 1
+                Try
                 Dim swFeature As Feature = swLayoutVariables.GetCavityWithGUID(swApp, AttachedStampings.Values(i))
                 Dim swSketchfeat As Sketch
                 Dim oSketchName As String
@@ -431,6 +432,9 @@ CloseApp:
                         End If
                     End If
                 End If
+                Catch ex As Exception
+
+                End Try
             Next
 
         Catch ex As Exception
