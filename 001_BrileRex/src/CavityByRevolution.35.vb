@@ -60,7 +60,7 @@ Partial Public Class CavityByRevolution
             ' the rest, trimmed and upper-cased. Faces owned by a feature with the same base name
             ' as otempFeat are skipped. Example: a 15-character name is compared on its first 6
             ' characters.
-            If Left(CType(oFace.GetFeature, Object).Name, Len(CType(oFace.GetFeature, Object).Name) - (Len(System.Convert.ToString("BHGroup")) + 2)).Trim.ToUpper = Left(otempFeat.Name, Len(otempFeat.Name) - (Len(System.Convert.ToString("BHGroup")) + 2)).Trim.ToUpper Then
+            If Left(CType(oFace.GetFeature, Object).Name, Math.Max(0, Len(CType(oFace.GetFeature, Object).Name) - (Len(System.Convert.ToString("BHGroup")) + 2))).Trim.ToUpper = Left(otempFeat.Name, Math.Max(0, Len(otempFeat.Name) - (Len(System.Convert.ToString("BHGroup")) + 2))).Trim.ToUpper Then
 
             Else
 
@@ -71,6 +71,9 @@ Partial Public Class CavityByRevolution
                     For Each oEdge In oFace.GetEdges
 
                         oCircleCurve = oEdge.GetCurve
+                        If oCircleCurve Is Nothing OrElse Not oCircleCurve.IsCircle Then
+                            Continue For
+                        End If
                         ' The first three CircleParams values are the circle centre in model
                         ' coordinates.
                         vCenterPt = oCircleCurve.CircleParams
@@ -160,6 +163,7 @@ Partial Public Class CavityByRevolution
                                             oSkParam = CType(oSkAtt.GetParameter("HoleCavityID"), SolidWorks.Interop.sldworks.Parameter)
                                             If oSkParam Is Nothing Then
                                                 status = oSkAtt.Delete(True)
+                                                oSkAtt = Nothing
                                                 status = oSkAttSets.AddParameter("HoleCavityID", swParamType_e.swParamTypeString, 0, 0)
                                                 status = oSkAttSets.AddParameter("PortApplicationName", swParamType_e.swParamTypeString, 0, 0)
                                                 status = oSkAttSets.AddParameter("HoleFootprintID", swParamType_e.swParamTypeString, 0, 0)
@@ -177,9 +181,11 @@ Partial Public Class CavityByRevolution
                                     End If
 
 
-                                    ' Created again after the definition is registered, so the
+                                    ' Created here when no valid instance exists yet, so the
                                     ' writes below go to a valid instance.
-                                    oSkAtt = oSkAttSets.CreateInstance5(partDoc, oFeature, sName, 1, swInConfigurationOpts_e.swThisConfiguration)
+                                    If oSkAtt Is Nothing Then
+                                        oSkAtt = oSkAttSets.CreateInstance5(partDoc, oFeature, sName, 1, swInConfigurationOpts_e.swThisConfiguration)
+                                    End If
 
 
                                     oSkParam = CType(oSkAtt.GetParameter("HoleCavityID"), SolidWorks.Interop.sldworks.Parameter)
@@ -387,7 +393,7 @@ ContinueCircleLoop:
 
             For Each swCSSkelSketchSegment In oSubFeatureSketch.GetSketchSegments()
 
-                For Each swSketchRelation In swCSSkelSketchSegment.GetRelations()
+                For Each swSketchRelation In If(swCSSkelSketchSegment.GetRelations(), New Object() {})
 
                     ' Takes the first segment that carries a relation of this type and stops
                     ' searching.
