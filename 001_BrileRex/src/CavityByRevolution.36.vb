@@ -645,6 +645,7 @@ Partial Public Class CavityByRevolution
             oRevfeature = swfeatmngr.FeatureRevolveCut(2 * PI, False, 0, 0, 0, True, True)
 
             If oRevfeature Is Nothing Then
+                swApp.AllowFailedFeatureCreation(False)
                 If SuppressCavityFailureMsg = False Then
                     MsgBox(resManager.GetString("UnableToCreateCavity") & vbNewLine & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
                 End If
@@ -730,7 +731,7 @@ Partial Public Class CavityByRevolution
         Else
             Parameter = Attr.GetParameter("CavityID")
             ' An existing instance without a CavityID parameter is deleted and rebuilt. One that
-            ' has CavityID is left as it is.
+            ' has CavityID gets the cavity data written to it.
             If Parameter Is Nothing Then
                 nState = Attr.Delete(True)
                 EnumAndConst.CreateAttributeFromCavityStructNew(cavityStructure, CavityAttribute)
@@ -740,6 +741,10 @@ Partial Public Class CavityByRevolution
                     If SuppressCavityFailureMsg = False Then
                         MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
                     End If
+                End If
+            ElseIf EnumAndConst.AddAttributeFromCavityStruct(cavityStructure, oParametersName, Attr, strFootPID, strAngAlphaParamName, strAngBetaParamName, myparamname, strFPConLn, oPortDimParametersName, bIsFootprint) = False Then
+                If SuppressCavityFailureMsg = False Then
+                    MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
                 End If
             End If
         End If
