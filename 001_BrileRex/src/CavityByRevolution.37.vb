@@ -59,6 +59,7 @@ Partial Public Class CavityByRevolution
         swApp.ActiveDoc.FeatureManager.EnableFeatureTreeWindow = False
         swApp.ActiveDoc.SetAddToDB(True)
         swApp.ActiveDoc.SetDisplayWhenAdded(False)
+        Try
 
         If Not retCavityFeature Is Nothing Then
             Dim mStamping As New Stamping(swApp, partDoc, partDoc, LengthUnit)
@@ -90,11 +91,13 @@ Partial Public Class CavityByRevolution
             oPoint = Nothing
         End If
 
+        Finally
         swApp.ActiveDoc.SetDisplayWhenAdded(True)
         swApp.ActiveDoc.SetAddToDB(False)
         swApp.ActiveDoc.FeatureManager.EnableFeatureTreeWindow = True
         swApp.ActiveDoc.FeatureManager.EnableFeatureTree = True
         swApp.ActiveDoc.ActiveView.EnableGraphicsUpdate = True
+        End Try
     End Sub
 
     Private Function GetParentStructureDataFromCavDataForEmbossSchematic(ByVal selectedCavityData As CavityData) As CCavityStructure
