@@ -100,8 +100,8 @@ Partial Public Class CavityByRevolution
                         If (BHFeat IsNot Nothing) Then
                             ' Only an extrusion or cut face is accepted as the opposite face, and
                             ' a cut that is a stamping is rejected. Each Exit Sub ends the whole
-                            ' run. Holes already inserted stay, but the constraint step below
-                            ' never runs for them.
+                            ' run before any hole is inserted; in the loop below the same checks
+                            ' end the loop, and the holes inserted so far are still constrained.
                             If (BHFeat.GetTypeName.ToUpperInvariant = "Extrusion".ToUpperInvariant) Or (BHFeat.GetTypeName.ToUpperInvariant = "Cut".ToUpperInvariant) Then
                                 If (BHFeat.GetTypeName.ToUpperInvariant = "Cut".ToUpperInvariant) Then
                                     Dim layoutvariables As New LayoutVariables
@@ -122,8 +122,8 @@ Partial Public Class CavityByRevolution
                 Dim mathUtility As MathUtility = CType(swApp.GetMathUtility, MathUtility)
                 ' The new hole starts at the point on the found face nearest the cavity center.
                 ' Its minimum depth is the distance between those two points.
-                Dim NearestPt As MathPoint = GetNearestPointOnFace(mathUtility, FoundFaceObject, circlecenter.ArrayData(0), circlecenter.ArrayData(1), circlecenter.ArrayData(2))
-                If Not isBHCounterBore Then
+                Dim NearestPt As MathPoint = If(FoundFaceObject Is Nothing, Nothing, GetNearestPointOnFace(mathUtility, FoundFaceObject, circlecenter.ArrayData(0), circlecenter.ArrayData(1), circlecenter.ArrayData(2)))
+                If FoundFaceObject IsNot Nothing AndAlso Not isBHCounterBore Then
                     ' Picks the first entry whose ComponentID contains neither DRL nor PLG,
                     ' ignoring case. That entry is then rewritten in place as a standalone BH with
                     ' a fresh CavityID.
@@ -149,7 +149,7 @@ Partial Public Class CavityByRevolution
                     End If
 
 
-                Else
+                ElseIf FoundFaceObject IsNot Nothing Then
                     For Each CCStruct As CCavityStructure In CounterBoreColl
                         Dim tempCCstrct As CCavityStructure = CCavityStructure.ReadFromString(CCStruct.GetString)
 
@@ -227,7 +227,9 @@ Partial Public Class CavityByRevolution
                         Next
                         If Loopexit Then Exit For
                     Next
+                    If Not Loopexit Then TempOCavityDat = Nothing
                 End If
+                If TempOCavityDat Is Nothing Then Continue For
 
 
                 Dim stepOff As Double = 0.00001
@@ -276,23 +278,24 @@ Partial Public Class CavityByRevolution
                                 If BHFeat.GetTypeName.ToUpperInvariant = "Cut".ToUpperInvariant Then
                                     Dim layoutvariables As New LayoutVariables
                                     If layoutvariables.IsStamping(BHFeat) Then
-                                        Exit Sub
+                                        Exit For
                                     End If
                                 End If
                             Else
-                                Exit Sub
+                                Exit For
                             End If
                         Else
-                            Exit Sub
+                            Exit For
                         End If
                     End If
 
                 End If
+                If FoundFaceObject Is Nothing Then Continue For
                 Dim mathUtility As MathUtility = CType(swApp.GetMathUtility, MathUtility)
                 Dim NearestPt As MathPoint = GetNearestPointOnFace(mathUtility, FoundFaceObject, circlecenter.ArrayData(0), circlecenter.ArrayData(1), circlecenter.ArrayData(2))
 
                 If Not isBHCounterBore Then
-                    Dim ThroughCCavityStructure As CCavityStructure = ThroughBHList.FirstOrDefault(Function(t) t.ComponentID.ToUpperInvariant.Contains("DRL") = False AndAlso t.ComponentID.ToUpperInvariant.Contains("PLG") = False)
+                    Dim ThroughCCavityStructure As CCavityStructure = CCavityStructure.ReadFromString(ThroughBHList.FirstOrDefault(Function(t) t.ComponentID.ToUpperInvariant.Contains("DRL") = False AndAlso t.ComponentID.ToUpperInvariant.Contains("PLG") = False).GetString)
                     ThroughCCavityStructure.CavityID = GetGUID()
                     ThroughCCavityStructure.FootPrintID = ""
                     ThroughCCavityStructure.IsFootPrint = False
