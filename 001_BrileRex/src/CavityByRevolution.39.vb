@@ -56,6 +56,7 @@ Partial Public Class CavityByRevolution
                     Dim arBoltHoleSketchPts As Object = boltHoleSketch.GetSketchPoints()
                     Dim ipoints As Int16
                     Dim boHoleCenter As SketchPoint = Nothing
+                    Dim bCenterFound As Boolean = False
                     For ipoints = 0 To UBound(arBoltHoleSketchPts)
                         boHoleCenter = arBoltHoleSketchPts(ipoints)
                         ''Comparing with the center of BoltHole
@@ -64,13 +65,17 @@ Partial Public Class CavityByRevolution
                                    IsTendsToZero(boltHoleCenterInSketch.ArrayData(2) - boHoleCenter.Z)) _
                                      Then
                             ' Pushing the counter past the upper bound ends the loop and keeps
-                            ' boHoleCenter on the matching point. If nothing matches, boHoleCenter
-                            ' is left on the last point examined.
+                            ' boHoleCenter on the matching point. If nothing matches, the
+                            ' constraint is skipped.
+                            bCenterFound = True
                             ipoints = UBound(arBoltHoleSketchPts) + 1
                         End If
                     Next
 
                     transBoltHole = Nothing
+                    If Not bCenterFound Then
+                        Return
+                    End If
 
                     Dim oppositeCavitySketch As Sketch = Nothing
                     boltHoleCavity.GetCavitySelectionSketch(oppositeCavitySketch)
