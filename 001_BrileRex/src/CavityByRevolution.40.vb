@@ -154,6 +154,7 @@ Partial Public Class CavityByRevolution
                         tmpCavData1.SetMachineDia(2, [oR].MachineDia2)
                         tmpCavData1.SetMachineDepth(2, [oR].MachineDepth2)
                         tmpCavData1.CavityIDMachining = [oR].MachiningID
+                        tmpCavData1.Update()
                     End If
                     tmpCavData1 = Nothing
                 End If
