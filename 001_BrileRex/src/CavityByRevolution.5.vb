@@ -90,6 +90,8 @@ Partial Public Class CavityByRevolution
                     pntFound = oCavity.CavityCenterModelCord(oCenterpnt)
                     If pntFound Then
 
+                    Else
+                        Continue For
                     End If
                 Else
                     oCenterpnt = oCavity.getCavityCenterPointOnFace(swApp.GetMathUtility)
@@ -99,7 +101,8 @@ Partial Public Class CavityByRevolution
                 X = 0
                 Y = 0
                 z = 0
-                Dim vPoints() As Double = Nothing
+                ' Without a face mapping for the cavity, the engraving keeps its own offset.
+                Dim vPoints() As Double = {StampEng.DiffInXCor, StampEng.DiffInYcor, StampEng.DiffInZcor}
 
                 'XSL
                 Dim facename As String = CommonFunctions.DecideActualFaceSide(oface)
@@ -145,8 +148,11 @@ Partial Public Class CavityByRevolution
                 oUtility.AttachSWEvents(partDoc, 1)
                 ' This call runs while AttachSWEvents is set to 1, and the setting goes back to 0
                 ' right after.
-                Obj.CreateStampingText(Cpnt, oface, StampEng.StampName, oCavity.swFeature, CommonFunctions.CDouble(CStr(StampEng.TextRotation)), False, Nothing, SideOSketchPlane, Nothing, StampEng.DepthOfCut)
-                oUtility.AttachSWEvents(partDoc, 0)
+                Try
+                    Obj.CreateStampingText(Cpnt, oface, StampEng.StampName, oCavity.swFeature, CommonFunctions.CDouble(CStr(StampEng.TextRotation)), False, Nothing, SideOSketchPlane, Nothing, StampEng.DepthOfCut)
+                Finally
+                    oUtility.AttachSWEvents(partDoc, 0)
+                End Try
 
 
                 Obj = Nothing
