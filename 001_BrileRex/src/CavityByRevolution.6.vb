@@ -230,6 +230,8 @@ Partial Public Class CavityByRevolution
                 Else
                     If CavityData1.GetFootPrintParentCavity(FPFeature) = True Then
                         FPCavityData = New CavityData(swApp, FPFeature, partDoc, LengthUnit)
+                    Else
+                        Exit Function
                     End If
                 End If
 
@@ -316,6 +318,8 @@ Partial Public Class CavityByRevolution
                 Else
                     If CavityData2.GetFootPrintParentCavity(FPFeature) = True Then
                         FPCavityData = New CavityData(swApp, FPFeature, partDoc, LengthUnit)
+                    Else
+                        Exit Function
                     End If
                 End If
 
@@ -915,9 +919,9 @@ Partial Public Class CavityByRevolution
 
         End Try
 
-        ' Is compares the two face references, so the same-side identifier is recorded only when
-        ' both arguments refer to the same face object.
-        If FaceObj1 Is FaceObj2 Then
+        ' IsSame compares the two faces, so the same-side identifier is recorded only when
+        ' both arguments refer to the same face.
+        If swApp.IsSame(FaceObj1, FaceObj2) = swObjectEquality.swObjectSame Then
             Call StoreChangeIdentifier(swApp, partDoc, eChangeInPart.Cavity_Swap_on_same_side, bIsFootprint, bHasTip, bIsResize, False, bHasGroovesNon10mmDepth, bHasUndercut, bHasGrooves10mmDepth, False)
         Else
             Call StoreChangeIdentifier(swApp, partDoc, eChangeInPart.Cavity_Swap_on_opposite_side, bIsFootprint, bHasTip, bIsResize, False, bHasGroovesNon10mmDepth, bHasUndercut, bHasGrooves10mmDepth, False)

@@ -655,6 +655,8 @@ namespace SolidWorks.Interop.sldworks
     {
         static readonly Frame frame = new Frame();
         public Frame IFrameObject() => frame;
+        /// <summary>Whether two references name the same model object; the stand-in's safe entities are the objects themselves.</summary>
+        public int IsSame(object object1, object object2) => (int)(ReferenceEquals(object1, object2) ? swObjectEquality.swObjectSame : swObjectEquality.swObjectNotSame);
     }
 
     public partial class Frame
@@ -672,6 +674,7 @@ namespace SolidWorks.Interop.sldworks
 
 namespace SolidWorks.Interop.swconst
 {
+    public enum swObjectEquality { swObjectNotSame = 0, swObjectSame = 1 }
     public enum swBodyType_e { swAllBodies = -1, swSolidBody = 0, swSheetBody = 1 }
     public enum swDeleteSelectionOptions_e { swDelete_Absorbed = 1, swDelete_Children = 2 }
     public enum swRefPlaneReferenceConstraints_e { swRefPlaneReferenceConstraint_Parallel = 1, swRefPlaneReferenceConstraint_Perpendicular = 2, swRefPlaneReferenceConstraint_Coincident = 4, swRefPlaneReferenceConstraint_Distance = 8 }
