@@ -45,7 +45,7 @@ Partial Public Class CavityByRevolution
                                     ' the footprint are not copied.
                                     CopyUCOringIfExistsForCavity(CavIDColl.Item("k-" & CavData.PortApplicationName), _
                                                                  CavData, UCcoll, _
-                                                                 OringColl, True, CutAndPaste)
+                                                                 OringColl, copyAllUC, CutAndPaste)
                                 End If
                             Next
                         End If
@@ -54,7 +54,7 @@ Partial Public Class CavityByRevolution
                         ' throws here.
                         CopyUCOringIfExistsForCavity(CavIDColl.Item(1), _
                                                      CavityData, UCcoll, _
-                                                     OringColl, True, CutAndPaste)
+                                                     OringColl, copyAllUC, CutAndPaste)
                     End If
                 End If
             End If
