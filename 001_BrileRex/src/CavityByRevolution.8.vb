@@ -31,7 +31,7 @@ Partial Public Class CavityByRevolution
         Dim bResultOfVestCodeWithMajorChange As Boolean
         Dim cFPparentCavData As CavityData
         Dim swFPParentFeature As Feature
-        Dim lstStampingIDs As List(Of String)
+        Dim lstStampingIDs As New List(Of String)
         Dim cCavArray() As CCavityStructure
         Dim cCavInfo1 As CCavityStructure
         Dim strFPAngle As String
@@ -371,6 +371,7 @@ Partial Public Class CavityByRevolution
         ' are off. Every later exit must undo all of this and finish the undo record, as the
         ' failure branches below do.
         partDoc.Lock()
+        Try
         swFeatureManager = partDoc.FeatureManager
         partDoc.Extension.StartRecordingUndoObject()
         oModelView.SuppressWaitCursorDuringRedraw = False
@@ -653,6 +654,9 @@ Partial Public Class CavityByRevolution
                         partDoc.SetDisplayWhenAdded(True)
                         partDoc.SetAddToDB(False)
                         oModelView.SuppressWaitCursorDuringRedraw = True
+                        If mdlInsertCavity.objMDToolsBrowser IsNot Nothing Then
+                            mdlInsertCavity.objMDToolsBrowser.differUpdate = False
+                        End If
                         partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("ReplaceCavity"))
                         partDoc.UnLock()
                         InsertCavityReplace = True
@@ -680,6 +684,9 @@ Partial Public Class CavityByRevolution
                         partDoc.SetDisplayWhenAdded(True)
                         partDoc.SetAddToDB(False)
                         oModelView.SuppressWaitCursorDuringRedraw = True
+                        If mdlInsertCavity.objMDToolsBrowser IsNot Nothing Then
+                            mdlInsertCavity.objMDToolsBrowser.differUpdate = False
+                        End If
                         partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("ReplaceCavity"))
                         partDoc.UnLock()
                         InsertCavityReplace = True
@@ -922,6 +929,22 @@ Partial Public Class CavityByRevolution
 
         End Try
 
+        Catch
+            If swFeatureManager IsNot Nothing Then
+                swFeatureManager.EnableFeatureTree = True
+                swFeatureManager.EnableFeatureTreeWindow = True
+            End If
+            oModelView.EnableGraphicsUpdate = True
+            partDoc.SetDisplayWhenAdded(True)
+            partDoc.SetAddToDB(False)
+            oModelView.SuppressWaitCursorDuringRedraw = True
+            If mdlInsertCavity.objMDToolsBrowser IsNot Nothing Then
+                mdlInsertCavity.objMDToolsBrowser.differUpdate = False
+            End If
+            partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("ReplaceCavity"))
+            partDoc.UnLock()
+            Throw
+        End Try
         ' UnLock comes before EditRebuild3, and graphics are re-enabled only after the rebuild, so
         ' the model redraws once. The undo record is closed last so the rebuild and the change
         ' identifier belong to the same step.
