@@ -11,7 +11,7 @@ Partial Public Class CavityByRevolution
                                             Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0) As Boolean
 
         ''''''Sometimes part gets converted to an assy if another part is active in this internal LR doc.Internal LR doc type is 1..So return in this case
-        If partDoc.GetType() <> SwConst.swDocumentTypes_e.swDocPART Then
+        If partDoc Is Nothing OrElse partDoc.GetType() <> SwConst.swDocumentTypes_e.swDocPART Then
             ' partDoc is cleared before returning, so it has to be set again before the next
             ' command in this class uses it.
             partDoc = Nothing
@@ -126,7 +126,7 @@ Partial Public Class CavityByRevolution
                                             Optional ByRef oInsertionPoint As MathPoint = Nothing) As Boolean
 
         ''''''Sometimes part gets converted to an assy if another part is active in this internal LR doc.Internal LR doc type is 1..So return in this case
-        If partDoc.GetType() <> SwConst.swDocumentTypes_e.swDocPART Then Return False
+        If partDoc IsNot Nothing AndAlso partDoc.GetType() <> SwConst.swDocumentTypes_e.swDocPART Then Return False
 
 
         If partDoc Is Nothing Then
