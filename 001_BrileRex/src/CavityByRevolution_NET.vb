@@ -321,7 +321,7 @@ Partial Public Class CavityByRevolution
                                     Dim oORCavity As New CORing
                                     oORData.PopulateCavityObject(oORCavity)
                                     If IsCalledFromCopyMultiple Then
-                                        oORData.CavityIDMachining = "?"
+                                        oORCavity.MachiningID = "?"
                                     End If
 
                                     oORCavity.IsBuiltInOR = oORData.IsBulitInOR
@@ -511,7 +511,7 @@ Partial Public Class CavityByRevolution
                     End Try
                     If Not oCVOrificeCollFootPrint Is Nothing Then
                         For Each obj As CavityData In oCVOrificeCollFootPrint
-                            If obj.Free1 = oCavData1.CavityID Then
+                            If obj.Free1.ToUpperInvariant.Trim = oCavData1.CavityID.ToUpperInvariant.Trim Then
                                 Dim oOStruct As New VESTCavityStructure985.CCavityStructure
                                 OCavStructCollforRedo.Add(obj.swFeature, obj.CavityID)
                                 ReadEmbossText(swApp, oEmbossCol, obj, partDoc)
@@ -579,6 +579,11 @@ Partial Public Class CavityByRevolution
 
                 End If
             End If
+        End If
+
+        If oCavityStruct Is Nothing Then
+            partDoc.UnLock()
+            GoTo Exitfunc
         End If
 
         If Not oCavityStruct.IsFootPrint Then ' insert call for cavity, footprint insert call is in create cavity from structure call
@@ -766,6 +771,7 @@ Partial Public Class CavityByRevolution
                 Catch ex As Exception
                     ' do nothing
                 End Try
+                CreateCopyofCavity = True
                 GoTo Exitfunc
 
 
@@ -915,6 +921,10 @@ Partial Public Class CavityByRevolution
                 ' The feature is fetched by name again after the undercuts, slots, engravings and
                 ' orifices are added, so the tail works on the current feature object.
                 oFeatout = CObj(partDoc).FeatureByName(strComponentFootprintID & "-" & oCavityStruct.CavityType)
+                ' BHGroup(AdvHoleWzd) & (Single-FaceCavity or FootPrint with single Face BHGroup) are same
+                If oFeatout Is Nothing Then
+                    oFeatout = CObj(partDoc).FeatureByName(strComponentFootprintID)
+                End If
             End If
 
         Else  'foot print
@@ -1141,6 +1151,7 @@ Partial Public Class CavityByRevolution
                     ' do nothing
                 End Try
 
+                CreateCopyofCavity = True
                 GoTo Exitfunc
 
 
@@ -1382,7 +1393,7 @@ Partial Public Class CavityByRevolution
             Dim blnCalledFromFullRead As Boolean = True ' To prevent log message if error code is 2 or 5
             ' GetErrorCode2 sets the ByRef flag. The center point is shifted and the cavity
             ' recoloured only when the flag comes back False.
-            If oFeatout.GetErrorCode2(blnCalledFromFullRead) <> 0 Then
+            If Not oFeatout Is Nothing AndAlso oFeatout.GetErrorCode2(blnCalledFromFullRead) <> 0 Then
                 If blnCalledFromFullRead = False Then
                     Dim oLayoutVars As New LayoutVariables(swApp, partDoc)
                     oLayoutVars.ShiftCavityCenterPointToResolveFeatureError(oFeatout, LengthUnit)
@@ -1410,11 +1421,13 @@ Partial Public Class CavityByRevolution
                 End If
             End If
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
         End Try
 
 
         oFeatout = Nothing
+        CreateCopyofCavity = True
 
 Exitfunc:
     End Function

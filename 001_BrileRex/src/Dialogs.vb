@@ -445,7 +445,7 @@ Public Class frmCopyCavity
         Next
         If oCav Is Nothing OrElse oFace Is Nothing OrElse oPoint Is Nothing Then Return False
         Dim oCavity As New CavityByRevolution(swApp, partDoc, lengthUnit)
-        ' CreateCopyofCavity gives no result (its value stays False); its own messages tell a failure.
+        ' CreateCopyofCavity's own messages tell a failure.
         oCavity.CreateCopyofCavity(oFace, oPoint, oCav, Trim(txtComponentID.Text), bCutCavity)
         Return True
     End Function
