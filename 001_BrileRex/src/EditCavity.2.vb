@@ -182,8 +182,7 @@ errHandler:
         Dim blnFound As Boolean
         Dim strFeatName() As String
         Dim strmessage As String
-        ' If an exception is caught, nothing is returned, so the function yields False, meaning
-        ' "no duplicate".
+        ' If an exception is caught, it is passed on to the caller.
         Try
             objfeatureMangr = model.FeatureManager
             objFeaturenames = CType(objfeatureMangr.FeatureStatistics.FeatureNames, Object())
@@ -231,7 +230,7 @@ errHandler:
                 Return blnFound
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
     Public Sub InsertCavityfromSchematic(ByVal oCavity() As Cavity, ByRef success As Boolean, ByVal UseLibraryData As Boolean, Optional ByVal AttachedStampingText As VelviNex.EmbossText = Nothing, Optional ByVal CreateOutline As Boolean = False, Optional ByVal FlushXDrill As Boolean = False)
