@@ -204,9 +204,9 @@ Partial Public Class EditCavity
                 vCavityByRevolution.CheckAndInsertUnderCutForCavity(vCavityStructure, oFeatureObj, oLibHandle, oAddOnLibrary)
             Catch ex As Exception
             Finally
-                oLibHandle.CloseConn()
+                If oLibHandle IsNot Nothing Then oLibHandle.CloseConn()
                 oLibHandle = Nothing
-                oAddOnLibrary.CloseConn()
+                If oAddOnLibrary IsNot Nothing Then oAddOnLibrary.CloseConn()
                 oAddOnLibrary = Nothing
             End Try
             '
@@ -275,9 +275,9 @@ Partial Public Class EditCavity
                 vCavityByRevolution.CheckAndInsertUnderCutForCavity(vCavityStructure, oFeatureObj, oLibHandle, oAddOnLibrary)
             Catch ex As Exception
             Finally
-                oLibHandle.CloseConn()
+                If oLibHandle IsNot Nothing Then oLibHandle.CloseConn()
                 oLibHandle = Nothing
-                oAddOnLibrary.CloseConn()
+                If oAddOnLibrary IsNot Nothing Then oAddOnLibrary.CloseConn()
                 oAddOnLibrary = Nothing
             End Try
             '
