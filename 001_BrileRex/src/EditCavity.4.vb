@@ -741,6 +741,7 @@ Partial Public Class EditCavity
                 exitfeat = swFeatureManager.FeatureRevolveCut(PI * 2, False, 0, 0, 0, True, True)
 
                 If exitfeat Is Nothing Then
+                    swApp.AllowFailedFeatureCreation(False)
                     If Not flag Then
                         MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & _
                                resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), _
@@ -829,6 +830,12 @@ Partial Public Class EditCavity
                     End If
 
 
+                Else
+                    If AddAttributeFromCavityStruct(cavityStructure, oCreateSlot.oParametersName, attribute, cavID, dim2, plnName, planeDimName, dim3, oCreateSlot.oPortDimParametersName, IsStructure) = False Then
+                        If Not flag Then
+                            MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
+                        End If
+                    End If
                 End If
 
             End If
@@ -1038,7 +1045,7 @@ Partial Public Class EditCavity
             End If
         End If
 
-        Return returnValue
+        Return retVal
     End Function
 
 
