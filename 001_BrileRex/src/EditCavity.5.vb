@@ -621,6 +621,7 @@ Partial Public Class EditCavity
                         If boolstatus1 = False Then
                             MsgBox(resManager.GetString("UnableToCreateCavity") + vbCrLf + resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
                         End If
+                        swApp.AllowFailedFeatureCreation(False)
                         Return False
                     End If
 
@@ -670,8 +671,8 @@ Partial Public Class EditCavity
 
                 ' When no instance comes back, parameters are defined from the structure and the
                 ' instance is created again. An existing instance without a CavityID parameter is
-                ' deleted and rebuilt the same way. One that has it is kept as is, and no data is
-                ' added to it. The dimension names collected above go into the attribute.
+                ' deleted and rebuilt the same way. One that has it is kept and filled. The
+                ' dimension names collected above go into the attribute.
                 If oAttr Is Nothing Then
 
                     EnumAndConst.CreateAttributeFromCavityStructNew(cavityStructure, cavAttDef)
@@ -699,6 +700,10 @@ Partial Public Class EditCavity
                             End If
                         End If
 
+                    ElseIf Not EnumAndConst.AddAttributeFromCavityStruct(cavityStructure, CavityData1.oParametersName, oAttr, originalCavId, strDim3, strDim2, strOffsetDimName, strDim1, CavityData1.oPortDimParametersName, isFootPrint) Then
+                        If boolstatus1 = False Then
+                            MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
+                        End If
                     End If
                 End If
                 oAttr = Nothing
@@ -736,7 +741,9 @@ Partial Public Class EditCavity
 
                 Else
                 End If
+                CreateChildInclinedCavityFromStructureDataHole = True
             Catch ex As Exception
+                swApp.AllowFailedFeatureCreation(False)
                 swWorkPlaneFeat = Nothing
                 swSecondarySketchSeg = Nothing
                 swAxisSketchSeg = Nothing
