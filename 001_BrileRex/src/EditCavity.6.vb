@@ -82,12 +82,14 @@ Partial Public Class EditCavity
     ''' revolve cut. Every exception is swallowed, so a failure ends the rebuild silently.
     ''' </summary>
     Public Sub ReCreateBHGroupToRevNew(ByVal swApp As SldWorks, ByVal oPartDoc As ModelDoc2, ByVal oCavityData As Object, ByVal oLengthUnit As swLengthUnit_e, Optional ByVal oParentFeat As Feature = Nothing, Optional ByVal IsFailedFeature As Boolean = False, Optional ByVal isCallFromParentBH As Boolean = False, Optional ByVal isParentRevCut As Boolean = False)
+        Dim oCavityByRevolution As CavityByRevolution = Nothing
+        Dim bUpdatesDisabled As Boolean = False
         Try
             Dim oSelFace As Face = Nothing
             Dim oCenterPoint As MathPoint = Nothing
             Dim oSelCollection As New Collection
             Dim oMainCavityData As CavityData = Nothing
-            Dim oCavityByRevolution As New CavityByRevolution(swApp, oPartDoc, oLengthUnit)
+            oCavityByRevolution = New CavityByRevolution(swApp, oPartDoc, oLengthUnit)
             Dim oCavityStructure As CCavityStructure = Nothing
             Dim FootPrintName As String = Nothing
             Dim sNameOfCavity As String = oCavityData.ComponentID
@@ -158,6 +160,7 @@ Partial Public Class EditCavity
             oPartDoc.FeatureManager.EnableFeatureTree = False
             oPartDoc.FeatureManager.EnableFeatureTreeWindow = False
             oCavityByRevolution.oModelView.EnableGraphicsUpdate = False
+            bUpdatesDisabled = True
             Dim oEntity As Entity
             oEntity = oSelFace
             ' A safe entity is kept so the face can still be used after the deletes below; it is
@@ -196,9 +199,9 @@ Partial Public Class EditCavity
                 End If
             Next
             ' The envelope is redrawn only outside the parent-BH and revolve-cut paths, and only
-            ' when BH1 data was found.
+            ' when BH1 data and the main cavity data were found.
             If Not isCallFromParentBH And Not isParentRevCut Then
-                If Not oCavStruct4FpEnvelope Is Nothing Then
+                If Not oCavStruct4FpEnvelope Is Nothing AndAlso Not oMainCavityData Is Nothing Then
                     'Create Obh BASE ENVELOPE and add reference of cavity ID 
                     Dim oFeature As Feature
                     Dim oSketch As Sketch
@@ -310,6 +313,15 @@ Partial Public Class EditCavity
             oPartDoc.EditRebuild3()
 
         Catch ex As Exception
+            If bUpdatesDisabled Then
+                mdlCutOrCopyAndPasteCavity.IsFeatureFailedCutOrCopy = False
+                oPartDoc.FeatureManager.EnableFeatureTree = True
+                oPartDoc.FeatureManager.EnableFeatureTreeWindow = True
+                oCavityByRevolution.oModelView.EnableGraphicsUpdate = True
+                oPartDoc.SetDisplayWhenAdded(True)
+                oPartDoc.SetAddToDB(False)
+                oCavityByRevolution.oModelView.SuppressWaitCursorDuringRedraw = True
+            End If
         End Try
     End Sub
 
