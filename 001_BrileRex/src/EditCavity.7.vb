@@ -95,6 +95,7 @@ Partial Public Class EditCavity
 
                 For Each oCavDat As CavityData In IndividualBoltHoleCollection
                     If oCavDat.IsActiveCavity = True Then
+                        oCavityStructAdd = New CCavityStructure
                         oCavDat.CopyDataInStructure(oCavityStructAdd, True)
                         ''assign angle information inside oCAvitystrucure
                         oCavityStructAdd.AngleBeta = oCavityStruct.AngleBeta
@@ -198,6 +199,7 @@ Partial Public Class EditCavity
 
                 oEnv = GetEnvelopeSketch(swApp, oPartDoc, oParentFeat, False)
                 oEnvelope = GetEnvelopeSketch(swApp, oPartDoc, oParentFeat, True)
+                oPartDoc.ClearSelection2(True)
                 If oEnv IsNot Nothing Then
                     With CType(oEnv, Entity)
                         ' The first select replaces the current selection and the second
@@ -228,7 +230,7 @@ Partial Public Class EditCavity
 
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
