@@ -93,6 +93,7 @@ Public Class FrmOring
         ' The earlier choice is preselected only when all four incoming values are non-empty.
         ' Otherwise the grid's default selection is cleared, so OK returns empty values.
         If DashNumber <> "" And ID <> "" And OD <> "" And ORingWidth <> "" Then
+            DgvOringsData.ClearSelection()
             For Each drvRow As DataGridViewRow In DgvOringsData.Rows
                 If drvRow.Cells(0).Value = DashNumber Then
                     drvRow.Selected = True
