@@ -89,7 +89,7 @@ Partial Public Class PositionEmbossCavity
                 lMaxpoint.z = Math.Round(UperleftmathPoint.ArrayData(2), 4)
             Case 270
                 lPoint = MathPointToPoint3D(EmbossInsertionPoint)
-                Dim lEmbossHeight As Double = CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight) * GetTextLength(oEmboss)
+                Dim lEmbossHeight As Double = -CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight) * GetTextLength(oEmboss)
                 Dim EmbossVector1 As MathVector = ReturnVectorTransform(0, lEmbossHeight, 0)
                 Dim UpperleftMathpoint As MathPoint = PointAccToVector(EmbossVector1, lPoint)
                 lMinPoint.x = Math.Round(UpperleftMathpoint.ArrayData(0), 4)
