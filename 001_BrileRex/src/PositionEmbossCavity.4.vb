@@ -186,7 +186,7 @@ Partial Public Class PositionEmbossCavity
         oFaceEdges = Nothing
         oMathUtil = Nothing
         oPoint = Nothing
-        Dim BiggestDistance As Double = 0
+        Dim BiggestDistance As Double = -1
         Dim BiggestDistancePoint As SolidWorks.Interop.sldworks.MathPoint()
         Dim tmpPoint As SolidWorks.Interop.sldworks.MathPoint
         ReDim BiggestDistancePoint(1)
@@ -268,9 +268,11 @@ Partial Public Class PositionEmbossCavity
         End If
         oPoint = oPoint.AddVector(vect)
 
-        oPoint.ArrayData(0) = Math.Round(oPoint.ArrayData(0), round)
-        oPoint.ArrayData(1) = Math.Round(oPoint.ArrayData(1), round)
-        oPoint.ArrayData(2) = Math.Round(oPoint.ArrayData(2), round)
+        Dim roundedData(2) As Double
+        roundedData(0) = Math.Round(oPoint.ArrayData(0), round)
+        roundedData(1) = Math.Round(oPoint.ArrayData(1), round)
+        roundedData(2) = Math.Round(oPoint.ArrayData(2), round)
+        oPoint.ArrayData = roundedData
         Return oPoint
     End Function
 
