@@ -449,7 +449,7 @@ Public Class frmInsertCavity
                     Exit Sub
                 End If
 
-                cavityLibrary = New CavityLibrary(strLibPath, IIf(lengthUnit = swLengthUnit_e.swINCHES, "INCH", "MM").ToString)
+                cavityLibrary = New CavityLibrary(strLibPath, IIf(lengthUnit = swLengthUnit_e.swMM, "MM", "INCH").ToString)
 
             Catch ex As Exception
                 MsgBox("Invalid library path." & vbCrLf & "Please specify the correct library path.", MsgBoxStyle.Critical, "MDTools")
@@ -1452,7 +1452,7 @@ Public Class frmInsertCavity
             End If
 
             For Index As Integer = 1 To cavityStructures.Count
-                If cavityStructures.Item(Index).CavityType = "CV".ToUpperInvariant Then
+                If cavityStructures.Item(Index).CavityType.ToUpperInvariant = "CV".ToUpperInvariant Then
                     BHCount = BHCount + 1
                 End If
             Next
@@ -1753,8 +1753,8 @@ Public Class frmInsertCavity
     ''' <summary>
     ''' Places cavityStruct and its children at oFaceToInsert and oPointToInsert. isSchematic
     ''' selects the schematic path, which builds virtual or real features. Otherwise the cavity
-    ''' named in the list is inserted. Any exception is swallowed and skips the multiple-cavity step
-    ''' as well.
+    ''' named in the list is inserted. Any exception is reported, closes the form and skips the
+    ''' multiple-cavity step as well.
     ''' </summary>
     Public Sub InsertSelectedCavity(Optional ByVal isSchematic As Boolean = False)
 
@@ -2052,6 +2052,15 @@ Public Class frmInsertCavity
                 ' Clearing the face, point and selection makes the next insertion pick a new face.
                 oPointToInsert = Nothing
                 partDoc.ClearSelection2(True)
+                ' The library connection was closed while collecting data, so it is opened again
+                ' for the next insertion.
+                Try
+                    If cavityLibrary Is Nothing Then
+                        cavityLibrary = New CavityLibrary(mdlInsertCavity.UnqualifyPath(layoutVariable.LibraryPath), IIf(lengthUnit = swLengthUnit_e.swMM, "MM", "Inch").ToString)
+                    End If
+                Catch ex As Exception
+
+                End Try
                 Me.Visible = True
 
                 ' Toggling the box reruns the handler above, so the next insertion gets a fresh
@@ -2071,7 +2080,8 @@ Public Class frmInsertCavity
             cavInsert = Nothing
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
+            Me.Close()
         End Try
 
     End Sub
@@ -2198,6 +2208,7 @@ Public Class frmInsertCavity
         If IsBlankDoc = False Then
             newElementOrificeData = xdoc.DocumentElement
         Else
+            xdoc.RemoveAll()
             newElementOrificeData = xdoc.CreateElement("OrificeData")
             xdoc.AppendChild(newElementOrificeData)
         End If
