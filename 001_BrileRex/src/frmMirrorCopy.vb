@@ -195,6 +195,7 @@ Public Class frmMirrorCopy
                     nMaxWidth = w
                 End If
             Next
+            g.Dispose()
             g = Nothing
             oFont = Nothing
             oComboBox.DropDownWidth = nMaxWidth
@@ -294,6 +295,7 @@ Public Class frmMirrorCopy
                 For Each cstruct As KeyValuePair(Of CCavityStructure, Integer) In oBHTuple
                     AllThroughCavNames = Nothing
                     oCavityNames = Nothing
+                    AllThroughCavitiesByIDList.Clear()
                     Me.DgvChangeBHs.Rows.Add()
                     'Existing cavity
                     Me.DgvChangeBHs.Rows(nRowIdx).Cells(0).Value = GetBHCavityName(cstruct.Key)
@@ -350,6 +352,7 @@ Public Class frmMirrorCopy
                             CBCav.Value = Nothing
                             Me.DgvChangeBHs.Rows(nRowIdx).Cells(3) = CBCav
                             Dim CBLib1 As New DataGridViewComboBoxCell
+                            CBLib1.Items.AddRange(AllThroughCavNames)
                             CBLib1.Value = Nothing
                             Me.DgvChangeBHs.Rows(nRowIdx).Cells(2) = CBLib1
                         End If
@@ -1012,6 +1015,7 @@ Public Class frmMirrorCopy
                     Me.DgvOrings.Rows.Item(e.RowIndex).Tag = omatingsurf.OringInfoObject
                 End If
 
+                omatingsurf.Dispose()
                 omatingsurf = Nothing
                 Me.DgvOrings.ClearSelection()
             End If
@@ -1468,7 +1472,7 @@ Public Class frmMirrorCopy
     Private Function HandleOringValidation() As Boolean
         For Each row As DataGridViewRow In DgvOrings.Rows
             If row.Cells(2).Value.ToString().ToUpper().Trim() = TextSelect.ToUpper() Then ' EN-1115
-                Dim Res = MsgBox(resManager.GetString("ORingsNotSelectedForThePorts") & vbNewLine & resManager.GetString("DoYouWantToContinue"), MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, "MDTools")
+                Dim Res = MsgBox(resManager.GetString("ORingsNotSelectedForThePorts") & vbNewLine & resManager.GetString("DoYouWantToContinue"), MsgBoxStyle.YesNo + MsgBoxStyle.Question, "MDTools")
                 If Res = MsgBoxResult.Yes Then
                     Return True
                 End If
