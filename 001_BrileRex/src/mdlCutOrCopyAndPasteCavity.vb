@@ -88,9 +88,9 @@ Module mdlCutOrCopyAndPasteCavity
         Catch ex As Exception
 
         Finally
-            oCavityLibrary.CloseConn()
+            If oCavityLibrary IsNot Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityLibraryAddOns.CloseConn()
+            If oCavityLibraryAddOns IsNot Nothing Then oCavityLibraryAddOns.CloseConn()
             oCavityLibraryAddOns = Nothing
         End Try
 
@@ -297,9 +297,9 @@ Module mdlCutOrCopyAndPasteCavity
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-            oCavityLibrary.CloseConn()
+            If oCavityLibrary IsNot Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityLibraryAddOns.CloseConn()
+            If oCavityLibraryAddOns IsNot Nothing Then oCavityLibraryAddOns.CloseConn()
             oCavityLibraryAddOns = Nothing
         End Try
 
@@ -623,12 +623,13 @@ Module mdlCutOrCopyAndPasteCavity
                 Dim Feat As Feature = Nothing
                 ' The main structure is used when its port application matches the row (trimmed,
                 ' case-insensitive); otherwise the first matching member of the collection is
-                ' used. With no match, Feat stays Nothing.
+                ' used. With no match, the row is skipped.
                 Dim oPortCavityStruct As VESTCavityStructure985.CCavityStructure = _
                     If(oCavityStruct.PortApplicationName.ToUpperInvariant = Trim(CStr(dataRow.Cells(0).Value)).ToUpperInvariant, _
                        oCavityStruct, _
                        CType(oCavityStructColl, IEnumerable).Cast(Of VESTCavityStructure985.CCavityStructure).FirstOrDefault( _
                            Function(oStruct) oStruct.PortApplicationName.ToUpperInvariant = Trim(CStr(dataRow.Cells(0).Value)).ToUpperInvariant))
+                If oPortCavityStruct Is Nothing Then Continue For
                 If oPortCavityStruct IsNot Nothing Then
                     Feat = CType(partDoc, Object).FeaturebyName(String.Format("{0}-{1}", oCavityStruct.ComponentID, oPortCavityStruct.PortApplicationName))
                 End If
@@ -682,16 +683,16 @@ Module mdlCutOrCopyAndPasteCavity
                     ' Only the first two machining steps (slots 0 to 7) are written to a modelled
                     ' groove; any further rows are not stored on it.
                     If UBound(MachineOperations, 1) >= 3 Then
-                        oGrooveData.SetMachineOperation(1, MachineOperations(0).Trim)
-                        oGrooveData.SetMachineTool(1, MachineOperations(1).Trim)
-                        oGrooveData.SetMachineDia(1, MachineOperations(2).Trim)
-                        oGrooveData.SetMachineDepth(1, MachineOperations(3).Trim)
+                        oGrooveData.SetMachineOperation(1, Trim(MachineOperations(0)))
+                        oGrooveData.SetMachineTool(1, Trim(MachineOperations(1)))
+                        oGrooveData.SetMachineDia(1, Trim(MachineOperations(2)))
+                        oGrooveData.SetMachineDepth(1, Trim(MachineOperations(3)))
                     End If
                     If UBound(MachineOperations, 1) >= 7 Then
-                        oGrooveData.SetMachineOperation(2, MachineOperations(4).Trim)
-                        oGrooveData.SetMachineTool(2, MachineOperations(5).Trim)
-                        oGrooveData.SetMachineDia(2, MachineOperations(6).Trim)
-                        oGrooveData.SetMachineDepth(2, MachineOperations(7).Trim)
+                        oGrooveData.SetMachineOperation(2, Trim(MachineOperations(4)))
+                        oGrooveData.SetMachineTool(2, Trim(MachineOperations(5)))
+                        oGrooveData.SetMachineDia(2, Trim(MachineOperations(6)))
+                        oGrooveData.SetMachineDepth(2, Trim(MachineOperations(7)))
                     End If
                     oGrooveData = Nothing
                 End If
