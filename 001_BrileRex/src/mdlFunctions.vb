@@ -467,10 +467,9 @@ Module mdlFunctions
         '                The intersection is then located by writing it
         '                as the sum of two vectors     R = o + uv
         u = PlanePoint.Subtract(LinePoint).Dot(PlaneNormal)
-        ' The result lies on the plane only when LineVector has unit length, because u is computed
-        ' with LineVector as given and then applied to its normalised form. A LineVector parallel
-        ' to the plane makes the divisor zero.
-        u = u / LineVector.Dot(PlaneNormal)
+        ' u is computed with the normalised LineVector, the same form it is applied to. A
+        ' LineVector parallel to the plane makes the divisor zero.
+        u = u / LineVector.Normalise().Dot(PlaneNormal)
         Return LinePoint.AddVector(LineVector.Normalise().Scale(u))
 
     End Function
