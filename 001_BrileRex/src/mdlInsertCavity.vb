@@ -208,6 +208,7 @@ Module mdlInsertCavity
                     OffsetDecimal = Nothing
                 End If
                 If CommonFunctions.UCaseN(oCav2Data.CavityType) = "CV" Or CommonFunctions.UCaseN(oCav2Data.CavityType) = "PORT" Then
+                    MaxDepth = 0
                     For i = 11 To 1 Step -1
                         If oCav2Data.GetCircleDepth(i) <> "" Then
                             MaxDepth = CDbl(oCav2Data.GetCircleDepth(i)) + CDbl(oCav2Data.GetCircleDepth(0))
