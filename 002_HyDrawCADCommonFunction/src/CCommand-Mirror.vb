@@ -116,7 +116,7 @@ Partial Public Class CCommand
                 ' Every entity in the definition is edited in place, so every reference to this
                 ' definition shows the change. That is why the sharing check above must run first.
                 Dim acObj As Entity = acTrans.GetObject(idOBJ, OpenMode.ForWrite)
-                If Not TypeOf acObj Is AttributeReference Then
+                If Not TypeOf acObj Is AttributeDefinition Then
                     If TypeOf acObj Is BlockReference Then
                         Dim NewBlkRef = CType(acObj, BlockReference)
                         ''Do Not need to mirror HyDrawDesignNote, cause I have Event handler to update its angle and block orientation
@@ -130,12 +130,12 @@ Partial Public Class CCommand
                     Dim LineEndPoint As Point3d
                     ' Extents are taken after the entity was mirrored, so the local mirror line
                     ' built below lies on the mirrored entity. If GeometricExtents throws, the
-                    ' default Extents3d is used instead.
+                    ' entity keeps only the definition mirror and the loop moves on.
                     Dim Extents3d As Extents3d = New Extents3d
                     Try
                         Extents3d = acObj.GeometricExtents
                     Catch ex As Exception
-
+                        Continue For
                     End Try
                     Dim LineBoundingBoxCenter As Point3d
                     ' The local line runs through the middle of the entity's extents: vertical for
@@ -262,7 +262,7 @@ Partial Public Class CCommand
                         End If
                     End If
                 Else
-                    Dim attDef As AttributeReference = CType(acObj, AttributeReference)
+                    Dim attDef As AttributeDefinition = CType(acObj, AttributeDefinition)
                     ' Attributes whose tag is ITEM#, in any letter case, are left completely
                     ' untouched.
                     If attDef.Tag.ToUpperInvariant <> "ITEM#" Then
