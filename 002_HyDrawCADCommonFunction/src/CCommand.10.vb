@@ -486,6 +486,7 @@ Partial Public Class CCommand
                 trans.Commit()
             Catch ex As System.Exception
                 trans.Abort()
+                acDoc.Editor.WriteMessage(vbLf & "Rotation failed: " & ex.Message & vbLf)
             End Try
         Finally
             ' The lock is released before the transaction is disposed, on both the commit and the
