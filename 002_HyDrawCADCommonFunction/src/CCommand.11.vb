@@ -348,6 +348,7 @@ Partial Public Class CCommand
                 Dim extend As Extents3d = DirectCast(AttClone, Entity).GeometricExtents
                 OldBodyWidth = extend.MaxPoint.X - extend.MinPoint.X
                 OldBlnRadius = extend.MaxPoint.Y - extend.MinPoint.Y
+                AttClone.Dispose()
                 ' Balloon centre is the middle of the measured box. Example: extents (2,1)-(8,3)
                 ' give width 6, height 2 and centre (5,2,0). Z is forced to 0.
                 ballooncenter = New Point3d(extend.MinPoint.X + OldBodyWidth / 2.0, extend.MinPoint.Y + OldBlnRadius / 2.0, 0.0)
@@ -380,7 +381,7 @@ Partial Public Class CCommand
             While acBlkTblRecEnum.MoveNext()
                 ' Every entity of the definition is opened for write, not just the one returned,
                 ' so this needs a transaction that allows writing.
-                Dim acEnt As Entity = DirectCast(acTrans.GetObject(acBlkTblRecEnum.Current, OpenMode.ForWrite), Entity)
+                Dim acEnt As Entity = DirectCast(acTrans.GetObject(acBlkTblRecEnum.Current, OpenMode.ForWrite, False, True), Entity)
 
                 If TypeOf acEnt Is BlockReference Then
                     Dim acBlkRef As BlockReference = DirectCast(acEnt, BlockReference)
@@ -447,7 +448,7 @@ Partial Public Class CCommand
 
         End If
 
-        acCurSpaceBlkTblRec.UpgradeOpen()
+        If Not acCurSpaceBlkTblRec.IsWriteEnabled Then acCurSpaceBlkTblRec.UpgradeOpen()
         ' Step through the Block table record
         Dim acBlkTblRecEnum As BlockTableRecordEnumerator = acCurSpaceBlkTblRec.GetEnumerator()
 
