@@ -176,6 +176,7 @@ Partial Public Class CCommand
             ' mirroring does not visibly move the subsystem.
             Dim newCenterPt As Point3d = New Point3d(newMinPt.X + (newMaxPt.X - newMinPt.X) / 2, newMinPt.Y + (newMaxPt.Y - newMinPt.Y) / 2, 0)
 
+            ParentBlkRef.UpgradeOpen()
             ParentBlkRef.Position = ParentBlkRef.Position.TransformBy(Matrix3d.Displacement(newCenterPt.GetVectorTo(oldCenterPt)))
 
             ' Regenerates the drawing after the subsystem has been mirrored and re-centred, before
