@@ -184,7 +184,7 @@ Partial Public Class CCommand
         Try
             For Each id As ObjectId In oAttCol
                 If id.IsErased = False Then
-                    Dim oAttRef As AttributeReference = acTrans.GetObject(id, OpenMode.ForWrite)
+                    Dim oAttRef As AttributeReference = acTrans.GetObject(id, OpenMode.ForRead)
                     If Not oAttRef.TextString = "" Then
                         If PosDict.ContainsKey(oAttRef.ObjectId) Then
                             oAttRef.UpgradeOpen()
@@ -219,8 +219,8 @@ Partial Public Class CCommand
             Dim oMirrorMa As Matrix3d
             ' With StackMinPoint (10,0) and StackMaxPoint (30,8), the midpoints are X=20 and Y=4.
             ' A horizontal flip then mirrors about the line x=20.
-            Dim oSymboleMidY As Double = Math.Abs((StackMaxPoint.Y + StackMinPoint.Y) / 2)
-            Dim oSymboleMidX As Double = Math.Abs((StackMaxPoint.X + StackMinPoint.X) / 2)
+            Dim oSymboleMidY As Double = (StackMaxPoint.Y + StackMinPoint.Y) / 2
+            Dim oSymboleMidX As Double = (StackMaxPoint.X + StackMinPoint.X) / 2
             If FlipHorizontal Then
                 oMirrorMa = Matrix3d.Mirroring(New Line3d(New Point3d(oSymboleMidX, StackMaxPoint.Y, 0), New Point3d(oSymboleMidX, StackMinPoint.Y, 0)))
             Else
