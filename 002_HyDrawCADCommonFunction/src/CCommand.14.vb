@@ -49,8 +49,8 @@ Partial Public Class CCommand
 
                     ' Example: with StackMinPoint (0,0) and StackMaxPoint (100,40), MidPointX is
                     ' 50 and MidPointY is 20.
-                    Dim MidPointY As Double = Math.Abs((StackMaxPoint.Y + StackMinPoint.Y) / 2)
-                    Dim MidPointX As Double = Math.Abs((StackMaxPoint.X + StackMinPoint.X) / 2)
+                    Dim MidPointY As Double = (StackMaxPoint.Y + StackMinPoint.Y) / 2
+                    Dim MidPointX As Double = (StackMaxPoint.X + StackMinPoint.X) / 2
 
                     Dim FlipTransForMatrix As Matrix3d
                     Dim StartPoint As Point3d
@@ -94,14 +94,14 @@ Partial Public Class CCommand
                         Dim dbObj As Entity = LocalTrans.GetObject(objID, OpenMode.ForRead)
                         If TypeOf dbObj Is AttributeReference Then
                             Dim attRef As AttributeReference = CType(dbObj, AttributeReference)
-                            ' Dictionary.Add throws if two attributes share a tag. That jumps to
-                            ' the outer Catch and aborts the whole mirror.
-                            dictAttrPositions.Add(attRef.Tag, attRef.Position)
+                            ' If two attributes share a tag, the later one replaces the earlier
+                            ' entry.
+                            dictAttrPositions(attRef.Tag) = attRef.Position
                             'Check if Attribute Reference is inside the block 
                             If AttRefPosIn(acBlkRef, attRef.Position) Then
-                                dictminPoints.Add(attRef.Tag, True)
+                                dictminPoints(attRef.Tag) = True
                             Else
-                                dictminPoints.Add(attRef.Tag, False)
+                                dictminPoints(attRef.Tag) = False
                             End If
                         End If
                     Next
@@ -241,7 +241,7 @@ Partial Public Class CCommand
 
                                     Try
                                         Dim beforehBounds As Extents3d = GetMTextExtents(acMtext)
-                                        acMtext.TransformBy(FlipTransForMatrix)
+                                        acMtext.TransformBy(acBlkRef.BlockTransform.Inverse() * FlipTransForMatrix * acBlkRef.BlockTransform)
                                         acMtext.Location = GetLocationAfterReset(acMtext.Location, beforehBounds, GetMTextExtents(acMtext))
                                     Catch ex As Exception
 
