@@ -62,18 +62,18 @@ Partial Public Class CCommand
 
                             ' Worked example: best-fit extents X 10 to 30 and Y 0 to 8 give a
                             ' vertical line at X = 20 from (20,8) to (20,0), and an attribute at X
-                            ' = 25 lands at X = 15. Z is forced to 0, so the line lies in the XY
-                            ' plane at zero elevation.
-                            Dim mirrorMaxPt As New Point3d(BkrMinPt.X + (BkrMaxPt.X - BkrMinPt.X) / 2.0, BkrMaxPt.Y, 0)
-                            Dim mirrorMinPt As New Point3d(BkrMinPt.X + (BkrMaxPt.X - BkrMinPt.X) / 2.0, BkrMinPt.Y, 0)
+                            ' = 25 lands at X = 15. Z is taken from the attribute, so the line lies
+                            ' at the attribute's own elevation.
+                            Dim mirrorMaxPt As New Point3d(BkrMinPt.X + (BkrMaxPt.X - BkrMinPt.X) / 2.0, BkrMaxPt.Y, oAttref.Position.Z)
+                            Dim mirrorMinPt As New Point3d(BkrMinPt.X + (BkrMaxPt.X - BkrMinPt.X) / 2.0, BkrMinPt.Y, oAttref.Position.Z)
                             Dim mirrorline As New Line3d(mirrorMaxPt, mirrorMinPt)
                             mirrormatrix = Matrix3d.Mirroring(New Line3d(mirrorMaxPt, mirrorMinPt))
                             oAttref.TransformBy(mirrormatrix)
                         Else
                             ' Horizontal line through the middle Y, spanning the full width; for
                             ' example, Y 0 to 8 gives the line Y = 4.
-                            Dim mirrorMaxPt As New Point3d(BkrMinPt.X, BkrMinPt.Y + (BkrMaxPt.Y - BkrMinPt.Y) / 2.0, 0)
-                            Dim mirrorMinPt As New Point3d(BkrMaxPt.X, BkrMinPt.Y + (BkrMaxPt.Y - BkrMinPt.Y) / 2.0, 0)
+                            Dim mirrorMaxPt As New Point3d(BkrMinPt.X, BkrMinPt.Y + (BkrMaxPt.Y - BkrMinPt.Y) / 2.0, oAttref.Position.Z)
+                            Dim mirrorMinPt As New Point3d(BkrMaxPt.X, BkrMinPt.Y + (BkrMaxPt.Y - BkrMinPt.Y) / 2.0, oAttref.Position.Z)
                             mirrormatrix = Matrix3d.Mirroring(New Line3d(mirrorMaxPt, mirrorMinPt))
                             oAttref.TransformBy(mirrormatrix)
 
@@ -108,11 +108,11 @@ Partial Public Class CCommand
                         Dim GemExt As New Extents3d
                         Dim mirrormatrix As Matrix3d
                         Try
-                            ' If the extents can't be computed, the exception is ignored and the
-                            ' default Extents3d is used to build the mirror line.
+                            ' If the extents can't be computed, this nested reference is skipped
+                            ' and the walk goes on with the next entity.
                             GemExt = ent.GeometricExtents
                         Catch ex As Exception
-
+                            Continue For
                         End Try
                         Dim mirrorMaxPt As Point3d
                         Dim mirrorMinPt As Point3d
