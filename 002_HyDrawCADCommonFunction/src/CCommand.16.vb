@@ -83,17 +83,16 @@ Partial Public Class CCommand
 
                         If (TextCenter.X < BasePoint.X) Then
 
-                            ' The gap is built from the absolute values of both coordinates. It
-                            ' therefore equals the plain distance when both X values have the same
-                            ' sign.
-                            Dim DistX As Double = Abs(Abs(BasePoint.X) - Abs(TextCenter.X))
+                            ' The gap is the plain distance between the two X values, whatever
+                            ' their signs.
+                            Dim DistX As Double = Abs(BasePoint.X - TextCenter.X)
                             MovedPts = New Point3d(BasePoint.X + (DistX), TextCenter.Y, 0)
                             TranMatx = Matrix3d.Displacement(TextCenter.GetVectorTo(MovedPts))
 
 
                         Else
 
-                            Dim DistX As Double = Abs(Abs(TextCenter.X) - Abs(BasePoint.X))
+                            Dim DistX As Double = Abs(TextCenter.X - BasePoint.X)
                             MovedPts = New Point3d(BasePoint.X - (DistX), TextCenter.Y, 0)
                             TranMatx = Matrix3d.Displacement(TextCenter.GetVectorTo(MovedPts))
 
@@ -107,7 +106,7 @@ Partial Public Class CCommand
                         ' Y = 2.
                         If (TextCenter.Y > BasePoint.Y) Then
 
-                            Dim DistY As Double = Abs(Abs(BasePoint.Y) - Abs(TextCenter.Y))
+                            Dim DistY As Double = Abs(BasePoint.Y - TextCenter.Y)
 
                             MovedPts = New Point3d(TextCenter.X, BasePoint.Y - DistY, 0)
 
@@ -115,7 +114,7 @@ Partial Public Class CCommand
 
                         Else
 
-                            Dim DistY As Double = Abs(Abs(BasePoint.Y) - Abs(TextCenter.Y))
+                            Dim DistY As Double = Abs(BasePoint.Y - TextCenter.Y)
                             MovedPts = New Point3d(TextCenter.X, BasePoint.Y + DistY, 0)
 
                             TranMatx = Matrix3d.Displacement(TextCenter.GetVectorTo(MovedPts))
@@ -272,7 +271,8 @@ Partial Public Class CCommand
             Return RGBVal \ 256 ^ (Num - 1) And 255
         Else
             'Error-value not in range
-            Return GetRGB(RGBVal - 16777216, Num)
+            If Num < 1 Or Num > 3 Then Throw New ArgumentOutOfRangeException("Num")
+            Return GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
         End If
 
     End Function
@@ -317,12 +317,12 @@ Partial Public Class CCommand
     ''' <summary>
     ''' Rounds a width down to the nearest standard line weight at or below it, with 2.11 and above
     ''' giving LineWeight211. For example, 0.27 is not below 0.25 but is below 0.3, so it returns
-    ''' LineWeight025. The first branch matches only an exact 0.0. A negative value fails that
-    ''' branch and is caught by the "&lt; 0.09" test, returning LineWeight005. Only NaN fails every
+    ''' LineWeight025. The first branch matches 0.0 and any value below 0.05, negatives included,
+    ''' returning LineWeight000. Only NaN fails every
     ''' test and reaches the final Else.
     ''' </summary>
     Public Shared Function SelectLineWeight(ByVal Value As Double) As LineWeight
-        If Value.Equals(0.0) And Value < 0.05 Then
+        If Value.Equals(0.0) Or Value < 0.05 Then
             Return LineWeight.LineWeight000
         ElseIf Value.Equals(0.05) Or Value < 0.09 Then
             Return LineWeight.LineWeight005
