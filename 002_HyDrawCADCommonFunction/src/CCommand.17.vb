@@ -195,7 +195,7 @@ Partial Public Class CCommand
                     If IncludeHyDrawConnection AndAlso sProperty.IsHyDrawConnector(entity) Then
                         Symbols.Add(entity.ObjectId) 'Connection Lines
                     End If
-                    If IncludeEnvelope Then Symbols.Add(entity.ObjectId) 'Envelope
+                    If IncludeEnvelope AndAlso sProperty.IsEnvelope(entity) Then Symbols.Add(entity.ObjectId) 'Envelope
                 ElseIf TypeOf entity Is Arc Then
                     ' Arcs are not checked by SymbolProperty. With IncludeHyDrawConnection set,
                     ' every arc in model space is added.
@@ -268,7 +268,7 @@ Partial Public Class CCommand
                                 End If
                             End If
                         ElseIf TypeOf ent Is Polyline Then
-                            ' Unlike SelectAllSymbols, polylines here must pass IsHyDrawConnector
+                            ' As in SelectAllSymbols, polylines here must pass IsHyDrawConnector
                             ' or IsEnvelope for their flag. A polyline that passes both tests with
                             ' both flags set is added twice.
                             If IncludeHyDrawConnection Then
