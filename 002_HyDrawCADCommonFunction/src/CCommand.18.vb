@@ -39,7 +39,8 @@ Partial Public Class CCommand
             Dim oEnt As Entity
             Try
                 ' Block references are kept when they are valid symbols, and polylines are kept
-                ' when they are envelopes; any other entity type is dropped silently.
+                ' when they are envelopes and IncludeEnvelope is True; any other entity type is dropped
+                ' silently.
                 For Each id As ObjectId In aIds
                     oEnt = acTrans.GetObject(id, OpenMode.ForRead)
                     If TypeOf oEnt Is BlockReference Then
@@ -52,7 +53,7 @@ Partial Public Class CCommand
                             End If
                         End If
                     ElseIf TypeOf oEnt Is Polyline Then
-                        If osymProp.IsEnvelope(oEnt) Then
+                        If IncludeEnvelope AndAlso osymProp.IsEnvelope(oEnt) Then
                             ObjIdCollection.Add(id)
                         End If
                     End If
@@ -510,6 +511,7 @@ Partial Public Class CCommand
                     SymbolObjID = oEnt.ObjectId   'updates the selected symbol objectId
                     acTrans.Commit()
                 Catch ex As Exception
+                    returnValue = False
                     acTrans.Abort()
                 Finally
                     acTrans.Dispose()
@@ -615,9 +617,12 @@ Partial Public Class CCommand
     Private Shared Sub GetPortNameOfShape(ByVal oTrans As Transaction, ByVal oattref As AttributeReference,
                               ByRef oPortName As String, ByRef oPortInternalName As String)
         Try
-            ' Opens the attribute for write inside the caller's transaction; if that fails, the
-            ' Catch below leaves both outputs at the values the caller passed in.
-            oattref.UpgradeOpen()
+            ' Tries to open the attribute for write inside the caller's transaction; if that fails,
+            ' the names are still read with the attribute open for read.
+            Try
+                oattref.UpgradeOpen()
+            Catch
+            End Try
 
             Dim xdataPortName As ResultBuffer = oattref.GetXDataForApplication("DualPortName")
             Dim SecondaryPortName As String
