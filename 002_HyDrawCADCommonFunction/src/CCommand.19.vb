@@ -43,7 +43,12 @@ Partial Public Class CCommand
                         If Not Symbolhandle = String.Empty Then
                             ' The handle is stored as decimal digits, so CLng parses it directly:
                             ' stored text "1234" becomes a handle whose Value is 1234.
-                            Dim oObjectId As ObjectId = acDocument.Database.GetObjectId(False, New Handle(CLng(Symbolhandle)), 0)
+                            Dim oHandle As New Handle(CLng(Symbolhandle))
+                            Dim oObjectId As ObjectId = ObjectId.Null
+                            Try
+                                oObjectId = acDocument.Database.GetObjectId(False, oHandle, 0)
+                            Catch exLookup As Exception
+                            End Try
                             If oObjectId.IsNull Or oObjectId.IsErased Then
                                 ' The entity was opened for read, and it must be upgraded to write
                                 ' before Erase is allowed.
@@ -110,7 +115,12 @@ Partial Public Class CCommand
                         ' kept rather than erased.
                         Dim Symbolhandle As String = GetDesignNoteSymbolID(xdataResbuffer)
                         If Not Symbolhandle = String.Empty Then
-                            Dim oObjectId As ObjectId = acDocument.Database.GetObjectId(False, New Handle(CLng(Symbolhandle)), 0)
+                            Dim oHandle As New Handle(CLng(Symbolhandle))
+                            Dim oObjectId As ObjectId = ObjectId.Null
+                            Try
+                                oObjectId = acDocument.Database.GetObjectId(False, oHandle, 0)
+                            Catch exLookup As Exception
+                            End Try
                             If oObjectId.IsNull Or oObjectId.IsErased Then
                                 ent.UpgradeOpen()
                                 ent.Erase()
