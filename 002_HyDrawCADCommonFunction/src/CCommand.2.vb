@@ -77,6 +77,7 @@ Partial Public Class CCommand
                                 ' Walks segments 0 to NumberOfVertices-2, that is, each segment
                                 ' that joins two consecutive vertices.
                                 For i As Integer = 0 To objPoly.NumberOfVertices - 2
+                                    If objPoly.GetSegmentType(i) <> SegmentType.Line Then Continue For
                                     Dim StartPt As Point3d = objPoly.GetLineSegmentAt(i).StartPoint.TransformBy(SymbolblkRef.BlockTransform)
                                     Dim EndPt As Point3d = objPoly.GetLineSegmentAt(i).EndPoint.TransformBy(SymbolblkRef.BlockTransform)
                                     ' A segment is only considered when one of its transformed
@@ -153,6 +154,7 @@ Partial Public Class CCommand
                             ' collection lets the same endpoint tests run as for polylines.
                             If TypeOf (obj) Is Line Then
                                 Dim objLine As Line = TryCast(obj, Line)
+                                PointColl.Clear()
                                 PortBlockRef.IntersectWith(objLine, Intersect.ExtendArgument, PointColl, GCPt1, GCPt2)
                                 If PointColl.Count > 0 Then
                                     Dim StartPt As Point3d = objLine.StartPoint.TransformBy(SymbolblkRef.BlockTransform)
@@ -251,7 +253,7 @@ Partial Public Class CCommand
         If sSymbolName <> String.Empty Then
             ' SendStringToExecute queues the block-editor command to run once control returns to
             ' AutoCAD, whereas Editor.Command below runs REFEDIT immediately.
-            acDoc.SendStringToExecute("_-bedit " & sSymbolName & vbCr, True, False, False)
+            acDoc.SendStringToExecute("_-bedit """ & sSymbolName & """" & vbCr, True, False, False)
         End If
         If TargetSymbolRefObjID <> String.Empty Then
             acDoc.Editor.Command("_.-REFEDIT", "_O", "_A", "_N")
