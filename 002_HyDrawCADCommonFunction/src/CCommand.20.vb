@@ -618,6 +618,7 @@ Partial Public Class CCommand
             End If
         End If
         Resman = Nothing
+        Return pr.Status = PromptStatus.OK
     End Function
 #End Region
 End Class
