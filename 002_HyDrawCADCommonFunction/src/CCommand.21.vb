@@ -149,6 +149,7 @@ Partial Public Class CCommand
                     ' balloon or xrecord remains.
                     MsgBox(ex.Message)
                     tr.Abort()
+                    ErasedConn.Clear()
                 End Try
             End Using
         End Using
@@ -231,8 +232,8 @@ Partial Public Class CCommand
     ''' Builds the envelope's XML property record and stores it as chunks in an xrecord, then adds
     ''' the Item ID text with its balloon and one text per display property. It works in its own
     ''' transaction nested in the caller's, so its commit only lasts if the caller commits, and any
-    ''' exception aborts it silently. It always returns False, so the result says nothing about
-    ''' success.
+    ''' exception aborts it and is rethrown to the caller. It always returns False, so the result
+    ''' says nothing about success.
     ''' </summary>
     Private Function AddEnvelopeProperties(ByVal oEntity As Entity, ByVal OHyDrawData As HyDrawGenData) As Boolean
 
@@ -362,10 +363,12 @@ Partial Public Class CCommand
                 tr.Commit()
             Catch ex As System.Exception
                 tr.Abort()
+                OComponentData.Dispose()
+                Throw
             End Try
         End Using
-        ' Disposed after the transaction on both the commit and the abort path, since the Catch
-        ' above does not rethrow.
+        ' Disposed after the transaction on the commit path; the Catch above disposes it before
+        ' rethrowing.
         If OComponentData Is Nothing = False Then
             OComponentData.Dispose()
             OComponentData = Nothing
@@ -377,8 +380,7 @@ Partial Public Class CCommand
     ''' <summary>
     ''' Stores BufferIn in an xrecord keyed EnvelopeXdataAppName in the polyline's extension
     ''' dictionary. It creates the dictionary if needed and replaces the data of an existing record.
-    ''' All errors are swallowed by the outer Try, so the caller cannot tell whether the record was
-    ''' written.
+    ''' Errors other than a missing record are passed on to the caller by the outer Try.
     ''' </summary>
     Private Sub AddXRecordToSmrtEnvelope(ByVal acTrans As Transaction, ByVal acLine As Polyline, ByVal BufferIn As ResultBuffer)
         Try
@@ -420,6 +422,7 @@ Partial Public Class CCommand
                 acTrans.AddNewlyCreatedDBObject(envxRec, True)
             End Try
         Catch
+            Throw
         End Try
     End Sub
 
