@@ -44,7 +44,7 @@ Partial Public Class CCommand
         Dim NullPtr0 As New System.IntPtr(0)
         Dim NullPtr1 As New System.IntPtr(0)
         Dim oConnection As Polyline
-        Dim env0 As Line
+        Dim env0 As Line = Nothing
         Dim points As Point3dCollection
         Dim ptEnv As Point3d
         Dim oObjIdColl As ObjectIdCollection = New ObjectIdCollection
@@ -84,6 +84,7 @@ Partial Public Class CCommand
                         ' vertex 0. A four-vertex envelope therefore yields edges 0-1, 1-2, 2-3
                         ' and 3-0, even when the polyline is not marked closed.
                         For idx As Integer = 0 To EnvelopeLine.NumberOfVertices - 1
+                            If env0 IsNot Nothing Then env0.Dispose()
                             If EnvelopeLine.NumberOfVertices > idx + 1 Then
                                 env0 = New Line(EnvelopeLine.GetPoint3dAt(idx), EnvelopeLine.GetPoint3dAt(idx + 1))
                             Else
@@ -399,6 +400,8 @@ Partial Public Class CCommand
                                 End If
                             End If
                         Next
+                        If env0 IsNot Nothing Then env0.Dispose()
+                        env0 = Nothing
 
                         ' The connection is marked finished once a port is placed or all its edges
                         ' are checked, even when no edge crossed it, so later calls skip it.
@@ -412,7 +415,7 @@ Partial Public Class CCommand
                 ' exception leaves through the Using block, whose disposal of the uncommitted
                 ' transaction also aborts it.
                 myT.Abort()
-
+                Throw
             End Try
         End Using
     End Function
