@@ -117,7 +117,6 @@ Partial Public Class CCommand
 
                         oInstrument.UpgradeOpen()
                         Dim sNewText As String
-                        oInstrument.DowngradeOpen()
                         ' With port alignment on, the centre of the symbol's bounding box is
                         ' placed on PortInsPoint. For example, extents (0,0)-(4,2) give the centre
                         ' (2,1), so a target of (10,10) moves the block by (8,9).
@@ -131,6 +130,7 @@ Partial Public Class CCommand
                             ' PortInsPoint, whatever the geometry around it.
                             oInstrument.Position = oInstrument.Position.TransformBy(Matrix3d.Displacement(oInstrument.Position.GetVectorTo(PortInsPoint)))
                         End If
+                        oInstrument.DowngradeOpen()
 
 
                         sCollection = Nothing
@@ -271,9 +271,9 @@ Partial Public Class CCommand
             rb.Add(New TypedValue(1001, "EnvelopeData"))
             ' The envelope is kept by its handle value rather than its ObjectId, so the link still
             ' holds after the drawing is saved and reopened.
-            rb.Add(New TypedValue(1000, oEnvelopeID.Handle.Value))
-            rb.Add(New TypedValue(1040, Positon))
-            rb.Add(New TypedValue(1041, PortAlignment))
+            rb.Add(New TypedValue(1000, oEnvelopeID.Handle.Value.ToString()))
+            rb.Add(New TypedValue(1040, CDbl(Positon)))
+            rb.Add(New TypedValue(1041, If(PortAlignment, 1.0, 0.0)))
             ' The angles match the SymbolRotation that GetPortAlignmentOption sets for each code:
             ' 2 gives 90, 4 gives -90, 1 gives 180, and anything else, including 0, gives 0.
             If CDbl(Positon) = 2 Then
@@ -348,6 +348,7 @@ Partial Public Class CCommand
                 For Ncount As Int32 = 0 To oPolyline.NumberOfVertices - 1
                     ' The last index pairs the final vertex with vertex 0, so the closing segment
                     ' is also tested even when the polyline is not flagged as closed.
+                    If oLine IsNot Nothing Then oLine.Dispose()
                     If oPolyline.NumberOfVertices > Ncount + 1 Then
                         oLine = New Line(oPolyline.GetPoint3dAt(Ncount), oPolyline.GetPoint3dAt(Ncount + 1))
                     Else
@@ -410,6 +411,8 @@ Partial Public Class CCommand
             aTrans.Abort()
         Finally
             aTrans.Dispose()
+            If oLine IsNot Nothing Then oLine.Dispose()
+            BoundaryFacePolyline.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -433,7 +436,7 @@ Partial Public Class CCommand
     ''' Gives each copied connection line its own display text after a copy. A line whose stored
     ''' text still belongs to another line, its source, loses those handles and receives a new label
     ''' carrying the source's ItemID and visibility XData. The source's text is then repositioned.
-    ''' Any exception ends the whole loop silently.
+    ''' An exception on one line is reported and the loop goes on with the next line.
     ''' </summary>
     Private Sub CopyDispText(ByVal NewLineCol As ObjectIdCollection, ByVal acTrans As Transaction, ByVal hydrawdata As HyDrawGenData, ByVal oConnection As ConnectionProperties, ByVal conectionlinedata As ConnectionLineData)
         Try
@@ -443,6 +446,7 @@ Partial Public Class CCommand
             If conectionlinedata Is Nothing Then conectionlinedata = New ConnectionLineData
             If hydrawdata Is Nothing Then hydrawdata = New HyDrawGenData
             For Each ObjID As ObjectId In NewLineCol
+              Try
                 Dim Newline As Polyline = acTrans.GetObject(ObjID, OpenMode.ForRead)
                 'Find Display text Handle from copied line
                 Dim TextHandle As String = oConnection.GetHandleOfDisplayText(Newline)
@@ -468,7 +472,7 @@ Partial Public Class CCommand
                         ' The handle is read again after ShowLabelValue, so ConText is the text
                         ' the new line now references rather than the source's text.
                         TextHandle = oConnection.GetHandleOfDisplayText(Newline)
-                        Dim ConText As MText = acTrans.GetObject(oConnection.ConvertHandleToObjectID(TextHandle), OpenMode.ForRead)
+                        Dim ConText As MText = acTrans.GetObject(oConnection.ConvertHandleToObjectID(TextHandle), OpenMode.ForWrite)
                         ConText.XData = rb
                         oConnection.RefreshDisplayText(Newline.ObjectId(), hydrawdata, conectionlinedata)
                         Newline.Dispose()
@@ -477,6 +481,9 @@ Partial Public Class CCommand
                         oConnection.UpdateLocationDisplayText(OldLine, acTrans, Matrix3d.Identity, True, True, Nothing)
                     End If
                 End If
+              Catch ex As System.Exception
+                acDoc.Editor.WriteMessage(vbLf & ex.Message)
+              End Try
             Next
         Catch ex As System.Exception
 
