@@ -213,10 +213,10 @@ Partial Public Class CCommand
             Dim oDis1 As Double = InsPt.DistanceTo(nextPt)
             Dim oDis2 As Double = RelPort.DistanceTo(nextPt)
             Dim oPortPt As Point2d
-            If oDis1 > oDis2 Then
+            If oDis1 > oDis2 AndAlso i > 1 Then
 
-                ' RelPort stays at the origin when only one port was found. Falling back to nextPt
-                ' avoids snapping to the drawing origin.
+                ' RelPort is compared only when a second port was found. A second port at the
+                ' origin is taken as unset, so nextPt is used instead.
                 If RelPort.IsEqualTo(Point3d.Origin) Then
                     oPortPt = New Point2d(nextPt.X, nextPt.Y)
                 Else
@@ -325,17 +325,20 @@ Partial Public Class CCommand
                     Str = xDoc.ToString
                 End If
                 rb = GetBufferFromString(Str, RegAppName)
-                ' XData is set before the display record is read. If the DisplayProperty lookup
-                ' then fails, the new line keeps this XData while both record payloads fall back
-                ' to Nothing.
+                ' XData is set before the display record is read. If there is no DisplayProperty
+                ' entry, the main record payload is kept and the display payload is Nothing.
                 oNewConnLine.XData = rb
 
-                Dim nextDispItem As ObjectId = oXDict.GetAt(RegAppNameDisp)
-                oXRec = acTrans.GetObject(nextDispItem, OpenMode.ForRead)
-                oNewDispXRec = oXRec.Data
+                If oXDict.Contains(RegAppNameDisp) Then
+                    Dim nextDispItem As ObjectId = oXDict.GetAt(RegAppNameDisp)
+                    oXRec = acTrans.GetObject(nextDispItem, OpenMode.ForRead)
+                    oNewDispXRec = oXRec.Data
+                Else
+                    oNewDispXRec = Nothing
+                End If
 
             Catch
-                ' Any missing dictionary entry or XML parse failure lands here. Both xrecords are
+                ' A missing VESTHyDraw entry or XML parse failure lands here. Both xrecords are
                 ' still created below, with Nothing as their data.
                 oNewXRec = Nothing
                 oNewDispXRec = Nothing
