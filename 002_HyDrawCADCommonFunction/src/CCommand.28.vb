@@ -88,9 +88,9 @@ Partial Public Class CCommand
                 Next
             End If
 
-            ' Keyed by coordinate, so two members with the same max coordinate make Add throw. The
-            ' empty Catch then leaves SymbolIDs unsorted and the shared extents unchanged.
-            Dim SymHandleDict As New Dictionary(Of Double, ObjectId)
+            ' Each member is paired with its coordinate, so members with the same max coordinate
+            ' are all kept.
+            Dim SymHandleDict As New List(Of KeyValuePair(Of Double, ObjectId))
             For Each symID As ObjectId In SymbolIDs
                 Dim acTempBlkRef As BlockReference = CType(acTrans.GetObject(symID, OpenMode.ForRead), BlockReference)
                 Dim GNextMin As Point3d = acTempBlkRef.GeometryExtentsBestFit.MaxPoint
@@ -99,32 +99,32 @@ Partial Public Class CCommand
                     ' what swaps Y and X for a quarter-turned stack.
                     If (StackSide = 1 And CountRotation Mod 2 = 0) Or (StackSide = 2 And CountRotation Mod 2 = 0) Or (StackSide = 3 And CountRotation Mod 2 = 1) Or (StackSide = 4 And CountRotation Mod 2 = 1) Then
                         Dim dPoint As Double = GNextMin.Y
-                        SymHandleDict.Add(dPoint, symID)
+                        SymHandleDict.Add(New KeyValuePair(Of Double, ObjectId)(dPoint, symID))
                     ElseIf (StackSide = 1 And CountRotation Mod 2 = 1) Or (StackSide = 2 And CountRotation Mod 2 = 1) Or (StackSide = 3 And CountRotation Mod 2 = 0) Or (StackSide = 4 And CountRotation Mod 2 = 0) Then
                         Dim dPoint As Double = GNextMin.X
-                        SymHandleDict.Add(dPoint, symID)
+                        SymHandleDict.Add(New KeyValuePair(Of Double, ObjectId)(dPoint, symID))
                     End If
                 Else
                     If StackSide = 1 Or StackSide = 2 Then
                         Dim dPoint As Double = GNextMin.Y
-                        SymHandleDict.Add(dPoint, symID)
+                        SymHandleDict.Add(New KeyValuePair(Of Double, ObjectId)(dPoint, symID))
                     ElseIf StackSide = 3 Or StackSide = 4 Then
                         Dim dPoint As Double = GNextMin.X
-                        SymHandleDict.Add(dPoint, symID)
+                        SymHandleDict.Add(New KeyValuePair(Of Double, ObjectId)(dPoint, symID))
                     End If
                 End If
             Next
             ' Sorting the keys ascending and then walking them forward or backward gives both
             ' orders from one sorted list.
-            Dim lst As List(Of Double) = SymHandleDict.Keys.ToList
-            lst.Sort()
+            Dim lst As List(Of KeyValuePair(Of Double, ObjectId)) = SymHandleDict
+            lst.Sort(Function(a, b) a.Key.CompareTo(b.Key))
             If StackSide = 1 Or StackSide = 3 Then 'Sort Desc
                 For sortDesc As Integer = lst.Count - 1 To 0 Step -1
-                    oTempSymbolIDsColl.Add(SymHandleDict(lst.Item(sortDesc)))
+                    oTempSymbolIDsColl.Add(lst.Item(sortDesc).Value)
                 Next
             ElseIf StackSide = 2 Or StackSide = 4 Then 'Sort Asc
-                For Each sortAsc As Double In lst
-                    oTempSymbolIDsColl.Add(SymHandleDict(sortAsc))
+                For Each sortAsc As KeyValuePair(Of Double, ObjectId) In lst
+                    oTempSymbolIDsColl.Add(sortAsc.Value)
                 Next
             End If
             ' Clear empties the caller's original collection before the new one is assigned. With
