@@ -55,6 +55,7 @@ Partial Public Class CCommand
         If acSSPrompt.Status = PromptStatus.OK Then
             acSSet = acSSPrompt.Value
             Dim ConnectionMatchesCriteria As ObjectIdCollection = New ObjectIdCollection
+            Dim ConnectedPairIndices As System.Collections.Generic.List(Of Integer) = New System.Collections.Generic.List(Of Integer)
             ' Step through the objects in the selection set
             If Not (acSSet Is Nothing) Then
                 ' Check whether the array contains anything
@@ -133,15 +134,17 @@ Partial Public Class CCommand
                                         If IsConnected = True Then
                                             ConnectionMatchesCriteria.Add(PtCol.Item(i))
                                             ConnectionMatchesCriteria.Add(PtCol.Item(i + 1))
+                                            ConnectedPairIndices.Add(i)
                                             Exit For
                                         End If
                                     Next
                                 Next
-                                ' Each recorded id is removed from the shared collection,
-                                ' leaving only the ports of pairs that no polyline or
-                                ' terminator matched.
-                                For Each item As ObjectId In ConnectionMatchesCriteria
-                                    FreeCollinearPorts.Remove(item)
+                                ' Each connected pair is removed from the shared collection by
+                                ' position, last pair first, leaving only the pairs that no
+                                ' polyline or terminator matched.
+                                For k As Integer = ConnectedPairIndices.Count - 1 To 0 Step -1
+                                    FreeCollinearPorts.RemoveAt(ConnectedPairIndices(k) + 1)
+                                    FreeCollinearPorts.RemoveAt(ConnectedPairIndices(k))
                                 Next
                             End If
                             ' The transaction is committed even though nothing was opened for
