@@ -106,7 +106,7 @@ Partial Public Class CCommand
     ''' <summary>
     ''' Keeps envelope lines consistent after a port symbol moves or changes size. An envelope
     ''' that runs through the port's new extents is remembered for splitting, but only if
-    ''' exactly one does. Two parallel envelopes through the old extents are merged into the
+    ''' exactly one does. Two collinear envelopes through the old extents are merged into the
     ''' first and the second is erased. The remembered line is then cut so a gap the size of the
     ''' new extents opens around their centre, and the far half goes in as a clone. The caller
     ''' owns the transaction.
@@ -134,7 +134,8 @@ Partial Public Class CCommand
             Dim pt2 As Vector3d = pt1.GetVectorTo(acLine1.EndPoint)
 
             'Check Envelope line are join or not
-            If pt2.IsParallelTo((acLine2.StartPoint.GetVectorTo(acLine2.EndPoint))) Then
+            If pt2.IsParallelTo((acLine2.StartPoint.GetVectorTo(acLine2.EndPoint))) AndAlso
+                acLine1.GetClosestPointTo(acLine2.StartPoint, True).IsEqualTo(acLine2.StartPoint) Then
                 ' When line2's start is nearer line1's end than line1's start, line2 lies past
                 ' line1's end and the end is extended. Example: line1 (0,0)-(4,0) and line2
                 ' (6,0)-(10,0) give 6 > 2, then 6 < 10, so line1 becomes (0,0)-(10,0).
@@ -231,13 +232,15 @@ Partial Public Class CCommand
                 Dim acBlkTblRec As BlockTableRecord = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                 acBlkTblRec.AppendEntity(acLineClone)
                 acTrans.AddNewlyCreatedDBObject(acLineClone, True)
+            Else
+                acLineClone.Dispose()
             End If
         End If
 
     End Sub
 
     ''' <summary>
-    ''' Runs the same merge as UpdateEnvelopeAtPort on the two parallel envelopes through the
+    ''' Runs the same merge as UpdateEnvelopeAtPort on the two collinear envelopes through the
     ''' given extents, without any split. It uses the acDoc field, and the caller's transaction
     ''' must be committed for the change to persist.
     ''' </summary>
@@ -253,7 +256,8 @@ Partial Public Class CCommand
             Dim pt2 As Vector3d = pt1.GetVectorTo(acLine1.EndPoint)
 
             'Check Envelope line are join or not
-            If pt2.IsParallelTo((acLine2.StartPoint.GetVectorTo(acLine2.EndPoint))) Then
+            If pt2.IsParallelTo((acLine2.StartPoint.GetVectorTo(acLine2.EndPoint))) AndAlso
+                acLine1.GetClosestPointTo(acLine2.StartPoint, True).IsEqualTo(acLine2.StartPoint) Then
                 If acLine1.StartPoint.DistanceTo(acLine2.StartPoint) > acLine1.EndPoint.DistanceTo(acLine2.StartPoint) Then
                     If acLine1.StartPoint.DistanceTo(acLine2.StartPoint) < acLine1.StartPoint.DistanceTo(acLine2.EndPoint) Then
                         acLine1.EndPoint = acLine2.EndPoint
