@@ -347,7 +347,7 @@ Partial Public Class CCommand
                     ' split point farther from the line's first vertex, which is the far port. The
                     ' clone is still untouched here, so its vertex 0 is the original start.
                     If MinDistFromPt > MinDistToPt Then
-                        For i = 0 To IntersectedVertex - 1
+                        For i = IntersectedVertex - 1 To 0 Step -1
                             acPLine.RemoveVertexAt(i)
                         Next
                         acPLine.SetPointAt(0, PtSplitEndt1)
@@ -419,7 +419,7 @@ Partial Public Class CCommand
             oCon.UpadateInternalPropertyValue(acPLine, ItemIDProp)
             oCon.ShowLabelValue(acPLine.ObjectId, PropValue)
             DispTextHandle = oCon.GetHandleOfDisplayText(acPLine)
-            Dim oText As Acd.MText = acTrans.GetObject(oCon.ConvertHandleToObjectID(DispTextHandle), OpenMode.ForRead)
+            Dim oText As Acd.MText = acTrans.GetObject(oCon.ConvertHandleToObjectID(DispTextHandle), OpenMode.ForWrite)
 
             'Adjust drawing order for masking
             ChangeDrawOrderForMasking(acTrans, oText, oCon)
