@@ -228,10 +228,13 @@ Partial Public Class CCommand
                     oldCteltype = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("CELTYPE")
                     Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CELTYPE", "DASHED")
                 End If
-                acDoc.Database.Clayer = acLyrTbl("ISO_LIN_FLU")
-                acDoc.Editor.Command("_.LINE")
-                If isDashed Then Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CELTYPE", oldCteltype)
-                acDoc.Database.Clayer = newLayerId
+                Try
+                    acDoc.Database.Clayer = acLyrTbl("ISO_LIN_FLU")
+                    acDoc.Editor.Command("_.LINE")
+                Finally
+                    If isDashed Then Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CELTYPE", oldCteltype)
+                    acDoc.Database.Clayer = newLayerId
+                End Try
                 acTrans.Commit()
             Catch ex As Exception
                 acTrans.Abort()
@@ -255,9 +258,12 @@ Partial Public Class CCommand
                 Dim acLyrTbl As LayerTable
                 acLyrTbl = acTrans.GetObject(acDoc.Database.LayerTableId, OpenMode.ForRead)
                 newLayerId = acDoc.Database.Clayer
-                acDoc.Database.Clayer = acLyrTbl("ISO_LIN_UNI")
-                acDoc.Editor.Command("_.LINE")
-                acDoc.Database.Clayer = newLayerId
+                Try
+                    acDoc.Database.Clayer = acLyrTbl("ISO_LIN_UNI")
+                    acDoc.Editor.Command("_.LINE")
+                Finally
+                    acDoc.Database.Clayer = newLayerId
+                End Try
                 acTrans.Commit()
             Catch ex As Exception
 
@@ -286,10 +292,13 @@ Partial Public Class CCommand
                 newLayerId = acDoc.Database.Clayer
                 oldCteltype = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("CELTYPE")
                 Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CELTYPE", "DASHDOT")
-                acDoc.Database.Clayer = acLyrTbl("ISO_LIN_ASS")
-                acDoc.Editor.Command("_.RECTANG")
-                Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CELTYPE", oldCteltype)
-                acDoc.Database.Clayer = newLayerId
+                Try
+                    acDoc.Database.Clayer = acLyrTbl("ISO_LIN_ASS")
+                    acDoc.Editor.Command("_.RECTANG")
+                Finally
+                    Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CELTYPE", oldCteltype)
+                    acDoc.Database.Clayer = newLayerId
+                End Try
                 acTrans.Commit()
             Catch ex As Exception
                 acTrans.Abort()
@@ -415,9 +424,8 @@ Partial Public Class CCommand
 
             If (x > 0) Then
                 angle = Math.Atan(y / x)
-            End If
-            If (x < 0) Then
-                angle = Math.Atan(y / x) - Math.PI
+            ElseIf (x < 0) Then
+                angle = Math.Atan(y / x) + If(y >= 0, Math.PI, -Math.PI)
             Else
                 If (y > 0) Then
                     angle = Math.PI
