@@ -136,7 +136,9 @@ Partial Public Class CCommand
                     End If
                     ' Needed on the unshared path, where the definition was opened for read,
                     ' before AppendEntity can add the port.
-                    SymbolblockDef.UpgradeOpen()
+                    If Not SymbolblockDef.IsWriteEnabled Then
+                        SymbolblockDef.UpgradeOpen()
+                    End If
                     ' Add role as "Port" port symbol block in symbol block definition
 
                     pt = pt.TransformBy(SymbolblkRef.BlockTransform.Inverse())
@@ -251,17 +253,20 @@ Partial Public Class CCommand
                         PortPositionSymbol(SymbolblkRef, pt, PortNameAttrib, acTrans, False)
                     End If
                     'Code above added 22-12-2020
-                    SymbolblkRef.UpgradeOpen()
+                    If Not SymbolblkRef.IsWriteEnabled Then
+                        SymbolblkRef.UpgradeOpen()
+                    End If
                     ' Flags the symbol reference so it redraws with the changed definition
                     ' contents.
                     SymbolblkRef.RecordGraphicsModified(True)
                     SymbolblkRef.DowngradeOpen()
 
                     ' Any exception above is caught and the transaction is aborted, so the block
-                    ' import, cloning and port insertion are all undone together, with no message
-                    ' to the user.
+                    ' import, cloning and port insertion are all undone together, and the error
+                    ' message is written to the command line.
                     acTrans.Commit()
                 Catch ex As System.Exception
+                    acDoc.Editor.WriteMessage(vbLf & ex.Message)
                     acTrans.Abort()
                 End Try
             Finally
