@@ -400,6 +400,7 @@ Partial Public Class CCommand
                 ' Any failure rolls back the whole insertion, including a block definition
                 ' imported from the library.
                 acTrans.Abort()
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, GetResManagerObject().GetString("InsertPort"))
             Finally
                 acDocLock.Dispose()
                 acTrans.Dispose()
