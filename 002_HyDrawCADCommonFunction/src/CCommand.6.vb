@@ -120,7 +120,7 @@ Partial Public Class CCommand
             oSubSystem.RecordGraphicsModified(True)
             oSubSystem.DowngradeOpen()
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -239,7 +239,7 @@ Partial Public Class CCommand
             btr.Name = Guid.NewGuid.ToString()
             tmpDb.Dispose()
         End If
-        btr.UpgradeOpen()
+        If btr.IsWriteEnabled = False Then btr.UpgradeOpen()
         ' Converts degrees to radians, so 90 becomes π/2 ≈ 1.5708.
         RotationAngle = 2 * Math.PI / 360 * RotationAngle
         Dim angleToRotate As Double = RotationAngle
