@@ -389,18 +389,18 @@ Partial Public Class CCommand
         Dim dicAttrTagLocation As New Dictionary(Of String, Point3d)
         Dim ent As Entity
 
-        ' Records each attribute's tag and position. Dictionary.Add throws on a duplicate tag, and
-        ' nothing in this method catches it.
+        ' Records each attribute's tag and position. A duplicate tag keeps the values of its last
+        ' attribute.
         For Each objID As ObjectId In attCol
             ent = acTrans.GetObject(objID, OpenMode.ForRead)
             If TypeOf ent Is AttributeReference Then
                 Dim oAttrRef As AttributeReference = ent
-                dicAttrTagLocation.Add(oAttrRef.Tag, oAttrRef.Position)
+                dicAttrTagLocation(oAttrRef.Tag) = oAttrRef.Position
                 ' AttRefPosIn's result for the attribute position is stored per tag.
                 If AttRefPosIn(chBlkRef, oAttrRef.Position) Then
-                    dicAttrTagStatus.Add(oAttrRef.Tag, True)
+                    dicAttrTagStatus(oAttrRef.Tag) = True
                 Else
-                    dicAttrTagStatus.Add(oAttrRef.Tag, False)
+                    dicAttrTagStatus(oAttrRef.Tag) = False
                 End If
             End If
         Next
