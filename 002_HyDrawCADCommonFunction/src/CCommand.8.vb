@@ -140,7 +140,7 @@ Partial Public Class CCommand
                                 oTxt.Rotation = 0.0
                             ElseIf Math.Round(oTxt.Rotation, 10) = Math.Round(Math.PI, 10) Then
                                 oTxt.Rotation = 0.0
-                            ElseIf oTxt.Rotation = (4.71238898038469) Then
+                            ElseIf Math.Round(oTxt.Rotation, 10) = Math.Round(1.5 * Math.PI, 10) Then
                                 oTxt.Rotation = (Math.PI / 2)
                             End If
                             oTxt.Position = GetLocationAfterReset(oTxt.Position, oOrgExtents, oEnt.GeometricExtents)
@@ -163,7 +163,7 @@ Partial Public Class CCommand
                             ' MText uses a looser 2-decimal comparison with π than DBText uses.
                             If Math.Round(oTxt.Rotation, 2) = Math.Round(Math.PI, 2) Then
                                 oTxt.Rotation = 0.0
-                            ElseIf oTxt.Rotation = (4.71238898038469) Then
+                            ElseIf Math.Round(oTxt.Rotation, 10) = Math.Round(1.5 * Math.PI, 10) Then
                                 oTxt.Rotation = (Math.PI / 2)
                             End If
 
