@@ -102,10 +102,10 @@ Partial Public Class CCommand
                         Else
                             ' Rounding to ten places absorbs the floating error TransformBy
                             ' leaves. Upside-down text (180°) becomes horizontal, and text at
-                            ' exactly 270° is turned to 90° so it reads bottom-to-top.
+                            ' 270° is turned to 90° so it reads bottom-to-top.
                             If Math.Round(acText.Rotation, 10) = Math.Round(Math.PI, 10) Then
                                 acText.Rotation = 0
-                            ElseIf (acText.Rotation = 270 * (Math.PI / 180)) Then
+                            ElseIf (Math.Round(acText.Rotation, 10) = Math.Round(270 * (Math.PI / 180), 10)) Then
                                 acText.Rotation = 90 * (Math.PI / 180)
                             End If
                         End If
@@ -331,9 +331,9 @@ Partial Public Class CCommand
                                 TagRef.Rotation = 0
                             End If
                         End If
-                        If TagRef.Rotation = 180 * (Math.PI / 180) Then
+                        If Math.Round(TagRef.Rotation, 10) = Math.Round(180 * (Math.PI / 180), 10) Then
                             TagRef.Rotation = 0
-                        ElseIf (TagRef.Rotation = 270 * (Math.PI / 180)) Then
+                        ElseIf (Math.Round(TagRef.Rotation, 10) = Math.Round(270 * (Math.PI / 180), 10)) Then
                             TagRef.Rotation = 90 * (Math.PI / 180)
                         End If
                         ' MText attributes must be refreshed and realigned before their new
