@@ -333,10 +333,13 @@ Partial Public Class CCommand
                     Else
                         Dim acDB As Database
                         acDB = New Database(False, True)
-                        acDB.ReadDwgFile(TerminatorPath, FileShare.Read, True, "")
+                        Try
+                            acDB.ReadDwgFile(TerminatorPath, FileShare.Read, True, "")
 
-                        TerminatorBlkID = acDoc.Database.Insert("", acDB, True)
-                        acDB.Dispose()
+                            TerminatorBlkID = acDoc.Database.Insert("", acDB, True)
+                        Finally
+                            acDB.Dispose()
+                        End Try
                         Dim acBlkTblRcd As BlockTableRecord
                         acBlkTblRcd = acTrans.GetObject(TerminatorBlkID, OpenMode.ForWrite)
                         acBlkTblRcd.Name = TerminatorBlkName
@@ -422,6 +425,7 @@ Partial Public Class CCommand
                     ' no further ports are asked for.
                     acTrans.Abort()
                     IsContinue = True
+                    MsgBox(ex.Message, , GetResManagerObject().GetString("InsertTerminator"))
                 Finally
                     acDocLock.Dispose()
                     acTrans.Dispose()
@@ -466,10 +470,13 @@ Partial Public Class CCommand
             Else
                 Dim acDB As Database
                 acDB = New Database(False, True)
-                acDB.ReadDwgFile(TerminatorPath, FileShare.Read, True, "")
+                Try
+                    acDB.ReadDwgFile(TerminatorPath, FileShare.Read, True, "")
 
-                TerminatorBlkID = acDoc.Database.Insert("", acDB, True)
-                acDB.Dispose()
+                    TerminatorBlkID = acDoc.Database.Insert("", acDB, True)
+                Finally
+                    acDB.Dispose()
+                End Try
                 Dim acBlkTblRcd As BlockTableRecord
                 acBlkTblRcd = acTrans.GetObject(TerminatorBlkID, OpenMode.ForWrite)
                 acBlkTblRcd.Name = TerminatorBlkName
