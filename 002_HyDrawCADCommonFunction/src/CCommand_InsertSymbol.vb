@@ -303,7 +303,7 @@ Partial Public Class CCommand
             Exit Function
         End If
         For Each ObjIDSideLn As ObjectId In objidCol
-            Dim ObjSideEnt As Entity = acTrans.GetObject(ObjIDSideLn, OpenMode.ForRead)
+            Dim ObjSideEnt As Entity = acTrans.GetObject(ObjIDSideLn, OpenMode.ForWrite)
             If TypeOf ObjSideEnt Is Line Then
                 Dim ObjSideLn As Line = ObjSideEnt
                 ' The side line is moved by BlockTransform before the test. Exactly one inverse
