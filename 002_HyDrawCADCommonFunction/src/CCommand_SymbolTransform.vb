@@ -236,7 +236,7 @@ Partial Public Class CCommand
         Dim MinP As Point3d = PortSymbol.GeometryExtentsBestFit.MinPoint
         ' The rectangle is built only in memory from the port's best-fit extents and is never
         ' added to the database.
-        Dim mRectangle As Polyline = New Polyline()
+        Using mRectangle As Polyline = New Polyline()
         mRectangle.AddVertexAt(0, New Point2d(MinP.X, MinP.Y), 0, 0, 0)
         mRectangle.AddVertexAt(1, New Point2d(MaxP.X, MinP.Y), 0, 0, 0)
         mRectangle.AddVertexAt(2, New Point2d(MaxP.X, MaxP.Y), 0, 0, 0)
@@ -254,6 +254,7 @@ Partial Public Class CCommand
                                              New Line(oPolyline.GetPoint3dAt(1), oPolyline.GetPoint3dAt(2)), _
                                              New Line(oPolyline.GetPoint3dAt(2), oPolyline.GetPoint3dAt(3)), _
                                              New Line(oPolyline.GetPoint3dAt(3), oPolyline.GetPoint3dAt(0))}
+                    Try
 
                     Dim ExtraArg1 As IntPtr = 0
                     Dim ExtraArg2 As IntPtr = 0
@@ -310,6 +311,11 @@ Partial Public Class CCommand
                         End If
 
                     Next
+                    Finally
+                        For Each envLine As Line In envelopes
+                            envLine.Dispose()
+                        Next
+                    End Try
                 End If
 
                 ' Nothing is written, so the commit changes nothing. The early Returns leave the
@@ -318,6 +324,7 @@ Partial Public Class CCommand
             Catch ex As Exception
                 tr.Abort()
             End Try
+        End Using
         End Using
         Return result
     End Function
