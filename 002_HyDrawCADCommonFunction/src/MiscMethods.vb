@@ -162,7 +162,7 @@ Public Class MiscMethods
                     resultBuff.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, sRegAppName))
                     resultBuff.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, "a"))
                     resultBuff.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, "b"))
-                    resultBuff.Add(New TypedValue(DxfCode.ExtendedDataInteger32, show))
+                    resultBuff.Add(New TypedValue(DxfCode.ExtendedDataInteger32, Convert.ToInt32(show)))
                     xdata = resultBuff
 
                     ' The application name has to exist in the RegAppTable before xdata that
