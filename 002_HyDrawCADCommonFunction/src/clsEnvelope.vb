@@ -303,6 +303,7 @@ Public Class ClsEnvelope : Implements Autodesk.AutoCAD.Runtime.IExtensionApplica
                         ' Edges that no port crosses are drawn whole.
                         wd.Geometry.WorldLine(ptStPlineWCS, ptEndPlineWCS)
                     End If
+                    lnPlineWCS.Dispose()
                 Next
                 ' Returning True tells the host the overrule has fully drawn the entity.
                 Return True
@@ -354,12 +355,12 @@ Public Class ClsEnvelope : Implements Autodesk.AutoCAD.Runtime.IExtensionApplica
                 Using oTrans As OpenCloseTransaction = acDoc.Database.TransactionManager.StartOpenCloseTransaction
                     Try
                         If lTran <> ObjectId.Null Then
-                            Dim longTran As LongTransaction = CType(lTran.GetObject(OpenMode.ForWrite, False), LongTransaction)
+                            Dim longTran As LongTransaction = CType(oTrans.GetObject(lTran, OpenMode.ForWrite, False), LongTransaction)
 
                             ' OriginBlock is the block definition the reference edit started from,
                             ' so its entities hold the original symbol data.
                             Dim blockId As ObjectId = longTran.OriginBlock
-                            Dim blockTbleRecord As BlockTableRecord = blockId.GetObject(OpenMode.ForRead, False)
+                            Dim blockTbleRecord As BlockTableRecord = oTrans.GetObject(blockId, OpenMode.ForRead, False)
                             Dim blockTbleRecordIter As BlockTableRecordEnumerator = blockTbleRecord.GetEnumerator()
                             While blockTbleRecordIter.MoveNext()
                                 Dim blockTbleRecordItem As Autodesk.AutoCAD.DatabaseServices.Entity = oTrans.GetObject(blockTbleRecordIter.Current, OpenMode.ForRead)
@@ -598,7 +599,7 @@ Public Class ClsEnvelope : Implements Autodesk.AutoCAD.Runtime.IExtensionApplica
                 If CanLineIntersectWith(GmaxP, GminP, acLine.GeometricExtents.MaxPoint, acLine.GeometricExtents.MinPoint) Then
                     ' The temporary polyline only provides the rectangle's corners in order.
                     ' Vertex 4 repeats vertex 0 so the loop below sees the closing side.
-                    Dim polyline1 As New Polyline
+                    Using polyline1 As New Polyline
                     polyline1.AddVertexAt(0, New Point2d(GminP.X, GminP.Y), 0, 0, 0)
                     polyline1.AddVertexAt(1, New Point2d(GmaxP.X, GminP.Y), 0, 0, 0)
                     polyline1.AddVertexAt(2, New Point2d(GmaxP.X, GmaxP.Y), 0, 0, 0)
@@ -610,6 +611,7 @@ Public Class ClsEnvelope : Implements Autodesk.AutoCAD.Runtime.IExtensionApplica
                         point2CEnd = polyline1.GetPoint3dAt(k + 1)
                         IntersectWith_seg(acLine.StartPoint, acLine.EndPoint, point1CStart, point2CEnd, AvailablePorts)
                     Next
+                    End Using
                 End If
             Catch
             End Try
@@ -856,8 +858,8 @@ Public Class ClsEnvelope : Implements Autodesk.AutoCAD.Runtime.IExtensionApplica
         ''' <summary>
         ''' For RGBVal from 0 to 16777215 and Num from 1 to 3, returns byte Num-1 counting from the
         ''' least significant byte. Example: &amp;H123456 with Num 2 is divided by 256 to give
-        ''' &amp;H1234, and And &amp;HFF gives &amp;H34. Values of 16777216 or more are reduced by
-        ''' 16777216 on each recursive call until they are in range.
+        ''' &amp;H1234, and And &amp;HFF gives &amp;H34. Values outside 0 to 16777215 are retried with
+        ''' only their low 24 bits.
         ''' </summary>
         Private Function GetRGB(ByRef RGBVal As Integer, ByRef Num As Short) As Integer
             Dim MyVal As Integer
@@ -865,7 +867,7 @@ Public Class ClsEnvelope : Implements Autodesk.AutoCAD.Runtime.IExtensionApplica
                 MyVal = RGBVal \ (256 ^ (Num - 1)) And &HFF
                 Return MyVal
             Else
-                Return GetRGB(RGBVal - 16777216, Num)
+                Return GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
             End If
         End Function
         ''' <summary>
