@@ -153,6 +153,10 @@ Public Class AssignCavityName
                 ' Query errors are handed to ProcessServiceException, and the method returns
                 ' before any name is added.
                 PublicFunctions.ProcessServiceException(ex)
+                If Not cavityLib Is Nothing Then
+                    cavityLib.CloseConn()
+                    cavityLib = Nothing
+                End If
                 Cursor = Cursors.Default
                 Return
             End Try
@@ -177,7 +181,17 @@ Public Class AssignCavityName
             If Not MDToolsMode Then
             Else
                 ' Ports always use a port count of 1, even when AllLibrariesSelected is True.
-                lstarra = cavityLib.GetLibraries(CBool(IsFootPrint), 1, True, "CV")
+                Try
+                    lstarra = cavityLib.GetLibraries(CBool(IsFootPrint), 1, True, "CV")
+                Catch ex As Exception
+                    PublicFunctions.ProcessServiceException(ex)
+                    If Not cavityLib Is Nothing Then
+                        cavityLib.CloseConn()
+                        cavityLib = Nothing
+                    End If
+                    Cursor = Cursors.Default
+                    Return
+                End Try
 
             End If
             LibNmList.Sorted = True
@@ -241,15 +255,25 @@ Public Class AssignCavityName
                 ' With show-all off, cavities are filtered by NoOfPorts. With it on, -1 lists
                 ' every cavity, except that a single-port symbol keeps 1. For example, a 4-port
                 ' valve with show-all asks for -1, while a port asks for 1.
-                If AllLibrariesSelected = False Then
-                    lstCavityarra = cavityLib.GetCavitiesInALibrary(LibNmList.SelectedItem.ToString, CBool(IsFootPrint), NoOfPorts, True, "CV")
-                Else
-                    If NoOfPorts = 1 Then
+                Try
+                    If AllLibrariesSelected = False Then
                         lstCavityarra = cavityLib.GetCavitiesInALibrary(LibNmList.SelectedItem.ToString, CBool(IsFootPrint), NoOfPorts, True, "CV")
                     Else
-                        lstCavityarra = cavityLib.GetCavitiesInALibrary(LibNmList.SelectedItem.ToString, CBool(IsFootPrint), -1, True, "CV")
+                        If NoOfPorts = 1 Then
+                            lstCavityarra = cavityLib.GetCavitiesInALibrary(LibNmList.SelectedItem.ToString, CBool(IsFootPrint), NoOfPorts, True, "CV")
+                        Else
+                            lstCavityarra = cavityLib.GetCavitiesInALibrary(LibNmList.SelectedItem.ToString, CBool(IsFootPrint), -1, True, "CV")
+                        End If
                     End If
-                End If
+                Catch ex As Exception
+                    PublicFunctions.ProcessServiceException(ex)
+                    If Not cavityLib Is Nothing Then
+                        cavityLib.CloseConn()
+                        cavityLib = Nothing
+                    End If
+                    Me.Cursor = Cursors.Default
+                    Return
+                End Try
 
                 For i As Integer = 0 To lstCavityarra.Length - 1
                     CavityList.Items.Add(lstCavityarra(i))
