@@ -70,7 +70,7 @@ Public Class AssignCavityNameForOrifice
 
         Dim aCavityLibObj As GarsaVan.CavityLibrary = Nothing
 
-        Dim NoCollection As System.ComponentModel.BindingList(Of String)
+        Dim NoCollection As New System.ComponentModel.BindingList(Of String)
         Dim Libraries, ShowAllLibraries As String()
         If MDToolsMode = False Then
         Else
@@ -250,11 +250,13 @@ Public Class AssignCavityNameForOrifice
                         MsgBox(resManager.GetString("MdtoolsCavityLibraryCouldNotBeOpenedPleaseCheckTheLibraryExistsAtSpecifiedLibraryPath"), MsgBoxStyle.OkOnly, msgboxCaption)
                         Me.Cursor = Cursors.Default
                         aCavityLibObj = Nothing
+                        Me.DialogResult = Windows.Forms.DialogResult.None
                         Exit Sub
                     Catch ex As Exception
                         MsgBox(resManager.GetString("MdtoolsCavityLibraryCouldNotBeOpenedPleaseCheckTheLibraryExistsAtSpecifiedLibraryPath"), MsgBoxStyle.OkOnly, msgboxCaption)
                         Me.Cursor = Cursors.Default
                         aCavityLibObj = Nothing
+                        Me.DialogResult = Windows.Forms.DialogResult.None
                         Exit Sub
                     End Try
                     ' aCavityname is replaced by the step-0 diameter string, and that value is
@@ -266,6 +268,7 @@ Public Class AssignCavityNameForOrifice
                     PublicFunctions.ProcessServiceException(ex)
                     Me.Cursor = Cursors.Default
                     Me.AssignCavityname_Load(sender, e)
+                    Me.DialogResult = Windows.Forms.DialogResult.None
                     Exit Sub
                 Finally
                     ' The Finally block closes the connection on every path, including the Exit
