@@ -236,6 +236,7 @@ Public Class CavNmForOrifice
                     ' and fills them again from the library.
                     PublicFunctions.ProcessServiceException(ex)
                     Cursor = Cursors.Default
+                    Me.DialogResult = Windows.Forms.DialogResult.None
                     CavNmForOrifice_Load(sender, e)
                     Exit Sub
                 Finally
