@@ -94,7 +94,7 @@ Partial Public Class CavityBrowser
 
     Public Function UpdateExportToMDTools() As Boolean
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
-
+        IsMDToolsLibAvail = False
         If oUtility.MDToolLibraryPath.Trim = "" = False Or oUtility.UseMDToolsSQLLibrary Then
             IsMDToolsLibAvail = True
         End If
@@ -280,7 +280,7 @@ Partial Public Class CavityBrowser
 
     Private Function ChkNetList() As String
         Dim blnError As Boolean = False
-        If objManifoldHI.NumberOfNets = 0 Then blnError = False
+        If objManifoldHI.NumberOfNets = 0 Then blnError = True
         If blnError Then
             Return resManager.GetString("ErrorInNetListRecreateTheNetListToFixTheError")
         End If
