@@ -384,11 +384,15 @@ Partial Public Class CavityBrowser
         If (strOldItemIDPorts <> String.Empty) Then
             If (strOldNetList <> String.Empty) Then
                 strOldItemIDPorts += Environment.NewLine + strOldNetList
+                mStatus.HideStausMessage()
+                MsgBox(strOldItemIDPorts, , msgboxCaption)
                 Return False
             End If
         Else
             If (strOldNetList <> String.Empty) Then
                 strOldItemIDPorts = strOldNetList
+                mStatus.HideStausMessage()
+                MsgBox(strOldItemIDPorts, , msgboxCaption)
                 Return False
             End If
         End If
@@ -508,6 +512,7 @@ Partial Public Class CavityBrowser
             Catch ex As System.Exception
                 ' The message shows only the type name of the exception.
                 MsgBox(ex.GetType.ToString, , msgboxCaption)
+                mdToolsCavityLib.CloseConn()
                 Return False
             End Try
 
@@ -547,6 +552,7 @@ Partial Public Class CavityBrowser
                 oPopPortProp.Value = CType(mdToolsCavityLib.IsFootPrint(strCavityName), String)
             Catch ex As System.Exception
                 MsgBox(ex.GetType.ToString, , msgboxCaption)
+                mdToolsCavityLib.CloseConn()
                 Return False
             End Try
             hydSysPort(ILoopPort).InternalProperties.AddProperty(oPopPortProp)
