@@ -246,8 +246,8 @@ Partial Public Class CavityBrowser
             XmlManifoldProperties.LoadXml(XMLString)
             If XmlManifoldProperties.ChildNodes.Count > 0 Then
 
-                ' The first child node of the document is taken as the root element.
-                Dim rootNode As XmlNode = XmlManifoldProperties.ChildNodes.Item(0)
+                ' The document element is taken as the root element.
+                Dim rootNode As XmlNode = XmlManifoldProperties.DocumentElement
                 ' Check if Attributes exist for the Node
                 If rootNode.Attributes.Count > 0 Then
                     objManifoldHI.BlockMaterial = rootNode.Attributes.GetNamedItem("Manifold_Material").InnerText
@@ -411,7 +411,7 @@ Partial Public Class CavityBrowser
     Private Sub addcavityToMountingHole()
         If MountingHole.NoOfHoles > 0 Then
             Dim Cavity As New PrideLia.Cavity
-            Dim oGuid As New System.Guid
+            Dim oGuid As System.Guid = System.Guid.NewGuid()
 
 
             Cavity.CavityID = oGuid.ToString
@@ -542,8 +542,7 @@ Partial Public Class CavityBrowser
     ''' <summary>
     ''' Returns one byte of a 24-bit value, with Num 1, 2 or 3 picking the lowest, middle or highest
     ''' byte. Example: RGBVal = 1193046 and Num = 2 gives 1193046 \ 256 = 4660, and 4660 And 255 =
-    ''' 52. A value of 16777216 or more is lowered by 16777216 on each recursive call until it is in
-    ''' range.
+    ''' 52. A value outside 0 to 16777215 is retried with only its low 24 bits.
     ''' </summary>
     Private Function GetRGB(ByRef RGBVal As Integer, ByRef Num As Short) As Integer
         'Either color is passed or brightness component is passed
@@ -551,7 +550,7 @@ Partial Public Class CavityBrowser
             'Shift by 256 to arrive at the RBG R-256*B-256*256*G
             Return CInt((RGBVal \ Math.Pow(256, Num - 1)) And 255)
         Else
-            Return GetRGB(RGBVal - 16777216, Num)
+            Return GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
         End If 'End of Range If/Else
     End Function
 
@@ -638,8 +637,8 @@ Partial Public Class CavityBrowser
 
             For i = 1 To ocnt
                 ' Counts "DH" cavities for this component. A footprint also matches its own
-                ' FootPrintID in the loop below, so it is listed as its own child and its type is
-                ' counted there as well as here.
+                ' FootPrintID in the loop below, so it is listed as its own child, but its type is
+                ' counted only here.
                 NoofPorts = 0
 
                 oCavity = objManifoldHI.GetCavity(CShort(i))
@@ -680,7 +679,7 @@ Partial Public Class CavityBrowser
 
                                 node2 = NewNode.Nodes.Add(portname)
 
-                                If objCavity.CavityType = "DH" Then NoofPorts += 1
+                                If objCavity.CavityType = "DH" And k <> i Then NoofPorts += 1
 
                                 With node2
                                     .Text = portname
