@@ -363,7 +363,7 @@ Partial Public Class CavityBrowser
                 If _NetList.NetName = NetName Then
                     For Each _NetElement As NetElement In _NetList
                         If _NetElement.IsConnectorElement Then
-                            StrConnType2 = GetConnTypeFromConnection(oTrans, _NetElement.ObjectID)
+                            StrConnType2 = If(GetConnTypeFromConnection(oTrans, _NetElement.ObjectID), String.Empty)
                             If strConnType.Trim = "" Then strConnType = StrConnType2
                             If StrConnType2.ToUpperInvariant = strConnType.ToUpperInvariant Then
                                 strConnType = StrConnType2
