@@ -300,6 +300,7 @@ Partial Public Class CavityBrowser
     Private Sub PopulateNetInfoFromHS(ByVal SelectedNetName As String)
         Dim strTYPE As String = "Pressure"
         Dim objNet As New Net
+        Dim objHyDrawGenData As TalvaBex.HyDrawGenData = Nothing
         ' Net indexes are 1-based and run up to NumberOfNets inclusive.
         For index As Integer = 1 To objManifoldHI.NumberOfNets
             ' Any exception for one net is swallowed and the loop moves to the next index. A
@@ -328,7 +329,7 @@ Partial Public Class CavityBrowser
                     Else
                         strCurrentUnit = objHyDrawUnits.Categories.UnitByInternalName("Pressure").PrimaryUnitMetric
                     End If
-                    Dim objHyDrawGenData As New TalvaBex.HyDrawGenData
+                    objHyDrawGenData = New TalvaBex.HyDrawGenData
                     Dim DisplayUnit As String = objHyDrawGenData.GetUnitDisplayName(strCurrentUnit)
                     lblHWNetPressureUnit.Text = DisplayUnit
                     ' The data-interface object is disposed as soon as the display name has been
@@ -340,7 +341,10 @@ Partial Public Class CavityBrowser
 
                 End If
             Catch ex As Exception
-
+                If objHyDrawGenData IsNot Nothing Then
+                    objHyDrawGenData.Dispose()
+                    objHyDrawGenData = Nothing
+                End If
             End Try
         Next
         objNet = Nothing
@@ -352,7 +356,7 @@ Partial Public Class CavityBrowser
         ' CChar keeps only the first character of CurrentUnit, so the value is split on that
         ' character. For "3000psi" with "psi" it splits on "p" and the first piece is "3000".
         Dim mPressure() = Pressure.Split(CChar(CurrentUnit))
-        Return mPressure(0).remove(";")
+        Return mPressure(0).Replace(";", "")
     End Function
 
     ''' <summary>
