@@ -163,10 +163,10 @@ Partial Public Class CavityBrowser
                                                         KeyName = cCavity2.PortApplicationName
                                                         BHComponentNodeHW = Nothing
                                                         ' Find with True searches every level below the
-                                                        ' footprint node by Name key, while new cavity nodes
-                                                        ' get CavityID as their Name. An empty result
+                                                        ' footprint node by Name key, which new cavity nodes
+                                                        ' set to CavityID. An empty result
                                                         ' throws, and the Catch creates the node.
-                                                        BHComponentNodeHW = PortNodeHW.Nodes.Find(KeyName, True)(0)
+                                                        BHComponentNodeHW = PortNodeHW.Nodes.Find(cCavity2.CavityID, True)(0)
                                                         If BHComponentNodeHW Is Nothing Then
                                                             BHComponentNodeHW = PortNodeHW.Nodes.Add(KeyName)
                                                             With BHComponentNodeHW
@@ -198,7 +198,7 @@ Partial Public Class CavityBrowser
                                                 Case "PORT"
                                                     Try
                                                         BHComponentNodeHW = Nothing
-                                                        BHComponentNodeHW = PortNodeHW.Nodes.Find(KeyName, True)(0)
+                                                        BHComponentNodeHW = PortNodeHW.Nodes.Find(cCavity2.CavityID, True)(0)
                                                         If BHComponentNodeHW Is Nothing Then
                                                             BHComponentNodeHW = PortNodeHW.Nodes.Add(KeyName)
                                                             With BHComponentNodeHW
@@ -227,7 +227,7 @@ Partial Public Class CavityBrowser
                                                 Case "DH"
                                                     Try
                                                         BHComponentNodeHW = Nothing
-                                                        BHComponentNodeHW = PortNodeHW.Nodes.Find(KeyName, True)(0)
+                                                        BHComponentNodeHW = PortNodeHW.Nodes.Find(cCavity2.CavityID, True)(0)
                                                         If BHComponentNodeHW Is Nothing Then
                                                             BHComponentNodeHW = PortNodeHW.Nodes.Add(KeyName)
                                                             With BHComponentNodeHW
@@ -252,7 +252,7 @@ Partial Public Class CavityBrowser
                                                 Case Else
                                                     Try
                                                         BHComponentNodeHW = Nothing
-                                                        BHComponentNodeHW = PortNodeHW.Nodes.Find(KeyName, True)(0)
+                                                        BHComponentNodeHW = PortNodeHW.Nodes.Find(cCavity2.CavityID, True)(0)
                                                         If BHComponentNodeHW Is Nothing Then
                                                             BHComponentNodeHW = PortNodeHW.Nodes.Add(KeyName)
                                                             With BHComponentNodeHW
@@ -371,10 +371,10 @@ Partial Public Class CavityBrowser
                                     Case "PORT"
                                         Try
                                             BHComponentNodeHW = Nothing
-                                            ' PORT and DH look up by ComponentID instead of
-                                            ' CavityID; when the search comes back empty, the
+                                            ' PORT and DH look up by CavityID, as CV does;
+                                            ' when the search comes back empty, the
                                             ' Catch adds a new node.
-                                            BHComponentNodeHW = ComponentNode4HW.Nodes.Find(NodeKey, True)(0)
+                                            BHComponentNodeHW = ComponentNode4HW.Nodes.Find(cCavity3.CavityID, True)(0)
                                             If BHComponentNodeHW Is Nothing Then
                                                 BHComponentNodeHW = ComponentNode4HW.Nodes.Add(NodeKey)
                                                 With BHComponentNodeHW
@@ -403,7 +403,7 @@ Partial Public Class CavityBrowser
                                     Case "DH"
                                         Try
                                             BHComponentNodeHW = Nothing
-                                            BHComponentNodeHW = ComponentNode4HW.Nodes.Find(NodeKey, True)(0)
+                                            BHComponentNodeHW = ComponentNode4HW.Nodes.Find(cCavity3.CavityID, True)(0)
                                             If BHComponentNodeHW Is Nothing Then
                                                 BHComponentNodeHW = ComponentNode4HW.Nodes.Add(NodeKey)
                                                 With BHComponentNodeHW
@@ -515,7 +515,9 @@ Partial Public Class CavityBrowser
             bmp = New Bitmap(16, 16)
             g = Graphics.FromImage(bmp)   'create the new image
 
-            g.DrawImage(My.Resources.net.ToBitmap, 0, 0)
+            Using netIcon As Icon = My.Resources.net, netBmp As Bitmap = netIcon.ToBitmap
+                g.DrawImage(netBmp, 0, 0)
+            End Using
 
             newColor = New Color
             Try
@@ -529,6 +531,7 @@ Partial Public Class CavityBrowser
 
             BrowserImageList.Images.Add("ConnectionHI" & strNet, bmp)
 
+            g.Dispose()
             g = Nothing
             bmp = Nothing
 
@@ -608,11 +611,11 @@ Partial Public Class CavityBrowser
     Private Function RestoreSpecialCharatersInXmlString(ByVal s As String) As String
         ' first restore xml file special characaters
 
-        s = s.Replace("&amp;", "&")
         s = s.Replace("&lt;", "<")
         s = s.Replace("&gt;", ">")
         s = s.Replace("&quot;", Chr(34))
         s = s.Replace("&apos;", "'")
+        s = s.Replace("&amp;", "&")
 
         Return s
     End Function
