@@ -702,7 +702,7 @@ Partial Class CavityBrowser
         TreeNode9.ImageKey = "tree"
         TreeNode9.Name = "nodeComponents"
         TreeNode9.NodeFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        TreeNode9.SelectedImageIndex = 16
+        TreeNode9.SelectedImageKey = "tree"
         TreeNode9.Text = "   Components   "
         TreeNode10.ImageIndex = 6
         TreeNode10.Name = "Node11"
