@@ -59,13 +59,13 @@ Public Class CollapsibleGroupBox
                     Me.Height = maxHeight
                 End If
                 ' Index 0 is the up icon and 1 the down icon in ImageList1.
-                Me.lblHeader.ImageIndex = 0
+                If Not Me.varHideIcon Then Me.lblHeader.ImageIndex = 0
             Else
                 If Me.maxHeight <= 0 Then
                     Me.maxHeight = Me.Height
                 End If
                 Me.Height = Me.lblHeader.Height
-                Me.lblHeader.ImageIndex = 1
+                If Not Me.varHideIcon Then Me.lblHeader.ImageIndex = 1
 
             End If
             Me.Refresh()
@@ -112,6 +112,8 @@ Public Class CollapsibleGroupBox
     Private Sub lblHeader_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblHeader.MouseEnter
         If Me.varHideIcon = False Then
             Me.lblHeader.Cursor = Cursors.Hand
+        Else
+            Me.lblHeader.Cursor = Cursors.Default
         End If
 
     End Sub
