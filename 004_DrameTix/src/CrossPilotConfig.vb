@@ -8,7 +8,7 @@ Public Class CrossPilotConfig
 
     Public Sub New()
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
-        mvarConnectionLineFile = oUtility.LocalSettingsPath & " \QMCrossPilotData.xml"
+        mvarConnectionLineFile = oUtility.LocalSettingsPath & "\QMCrossPilotData.xml"
         ' Reads the file straight away, so CrossPilotConfigData is never Nothing once the
         ' constructor returns: it holds either the saved settings or an empty configuration.
         ReadCrossPilotConfig()
@@ -36,14 +36,16 @@ Public Class CrossPilotConfig
     ''' </summary>
     Public Sub ReadCrossPilotConfig()
         Dim mySerializer As New XmlSerializer(GetType(CrossPilotConfigurations))
+        Dim myFileStream As System.IO.StreamReader = Nothing
         Try
             'read configuration
-            Dim myFileStream As New System.IO.StreamReader(mvarConnectionLineFile)
+            myFileStream = New System.IO.StreamReader(mvarConnectionLineFile)
             mvarCrossPilotsData = CType(mySerializer.Deserialize(myFileStream), CrossPilotConfigurations)
             myFileStream.Close()
             mySerializer = Nothing
             myFileStream = Nothing
         Catch ex As Exception
+            If myFileStream IsNot Nothing Then myFileStream.Close()
             mvarCrossPilotsData = New CrossPilotConfigurations
         End Try
     End Sub
@@ -119,7 +121,7 @@ Public Class CrossPilotConfig
 
             ' Fills the single placeholder slot from New instead of growing the array, so the
             ' first real entry does not sit after an empty one.
-            If mvrCrossPilots.Length = 1 And mvrCrossPilots(0) Is Nothing = True Then
+            If mvrCrossPilots.Length = 1 AndAlso mvrCrossPilots(0) Is Nothing = True Then
                 mvrCrossPilots(0) = XPilot
             Else
                 ' ReDim Preserve with an upper bound equal to the old length grows the array by
