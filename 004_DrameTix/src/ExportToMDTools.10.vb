@@ -131,7 +131,7 @@ Partial Public Class ExportToMDTools
             ' not through the GUID used for the lookup.
             Dim strStamp As String = hydSysPort(i).InternalProperties.Item("StampingText").Value
 
-            If (strStamp IsNot String.Empty) Then
+            If Not String.IsNullOrEmpty(strStamp) Then
                 Dim oText As New PrideLia.EmbossText
                 oText.Text = strStamp
                 oText.AttachedCavityID = Manifold.GetCavityByCavityID(oCavityGUID).CavityID
@@ -210,7 +210,9 @@ Partial Public Class ExportToMDTools
                         Dim c As New Circle(PortPosition, Vector3d.ZAxis, 0.01)
                         ' OnBothOperands counts only intersections that lie on both the circle and
                         ' the polyline itself, not on their extensions.
+                        IntPrt.Clear()
                         c.IntersectWith(oPL, Intersect.OnBothOperands, IntPrt, Pnt11, Pnt22)
+                        c.Dispose()
 
                         If IntPrt.Count > 0 Then
                             Dim data As ResultBuffer = GetXRecordData(tr, oPL)
@@ -221,6 +223,8 @@ Partial Public Class ExportToMDTools
                                 ' InternalProperties child, holding one node per property.
                                 xmlDoc.LoadXml(DataString)
                             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                            Catch ex As Xml.XmlException
+                                Continue For
                             End Try
                             If xmlDoc.ChildNodes.Item(0).ChildNodes.Count > 0 Then
                                 Dim oNode As Xml.XmlNode = Nothing
