@@ -43,6 +43,7 @@ Partial Public Class ExportToMDTools
             cavLib = New GarsaVan.CavityLibrary(MDToolsLibraryPath, Manifold.LengthUnit)
             step0Dia = CDbl(cavLib.GetStep0Dia(cavname))
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Me.Cursor = System.Windows.Forms.Cursors.Default
             Return False
         Finally
             If cavLib IsNot Nothing Then
@@ -232,9 +233,9 @@ Partial Public Class ExportToMDTools
     End Sub
 
     Private Sub DataGridPattern_CellMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles DataGridPattern.CellMouseClick
-        ' Row 0 is excluded because the test is > 0, so clicking the first pattern row does
-        ' not open the editor.
-        If e.RowIndex > 0 Then DataGridPattern.BeginEdit(True)
+        ' Only the header (negative row index) is excluded, so clicking any pattern row,
+        ' including the first, opens the editor.
+        If e.RowIndex >= 0 Then DataGridPattern.BeginEdit(True)
     End Sub
 
     ''' <summary>
