@@ -49,6 +49,7 @@ Partial Public Class ExportToMDTools
         Using oTrans
             Try
                 oBlkRef = GetEntityFromHandle(oTrans, HydrawCompOrPort.Symbol.ShapeID)
+                If oBlkRef Is Nothing Then Exit Sub
                 oBTRec = oTrans.GetObject(oBlkRef.BlockTableRecord, OpenMode.ForRead)
                 ' Only the block definition's own entities are enumerated, not the contents of
                 ' nested blocks. A definition holding three PORT references and a nested block
@@ -88,26 +89,23 @@ Partial Public Class ExportToMDTools
                             Dim DocElement As XmlNode = Vdoc.ChildNodes.Item(0)
                             If DocElement.ChildNodes.Count > 0 Then
                                 ' Each tag is looked up anywhere in the document, and the first
-                                ' match is used. When a tag is absent, Item(0) returns Nothing and
-                                ' reading InnerText raises the NullReferenceException caught
-                                ' below. That stops the copying at that line: if StampingText is
-                                ' missing, QMCavityName and FaceConstraints are set and the later
-                                ' eight properties keep their previous values.
+                                ' match is used. When a tag is absent, that property keeps its
+                                ' current value and copying continues with the next tag.
                                 Try
 
-                                    HydrawCompOrPort.InternalProperties.Item("QMCavityName").Value = Vdoc.GetElementsByTagName("QMCavityName").Item(0).InnerText
-                                    HydrawCompOrPort.InternalProperties.Item("FaceConstraints").Value = Vdoc.GetElementsByTagName("FaceConstraints").Item(0).InnerText
-                                    HydrawCompOrPort.InternalProperties.Item("StampingText").Value = Vdoc.GetElementsByTagName("StampingText").Item(0).InnerText
-                                    HydrawCompOrPort.InternalProperties.Item("TypeOfCompOutline").Value = Vdoc.GetElementsByTagName("TypeOfCompOutline").Item(0).InnerText
+                                    HydrawCompOrPort.InternalProperties.Item("QMCavityName").Value = GetElementTextOrDefault(Vdoc, "QMCavityName", HydrawCompOrPort.InternalProperties.Item("QMCavityName").Value)
+                                    HydrawCompOrPort.InternalProperties.Item("FaceConstraints").Value = GetElementTextOrDefault(Vdoc, "FaceConstraints", HydrawCompOrPort.InternalProperties.Item("FaceConstraints").Value)
+                                    HydrawCompOrPort.InternalProperties.Item("StampingText").Value = GetElementTextOrDefault(Vdoc, "StampingText", HydrawCompOrPort.InternalProperties.Item("StampingText").Value)
+                                    HydrawCompOrPort.InternalProperties.Item("TypeOfCompOutline").Value = GetElementTextOrDefault(Vdoc, "TypeOfCompOutline", HydrawCompOrPort.InternalProperties.Item("TypeOfCompOutline").Value)
                                     ' The XML element is named CompOutline but is stored under the
                                     ' ComponentOutline property key.
-                                    HydrawCompOrPort.InternalProperties.Item("ComponentOutline").Value = Vdoc.GetElementsByTagName("CompOutline").Item(0).InnerText
-                                    HydrawCompOrPort.InternalProperties.Item("FPEnvelopeAngle").Value = Vdoc.GetElementsByTagName("FPEnvelopeAngle").Item(0).InnerText
+                                    HydrawCompOrPort.InternalProperties.Item("ComponentOutline").Value = GetElementTextOrDefault(Vdoc, "CompOutline", HydrawCompOrPort.InternalProperties.Item("ComponentOutline").Value)
+                                    HydrawCompOrPort.InternalProperties.Item("FPEnvelopeAngle").Value = GetElementTextOrDefault(Vdoc, "FPEnvelopeAngle", HydrawCompOrPort.InternalProperties.Item("FPEnvelopeAngle").Value)
 
-                                    HydrawCompOrPort.InternalProperties.Item("Constraint_W_Edge1").Value = Vdoc.GetElementsByTagName("Constraint_W_Edge1").Item(0).InnerText
-                                    HydrawCompOrPort.InternalProperties.Item("Constraint_W_Edge2").Value = Vdoc.GetElementsByTagName("Constraint_W_Edge2").Item(0).InnerText
-                                    HydrawCompOrPort.InternalProperties.Item("Constraint_W_Cavity_ID1").Value = Vdoc.GetElementsByTagName("Constraint_W_Cavity_ID1").Item(0).InnerText
-                                    HydrawCompOrPort.InternalProperties.Item("UseMaxPortDia").Value = Vdoc.GetElementsByTagName("UseMaxPortDia").Item(0).InnerText
+                                    HydrawCompOrPort.InternalProperties.Item("Constraint_W_Edge1").Value = GetElementTextOrDefault(Vdoc, "Constraint_W_Edge1", HydrawCompOrPort.InternalProperties.Item("Constraint_W_Edge1").Value)
+                                    HydrawCompOrPort.InternalProperties.Item("Constraint_W_Edge2").Value = GetElementTextOrDefault(Vdoc, "Constraint_W_Edge2", HydrawCompOrPort.InternalProperties.Item("Constraint_W_Edge2").Value)
+                                    HydrawCompOrPort.InternalProperties.Item("Constraint_W_Cavity_ID1").Value = GetElementTextOrDefault(Vdoc, "Constraint_W_Cavity_ID1", HydrawCompOrPort.InternalProperties.Item("Constraint_W_Cavity_ID1").Value)
+                                    HydrawCompOrPort.InternalProperties.Item("UseMaxPortDia").Value = GetElementTextOrDefault(Vdoc, "UseMaxPortDia", HydrawCompOrPort.InternalProperties.Item("UseMaxPortDia").Value)
 
                                 Catch ex As System.NullReferenceException
                                 End Try
@@ -122,6 +120,12 @@ Partial Public Class ExportToMDTools
             End Try
         End Using
     End Sub
+
+    Private Function GetElementTextOrDefault(Vdoc As XmlDocument, tagName As String, defaultValue As Object) As Object
+        Dim oNode As XmlNode = Vdoc.GetElementsByTagName(tagName).Item(0)
+        If oNode Is Nothing Then Return defaultValue
+        Return oNode.InnerText
+    End Function
 
     ''' <summary>
     ''' Returns the text of the first element named oPropName in the XML stored in blkRef's XData
