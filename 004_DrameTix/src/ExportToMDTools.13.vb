@@ -106,9 +106,8 @@ Partial Public Class ExportToMDTools
                                                                 ConnectingPort = CType(acAttRef, DBText).TextString
                                                                 ' Ports must be numbered next to each other. For
                                                                 ' example, pilot port 3 accepts connecting port 2 or
-                                                                ' 4. Both texts go through CInt, so port names must
-                                                                ' be numeric.
-                                                                If Math.Abs(CInt(ConnectingPort) - CInt(PortNumber)) = 1 Then
+                                                                ' 4. Port names that are not numeric are skipped.
+                                                                If IsNumeric(ConnectingPort) AndAlso IsNumeric(PortNumber) AndAlso Math.Abs(CInt(ConnectingPort) - CInt(PortNumber)) = 1 Then
                                                                     ' isXPilotPair applies the port-number and net-name
                                                                     ' cross check and opens its own transaction, nested
                                                                     ' inside the one still open here.
@@ -183,6 +182,9 @@ Partial Public Class ExportToMDTools
                                                             End If
                                                         Next
                                                     End If
+                                                    If IsPilotDrainPairFound Then
+                                                        Exit While
+                                                    End If
                                                 End While
                                                 ' Once a partner is confirmed, no further components
                                                 ' are tried for this pilot port.
@@ -243,9 +245,10 @@ Partial Public Class ExportToMDTools
                 'from first symbol I should get port3 net number, from SecondSymbol get port2 and check both of them matching
                 Dim NetNameOfPort3 As String = GetPortNetNameFromShape(acTrans, FirstSymbol, 3)
                 Dim NetNameOfPort2 As String = GetPortNetNameFromShape(acTrans, SecondSymbol, 2)
+                Dim NetNameOfSecondPort3 As String = GetPortNetNameFromShape(acTrans, SecondSymbol, 3)
                 ' VB's And does not short-circuit, so all four lookups always run. A port with no
-                ' net data returns String.Empty, so two such ports compare as equal.
-                If NetNameOfPort3 = NetNameOfPort2 And GetPortNetNameFromShape(acTrans, SecondSymbol, 3) = _
+                ' net data returns String.Empty, which never counts as a match.
+                If NetNameOfPort3 <> String.Empty And NetNameOfPort3 = NetNameOfPort2 And NetNameOfSecondPort3 <> String.Empty And NetNameOfSecondPort3 = _
                                                                       GetPortNetNameFromShape(acTrans, FirstSymbol, 2) Then
                     ' isFound is set only after all four lookups succeed, so an AutoCAD exception
                     ' during a lookup makes the function return False.
@@ -306,38 +309,39 @@ Partial Public Class ExportToMDTools
     Private Function ReadNetInfoData(ByVal oEntity As Entity) As String
         ' Only xdata registered under the HyDrawNetInfo application name is read; Nothing means
         ' the entity has none.
-        Dim oRb As ResultBuffer = oEntity.GetXDataForApplication("HyDrawNetInfo")
+        Using oRb As ResultBuffer = oEntity.GetXDataForApplication("HyDrawNetInfo")
 
-        If oRb Is Nothing Then
-            Return String.Empty
-        End If
-
-        Dim strXdata As String = String.Empty
-        If TypeOf (oEntity) Is Polyline Then
-            For Each tpv As TypedValue In oRb
-                Try
-                    ' 1000 is the DXF xdata group code for a string, and only the first such value
-                    ' is used.
-                    If tpv.TypeCode = 1000 Then
-                        strXdata = CType(tpv.Value, String)
-                        Exit For
-                    End If
-                Catch ex As System.Exception
-                End Try
-            Next
-        Else
-            Dim sBuffer As String = GetStrFromBuffer(oRb)
-            Try
-                ' The joined text is parsed so that only well-formed XML is returned; ToString
-                ' gives it back re-serialized, and GetPortNetNameFromShape then loads it again.
-                Dim oxDoc As Linq.XDocument = Linq.XDocument.Parse(sBuffer)
-                strXdata = oxDoc.ToString
-            Catch ex As System.Exception
+            If oRb Is Nothing Then
                 Return String.Empty
-            End Try
+            End If
 
-        End If
-        Return strXdata
+            Dim strXdata As String = String.Empty
+            If TypeOf (oEntity) Is Polyline Then
+                For Each tpv As TypedValue In oRb
+                    Try
+                        ' 1000 is the DXF xdata group code for a string, and only the first such value
+                        ' is used.
+                        If tpv.TypeCode = 1000 Then
+                            strXdata = CType(tpv.Value, String)
+                            Exit For
+                        End If
+                    Catch ex As System.Exception
+                    End Try
+                Next
+            Else
+                Dim sBuffer As String = GetStrFromBuffer(oRb)
+                Try
+                    ' The joined text is parsed so that only well-formed XML is returned; ToString
+                    ' gives it back re-serialized, and GetPortNetNameFromShape then loads it again.
+                    Dim oxDoc As Linq.XDocument = Linq.XDocument.Parse(sBuffer)
+                    strXdata = oxDoc.ToString
+                Catch ex As System.Exception
+                    Return String.Empty
+                End Try
+
+            End If
+            Return strXdata
+        End Using
     End Function
 
 #End Region
