@@ -292,6 +292,7 @@ Partial Public Class ExportToMDTools
                     Dim blkRef1 As BlockReference
                     blkRef1 = acTrans.GetObject(PortObjIds(index), OpenMode.ForRead)
                     Dim FPAttributes As New Collection
+                    portName = Nothing
 
                     ' Reads only the first attribute whose tag is PORT_NAME, compared
                     ' case-insensitively.
@@ -309,7 +310,7 @@ Partial Public Class ExportToMDTools
                     ' Numeric names such as 1 or 2 are ignored. The check is triggered when a
                     ' second non-numeric name appears. For example, ports P, 1 and T trigger at T,
                     ' while 1, 2 and P never trigger.
-                    If (Not IsNumeric(portName)) Then ' Is NonNumeric
+                    If portName IsNot Nothing AndAlso (Not IsNumeric(portName)) Then ' Is NonNumeric
                         PortCount = PortCount + 1
                         If PortCount > 1 Then ' NonNumeric Ports>
                             ' Components whose IsFootPrint property is missing or already True are
@@ -366,6 +367,7 @@ Partial Public Class ExportToMDTools
             Return True
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             acTrans.Abort()
+            msgString = ex.Message
         Finally
             acTrans.Dispose()
             acLckDoc.Dispose()
@@ -434,7 +436,7 @@ Partial Public Class ExportToMDTools
         MfldProperties.LoadXml(msgStr)
         If MfldProperties.ChildNodes.Count > 0 Then
             'Manifold Node
-            Dim ManifoldNode As XmlNode = MfldProperties.ChildNodes.Item(0)
+            Dim ManifoldNode As XmlNode = MfldProperties.DocumentElement
             If ManifoldNode.Attributes.Count > 0 Then
                 ' These attribute strings are assigned to the manifold properties directly,
                 ' relying on Visual Basic implicit conversion where a property is numeric.
