@@ -109,7 +109,7 @@ Partial Public Class ExportToMDTools
                         ' branch and gets NoOfPorts "3".
                         If (CurrentCavity.CavityType.ToUpper = SymbolPortBlockName Or NoOFDHInFootPrint = 1) Then
                             Dim TmpPrt As New Port
-                            If (CurrentCavity.CavityName IsNot Nothing Or CurrentCavity.CavityName <> "") Then
+                            If (CurrentCavity.CavityName IsNot Nothing AndAlso CurrentCavity.CavityName <> "") Then
 
                                 ' Filling the port from the cavity supplies the ShapeID handle
                                 ' used next to open its symbol block in this transaction.
@@ -129,6 +129,7 @@ Partial Public Class ExportToMDTools
                             Else
                                 ' Unnamed ports are not exported. Their item ID is appended to a
                                 ' comma list that is reported after the transaction.
+                                PopulatePortDataInHydPort(CurrentCavity, TmpPrt)
                                 PortItemID(iPCount) = TmpPrt.Symbol.ItemID.Value
                                 chkPortCavity = True
                                 If strPortIteemID = String.Empty Then
@@ -158,7 +159,7 @@ Partial Public Class ExportToMDTools
                             ' Orifices go to hydSysOrifice. Unnamed orifices are dropped without
                             ' being added to the warning list.
                             If (strTypeGroup.ToUpper = "ORIFICE") Then
-                                If (CurrentCavity.CavityName IsNot Nothing Or CurrentCavity.CavityName <> "") Then
+                                If (CurrentCavity.CavityName IsNot Nothing AndAlso CurrentCavity.CavityName <> "") Then
                                     Dim TmpComp As New Component
                                     PopulateComponentDataInHydComponent(CurrentCavity, TmpComp)
                                     inSymbol = GetEntityFromHandle(acTransactionForelement, TmpComp.Symbol.ShapeID)
@@ -172,7 +173,7 @@ Partial Public Class ExportToMDTools
 
                             Else
                                 Dim TmpComp As New Component
-                                If (CurrentCavity.CavityName IsNot Nothing Or CurrentCavity.CavityName <> "") Then
+                                If (CurrentCavity.CavityName IsNot Nothing AndAlso CurrentCavity.CavityName <> "") Then
                                     PopulateComponentDataInHydComponent(CurrentCavity, TmpComp)
 
 
@@ -191,6 +192,7 @@ Partial Public Class ExportToMDTools
 
                                     ' Unnamed components are handled like unnamed ports: their
                                     ' item ID goes into the comma list for the warning.
+                                    PopulateComponentDataInHydComponent(CurrentCavity, TmpComp)
                                     CompItemID(iCCount) = TmpComp.Symbol.ItemID.Value
                                     chkCompCavity = True
                                     If strCompItemID = String.Empty Then
@@ -428,14 +430,14 @@ Partial Public Class ExportToMDTools
                         End If
                     Catch ex As Exception
                         MsgBox(ex.GetType.ToString, vbOKOnly, msgboxCaption)
-                        Return False
+                        Throw
                     End Try
                     hydSysComp.Item(idx).InternalProperties.AddProperty(IsFootPrint)
 
                     ' Copies the result to matching later entries, so the PropertyExists test
                     ' skips them and the library is asked once per distinct cavity name. Example:
                     ' cavity names A, B, A lead to two lookups, one for A and one for B.
-                    For jdx As Integer = idx To (hydSysComp.Count - 1)
+                    For jdx As Integer = idx + 1 To (hydSysComp.Count - 1)
                         If hydSysComp.Item(jdx).ModelData.Item("CavityName").Value = strCavity Then
                             Dim isfootPrintDuplicate As New PropertySpec
                             isfootPrintDuplicate.InternalName = "IsFootPrint"
@@ -465,11 +467,11 @@ Partial Public Class ExportToMDTools
                         End If
                     Catch ex As Exception
                         MsgBox(ex.GetType.ToString, vbOKOnly, msgboxCaption)
-                        Return False
+                        Throw
                     End Try
                     hydSysPort.Item(idx).InternalProperties.AddProperty(IsFootPrint)
 
-                    For jdx As Integer = idx To (hydSysPort.Count - 1)
+                    For jdx As Integer = idx + 1 To (hydSysPort.Count - 1)
                         If hydSysPort.Item(jdx).ModelData.Item("CavityName").Value = strCavity Then
                             Dim isfootPrintDuplicate As New PropertySpec
                             isfootPrintDuplicate.InternalName = "IsFootPrint"
@@ -510,6 +512,7 @@ Partial Public Class ExportToMDTools
             ' intC is the position of the last comma. The text before it is kept as it is, and the
             ' text after it becomes the final item.
             Dim intC As Integer = IdComp.LastIndexOf(",")
+            If intC < 0 Then Return IdComp
             Dim StrIdComp = IdComp.Substring(0, intC)
             Dim Idcmp_1 = IdComp.Substring(intC + 1, IdComp.Length - (intC + 1))
             ReturnValue = StrIdComp & " " & resManager.GetString("And") & " " & Idcmp_1
@@ -619,7 +622,7 @@ Partial Public Class ExportToMDTools
         Dim IsNLError As Boolean = False
 
         If Manifold.NumberOfNets = 0 Then
-            IsNLError = False
+            IsNLError = True
         End If
 
         If IsNLError = True Then
