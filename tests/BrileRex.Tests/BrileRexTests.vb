@@ -259,6 +259,21 @@ Public Class EditCavityTests
         Assert.Equal({0, 1, 0}, CType(oFace.Normal, Double()).Select(Function(d) Math.Round(d, 6)))
     End Sub
 
+    ''' <summary>A single-step cavity, a flat 10 mm drill 20 mm deep with a 4 mm port across its bottom: the hole's elements, each going on where the last ended, reach its depth and no deeper.</summary>
+    <Fact>
+    Public Sub HoleElements_OfASingleStepCavityWithAPortAtItsBottomEndAtItsDepth()
+        Dim oApp As New SldWorks()
+        Dim oStruct As New CCavityStructure With {.CavityType = "CV", .NumberofPorts = 1}
+        oStruct.SetCircleDia(0, "10")
+        oStruct.SetCircleDepth(0, "20")
+        oStruct.SetCircleAngle(0, "90")
+        oStruct.SetPortDiameter(1, "4")
+        oStruct.SetPortDepth(1, "0")
+        Dim oElements() As AdvancedHoleElementData = Nothing
+        Call New BrileRex.CavityByRevolution(oApp, oApp.NewPart(), swLengthUnit_e.swMM).EditCreateCavityWithParamHole(oStruct, True, oElements)
+        Assert.Equal(0.02, Math.Round(oElements.Sum(Function(e) e.BlindDepth), 6))
+    End Sub
+
     ''' <summary>Footprint D03 from the insert dialog reads its centre at the picked point, and RotateFootprint turns its cavities, with their O-ring grooves, about it by the angle.</summary>
     <Fact>
     Public Sub RotateFootprint_TurnsTheFootprintByTheAngle()
