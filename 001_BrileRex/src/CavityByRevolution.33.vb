@@ -166,14 +166,14 @@ Partial Public Class CavityByRevolution
     End Sub
 
     ''' <summary>
-    ''' Copies each plug in OrificeVM whose Free1 equals SourceCavID into the parent cavity, as a
-    ''' virtual feature when the parent is virtual and as a real one otherwise, and engraves it when
-    ''' EngravingColl is not empty.
+    ''' Copies each plug in OrificeVM whose Free1 equals SourceCavID (ignoring case and surrounding
+    ''' spaces) into the parent cavity, as a virtual feature when the parent is virtual and as a
+    ''' real one otherwise, and engraves it when EngravingColl is not empty.
     ''' </summary>
     Public Sub CopyOrificePlugWithCavity(ByVal SourceCavID As String, ByVal ParentCavityData As CavityData, ByVal OrificeVM As Collection, ByVal EngravingColl As Collection)
         Dim oCavity As CCavityStructure
         For Each oCavity In OrificeVM
-            If SourceCavID = oCavity.Free1 Then
+            If SourceCavID.ToUpperInvariant.Trim = oCavity.Free1.ToUpperInvariant.Trim Then
                 Dim oCtStruct As New CCavityStructs
                 Dim vtPt1 As SolidWorks.Interop.sldworks.SketchPoint = Nothing
                 Dim vtPt2 As SolidWorks.Interop.sldworks.SketchPoint
