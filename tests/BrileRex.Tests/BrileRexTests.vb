@@ -202,6 +202,17 @@ Public Class EditCavityTests
         Assert.Equal({0.04555, -0.0014, 0.0141}, ModelPoints(oDoc.FeatureByName("M2-P-ORing").GetFirstSubFeature().GetSpecificFeature2())(3).Select(Function(d) Math.Round(d, 6) + 0))
     End Sub
 
+    ''' <summary>Cut and Paste takes the cavity's orifice plug along, its Free1 naming the cavity's ID in capitals: the plug leaves its old place and is drilled again (a hole-wizard hole) in the pasted cavity.</summary>
+    <Fact>
+    Public Sub CutAndPaste_TakesTheOrificePlugAlong()
+        Dim strPart As String = MakePart(1)
+        File.AppendAllText(strPart, String.Join(vbTab, "RevCut", "Cut-Revolve1") & vbLf & String.Join(vbTab, " ProfileFeature", "Sketch", "point=0,0,0", "point=0,-0.01,0", "segment=0,1,c") & vbLf &
+                           String.Join(vbTab, " Attribute", "CavityAttributes", "definition=MDToolsS / WCCavityAttributes6_1", "param.CavityID=3:op-0", "param.CavityType=3:OP", "param.CircleDia0=3:4", "param.CircleDepth0=3:10", "param.Free1=3:CV-0") & vbLf)
+        Dim strTree As String = RunHost(strPart, "1000", "call e CutAndPaste Cut-Revolve0", "ray 0.02 0.01 0 0 -1 0", "set txtComponentID V2", "click cmdOK", "tree")
+        Assert.DoesNotContain(vbLf & "RevCut Cut-Revolve1" & vbLf, strTree)
+        Assert.Contains(vbLf & "AdvHoleWzd ", strTree)
+    End Sub
+
     ''' <summary>A copy of a cavity with envelope data (Free9) gets its envelope on the face it is cut into, square to its axis.</summary>
     <Fact>
     Public Sub Copy_DrawsTheEnvelopeOnTheCavityFace()
