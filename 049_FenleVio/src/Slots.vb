@@ -1112,7 +1112,7 @@ ErrHandler:
 
         oPartDoc.ClearSelection2(True)
         ' Failed features may be created while the revolve is attempted. The setting is set back
-        ' only after success.
+        ' whether or not the cut is made.
         oApp.AllowFailedFeatureCreation(True)
         swSelMgr.EnableContourSelection = True
         oPartDoc.Extension.SelectByID2(sTempFeatName, "SKETCH", 0, 0, 0, False, 0, Nothing, 0)
@@ -1127,6 +1127,7 @@ ErrHandler:
         oRevFeat = swfeatmngr.FeatureRevolveCut(2 * 3.14159265358979, False, 0, 0, 0, True, True)
 
         If oRevFeat Is Nothing Then
+            oApp.AllowFailedFeatureCreation(False)
             MsgBox(oResManager.GetString("UnableToCreateCavity") + vbNewLine + oResManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
             CreateCutRevoleFeature = False
             Exit Function
