@@ -245,6 +245,15 @@ Public Class EditCavityTests
         Assert.Equal({0.03, Math.Round(-0.048 - 0.00635 / Math.Tan(59 * Math.PI / 180), 6), 0}, dTip.Select(Function(d) Math.Round(d, 6)))
     End Sub
 
+    ''' <summary>Insert Cavity with Multiple Cavities checked comes back after each insertion and cuts the next cavity chosen in it.</summary>
+    <Fact>
+    Public Sub InsertNewCavity_InMultipleModeCutsEachCavityChosen()
+        RunHost(MakePart(1), "1000", "call e InsertNewCavity", "set chkMutipleCavity 1", "set lstCavityName CVT-10-2", "set txtComponentID V1", "click cmdOK", "ray 0.03 0.01 0 0 -1 0", "click cmdOK",
+                "set lstCavityName CVT-10-2", "set txtComponentID V2", "click cmdOK", "ray 0.06 0.01 0 0 -1 0", "click cmdOK")
+        Dim oDoc As ModelDoc2 = OpenOutput(Nothing)
+        Assert.All({"V1-CV", "V2-CV"}, Sub(s) Assert.NotNull(oDoc.FeatureByName(s)))
+    End Sub
+
     ''' <summary>A footprint from the library, from the insert dialog and from the schematic (not mirrored): its pattern is cut at its points under its ID, with the library's mandatory O-ring grooves on P and T.</summary>
     <Theory>
     <InlineData("call e InsertNewCavity", "set lstCavityName D03", "set txtComponentID M1", "click cmdOK")>
