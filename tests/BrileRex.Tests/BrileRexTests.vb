@@ -356,6 +356,14 @@ Public Class EditCavityTests
         Assert.Contains("get_isCancelClicked -> False", strOutput)
     End Sub
 
+    ''' <summary>Opened with an O-ring that the step's grooves no longer list, the dialog preselects no groove, so OK gives back none.</summary>
+    <Fact>
+    Public Sub FrmOring_OKWithTheGivenORingNoLongerListedGivesNone()
+        Dim strLibrary As String = Path.Combine(Path.GetDirectoryName(GetType(BrileRex.EditCavity).Assembly.Location), "MDToolsLibrary")
+        Dim strOutput As String = RunHost(MakePart(1), "1000", "new o BrileRex.FrmOring """ & strLibrary & """ MM false 7.5 999 1 2 3", "call o Show", "click cmdOK", "call o get_DashNumber")
+        Assert.Contains("get_DashNumber -> " & vbLf, strOutput)
+    End Sub
+
     ''' <summary>The O-ring groove dialog lists the shipped library's grooves that fit the port's step (not the counterbore one) and gives back the one chosen.</summary>
     <Fact>
     Public Sub FrmOring_GivesTheGrooveChosenFromTheLibrary()
