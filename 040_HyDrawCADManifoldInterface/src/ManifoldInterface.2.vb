@@ -383,9 +383,10 @@ Partial Public Class ManifoldInterface
     'imno-773,display the msg box,20220527
     Private Function ReplaceLastCommaWithAnd(ByVal IdComp As String) As String
         ' Splits the string at its last comma: for "A,B,C" the index is 3, giving "A,B" and
-        ' "C", so the result is "A,B and C". Callers pass only lists built from two or more
-        ' names, so a comma is always there.
+        ' "C", so the result is "A,B and C". A list with no comma, as when the first of two
+        ' names was blank, is returned as it is.
         Dim IndexofLastComma As Integer = IdComp.LastIndexOf(",")
+        If IndexofLastComma < 0 Then Return IdComp
         Dim SubString1 As String = IdComp.Substring(0, IndexofLastComma)
         ' Length minus (index + 1) is the number of characters after the comma, so the second
         ' part runs to the end of the string.
