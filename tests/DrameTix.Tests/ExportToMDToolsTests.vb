@@ -35,7 +35,7 @@ Public Class ExportToMDToolsTests
     ''' <summary>
     ''' The export to MDTools on the same envelope with the shipped tooling library (005 over the Access engine's
     ''' stand-in): the valves' cavity D03 is found there as a footprint, so both become valve patterns, and the
-    ''' library's materials and cross-drill libraries are offered.
+    ''' library's materials and cross-drill libraries are offered; a click on the first pattern's face opens its editor.
     ''' </summary>
     <Fact>
     Public Sub ExportToMDToolsReadsTheEnvelopesCavitiesFromTheLibrary()
@@ -43,12 +43,18 @@ Public Class ExportToMDToolsTests
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility With {.MDToolLibraryPath = Path.Combine(ManifoldDrawing.Dir, "MDToolsLibrary")}
         Dim oHost As AcadHost.Host = oDrawing.Start(oDrawing.Envelope & vbLf & vbLf, New StringWriter())
         DrameTix.ExportToMDTools.SetResourceManager(New VestLocalization.ResManager)
-        Using oExport As New DrameTix.ExportToMDTools
+        Using oExport As New DrameTix.ExportToMDTools, oForm As New Form
             oDrawing.Answering(Sub() Assert.True(oExport.ShowExportToMDTools(), String.Join(vbLf, oDrawing.Messages)))
             Dim Items = Function(strCombo As String) CType(oExport.Controls.Find(strCombo, True).Single(), ComboBox).Items.Cast(Of Object)().Select(Function(o) o.ToString())
             Assert.Contains("Aluminium 6061", Items("BlankSizeComb"))
             Assert.Equal({"Standard"}, Items("XDrillComb"))
-            Assert.Equal(2, CType(oExport.Controls.Find("DataGridPattern", True).Single(), DataGridView).RowCount)
+            Dim oPattern As DataGridView = CType(oExport.Controls.Find("DataGridPattern", True).Single(), DataGridView)
+            Assert.Equal(2, oPattern.RowCount)
+            oForm.Controls.Add(oExport)
+            oForm.Show()
+            oPattern.CurrentCell = oPattern.Rows(0).Cells(1)
+            GetType(DataGridView).GetMethod("OnCellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oPattern, {New DataGridViewCellMouseEventArgs(1, 0, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
+            Assert.True(oPattern.IsCurrentCellInEditMode)
         End Using
         oHost.Stop()
     End Sub
