@@ -24,10 +24,10 @@ Partial Public Class CavityBrowser
             test.LoadXml(cavityPropBagXml)
         Catch ex As Exception
         End Try
-        ' Only the first child node is treated as the root. Its attributes are overwritten in
+        ' The document element is treated as the root. Its attributes are overwritten in
         ' place, so any attribute the code does not touch keeps its stored value.
         If test.ChildNodes.Count > 0 Then
-            Dim root As XmlNode = test.ChildNodes.Item(0)
+            Dim root As XmlNode = test.DocumentElement
             If root.Attributes.Count > 0 Then
                 root.Attributes.GetNamedItem("Manifold_Material").InnerXml = PublicFunctions.ReplaceSpecialCharatersInXmlString(BlankSizeComb.Text)
                 root.Attributes.GetNamedItem("Blank_Sizes_To_Use").InnerXml = PublicFunctions.ReplaceSpecialCharatersInXmlString(BlankSizeComb.Text)
