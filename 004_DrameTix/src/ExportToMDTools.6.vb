@@ -245,7 +245,7 @@ Partial Public Class ExportToMDTools
         End Try
 
         If ppElement.ChildNodes.Count > 0 Then
-            Dim pr_k As XmlNode = ppElement.ChildNodes.Item(0)
+            Dim pr_k As XmlNode = ppElement.DocumentElement
             If (pr_k.Attributes.Count > 0) Then
                 ' Stores the face bit rather than the name: Bottom becomes 4, and unrecognised
                 ' text becomes 0.
