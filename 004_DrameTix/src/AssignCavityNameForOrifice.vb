@@ -108,13 +108,20 @@ Public Class AssignCavityNameForOrifice
         Else
             ' Example: with NoOfPorts 3 and the box unchecked, only GetLibraries(0, 3, False,
             ' "CV") is listed.
-            Libraries = aCavityLibObj.GetLibraries(IsFootPrint, NoOfPorts, False, "CV")
-            If Me.ChkShowAll.Checked = True Then
-                ' Example: when the box is checked and loadForm is called with 1, the port-1
-                ' libraries and the port-2 libraries (last argument True) are both added to the
-                ' list.
-                ShowAllLibraries = aCavityLibObj.GetLibraries(IsFootPrint, 2, True, "CV")
-            End If
+            Try
+                Libraries = aCavityLibObj.GetLibraries(IsFootPrint, NoOfPorts, False, "CV")
+                If Me.ChkShowAll.Checked = True Then
+                    ' Example: when the box is checked and loadForm is called with 1, the port-1
+                    ' libraries and the port-2 libraries (last argument True) are both added to the
+                    ' list.
+                    ShowAllLibraries = aCavityLibObj.GetLibraries(IsFootPrint, 2, True, "CV")
+                End If
+            Catch ex As Exception
+                PublicFunctions.ProcessServiceException(ex)
+                aCavityLibObj.CloseConn()
+                Me.Cursor = Cursors.Default
+                Exit Sub
+            End Try
         End If
 
         ' Keeps the merged entries from both queries in alphabetical order.
@@ -189,21 +196,28 @@ Public Class AssignCavityNameForOrifice
             Dim Libraries(0) As String
             ' With all libraries chosen, a single-port orifice still filters by 1, while any other
             ' count uses -1.
-            If AllLibrariesSelected = True Then
-                If NoOfPorts = 1 Then
-                    Libraries = aCavityLibObj.GetCavitiesInALibrary(Me.LibNmList.SelectedItem.ToString, IsFootPrint, NoOfPorts, True, "CV")
+            Try
+                If AllLibrariesSelected = True Then
+                    If NoOfPorts = 1 Then
+                        Libraries = aCavityLibObj.GetCavitiesInALibrary(Me.LibNmList.SelectedItem.ToString, IsFootPrint, NoOfPorts, True, "CV")
+                    Else
+                        Libraries = aCavityLibObj.GetCavitiesInALibrary(Me.LibNmList.SelectedItem.ToString, IsFootPrint, -1, True, "CV")
+                    End If
                 Else
-                    Libraries = aCavityLibObj.GetCavitiesInALibrary(Me.LibNmList.SelectedItem.ToString, IsFootPrint, -1, True, "CV")
+                    Libraries = aCavityLibObj.GetCavitiesInALibrary(Me.LibNmList.SelectedItem.ToString, IsFootPrint, NoOfPorts, True, "CV")
+                    ' If the port-filtered query returns an array whose first entry is Nothing, it is
+                    ' retried with 2. For example, NoOfPorts 3 with no 3-port cavities lists the
+                    ' 2-port cavities instead.
+                    If Libraries(0) Is Nothing Then
+                        Libraries = aCavityLibObj.GetCavitiesInALibrary(Me.LibNmList.SelectedItem.ToString, IsFootPrint, 2, True, "CV")
+                    End If
                 End If
-            Else
-                Libraries = aCavityLibObj.GetCavitiesInALibrary(Me.LibNmList.SelectedItem.ToString, IsFootPrint, NoOfPorts, True, "CV")
-                ' If the port-filtered query returns an array whose first entry is Nothing, it is
-                ' retried with 2. For example, NoOfPorts 3 with no 3-port cavities lists the
-                ' 2-port cavities instead.
-                If Libraries(0) Is Nothing Then
-                    Libraries = aCavityLibObj.GetCavitiesInALibrary(Me.LibNmList.SelectedItem.ToString, IsFootPrint, 2, True, "CV")
-                End If
-            End If
+            Catch ex As Exception
+                PublicFunctions.ProcessServiceException(ex)
+                aCavityLibObj.CloseConn()
+                Me.Cursor = Cursors.Default
+                Exit Sub
+            End Try
 
             ' Every returned entry is added, so the list shows whatever the last query produced.
             For index = 0 To Libraries.Length - 1
