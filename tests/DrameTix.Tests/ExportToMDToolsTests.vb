@@ -3,6 +3,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports System.Xml.Linq
 Imports Xunit
+Imports Acd = Autodesk.AutoCAD.DatabaseServices
 
 ''' <summary>
 ''' The cavity browser's export to MDTools on a ManifoldDrawing in the AutoCAD stand-in's host: the envelope picked
@@ -30,6 +31,34 @@ Public Class ExportToMDToolsTests
         Assert.Equal({"CVT-10-2", "CVT-10-2"}, oXml.Descendants("Footprint").Select(Function(f) f.Attribute("Footprint_Name").Value).ToArray())
         Assert.Equal({"NET-1"}, oXml.Descendants("Net").Select(Function(n) n.Attribute("Net_Name").Value).ToArray())
         Assert.Equal("INCH", oXml.Descendants("Design_Units").Single().Attribute("Length").Value)
+    End Sub
+
+    ''' <summary>The browser on the same envelope, whose stored manifold properties open with an XML declaration (the
+    ''' buffer reader keeps one): the stored pressure is read and the browser filled.</summary>
+    <Fact>
+    Public Sub CavityBrowserReadsStoredPropertiesThatOpenWithAnXmlDeclaration()
+        Dim oDrawing As New ManifoldDrawing("CVT-10-2")
+        Dim oHost As AcadHost.Host = oDrawing.Start(oDrawing.Envelope & vbLf & vbLf, New StringWriter())
+        Dim Props As Byte() = Text.Encoding.ASCII.GetBytes("<?xml version=""1.0""?><Manifold Manifold_Material=""Aluminum"" Mounting_Face=""4"" ManifoldPressure=""3000"" " &
+            "Slenderness_Ratio=""25"" XDrill_Standard_To_Use=""SAE"" Blank_Sizes_To_Use=""Std"" Drill_Sizes_To_Use=""Std""><Mounting_Hole is_Through=""0"" No_Of_Holes=""0""/><Face_Properties/></Manifold>")
+        Dim oDb As Acd.Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr As Acd.Transaction = oDb.TransactionManager.StartTransaction()
+            Dim oNod As Acd.DBDictionary = tr.GetObject(oDb.NamedObjectsDictionaryId, Acd.OpenMode.ForWrite)
+            If oNod.ExtensionDictionary.IsNull Then oNod.CreateExtensionDictionary()
+            Dim oRec As New Acd.Xrecord With {.Data = New Acd.ResultBuffer({New Acd.TypedValue(1001, "QuickManifoldsProperties")}.Concat(
+                Enumerable.Range(0, (Props.Length + 126) \ 127).Select(Function(i) New Acd.TypedValue(1004, Props.Skip(i * 127).Take(127).ToArray()))).ToArray())}
+            CType(tr.GetObject(oNod.ExtensionDictionary, Acd.OpenMode.ForWrite), Acd.DBDictionary).SetAt("QuickManifoldsProperties", oRec)
+            tr.AddNewlyCreatedDBObject(oRec, True)
+            tr.Commit()
+        End Using
+        DrameTix.CavityBrowser.SetResourceManager(New VestLocalization.ResManager)
+        Using oForm As New Form, oBrowser As New DrameTix.CavityBrowser With {.Dock = DockStyle.Fill}
+            oForm.Controls.Add(oBrowser)
+            oForm.Show()
+            oDrawing.Answering(Sub() Assert.True(oBrowser.ShowExportToMDTools(), String.Join(vbLf, oDrawing.Messages)))
+            Assert.Equal("3000", oBrowser.Controls.Find("TxtManifoldPressure", True).Single().Text)
+        End Using
+        oHost.Stop()
     End Sub
 
     ''' <summary>
