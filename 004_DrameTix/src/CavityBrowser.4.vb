@@ -94,7 +94,7 @@ Partial Public Class CavityBrowser
 
                     If oCavity.CavityType.ToUpperInvariant = "PORT" Or PortCnt = 1 Then
                         Dim oPort As HyDrawSystem.Port = New Port
-                        If oCavity.CavityName IsNot Nothing Or oCavity.CavityName <> "" Then
+                        If oCavity.CavityName IsNot Nothing AndAlso oCavity.CavityName <> "" Then
                             ' Order matters. The populate call fills the record whose
                             ' Symbol.ShapeID locates the block. AddFaceConstraints then creates
                             ' the property entries, including an empty FaceConstraints.
@@ -115,6 +115,7 @@ Partial Public Class CavityBrowser
                         Else
                             ' Skipped port: its ItemID is appended to a comma list, e.g. "P1" then
                             ' "P1,P2", used by the warning after the loop.
+                            Call PopulatePortDataInHydPort(oCavity, oPort)
                             sAr(PortCount) = oPort.Symbol.ItemID.Value
                             UnconnectedPort = True
                             If sPortUnit = String.Empty Then
@@ -147,7 +148,7 @@ Partial Public Class CavityBrowser
                         ' Orifice records keep the NoOfPorts counted from PORT sub-blocks by
                         ' SetQMDataFromSymbol, since nothing here overrides it.
                         If typeGroup.ToUpperInvariant = "ORIFICE" Then
-                            If oCavity.CavityName IsNot Nothing Or oCavity.CavityName <> "" Then
+                            If oCavity.CavityName IsNot Nothing AndAlso oCavity.CavityName <> "" Then
                                 Dim oOrifice As HyDrawSystem.Component = New HyDrawSystem.Component
                                 Call PopulateComponentDataInHydComponent(oCavity, oOrifice)
                                 OBlk = GetEntityFromHandle(trans, oOrifice.Symbol.ShapeID)
@@ -161,7 +162,7 @@ Partial Public Class CavityBrowser
                             ' Conventional and banjo-bolt cavities follow the same populate,
                             ' constraints, QM data, default order as ports and orifices.
                             Dim oComp As HyDrawSystem.Component = New HyDrawSystem.Component
-                            If oCavity.CavityName IsNot Nothing Or oCavity.CavityName <> "" Then
+                            If oCavity.CavityName IsNot Nothing AndAlso oCavity.CavityName <> "" Then
                                 Call PopulateComponentDataInHydComponent(oCavity, oComp)
                                 OBlk = GetEntityFromHandle(trans, oComp.Symbol.ShapeID)
 
@@ -177,6 +178,7 @@ Partial Public Class CavityBrowser
 
                                 ' Skipped component: its ItemID is appended to sCompUnit the same
                                 ' way skipped ports build sPortUnit.
+                                Call PopulateComponentDataInHydComponent(oCavity, oComp)
                                 sArr(CompCount) = oComp.Symbol.ItemID.Value
                                 UnconnectedComp = True
                                 If sCompUnit = String.Empty Then
