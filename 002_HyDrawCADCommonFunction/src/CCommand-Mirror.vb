@@ -28,8 +28,8 @@ Partial Public Class CCommand
             Dim blkBaseTable As BlockTableRecord = acTrans.GetObject(blkRef.BlockTableRecord, OpenMode.ForRead)
             ''Store Attribute Info
             Dim attCol As AttributeCollection = blkRef.AttributeCollection
-            ' Keyed by attribute tag. A symbol with two attributes sharing a tag makes Add throw,
-            ' and the outer handler then aborts the whole mirror.
+            ' Keyed by attribute tag. If two attributes share a tag, the later one replaces the
+            ' earlier entry.
             Dim AttFlip As New Dictionary(Of String, Boolean)
             Dim AttPosition As New Dictionary(Of String, Point3d)
             Dim idAtt As ObjectId
@@ -39,13 +39,13 @@ Partial Public Class CCommand
                 ent = CType(acTrans.GetObject(idAtt, OpenMode.ForRead), Entity)
                 If TypeOf ent Is AttributeReference Then
                     attRef = ent
-                    AttPosition.Add(attRef.Tag, attRef.Position)
+                    AttPosition(attRef.Tag) = attRef.Position
                     ' This per-tag flag from AttRefPosIn is taken before any geometry changes, and
                     ' it is what RelocateSolenoidIDS later receives.
                     If AttRefPosIn(blkRef, attRef.Position) Then
-                        AttFlip.Add(attRef.Tag, True)
+                        AttFlip(attRef.Tag) = True
                     Else
-                        AttFlip.Add(attRef.Tag, False)
+                        AttFlip(attRef.Tag) = False
                     End If
                 End If
             Next
@@ -100,7 +100,7 @@ Partial Public Class CCommand
             End If
             ' Both branches leave blkBaseTable open for edit, whether it is the original
             ' definition or the copy.
-            blkBaseTable.UpgradeOpen()
+            If blkBaseTable.IsWriteEnabled = False Then blkBaseTable.UpgradeOpen()
             Dim ObjMatrix3d As Matrix3d
             If FlipHorizontal Then
                 ' Reflects across the definition's own Y axis, so a point (x, y) becomes (-x, y);
