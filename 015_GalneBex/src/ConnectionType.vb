@@ -100,8 +100,8 @@ Public Class ConnectionConfig
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < 16777216 Then
             GetRGB = (RGBVal \ 256 ^ (Num - 1)) And 255
         Else
-            ' Any other input is retried with RGBVal lowered by 16777216.
-            GetRGB = GetRGB(RGBVal - 16777216, Num)
+            ' Any other input is retried with only the low 24 bits of RGBVal.
+            GetRGB = GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
         End If
     End Function
 #End Region
