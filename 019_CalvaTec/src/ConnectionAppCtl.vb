@@ -776,14 +776,14 @@ Public Class ConnectionAppCtl
     ''' <summary>
     ''' Extracts byte Num (1 to 3) of an OLE colour value by integer division by 256^(Num-1), then
     ''' masking with &amp;HFF. For 65280 and Num 2, 65280 \ 256 = 255. Values of 16777216 or more
-    ''' are reduced by 16777216 and tried again. Callers pass colour text, which VB converts to
-    ''' Integer.
+    ''' or below 0 keep only their low 24 bits and are tried again. Callers pass colour text, which
+    ''' VB converts to Integer.
     ''' </summary>
     Private Shared Function GetRGB(ByRef RGBVal As Integer, ByRef Num As Short) As Integer
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < 16777216 Then
             Return CInt((RGBVal \ (256 ^ (Num - 1)) And &HFF))
         Else
-            Return CInt(GetRGB(RGBVal - 16777216, Num))
+            Return CInt(GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num))
         End If
     End Function
 
