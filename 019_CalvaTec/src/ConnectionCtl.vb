@@ -833,7 +833,7 @@ Public Class ConnectionCtl
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < 16777216 Then
             GetRGB = CInt(RGBVal \ CLng(256 ^ (Num - 1)) And 255)
         Else
-            GetRGB = GetRGB(CInt(RGBVal - 16777216), Num)
+            GetRGB = GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
         End If
 
     End Function
