@@ -489,7 +489,7 @@ Partial Friend Class FSettings
     ''' <summary>
     ''' Returns byte Num of a 24-bit colour: 1 is the low byte, 2 the middle and 3 the high. For
     ''' example, RGBVal 0x123456 with Num 2 gives (0x123456 \ 256) And 255 = 0x34. Values of
-    ''' 16777216 and above are reduced by 16777216 per recursive call until they fall in range, so
+    ''' 16777216 and above, or below 0, keep only their low 24 bits, so
     ''' 16777471 gives the same bytes as 255.
     ''' </summary>
     Private Function GetRGB(ByRef RGBVal As Integer, ByRef Num As Short) As Integer
@@ -498,7 +498,7 @@ Partial Friend Class FSettings
             ' masking to the lowest byte.
             Return ((RGBVal \ 256 ^ (Num - 1)) And 255)
         Else
-            Return GetRGB(RGBVal - 16777216, Num)
+            Return GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
         End If
     End Function
 
