@@ -207,9 +207,9 @@ Public Class MiscDocClt
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < &H1000000 Then
             Return CInt(RGBVal \ 256 ^ (Num - 1) And 255)
         Else
-            ' Values at or above &H1000000 are reduced in steps of &H1000000, so &H1000040 is read
+            ' Values outside 0 to &HFFFFFF keep only their low 24 bits, so &H1000040 is read
             ' as &H40.
-            Return GetRGB(RGBVal - &H1000000, Num)
+            Return GetRGB(((RGBVal Mod &H1000000) + &H1000000) Mod &H1000000, Num)
         End If
     End Function
 
