@@ -221,9 +221,9 @@ Public Class ConnectionConfig
             ' mask applies to the quotient.
             GetRGB = RGBVal \ (256 ^ (Num - 1)) And 255
         Else
-            ' Values of 16777216 or more are lowered by 16777216 and tried again, e.g. 16777471
-            ' becomes 255.
-            GetRGB = GetRGB(RGBVal - 16777216, Num)
+            ' Values of 16777216 or more, or below 0, keep their low 24 bits and are tried again,
+            ' e.g. 16777471 becomes 255.
+            GetRGB = GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
         End If
     End Function
 
