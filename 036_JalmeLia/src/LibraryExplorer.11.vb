@@ -298,15 +298,15 @@ Partial Public Class LibraryExplorer
     ''' <summary>
     ''' Returns one byte of a packed colour value, where Num 1 is the lowest byte and 3 the highest.
     ''' Example: RGBVal &amp;H123456 with Num 2 gives &amp;H1234 after the divide, and And 255
-    ''' leaves &amp;H34, which is 52. Values of &amp;H1000000 or more have &amp;H1000000 subtracted
-    ''' and are tried again.
+    ''' leaves &amp;H34, which is 52. Values of &amp;H1000000 or more, or below 0, keep their low
+    ''' 24 bits and are tried again.
     ''' </summary>
     Private Shared Function GetRGB(ByRef RGBVal As Integer, ByRef Num As Short) As Integer
 
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < 16777216 Then
             GetRGB = CLng(RGBVal \ (256 ^ (Num - 1))) And 255
         Else
-            Dim diff As Integer = RGBVal - &H1000000
+            Dim diff As Integer = ((RGBVal Mod &H1000000) + &H1000000) Mod &H1000000
             GetRGB = GetRGB(diff, Num)
         End If
 
