@@ -1825,14 +1825,14 @@ Public Class CNetList
     ''' <summary>
     ''' Extracts one byte of a 24-bit colour value: Num 1 gives the lowest byte and 3 the highest.
     ''' Example: 16744512 with Num 2 gives 16744512 \ 256 = 65408, and 65408 And 255 = 128. Values
-    ''' of 16777216 or more are reduced by 16777216 per call until they are in range. Num must be 1
+    ''' of 16777216 or more, or below 0, keep only their low 24 bits. Num must be 1
     ''' to 3 and RGBVal must not be negative.
     ''' </summary>
     Private Function GetRGB(ByRef RGBVal As Integer, ByRef Num As Int16) As Integer
         If (Num > 0 And Num < 4) And (RGBVal > -1 And RGBVal < 16777216) Then
             Return ((RGBVal \ 256 ^ (Num - 1)) And 255)
         Else
-            Return GetRGB(RGBVal - 16777216, Num)
+            Return GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
         End If
     End Function
 #End Region
