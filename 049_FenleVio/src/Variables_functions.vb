@@ -649,7 +649,7 @@ Module Variables_functions
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < 16777216 Then
             GetRGB = (RGBVal \ (256 ^ (Num - 1))) And 255
         Else
-            Dim CV2 As Integer = RGBVal - 16777216
+            Dim CV2 As Integer = ((RGBVal Mod 16777216) + 16777216) Mod 16777216
             GetRGB = GetRGB(CV2, Num)
         End If
     End Function
