@@ -958,7 +958,7 @@ Public Class FMatchConnectionProp
     ''' <summary>
     ''' Extracts one byte of a packed colour: Num 1 gives the low byte, 2 the middle byte and 3 the
     ''' high byte. For example, &amp;H123456 gives &amp;H56, &amp;H34 and &amp;H12. Values at or
-    ''' above &amp;H1000000 are reduced by that amount and tried again.
+    ''' above &amp;H1000000, or below 0, keep their low 24 bits and are tried again.
     ''' </summary>
     Private Function GetRGB(ByRef RGBVal As Integer, ByRef Num As Short) As Integer
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < &H1000000 Then
@@ -966,7 +966,7 @@ Public Class FMatchConnectionProp
             ' only that byte. For example, &H123456 \ 256 = &H1234, and &H1234 And &HFF = &H34.
             Return (RGBVal \ Math.Pow(256, Num - 1)) And &HFF
         Else
-            Return GetRGB(RGBVal - &H1000000, Num)
+            Return GetRGB(((RGBVal Mod &H1000000) + &H1000000) Mod &H1000000, Num)
         End If
     End Function
 
