@@ -120,9 +120,9 @@ Public Class ConnectionConfig
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < 16777216 Then
             GetRGB = ((RGBVal \ (256 ^ (Num - 1))) And 255)
         Else
-            ' A value at or above 16777216 is reduced by 16777216 on each recursive call until it
-            ' falls into the 24-bit range, so only its low 24 bits count.
-            GetRGB = GetRGB((RGBVal - 16777216), Num)
+            ' A value outside the 24-bit range, a negative one included, is brought into it, so
+            ' only its low 24 bits count.
+            GetRGB = GetRGB((((RGBVal Mod 16777216) + 16777216) Mod 16777216), Num)
         End If
     End Function
 
