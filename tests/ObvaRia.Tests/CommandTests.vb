@@ -160,6 +160,30 @@ Public Class CommandTests
         End Using
     End Sub
 
+    ''' <summary>A settings width below the thinnest line weight gives the envelope no weight, not the 0.05 one.</summary>
+    <Fact>
+    Public Sub EnvGivesTheEnvelopeTheLineWeightAtOrBelowTheSettingsWidth()
+        Dim Before As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(Nothing)
+        Try
+            Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(Nothing)
+            oSettings.EnvelopeLineWeight = 0.03
+            HyDrawCAD2024_Utility.CUtility.SaveData(oSettings, Nothing)
+            Dim Saved As String = DrawingPath & ".weight.dwg"
+            Dim oHost As New AcadHost.Host(New StringReader("Env" & vbLf & "0,0" & vbLf & "10,5" & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
+            oHost.Start({PlugIn}, Nothing)
+            oHost.Run()
+            oHost.Stop()
+            Dim oDoc As Document = Application.DocumentManager.Open(Saved, False)
+            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+                Dim oSpace As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
+                Dim oEnvelope As Polyline = oSpace.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing)
+                Assert.Equal(LineWeight.LineWeight000, oEnvelope.LineWeight)
+            End Using
+        Finally
+            HyDrawCAD2024_Utility.CUtility.SaveData(Before, Nothing)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub PortPlacesANamedPortBlock()
         Dim oDoc As Document = Run("Port" & vbLf & "P" & vbLf & "T" & vbLf & "5,5" & vbLf)
