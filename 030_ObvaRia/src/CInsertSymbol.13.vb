@@ -403,12 +403,11 @@ Partial Public Class CInsertSymbol
 
                                     If System.Math.Round(dbtxt.Rotation, 10) = System.Math.Round(Math.PI, 10) Then
                                         ' Text turned upside down is returned to zero, comparing
-                                        ' to ten decimal places to absorb floating-point error.
-                                        ' The second branch needs an exact match of the stored
-                                        ' value.
+                                        ' to ten decimal places to absorb floating-point error,
+                                        ' as the 270 degree branch does too.
                                         dbtxt.Rotation = 0
 
-                                    ElseIf dbtxt.Rotation = 4.71238898038469 Then
+                                    ElseIf System.Math.Round(dbtxt.Rotation, 10) = System.Math.Round(1.5 * Math.PI, 10) Then
                                         dbtxt.Rotation = 1.5707963267948966
 
                                     End If
@@ -439,7 +438,7 @@ Partial Public Class CInsertSymbol
                                 If System.Math.Round(mtxt.Rotation, 2) = System.Math.Round(Math.PI, 2) Then
                                     mtxt.Rotation = 0
 
-                                ElseIf mtxt.Rotation = 4.71238898038469 Then
+                                ElseIf System.Math.Round(mtxt.Rotation, 10) = System.Math.Round(1.5 * Math.PI, 10) Then
                                     mtxt.Rotation = 1.5707963267948966
 
                                 End If
