@@ -472,12 +472,12 @@ Partial Public Class CInsertSymbol
                         If oAttrefs.Tag.ToUpperInvariant = ItemIDTag Or oAttrefs.Tag.Contains("AccessoryID") Then
                             oAttrefs.Rotation = 0
                         Else
-                            ' Exact angle matches are used: an upside-down 180° becomes 0, and
-                            ' 270° becomes 90°, so the text never reads from top to bottom. All
-                            ' other angles are kept.
-                            If oAttrefs.Rotation = Math.PI Then
+                            ' Angles are compared to ten decimal places: an upside-down 180°
+                            ' becomes 0, and 270° becomes 90°, so the text never reads from top
+                            ' to bottom. All other angles are kept.
+                            If Math.Round(oAttrefs.Rotation, 10) = Math.Round(Math.PI, 10) Then
                                 oAttrefs.Rotation = 0
-                            ElseIf oAttrefs.Rotation = Math.PI * 1.5 Then
+                            ElseIf Math.Round(oAttrefs.Rotation, 10) = Math.Round(Math.PI * 1.5, 10) Then
                                 oAttrefs.Rotation = Math.PI / 2
                             End If
 
