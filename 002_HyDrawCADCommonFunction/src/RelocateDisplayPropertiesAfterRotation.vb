@@ -82,9 +82,9 @@ Public Class RelocateDisplayPropertiesAfterRotation
     End Sub
 
     ''' <summary>
-    ''' ITEM# is always made horizontal. Otherwise the comparisons are exact, so only a rotation
-    ''' of exactly π becomes 0 and exactly 3π/2 becomes π/2. An angle that differs by rounding
-    ''' is left unchanged.
+    ''' ITEM# is always made horizontal. Otherwise angles are compared to ten decimal places, so
+    ''' a rotation of π becomes 0 and 3π/2 becomes π/2, whatever floating error the rotation
+    ''' left.
     ''' </summary>
     Private Sub SetOrientation(ByVal gextents As Extents3d, ByVal attRef As AttributeReference)
         If attRef.Tag.ToUpperInvariant = "ITEM#" Then
@@ -92,9 +92,9 @@ Public Class RelocateDisplayPropertiesAfterRotation
             Exit Sub
         End If
 
-        If attRef.Rotation = Math.PI Then
+        If Math.Round(attRef.Rotation, 10) = Math.Round(Math.PI, 10) Then
             SetAttributeRotation(0, attRef, gextents)
-        ElseIf attRef.Rotation = 3 * Math.PI / 2 Then
+        ElseIf Math.Round(attRef.Rotation, 10) = Math.Round(3 * Math.PI / 2, 10) Then
             SetAttributeRotation(Math.PI / 2, attRef, gextents)
         End If
     End Sub
