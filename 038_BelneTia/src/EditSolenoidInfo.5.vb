@@ -151,7 +151,7 @@ Partial Public Class EditSolenoidInfo
                             rb.Add(New TypedValue(1001, "SOLENOID"))
                             rb.Add(New TypedValue(1000, SolUSName))
                             rb.Add(New TypedValue(1000, SolEUName))
-                            rb.Add(New TypedValue(1071, show))
+                            rb.Add(New TypedValue(1071, Convert.ToInt32(show)))
                             AddXData(acDoc, newattr.ObjectId, rb)
 
                             ' The new reference is handed to the transaction only after the XData
@@ -292,7 +292,7 @@ Partial Public Class EditSolenoidInfo
                             rb.Add(New TypedValue(1001, "SOLENOID"))
                             rb.Add(New TypedValue(1000, SolUSName))
                             rb.Add(New TypedValue(1000, SolEUName))
-                            rb.Add(New TypedValue(1071, show))
+                            rb.Add(New TypedValue(1071, Convert.ToInt32(show)))
                             AddXData(acDoc, newattr.ObjectId, rb)
 
                             '3. Add the reference to the block
