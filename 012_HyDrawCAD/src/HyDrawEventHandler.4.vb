@@ -392,7 +392,7 @@ Partial Public Class HyDrawEventHandler
             Dim CopiedMText As MText = acTrans.GetObject(GetObjectIDFromHandle(strhandle), OpenMode.ForRead)
             Dim xdataCopiedText As ResultBuffer = CopiedMText.GetXDataForApplication("HyDrawConTextVisible")
             strhandle = oConnection.GetHandleOfDisplayText(NewLine)
-            Dim NewMText As MText = acTrans.GetObject(GetObjectIDFromHandle(strhandle), OpenMode.ForRead)
+            Dim NewMText As MText = acTrans.GetObject(GetObjectIDFromHandle(strhandle), OpenMode.ForWrite)
             NewMText.XData = xdataCopiedText
             'update coordinates
             oConnection.RefreshDisplayText(NewLine.ObjectId)
