@@ -150,7 +150,7 @@ Partial Public Class CCommand
             myBlock.Dispose()
         End If
         'open the block table record for write
-        btr.UpgradeOpen()
+        If btr.IsWriteEnabled = False Then btr.UpgradeOpen()
         'create transform matrix
         RotationAngle = (Math.PI / 180) * RotationAngle
         ' RotationAngle is now in radians, so 90 becomes π/2. The matrix turns about the Z axis
