@@ -88,7 +88,7 @@ Partial Public Class CCommand
                     ' The temporary database is released once its contents have been inserted.
                     wblk.Dispose()
                 End If
-                oBtr.UpgradeOpen()
+                If oBtr.IsWriteEnabled = False Then oBtr.UpgradeOpen()
                 ' The definition is reopened through the reference so the loop walks the copy it
                 ' now points at.
                 Dim oBtrRead As BlockTableRecord = acTrans.GetObject(Parentblkref.BlockTableRecord, OpenMode.ForRead)
