@@ -59,7 +59,7 @@ Partial Public Class CCommand
             acblkTblRcd.Name = System.Guid.NewGuid().ToString
             tempDb.Dispose()
         End If
-        acblkTblRcd.UpgradeOpen()
+        If acblkTblRcd.IsWriteEnabled = False Then acblkTblRcd.UpgradeOpen()
         ' Opened again through the reference, so the enumeration walks the copy whenever one
         ' was just made.
         Dim btrecord As BlockTableRecord = acTrans.GetObject(Parentblkref.BlockTableRecord, OpenMode.ForRead)
@@ -209,7 +209,7 @@ Partial Public Class CCommand
             tempDb.Dispose()
 
         End If
-        btRec.UpgradeOpen()
+        If btRec.IsWriteEnabled = False Then btRec.UpgradeOpen()
         ' The angle is converted to radians here, so every later subtraction from a Rotation
         ' value is in radians.
         RotationAngle = RotationAngle * (Math.PI / 180)
