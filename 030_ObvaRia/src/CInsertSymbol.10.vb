@@ -161,7 +161,7 @@ Partial Public Class CInsertSymbol
             DB.Dispose()
         End If
 
-        acBlkTblRec.UpgradeOpen()
+        If acBlkTblRec.IsWriteEnabled = False Then acBlkTblRec.UpgradeOpen()
         Dim RotationPoint As Point3d
         RotationPoint = New Point3d(0, 0, 0)
         RotationAngle = RotationAngle
