@@ -840,7 +840,7 @@ Public Class SymbolPreview
                 BlkTableRecord.Name = Guid.NewGuid().ToString()
                 oTempDatabase.Dispose()
             End If
-            BlkTableRecord.UpgradeOpen()
+            If BlkTableRecord.IsWriteEnabled = False Then BlkTableRecord.UpgradeOpen()
             RotationAngle = RotationAngle
             Dim RotationMatrix As Matrix3d = Matrix3d.Rotation(RotationAngle, New Vector3d(0, 0, 1), Point3d.Origin)
 
