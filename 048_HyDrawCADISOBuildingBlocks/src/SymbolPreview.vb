@@ -652,7 +652,7 @@ Public Class SymbolPreview
                 btr.Dispose()
 
             End If
-            blk.UpgradeOpen()
+            If blk.IsWriteEnabled = False Then blk.UpgradeOpen()
             ' Transform all objects in the block by the rotation matrix.
             Dim rotationTransformation As Matrix3d = Matrix3d.Rotation(RotationAngle, New Vector3d(0, 0, 1), New Point3d())
 
