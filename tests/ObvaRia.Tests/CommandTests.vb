@@ -146,7 +146,14 @@ Public Class CommandTests
 
     <Fact>
     Public Sub EnvDrawsAnEnvelopeOnANewDrawing()
-        Dim Saved As String = DrawingPath & ".new.dwg"
+        Dim oEnvelope As Polyline = EnvelopeOnANewDrawing(".new.dwg")
+        Assert.Contains(New Point3d(10, 5, 0), Enumerable.Range(0, oEnvelope.NumberOfVertices).Select(Function(i) oEnvelope.GetPoint3dAt(i)))
+        Assert.Equal("HIDDEN", oEnvelope.Linetype)
+    End Sub
+
+    ''' <summary>Runs Env from 0,0 to 10,5 on a new drawing, saves it beside the test drawing and reads the envelope back.</summary>
+    Private Function EnvelopeOnANewDrawing(Suffix As String) As Polyline
+        Dim Saved As String = DrawingPath & Suffix
         Dim oHost As New AcadHost.Host(New StringReader("Env" & vbLf & "0,0" & vbLf & "10,5" & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
         oHost.Start({PlugIn}, Nothing)
         oHost.Run()
@@ -154,11 +161,9 @@ Public Class CommandTests
         Dim oDoc As Document = Application.DocumentManager.Open(Saved, False)
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Dim oSpace As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
-            Dim oEnvelope As Polyline = oSpace.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing)
-            Assert.Contains(New Point3d(10, 5, 0), Enumerable.Range(0, oEnvelope.NumberOfVertices).Select(Function(i) oEnvelope.GetPoint3dAt(i)))
-            Assert.Equal("HIDDEN", oEnvelope.Linetype)
+            Return oSpace.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing)
         End Using
-    End Sub
+    End Function
 
     ''' <summary>A settings width below the thinnest line weight gives the envelope no weight, not the 0.05 one.</summary>
     <Fact>
@@ -168,17 +173,7 @@ Public Class CommandTests
             Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(Nothing)
             oSettings.EnvelopeLineWeight = 0.03
             HyDrawCAD2024_Utility.CUtility.SaveData(oSettings, Nothing)
-            Dim Saved As String = DrawingPath & ".weight.dwg"
-            Dim oHost As New AcadHost.Host(New StringReader("Env" & vbLf & "0,0" & vbLf & "10,5" & vbLf & "SAVE " & Saved & vbLf), New StringWriter())
-            oHost.Start({PlugIn}, Nothing)
-            oHost.Run()
-            oHost.Stop()
-            Dim oDoc As Document = Application.DocumentManager.Open(Saved, False)
-            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
-                Dim oSpace As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
-                Dim oEnvelope As Polyline = oSpace.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing)
-                Assert.Equal(LineWeight.LineWeight000, oEnvelope.LineWeight)
-            End Using
+            Assert.Equal(LineWeight.LineWeight000, EnvelopeOnANewDrawing(".weight.dwg").LineWeight)
         Finally
             HyDrawCAD2024_Utility.CUtility.SaveData(Before, Nothing)
         End Try
