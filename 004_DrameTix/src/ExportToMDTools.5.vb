@@ -213,6 +213,7 @@ Partial Public Class ExportToMDTools
                                     End Try
                                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
                                     PublicFunctions.ProcessServiceException(ex)
+                                    CloseCavityLibrary([lib])
                                     Exit Sub
                                 End Try
                                 ' The grid shows the plain diameter, while the component property
@@ -232,6 +233,7 @@ Partial Public Class ExportToMDTools
                     DataGridComponents.Rows(j).Cells(3).Value = String.Empty
                 End If
             Next
+            CloseCavityLibrary([lib])
         Else
             ' No library is needed here. Only rows with a cavity name are reformatted. Both
             ' solenoid and other rows get the reformatted outline, and only the non-solenoid path
@@ -296,6 +298,7 @@ Partial Public Class ExportToMDTools
                             End Try
                         Catch ex As Autodesk.AutoCAD.Runtime.Exception
                             PublicFunctions.ProcessServiceException(ex)
+                            CloseCavityLibrary([lib])
                             Exit Sub
                         End Try
                         DataGridOrifice.Rows(j).Cells(2).Value = compCavityOutline.ToString
@@ -308,6 +311,7 @@ Partial Public Class ExportToMDTools
                     DataGridOrifice.Rows(j).Cells(2).Value = ReadOutlineForDataGrid(hydSysOrifice(j).InternalProperties.Item("ComponentOutline").Value)
                 End If
             Next
+            CloseCavityLibrary([lib])
         Else
             ' Only plugs with a cavity name get a display outline; the others keep the blank cell.
             For k As Integer = 0 To DataGridOrifice.RowCount - 1
@@ -469,6 +473,7 @@ Partial Public Class ExportToMDTools
                                 compCavityOutline = CDbl([lib].GetStep0Dia(cavityNo))
                             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                                 PublicFunctions.ProcessServiceException(ex)
+                                CloseCavityLibrary([lib])
                                 Exit Sub
                             End Try
                             DataGridPorts.Rows(j).Cells(2).Value = compCavityOutline.ToString
@@ -483,9 +488,11 @@ Partial Public Class ExportToMDTools
                                 compCavityOutline = PublicFunctions.ConvertEnvelopeDimensionFromEnglishToLocal(compCavityOutline)
                             Catch ex1 As EndpointNotFoundException
                                 MsgBox(resManager.GetString("UnableToConnectToQuickManifoldsServer"), MsgBoxStyle.OkOnly, msgboxCaption)
+                                CloseCavityLibrary([lib])
                                 Exit Sub
                             Catch ex2 As CommunicationObjectFaultedException
                                 MsgBox(resManager.GetString("UnableToConnectToQuickManifoldsServer"), MsgBoxStyle.OkOnly, msgboxCaption)
+                                CloseCavityLibrary([lib])
                                 Exit Sub
                             End Try
 
@@ -527,6 +534,17 @@ Partial Public Class ExportToMDTools
         End If
     End Sub
 
+
+    Private Sub CloseCavityLibrary(ByRef [lib] As CavityLibrary)
+        Try
+            If Not [lib] Is Nothing Then
+                [lib].CloseConn()
+                [lib] = Nothing
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Sets the manifold's DesignSize to 0.0 and changes nothing else.
