@@ -51,7 +51,7 @@ Partial Public Class ExportToMDTools
                     End If
                     hydSysComp.Item(i).InternalProperties("StampingText").Value = newEditText
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
-
+                    MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgboxCaption)
                 End Try
             End If
         Next
@@ -69,7 +69,7 @@ Partial Public Class ExportToMDTools
         End If
 
         AsgnCompCavityBtn.Enabled = True
-        If DataGridComponents.CurrentRow.Cells(2).Value.ToString().Trim() <> "" Then
+        If DataGridComponents.Rows(e.RowIndex).Cells(2).Value.ToString().Trim() <> "" Then
             ComponentOutBtn.Enabled = True
         Else
             ComponentOutBtn.Enabled = False
@@ -99,7 +99,7 @@ Partial Public Class ExportToMDTools
                     End If
                     hydSysPort.Item(i).InternalProperties("StampingText").Value = newEditText
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
-
+                    MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgboxCaption)
                 End Try
             End If
         Next
@@ -118,7 +118,7 @@ Partial Public Class ExportToMDTools
         End If
 
         AsgnPortCavityBtn.Enabled = True
-        If DataGridPorts.CurrentRow.Cells(1).Value.ToString().Trim() <> "" Then
+        If DataGridPorts.Rows(e.RowIndex).Cells(1).Value.ToString().Trim() <> "" Then
             AssgnPortCompOutBtn.Enabled = True
         Else
             AssgnPortCompOutBtn.Enabled = False
@@ -153,7 +153,7 @@ Partial Public Class ExportToMDTools
                     hydSysOrifice.Item(i).InternalProperties("StampingText").Value = newEditText
 
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
-
+                    MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgboxCaption)
                 End Try
             End If
         Next
