@@ -34,10 +34,11 @@ Partial Public Class ExportToMDTools
             ' For a non-footprint valve, FaceConstraints is a bit mask of allowed faces. For
             ' example, 37 = 32 + 4 + 1 checks the valve in the Back, Bottom and Top lists and
             ' leaves it unchecked in the other three.
-            Dim Constraint As Integer = CInt(tempString)
+            Dim Constraint As Integer
             ' The flag is compared upper-cased with FALSE; any other value, including TRUE, sends
             ' the component to the grid instead of the lists.
             If hydSysComp(index).InternalProperties.Item("IsFootPrint").Value.ToUpper = "FALSE" Then
+                Constraint = CInt(tempString)
                 TopVChkList.Items.Add(hydSysComp(index).Symbol.ItemID.Value, IsPreferedFace(Constraint, resManager.GetString("Top").ToUpper))
                 FrontVChkList.Items.Add(hydSysComp(index).Symbol.ItemID.Value, IsPreferedFace(Constraint, resManager.GetString("Front").ToUpper))
                 BackVChkList.Items.Add(hydSysComp(index).Symbol.ItemID.Value, IsPreferedFace(Constraint, resManager.GetString("BackMDTools").ToUpper))
