@@ -382,7 +382,7 @@ Partial Public Class ExportToMDTools
         Dim saveXML As New System.Windows.Forms.SaveFileDialog
         saveXML.FileName = fileInf.Name.Replace("_Rev1.xml", ".xml")
         Dim strFilter As String = resManager.GetString("InputFile")
-        saveXML.Filter = strFilter & " (" & fileInf.Extension & ")|*." & fileInf.Extension
+        saveXML.Filter = strFilter & " (" & fileInf.Extension & ")|*" & fileInf.Extension
         saveXML.CheckPathExists = True
         saveXML.OverwritePrompt = True
         saveXML.Title = resManager.GetString("SaveInputFile")
@@ -539,7 +539,7 @@ Partial Public Class ExportToMDTools
         Dim NoOfHoles As Integer = MountingHole.NoOfHoles
         If NoOfHoles > 0 Then
             Dim hamcav_MH As PrideLia.Cavity = New PrideLia.Cavity
-            hamcav_MH.CavityID = New System.Guid().ToString
+            hamcav_MH.CavityID = System.Guid.NewGuid().ToString
             hamcav_MH.CavityName = "BH"
             hamcav_MH.Circle0Dia = 1
             hamcav_MH.Circle0Depth = 1
