@@ -269,7 +269,7 @@ Partial Public Class ExportToMDTools
 
             ' Component outlines are compared through ToString, and the zero-by-zero form tested
             ' here is "0 * 0".
-            If (DataGridComponents.Rows(i).Cells(3).Value.ToString() = String.Empty Or DataGridComponents.Rows(i).Cells(3).Value.ToString() = "0" Or DataGridComponents.Rows(i).Cells(3).Value.ToString() = "0 * 0") Then
+            If (Convert.ToString(DataGridComponents.Rows(i).Cells(3).Value) = String.Empty Or Convert.ToString(DataGridComponents.Rows(i).Cells(3).Value) = "0" Or Convert.ToString(DataGridComponents.Rows(i).Cells(3).Value) = "0 * 0") Then
                 isCompOutlineNotSpecified = True
             End If
 
