@@ -66,11 +66,11 @@ Public Class PaletteSetWithCloseEvent
         idleHandled = False
 
         If Not IsDisposed Then
-            ' Fires when the set is hidden or its roll-up state changed. Hidden and not rolled up
-            ' gives True Xor False, so it fires. Visible and unrolled both before and after gives
-            ' False Xor False, so it does not. Rolled up before and still rolled up gives True Xor
-            ' True, so it does not.
-            If ((Not Visible) Or wasRolledUp) Xor RolledUp Then
+            ' Fires when the set is hidden or its roll-up state changed. Hidden gives True, so it
+            ' fires whether or not it is rolled up. Visible and unrolled both before and after gives
+            ' False Xor False, so it does not. Visible, rolled up before and still rolled up gives
+            ' True Xor True, so it does not.
+            If (Not Visible) OrElse (wasRolledUp Xor RolledUp) Then
                 OnPaletteSetClosed(ClsExportToMDTools.acDocument)
             End If
         End If
