@@ -11,8 +11,8 @@ Partial Public Class CavityBrowser
 #Region "private void PopulatePageSheet()"
     ''' <summary>
     ''' Builds the manifold property XML from the panel's controls and saves it. If the stored
-    ''' properties are blank it starts from the defaults. A parse failure is swallowed, which leaves
-    ''' the document empty, skips every edit and saves the document's empty InnerXml.
+    ''' properties are blank it starts from the defaults. A parse failure returns without saving,
+    ''' so the stored properties are kept as they are.
     ''' </summary>
     Private Sub PopulatePageSheet()
         Dim cavityPropBagXml As String = ReadManifoldProperties()
@@ -23,6 +23,7 @@ Partial Public Class CavityBrowser
         Try
             test.LoadXml(cavityPropBagXml)
         Catch ex As Exception
+            Return
         End Try
         ' The document element is treated as the root. Its attributes are overwritten in
         ' place, so any attribute the code does not touch keeps its stored value.
