@@ -5,7 +5,7 @@ Imports VestLocalization
 Module PublicFunctions
     ''' <summary>
     ''' Shared status object for every status routine below. CloseStatusDialogs sets it to Nothing,
-    ''' and nothing here creates it again.
+    ''' and then creates it again.
     ''' </summary>
     Public mStatus As New HyDrawCAD_CommonFunction.CCommand
     Private oResManager As New ResManager
@@ -33,13 +33,14 @@ Module PublicFunctions
     End Sub
 
     ''' <summary>
-    ''' Must be the last status call. Any later status routine would call a method on Nothing and
-    ''' throw a NullReferenceException.
+    ''' Hides the message and replaces the shared status object with a new one, so later status
+    ''' routines still have an object to call.
     ''' </summary>
     Public Sub CloseStatusDialogs()
 
         mStatus.HideStausMessage()
         mStatus = Nothing
+        mStatus = New HyDrawCAD_CommonFunction.CCommand
     End Sub
     Public Sub HideStatusDialogs()
 
@@ -265,8 +266,9 @@ Module PublicFunctions
 
         If (IsNumeric(str)) Then
             If (str.Contains(",")) Then
-                ' A comma is treated as the decimal mark before CDbl parses the text.
+                ' A comma is treated as the decimal mark, and the text is parsed with "." as the mark.
                 str = str.Replace(",", ".")
+                Return Double.Parse(str, System.Globalization.CultureInfo.InvariantCulture)
             End If
             Return CDbl(str)
         ElseIf (Not IsNumeric(str)) Then
@@ -381,6 +383,7 @@ Module PublicFunctions
             h = CStr(maxy - miny)
             x = CStr(minx)
             y = CStr(miny)
+            Return True
 
         End If
     End Function
