@@ -306,7 +306,7 @@ Public Class ShowComponentReportUserControl
     ''' </summary>
     Private Sub ShowReportDatagrid_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles ShowReportDatagrid.CellFormatting
 
-        If e.RowIndex = 0 Or e.ColumnIndex = 3 Or e.ColumnIndex = 4 Or e.ColumnIndex = 8 Then
+        If e.RowIndex < 1 Or e.ColumnIndex < 0 Or e.ColumnIndex = 3 Or e.ColumnIndex = 4 Or e.ColumnIndex = 8 Then
             Exit Sub
         End If
         If IsTheSameCellValue(e.ColumnIndex, e.RowIndex) = True Then
