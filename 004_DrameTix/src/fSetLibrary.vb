@@ -18,7 +18,7 @@ Public Class fSetLibrary
     ''' Returns the path kept by a validated OK; MDToolsPath is assigned nowhere else in this class.
     ''' </summary>
     Public Function GetMDToolsPath() As String
-        If MDToolsPath.Trim <> "" Then
+        If MDToolsPath IsNot Nothing AndAlso MDToolsPath.Trim <> "" Then
             Return MDToolsPath
         Else
 
