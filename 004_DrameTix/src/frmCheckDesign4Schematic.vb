@@ -139,6 +139,7 @@ Partial Public Class frmCheckDesign4Schematic
         ComponentReportInGrid(ComponentUC, TextReport, collBoldLineNo)
         ' Only the plain Text is appended, so any formatting in TextReport is not carried over.
         ' The bolding below is applied to both boxes separately for that reason.
+        Dim headerLineCount As Integer = DummyRTBox.Lines.Length - 1
         DummyRTBox.Text = DummyRTBox.Text & TextReport.Text
 
         'Print Heading
@@ -147,9 +148,9 @@ Partial Public Class frmCheckDesign4Schematic
         If IssuesFound Then
             'Print Heading
             For Each i As Integer In collBoldLineNo
-                ' The same recorded indexes are applied to both boxes.
+                ' In DummyRTBox the recorded indexes are shifted past the header lines.
                 BoldLine(TextReport, i)
-                BoldLine(DummyRTBox, i)
+                BoldLine(DummyRTBox, i + headerLineCount)
             Next
         End If
 
@@ -236,7 +237,7 @@ Partial Public Class frmCheckDesign4Schematic
     ''' Fills the three grid controls and builds the matching text. The first pass over the cavities
     ''' writes component rows and external-port grid rows. The second pass writes the external-port
     ''' text rows, and a net section follows. The grid work always happens. The accumulated text
-    ''' reaches oTextBox only inside the NumberOfNets &gt; 0 block, together with the bold indexes.
+    ''' and the bold indexes reach oTextBox after the net section, whether or not there are nets.
     ''' The method works on the form's own ComponentUC and ExternalPortUC fields.
     ''' </summary>
     Private Sub ComponentReportInGrid(ByRef MissingCompAndPort As ShowComponentReportUserControl, ByRef oTextBox As RichTextBox, ByRef BoldLineColl As Collection)
@@ -396,7 +397,7 @@ Partial Public Class frmCheckDesign4Schematic
             For i As Integer = 1 To Me.objManifoldHI.NumberOfCavities
                 Dim oCavity As PrideLia.Cavity = Me.objManifoldHI.GetCavity(i)
                 'EXTRNAL PORT
-                If oCavity.CavityType.ToLowerInvariant = "Port".ToLowerInvariant Or oCavity.CavityType.ToLowerInvariant = "DH".ToLowerInvariant And Not oCavity.IsFootPrint Then
+                If (oCavity.CavityType.ToLowerInvariant = "Port".ToLowerInvariant Or oCavity.CavityType.ToLowerInvariant = "DH".ToLowerInvariant) And Not oCavity.IsFootPrint Then
                     'CAVITIES
                     'Print Component ID
                     If bPrintHeading_XPort Then
@@ -437,7 +438,7 @@ Partial Public Class frmCheckDesign4Schematic
             Me.ExternalPortUC.Height = Me.ExternalPortUC.ShowReportDatagrid.Top + Me.ExternalPortUC.ShowReportDatagrid.PreferredSize.Height - 16
         End If
 
-        ' Everything written to oTextBox, including the bold indexes, happens inside this block.
+        ' The net section is built only when the model has nets.
         If Me.objManifoldHI.NumberOfNets > 0 Then
             Me.NetListUC.ShowReportDatagrid.Rows.Clear()
             Me.NetListUC.Visible = True
@@ -480,6 +481,7 @@ Partial Public Class frmCheckDesign4Schematic
 
             Me.NetListUC.Height = ((rowheight_Net * (totalrowCount_Net + 1)) + (columnHeaderheight_Net) + 10)
             Me.NetListUC.Height = Me.NetListUC.ShowReportDatagrid.Top + Me.NetListUC.ShowReportDatagrid.PreferredSize.Height - 16
+        End If
 
             BoldLineColl.Add(oTextBox.Lines.Length)
 
@@ -494,7 +496,6 @@ Partial Public Class frmCheckDesign4Schematic
 
             End Try
             oTextBox.Text = oTextBox.Text & ReportContent
-        End If
     End Sub
 
     ''' <summary>
@@ -1152,7 +1153,7 @@ Partial Public Class frmCheckDesign4Schematic
             DummyRTBox.SaveFile(strFilename, RichTextBoxStreamType.RichText)
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, DIALOGBOXCAPTION)
         End Try
     End Sub
 
