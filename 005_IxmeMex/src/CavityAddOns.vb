@@ -344,7 +344,7 @@ Public Class CavityAddOns
     End Function
 
     ''' <summary>
-    ''' Returns Nothing when the command fails instead of throwing. The caller owns the open reader
+    ''' Throws FileNotFoundException when the command fails. The caller owns the open reader
     ''' and must close it.
     ''' </summary>
     Private Function GetDataReader(ByVal sqlCommandText As String) As OleDbDataReader
@@ -353,7 +353,7 @@ Public Class CavityAddOns
             Dim oledbDataReader As OleDbDataReader = sqlCmd.ExecuteReader()
             Return oledbDataReader
         Catch ex As Exception
-            Return Nothing
+            Throw New FileNotFoundException("Error while reading data from Cavity Library." + vbCrLf + ex.Message)
         Finally
         End Try
     End Function
@@ -382,7 +382,7 @@ Public Class CavityAddOns
             sqlCmd.Parameters("@FootprintIndex").DbType = DbType.Int32
             ' Result stays -1 unless exactly one link row matched.
             If sqlCmd.ExecuteNonQuery() = 1 Then
-                sqlCmd.CommandText = "select @@identity as CavityOringID"
+                sqlCmd.CommandText = "select CavityOringID from CavityOringGrooves where OringIndex=? and LibraryCode=? and CavityIndex=? and FootprintIndex=?"
                 result = CInt(sqlCmd.ExecuteScalar())
             End If
         Catch ex As Exception
@@ -815,7 +815,7 @@ Public Class CavityAddOns
 #Region "Slots"
 
     Public Function DeleteSlot(ByVal SlotIndex As Integer) As Boolean
-        Dim result As Boolean = True
+        Dim result As Boolean = False
         Try
             ' Machining rows point at the slot through FKSlotIndex, so they are removed before the
             ' slot. They are not restored if the slot delete then fails.
@@ -950,9 +950,8 @@ Public Class CavityAddOns
 
             Dim sqlCmd As New OleDbCommand(sqlCmdText, oDatabaseconn)
 
-            ' The ID passes through the numeric rewrite too, so an ID that parses as a number
-            ' changes form: "010" is stored as "10" and "1.50" as "1.5".
-            sqlCmd.Parameters.AddWithValue("@SlotID", GetCultureDependentDoubleStringValue(oSlotsInfo.SlotID))
+            ' The ID is stored exactly as given, the same form as at insert time.
+            sqlCmd.Parameters.AddWithValue("@SlotID", oSlotsInfo.SlotID)
             sqlCmd.Parameters("@SlotID").DbType = DbType.String
             If Not UseSqlConnection Then
                 sqlCmd.Parameters.AddWithValue("@SlotDiameter", GetCultureDependentDoubleStringValue(oSlotsInfo.SlotDiameter))
@@ -995,11 +994,13 @@ Public Class CavityAddOns
     Public Function DeleteUnderCut(ByVal UnderCutIndex As Integer) As Boolean
         Dim result As Boolean = False
         Try
+            If GetIntegerValueUsingCommandExecuteScalar("Select count(*) from CavityUnderCuts where UnderCutIndex = " & UnderCutIndex) > 0 Then
+                Throw New Exception("UnderCut cannot be deleted as it referenced by a Cavity.")
+            End If
             'Delete machining info first
             DeleteUnderCutsMachiningInfo(UnderCutIndex)
-            ' No transaction spans these two deletes. If a CavityUnderCuts row still links this
-            ' undercut, this delete fails on FKCavityUnderCutIndex, but the machining rows are
-            ' already gone.
+            ' No transaction spans these two deletes, so an undercut still linked from
+            ' CavityUnderCuts is refused above, before its machining rows are removed.
             Dim sqlCmdText As String = "Delete From UnderCuts where UnderCutIndex = " & UnderCutIndex
 
             Dim sqlCmd As New OleDbCommand(sqlCmdText, oDatabaseconn)
@@ -1022,7 +1023,7 @@ Public Class CavityAddOns
             ' machining steps remain.
             Dim sqlCmdText As String = "Delete From CavityUnderCuts where LibraryCode = " & LibraryCodeIndex
             Dim sqlCmd As New OleDbCommand(sqlCmdText, oDatabaseconn)
-            If sqlCmd.ExecuteNonQuery() = 1 Then
+            If sqlCmd.ExecuteNonQuery() >= 1 Then
                 result = True
             End If
         Catch ex As Exception
@@ -1199,12 +1200,15 @@ Public Class CavityAddOns
     Public Function DeleteOringGroove(ByVal OringIndex As Integer) As Boolean
         Dim result As Boolean = False
         Try
+            If GetIntegerValueUsingCommandExecuteScalar("Select count(*) from CavityOringGrooves where OringIndex = " & OringIndex) > 0 Then
+                Throw New Exception("O-ring cannot be deleted as it referenced by a cavity.")
+            End If
             'Delete all machining infos
             DeleteOringMachiningInfo(OringIndex)
 
             ' OringMachiningInfo rows point here through FKOringIndex, which is why they go first.
-            ' A groove still linked from CavityOringGrooves fails on FKCavityOringIndex and
-            ' surfaces as the referenced-by-cavity message.
+            ' A groove still linked from CavityOringGrooves is refused above, before its machining
+            ' rows go, and surfaces as the referenced-by-cavity message.
             Dim sqlCmdText As String = "Delete From OringGrooves where OringIndex = " & OringIndex
 
             Dim sqlCmd As New OleDbCommand(sqlCmdText, oDatabaseconn)
