@@ -190,7 +190,7 @@ Partial Public Class CavityLibrary
             oCavity.MaxCircle12Dia = GetCultureDependentDoubleStringValue(oRow.Item("MaxCircle12Dia"))
         End If
 
-        If oRow.Item("IsDimensionedFromThisCav") = False Then
+        If IsDBNull(oRow.Item("IsDimensionedFromThisCav")) OrElse oRow.Item("IsDimensionedFromThisCav") = False Then
             oCavity.IsDimensionedFromThisCav = False
         Else
             oCavity.IsDimensionedFromThisCav = True
