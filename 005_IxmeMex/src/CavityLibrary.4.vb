@@ -160,10 +160,12 @@ Partial Public Class CavityLibrary
         If Not IsDBNull(oRow.Item("MaxCircle12Dia")) Then
             oCavity.MaxCircle12Dia = GetCultureDependentDoubleStringValue(oRow.Item("MaxCircle12Dia"))
         End If
-        If oRow.Item("IsDimensionedFromThisCav") = False Then
-            oCavity.IsDimensionedFromThisCav = False
-        Else
-            oCavity.IsDimensionedFromThisCav = True
+        If Not IsDBNull(oRow.Item("IsDimensionedFromThisCav")) Then
+            If oRow.Item("IsDimensionedFromThisCav") = False Then
+                oCavity.IsDimensionedFromThisCav = False
+            Else
+                oCavity.IsDimensionedFromThisCav = True
+            End If
         End If
         If IsFootprintCav = True Then
             If Not IsDBNull(oRow.Item("FootprintIndex")) Then
@@ -295,14 +297,16 @@ Partial Public Class CavityLibrary
         Dim FPTableName As String = oDataset.Tables("LibraryNameIndex").Rows(0).Item("FootprintDataTableName")
         Dim LibCode As String = oDataset.Tables(0).Rows(0).Item("LibraryCode")
         ' Failures while removing undercuts are ignored, so the library is still deleted.
+        Dim OCavityAddons As CavityAddOns = Nothing
         Try
-            Dim OCavityAddons As New CavityAddOns(dbPath, dbUnit)
+            OCavityAddons = New CavityAddOns(dbPath, dbUnit)
             OCavityAddons.DeleteUnderCutFromCavityUndercuts(LibCode)
+        Catch ex As Exception
+        Finally
             If Not (OCavityAddons Is Nothing) Then
                 OCavityAddons.CloseConn()
                 OCavityAddons = Nothing
             End If
-        Catch ex As Exception
         End Try
 
         ' A failure here stops the delete before the index row or tables are touched. Only the
