@@ -134,20 +134,22 @@ Partial Public Class CavityLibrary
                             ' GetBooleanIntegerValue. Otherwise the Visual Basic True or False is
                             ' concatenated as its text.
                             If UseSqlConnection = True Then
-                                CavityCmd.UpdateCommand = New System.Data.OleDb.OleDbCommand("Update " & Trim(FPD_dataTableName) & " Set IsDimensionedFromThisCav=" & GetBooleanIntegerValue(True) & " Where PortApplicationName=?", oDatabaseconn)
+                                CavityCmd.UpdateCommand = New System.Data.OleDb.OleDbCommand("Update " & Trim(FPD_dataTableName) & " Set IsDimensionedFromThisCav=" & GetBooleanIntegerValue(True) & " Where PortApplicationName=? And CavityIndex=?", oDatabaseconn)
                             Else
-                                CavityCmd.UpdateCommand = New System.Data.OleDb.OleDbCommand("Update " & Trim(FPD_dataTableName) & " Set IsDimensionedFromThisCav=" & True & " Where PortApplicationName=?", oDatabaseconn)
+                                CavityCmd.UpdateCommand = New System.Data.OleDb.OleDbCommand("Update " & Trim(FPD_dataTableName) & " Set IsDimensionedFromThisCav=" & True & " Where PortApplicationName=? And CavityIndex=?", oDatabaseconn)
                             End If
                             CavityCmd.UpdateCommand.Parameters.AddWithValue("?", FPRow("PortApplicationName").ToString)
+                            CavityCmd.UpdateCommand.Parameters.AddWithValue("?", Trim(strCavIndex))
                             CavityCmd.UpdateCommand.ExecuteNonQuery()
                         End If
                     ElseIf FPRow("IsDimensionedFromThisCav") = True Then
                         If UseSqlConnection = True Then
-                            CavityCmd.UpdateCommand = New System.Data.OleDb.OleDbCommand("Update " & Trim(FPD_dataTableName) & " Set IsDimensionedFromThisCav=" & GetBooleanIntegerValue(False) & " Where PortApplicationName=?", oDatabaseconn)
+                            CavityCmd.UpdateCommand = New System.Data.OleDb.OleDbCommand("Update " & Trim(FPD_dataTableName) & " Set IsDimensionedFromThisCav=" & GetBooleanIntegerValue(False) & " Where PortApplicationName=? And CavityIndex=?", oDatabaseconn)
                         Else
-                            CavityCmd.UpdateCommand = New System.Data.OleDb.OleDbCommand("Update " & Trim(FPD_dataTableName) & " Set IsDimensionedFromThisCav=" & False & " Where PortApplicationName=?", oDatabaseconn)
+                            CavityCmd.UpdateCommand = New System.Data.OleDb.OleDbCommand("Update " & Trim(FPD_dataTableName) & " Set IsDimensionedFromThisCav=" & False & " Where PortApplicationName=? And CavityIndex=?", oDatabaseconn)
                         End If
                         CavityCmd.UpdateCommand.Parameters.AddWithValue("?", FPRow("PortApplicationName").ToString)
+                        CavityCmd.UpdateCommand.Parameters.AddWithValue("?", Trim(strCavIndex))
                         CavityCmd.UpdateCommand.ExecuteNonQuery()
                     End If
                 Next FPRow
@@ -326,7 +328,7 @@ Partial Public Class CavityLibrary
             If TrimStr.Contains(",") = True Then
                 TrimStr = TrimStr.Replace(",", ".")
             End If
-            EvaluateToDouble = Double.Parse(TrimStr)
+            EvaluateToDouble = Double.Parse(TrimStr, System.Globalization.CultureInfo.InvariantCulture)
 
         Else
 
