@@ -409,7 +409,7 @@ Partial Public Class CavityLibrary
                 cavityname = CavitiesDataTable.Rows(i).Item(0)
                 If cavityname <> String.Empty Then
                     'Check for footprint in Header
-                    If dtCavities.Select("CavityName = '" & Replace(cavityname, "'", "''") & "'", "CavityName ASC").Length = 1 Then
+                    If dtCavities.Select("CavityName = '" & Replace(cavityname, "'", "''") & "'", "CavityName ASC").Length > 0 Then
                         CavitiesDataTable.Rows(i).Item(1) = True
                     Else
                         CavitiesDataTable.Rows(i).Item(1) = False
@@ -718,13 +718,13 @@ Partial Public Class CavityLibrary
     '*********************************************************
 
     Private Function GetDataReaderReader(ByVal sqlCommandText As String) As OleDbDataReader
-        ' The caller owns the returned reader and must close it. Any failure returns Nothing and
-        ' the exception is discarded.
+        ' The caller owns the returned reader and must close it. Any failure is passed on to the
+        ' caller.
         Try
             Dim odbCommandobj As New OleDbCommand(sqlCommandText, oDatabaseconn)
             GetDataReaderReader = odbCommandobj.ExecuteReader
         Catch ex As Exception
-            GetDataReaderReader = Nothing
+            Throw
         Finally
 
         End Try
