@@ -222,6 +222,8 @@ Partial Public Class CavityLibrary
             comm = New OleDbCommand("Select Count(CavityType) From " & TableName & " where CavityType <> '" & Trim(strBH) & "'", oDatabaseconn)
         ElseIf ToExcludeBH = False And ToExcludeDH = True Then
             comm = New OleDbCommand("Select Count(CavityType) From " & TableName & " where CavityType <> '" & Trim(strDH) & "'", oDatabaseconn)
+        ElseIf ToExcludeBH = False And ToExcludeDH = False Then
+            comm = New OleDbCommand("Select Count(CavityType) From " & TableName, oDatabaseconn)
         Else
             comm = New OleDbCommand("Select Count(CavityType) From " & TableName & " where CavityType <> '" & Trim(strBH) & "'AND CavityType <> '" & Trim(strDH) & "'", oDatabaseconn)
         End If
