@@ -97,9 +97,9 @@ Public Class EnvelopeLibrary
         Dim oDataset As New DataSet
         oAdapter.Fill(oDataset)
 
-        ' An empty table returns the default False. A missing column makes Fill throw to the
+        ' An empty table still returns True. A missing column makes Fill throw to the
         ' caller.
-        If oDataset.Tables(0).Rows.Count > 0 Then
+        If oDataset.Tables(0).Columns.Contains("EnvelopeType") Then
             Return True
         End If
 
@@ -107,9 +107,9 @@ Public Class EnvelopeLibrary
 
     Public Function AddNewColumnIfNotExist(ByVal ColumnName As String) As Boolean
         Dim sqlCmdString As String
-        sqlCmdString = "select " + ColumnName + " from AssemblyEnvelope"
+        sqlCmdString = "select count(" + ColumnName + ") from AssemblyEnvelope"
 
-        ' An empty table or a null first cell reads the same as a missing column here, so the
+        ' A failed query reads the same as a missing column here, so the
         ' ALTER is still attempted. If it fails, the result is False.
         Dim resultObj = GetValueUsingCommandExecuteScalar(sqlCmdString)
         If resultObj IsNot Nothing Then Return True
@@ -171,7 +171,7 @@ Public Class EnvelopeLibrary
 
             DbRow = DbDataset.Tables(0).NewRow
             ' Columns are set by ordinal, so this depends on the column order of AssemblyEnvelope.
-            DbRow(1) = EnvName
+            DbRow(1) = Trim(EnvName)
             DbRow(2) = EnvData
             DbDataset.Tables(0).Rows.Add(DbRow)
             DbAdapter.Update(DbDataset)
