@@ -88,13 +88,13 @@ Public Class PlugLibrary
         'get the unique name from Cavity Name
         If IsCavityExists(cavityName:=CavityName) = True Then
             adpter = New OleDbDataAdapter("Select * from ConPlugTable where CavityNames =?", oDatabaseconn)
-            adpter.SelectCommand.Parameters.AddWithValue("@CavityNames", If(CavityName, ""))
+            adpter.SelectCommand.Parameters.AddWithValue("@CavityNames", Trim(CavityName))
             ds = New DataSet()
             objCmd = New OleDbCommandBuilder(adpter)
             adpter.Fill(ds, "ConPlugTable")
             Dim dr As DataRow = ds.Tables("ConPlugTable").Rows(0)
             dr("FolderID") = intFolderID
-            dr("CavityNames") = CavityName
+            dr("CavityNames") = Trim(CavityName)
             ' The leading backslash lets GetFilePath join folder and name by plain concatenation.
             dr("PlugModel") = "\" & systmeFile.Name
             ds.Tables("ConPlugTable").Rows(0).ItemArray = dr.ItemArray
@@ -109,7 +109,7 @@ Public Class PlugLibrary
             Dim dr As DataRow
             dr = ds.Tables(0).NewRow()
             dr("FolderID") = intFolderID
-            dr("CavityNames") = CavityName
+            dr("CavityNames") = Trim(CavityName)
             dr("PlugModel") = "\" & systmeFile.Name
             ds.Tables(0).Rows.Add(dr)
             adpter.Update(ds)
@@ -158,13 +158,13 @@ Public Class PlugLibrary
         'get the unique name from Cavity Name
         If IsCavityExists(cavityName:=CavityName) = True Then
             adpter = New OleDbDataAdapter("Select * from ConPlugTable where CavityNames =?", oDatabaseconn)
-            adpter.SelectCommand.Parameters.AddWithValue("@CavityNames", If(CavityName, ""))
+            adpter.SelectCommand.Parameters.AddWithValue("@CavityNames", Trim(CavityName))
             ds = New DataSet()
             objCmd = New OleDbCommandBuilder(adpter)
             adpter.Fill(ds, "ConPlugTable")
             Dim dr As DataRow = ds.Tables("ConPlugTable").Rows(0)
             dr("FolderID") = intFolderID
-            dr("CavityNames") = CavityName
+            dr("CavityNames") = Trim(CavityName)
             dr("PlugModel") = "\" & Filename
             ds.Tables("ConPlugTable").Rows(0).ItemArray = dr.ItemArray
             adpter.Update(ds, "ConPlugTable")
@@ -177,7 +177,7 @@ Public Class PlugLibrary
             Dim dr As DataRow
             dr = ds.Tables(0).NewRow()
             dr("FolderID") = intFolderID
-            dr("CavityNames") = CavityName
+            dr("CavityNames") = Trim(CavityName)
             dr("PlugModel") = "\" & Filename
             ds.Tables(0).Rows.Add(dr)
             adpter.Update(ds)
