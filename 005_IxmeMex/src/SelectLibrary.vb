@@ -23,6 +23,7 @@ Public Class SelectLibrary
         If TxtCommonDB.Text.Trim() = "" Then
             MsgBox("Miscellaneous Library name cannot be blank", MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
             TxtCommonDB.Focus()
+            Return
         End If
 
 
