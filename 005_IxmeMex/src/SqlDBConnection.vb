@@ -36,7 +36,7 @@ Public Class SqlDataConnection
                 UseSqlConnection = True
             End If
         End If
-        If UseSqlConnection Then
+        If UseSqlConnection AndAlso SqlSetting IsNot Nothing Then
             SqlInchDB = SqlSetting.InchDatabase
             SqlMMDB = SqlSetting.MMDatabase
             SqlCommonData = SqlSetting.CommonDatabase
@@ -75,7 +75,7 @@ Public Class SqlDataConnection
                 UseSqlConnection = True
             End If
         End If
-        If UseSqlConnection Then
+        If UseSqlConnection AndAlso SqlSetting IsNot Nothing Then
             SqlInchDB = SqlSetting.InchDatabase
             SqlMMDB = SqlSetting.MMDatabase
             ' This must run after the settings values are loaded, so the passed name overrides
@@ -188,6 +188,7 @@ Public Class SqlSettings
         Catch ex As Exception
             Dim AppData As String
             AppData = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+            ConfigFilePath = AppData & SubFolder
             Try
                 If Directory.Exists(AppData & SubFolder) = False Then
                     Directory.CreateDirectory(AppData & SubFolder)
