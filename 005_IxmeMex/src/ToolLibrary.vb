@@ -139,7 +139,7 @@ Public Class ToolLibrary
         Else
             If Not (IsNumeric(mStr)) Then
                 If InStr(mStr, "/") = 0 Then
-                    EvaluateCircleDia = Double.Parse(mStr)
+                    EvaluateCircleDia = 0
                 End If
             End If
             ' A single "-" separates the whole number from the fraction in mixed numbers.
