@@ -18,10 +18,10 @@ Public Class UpgradeDatabase
             ' must come after this line so its result is kept.
             txtLibraryPath.Text = UnqualifyPath(FolderBrowserDialog.SelectedPath)
             libraryPath = Trim(txtLibraryPath.Text)
-            ' hh is the 12-hour hour, so 02:05 and 14:05 both give "0205".
-            TxtBackupPath.Text = libraryPath & "\BackUp_" & DateTime.Now.ToString("ddMMyyyy") & "_" & DateTime.Now.ToString("hhmm")
+            ' HH is the 24-hour hour, so 02:05 gives "0205" and 14:05 gives "1405".
+            TxtBackupPath.Text = libraryPath & "\BackUp_" & DateTime.Now.ToString("ddMMyyyy") & "_" & DateTime.Now.ToString("HHmm")
+            Dim CavAddOn As CavityAddOns = Nothing
             Try
-                Dim CavAddOn As CavityAddOns
                 CavAddOn = New CavityAddOns(libraryPath, "INCH")
                 If CavAddOn.IsDatabaseUpgraded Then
                     MsgBox("Selected MDTools Library already migrated.", , DIALOGBOXCAPTION)
@@ -31,6 +31,11 @@ Public Class UpgradeDatabase
                 End If
             Catch ex As Exception
 
+            Finally
+                If CavAddOn IsNot Nothing Then
+                    CavAddOn.CloseConn()
+                End If
+                CavAddOn = Nothing
             End Try
         End If
 
@@ -54,7 +59,7 @@ Public Class UpgradeDatabase
             ' below can set it again.
             libraryPath = UnqualifyPath(libraryPath)
             txtLibraryPath.Text = libraryPath
-            TxtBackupPath.Text = libraryPath & "\BackUp_" & DateTime.Now.ToString("ddMMyyyy") & "_" & DateTime.Now.ToString("hhmm")
+            TxtBackupPath.Text = libraryPath & "\BackUp_" & DateTime.Now.ToString("ddMMyyyy") & "_" & DateTime.Now.ToString("HHmm")
             Try
                 CavAddOn = New CavityAddOns(libraryPath, "INCH")
                 If CavAddOn.IsDatabaseUpgraded Then
@@ -447,9 +452,9 @@ Public Class UpgradeDatabase
                 For iloop = 0 To NoOfColumns - 1
                     If DetailsTab(2) <> "" Then
                         ReDim Preserve tempv(iloop)
-                        ' Rows are split on CR LF here, although the count above was taken on LF
-                        ' alone.
-                        tempv(iloop) = Split(Split(DetailsTab(2), vbCr & vbLf)(iloop), vbTab)
+                        ' Rows are split on LF, as for the count above, and a trailing CR is
+                        ' removed.
+                        tempv(iloop) = Split(Split(DetailsTab(2), vbLf)(iloop).TrimEnd(ControlChars.Cr), vbTab)
                     End If
                 Next
             End If
