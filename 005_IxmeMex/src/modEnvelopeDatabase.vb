@@ -27,7 +27,7 @@ Partial Public Class CavityLibrary
 
             oDataset = New DataSet
             Adapter = New OleDbDataAdapter("Select CavityName, CavityType From " + LibraryTableName + " where (CavityType = 'Port' Or (CavityType = 'CV' and (NumberofPorts = 1 Or NumberOfPorts = 2))) And Convert(decimal(10,3), [Circle0Dia]) <=" _
-                                           + ParentCavityDrillDia.ToString + " order by CavityName", oDatabaseconn)
+                                           + ParentCavityDrillDia.ToString(System.Globalization.CultureInfo.InvariantCulture) + " order by CavityName", oDatabaseconn)
 
             Adapter.Fill(oDataset)
 
