@@ -20,6 +20,8 @@ Public NotInheritable Class SplashScreen1
         Try
             ' Attaches only to an already running instance and throws if there is none.
             swApp = GetObject(, "SldWorks.Application")
+            Marshal.ReleaseComObject(swApp)
+            swApp = Nothing
         Catch ex As Exception
             Try
                 'If file does not exist
@@ -50,6 +52,7 @@ Public NotInheritable Class SplashScreen1
                                                             .WindowStyle = ProcessWindowStyle.Maximized}
 
                 SWProc = Process.Start(startInfo)
+                If SWProc IsNot Nothing Then SWProc.Dispose()
 
                 swApp = Nothing
 
