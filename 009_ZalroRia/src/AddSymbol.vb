@@ -68,7 +68,7 @@ Public Class AddSymbol
     ''' <summary>
     ''' Keys are built as "Solenoid" plus a counter plus "ID" or "Function" and map to the attribute
     ''' text. SolAlignmentDictionary uses the same keys for a "HORIZONTAL|VERTICAL" pair.
-    ''' SolPositionDictionary is keyed by the text itself and holds its position.
+    ''' SolPositionDictionary is keyed by the id text, or by the function key, and holds its position.
     ''' ReadSolenoidIDForComponent fills all three and the save step reads them. Nothing clears
     ''' them, so they last as long as the form instance.
     ''' </summary>
@@ -229,8 +229,8 @@ Public Class AddSymbol
             ElseIf acattRef.Tag.ToUpper.Contains("FUNCTION") Then
                 Dim strFunction As String = "Solenoid" & FunctionCount & "Function"
 
-                ' An empty function text gets a placeholder, so it still has a distinct key in
-                ' SolPositionDictionary and a visible string when it is re-created as text.
+                ' An empty function text gets a placeholder, so it still has a visible string
+                ' when it is re-created as text.
                 If acattRef.TextString Is Nothing Or acattRef.TextString = String.Empty Then
                     strIDValue = "<Solenoid" & FunctionCount + 1 & "Function" & ">"
                 Else
@@ -238,7 +238,7 @@ Public Class AddSymbol
                 End If
                 FunctionCount = FunctionCount + 1
                 SolDictionary.Add(strFunction, strIDValue) 'Add Function Value as "Empty" in stored dictionary
-                SolPositionDictionary.Add(strIDValue, acattRef.Position)
+                SolPositionDictionary.Add(strFunction, acattRef.Position)
 
                 GetTextAlignmentPosition(acTrans, blkRef, acattRef, verticalAlignment, horizontalAlignment, strIDValue)
 
@@ -390,7 +390,7 @@ Public Class AddSymbol
     ''' Returns True when the selection would give one symbol two equal solenoid ids. Detection
     ''' relies on Dictionary.Add throwing on a duplicate key. All texts go into one dictionary:
     ''' loose DBText entities whose XData mentions SOLENOID, and, when exactly one valid symbol is
-    ''' selected, the id attributes of the first selected block reference. Example: a tagged loose
+    ''' selected, the id attributes of that valid symbol. Example: a tagged loose
     ''' text "Y1" plus a symbol attribute "Y1" throws on the second Add and sets the flag.
     ''' </summary>
     Private Function CheckDuplicateSolenoidID(ByVal ValidSymbolCount As Integer) As Boolean
@@ -428,11 +428,11 @@ Public Class AddSymbol
 
             'Checking Solenoid ID from Attribute Reference of Valid Syymbol 
             If ValidSymbolCount = 1 And Not ExHasTextProperty Then
-                ' Only the first block reference in the selection is examined; the outer Exit For
-                ' then ends the scan, whether or not that reference is the valid symbol.
+                ' Only the valid symbol in the selection is examined; the outer Exit For then
+                ' ends the scan.
                 For i As Integer = 0 To SelectedEntities.Length - 1
                     Dim acObj As Entity = acTrans.GetObject(SelectedEntities(i), OpenMode.ForRead)
-                    If TypeOf acObj Is BlockReference Then
+                    If TypeOf acObj Is BlockReference AndAlso oSymbolProperty.IsValidSymbol(SelectedEntities(i)) Then
                         Dim oBlkRef As BlockReference = acObj
                         Dim acAttColl As AttributeCollection = oBlkRef.AttributeCollection
                         For Each objId As ObjectId In acAttColl
@@ -634,6 +634,8 @@ Public Class AddSymbol
                         Dim acTrans As Transaction = DrwDoc.Database.TransactionManager.StartTransaction
 
                         Dim acDocLock As DocumentLock = DrwDoc.LockDocument
+                        Dim oSymLibData1 As SymbolLibraryData = Nothing
+                        Dim exSave As System.Exception = Nothing
                         Try
 
                             ' Wblock copies the selected entities, with whatever they reference,
@@ -825,7 +827,7 @@ Public Class AddSymbol
                             ' The drawing is saved and the library record written only when an
                             ' ITEM# attribute exists by now. A failed ItemID insertion therefore
                             ' leaves no file and no record.
-                            Dim oSymLibData1 As New SymbolLibraryData(strDataPath)
+                            oSymLibData1 = New SymbolLibraryData(strDataPath)
                             If Not ITEMIDObject.IsNull Then
                                 DrwDoc.Database.SaveAs(strFilePath, DwgVersion.Current)
                                 If oYesNo <> vbYes Then
@@ -843,7 +845,9 @@ Public Class AddSymbol
                             acTrans.Commit()
                         Catch ex As System.Exception
                             acTrans.Abort()
+                            exSave = ex
                         Finally
+                            If oSymLibData1 IsNot Nothing Then oSymLibData1.Dispose()
                             acDocLock.Dispose()
                             acTrans.Dispose()
                         End Try
@@ -851,13 +855,14 @@ Public Class AddSymbol
                         ' The preview is made after the save, so the recolouring and erasing done
                         ' by SaveImage never reach the stored file. CloseAndDiscard then throws
                         ' those edits away.
-                        SaveImage(DrwDoc)
+                        If exSave Is Nothing Then SaveImage(DrwDoc)
                         DrwDoc.CloseAndDiscard()
                         ' The user's drawing becomes current again, so the display-order step and
                         ' InsertSymbolInDrawing act on it.
                         oActiveDocument = oOrigDoc
                         oActiveDocument.Window.WindowState = Autodesk.AutoCAD.Windows.Window.State.Minimized
                         oDocsManager.CurrentDocument = oActiveDocument
+                        If exSave IsNot Nothing Then Throw exSave
                         ' The new symbol gets the next display order on its page. The row filter
                         ' with an aggregate keeps the rows holding the largest DisplayOrder, so
                         ' orders 1 to 7 give 8 and an empty page gives 1.
@@ -970,6 +975,7 @@ Public Class AddSymbol
         Dim OMessage As String = String.Empty
         oInsertSymbol.InsertSymbol(ObjId, OMessage, False)
 
+        Dim oLock As DocumentLock = oActiveDocument.LockDocument()
         Dim oTransaction As Transaction = oActiveDocument.Database.TransactionManager.StartTransaction()
         Try
             Dim oBlockRef As BlockReference = Nothing
@@ -1003,6 +1009,7 @@ Public Class AddSymbol
             oTransaction.Abort()
         Finally
             oTransaction.Dispose()
+            oLock.Dispose()
         End Try
     End Sub
 
@@ -1226,6 +1233,7 @@ Public Class AddSymbol
                             ptmin = objBlkRef.GeometryExtentsBestFit.MinPoint
                             ptcenter = New Point3d((ptmax.X + ptmin.X) / 2, (ptmax.Y + ptmin.Y) / 2, 0)
                             Dim objEnumerator As BlockTableRecordEnumerator = CType(oTransaction.GetObject(objBlkRef.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).GetEnumerator
+                            PortIDCol.Clear()
                             While (objEnumerator.MoveNext())
                                 Dim obj As DBObject = oTransaction.GetObject(objEnumerator.Current, OpenMode.ForRead)
                                 If TypeOf obj Is BlockReference Then
@@ -1244,7 +1252,7 @@ Public Class AddSymbol
             Next
 
             ' If every selected entity is text, the lists are empty and indexing throws; the
-            ' transaction aborts and the origin is returned.
+            ' transaction aborts, the error is shown and the origin is returned.
             If ValidSymbolCount = 0 Then
                 XvalueCol.Sort()
                 YvalueCol.Sort()
@@ -1275,6 +1283,7 @@ Public Class AddSymbol
             oTransaction.Commit()
         Catch ex As Exception
             oTransaction.Abort()
+            MsgBox(ex.Message)
         Finally
             oTransaction.Dispose()
         End Try
@@ -1291,10 +1300,10 @@ Public Class AddSymbol
     ''' the port nearest the centre along X, preferring ports at or left of the centre and falling
     ''' back to those on the right. Example: centre X 10 with ports at X 4, 8 and 13 picks 8; with
     ''' ports only at 13 and 15 it picks 13. A port 1000 or more away is never chosen, and if none
-    ''' is chosen the default origin is returned.
+    ''' is chosen the centre is returned.
     ''' </summary>
     Private Function FindInsertionPointBottomAndTop(ByVal PortDictionary As Dictionary(Of Point3d, String), ByVal CenterPoint As Point3d) As Point3d
-        Dim PortPoint As Point3d
+        Dim PortPoint As Point3d = CenterPoint
         Dim Nearestdiffarence As Double = 1000
         Dim NearestdiffarenceRight As Double = 1000
         Dim Nearestdiffarenceleft As New Point3d
@@ -1339,7 +1348,7 @@ Public Class AddSymbol
     ''' side. It prefers ports strictly below the centre and falls back to those at or above it.
     ''' </summary>
     Private Function FindInsertionPointLeftAndRight(ByVal PortDictionary As Dictionary(Of Point3d, String), ByVal CenterPoint As Point3d) As Point3d
-        Dim PortPoint As Point3d
+        Dim PortPoint As Point3d = CenterPoint
         Dim Nearestdiffarence As Double = 1000
         Dim NearestdiffarenceRight As Double = 1000
         Dim Nearestdiffarenceleft As New Point3d
@@ -1406,12 +1415,17 @@ Public Class AddSymbol
             insertPointPortMinX = bref1.GeometryExtentsBestFit.MinPoint.TransformBy(BlkRef.BlockTransform).X
             insertPointPortMaxY = bref1.GeometryExtentsBestFit.MaxPoint.TransformBy(BlkRef.BlockTransform).Y
             insertPointPortMinY = bref1.GeometryExtentsBestFit.MinPoint.TransformBy(BlkRef.BlockTransform).Y
-            ' For a rotated reference, the Y bounds are swapped by reflecting them about their
-            ' sum: min 2 and max 5 give T = 7, then min 5 and max 2.
-            If BlkRef.Rotation > 0 Then
+            ' Where the block transform leaves a pair of bounds inverted, it is swapped by reflecting
+            ' it about its sum: min 5 and max 2 give T = 7, then min 2 and max 5.
+            If insertPointPortMaxY < insertPointPortMinY Then
                 Dim T As Double = insertPointPortMinY + insertPointPortMaxY
                 insertPointPortMinY = T - insertPointPortMinY
                 insertPointPortMaxY = T - insertPointPortMaxY
+            End If
+            If insertPointPortMaxX < insertPointPortMinX Then
+                Dim T As Double = insertPointPortMinX + insertPointPortMaxX
+                insertPointPortMinX = T - insertPointPortMinX
+                insertPointPortMaxX = T - insertPointPortMaxX
             End If
             ' The port id is read from the fourth attribute of the port block, so every PORT block
             ' must carry at least four attributes.
@@ -1660,7 +1674,7 @@ Public Class AddSymbol
     ''' Inserts the ItemID drawing from the library's Miscellaneous Symbols folder as a block named
     ''' ItemID. A reference is placed at Point and exploded, so its contents, including an ITEM#
     ''' attribute definition, end up loose in model space. Returns False with a message if the file
-    ''' is missing. An exception falls through to the default False; without ITEM#, the caller does
+    ''' is missing. An exception shows its message and returns False; without ITEM#, the caller does
     ''' not save the drawing.
     ''' </summary>
     Private Function InsertItemID(ByVal acTrans As Transaction, ByVal acDoc As Document, ByVal Point As Point3d) As Boolean
@@ -1700,6 +1714,8 @@ Public Class AddSymbol
             acBlkTblRec.Dispose()
             Return True
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
+            Return False
         End Try
     End Function
 
