@@ -80,13 +80,16 @@ Public Class CNodeData
         Dim oConn As String = strDatabasePath
         Dim oSymbolData As New TalvaBex.SymbolLibraryData(oConn)
         Dim oSymbolInfo As DataTable
-        ' This query is outside the Try, so an exception from it reaches the caller. The data
+        ' This query is outside the Try/Catch below, so an exception from it reaches the caller. The data
         ' object is disposed right after the query, and only the returned table is used.
-        oSymbolInfo = oSymbolData.GetSymbolDetailsByDrawingName(strDrawingName)
-        If oSymbolData IsNot Nothing Then
-            oSymbolData.Dispose()
-            oSymbolData = Nothing
-        End If
+        Try
+            oSymbolInfo = oSymbolData.GetSymbolDetailsByDrawingName(strDrawingName)
+        Finally
+            If oSymbolData IsNot Nothing Then
+                oSymbolData.Dispose()
+                oSymbolData = Nothing
+            End If
+        End Try
 
         Dim oHyDrawGenData As New TalvaBex.HyDrawGenData
         Dim oComponentData As New TalvaBex.ComponentData
