@@ -113,6 +113,7 @@ Public Class FEditUserMenuItem
             strSymbolLibraryPath = oUtility.SymbolLibraryPath & strDatabaseName
         End If
         Dim oSymbolLibraryData As New TalvaBex.SymbolLibraryData(strSymbolLibraryPath)
+        Try
         Dim strMsg As String = String.Empty
         'Check whether the folder already exists. If that folder already exists, we can not add the same folder name
         If oSymbolLibraryData.IsMenuItemExist(mvarParentNodeID, mvarNodeID, strFolderName) = True Then
@@ -125,6 +126,7 @@ Public Class FEditUserMenuItem
         End If
         ' If the update fails, the dialog stays open with IsButtonOKClicked False.
         If oSymbolLibraryData.EditMenuItem(mvarNodeID, strFolderName) = False Then
+            strMsg = "The folder could not be renamed to """ & strFolderName & """."
             MsgBox(strMsg, MsgBoxStyle.OkOnly, Me.Text)
             Me.IsButtonOKClicked = False
             oSymbolLibraryData.Dispose()
@@ -134,6 +136,9 @@ Public Class FEditUserMenuItem
         ''release the object.
         oSymbolLibraryData.Dispose()
         oSymbolLibraryData = Nothing
+        Finally
+            If oSymbolLibraryData IsNot Nothing Then oSymbolLibraryData.Dispose()
+        End Try
 
 
         ' Callers read IsButtonOKClicked after the dialog closes to learn whether the rename was
