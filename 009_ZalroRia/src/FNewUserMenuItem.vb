@@ -105,6 +105,7 @@ Public Class FNewUserMenuItem
             Exit Sub
         End If
         If Not objSymbolData.AddMenuItem(mvarParentNodeID, UserInputNodeName) Then
+            strErrMsg = "The folder """ & UserInputNodeName & """ could not be added to the library."
             MsgBox(strErrMsg, MsgBoxStyle.OkOnly, Me.Text)
             objSymbolData.Dispose()
             objSymbolData = Nothing
