@@ -66,6 +66,7 @@ Partial Class ManageSymbol
             InitializeComponent()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             isInitialize = False
+            Exit Sub
         End Try
         If ErrorinConnection Then
             isInitialize = False
