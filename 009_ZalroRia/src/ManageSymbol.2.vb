@@ -159,6 +159,7 @@ Partial Public Class ManageSymbol
                 Dim SF As Double
                 SF = 1
                 Dim acDocLock As DocumentLock
+                Dim exSave As Exception = Nothing
 
                 Try
                     'Create new drawing  
@@ -292,12 +293,13 @@ Partial Public Class ManageSymbol
                             Dim SiteIDtagid As ObjectId
                             SiteIDtagid = Nothing
 
-                            ' An exception, for example from an entity without valid extents,
-                            ' ends the scan silently. The box is left as far as it got.
+                            ' An entity that throws, for example one without valid extents, is
+                            ' skipped silently and the scan goes on with the next entity.
                             Try
 
                                 BlkTblRecEnum = acBlkTblRec.GetEnumerator()
                                 While BlkTblRecEnum.MoveNext
+                                  Try
 
                                     acEnt = acTrans.GetObject(BlkTblRecEnum.Current, OpenMode.ForRead)
 
@@ -327,6 +329,8 @@ Partial Public Class ManageSymbol
 
 
                                     End If
+                                  Catch ex As Exception
+                                  End Try
                                 End While
 
                             Catch ex As Exception
@@ -387,6 +391,7 @@ Partial Public Class ManageSymbol
 
                             Dim SymbolDataMgr As TalvaBex.SymbolLibraryData
                             SymbolDataMgr = New TalvaBex.SymbolLibraryData(strDestMenuData)
+                            Try
 
                             ' The drawing file and its library record are written only when an
                             ' ITEM# tag was found or inserted. complexItemtype is False
@@ -400,6 +405,9 @@ Partial Public Class ManageSymbol
                                     SymbolDataMgr.AddNewSymbolData(tempID, mvrFolderID, "001", ComponentType, SelectedLibraryName, False)
                                 End If
                             End If
+                            Finally
+                                SymbolDataMgr.Dispose()
+                            End Try
 
 
 
@@ -407,6 +415,7 @@ Partial Public Class ManageSymbol
 
                         Catch ex As Exception
                             acTrans.Abort()
+                            exSave = ex
                         End Try
 
                     Finally
@@ -417,6 +426,10 @@ Partial Public Class ManageSymbol
                         acTrans.Dispose()
 
                     End Try
+                    If exSave IsNot Nothing Then
+                        acTempDoc.CloseAndDiscard()
+                        Throw exSave
+                    End If
 
                     ' The preview is produced from the temporary drawing while it is still
                     ' open. The drawing is then closed without saving again, because SaveAs
