@@ -50,8 +50,8 @@ Partial Public Class ManageSymbol
         Dim bottomRight(1) As Double
         Dim acCurDb As Database
         acCurDb = acTempDoc.Database
-        ' The transaction starts before the document lock and spans all erasures. An exception
-        ' aborts it, undoing the erasures, and keeps only the extents gathered up to that point.
+        ' The transaction starts before the document lock and spans all erasures. An entity
+        ' without extents is skipped; any other exception aborts it, undoing the erasures.
         Dim acTrans As Transaction = acCurDb.TransactionManager.StartTransaction
 
         Using acTempDoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
@@ -88,7 +88,11 @@ Partial Public Class ManageSymbol
                         ' the maximum.
                         If Entity.Visible Then
                             Dim ext As Extents3d
-                            ext = Entity.GeometricExtents
+                            Try
+                                ext = Entity.GeometricExtents
+                            Catch
+                                Continue While
+                            End Try
                             If flag Then
                                 topleft(0) = ext.MinPoint.X
                                 topleft(1) = ext.MinPoint.Y
@@ -127,11 +131,11 @@ Partial Public Class ManageSymbol
 
         ' Drawing units are scaled by 3.9 to pixels. Example: extents 50 by 20 give 195 by 78,
         ' inside all limits. Extents 100 by 30 give 390 by 117; because the width is over 256, the
-        ' height is multiplied by 390/256 to 178 and the width is capped at 256.
+        ' height is multiplied by 256/390 to 77 and the width is capped at 256.
         MaxWidth = Math.Round(MaxWidth * 3.9)
         MaxHeight = Math.Round(MaxHeight * 3.9)
         If MaxWidth > 256 Then
-            MaxHeight = Math.Round(MaxHeight * MaxWidth / 256)
+            MaxHeight = Math.Round(MaxHeight * 256 / MaxWidth)
             MaxWidth = 256
         ElseIf MaxWidth < 116 Then
             MaxWidth = 116
@@ -528,8 +532,8 @@ Partial Public Class ManageSymbol
     ''' <summary>
     ''' Inserts the symbol chosen on the panel into the active drawing. It resolves the library's
     ''' database and drawing folder, reads the symbol's drawing name, type, component type and
-    ''' settings, inserts it exploded and applies the colour setting. Every failure is swallowed, so
-    ''' a failed insertion ends silently.
+    ''' settings, inserts it exploded and applies the colour setting. An exception during insertion
+    ''' is reported in a message box.
     ''' </summary>
     <CommandMethod("InsertManageSymbol")>
     Sub InsertSymbol()
@@ -612,11 +616,12 @@ Partial Public Class ManageSymbol
                     Trans.Commit()
                 Catch ex As Exception
                     Trans.Abort()
+                    MsgBox(ex.Message, MsgBoxStyle.Critical, MsgCaption)
                 End Try
             End Using
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, MsgCaption)
         End Try
 
     End Sub
