@@ -206,8 +206,8 @@ Partial Public Class ManageSymbol
                 Btn_Add.Visible = False
                 AddSymbolToolStripMenuItem.Enabled = False
             Else
-                Btn_Add.Visible = True
-                AddSymbolToolStripMenuItem.Enabled = True
+                Btn_Add.Visible = (SearchedFrom = "TREEVIEW")
+                AddSymbolToolStripMenuItem.Enabled = (SearchedFrom = "TREEVIEW")
                 If DWGSymbolExist Then
                     tsbEditSymbol.Enabled = True
                     tsbAddDWGSymbol.Enabled = False
@@ -305,7 +305,12 @@ Partial Public Class ManageSymbol
                     ' the preview bounds.
                     If Not (TypeOf oEnt Is DBText) Then
                         If oEnt.Visible Then
-                            Dim BlkEntExtents As Extents3d = oEnt.GeometricExtents
+                            Dim BlkEntExtents As Extents3d
+                            Try
+                                BlkEntExtents = oEnt.GeometricExtents
+                            Catch
+                                Continue While
+                            End Try
                             If MinMaxBoolean = True Then
                                 lwpMinPoint(0) = BlkEntExtents.MinPoint.X
                                 lwpMinPoint(1) = BlkEntExtents.MinPoint.Y
@@ -338,8 +343,8 @@ Partial Public Class ManageSymbol
             oBlkTblRec.Dispose()
             oTR.Commit()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
-            ' Only AutoCAD runtime exceptions abort the transaction; for example, an entity whose
-            ' GeometricExtents throw stops the scan and rolls back the erasures.
+            ' Only AutoCAD runtime exceptions abort the transaction; an entity whose
+            ' GeometricExtents throw is skipped.
             oTR.Abort()
         Finally
             docLock.Dispose()
@@ -354,12 +359,12 @@ Partial Public Class ManageSymbol
 
         ' Scales drawing units to image size by 3.9 and then clamps the width to 116..256,
         ' shrinking the height in proportion when the width is capped. For example, a width of 100
-        ' becomes 390, so the height is multiplied by 390/256 and the width set to 256. A width of
+        ' becomes 390, so the height is multiplied by 256/390 and the width set to 256. A width of
         ' 20 becomes 78 and is raised to 116. Heights under 40 become 40.
         xLength = xLength * 3.9
         yLength = yLength * 3.9
         If xLength > 256 Then
-            yLength = yLength * xLength / 256
+            yLength = yLength * 256 / xLength
             xLength = 256
         ElseIf xLength < 116 Then
             xLength = 116
@@ -419,6 +424,8 @@ Partial Public Class ManageSymbol
         Dim tempNodeID As Short
         tempNodeID = mvrFolderID
         Dim pageTable As DataTable = symbolLibrayObj.GetPageData(tempNodeID)
+        symbolLibrayObj.Dispose()
+        symbolLibrayObj = Nothing
         PopulateImagesWithDisplayOrder(tempNodeID, pageTable, "Hydraulic", True, nodeName)
         SearchedFrom = "TREEVIEW"
     End Sub
@@ -533,8 +540,11 @@ Partial Public Class ManageSymbol
             Dim node As TreeNode = e.Data.GetData(GetType(TreeNode))
             Dim tempPoint As Point = New Point(e.X, e.Y)
             ' The drop position arrives in screen coordinates and is converted to tree client
-            ' coordinates; a drop on empty space gives Nothing and throws at the next line.
+            ' coordinates; a drop on empty space gives Nothing and is ignored.
             Dim tempNode As TreeNode = Me.TreeViewComponent.GetNodeAt(Me.TreeViewComponent.PointToClient(tempPoint))
+            If tempNode Is Nothing Then
+                Exit Sub
+            End If
             Dim FolderID As String = tempNode.Tag
             GetDatabaseNamebyLibraryName(SelectedLibraryName, dbName, dbPath)
             Dim libraryData As TalvaBex.SymbolLibraryData
@@ -553,14 +563,13 @@ Partial Public Class ManageSymbol
                     Dim str As String = String.Concat(New String() {resManager.GetString("AreYouSureYouWantToMoveThe"), " ", node.Text, " ", resManager.GetString("Folder")})
                     If MsgBox(str, MsgBoxStyle.YesNo, MsgCaption) = MsgBoxResult.Yes Then
                         ' A root-level target always accepts the folder. Otherwise the move is
-                        ' refused only when the target's immediate parent is the dragged folder
-                        ' itself.
+                        ' refused when the dragged folder is any ancestor of the target.
                         If tempNode.Parent Is Nothing Then
                             node.Remove()
                             tempNode.Nodes.Add(node)
                             libraryData.ChangeParentFolder(FolderID, node.Tag)
                         Else
-                            If Not tempNode.Parent.Tag.ToString.Trim = node.Tag.ToString.Trim Then
+                            If Not IsNodeUnderFolder(tempNode, node) Then
                                 node.Remove()
                                 tempNode.Nodes.Add(node)
                                 libraryData.ChangeParentFolder(FolderID, node.Tag)
@@ -568,6 +577,7 @@ Partial Public Class ManageSymbol
                                 MsgBox(resManager.GetString("ParentFolderCanNotMoveToItsOwnChildFolder"), MsgBoxStyle.Information, MsgCaption)
                                 ' The early Exit skips the cleanup at the end, so the drop
                                 ' highlight is reset here as well.
+                                libraryData.Dispose()
                                 libraryData = Nothing
                                 DragSelectedNode.ImageIndex = 0
                                 Exit Sub
@@ -584,6 +594,16 @@ Partial Public Class ManageSymbol
 
         End Try
     End Sub
+    Private Function IsNodeUnderFolder(ByVal target As TreeNode, ByVal folder As TreeNode) As Boolean
+        Dim current As TreeNode = target.Parent
+        While Not current Is Nothing
+            If current.Tag.ToString.Trim = folder.Tag.ToString.Trim Then
+                Return True
+            End If
+            current = current.Parent
+        End While
+        Return False
+    End Function
     Private Sub TreeViewComponent_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TreeViewComponent.DragEnter
         ' Every drag over the tree is offered as a move, so both list items and tree nodes can be
         ' dropped here.
