@@ -311,16 +311,17 @@ Partial Class ManageSymbol
             libMenuData = Nothing
             libMenuData = GetMenuData()
             ' A Nothing table leaves the current images in place; any exception during loading is
-            ' swallowed.
+            ' shown in a message box.
             ds = libMenuData.GetPageData(mvrFolderID)
             If (Not (ds) Is Nothing) Then
                 ' The folder ID is narrowed to Short for PopulateImagesWithDisplayOrder, so IDs
-                ' above 32767 would overflow and be swallowed by the empty Catch.
+                ' above 32767 would overflow and be reported.
                 PopulateImagesWithDisplayOrder(CType(mvrFolderID, Short), ds, "Hydraulic", SelectinLV, SelectedDrawing)
             End If
 
 
-        Catch
+        Catch ex As System.Exception
+            MsgBox(ex.Message, , MsgCaption)
         End Try
     End Sub
 
