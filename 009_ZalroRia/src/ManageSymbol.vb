@@ -350,7 +350,7 @@ Partial Public Class ManageSymbol
         If menuDataTable IsNot Nothing Then
             For Counter As Int32 = 0 To menuDataTable.Rows.Count - 1 'Check the selected item is there or not in existing folder
 
-                Dim DisplayOrder As Integer
+                Dim DisplayOrder As Integer = 0
                 Try
                     ' Rows whose DisplayOrder reads as 0 are added with an explicit 0; any other
                     ' row passes the raw cell value as its order.
@@ -500,6 +500,7 @@ Partial Public Class ManageSymbol
                 End If
             End If
         Catch ex As System.Exception
+            MsgBox(ex.Message, , MsgCaption)
         End Try
     End Sub
 
