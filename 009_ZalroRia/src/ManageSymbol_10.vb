@@ -521,17 +521,22 @@ Partial Public Class ManageSymbol
             If IO.File.Exists(Path) Then
 
 
-                Dim fs As New System.IO.FileStream(Path, _
+                Dim img As Image
+                Using fs As New System.IO.FileStream(Path, _
                                                  IO.FileMode.Open, _
                                                  IO.FileAccess.Read)
-                ' The stream is closed right after trimming. RemoveWhiteSpaceFromImage copies the
-                ' pixels into a new Bitmap, so the returned image does not depend on the stream.
-                Dim img As Image = RemoveWhiteSpaceFromImage(Image.FromStream(fs))
-                fs.Close()
-                fs.Dispose()
+                    ' The stream is closed right after trimming. RemoveWhiteSpaceFromImage copies the
+                    ' pixels into a new Bitmap, so the returned image does not depend on the stream.
+                    Using srcImage As Image = Image.FromStream(fs)
+                        img = RemoveWhiteSpaceFromImage(srcImage)
+                    End Using
+                    fs.Close()
+                    fs.Dispose()
+                End Using
 
                 Dim TempWidth = img.Width
                 Dim TempHeight = img.Height
+                img.Dispose()
                 If TempWidth > 256 Then
 
                     TempWidth = 256
@@ -584,12 +589,16 @@ Partial Public Class ManageSymbol
             End If
 
             If IO.File.Exists(Path) Then
-                Dim fs As New System.IO.FileStream(Path, _
+                Dim img As Image
+                Using fs As New System.IO.FileStream(Path, _
                                                 IO.FileMode.Open, _
                                                 IO.FileAccess.Read)
-                Dim img As Image = RemoveWhiteSpaceFromImage(Image.FromStream(fs))
-                fs.Close()
-                fs.Dispose()
+                    Using srcImage As Image = Image.FromStream(fs)
+                        img = RemoveWhiteSpaceFromImage(srcImage)
+                    End Using
+                    fs.Close()
+                    fs.Dispose()
+                End Using
                 ' Each thumbnail is drawn onto a canvas of the common size, so every entry in the
                 ' image list matches ImageSize.
                 Dim oBitMap As New Bitmap(WidthMin, HeightMin)
@@ -616,6 +625,7 @@ Partial Public Class ManageSymbol
                                                0, 0, CInt(img.Width * scale) - 1, CInt(img.Height * scale) - 1)
 
                 End If
+                oWorkingGraphics.Dispose()
                 oImageList.Images.Add(oBitMap)
                 img.Dispose()
 
@@ -640,6 +650,7 @@ Partial Public Class ManageSymbol
 
                 oWorkingGraphics.DrawImage(imgMissing, _
                                            New Point(0, 0))
+                oWorkingGraphics.Dispose()
 
                 oImageList.Images.Add(oBitMap)
 
@@ -689,6 +700,7 @@ Partial Public Class ManageSymbol
 
         oWorkingGraphics.DrawImage(imgMissing, _
                                    New Point(0, 0))
+        oWorkingGraphics.Dispose()
 
         oImageList.Images.Add(oBitMap)
 
@@ -737,9 +749,14 @@ Partial Public Class ManageSymbol
                                                     bottomBound - _
                                                     topBound)
 
-                ' Clone keeps the source pixel format. Only an AutoCAD runtime exception falls
-                ' back to the uncropped copy.
-                Return workingImage.Clone(rectImage, workingImage.PixelFormat)
+                ' Clone keeps the source pixel format. An empty crop area or an AutoCAD runtime
+                ' exception falls back to the uncropped copy.
+                If rectImage.Width <= 0 Or rectImage.Height <= 0 Then
+                    Return workingImage
+                End If
+                Dim croppedImage As Bitmap = workingImage.Clone(rectImage, workingImage.PixelFormat)
+                workingImage.Dispose()
+                Return croppedImage
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
                 Return workingImage
@@ -951,6 +968,9 @@ Partial Public Class ManageSymbol
 
         ' Retrieve the dragged item.
         Dim targetitem As ListViewItem = CType(e.Data.GetData(GetType(ListViewItem)), ListViewItem)
+        If targetitem Is Nothing Then
+            Return
+        End If
 
         ' Insert a copy of the dragged item at the target index.
         ' A copy must be inserted before the original item is removed
