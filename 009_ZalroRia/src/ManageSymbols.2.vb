@@ -24,8 +24,8 @@ Partial Public Class ManageSymbol
     Private Function GetInsertionPoint(ByVal ValidSymbolCount As Integer) As Point3d
 
         ' Top-level PORT blocks are added here whatever the count. In the single-symbol case,
-        ' PORTs met before the symbol are still in this collection when it is passed on with the
-        ' definition's ports.
+        ' PORTs met before the symbol are cleared from this collection before the definition's
+        ' ports are added.
         Dim OP As New ObjectIdCollection
         Dim InsertionPoint As New Point3d
         Dim DefaultInsertionPoint As New Point3d
@@ -70,6 +70,7 @@ Partial Public Class ManageSymbol
                         DefaultInsertionPoint = New Point3d((MaxExtent.X + MinExtent.X) / 2, (MaxExtent.Y + MinExtent.Y) / 2, 0)
 
                         Dim btr As BlockTableRecord = acTrans.GetObject(blkRef.BlockTableRecord, OpenMode.ForRead)
+                        OP.Clear()
 
 
                         ' Only direct children of the symbol definition are checked, so PORTs
@@ -145,16 +146,17 @@ Partial Public Class ManageSymbol
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             acTrans.Abort()
+            Throw
         Finally
             acTrans.Dispose()
-        End Try
 
-        ' These resets follow the Try block, so they only run when the method returns normally.
-        ' They keep one call's ports from leaking into the next.
-        BottomPortsDictionary = New Dictionary(Of String, Point3d)
-        TopPortsDictionary = New Dictionary(Of String, Point3d)
-        LeftPortsDictionary = New Dictionary(Of String, Point3d)
-        RightPortsDictionary = New Dictionary(Of String, Point3d)
+            ' These resets are in Finally, so they run whether the method returns or throws.
+            ' They keep one call's ports from leaking into the next.
+            BottomPortsDictionary = New Dictionary(Of String, Point3d)
+            TopPortsDictionary = New Dictionary(Of String, Point3d)
+            LeftPortsDictionary = New Dictionary(Of String, Point3d)
+            RightPortsDictionary = New Dictionary(Of String, Point3d)
+        End Try
 
         Return InsertionPoint
 
@@ -165,8 +167,7 @@ Partial Public Class ManageSymbol
     ''' centre wins, and only if there is none does the nearest port on the right count. For centre
     ''' X = 50 with ports at X = 40, 45 and 60, the left distances are 10 and 5, so the port at 45
     ''' is returned. A port 1000 units or more from the centre never replaces the 1000.0 starting
-    ''' distance. When nothing qualifies, no Return runs and VB yields the default Point3d, the
-    ''' origin.
+    ''' distance. When nothing qualifies, the centre point is returned.
     ''' </summary>
     Private Function FindInsertionPointBottomAndTop(ByVal PortDictionary As Dictionary(Of String, Point3d), CenterPoint As Point3d) As Point3d
 
@@ -208,6 +209,8 @@ Partial Public Class ManageSymbol
                 Return RightPoint
 
             End If
+
+            Return CenterPoint
 
         End If
 
@@ -257,6 +260,8 @@ Partial Public Class ManageSymbol
                 Return TopPoint
             End If
 
+            Return CenterPoint
+
         End If
 
     End Function
@@ -296,12 +301,17 @@ Partial Public Class ManageSymbol
             portMaxY = BlkRefPort.GeometryExtentsBestFit.MaxPoint.TransformBy(BlkRef.BlockTransform).Y
             portMinY = BlkRefPort.GeometryExtentsBestFit.MinPoint.TransformBy(BlkRef.BlockTransform).Y
 
-            If BlkRef.Rotation > 0 Then
-                ' When Rotation is above zero, the two Y values are swapped by arithmetic with no
-                ' temporary. For example, max 5 and min 2 become max 2 and min 5.
+            If portMaxY < portMinY Then
+                ' When rotation leaves the transformed values inverted, they are swapped by
+                ' arithmetic with no temporary. For example, max 2 and min 5 become max 5 and min 2.
                 portMaxY = portMinY + portMaxY
                 portMinY = portMaxY - portMinY
                 portMaxY = portMaxY - portMinY
+            End If
+            If portMaxX < portMinX Then
+                portMaxX = portMinX + portMaxX
+                portMinX = portMaxX - portMinX
+                portMaxX = portMaxX - portMinX
             End If
 
             ' The tag is read by position from the fourth attribute, so a PORT with fewer than
@@ -341,16 +351,16 @@ Partial Public Class ManageSymbol
                                 If portMaxY > line_Start_Point.Y And portMaxY > line_End_Point.Y Then
                                     'fill portTagName in BoundaryBoxPortTopDictionary
                                     portLocation = BlkRefPort.Position.TransformBy(BlkRef.BlockTransform)
-                                    ' Add throws if the tag is already present in this dictionary.
+                                    ' A tag already present in this dictionary is overwritten.
                                     ' Exit For means each port is classified by the first line
                                     ' that decides its side. A crossing line that satisfies
                                     ' neither test lets the scan go on.
-                                    TopPortsDictionary.Add(PortTag, portLocation)
+                                    TopPortsDictionary(PortTag) = portLocation
                                     Exit For
                                 ElseIf portMinY < line_Start_Point.Y And portMinY < line_End_Point.Y Then
                                     'fill portTagName in BoundaryBoxPortBottomDictionary
                                     portLocation = BlkRefPort.Position.TransformBy(BlkRef.BlockTransform)
-                                    BottomPortsDictionary.Add(PortTag, portLocation)
+                                    BottomPortsDictionary(PortTag) = portLocation
                                     Exit For
                                 End If
                             ElseIf Math.Abs(line_Start_Point.Y - line_End_Point.Y) <= 0.1 Then
@@ -360,11 +370,11 @@ Partial Public Class ManageSymbol
                                     ' line is on the right; one whose left edge passes both ends
                                     ' is on the left.
                                     portLocation = BlkRefPort.Position.TransformBy(BlkRef.BlockTransform)
-                                    RightPortsDictionary.Add(PortTag, portLocation)
+                                    RightPortsDictionary(PortTag) = portLocation
                                     Exit For
                                 ElseIf portMinX < line_Start_Point.X And portMinX < line_End_Point.X Then
                                     portLocation = BlkRefPort.Position.TransformBy(BlkRef.BlockTransform)
-                                    LeftPortsDictionary.Add(PortTag, portLocation)
+                                    LeftPortsDictionary(PortTag) = portLocation
                                     Exit For
                                 End If
                             End If
@@ -434,22 +444,22 @@ Partial Public Class ManageSymbol
                                 'Top adn Bottom Ports
                                 If portMaxY > line_Start_Point.Y And portMaxY > line_End_Point.Y Then
                                     'fill portTagName in BoundaryBoxPortTopDictionary
-                                    TopPortsDictionary.Add(PortTag, BlkRefPort.Position)
+                                    TopPortsDictionary(PortTag) = BlkRefPort.Position
                                     ' The first deciding line ends the search for this port, and a
-                                    ' repeated tag makes Add throw.
+                                    ' repeated tag overwrites the earlier entry.
                                     Exit For
                                 ElseIf portMinY < line_Start_Point.Y And portMinY < line_End_Point.Y Then
                                     'fill portTagName in BoundaryBoxPortBottomDictionary
-                                    BottomPortsDictionary.Add(PortTag, BlkRefPort.Position)
+                                    BottomPortsDictionary(PortTag) = BlkRefPort.Position
                                     Exit For
                                 End If
                             ElseIf Math.Abs(line_Start_Point.Y - line_End_Point.Y) <= 0.1 Then
                                 'Left and Right Ports
                                 If portMaxX > line_Start_Point.X And portMaxX > line_End_Point.X Then
-                                    RightPortsDictionary.Add(PortTag, BlkRefPort.Position)
+                                    RightPortsDictionary(PortTag) = BlkRefPort.Position
                                     Exit For
                                 ElseIf portMinX < line_Start_Point.X And portMinX < line_End_Point.X Then
-                                    LeftPortsDictionary.Add(PortTag, BlkRefPort.Position)
+                                    LeftPortsDictionary(PortTag) = BlkRefPort.Position
                                     Exit For
                                 End If
                             End If
@@ -590,6 +600,9 @@ Partial Public Class ManageSymbol
 
             'Reading ItemID in the model space from array in ItemID.dwg and add in to the model space
 
+            If acBlkTbl.Has("ItemID") Then
+                ItemIDId = acBlkTbl("ItemID")
+            Else
             Using localDb As New Database(False, True)
                 ' The side database is created without a default drawing, so all of its content
                 ' comes from the file. It is opened read-shared with code-page conversion allowed
@@ -607,6 +620,7 @@ Partial Public Class ManageSymbol
                 btrItemID.Dispose()
 
             End Using
+            End If
 
             ' The reference uses the defaults of unit scale and zero rotation at Point.
             Dim ItemIDbRef As BlockReference = New BlockReference(Point, ItemIDId)
