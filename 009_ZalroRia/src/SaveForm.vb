@@ -19,16 +19,16 @@ Public Class SaveForm
 
     ''' <summary>
     ''' Shared flag. SaveChanges raises it just before the edited drawing is closed and saved, and
-    ''' only the end of SaveImageAfterEdit lowers it. If that method throws before its last lines,
-    ''' the flag stays True.
+    ''' only SaveImageAfterEdit lowers it, on its way out, even when that method throws.
     ''' </summary>
     Public Shared CurrentlyProcessing As Boolean = False
 
 
     ''' <summary>
-    ''' The document that save or discard acts on. It starts as the constructor's document, but the
-    ''' DocumentCreated, DocumentToBeActivated and DocumentBecameCurrent handlers overwrite it, as
-    ''' do SaveImageAfterEdit and SaveChanges, so it follows whichever drawing last became active.
+    ''' The document that save or discard acts on. It starts as the constructor's document, and
+    ''' the DocumentCreated, DocumentToBeActivated and DocumentBecameCurrent handlers overwrite it,
+    ''' so it follows whichever drawing last became active; save and discard set it back to the
+    ''' constructor's document (BaseDoc) first, and SaveImageAfterEdit and SaveChanges move it on.
     ''' </summary>
     Private oActiveDocument As Document
 
@@ -297,6 +297,7 @@ Public Class SaveForm
         ' Closing the drawing raises DocumentDestroyed, which would otherwise close this form in
         ' the middle of the save.
         RemoveHandler oDocsManager.DocumentDestroyed, AddressOf oDocsManager_DocumentToBeDestroyed
+        oActiveDocument = BaseDoc
         If Not oActiveDocument Is Nothing Then
             ' CloseAndSave runs only when no command is active. Otherwise two Ctrl+C characters
             ' cancel the running command and a CLOSE is queued; queued strings run later, after
@@ -388,9 +389,15 @@ Public Class SaveForm
         ' The drawing path is the GIF path with every "gif" replaced by "dwg", so Valve.gif
         ' becomes Valve.dwg. The match is case-sensitive, so ".GIF" is left as it is.
         Dim gifFilename As String = ManageSymbol.strGifFilename.Replace("gif", "dwg")
+        Dim slwBGColor As UInteger
+        Dim sysvar As Object = Nothing
+        Dim bgChanged As Boolean = False
+        Dim openedDoc As Document = Nothing
+        Try
 
         ' The opened drawing becomes oActiveDocument for the rest of this method.
         oActiveDocument = oDocsManager.Open(gifFilename)
+        openedDoc = oActiveDocument
         ChangePortName(oActiveDocument)
         AddExtensionData(oActiveDocument)
         Dim lmin(1) As Double
@@ -482,7 +489,6 @@ Public Class SaveForm
         ' and height 22 gives 90, while a drawing with no visible entity gives 146 by 2.
         intSymWidth = CUInt((intSymWidth + 0.508) * 4)
         intSymHeight = CUInt((intSymHeight + 0.508) * 4)
-        Dim slwBGColor As UInteger
         Try
 
             ' The model background is switched to white for the capture and restored afterwards.
@@ -492,23 +498,32 @@ Public Class SaveForm
 
         Catch ex As Exception
         End Try
-        Dim sysvar As Object = Acet.GetSystemVariable("LINESMOOTHING")
+        bgChanged = True
+        sysvar = Acet.GetSystemVariable("LINESMOOTHING")
         ' Line smoothing is off during the capture, and its previous value is put back right
         ' after.
         Acet.SetSystemVariable("LINESMOOTHING", 0)
         ManageSymbol.CaptureImage(intSymWidth, intSymHeight)
-        Acet.SetSystemVariable("LINESMOOTHING", sysvar)
+        Finally
+        If sysvar IsNot Nothing Then
+            Acet.SetSystemVariable("LINESMOOTHING", sysvar)
+        End If
+        If bgChanged Then
         Try
 
             Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor = slwBGColor
         Catch ex As Exception
         End Try
+        End If
         ' Discarding throws away the erasures, color changes and layer changes made for the
         ' preview.
-        oActiveDocument.CloseAndDiscard()
+        If openedDoc IsNot Nothing Then
+            openedDoc.CloseAndDiscard()
+        End If
         ManageSymbol.IsOpenForEdit = True
         ' Ends the processing state that SaveChanges started.
         CurrentlyProcessing = False
+        End Try
         Return
     End Sub
     ''' <summary>
@@ -687,6 +702,10 @@ Public Class SaveForm
     ''' Passes the close on to EditFormClosed subscribers and clears the shared instance reference.
     ''' </summary>
     Private Sub FModifyMaster_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        RemoveHandler oDocsManager.DocumentCreated, AddressOf oDocsManager_DocumentToBeActivated
+        RemoveHandler oDocsManager.DocumentDestroyed, AddressOf oDocsManager_DocumentToBeDestroyed
+        RemoveHandler oDocsManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
+        RemoveHandler oDocsManager.DocumentToBeActivated, AddressOf oDocsManager_DocumentToBeActivated
         RaiseEvent EditFormClosed(sender, e)
         myInstance = Nothing
 
@@ -696,6 +715,7 @@ Public Class SaveForm
     ''' and queues CLOSE instead.
     ''' </summary>
     Private Sub DiscardChanges()
+        oActiveDocument = BaseDoc
         If Not oActiveDocument Is Nothing Then
             If oActiveDocument.CommandInProgress = "" Then
                 oActiveDocument.CloseAndDiscard()
