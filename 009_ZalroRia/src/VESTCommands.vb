@@ -38,7 +38,7 @@ Public Class VESTCommands
         If manageSymbolsPaletteSet Is Nothing Then
             ' When this check passes and the migration step then fails, the command stops before
             ' any palette is created.
-            If CADUpdates(oResManager) = True Then 'returns false if no change in path
+            If CADUpdates(oResManager) = True Then
                 If Not CheckForMigratedLibrary(oResManager) Then
                     Exit Sub
                 End If
@@ -56,7 +56,7 @@ Public Class VESTCommands
             mypalete = New ManageSymbol()
 
             If ManageSymbol.isInitialize = False Then
-
+                manageSymbolsPaletteSet = Nothing
                 oCommon.HideStausMessage()
                 oCommon = Nothing
                 Exit Sub
@@ -66,6 +66,7 @@ Public Class VESTCommands
             ' The saved setting is cast to Point, and New Size takes X as width and Y as height,
             ' so a stored 300 by 600 value gives a palette 300 wide and 600 high.
             manageSymbolsPaletteSet.Size = New Size(CType(My.Settings.PalleteSize, Point))
+            AddHandler manageSymbolsPaletteSet.SizeChanged, AddressOf ManageSymbolPaletteSetSizeChanged
             manageSymbolsPaletteSet.Visible = True
 
             oCommon.HideStausMessage()
@@ -88,8 +89,10 @@ Public Class VESTCommands
         ' Runs on every use of the command, whether the set was just built or only reshown.
         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PICKAUTO", 2)
         manageSymbolsPaletteSet.Style = AcWnd.PaletteSetStyles.ShowPropertiesMenu Or AcWnd.PaletteSetStyles.ShowAutoHideButton Or AcWnd.PaletteSetStyles.ShowCloseButton
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseManageSymboPalette
         AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseManageSymboPalette
         'Document Event handlers
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
         AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
     End Sub
 
@@ -134,7 +137,7 @@ Public Class VESTCommands
             fSetLibrary.SetResourceManager(oResManager)
             Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New fSetLibrary)
         End If
-
+        Return True
     End Function
 
     ''' <summary>
@@ -152,6 +155,7 @@ Public Class VESTCommands
         End If
         oComponent.UpdateTableSize("ComponentFrameSize", "FrameSize", "Text", 100)
         If oComponent.UpdatetoCAD2018(oCUtility.DataPath) = False Then
+            oComponent.Dispose()
             Return False
         Else
             If oComponent IsNot Nothing Then
