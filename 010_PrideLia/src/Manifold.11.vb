@@ -32,10 +32,10 @@ Partial Public Class Manifold
         ' This is the field separator for every line in the file.
         Dim decimal3 As String = ","
         fileTextOutput.WriteLine(mvarManifoldName + decimal3 + Now) ' write first line in file which has manifold name and date created
-        fileTextOutput.WriteLine("0" + decimal3 + "6") ' write second line in file which has total number of slots and number of legs
+        fileTextOutput.WriteLine(CStr(CavityCollection.Count) + decimal3 + "6") ' write second line in file which has total number of slots and number of legs
         ' The order here is width, height, length. Example in MM: a width of "50.456" is written
         ' as 50.46.
-        fileTextOutput.WriteLine(CStr(Math.Round(CDbl(mvarBlockWidth), decimalPlaces)) + decimal3 + CStr(Math.Round(CDbl(mvarBlockHeight), decimalPlaces)) + decimal3 + CStr(Math.Round(CDbl(mvarBlockLength), decimalPlaces))) ' write the width, height and length of the block
+        fileTextOutput.WriteLine(Math.Round(CDbl(mvarBlockWidth), decimalPlaces).ToString(System.Globalization.CultureInfo.InvariantCulture) + decimal3 + Math.Round(CDbl(mvarBlockHeight), decimalPlaces).ToString(System.Globalization.CultureInfo.InvariantCulture) + decimal3 + Math.Round(CDbl(mvarBlockLength), decimalPlaces).ToString(System.Globalization.CultureInfo.InvariantCulture)) ' write the width, height and length of the block
 
         camSlotNumber = 1 ' counter variable for cam chart
         For Each cavity In CavityCollection
@@ -80,8 +80,9 @@ Partial Public Class Manifold
 
             ' And binds tighter than Or, so CV and PORT cavities always enter this block, while BH
             ' enters only with a thread pitch and nonzero Circle0Dia and Circle12Dia. When the
-            ' block is skipped, the circle 0 fields keep the previous cavity's values because they
-            ' are not reset per cavity.
+            ' block is skipped, the circle 0 fields stay empty because they are reset per cavity.
+            camCircleDiameter0 = ""
+            camCircleDepth0 = ""
             If UCase(cavity.PortApplicationName) = "CV" Or UCase(cavity.PortApplicationName) = "PORT" Or _
                 UCase(cavity.PortApplicationName) = "BH" And _
                 cavity.ThreadPitch1 <> "" And _
@@ -145,7 +146,7 @@ Partial Public Class Manifold
             Else
                 If EvaluateToDouble(cavity.Circle12Angle) >= 89 Then
                     oriented90 = "Yes"
-                ElseIf EvaluateToDouble(cavity.Circle12Angle) < 89 Then
+                ElseIf cavity.Circle12Angle <> "" Then
                     oriented90 = "No"
                 ElseIf EvaluateToDouble(cavity.Circle0Angle) >= 89 Then
                     oriented90 = "Yes"
@@ -155,14 +156,16 @@ Partial Public Class Manifold
                     oriented90 = "No"
                 End If
             End If
-            ' Without a thread pitch, camCavityDepth keeps whatever the previous cavity set.
+            ' Without a thread pitch, camCavityDepth is left empty.
             If cavity.ThreadPitch1 <> "" Then 'this is because when the circle diameter12 is filled and tap is not there camCavityDepth is defaulted to some value which is not desired
                 camCavityDepth = cavity.Circle0Depth
+            Else
+                camCavityDepth = ""
             End If
             If EvaluateToDouble(camCavityDepth) = 0 Then
                 camCavityDepth = ""
             Else
-                camCavityDepth = CStr(Math.Round(CDbl(camCavityDepth), decimalPlaces))
+                camCavityDepth = CStr(Math.Round(EvaluateToDouble(camCavityDepth), decimalPlaces))
             End If
             ' Twelve fields per row: slot, machining ID, face, name, X, Y, circle 0 diameter and
             ' depth, circle 12 diameter and depth, 90 degree flag, and cavity depth.
