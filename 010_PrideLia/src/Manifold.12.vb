@@ -342,9 +342,11 @@ Partial Public Class Manifold
             Next
         End If
         ' This runs after the port loop, so the joined Connects_With list replaces whatever
-        ' Connectivity text was read for port 1. It is called even when there is no Connects_With
-        ' node or no ComponentID, and then passes the uninitialised string.
-        oCCavity.SetConnectedCavities(1, connectedCavities)
+        ' Connectivity text was read for port 1. Without a Connects_With node or a ComponentID
+        ' the call is skipped and the port 1 value is kept.
+        If (connectedCavities <> "") Then
+            oCCavity.SetConnectedCavities(1, connectedCavities)
+        End If
 
         'Sorting ports in list on the basis of depth from top of manifold for drawing 
         Dim SortedPorts As New SortedList(Of Double, Cavity.PortData)
@@ -467,6 +469,7 @@ Partial Public Class Manifold
                 oCCavity.Free2 = Trim(freeNode.Attributes.GetNamedItem("Free2").InnerText)
             End If
             If (freeNode.Attributes.GetNamedItem("Free3") IsNot Nothing) Then
+                oCCavity.Free3 = Trim(freeNode.Attributes.GetNamedItem("Free3").InnerText)
             End If
             If (freeNode.Attributes.GetNamedItem("Free4") IsNot Nothing) Then
                 oCCavity.Free4 = Trim(freeNode.Attributes.GetNamedItem("Free4").InnerText)
