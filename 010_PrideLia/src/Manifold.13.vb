@@ -160,7 +160,7 @@ Partial Public Class Manifold
             If Not mvarWriteMinInfoInXML Then
                 _xmlElem.SetAttribute("Diameter", oCCavity.GetPortDia(i))
                 'depth for a single port of type PORT is the insertion depth
-                If oCCavity.NumberOfPorts = 1 And (UCase(oCCavity.CavityType = "PORT")) = True Then
+                If oCCavity.NumberOfPorts = 1 And UCase(oCCavity.CavityType) = "PORT" Then
                     _xmlElem.SetAttribute("Depth", oCCavity.InsertionDepth)
                 Else
                     _xmlElem.SetAttribute("Depth", oCCavity.GetPortDepth(i))
@@ -445,6 +445,7 @@ ErrorHandler:
         ' No duplicate check is made; the same cavity can be added more than once.
         CavityCollection.Add(ooCCavity)
         mvarNumberOfCavities = mvarNumberOfCavities + 1
+        AddCavity = True
     End Function
 
 
