@@ -96,7 +96,9 @@ Partial Public Class Manifold
 										Cav.SetPortConnHoleSize(CShort(nItem_Port), CStr(dPortDia))
 									End If
 								End If
-							ElseIf Cav.IsFootPrint AndAlso (Cav.CavityType = "DH" And Cav.GetPortNetName(1) = strNetName) Then
+							End If
+						Next
+					ElseIf Cav.IsFootPrint AndAlso (Cav.CavityType = "DH" And Cav.GetPortNetName(1) = strNetName) Then
 								dPortConHoleSize = Cav.GetPortConnHoleSize(1)
 								If dPortConHoleSize < 0.001 And Not Cav.GetIsPilotPort(1) And Not Cav.GetIsDrainPort(1) Then
 									dPortDia = EvaluateToDouble(Cav.MaxCircle12Dia)
@@ -111,8 +113,6 @@ Partial Public Class Manifold
 										Cav.SetPortConnHoleSize(1, CStr(dPortDia))
 									End If
 								End If
-							End If
-						Next
 					End If
 					Cav = Nothing
 				Next
