@@ -69,7 +69,7 @@ Partial Public Class Manifold
             Ty = j + TextHeight
             Rx = Lx + (hwidth * 2)
             By = j
-            If StampTextIntersectWithOtherEntities(Lx, Rx, Ty, By, FaceNameUCase, AttachedToCavity.CavityID, StampTextIndex) = False Then
+            If StampTextIntersectWithOtherEntities(Lx, Rx, By, Ty, FaceNameUCase, AttachedToCavity.CavityID, StampTextIndex) = False Then
                 GetModelPointFromLocalXY(LocX, LocY, LocZ, Lx, Ty, FaceNameUCase)
                 Exit Sub
             End If
@@ -134,10 +134,10 @@ Partial Public Class Manifold
         D3 = DistanceFromPointToLine(cx, cy, Lx, Ty, Rx, Ty)
         D4 = DistanceFromPointToLine(cx, cy, Lx, By, Lx, Ty)
 
-        If R < D1 Then Return True
-        If R < D2 Then Return True
-        If R < D3 Then Return True
-        If R < D4 Then Return True
+        If D1 < R Then Return True
+        If D2 < R Then Return True
+        If D3 < R Then Return True
+        If D4 < R Then Return True
         Return False
     End Function
 
@@ -171,7 +171,7 @@ Partial Public Class Manifold
         Select Case FaceName
             Case "A" : CX = X : CY = 0 : CZ = -1 * Y
             Case "C" : CX = X : CY = BlockHeightY : CZ = BlockWidthZ - Y
-            Case "B" : CX = X : CY = -1 * Y : CZ = 0
+            Case "B" : CX = X : CY = BlockHeightY - Y : CZ = 0
             Case "F" : CX = BlockLengthX - X : CY = BlockHeightY - Y : CZ = BlockWidthZ
             Case "D" : CX = 0 : CY = BlockHeightY - Y : CZ = -1 * (BlockWidthZ - X)
             Case "E" : CX = BlockLengthX : CY = BlockHeightY - Y : CZ = BlockWidthZ - X
