@@ -424,8 +424,9 @@ Partial Public Class Manifold
         oAccessories = New Collection
         If Not lAccessoriesNode Is Nothing Then
             For lIndex As Integer = 0 To lAccessoriesNode.ChildNodes.Count - 1
+                If lAccessoriesNode.ChildNodes(lIndex).NodeType <> Xml.XmlNodeType.Element Then Continue For
                 ' The recursive call writes a fresh accessory into oChildAccessory through ByRef
-                ' on every pass. Each Add therefore receives the accessory just read, and its
+                ' on every element pass. Each Add therefore receives the accessory just read, and its
                 ' return value is ignored.
                 GetValvePropertyFromXMLElement(lAccessoriesNode.ChildNodes(lIndex), True, oChildAccessory)
                 oAccessories.Add(oChildAccessory)
