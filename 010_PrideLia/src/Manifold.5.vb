@@ -650,6 +650,7 @@ Partial Public Class Manifold
                 Do While DrillEnumerator.MoveNext()
 
                     PortNode = CType(DrillEnumerator.Current(), XmlNode)
+                    TempDrill = New DrillInfo
 
                     ' A missing or empty Diameter or Length is stored as "0". Such drills still
                     ' enter the list, under keys such as "D:0|L:0".
@@ -709,6 +710,7 @@ Partial Public Class Manifold
                 Do While DrillEnumerator.MoveNext()
 
                     PortNode = CType(DrillEnumerator.Current(), XmlNode)
+                    TempDrill = New DrillInfo
 
                     If PortNode.Attributes.GetNamedItem("Diameter") Is Nothing = False Then
                         If PortNode.Attributes.GetNamedItem("Diameter").InnerText <> "" Then
@@ -802,6 +804,7 @@ Partial Public Class Manifold
                 MountingHolesEnumerator = MountingHoleList.GetEnumerator()
                 Do While MountingHolesEnumerator.MoveNext()
                     ThisMH = CType(MountingHolesEnumerator.Current(), XmlNode)
+                    MHParentCavity = New Cavity
                     If ThisMH.Attributes.GetNamedItem("Mounting_Face") Is Nothing = False Then
                         MHParentCavity.FaceLocation = ThisMH.Attributes.GetNamedItem("Mounting_Face").InnerText
                     End If
@@ -1036,7 +1039,10 @@ Partial Public Class Manifold
                 ReDim GenDispNetTreeNode(0)
                 ' Flow_Tree is looked up under the Net_Information node, so a flow tree is only
                 ' found inside that element.
-                TempTreeViewSet = CostNode.SelectSingleNode("Flow_Tree")
+                TempTreeViewSet = Nothing
+                If Not CostNode Is Nothing Then
+                    TempTreeViewSet = CostNode.SelectSingleNode("Flow_Tree")
+                End If
                 XmlTreeNodeSet = Nothing
                 If Not TempTreeViewSet Is Nothing Then
                     XmlTreeNodeSet = TempTreeViewSet.SelectSingleNode("Tree_Node")
@@ -1089,7 +1095,7 @@ Partial Public Class Manifold
                         ' The first net with a given name wins. A later net with the same name is
                         ' reported as "Duplicate Net name" and is neither stored in TreeNodeColl
                         ' nor added through AddNet.
-                        If Not (TreeNodeColl.Contains(TempNet1.NetName)) Then
+                        If Not (TreeNodeColl.Contains(Trim(TempNet1.NetName))) Then
                             TreeNodeColl.Add(GenDispNetTreeNode, Trim(TempNet1.NetName))
                         Else
                             If StrErrorMessage <> "" Then
