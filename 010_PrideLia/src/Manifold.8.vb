@@ -76,7 +76,11 @@ Partial Public Class Manifold
 
         Dim XMlDoc As System.Xml.XmlDocument
         XMlDoc = GetXmlDoc(True)
-        XMlDoc.Save(fileName)
+        Try
+            XMlDoc.Save(fileName)
+        Catch ex As Exception
+            Return False
+        End Try
 
         If Err.Number <> 0 Then
             WriteToXML = False
