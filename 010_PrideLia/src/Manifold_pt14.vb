@@ -87,6 +87,7 @@ ErrorHandler:
     Public Function AddConstructionPort(ByRef oConstPort As Cavity) As Boolean
         ConstructionPortColl.Add(oConstPort)
         mvarNoOfConstructionPorts = mvarNoOfConstructionPorts + 1
+        Return True
     End Function
 
     Public Function RemoveConstructionPortByName(ByVal CavityName As String) As Boolean
@@ -229,6 +230,7 @@ ErrorHandler:
 
         mvarembossTextCollection.Add(oEmbossText)
         mvarNumberOfEmbossText = mvarNumberOfEmbossText + 1
+        Return True
     End Function
 
 #End Region
@@ -455,7 +457,7 @@ ErrorHandler:
         Try
             oDriInfo = DrillDiaListCol(Trim(key))
             oDriInfo.Diameter = dia
-            DrillDiaListCol(key) = oDriInfo
+            DrillDiaListCol(Trim(key)) = oDriInfo
             Return True
         Catch s As System.Exception
             Return False
@@ -467,7 +469,7 @@ ErrorHandler:
         Try
             oDriInfo = DrillDiaListCol(Trim(key))
             oDriInfo.Length = Length
-            DrillDiaListCol(key) = oDriInfo
+            DrillDiaListCol(Trim(key)) = oDriInfo
             Return True
         Catch s As System.Exception
             Return False
@@ -479,7 +481,7 @@ ErrorHandler:
         Try
             oDriInfo = DrillDiaListCol(Trim(key))
             oDriInfo.ToolCode = ToolCode
-            DrillDiaListCol(key) = oDriInfo
+            DrillDiaListCol(Trim(key)) = oDriInfo
             Return True
         Catch s As System.Exception
             Return False
@@ -491,7 +493,7 @@ ErrorHandler:
         Try
             oDriInfo = DrillDiaListCol(Trim(key))
             oDriInfo.ToolName = ToolName
-            DrillDiaListCol(key) = oDriInfo
+            DrillDiaListCol(Trim(key)) = oDriInfo
             Return True
         Catch s As System.Exception
             Return False
@@ -538,6 +540,7 @@ ErrorHandler:
     Public Function RemoveAllDrills() As Boolean
         ' Only the normal drill list is cleared; the angular list keeps its entries.
         DrillDiaListCol.Clear()
+        Return True
     End Function
 
 #End Region
