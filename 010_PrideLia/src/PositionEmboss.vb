@@ -422,7 +422,7 @@ Public Class PositionEmboss
         Try
             CollectDataFromManifold(objManifold)
         Catch ex As Exception
-
+            Throw
         End Try
 
         Dim oCavity As Cavity
@@ -992,7 +992,7 @@ Public Class PositionEmboss
         ManifoldBoundingBoxC.FaceLocation = FaceLocation.C
         objRect = New Rectangle
         objRect.minPoint = New Point2D
-        objRect.minPoint.X = clearance
+        objRect.minPoint.X = modifiedClearance
         objRect.minPoint.Y = modifiedClearance
         objRect.maxPoint = New Point2D
         objRect.maxPoint.X = EvaluateToDouble(objManifold.BlockLength) - modifiedClearance
@@ -1989,7 +1989,7 @@ ExitFunction:
 
             Case 180
                 oEmboss.OriginY = oPoint.Y.ToString
-                oEmboss.OriginX = CStr(Math.Round(oPoint.X - EvaluateToDouble(oEmboss.TextHeight) * GetTextLength(oEmboss), 4))
+                oEmboss.OriginX = CStr(Math.Round(oPoint.X + EvaluateToDouble(oEmboss.TextHeight) * GetTextLength(oEmboss), 4))
 
             Case 270
                 oEmboss.OriginY = oPoint.Y.ToString
