@@ -1149,11 +1149,12 @@ Public Class AddSubSystem
                                 End If
 
                                 ' Factors from 0.1 to 1 are left alone. Otherwise every
-                                ' model-space entity is scaled about oInsertionPoint by 1/factor,
-                                ' rounded to one decimal. A factor of 0.03937 gives 25.4, a port
-                                ' scale of 2 gives 0.5, and a port scale of 3 gives 0.3.
+                                ' model-space entity is scaled about oInsertionPoint by 1/factor.
+                                ' A factor of 0.03937 gives about 25.4, a port scale of 2 gives
+                                ' 0.5, and a port scale of 3 gives one third.
+                                Dim objMatrix As Autodesk.AutoCAD.Geometry.Matrix3d = Matrix3d.Identity
                                 If (dScaleFactor > 1 Or dScaleFactor < 0.1) Then
-                                    Dim objMatrix As Autodesk.AutoCAD.Geometry.Matrix3d = Matrix3d.Scaling(Math.Round(1 / dScaleFactor, 1), oInsertionPoint)
+                                    objMatrix = Matrix3d.Scaling(1 / dScaleFactor, oInsertionPoint)
                                     acBlkTblRecEnum = acBlkTblRec.GetEnumerator
                                     While acBlkTblRecEnum.MoveNext
                                         Dim MainEntity As Entity = acTrans.GetObject(acBlkTblRecEnum.Current, OpenMode.ForWrite)
@@ -1201,7 +1202,8 @@ Public Class AddSubSystem
                                 If SolDictionary.Count > 0 Then
                                     ' Refreshes the extents fields before the texts are recreated.
                                     ' The positions themselves come from SolPositionDictionary,
-                                    ' which was filled before the rescaling above.
+                                    ' which was filled before the rescaling above, so each one is
+                                    ' moved by the same scaling matrix.
                                     GetBoundingBox(doc)
                                     ''//Create List of solenoids existing on the outer figure
                                     Dim keyColl As New List(Of String)(SolDictionary.Keys)
@@ -1211,7 +1213,7 @@ Public Class AddSubSystem
                                     ' together. SolAlignmentDictionary is looked up by key.
                                     Dim PositionColl As New List(Of Point3d)(SolPositionDictionary.Values)
                                     For iCount As Integer = 0 To SolDictionary.Count - 1
-                                        AddOrUpdateSolenoidID(doc, keyColl(iCount), valColl(iCount), True, SolAlignmentDictionary(keyColl(iCount)), PositionColl(iCount))
+                                        AddOrUpdateSolenoidID(doc, keyColl(iCount), valColl(iCount), True, SolAlignmentDictionary(keyColl(iCount)), PositionColl(iCount).TransformBy(objMatrix))
                                     Next
                                 End If
 
@@ -1233,6 +1235,7 @@ Public Class AddSubSystem
                                         SelectedDrawing = strDwgName
                                     End If
                                 End If
+                                Data_Solenoid.Dispose()
 
                             End If
                             acBlkTblRec.DowngradeOpen()
@@ -1242,6 +1245,8 @@ Public Class AddSubSystem
                         Catch ex As Exception
                             ''// Abort the transaction
                             acTrans.Abort()
+                            IsSolIDExist = True
+                            MsgBox(ex.ToString)
                         Finally
                             DocLock.Dispose()
                         End Try
@@ -1735,6 +1740,7 @@ Public Class AddSubSystem
                                     ''// Get the ObjectId list of the port in exploded block
                                     Dim acBlkTblRec As BlockTableRecord = acTrans.GetObject(SymbolBlockRef.BlockTableRecord, OpenMode.ForRead)
                                     Dim acBlkTblRecEnum As BlockTableRecordEnumerator = acBlkTblRec.GetEnumerator
+                                    Dim EnvelopePortIds As New Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
 
 
                                     While acBlkTblRecEnum.MoveNext
@@ -1744,6 +1750,7 @@ Public Class AddSubSystem
                                             Dim objBlkRef1 As BlockReference = CType(NestedentObject, BlockReference)
                                             If objBlkRef1.Name.ToUpper = "PORT" Then
                                                 listIdSymbol.Add(objBlkRef1.ObjectId)
+                                                EnvelopePortIds.Add(objBlkRef1.ObjectId)
 
                                             End If
                                         End If
@@ -1752,7 +1759,7 @@ Public Class AddSubSystem
                                     ' Classifies the collected ports against the ISO_LIN_FLU lines
                                     ' inside this block, filling the port dictionaries in world
                                     ' coordinates.
-                                    CheckPortPositionForBlockReference(SymbolBlockRef, listIdSymbol, acTrans)
+                                    CheckPortPositionForBlockReference(SymbolBlockRef, EnvelopePortIds, acTrans)
 
                                 End If
                             End If
@@ -2380,10 +2387,10 @@ L1:
 
         ''//Maximum of 256x256 size
         If (GifWidth > 256) Then
-            ' Widths above 256 are capped at 256, while the height is multiplied by width/256, so
-            ' 390 by 117 becomes 256 by 178. Widths below 116 are raised to 116 without changing
+            ' Widths above 256 are capped at 256, and the height is scaled by the same ratio, so
+            ' 390 by 117 becomes 256 by 77. Widths below 116 are raised to 116 without changing
             ' the height.
-            GifHeight = CType(GifHeight * GifWidth / 256, UInteger)
+            GifHeight = CType(GifHeight * 256 / GifWidth, UInteger)
             GifWidth = 256
 
         ElseIf GifWidth < 116 Then
