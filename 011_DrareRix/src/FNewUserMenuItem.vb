@@ -100,6 +100,7 @@ Public Class FNewUserMenuItem
 
         'Add the new menu item 
         If (Not oSubSystemdata.AddMenuItem(mvarParentNodeID, sNodeName)) Then
+            strMessage = "The folder """ & sNodeName & """ could not be added to the menu database."
             MsgBox(strMessage, MsgBoxStyle.OkOnly, Me.Text)
             oSubSystemdata.Dispose()
             oSubSystemdata = Nothing
