@@ -201,9 +201,9 @@ Partial Public Class ManageSubSystem
         'If user saves or closes the component dwg then reset the IsOpenforedit flag.
         If SaveForm.CurrentlyProcessing = False Then
 
-            ' String.Contains is an ordinal, case-sensitive substring test. With StrSymbolName
-            ' "Pump", closing either Pump.dwg or MainPump.dwg clears the flag.
-            If e.FileName.Contains(StrSymbolName & ".dwg") Then
+            ' The file name is compared whole with an ordinal, case-sensitive test. With
+            ' StrSymbolName "Pump", only closing Pump.dwg clears the flag.
+            If String.Equals(oUtility.GetFileName(e.FileName), StrSymbolName & ".dwg", StringComparison.Ordinal) Then
                 IsOpenForEdit = False
             End If
         End If
@@ -239,6 +239,15 @@ Partial Public Class ManageSubSystem
     End Sub
 
     Private Sub TreeView1_AfterExpand(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles TreeViewComponent.AfterExpand
+    End Sub
+
+    Private Sub ManageSubSystem_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Disposed
+        If oDocsManager IsNot Nothing Then
+            RemoveHandler oDocsManager.DocumentCreated, AddressOf oDocsManager_DocumentToBeActivated
+            RemoveHandler oDocsManager.DocumentDestroyed, AddressOf oDocsManager_DocumentToBeDestroyed
+            RemoveHandler oDocsManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
+            RemoveHandler oDocsManager.DocumentToBeActivated, AddressOf oDocsManager_DocumentToBeActivated
+        End If
     End Sub
 
     'Populates search treeview with nodes
