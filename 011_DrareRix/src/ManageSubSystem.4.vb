@@ -218,6 +218,7 @@ Partial Public Class ManageSubSystem
         If Not menuDataTable Is Nothing Then
 
             For iCount = 0 To menuDataTable.Rows.Count - 1
+                DspOrderof = 0
                 Try
                     DspOrderof = menuDataTable.Rows(iCount).Item("DisplayOrder")
                 Catch ex As InvalidCastException
@@ -314,9 +315,9 @@ Partial Public Class ManageSubSystem
 
                 StrSymbolName = mvrarrtagName(1)
                 mvrDrawingName = mvrDrawingPath
-                ' Replace swaps every case-sensitive "dwg" in the path. The example above becomes
+                ' The GIF path has the same layout, so the example above pairs with
                 ' "C:\Lib\Symbols\Valves\Valvesgif\V1.gif".
-                strGifFilename = mvrDrawingPath.Replace("dwg", "gif")
+                strGifFilename = TopLevelLibraryPath + mvrarrtagName(2).Trim + "\" + mvrarrtagName(0) + "\" & mvrarrtagName(0) & "gif\" & mvrarrtagName(1) & ".gif"
 
                 If System.IO.File.Exists(strGifFilename) = True Then
                     oHyDrawGenData = New HyDrawGenData
@@ -523,6 +524,7 @@ Partial Public Class ManageSubSystem
                         tr.Commit()
                     Catch exp As Autodesk.AutoCAD.Runtime.Exception
                         tr.Abort()
+                        Exit Sub
                     Finally
                         tr.Dispose()
                     End Try
