@@ -257,11 +257,10 @@ Partial Public Class ManageSubSystem
             For Each ObjID As ObjectId In acBlkTblRec
                 item = acTrans.GetObject(ObjID, OpenMode.ForRead)
 
-                If item.Visible = True Then
-                    ' An exception anywhere in the loop, including one raised while reading an
-                    ' entity's extents, aborts the transaction and leaves the arrays with whatever
-                    ' was gathered so far.
-                    Dim ent As Extents3d = item.GeometricExtents
+                If item.Visible = True AndAlso item.Bounds.HasValue Then
+                    ' Entities without extents are skipped. Any other exception in the loop aborts
+                    ' the transaction and leaves the arrays with whatever was gathered so far.
+                    Dim ent As Extents3d = item.Bounds.Value
 
                     If bFirstEnt = True Then
                         minBoundryExt(0) = ent.MinPoint.X
@@ -323,6 +322,9 @@ Partial Public Class ManageSubSystem
 
             Dim BlockId As ObjectId = New ObjectId()
 
+            If acBlkTbl.Has("ItemID") Then
+                BlockId = acBlkTbl("ItemID")
+            Else
             Using sourceDb As Database = New Database(False, True)
                 ' The library drawing is read into a separate in-memory database with read
                 ' sharing, so other readers of the file are not blocked.
@@ -337,6 +339,7 @@ Partial Public Class ManageSubSystem
                 mBtr.Name = "ItemID"
                 mBtr.Dispose()
             End Using
+            End If
 
             ' A temporary reference to the new block is placed at Point and added to model space
             ' so that it can be exploded.
@@ -407,8 +410,8 @@ Partial Public Class ManageSubSystem
                         item.Erase()
                     End If
                 Else
-                    If item.Visible = True Then
-                        Dim ent As Extents3d = item.GeometricExtents
+                    If item.Visible = True AndAlso item.Bounds.HasValue Then
+                        Dim ent As Extents3d = item.Bounds.Value
 
                         If bFirstEnt = True Then
                             minExtents(0) = ent.MinPoint.X
@@ -574,7 +577,9 @@ Partial Public Class ManageSubSystem
             fs = New IO.FileStream(strFileName + ".bmp", IO.FileMode.Open, IO.FileAccess.Read)
             Dim ImageBMP As System.Drawing.Image
             ImageBMP = System.Drawing.Image.FromStream(fs)
-            ImageBMP = RemoveWhiteSpaceFromImage(ImageBMP)
+            Dim SourceBMP As System.Drawing.Image = ImageBMP
+            ImageBMP = RemoveWhiteSpaceFromImage(SourceBMP)
+            SourceBMP.Dispose()
             fs.Close()
             fs.Dispose()
 
