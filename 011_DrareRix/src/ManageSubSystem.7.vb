@@ -377,7 +377,7 @@ Partial Public Class ManageSubSystem
                 oCInsertSymbol.InsertPointZ = SymbolInsertionPoint.Z
 
                 If Not oCInsertSymbol.InsertExplodedSymbol(ObjectId, sDescription, True) Then
-
+                    Exit Sub
                 End If
                 SetSymbolColorPerSetting(ObjectId)
                 oCInsertSymbol = Nothing
@@ -387,7 +387,7 @@ Partial Public Class ManageSubSystem
                 If acTrans IsNot Nothing Then acTrans.Dispose()
             End Try
         Catch e As Autodesk.AutoCAD.Runtime.Exception
-
+            MsgBox(e.Message, MsgBoxStyle.Exclamation, MsgCaption)
         End Try
 
     End Sub
@@ -448,8 +448,7 @@ Partial Public Class ManageSubSystem
     End Function
     ''' <summary>
     ''' Same search as CheckPortPositionTopBottom, but it asks IsPortLeftRight. The loop keeps
-    ''' going after a match, so the last matching port decides the result. Here the centre is
-    ''' also passed through BlockTransform before the comparison.
+    ''' going after a match, so the last matching port decides the result.
     ''' </summary>
     Private Function CheckPortPosition(bref As BlockReference, acTrans As Transaction)
         Dim strPosition As String = String.Empty
@@ -461,7 +460,7 @@ Partial Public Class ManageSubSystem
         Dim minpt As Point3d = bref.GeometryExtentsBestFit.MinPoint
         Dim maxpt As Point3d = bref.GeometryExtentsBestFit.MaxPoint
         Dim midpt As Point3d = New Point3d((minpt.X + maxpt.X) / 2, (minpt.Y + maxpt.Y) / 2, 0)
-        Dim midpt_1 As Point3d = midpt.TransformBy(bref.BlockTransform)
+        Dim midpt_1 As Point3d = midpt
         Dim pntIns As Point3d
         Dim attrColl As AttributeCollection
 
@@ -545,6 +544,7 @@ Partial Public Class ManageSubSystem
         componentDLI = New ComponentData
         If componentDLI.ErrorInConnection() Then
             ErrorinConnection = componentDLI.ErrorInConnection
+            componentDLI.Dispose()
             Exit Sub
         End If
 
