@@ -52,6 +52,7 @@ Partial Public Class ManageSubSystem
                 'Find and append the path
                 strConstString = oUtility.SubSystemDataPath & strComponentType
                 'Get the database corresponding to the above filepath and store as database object
+                If Not oLibraryData Is Nothing Then oLibraryData.Dispose()
                 oLibraryData = New SymbolLibraryData(strConstString)
             End If
             If Not (oLibraryData Is Nothing) Then
@@ -372,6 +373,7 @@ Partial Public Class ManageSubSystem
             oApplication = DrawingSettings.Application
 
             Applicationid = oHyDrawGenData.GetApplicationID(oApplication)
+            oHyDrawGenData.Dispose()
 
             ' The graphics object is kept in the gph field because the tree's DrawNode handler
             ' reads its DpiX on every paint.
@@ -441,7 +443,9 @@ Partial Public Class ManageSubSystem
         oApplication = oSettings.Application
 
         Applicationid = oHyDrawGenData.GetApplicationID(oApplication)
+        oHyDrawGenData.Dispose()
 
+        If gph IsNot Nothing Then gph.Dispose()
         gph = Me.CreateGraphics
 
         Try
@@ -755,6 +759,7 @@ Partial Public Class ManageSubSystem
             Box.X = Box.X + 35
             Dim b As New SolidBrush(Color.LightSkyBlue)
             e.Graphics.FillRectangle(b, Box)
+            b.Dispose()
             Box.X = Box.X - 35
         End If
         Dim AddHeight As Double = 0
@@ -784,6 +789,8 @@ Partial Public Class ManageSubSystem
                 Dim OpenClosedBackHdc As IntPtr = OpenClosedBackGraphics.GetHdc
                 OpenClosedBackGraphics.ReleaseHdc()
                 e.Graphics.DrawImage(OpenClosedBackImage, ImageBox)
+                OpenClosedBackGraphics.Dispose()
+                OpenClosedBackImage.Dispose()
 
                 Dim ImageBoxFolder As New Point(Box.Location.X + 17, Box.Location.Y + 2)
                 Dim OpenFolderImage As Image
@@ -797,6 +804,8 @@ Partial Public Class ManageSubSystem
                 Dim OpenFolderHdc As IntPtr = OpenFolderGraphics.GetHdc
                 OpenFolderGraphics.ReleaseHdc()
                 e.Graphics.DrawImage(OpenFolderImage, ImageBoxFolder)
+                OpenFolderGraphics.Dispose()
+                OpenFolderImage.Dispose()
 
                 Dim TextFont As Font = e.Node.NodeFont
                 If (TextFont Is Nothing) Then TextFont = TreeViewComponent.Font
@@ -821,6 +830,7 @@ Partial Public Class ManageSubSystem
                 OpenFolderImage = My.Resources.Closed_standing_folder_16
             End If
             e.Graphics.DrawImage(OpenFolderImage, ImageBoxFolder)
+            OpenFolderImage.Dispose()
 
             Dim TextFont As Font = e.Node.NodeFont
             If (TextFont Is Nothing) Then TextFont = TreeViewComponent.Font
