@@ -77,7 +77,6 @@ Partial Public Class ManageSubSystem
         End If
     End Sub
     Private Sub tsbDeleteFolder(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbDeleteFolderBut.Click, Btn_DeleteFolder.Click, DeleteToolStripMenuItem.Click
-        oActiveDocument.SendStringToExecute("_SCALE", True, False, False)
         oUtility = New HyDrawCAD2024_Utility.CUtility
         If oUtility.CheckDataWritePermission(False) Then
             If TreeViewComponent.SelectedNode Is Nothing Then Exit Sub
@@ -372,11 +371,17 @@ Partial Public Class ManageSubSystem
                 flstr = New FileStream(SymbolGIFPath, FileMode.Open, FileAccess.Read)
                 ' The image is decoded and cropped before the stream is closed, so the measured
                 ' size is that of the cropped image.
-                myImage = RemoveWhiteSpaceFromImage(System.Drawing.Image.FromStream(flstr))
-                flstr.Close()
-                flstr.Dispose()
+                Try
+                    Using srcImage As System.Drawing.Image = System.Drawing.Image.FromStream(flstr)
+                        myImage = RemoveWhiteSpaceFromImage(srcImage)
+                    End Using
+                Finally
+                    flstr.Close()
+                    flstr.Dispose()
+                End Try
                 prevImgWidth = myImage.Width
                 prevImgHeight = myImage.Height
+                myImage.Dispose()
                 ' The 256 cap keeps one large image from making every tile large. For example, a
                 ' 400x120 image counts as 256x120.
                 If prevImgWidth > 256 Then
@@ -425,7 +430,9 @@ Partial Public Class ManageSubSystem
                 End If
                 If File.Exists(SymbolGIFPath) Then
                     flstr = New FileStream(SymbolGIFPath, FileMode.Open, FileAccess.Read)
-                    Dim Image1 As System.Drawing.Image = RemoveWhiteSpaceFromImage(System.Drawing.Image.FromStream(flstr))
+                    Dim srcImage As System.Drawing.Image = System.Drawing.Image.FromStream(flstr)
+                    Dim Image1 As System.Drawing.Image = RemoveWhiteSpaceFromImage(srcImage)
+                    srcImage.Dispose()
                     flstr.Close()
                     flstr.Dispose()
 
@@ -449,6 +456,7 @@ Partial Public Class ManageSubSystem
                         End If
                         myGraphics.DrawImage(Image1, 0, 0, CInt(Image1.Width * sngFactor) - 1, CInt(Image1.Height * sngFactor) - 1)
                     End If
+                    myGraphics.Dispose()
                     imageList1.Images.Add(bmp)
                     Image1.Dispose()
                     ' The tile's image index is the array position nCtr, and its Tag holds the
@@ -465,6 +473,7 @@ Partial Public Class ManageSubSystem
                     Dim myGraphics As Graphics
                     myGraphics = Graphics.FromImage(bmp)
                     myGraphics.DrawImage(Image1, New Point(0, 0))
+                    myGraphics.Dispose()
                     imageList1.Images.Add(bmp)
                     Dim lvi As New System.Windows.Forms.ListViewItem("", nCtr)
                     lvi.Tag = symbolsNames(nCtr)
@@ -503,6 +512,7 @@ Partial Public Class ManageSubSystem
         Dim myGraphics As Graphics
         myGraphics = Graphics.FromImage(bmp)
         myGraphics.DrawImage(Image1, New Point(0, 0))
+        myGraphics.Dispose()
         imageList1.Images.Add(bmp)
         Dim lvi As New System.Windows.Forms.ListViewItem("", 0)
         lvi.Text = String.Empty
@@ -528,7 +538,9 @@ Partial Public Class ManageSubSystem
         ' If Clone throws, the uncropped copy is returned. An all-white image gets 0 for all four
         ' bounds, which makes an empty rectangle.
         Try
-            Return objBmp.Clone(croppedRect, objBmp.PixelFormat)
+            Dim croppedBmp As Bitmap = objBmp.Clone(croppedRect, objBmp.PixelFormat)
+            objBmp.Dispose()
+            Return croppedBmp
         Catch ex As Exception
             Return objBmp
         End Try
