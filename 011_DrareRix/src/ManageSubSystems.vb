@@ -232,8 +232,8 @@ Partial Public Class ManageSubSystem
     Private Sub ControlListViewClick(ByVal SymbolSelected As Boolean, ByVal DWGSymbolExist As Boolean)
         If SymbolSelected = True Then
             tsbDeleteSymbol.Enabled = True
-            Btn_Add.Visible = True
-            AddToolStripMenuItem.Enabled = True
+            Btn_Add.Visible = (SearchedFrom <> "SEARCH")
+            AddToolStripMenuItem.Enabled = (SearchedFrom <> "SEARCH")
             Btn_DeleteSymbol.Visible = True
             Btn_EditSymbol.Visible = True
             If IsOpenForEdit = True Then
@@ -343,10 +343,10 @@ Partial Public Class ManageSubSystem
 
                         SplitStrings = ListViewExplorer.SelectedItems(0).Tag.ToString.Split("@")
                         ' Builds the DWG path from the Tag parts in the same layout as
-                        ' CheckFortheAutocadImage. Replace swaps every "dwg" in the path, so
-                        ' "\Pump\Pumpdwg\P100.dwg" becomes "\Pump\Pumpgif\P100.gif".
+                        ' CheckFortheAutocadImage. The GIF path uses the same layout, so
+                        ' "\Pump\Pumpdwg\P100.dwg" pairs with "\Pump\Pumpgif\P100.gif".
                         SymbolPath = TopLevelLibraryPath & SplitStrings(2) & "\" & SplitStrings(0) & "\" & SplitStrings(0) & "dwg" & "\" & SplitStrings(1) & ".dwg"
-                        GifPath = SymbolPath.Replace("dwg", "gif")
+                        GifPath = TopLevelLibraryPath & SplitStrings(2) & "\" & SplitStrings(0) & "\" & SplitStrings(0) & "gif" & "\" & SplitStrings(1) & ".gif"
                         DrawingName = SplitStrings(1)
 
                         objGenData = New TalvaBex.HyDrawGenData
@@ -381,7 +381,7 @@ Partial Public Class ManageSubSystem
                             Try
                                 System.IO.File.Delete(SymbolPath)
                                 System.IO.File.Delete(GifPath)
-                            Catch ex As AcadException
+                            Catch ex As System.Exception
                                 MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgCaption)
                             End Try
 
@@ -459,7 +459,9 @@ Partial Public Class ManageSubSystem
             If Not objLibItem Is Nothing Then
                 ' Dropping a symbol on the folder that is already selected, and so already holds
                 ' the symbol, does nothing.
-                If TreeViewComponent.SelectedNode.Tag = target.Tag Then
+                If TreeViewComponent.SelectedNode IsNot Nothing AndAlso TreeViewComponent.SelectedNode.Tag = target.Tag Then
+                    libSubsystemMenuData.Dispose()
+                    libSubsystemMenuData = Nothing
                     Exit Sub
                 End If
                 Dim str As String
@@ -474,26 +476,31 @@ Partial Public Class ManageSubSystem
             ElseIf Not objFolder Is Nothing Then
 
                 If NodeID = objFolder.Tag Then
+                    libSubsystemMenuData.Dispose()
+                    libSubsystemMenuData = Nothing
                     Exit Sub
                 End If
 
                 If MsgBox(resManager.GetString("AreYouSureYouWantToMoveThe") & " " & objFolder.Text & " " & resManager.GetString("Folder"), MsgBoxStyle.YesNo, MsgCaption) = MsgBoxResult.No Then
+                    libSubsystemMenuData.Dispose()
+                    libSubsystemMenuData = Nothing
                     Exit Sub
                 End If
 
-                ' A root-level target is always accepted. Otherwise the move is refused only when
-                ' the target's direct parent is the dragged folder. ChangeParentFolder takes the
+                ' A root-level target is always accepted. Otherwise the move is refused when the
+                ' dragged folder is an ancestor of the target. ChangeParentFolder takes the
                 ' new parent ID first and the moved folder second.
                 If target.Parent Is Nothing Then
                     objFolder.Remove()
                     target.Nodes.Add(objFolder)
                     libSubsystemMenuData.ChangeParentFolder(NodeID, CStr(objFolder.Tag))
-                ElseIf target.Parent.Tag.ToString.Trim <> objFolder.Tag.ToString.Trim Then
+                ElseIf Not IsDescendantNode(target, objFolder) Then
                     objFolder.Remove()
                     target.Nodes.Add(objFolder)
                     libSubsystemMenuData.ChangeParentFolder(NodeID, CStr(objFolder.Tag))
                 Else
                     MsgBox(resManager.GetString("ParentFolderCanNotMoveToItsOwnChildFolder"), MsgBoxStyle.Information, MsgCaption)
+                    libSubsystemMenuData.Dispose()
                     libSubsystemMenuData = Nothing
                     DragSelectedNode.ImageIndex = 0
                     Exit Sub
@@ -509,6 +516,15 @@ Partial Public Class ManageSubSystem
 
 
     End Sub
+
+    Private Function IsDescendantNode(ByVal node As TreeNode, ByVal ancestor As TreeNode) As Boolean
+        Dim current As TreeNode = node.Parent
+        While Not current Is Nothing
+            If current.Tag.ToString.Trim = ancestor.Tag.ToString.Trim Then Return True
+            current = current.Parent
+        End While
+        Return False
+    End Function
 
     Private Sub TreeViewComponent_DragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles TreeViewComponent.DragEnter
         ' Any drag entering the tree is shown as a move. DragDrop then decides whether the data
@@ -610,6 +626,8 @@ Partial Public Class ManageSubSystem
                 Dim nSiblingsNodeID As Integer = CInt(siblingsNode.Tag)
                 libSubsystemMenuData = GetSubsystemMenuData()
                 libSubsystemMenuData.ChangeNodeOrder(nNodeID, nSiblingsNodeID)
+                libSubsystemMenuData.Dispose()
+                libSubsystemMenuData = Nothing
 
                 ' Update the treeview.
                 Dim oldNode As TreeNode = TreeViewComponent.SelectedNode
@@ -645,6 +663,8 @@ Partial Public Class ManageSubSystem
                 libSubsystemMenuData = GetSubsystemMenuData()
 
                 libSubsystemMenuData.ChangeNodeOrder(nNodeID, nSiblingsNodeID)
+                libSubsystemMenuData.Dispose()
+                libSubsystemMenuData = Nothing
 
                 ' Update the treeview.
                 Dim oldNode As TreeNode = TreeViewComponent.SelectedNode
