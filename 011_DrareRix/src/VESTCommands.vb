@@ -58,6 +58,7 @@ Public Class VESTCommands
             If ManageSubSystem.isInitialize = False Then
                 oCommand.HideStausMessage()
                 oCommand = Nothing
+                ManageSubSystemPaletteSet = Nothing
                 Exit Sub
             End If
 
@@ -150,6 +151,7 @@ Public Class VESTCommands
             End If
         End If
 
+        Return True
     End Function
 
     ''' <summary>
@@ -169,6 +171,8 @@ Public Class VESTCommands
         'Increase the FrameSize Table Text feild to 100
         oCompData.UpdateTableSize("ComponentFrameSize", "FrameSize", "Text", 100)
         If oCompData.UpdatetoCAD2018(oCUtility.DataPath) = False Then
+            oCompData.Dispose()
+            oCompData = Nothing
             Return False
         End If
 
