@@ -160,9 +160,9 @@ Partial Public Class HyDrawEventHandler
 			End If
 			If "UNDO|MREDO".Contains(e.GlobalCommandName.ToUpperInvariant) Then
 				Dim strLastCmdLine As String = Autodesk.AutoCAD.Internal.Utils.GetLastCommandLines(1, True)(0)
-				' With VB precedence this is "-bedit" Or ("-modifbloc" And Not IsOpenINBE()), so a
-				' last command line containing "-bedit" sends _bclose whatever IsOpenINBE returns.
-				If strLastCmdLine.ToLowerInvariant.Contains("-bedit") Or strLastCmdLine.ToLowerInvariant.Contains("-modifbloc") And Not IsOpenINBE() Then
+				' Either command name sends _bclose only when IsOpenINBE returns False, so both
+				' language versions of the command are treated alike.
+				If (strLastCmdLine.ToLowerInvariant.Contains("-bedit") Or strLastCmdLine.ToLowerInvariant.Contains("-modifbloc")) And Not IsOpenINBE() Then
 					SendCommand("_bclose ")
 				End If
 				' UNDO and MREDO return here, before the reset at the end, so the per-command
@@ -190,7 +190,7 @@ Partial Public Class HyDrawEventHandler
 				If (e.GlobalCommandName.ToLowerInvariant.Equals("close") Or e.GlobalCommandName.ToLowerInvariant.Contains("quit")) And IsOpenINBE() Then
 					CommandEndedBCloseOnDestroy(oDocument)
 
-					If System.IO.Path.GetExtension(oDocument.Name) = ".dxf" Then
+					If String.Equals(System.IO.Path.GetExtension(oDocument.Name), ".dxf", StringComparison.OrdinalIgnoreCase) Then
 						' A DXF drawing is written to a separate temporary DXF in the same folder,
 						' with 16 decimal places, not over itself.
 						oDocument.Database.DxfOut(System.IO.Path.GetDirectoryName(oDocument.Name) & "\\tempDXFVaultfile.dxf", 16, DwgVersion.Current)
@@ -373,6 +373,8 @@ Partial Public Class HyDrawEventHandler
 					Dim oid As ObjectId = CType(TextID, ObjectId)
 					Dim oText As MText = CType(acTrans.GetObject(oid, OpenMode.ForWrite), MText)
 					Dim lineid As ObjectId = GetObjectIDFromHandle(objConProp.GetLineHandleOfDispText(oText))
+					' A moved text that is no connection line's display text has no line to test against.
+					If lineid.IsNull Then Continue For
 					Dim dPolyline As Polyline = CType(acTrans.GetObject(lineid, OpenMode.ForRead), Polyline)
 					objSSG = New Point3dCollection
 					' Points where the text and the line touch are collected; any point at all
@@ -396,7 +398,7 @@ Partial Public Class HyDrawEventHandler
 				Next
 			End If
 		Catch ex As Exception
-
+			log("CommandEndedModifiedConText " & ex.Message)
 		End Try
 	End Sub
 	''' <summary>
