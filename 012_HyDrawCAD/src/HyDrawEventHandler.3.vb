@@ -222,10 +222,10 @@ Partial Public Class HyDrawEventHandler
     Private Sub UpdateBlkRefrence(ByRef blkRef As BlockReference, ByRef acTrans As Transaction, oCommandName As String)
         If (symbProp.IsValidSubSystem(blkRef)) Then
             Dim blkTblRec As BlockTableRecord = TryCast(acTrans.GetObject(blkRef.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
-            ' Direct references only (first argument True). When the definition is referenced, it
-            ' is copied out with Wblock and inserted back as a new record, so this reference stops
-            ' sharing it with others.
-            If (blkTblRec.GetBlockReferenceIds(True, False).Count > 0) Then
+            ' Direct references only (first argument True). When the definition is also referenced
+            ' by another reference, it is copied out with Wblock and inserted back as a new record,
+            ' so this reference stops sharing it with others.
+            If (blkTblRec.GetBlockReferenceIds(True, False).Count > 1) Then
                 Dim db As Database = oDocument.Database.Wblock(blkTblRec.ObjectId)
                 Dim id1 As ObjectId = oDocument.Database.Insert(String.Empty, db, True)
                 ' The reference arrives opened for read, so it is upgraded just long enough to
@@ -251,7 +251,7 @@ Partial Public Class HyDrawEventHandler
             ' Jumping references get neither a cloned definition nor a balloon redraw.
             If (Not symbProp.IsHyDrawJumpingReference(blkRef)) Then
                 Dim blkTblRec As BlockTableRecord = TryCast(acTrans.GetObject(blkRef.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
-                If blkTblRec.GetBlockReferenceIds(True, False).Count > 0 Then
+                If blkTblRec.GetBlockReferenceIds(True, False).Count > 1 Then
                     Dim db As Database = oDocument.Database.Wblock(blkTblRec.ObjectId)
                     Dim id1 As ObjectId = oDocument.Database.Insert(String.Empty, db, True)
                     blkRef.UpgradeOpen()
@@ -431,7 +431,7 @@ Partial Public Class HyDrawEventHandler
                 Next
             End If
         Catch ex As Exception
-
+            log("UpdateHandleofOrificeAndSymbolInCopy " & ex.Message)
         End Try
     End Sub
 
@@ -505,7 +505,7 @@ Partial Public Class HyDrawEventHandler
                 objCommFunc = Nothing
             End If
         Catch ex As Exception
-
+            log("UpdateHandleofTerminatorAndSymbolInCopy " & ex.Message)
         End Try
     End Sub
 End Class
