@@ -386,7 +386,7 @@ Partial Public Class HyDrawEventHandler
                         If EntityCreationCommands.Contains(oDocument.CommandInProgress.ToUpperInvariant) Then
                             If TypeOf (e.DBObject) Is Line Or TypeOf (e.DBObject) Is Arc Or TypeOf (e.DBObject) Is Polyline Then
                                 If symbProp.IsEnvelope(e.DBObject) Then
-                                    If Not e.DBObject.IsErased And Not ModifiedSymbols.Contains(e.DBObject.OwnerId) Then
+                                    If Not e.DBObject.IsErased And Not ModifiedSymbols.Contains(e.DBObject.ObjectId) Then
                                         ModifiedSymbols.Add(e.DBObject.ObjectId)
                                     End If
                                 End If
