@@ -259,6 +259,7 @@ Partial Public Class HyDrawEventHandler
             ' the layers, styles and registrations added below do not make an unchanged
             ' drawing count as modified.
             oDocument.PushDbmod()
+            Try
 
             AddHandler oDocument.Database.ObjectModified, AddressOf OnObjectModified
             AddHandler oDocument.Database.ObjectAppended, AddressOf OnObjectAppended
@@ -315,7 +316,9 @@ Partial Public Class HyDrawEventHandler
             RegisterQMXDataApp()
             SetTextStyleForTableStyle()
             symbProp.UpdateDrawing()
-            oDocument.PopDbmod()
+            Finally
+                oDocument.PopDbmod()
+            End Try
 
             log("OnDocumentCreated ended")
         Catch ex As Exception
@@ -334,10 +337,11 @@ Partial Public Class HyDrawEventHandler
         If oDocument Is Nothing Then Exit Sub
         If Not oDocument.IsActive Then Exit Sub
 
+        Using acLckDoc As DocumentLock = oDocument.LockDocument
         Using acTrans As OpenCloseTransaction = oDocument.Database.TransactionManager.StartOpenCloseTransaction
             Try
                 Dim acRegAppTbl As RegAppTable
-                acRegAppTbl = oDocument.Database.RegAppTableId.GetObject(OpenMode.ForWrite)
+                acRegAppTbl = acTrans.GetObject(oDocument.Database.RegAppTableId, OpenMode.ForWrite)
 
                 If acRegAppTbl.Has("QuickManifoldsProperties") = False Then
                     Dim acRegAppTblRec As New RegAppTableRecord
@@ -354,6 +358,7 @@ Partial Public Class HyDrawEventHandler
             End Try
 
         End Using
+        End Using
     End Sub
 
     ''' <summary>
@@ -367,6 +372,7 @@ Partial Public Class HyDrawEventHandler
         If oDocument Is Nothing Then Exit Sub
         If Not oDocument.IsActive Then Exit Sub
 
+        Using lckDoc As DocumentLock = oDocument.LockDocument
         Using tr As OpenCloseTransaction = oDocument.Database.TransactionManager.StartOpenCloseTransaction
             Try
                 Dim mDict As DBDictionary = tr.GetObject(oDocument.Database.TableStyleDictionaryId, OpenMode.ForRead)
@@ -391,6 +397,7 @@ Partial Public Class HyDrawEventHandler
             Catch
                 tr.Abort()
             End Try
+        End Using
         End Using
     End Sub
 
@@ -453,7 +460,7 @@ Partial Public Class HyDrawEventHandler
 
                     Dim ltr As LayerTableRecord
                     Dim clrPrepared As Autodesk.AutoCAD.Colors.Color
-                    clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByColor, 30)
+                    clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 30)
 
                     If Not lt.Has("ISO_LIN_PRE") Then
 
@@ -467,7 +474,7 @@ Partial Public Class HyDrawEventHandler
                     End If
 
                     If Not lt.Has("ISO_LIN_RES") Then
-                        clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByColor, 140)
+                        clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 140)
 
                         ltr = New LayerTableRecord
                         ltr.Name = "ISO_LIN_RES"
@@ -481,7 +488,7 @@ Partial Public Class HyDrawEventHandler
 
                     Dim objLinetypeTable As LinetypeTable = tr.GetObject(acDoc.Database.LinetypeTableId, OpenMode.ForRead)
                     If Not lt.Has("ISO_LIN_CON") Then
-                        clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByColor, 30)
+                        clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 30)
 
                         ltr = New LayerTableRecord
                         ltr.Name = "ISO_LIN_CON"
@@ -506,7 +513,7 @@ Partial Public Class HyDrawEventHandler
                     End If
                     If Not lt.Has("ISO_LIN_DRA") Then
 
-                        clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByColor, 140)
+                        clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 140)
 
                         ltr = New LayerTableRecord
                         ltr.Name = "ISO_LIN_DRA"
@@ -530,7 +537,7 @@ Partial Public Class HyDrawEventHandler
 
                     If Not lt.Has("ISO_LIN_WOR") Then
 
-                        clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByColor, 70)
+                        clrPrepared = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 70)
 
                         ltr = New LayerTableRecord
                         ltr.Name = "ISO_LIN_WOR"
