@@ -230,9 +230,9 @@ Partial Public Class HyDrawEventHandler
     ''' </summary>
     Private Sub OnCommandWillStart(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.ApplicationServices.CommandEventArgs)
         If Not oDocument Is Nothing Then
-            ' Contains tests the whole string, so the exempt names QUIT and CLOSE, and any part of
-            ' "QUIT, CLOSE", skip all of the preparation below.
-            If Not CommandExceptions.Contains(e.GlobalCommandName.ToUpperInvariant()) Then
+            ' The list is split on commas and each name compared whole, so only the exempt names
+            ' QUIT and CLOSE skip all of the preparation below.
+            If Not CommandExceptions.Split(","c).Select(Function(s) s.Trim()).Contains(e.GlobalCommandName.ToUpperInvariant()) Then
                 Try
 
                     Dim strMessage As String = String.Empty
