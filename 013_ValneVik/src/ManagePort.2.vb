@@ -338,14 +338,17 @@ Partial Public Class ManagePort
                             ' Any failure aborts the whole transaction, so either every entity
                             ' moves or none does.
                             acTrans.Abort()
+                            Throw
                         End Try
                     End Using
                 End Using
             End If
         End If
 
-        ' This runs on every path, including an empty drawing or an aborted move.
-        Application.SetSystemVariable("INSBASE", insBaseOrigin)
+        ' This runs on every path except an aborted move, including an empty drawing.
+        Using insBaseLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = oActiveDocument.LockDocument(Autodesk.AutoCAD.ApplicationServices.DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
+            Application.SetSystemVariable("INSBASE", insBaseOrigin)
+        End Using
 
     End Sub
 
@@ -424,23 +427,25 @@ Partial Public Class ManagePort
 
             fsSource = New FileStream(strFname & ".bmp", FileMode.Open, FileAccess.Read)
 
-
-            Dim imgEntityFile As System.Drawing.Image
-            imgEntityFile = Image.FromStream(fsSource)
-
-
-            ' Trimming happens before the stream is closed, because GDI+ may read image data from
-            ' the stream while it is still in use.
-            Dim bmp As Bitmap = RemoveWhiteSpaceFromImage(imgEntityFile)
+            Dim bmp As Bitmap
+            Try
+                Using imgEntityFile As System.Drawing.Image = Image.FromStream(fsSource)
 
 
-            fsSource.Close()
-            fsSource.Dispose()
+                    ' Trimming happens before the stream is closed, because GDI+ may read image data from
+                    ' the stream while it is still in use.
+                    bmp = RemoveWhiteSpaceFromImage(imgEntityFile)
+                End Using
+
+            Finally
+                fsSource.Close()
+                fsSource.Dispose()
+            End Try
 
             ' The temporary BMP can only be deleted once the stream no longer holds it open.
             File.Delete(strFname & ".bmp")
 
-            bmp.Save(strGifFilename)
+            bmp.Save(strGifFilename, System.Drawing.Imaging.ImageFormat.Gif)
 
             bmp.Dispose()
 
