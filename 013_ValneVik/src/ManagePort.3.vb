@@ -52,11 +52,13 @@ Partial Public Class ManagePort
         If PromptResult.Status = PromptStatus.OK Then
             SelectedEntities = PromptResult.Value.GetObjectIds()
         Else
+            ReattachDocumentEvents()
             Exit Sub
         End If
 
         If SelectedEntities.Length = 0 Then
             MsgBox(resManager.GetString("SelectPortToAddIntoLibrary"), MsgBoxStyle.OkOnly, MsgCaption)
+            ReattachDocumentEvents()
             Exit Sub
         End If
         Dim oEditor As Editor = oActiveDocument.Editor
@@ -74,10 +76,11 @@ Partial Public Class ManagePort
         kResult1 = oActiveDocument.Editor.GetKeywords(opPortType)
         If kResult1.Status = PromptStatus.OK Then
             Dim PortType As String = kResult1.StringResult
-            ' Only the exact text "Plugged" selects a plugged port; any other accepted keyword,
+            ' Only the localized Plugged keyword selects a plugged port; any other accepted keyword,
             ' including the default, leaves the port open.
-            If PortType.Equals("Plugged") Then Plugged = True
+            If PortType.Equals(resManager.GetString("Plugged")) Then Plugged = True
         Else
+            ReattachDocumentEvents()
             Exit Sub
         End If
         ''select port
@@ -90,6 +93,7 @@ Partial Public Class ManagePort
         ' Nothing is written to the library unless the selection passes CheckConnectionPoint.
         If CheckConnectionPoint(oObjectIdCol) = False Then
             MsgBox(resManager.GetString("SymbolsDoNotHaveAConnectionPointAddAConnectionPoint"), MsgBoxStyle.OkOnly, MsgCaption)
+            ReattachDocumentEvents()
             Exit Sub
         End If
 
@@ -203,6 +207,7 @@ Partial Public Class ManagePort
 
                 End While
                 If Not SkipImage Then
+                    btr1 = btr.GetEnumerator()
                     ' For a block reference that is a valid symbol, its display text is removed,
                     ' it is set to unit scale and exploded into model space, and the original
                     ' reference is erased. PORT_NAME text is then cleared through HidePortText.
@@ -238,10 +243,9 @@ Partial Public Class ManagePort
 
                     End While
                     If strBlockScale.Equals(1) = False Then
-                        ' Everything is scaled about the insertion point by 1/scale rounded to one
-                        ' decimal. A port at scale 2 gives 0.5 and returns to 1, while scale 3
-                        ' gives 0.3, so the result is 0.9 and not exactly 1.
-                        Dim BlkScaleMatrix As Matrix3d = Matrix3d.Scaling(Math.Round(1 / strBlockScale, 1), InsertionPoint)
+                        ' Everything is scaled about the insertion point by 1/scale, which
+                        ' returns the port to unit scale.
+                        Dim BlkScaleMatrix As Matrix3d = Matrix3d.Scaling(1 / strBlockScale, InsertionPoint)
                         btr1 = btr.GetEnumerator()
                         While btr1.MoveNext()
                             Dim ent As Entity = oTrans.GetObject(btr1.Current, OpenMode.ForWrite)
@@ -377,6 +381,11 @@ Partial Public Class ManagePort
         SelectedEntities = Nothing
         IsOpenForEdit = False
     End Sub
+    Private Sub ReattachDocumentEvents()
+        AddHandler oDocsManager.DocumentCreated, AddressOf oDocsManager_DocumentToBeActivated
+        AddHandler oDocsManager.DocumentToBeActivated, AddressOf oDocsManager_DocumentToBeActivated
+        AddHandler oDocsManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
+    End Sub
     ''' <summary>
     ''' SaveImage strips attribute definitions from the temporary drawing, turns the drawing size
     ''' into pixel bounds and captures the view with line smoothing turned off.
@@ -410,10 +419,10 @@ Partial Public Class ManagePort
             ' units gives 117 and is kept.
             owidth *= 3.9
             oheight *= 3.9
-            ' A width over 256 is capped at 256 and the height is multiplied by the old width
-            ' divided by 256. Height then has a floor of 40.
+            ' A width over 256 is capped at 256 and the height is multiplied by 256 divided by
+            ' the old width. Height then has a floor of 40.
             If owidth > 256 Then
-                oheight = CType(oheight * owidth / 256, UInt32)
+                oheight = CType(oheight * 256 / owidth, UInt32)
                 owidth = 256
             ElseIf owidth < 116 Then
                 owidth = 116
@@ -434,11 +443,12 @@ Partial Public Class ManagePort
     ''' <summary>
     ''' HidePortText looks inside the definition of the given block reference for nested PORT
     ''' references and blanks their PORT_NAME attribute text. It uses its own transaction and lock
-    ''' on the active document.
+    ''' on the document that owns the object.
     ''' </summary>
     Sub HidePortText(oSymObjectID As ObjectId)
-        Dim oTrans As Transaction = oActiveDocument.Database.TransactionManager.StartTransaction()
-        Dim oDB As DocumentLock = oActiveDocument.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
+        Dim oOwnerDoc As Document = Core.Application.DocumentManager.GetDocument(oSymObjectID.Database)
+        Dim oTrans As Transaction = oSymObjectID.Database.TransactionManager.StartTransaction()
+        Dim oDB As DocumentLock = oOwnerDoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
         Try
             Dim oEnt As Entity = oTrans.GetObject(oSymObjectID, OpenMode.ForRead)
             ' Ids that are not block references change nothing; the transaction is simply
@@ -455,7 +465,7 @@ Partial Public Class ManagePort
                             Dim oCollection As New Collection
                             Dim oAttcollection As AttributeCollection = InsertSymbol.AttributeCollection
                             For Each objAttID As ObjectId In oAttcollection
-                                Dim oAttr As AttributeReference = oTrans.GetObject(objAttID, OpenMode.ForRead)
+                                Dim oAttr As AttributeReference = oTrans.GetObject(objAttID, OpenMode.ForWrite)
                                 ' Tag and block name comparisons are upper-cased, so any letter
                                 ' case of PORT and PORT_NAME matches.
                                 If oAttr.Tag.ToUpper = "PORT_NAME" Then
