@@ -231,9 +231,12 @@ Partial Public Class ManagePort
 
             ' Load the block into the current database
             Dim acObjId As ObjectId = New ObjectId
-            ' The side database is read from the file and then imported with an empty block name,
-            ' which creates a new block definition in the active drawing. The Using disposes the
-            ' side database once the import is done.
+            ' When no ItemID definition exists yet, the side database is read from the file and then
+            ' imported with an empty block name, which creates a new block definition in the active
+            ' drawing. The Using disposes the side database once the import is done.
+            If acBlkTbl.Has("ItemID") Then
+                acObjId = acBlkTbl.Item("ItemID")
+            Else
             Using acSymDB As Database = New Database(False, True)
 
                 acSymDB.ReadDwgFile(sSymbolFile, System.IO.FileShare.Read, True, "")
@@ -250,6 +253,7 @@ Partial Public Class ManagePort
                 acSymTblRec.Dispose()
 
             End Using
+            End If
 
             ' Create the block reference object
             Dim acBlkRef As New BlockReference(Point, acObjId)
