@@ -29,6 +29,7 @@ Partial Public Class ManagePort
             ' gph is created from this control's surface each time the panel is populated or
             ' updated.
             oApplication = DrawingSettings.Application
+            If gph IsNot Nothing Then gph.Dispose()
             gph = Me.CreateGraphics()
 
             'Call ShowInsertExplorer to pouplate on the first execution of managesymbols
@@ -81,6 +82,7 @@ Partial Public Class ManagePort
         ' Only the Application value is kept from the settings read here; PopulatePortImages reads
         ' the settings again itself.
         oApplication = oStngs.Application
+        If gph IsNot Nothing Then gph.Dispose()
         gph = Me.CreateGraphics()
         Dim oUtil As CUtility
 
@@ -123,7 +125,7 @@ Partial Public Class ManagePort
             ' Each entry is compared without regard to case, so "circle;OVAL" adds four tags: two
             ' for Circle and two for Oval. Names that match none of the shapes add nothing.
             Dim scList As String() = DrawingSettings.PortSymbol.Split(";")
-            If scList(0) Is Nothing Then scList(0) = "Circle"
+            If String.IsNullOrEmpty(scList(0)) Then scList(0) = "Circle"
             Try
                 For i As Integer = 0 To scList.Length - 1
                     ' Each built-in shape adds two tags, the plain name and the name with "1"
@@ -358,6 +360,7 @@ Partial Public Class ManagePort
                 Dim dpiX As Double = oGrafics.DpiX / 96
                 ChangeDimValueAccordingToDPI = Value * dpiX
                 oGrafics.Dispose()
+                m_graph.Dispose()
             Else
                 ChangeDimValueAccordingToDPI = Value
             End If
@@ -418,7 +421,7 @@ Partial Public Class ManagePort
         AddSymbolDragDrop()
 
         LblDropSymbol.Text = "Drag And Drop" & vbNewLine & "Or" & vbNewLine & "Click Here" & vbNewLine & "To Add Symbol"
-        LblHelpManage.Text = "Adding Symbol to Library"
+        LblHelpManage.Text = InsertStatusMsg
 
     End Sub
 
@@ -481,12 +484,15 @@ Partial Public Class ManagePort
                         sPath_GIF = sPath_GIF + "\" + fileName(0) + "\" + fileName(0) + "gif\" + fileName(1) + ".gif"
                     End If
                     If File.Exists(sPath_GIF) Then
-                        Dim fs As New FileStream(sPath_GIF, FileMode.Open, FileAccess.Read)
-                        Dim img1 As Image = RemoveWhiteSpaceFromImage(Drawing.Image.FromStream(fs))
-                        fs.Close()
-                        fs.Dispose()
+                        Dim img1 As Image
+                        Using fs As New FileStream(sPath_GIF, FileMode.Open, FileAccess.Read)
+                            Using srcImg1 As Image = Drawing.Image.FromStream(fs)
+                                img1 = RemoveWhiteSpaceFromImage(srcImg1)
+                            End Using
+                        End Using
                         imgWidth = img1.Width
                         imgHeight = img1.Height
+                        img1.Dispose()
                         ' For example, trimmed images of 40×20 and 300×80 give imgW = min(300,
                         ' 256) = 256 and imgH = 80.
                         If imgWidth > 256 Then
@@ -536,7 +542,9 @@ Partial Public Class ManagePort
 
                     If System.IO.File.Exists(sPath_GIF) Then
                         Dim fs As New FileStream(sPath_GIF, FileMode.Open, FileAccess.Read)
-                        Dim img As Image = RemoveWhiteSpaceFromImage(Drawing.Image.FromStream(fs))
+                        Dim srcImg As Image = Drawing.Image.FromStream(fs)
+                        Dim img As Image = RemoveWhiteSpaceFromImage(srcImg)
+                        srcImg.Dispose()
                         fs.Close()
                         fs.Dispose()
 
@@ -555,6 +563,7 @@ Partial Public Class ManagePort
                             End If
                             g1.DrawImage(img, 0, 0, CInt(img.Width * scale) - 1, CInt(img.Height * scale) - 1)
                         End If
+                        g1.Dispose()
 
                         oImgList.Images.Add(bmp)
                         img.Dispose()
@@ -575,6 +584,7 @@ Partial Public Class ManagePort
                         Dim newbmp As New Bitmap(imgW, imgH)
                         Dim newG = Graphics.FromImage(newbmp)
                         newG.DrawImage(misImg, New Point(0, 0))
+                        newG.Dispose()
                         oImgList.Images.Add(newbmp)
                         Dim oListItem As New ListViewItem("", i)
                         oListItem.Tag = symbolsNames(i)
@@ -652,6 +662,7 @@ Partial Public Class ManagePort
             ' The Catch then returns the uncropped copy.
             Dim rect As System.Drawing.Rectangle = New System.Drawing.Rectangle(intLeft, intTop2, (intRight - intLeft), (intTop - intTop2))
             bm2 = bm.Clone(rect, bm.PixelFormat)
+            bm.Dispose()
         Catch ex As Exception
             bm2 = bm
         End Try
@@ -771,6 +782,9 @@ Partial Public Class ManagePort
         End If
 
         Dim draggedItem As ListViewItem = CType(e.Data.GetData(GetType(ListViewItem)), ListViewItem)
+        If draggedItem Is Nothing Then
+            Return
+        End If
         ' The clone is inserted before the original is removed. For example, with A, B, C and A
         ' dropped after B, the target is 2; the list becomes A, B, A', C and then B, A', C.
         Me.ListViewPort.Items.Insert(targetIndex, CType(draggedItem.Clone(), ListViewItem))
