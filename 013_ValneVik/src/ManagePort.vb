@@ -190,10 +190,10 @@ Partial Public Class ManagePort
 
         ' handle the close damamging drawing  (10/31/2012)
         If Not SaveForm.CurrentlyProcessing Then
-            ' This is a substring test, so with StrSymbolName "P1" a closing file named "XP1.dwg"
-            ' also matches and clears IsOpenForEdit. The check is skipped while SaveForm is
+            ' The closing file must end with "\" & StrSymbolName & ".dwg", so with StrSymbolName
+            ' "P1" a closing file named "XP1.dwg" does not clear IsOpenForEdit. The check is skipped while SaveForm is
             ' processing, so closing a drawing during a save does not reset the edit state.
-            If e.FileName.Contains(StrSymbolName & ".dwg") Then
+            If e.FileName.EndsWith("\" & StrSymbolName & ".dwg") Then
                 IsOpenForEdit = False
             End If
         End If
