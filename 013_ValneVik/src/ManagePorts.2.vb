@@ -372,11 +372,15 @@ Partial Public Class ManagePort
                                     File.Delete(strImagePath)
                                 End If
                             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                            Catch ex As IOException
+                            Catch ex As UnauthorizedAccessException
                             End Try
-                            ' Runs after the file delete attempt; only an AutoCAD runtime
-                            ' exception from that attempt is swallowed, so any other exception
-                            ' leaves the item in the list.
+                            ' Runs after the file delete attempt; AutoCAD runtime, I/O and access
+                            ' exceptions from that attempt are swallowed, so the item is removed
+                            ' from the list in those cases too.
                             ListViewPort.Items.Remove(oListviewtem)
+                        Else
+                            ListViewPort.SelectedItems(0).Selected = False
                         End If
                     Next
                 End If
