@@ -28,8 +28,9 @@ Public Class SaveForm
     ''' </summary>
     Public Shared CurrentlyProcessing As Boolean = False
     ''' <summary>
-    ''' Starts as the constructor's document, but the event handlers overwrite it, so when OK is
-    ''' clicked it is whichever document was last created, activated or made current.
+    ''' Starts as the constructor's document, and the event handlers overwrite it whenever a
+    ''' document is created, activated or made current; save and discard set it back to the
+    ''' constructor's document (BaseDoc) first.
     ''' </summary>
     Dim oActiveDocument As Document
     ''' <summary>
@@ -45,6 +46,7 @@ Public Class SaveForm
     Friend Shared myInstance As SaveForm
     Dim ClosedFrmGUI As Boolean
     Dim BaseDoc As Document
+    Dim PreviewDoc As Document
     ''' <summary>
     ''' Raised from the FormClosed handler, so it fires however the form closes: OK, Cancel or a
     ''' destroyed document.
@@ -170,6 +172,7 @@ Public Class SaveForm
     ''' </summary>
     Public Sub SaveChanges()
         RemoveHandler oDocsManager.DocumentDestroyed, AddressOf oDocsManager_DocumentToBeDestroyed
+        oActiveDocument = BaseDoc
         If Not oActiveDocument Is Nothing Then
             ' With no command running, the drawing is saved to ManagePort.mvrDrawingName and
             ' closed at once. Otherwise two Ctrl+C characters cancel the command and _CLOSE is
@@ -184,11 +187,17 @@ Public Class SaveForm
                 oActiveDocument.SendStringToExecute("_CLOSE ", True, False, False)
             End If
         End If
-        ' Preview failures are swallowed; the drawing has already been saved at this point.
+        ' Preview failures are reported and the preview copy is closed; the drawing has already
+        ' been saved at this point.
         Try
             SaveImage()
         Catch ex As Exception
-
+            If Not PreviewDoc Is Nothing Then
+                PreviewDoc.CloseAndDiscard()
+                PreviewDoc = Nothing
+            End If
+            CurrentlyProcessing = False
+            MessageBox.Show(ex.Message, oResManager.GetString("ManagePorts"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
         ' Hands focus to whatever document is now active in the MDI, minimises its window and
         ' makes it current.
@@ -421,6 +430,7 @@ Public Class SaveForm
     ''' </summary>
     Private Sub SaveImage()
         oActiveDocument = oDocsManager.Open(ManagePort.mvrDrawingName, False)
+        PreviewDoc = oActiveDocument
         Me.AddExtensionData(oActiveDocument)
 
 
@@ -490,10 +500,10 @@ Public Class SaveForm
         gifHeight = CUInt(gifHeight * 3.9)
         gifWidth = CUInt(gifWidth * 3.9)
         ' Height is capped at 256 and width multiplied by the same ratio. Example: X span 100 and
-        ' Y span 50 give 390 and 195; width becomes 195*390/256, which CUInt rounds to 297, and
+        ' Y span 50 give 390 and 195; width becomes 195*256/390, which CUInt rounds to 128, and
         ' height 256. Smaller heights are raised to 116, so an empty drawing yields 116 by 40.
         If gifHeight > 256 Then
-            gifWidth = CUInt(gifWidth * gifHeight / 256)
+            gifWidth = CUInt(gifWidth * 256 / gifHeight)
             gifHeight = 256
         Else
             If gifHeight < 116 Then
@@ -513,18 +523,22 @@ Public Class SaveForm
         End Try
         ' LINESMOOTHING is read first so the original value can be put back after the capture.
         Dim lineSmoothvalue As Object = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("LINESMOOTHING")
-        Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LINESMOOTHING", 0) ''Turn off line smoothing
-        ' Height is passed first, then width.
-        ManagePort.CaptureImage(CInt(gifHeight), CInt(gifWidth))
-        Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LINESMOOTHING", lineSmoothvalue) ' turn on line smoothing
         Try
-            Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor = sInitialValue
-        Catch
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LINESMOOTHING", 0) ''Turn off line smoothing
+            ' Height is passed first, then width.
+            ManagePort.CaptureImage(CInt(gifHeight), CInt(gifWidth))
+        Finally
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LINESMOOTHING", lineSmoothvalue) ' turn on line smoothing
+            Try
+                Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor = sInitialValue
+            Catch
+            End Try
         End Try
 
         ' Closes the preview copy without saving and ends the processing flag raised in the click
         ' handler.
         oActiveDocument.CloseAndDiscard()
+        PreviewDoc = Nothing
         CurrentlyProcessing = False
     End Sub
     ''' <summary>
@@ -740,8 +754,10 @@ Public Class SaveForm
             End While
             acBlkTblRec.DowngradeOpen()
             acBlkTblRec.Dispose()
-            ent.DowngradeOpen()
-            ent.Dispose()
+            If Not ent Is Nothing Then
+                ent.DowngradeOpen()
+                ent.Dispose()
+            End If
             Dim acLayTbl As LayerTable = acTransAction.GetObject(CurrentDocs.Database.LayerTableId, OpenMode.ForRead)
             For Each acLayrenty As ObjectId In acLayTbl
                 Dim acLayEnt As LayerTableRecord = acTransAction.GetObject(acLayrenty, OpenMode.ForRead)
@@ -807,6 +823,7 @@ Public Class SaveForm
     ''' running, the close is only queued and happens later.
     ''' </summary>
     Private Sub DiscardChanges()
+        oActiveDocument = BaseDoc
         If Not oActiveDocument Is Nothing Then
             If oActiveDocument.CommandInProgress = "" Then
                 oActiveDocument.CloseAndDiscard()
@@ -823,6 +840,10 @@ Public Class SaveForm
     ''' Clears the shared instance on every close, whichever button or event triggered it.
     ''' </summary>
     Private Sub FModifyMaster_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        RemoveHandler oDocsManager.DocumentCreated, AddressOf oDocsManager_DocumentToBeActivated
+        RemoveHandler oDocsManager.DocumentDestroyed, AddressOf oDocsManager_DocumentToBeDestroyed
+        RemoveHandler oDocsManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
+        RemoveHandler oDocsManager.DocumentToBeActivated, AddressOf oDocsManager_DocumentToBeActivated
         RaiseEvent EditFormClosed()
         myInstance = Nothing
     End Sub
