@@ -43,12 +43,14 @@ Public Class VESTCommands
             If ManagePort.isInitialize = False Then
                 oCommand.HideStausMessage()
                 oCommand = Nothing
+                managePortsPaletteSet = Nothing
                 Exit Sub
             End If
             managePortsPaletteSet.Add(oResManager.GetString("ManagePorts"), mypalete)
             managePortsPaletteSet.Icon = My.Resources.HyDrawCAD2017
             ' Restores the size saved by ManagePortPaletteSetSizeChanged.
             managePortsPaletteSet.Size = My.Settings.PalleteSize
+            AddHandler managePortsPaletteSet.SizeChanged, AddressOf ManagePortPaletteSetSizeChanged
             managePortsPaletteSet.Visible = True
             oCommand.HideStausMessage()
             oCommand = Nothing
@@ -69,6 +71,8 @@ Public Class VESTCommands
        Or PaletteSetStyles.ShowAutoHideButton Or PaletteSetStyles.ShowPropertiesMenu
         ' Hides the palette when a drawing closes and the document count is one, and restores or
         ' hides it when the current document changes.
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseManageSymboPalette
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
         AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseManageSymboPalette
         AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
     End Sub
@@ -117,6 +121,7 @@ Public Class VESTCommands
                 Exit Function
             End If
         End If
+        Return True
     End Function
     ''' <summary>
     ''' A database that is not migrated gives only a warning and the run continues. Only a failed
@@ -129,8 +134,10 @@ Public Class VESTCommands
             MsgBox(oResManager.GetString("DataBaseIsNotMigratedMigrateYourDataBaseFromHydrawLibraryManager"), vbCritical)
         End If
         oCompData.UpdateTableSize("ComponentFrameSize", "FrameSize", "Text", 100.0)
-        ' On this early return, oCompData is not disposed.
+        ' On this early return, oCompData is disposed first.
         If (oCompData.UpdatetoCAD2018(oUtility.DataPath) = False) Then
+            oCompData.Dispose()
+            oCompData = Nothing
             Return False
         End If
         If (oCompData IsNot Nothing) Then
