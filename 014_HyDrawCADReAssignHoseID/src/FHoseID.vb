@@ -280,7 +280,10 @@ Public Class FHoseID
             oHyDwSetting = Nothing
             Me.Close()
         Catch ex As Exception
-
+            CommandCancel.Enabled = True
+            CommandGenerateItem.Enabled = True
+            lblStatus.Text = String.Empty
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         End Try
     End Sub
 
@@ -463,6 +466,7 @@ Public Class FHoseID
             ' Only reads were made, so committing just ends the transaction.
             acTrans.Commit()
         Catch ex As Exception
+            IsIdentical = False
             acTrans.Abort()
         Finally
             acTrans.Dispose()
@@ -559,8 +563,12 @@ Public Class FHoseID
                             If oHyDwSetting.GroupByComponentCode Then
                                 If UCase(ArrComponents(index).ComponentType) = UCase(ArrComponents(index + 1).ComponentType) And ArrComponents(index).ComponentType.Trim <> "" And ArrComponents(index + 1).ComponentType.Trim <> "" Then
                                     componentCode(index + 1) = componentCode(index)
+                                    totalSequence(index + 1) = totalSequence(index) + 1
+                                    totalIdenSymbol(index + 1) = 0
                                 Else
                                     componentCode(index + 1) = oSymbolProperty.GetPropertyStoredInXRecord(ArrComponents(index + 1).SymbolObjID, "ComponentCode")
+                                    totalSequence(index + 1) = NumberStartAt
+                                    totalIdenSymbol(index + 1) = 0
                                 End If
                             Else
                                 ' An entry that starts a new run has count 0 and becomes 1. An
@@ -605,7 +613,7 @@ Public Class FHoseID
                 totalSequence(index + 1) = NumberStartAt + 1
                 NumberStartAt = NumberStartAt + 1
             Else
-                If oHyDwSetting.GroupByComponentCode And oHyDwSetting.HoseItemIDSameAsComponent Then
+                If oHyDwSetting.GroupByComponentCode Then
                     componentCode(index + 1) = oSymbolProperty.GetPropertyStoredInXRecord(ArrComponents(index + 1).SymbolObjID, "ComponentCode")
 
                 End If
@@ -1113,7 +1121,9 @@ Public Class FHoseID
                     oSymbolProperty.DrawBalloon(oSymbolObjID, BalloonStyle, False)
 
                     '/// Update balloon type AS per balloon type definded from the UI
-                    UpdateBalloonTypeInActiveSystem(oHydItem, BalloonStyle)
+                    If Not oHydItem Is Nothing Then
+                        UpdateBalloonTypeInActiveSystem(oHydItem, BalloonStyle)
+                    End If
                 Else
 
                     oSymbolProperty.DrawBalloon(oSymbolObjID, False)
