@@ -89,18 +89,21 @@ Public Class ClsMigration
                         oFrmLogFile.RichTextBoxLogView.Text = oWritelogFile
                         oFrmLogFile.ShowDialog()
                         oFrmLogFile = Nothing
-                        ' The primary key is tried first. On any exception the registry path field
-                        ' switches to the alternate key and the write is repeated there; an
-                        ' exception from that second write is not caught and leaves
-                        ' MigrateSettings before DeleteBackUpFolder runs.
+                    End If
+                    ' The primary key is tried first. On any exception the registry path field
+                    ' switches to the alternate key and the write is repeated there; an
+                    ' exception from that second write is caught so that DeleteBackUpFolder
+                    ' still runs.
+                    Try
+                        My.Computer.Registry.SetValue(oHyDrawVariablePath & "\HyDrawVariable", "IsMigrated", "True")
+                    Catch
+                        oHyDrawVariablePath = "HKEY_LOCAL_MACHINE\Software\VEST\HyDraw\R2020\HyDraw-3001:410"
                         Try
                             My.Computer.Registry.SetValue(oHyDrawVariablePath & "\HyDrawVariable", "IsMigrated", "True")
                         Catch
-                            oHyDrawVariablePath = "HKEY_LOCAL_MACHINE\Software\VEST\HyDraw\R2020\HyDraw-3001:410"
-                            My.Computer.Registry.SetValue(oHyDrawVariablePath & "\HyDrawVariable", "IsMigrated", "True")
-                            MsgBox("Exception while setvalue", vbOKOnly, oMsgCaption)
                         End Try
-                    End If
+                        MsgBox("Exception while setvalue", vbOKOnly, oMsgCaption)
+                    End Try
 
                 End If
             Else
@@ -180,10 +183,11 @@ Public Class ClsMigration
             End If
             ' The machine-wide application data folder is tried first.
             oSettingPath = GetFolderPath(SpecialFolder.CommonApplicationData) + "\VEST" & "\HyDraw CAD 2019"
-            ' Opening a StreamWriter creates or empties DocSettings.xml and throws if the folder
-            ' is missing or not writable; that exception is the signal to try the per-user folder.
+            ' Opening a StreamWriter in append mode creates DocSettings.xml if missing, keeps its
+            ' content, and throws if the folder is missing or not writable; that exception is the
+            ' signal to try the per-user folder.
             ' The file loop in MigratingSettingFiles skips DocSettings.xml.
-            Dim oWriter As New StreamWriter(oSettingPath & "\DocSettings.xml")
+            Dim oWriter As New StreamWriter(oSettingPath & "\DocSettings.xml", True)
             oWriter.Close()
             oWriter.Dispose()
             oWriter = Nothing
@@ -191,7 +195,7 @@ Public Class ClsMigration
             Try
                 ' Fallback to the per-user roaming application data folder with the same probe.
                 oSettingPath = GetFolderPath(SpecialFolder.ApplicationData) + "\VEST" & "\HyDraw CAD 2019"
-                Dim oWriter As New StreamWriter(oSettingPath & "\DocSettings.xml")
+                Dim oWriter As New StreamWriter(oSettingPath & "\DocSettings.xml", True)
                 oWriter.Close()
                 oWriter.Dispose()
                 oWriter = Nothing
@@ -262,14 +266,14 @@ Public Class ClsMigration
             ' Same probe as for the old folder: machine-wide first, and on any failure the
             ' per-user roaming folder.
             oCurrentSettingPath = GetFolderPath(SpecialFolder.CommonApplicationData) + "\VEST" & "\HyDraw CAD 2020"
-            Dim oWriter As New StreamWriter(oCurrentSettingPath & "\DocSettings.xml")
+            Dim oWriter As New StreamWriter(oCurrentSettingPath & "\DocSettings.xml", True)
             oWriter.Close()
             oWriter.Dispose()
             oWriter = Nothing
         Catch ex As Exception
             Try
                 oCurrentSettingPath = GetFolderPath(SpecialFolder.ApplicationData) + "\VEST" & "\HyDraw CAD 2020"
-                Dim oWriter As New StreamWriter(oCurrentSettingPath & "\DocSettings.xml")
+                Dim oWriter As New StreamWriter(oCurrentSettingPath & "\DocSettings.xml", True)
                 oWriter.Close()
                 oWriter.Dispose()
                 oWriter = Nothing
@@ -289,7 +293,7 @@ Public Class ClsMigration
 
         Dim sdi As New DirectoryInfo(oCurrentSettingPath)
         ' Only top-level files are copied, subfolders are not, and existing backup copies are
-        ' overwritten. DocSettings.xml is included after the probe has just emptied it.
+        ' overwritten. DocSettings.xml is included as well.
         For Each file As FileInfo In sdi.GetFiles
             Try
 
@@ -300,11 +304,13 @@ Public Class ClsMigration
                 oMsg &= NewLine & NewLine
                 oMsg &= resManager.GetString("ClickOkToContinue")
 
-                ' Cancel deletes the whole backup folder, while OK keeps whatever was copied so
-                ' far; either way the loop goes on to the next file and the migration continues.
+                ' Cancel deletes the whole backup folder and stops the run, while OK keeps
+                ' whatever was copied so far and the loop goes on to the next file.
                 If MsgBox(oMsg, vbOKCancel, oMsgCaption) = MsgBoxResult.Cancel Then
 
                     Directory.Delete(oCurrentSettingPath + "\BackUp", True)
+                    oMigratedSuccessfully = False
+                    Exit For
                 End If
             End Try
         Next
@@ -321,7 +327,7 @@ Public Class ClsMigration
 
                     Exit For
                 End If
-                ' DocSettings.xml is deliberately left out; it was emptied by the folder probes.
+                ' DocSettings.xml is deliberately left out.
                 If (file.Name = "DocSettings.xml") Then
 
                 ElseIf (file.Name) = "ListsSettings.xml" Then
@@ -645,6 +651,8 @@ Public Class ClsMigration
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, oMsgCaption)
             oMigratedSuccessfully = False
         Finally
+            If oReader IsNot Nothing Then oReader.Close()
+            If oWriter IsNot Nothing Then oWriter.Close()
             oReader = Nothing
             oWriter = Nothing
         End Try
@@ -772,7 +780,7 @@ Public Class ClsMigration
                             ' same-named new children whose Name value is equal, so repeated
                             ' elements are told apart by that value rather than by position.
                             If nodePrev.ChildNodes(i).Attributes("Name") IsNot Nothing Then
-                                If (nodePrev.ChildNodes(i).Attributes("Name").Value = nodeNew.ChildNodes(j).Attributes("Name").Value) Then
+                                If nodeNew.ChildNodes(j).Attributes("Name") IsNot Nothing AndAlso (nodePrev.ChildNodes(i).Attributes("Name").Value = nodeNew.ChildNodes(j).Attributes("Name").Value) Then
                                     oTraceNode = True
                                     MigrateXmlNodes(nodePrev.ChildNodes(i), nodeNew.ChildNodes(j), xmlNewSettingDoc)
                                 End If
@@ -912,11 +920,11 @@ Public Class ClsMigration
     End Sub
     ''' <summary>
     ''' Copies name, alignment, both widths and IsDesignProperty into every column whose
-    ''' InternalName matches exactly; this match is case-sensitive.
+    ''' InternalName matches without regard to case.
     ''' </summary>
     Private Sub UpdateColumn(ocolumn As Columns, ByRef NewFormat As Formats)
         For i As Integer = 0 To NewFormat.Columns.Length - 1 Step 1
-            If NewFormat.Columns(i).InternalName = ocolumn.InternalName Then
+            If NewFormat.Columns(i).InternalName.ToUpper() = ocolumn.InternalName.ToUpper() Then
 
                 NewFormat.Columns(i).Name = ocolumn.Name
                 NewFormat.Columns(i).ColAlignment = ocolumn.ColAlignment
@@ -1385,7 +1393,7 @@ Public Class ClsMigration
 
     ''' <summary>
     ''' Ends a run. On failure, each file in BackUp is copied back over the current folder and the
-    ''' backup is deleted; on success, the backup is simply deleted.
+    ''' backup is deleted if every copy succeeded; on success, the backup is simply deleted.
     ''' </summary>
     Private Sub DeleteBackUpFolder()
         ' The resource manager is released first, which ends resource lookups on this instance.
@@ -1393,8 +1401,9 @@ Public Class ClsMigration
         If oMigratedSuccessfully = False Then
             ' When the backup was deleted earlier after a Cancel during copying, nothing is
             ' restored.
-            If (Directory.Exists(oCurrentSettingPath + "\BackUp")) Then
+            If oCurrentSettingPath <> String.Empty AndAlso (Directory.Exists(oCurrentSettingPath + "\BackUp")) Then
 
+                Dim oRestored As Boolean = True
                 Dim sdi As New DirectoryInfo(oCurrentSettingPath + "\BackUp")
                 For Each file As FileInfo In sdi.GetFiles
                     Try
@@ -1404,10 +1413,14 @@ Public Class ClsMigration
                         ' as a newly created proxy file, are left in place.
                         file.CopyTo(oCurrentSettingPath + "\" + file.Name, True)
                     Catch ex As Exception
+                        oRestored = False
                     End Try
                 Next
-                ' Recursive delete removes the backup folder together with its contents.
-                Directory.Delete(oCurrentSettingPath + "\BackUp", True)
+                ' Recursive delete removes the backup folder together with its contents once
+                ' every file has been restored.
+                If oRestored Then
+                    Directory.Delete(oCurrentSettingPath + "\BackUp", True)
+                End If
             End If
         Else
 
@@ -1420,22 +1433,22 @@ Public Class ClsMigration
     End Sub
     ''' <summary>
     ''' Returns True when the machine-wide or per-user old settings folder accepts the same
-    ''' DocSettings.xml probe. As a side effect it sets oSettingPath and empties that file; it does
-    ''' not consult the registry.
+    ''' DocSettings.xml probe. As a side effect it sets oSettingPath and creates that file if
+    ''' missing; it does not consult the registry.
     ''' </summary>
     Public Function IsPreviousCADVersionAvailable() As Boolean
         Try
             oSettingPath = GetFolderPath(SpecialFolder.CommonApplicationData) + "\VEST" & "\HyDraw CAD 2019"
-            ' The writer is used only as a writability test; opening it creates or empties the
-            ' file.
-            Dim oWriter As New StreamWriter(oSettingPath & "\DocSettings.xml")
+            ' The writer is used only as a writability test; opening it in append mode creates
+            ' the file if missing and keeps its content.
+            Dim oWriter As New StreamWriter(oSettingPath & "\DocSettings.xml", True)
             oWriter.Close()
             oWriter.Dispose()
             oWriter = Nothing
         Catch ex As Exception
             Try
                 oSettingPath = GetFolderPath(SpecialFolder.ApplicationData) + "\VEST" & "\HyDraw CAD 2019"
-                Dim oWriter As New StreamWriter(oSettingPath & "\DocSettings.xml")
+                Dim oWriter As New StreamWriter(oSettingPath & "\DocSettings.xml", True)
                 oWriter.Close()
                 oWriter.Dispose()
                 oWriter = Nothing
