@@ -66,16 +66,18 @@ Public Class ConnectionConfig
     Public Sub ReadConnectionLineProperty()
         Dim ConfigSerializer As New XmlSerializer(GetType(Connections))
         Dim ConfigPath As String = mvarConnectionLineFile
+        Dim ConfigReader As StreamReader = Nothing
         Try
-            Dim ConfigReader As StreamReader = New StreamReader(ConfigPath)
+            ConfigReader = New StreamReader(ConfigPath)
             mvarConnLineProps = ConfigSerializer.Deserialize(ConfigReader)
             ConfigReader.Close()
             ConfigSerializer = Nothing
             ConfigReader = Nothing
         Catch Ex As Exception
-            ' Fallback is a new, empty Connections whose ConnectionTypes array has not been
-            ' assigned.
+            If ConfigReader IsNot Nothing Then ConfigReader.Close()
+            ' Fallback is a new, empty Connections whose ConnectionTypes array is empty.
             mvarConnLineProps = New Connections
+            mvarConnLineProps.ConnectionTypes = New ConnectionType() {}
         End Try
     End Sub
     ''' <summary>
