@@ -81,15 +81,18 @@ Public Class HyDrawUnits
         ' read-write properties to XML elements.
         Dim xmlSerializer As New XmlSerializer(GetType(Units))
         Dim strFileName As String = mvarUnitCategoriesFile
+        Dim myReader As StreamReader = Nothing
         Try
-            Dim myReader As New StreamReader(strFileName)
+            myReader = New StreamReader(strFileName)
             newCategories = New Units()
             newCategories = CType(xmlSerializer.Deserialize(myReader), Units)
             myReader.Close()
             xmlSerializer = Nothing
             myReader = Nothing
         Catch ex As Exception
-            mvarUnitCategoriesProp = New Units()
+            newCategories = New Units()
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
         End Try
         mvarUnitCategoriesProp = New Units()
         mvarUnitCategoriesProp = newCategories
