@@ -30,6 +30,7 @@ Public Class Lists
     Default Public Property Formats(ByVal oListName As String) As ListFormats
         Get
             Dim oResult As ListFormats
+            If itemsLists Is Nothing Then Return Nothing
             For I As Integer = 0 To itemsLists.Length - 1
                 If itemsLists(I).ListName.ToUpper = oListName.ToUpper Then
                     oResult = itemsLists(I)
@@ -41,6 +42,7 @@ Public Class Lists
         Set
             ' Replaces every entry whose name matches, not just the first; if none matches,
             ' nothing is added.
+            If itemsLists Is Nothing Then Exit Property
             For I As Integer = 0 To itemsLists.Length - 1
                 If itemsLists(I).ListName.ToUpper = oListName.ToUpper Then
                     itemsLists(I) = Value
