@@ -306,7 +306,7 @@ Imports System.Drawing
     End Property
     Public ReadOnly Property PI() As String
         Get
-            Return 3.14285714285714
+            Return Math.PI
         End Get
     End Property
 
@@ -1017,7 +1017,7 @@ As String
                     Return SecondPart + VValue.ToString()
                 Else
                     VValue = VValue + 1
-                    Return SecondPart + VValue.ToString()
+                    Return SecondPart + VValue.ToString().PadLeft(If(FirstPart.StartsWith("0"), FirstPart.Length, 0), "0"c)
                 End If
             Else
 
@@ -1161,6 +1161,8 @@ As String
         If UserSpecifiedPath <> String.Empty Then
             If IsFolderExist(System.IO.Directory.GetParent(UserSpecifiedPath).FullName) Then
                 PathConfig = New StreamWriter(UserSpecifiedPath)
+            Else
+                Throw New DirectoryNotFoundException(System.IO.Directory.GetParent(UserSpecifiedPath).FullName)
             End If
         Else
             Dim sPathConfigFile As String = ConfigFile
