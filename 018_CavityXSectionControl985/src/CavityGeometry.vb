@@ -170,14 +170,15 @@ Public Class CavityGeometry
                     End If
 
                 Else
+                    Dim stepZeroDepth As Double = Utility.Parse(If(stepNumber = 0, value, Me.stepDepths(0)))
                     If nextExistStep = 12 Then  ' Step12's depth is always the total depth.
                         depthAtNextStep = Utility.Parse(Me.StepDepth(nextExistStep))
                     Else         ' Step1 to Step11's depths include stepDepth(0)
-                        depthAtNextStep = Utility.Parse(Me.StepDepth(nextExistStep)) + Utility.Parse(Me.stepDepths(0))
+                        depthAtNextStep = Utility.Parse(Me.StepDepth(nextExistStep)) + stepZeroDepth
                     End If
 
                     If depthVal + coneHeightAtCurrentStep > depthAtNextStep Then
-                        Dim stepDepth_highlimit As Double = depthAtNextStep - coneHeightAtCurrentStep - Utility.Parse(Me.StepDepth(0))
+                        Dim stepDepth_highlimit As Double = depthAtNextStep - coneHeightAtCurrentStep - stepZeroDepth
                         Throw New ArgumentOutOfRangeException("", "Step" & stepNumber.ToString & " depth should be less than or equal to " & _
                                                       stepDepth_highlimit.ToString("F3"))
                     End If
