@@ -51,22 +51,28 @@ Public Class CavityPort
         Me.focusLostHandler = focusLostHandler
         Me.drawBreakSymbol = drawBreakSymbol
 
-        ' If the depth lies outside the cavity, portStartStep stays 0 and portStartsIn stays
-        ' Cylinder, so drawing begins at step 0.
+        ' If the depth lies above the cavity top, portStartStep is set to -1 so drawing begins at
+        ' step 0 without trimming; below the cavity bottom, past the last step so none is drawn.
         Try
             portStartStep = geometryForRendering.GetStepNumberAtDepth(GetPortStartDepthFromTop())
             portStartsIn = geometryForRendering.GetStepConstituentAtDepth(GetPortStartDepthFromTop())
         Catch argEx As ArgumentException
-
+            If GetPortStartDepthFromTop() < 0 Then
+                portStartStep = -1
+            Else
+                portStartStep = Int16.MaxValue
+            End If
         End Try
 
-        ' If this lookup fails, portEndStep stays 0, so no step is drawn unless the start step is
-        ' also 0.
+        ' If the depth lies below the cavity bottom, portEndStep is set past the last step so all
+        ' remaining steps are drawn without trimming.
         Try
             portEndStep = geometryForRendering.GetStepNumberAtDepth(GetPortEndDepthFromTop())
             portEndsIn = geometryForRendering.GetStepConstituentAtDepth(GetPortEndDepthFromTop())
         Catch argEx As ArgumentException
-
+            If GetPortEndDepthFromTop() > geometryForRendering.GetCavityHeight1() Then
+                portEndStep = Int16.MaxValue
+            End If
         End Try
 
         Dim cumulativeStepHeight As Double = 0
