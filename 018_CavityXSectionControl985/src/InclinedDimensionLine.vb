@@ -214,8 +214,8 @@ Public Class InclinedDimensionLine
             Call DrawArrowHead(Dimension.Side.Bottom, Me._startPoint)
             Call DrawArrowHead(Dimension.Side.Top, Me._endPoint)
 
-            'place dimension value at the end point
-            dimensionValuePosition.X = Me._endPoint.X
+            'displace dimension value to the right of the end point
+            dimensionValuePosition.X = Me._endPoint.X + dimensionValueWidth / 2 + 5.0
             dimensionValuePosition.Y = Me._endPoint.Y - dimensionValueHeight / 2
 
         End If
