@@ -33,6 +33,7 @@ Public Class XSectionControlCavity
         End If
         actualGeometry = geometry
         Me.drawBreakSymbol = drawBreakSymbol
+        Me.drawPlug = drawPlug
 
         Dim plugShift As Double = 0
         Dim curveJoinY As Double = 0
@@ -95,7 +96,7 @@ Public Class XSectionControlCavity
         If lsCircleNumber <> -1 Then
             ' The label sits on the left wall at the step's absolute depth. lsCircleNumber must
             ' name an existing step, 0-12.
-            Dim m As New Label(New Point(-Utility.Parse(geometry.StepDiameter(lsCircleNumber)) / 2, geometry.GetStepDepthFromTop(CType(lsCircleNumber, Int16))), "LS")
+            Dim m As New Label(New Point(-Utility.Parse(geometry.StepDiameter(lsCircleNumber)) / 2, geometry.GetStepDepthFromTop(CType(lsCircleNumber, Int16)) + plugShift), "LS")
             m.ShowRightAligned = True
             AddChild(m, False)
 
@@ -118,7 +119,7 @@ Public Class XSectionControlCavity
 
             ' The symbol is centred on the middle of step 12's cylinder. Example: depth 40,
             ' cylinder 20, shift 0 and scale 2 put the centre at 60, so y1 = 56.5 and y2 = 63.5.
-            Dim y1 As Double = Me.Location.Y + (depthFromTopOfOutermostStep + actualGeometry.ShiftDueToPlug - i / 2) * ScaleFactor - breakSymbolHeight / 2
+            Dim y1 As Double = Me.Location.Y + (depthFromTopOfOutermostStep + If(drawPlug, actualGeometry.ShiftDueToPlug, 0) - i / 2) * ScaleFactor - breakSymbolHeight / 2
             Dim y2 As Double = y1 + breakSymbolHeight
 
             Dim x1 As Double = Me.Location.X + -Utility.Parse(actualGeometry.StepDiameter(12)) / 2 * ScaleFactor
