@@ -8,7 +8,8 @@ Partial Public Class CavityXSectionControl
 	Inherits UserControl
 	Private cavityOutline As XSectionControlCavity
 	''' <summary>
-	''' The undercut that edits and the concentric checkbox act on; set by GetOptionalUCInfo.
+	''' The undercut that edits and the concentric checkbox act on; set by GetOptionalUCInfo
+	''' and DrawTopViewOfUndercut.
 	''' </summary>
 	Private _Undercut As CUnderCut
 	''' <summary>
@@ -418,7 +419,10 @@ Partial Public Class CavityXSectionControl
 			End If
 		Next
 		ShowCenterLine(IsCenterlineAdded)
+		IsToleranceRequired = False
+		Dim UCIndexInColl As Short = 0
 		For Each UC As CUnderCut In UndercutColl
+			UCIndexInColl = UCIndexInColl + 1
 			If DrawOptionalUC = True And UC.IsBuiltInCavity = False Then
 				Dim port As Short = GetParentCavityPortIndexofUC(_cavityToDraw, UC.Depth, UC.Height)
 				Dim ucColor As Color
@@ -437,7 +441,7 @@ Partial Public Class CavityXSectionControl
 					Dim TopStartDepth As Double = geometryForRendering.GetStepDepthFromTop(StepIndex)
 					If TopStartDepth <= UC_Depth * toleranceInStep12Depth Then
 						UC_Depth = UC_Depth * toleranceInStep12Depth
-						IsToleranceRequired = True
+						If UCIndexInColl = UndercutIndexForShowingTopView Then IsToleranceRequired = True
 					End If
 				End If
 				DrawUndercut(UC.Diameter, UC_Depth, UC.Height, UC.OffsetDistance, ucColor)
@@ -746,6 +750,7 @@ EndOfFunction:
 	Private Sub DrawTopViewOfUndercut(ByVal oUndercut As CUnderCut, ByVal ParentCavityIsPlug As Boolean, ByVal scaleFactor As Double, ByRef TopViewDispalyed As Boolean, Optional ByVal IsDrawDimensionForUC As Boolean = False, Optional ByVal readOnlyDimension As Boolean = True, Optional ByVal topShiftValue As Double = 0)
 
 		If oUndercut.IsBuiltInCavity = False Then 'Optional Undercut
+			_Undercut = oUndercut
 			Dim UCDepthFromPorTop As Double = oUndercut.Depth
 			Dim UCTotalHeight As Double = oUndercut.Height
 			' UCDia holds the radius; the diameter dimension still shows the full
@@ -761,7 +766,7 @@ EndOfFunction:
 			End If
 
 			If _cavityToDraw.IsSunCavity = True Then
-				If (oUndercut.Free10 > 0) Then
+				If oUndercut.Free10.Trim <> "" AndAlso (oUndercut.Free10 > 0) Then
 
 					' For a sun cavity, the LS circle depth is subtracted only when LS is not
 					' below the top of the port named in Free10.
@@ -2048,9 +2053,9 @@ EndOfFunction:
 		' and the background 236, 233, 216. The background is also copied to
 		' Utility.BackgroundColor.
 		Me._deadAreaColor.ScA = 1
-		Me._deadAreaColor.ScR = CSng(102 / Byte.MaxValue)
-		Me._deadAreaColor.ScG = CSng(102 / Byte.MaxValue)
-		Me._deadAreaColor.ScB = CSng(102 / Byte.MaxValue)
+		Me._deadAreaColor.R = 102
+		Me._deadAreaColor.G = 102
+		Me._deadAreaColor.B = 102
 		Me._workingAreaColor.ScA = 1
 		Me._workingAreaColor.R = 255
 		Me._workingAreaColor.G = 0
@@ -2164,7 +2169,7 @@ EndOfFunction:
 						Case "UndercutHeight"
 							_Undercut.Height = 0
 					End Select
-					controlChild.Foreground = Brushes.Red
+					arrowedTextBox.Foreground = Brushes.Red
 					RaiseEvent DimensionLostKeyboardFocus(arrowedTextBox.Name, "")
 					Return
 				End If
@@ -2183,9 +2188,9 @@ EndOfFunction:
 							End If
 						End If
 						If IsValidFlag = False Then
-							controlChild.Foreground = Brushes.Red
+							arrowedTextBox.Foreground = Brushes.Red
 						Else
-							controlChild.Foreground = Brushes.Black
+							arrowedTextBox.Foreground = Brushes.Black
 						End If
 						refreshRequired = True
 						_Undercut.OffsetDistance = Parse(dimensionInput)
@@ -2204,9 +2209,9 @@ EndOfFunction:
 							End If
 						End If
 						If IsValidFlag = False Then
-							controlChild.Foreground = Brushes.Red
+							arrowedTextBox.Foreground = Brushes.Red
 						Else
-							controlChild.Foreground = Brushes.Black
+							arrowedTextBox.Foreground = Brushes.Black
 						End If
 						refreshRequired = True
 						If _cavityToDraw.IsSunCavity Then
@@ -2227,9 +2232,9 @@ EndOfFunction:
 				ElseIf identifyingName.ToUpper() = "UndercutDiameter".ToUpper Then
 					If _Undercut.Diameter <> Parse(dimensionInput) Then
 						If Not ValidateValueExcludingZero(dimensionInput) Then
-							controlChild.Foreground = Brushes.Red
+							arrowedTextBox.Foreground = Brushes.Red
 						Else
-							controlChild.Foreground = Brushes.Black
+							arrowedTextBox.Foreground = Brushes.Black
 						End If
 						_Undercut.Diameter = Parse(dimensionInput)
 						refreshRequired = True
@@ -2237,9 +2242,9 @@ EndOfFunction:
 				ElseIf identifyingName.ToUpper() = "UndercutHeight".ToUpper Then
 					If _Undercut.Height <> Parse(dimensionInput) Then
 						If Not ValidateValueExcludingZero(dimensionInput) Then
-							controlChild.Foreground = Brushes.Red
+							arrowedTextBox.Foreground = Brushes.Red
 						Else
-							controlChild.Foreground = Brushes.Black
+							arrowedTextBox.Foreground = Brushes.Black
 						End If
 						_Undercut.Height = Parse(dimensionInput)
 						refreshRequired = True
