@@ -81,6 +81,7 @@ Public Class CSettings
                     newDLG.Dispose()
                     newDLG = Nothing
                 Else
+                    newDLG.Dispose()
                     Return result
                 End If
             Catch eX As Autodesk.AutoCAD.Runtime.Exception
