@@ -108,6 +108,7 @@ Public Class ConnectionAppCtl
         Dim currentX As New Size
         'Below Combobox items are added in DXF defined order.
         ConnectionLineType.Items.Clear()
+        LineTypDict.Clear()
         ConnectionLayer.Items.Clear()
         Dim number_of_spaces As Integer
 
@@ -232,6 +233,7 @@ Public Class ConnectionAppCtl
         g = Me.CreateGraphics()
         'find scale factor using current DPI with default DPI i.e 96 .
         ScaleFact = g.DpiX / 96
+        g.Dispose()
         Return Value * ScaleFact
     End Function
     ''' <summary>
@@ -289,6 +291,7 @@ Public Class ConnectionAppCtl
     ''' rows added so far.
     ''' </summary>
     Public Sub LoadConnectionLines(ByVal oConnData As ConnectionConfig.Connections, ByVal acDoc As Document)
+        Isloadcomplete = False
         Try
             ' The mm unit is forced here for metric; for inch the method relies on ImperialUnit
             ' having set oUnit already.
@@ -383,7 +386,7 @@ Public Class ConnectionAppCtl
 
                     ' Selects the pattern's preview item; if the list does not have it, the row
                     ' gets the first line type item.
-                    If ConnectionLineType.Items.Contains(LineTypDict(oconn.LinePattern.ToUpperInvariant)) Then
+                    If LineTypDict.ContainsKey(oconn.LinePattern.ToUpperInvariant) AndAlso ConnectionLineType.Items.Contains(LineTypDict(oconn.LinePattern.ToUpperInvariant)) Then
                         DGVConnections.Rows(row).Cells("ConnectionLineType").Value = LineTypDict(oconn.LinePattern.ToUpperInvariant)
                     Else
                         DGVConnections.Rows(row).Cells("ConnectionLineType").Value = ConnectionLineType.Items(0)
@@ -577,7 +580,7 @@ Public Class ConnectionAppCtl
     End Sub
 
     ''' <summary>
-    ''' Entries for rows no longer in the grid are deleted first; then each row either updates the
+    ''' When the last load completed, entries for rows no longer in the grid are deleted first; then each row either updates the
     ''' entry with its internal name or adds a new entry. Any exception stops the save silently,
     ''' leaving earlier rows written and later ones untouched.
     ''' </summary>
@@ -585,7 +588,7 @@ Public Class ConnectionAppCtl
 
         Try
             If Not oConnData Is Nothing Then
-                DeleteConnectionLines(oConnData)
+                If Isloadcomplete Then DeleteConnectionLines(oConnData)
                 For RowNumber As Integer = 0 To DGVConnections.RowCount - 1
                     If oConnData.ConnectionExists(DGVConnections.Rows(RowNumber).Cells("InternalName").Value) Then
                         'UPDATE EXISTING RECORD WITH NEW PROPERTIES
@@ -955,14 +958,15 @@ Public Class ConnectionAppCtl
                                         DGVConnections.Rows(Oindex).Cells("ConnectionName").Value = OriginalConnectionData.Rows(RowNumber).Item(1)
                                     End If
                                     ' If the pattern loads and LineTypDict has it, its preview is
-                                    ' chosen. Otherwise the bare uppercase name is appended after
-                                    ' Others and chosen. A pattern that fails to load is recorded
+                                    ' chosen. Otherwise the bare uppercase name is registered, inserted
+                                    ' before Others and chosen. A pattern that fails to load is recorded
                                     ' for the message, and the cell keeps its current value.
                                     If LoadLineType(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant, Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument) Then
                                         If LineTypDict.ContainsKey(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant) Then
                                             DGVConnections.Rows(Oindex).Cells("ConnectionLineType").Value = LineTypDict(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
                                         Else
-                                            ConnectionLineType.Items.Add(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
+                                            LineTypDict.Add(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant, OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
+                                            ConnectionLineType.Items.Insert(ConnectionLineType.Items.Count - 1, OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
                                             DGVConnections.Rows(Oindex).Cells("ConnectionLineType").Value = OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant
                                         End If
                                     Else
@@ -1033,8 +1037,9 @@ Public Class ConnectionAppCtl
                                     If LineTypDict.ContainsKey(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant) Then
                                         DGVConnections.Rows(Oindex).Cells("ConnectionLineType").Value = LineTypDict(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
                                     Else
-                                        'LinePattern Does not exists in Combobox so add it to the end of list.
-                                        ConnectionLineType.Items.Add(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
+                                        'LinePattern Does not exists in Combobox so register it and add it just before Others.
+                                        LineTypDict.Add(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant, OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
+                                        ConnectionLineType.Items.Insert(ConnectionLineType.Items.Count - 1, OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
                                         DGVConnections.Rows(Oindex).Cells("ConnectionLineType").Value = OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant
                                     End If
                                 Else
@@ -1084,7 +1089,7 @@ Public Class ConnectionAppCtl
                                     ' Registering the bare name as both key and value lets
                                     ' SaveConnectionLines map this item back to the name.
                                     LineTypDict.Add(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant, OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
-                                    ConnectionLineType.Items.Add(OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
+                                    ConnectionLineType.Items.Insert(ConnectionLineType.Items.Count - 1, OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant)
                                     DGVConnections.Rows(Oindex).Cells("ConnectionLineType").Value = OriginalConnectionData.Rows(RowNumber).Item(4).ToString.ToUpperInvariant
                                 End If
                             Else
