@@ -444,6 +444,7 @@ Partial Public Class HyDrawEventHandler
         ' A new empty collection keeps this move's free ports from carrying over into the next
         ' check.
         FreeCollinearPorts = New ObjectIdCollection
+        blkRef_Clone.UpgradeOpen()
         blkRef_Clone.Erase()
 
     End Sub
@@ -481,6 +482,7 @@ Partial Public Class HyDrawEventHandler
                 End If
                 'Get Point of Intersaction
                 Portref.IntersectWith(edgeLine, Intersect.OnBothOperands, IntersectPntColl, VertexLoc1, VertexLoc2)
+                edgeLine.Dispose()
 
                 If IntersectPntColl.Count > 0 Then
                     Dim PortLocation As Integer = CCommand.PortPositionOnEnvelope(olEnvelope, Portref)
