@@ -3,8 +3,8 @@
 // over SQLite through Mono's own Mono.Data.Sqlite: the connection string's Data Source is the
 // library file, an SQLite database; other keys (Provider, OLE DB Services, ...) are read and left.
 // The Access SQL the parts send runs as SQLite reads it: [brackets], "?" parameters bound by
-// position (their names are ignored, as OLE DB does), True/False. SQLite errors come out as
-// OleDbException, as the parts catch them.
+// position (their names are ignored, as OLE DB does), True/False, @@identity (the last insert's
+// key). SQLite errors come out as OleDbException, as the parts catch them.
 //
 // How the parts reach it: they are compiled against the real System.Data (their OleDb lines stay as
 // written); the build step in OleDb.targets then points their compiled System.Data.OleDb type
@@ -81,7 +81,7 @@ namespace System.Data.OleDb
         public OleDbCommand() { }
         public OleDbCommand(string cmdText, OleDbConnection connection) { CommandText = cmdText; Connection = connection; }
 
-        public override string CommandText { get { return Inner.CommandText; } set { Inner.CommandText = value; } }
+        public override string CommandText { get { return Inner.CommandText; } set { Inner.CommandText = value == null ? null : System.Text.RegularExpressions.Regex.Replace(value, "@@identity", "last_insert_rowid()", System.Text.RegularExpressions.RegexOptions.IgnoreCase); } }
         public override int CommandTimeout { get; set; }
         public override CommandType CommandType { get; set; } = CommandType.Text;
         public override bool DesignTimeVisible { get; set; }
