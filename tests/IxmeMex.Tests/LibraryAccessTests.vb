@@ -61,4 +61,29 @@ Public Class LibraryAccessTests
             oLibrary.CloseConn()
         End Try
     End Sub
+    ''' <summary>
+    ''' Deleting a cavity whose undercut is still linked leaves the undercut and its machining steps in the
+    ''' library (a copy of the shipped one).
+    ''' </summary>
+    <Fact>
+    Public Sub DeletingACavityKeepsTheMachiningStepsOfItsLinkedUnderCut()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "vest005-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        For Each libraryFile As String In Directory.GetFiles(Path.Combine(Path.GetDirectoryName(GetType(CavityLibrary).Assembly.Location), "MDToolsLibrary"))
+            File.Copy(libraryFile, Path.Combine(folder, Path.GetFileName(libraryFile)))
+        Next
+        Dim oAddOns As New CavityAddOns(folder, "MM")
+        Dim oLibrary As New CavityLibrary(folder, "MM")
+        Try
+            oAddOns.InsertCavityUnderCut(New CavityUnderCutProperty With {.LibraryCode = 1, .CavityIndex = "1", .UnderCutIndex = 1})
+            oLibrary.DeleteCavity("Standard", "CVT-10-2")
+            Dim steps As New System.Data.DataTable
+            oAddOns.GetUnderCutsMachiningInfo(steps, "1")
+            Assert.Equal(1, steps.Rows.Count)
+        Finally
+            oAddOns.CloseConn()
+            oLibrary.CloseConn()
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class
