@@ -346,9 +346,8 @@ Partial Public Class Manifold
             Loop
         End If
         ' This runs after the port loop, so it replaces any Connectivity value already stored for
-        ' port 1 with the joined Connects_With list. It runs even when there is no Connects_With
-        ' node, and then passes Nothing.
-        oCCavity.SetConnectedCavities(1, ConnectsString)
+        ' port 1 with the joined Connects_With list. Without one the port 1 value is kept.
+        If ConnectsString <> "" Then oCCavity.SetConnectedCavities(1, ConnectsString)
         SortedPortData = New SortedList(Of Double, Cavity.PortData)
         ' This dictionary is passed to the sorting call below, and whatever the call adds to it is
         ' written into the bottom-to-top slots afterwards.
@@ -461,6 +460,7 @@ Partial Public Class Manifold
                 oCCavity.Free2 = Trim(NoteNode.Attributes.GetNamedItem("Free2").InnerText)
             End If
             If NoteNode.Attributes.GetNamedItem("Free3") IsNot Nothing Then
+                oCCavity.Free3 = Trim(NoteNode.Attributes.GetNamedItem("Free3").InnerText)
             End If
             If NoteNode.Attributes.GetNamedItem("Free4") IsNot Nothing Then
                 oCCavity.Free4 = Trim(NoteNode.Attributes.GetNamedItem("Free4").InnerText)
