@@ -145,7 +145,7 @@ Partial Public Class Manifold
             Celem.SetAttribute("Index", pIdx)
             If Not mvarWriteMinInfoInXML Then
                 Celem.SetAttribute("Diameter", oCCavity.GetPortDia(pIdx))
-                If oCCavity.NumberOfPorts = 1 And UCase(oCCavity.CavityType = "PORT") Then
+                If oCCavity.NumberOfPorts = 1 And UCase(oCCavity.CavityType) = "PORT" Then
                     Celem.SetAttribute("Depth", oCCavity.InsertionDepth)
                 Else
                     Celem.SetAttribute("Depth", oCCavity.GetPortDepth(pIdx))
@@ -423,6 +423,7 @@ ByVal NetName As String) As Boolean
         ' AddUnderCut, AddSlot and AddOring work the same way.
         CavityCollection.Add(ooCCavity)
         mvarNumberOfCavities = mvarNumberOfCavities + 1
+        Return True
 
     End Function
     Public Function AddUnderCut( _
