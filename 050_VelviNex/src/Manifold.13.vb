@@ -131,6 +131,7 @@ ErrHandler:
         'output: boolean
         ConstructionPortColl.Add(oConstPort)
         mvarNoOfConstructionPorts = mvarNoOfConstructionPorts + 1
+        Return True
     End Function
 
 
@@ -272,6 +273,7 @@ ErrHandler:
         'output: boolean
         mvarembossTextCollection.Add(oEmbossText)
         mvarNumberOfEmbossText = mvarNumberOfEmbossText + 1
+        Return True
     End Function
 
     Public Function NumberOfActiveCavitiesInFootprint(ByVal FootPrintID As String) As Integer
@@ -486,7 +488,7 @@ ErrHandler:
             Dim tempDrill As DrillInfo
             tempDrill = CType(DrillDiaListCol.Item(Trim(key)), DrillInfo)
             tempDrill.Diameter = dia
-            DrillDiaListCol.Item(key) = tempDrill
+            DrillDiaListCol.Item(Trim(key)) = tempDrill
 
             Return True
         Catch ex As Exception
@@ -499,7 +501,7 @@ ErrHandler:
             Dim tempDrill As DrillInfo
             tempDrill = CType(DrillDiaListCol.Item(Trim(key)), DrillInfo)
             tempDrill.Length = Length
-            DrillDiaListCol.Item(key) = tempDrill
+            DrillDiaListCol.Item(Trim(key)) = tempDrill
             Return True
         Catch ex As Exception
             Return False
@@ -511,7 +513,7 @@ ErrHandler:
             Dim tempDrill As DrillInfo
             tempDrill = CType(DrillDiaListCol.Item(Trim(key)), DrillInfo)
             tempDrill.ToolCode = ToolCode
-            DrillDiaListCol.Item(key) = tempDrill
+            DrillDiaListCol.Item(Trim(key)) = tempDrill
             Return True
         Catch ex As Exception
             Return False
@@ -523,7 +525,7 @@ ErrHandler:
             Dim tempDrill As DrillInfo
             tempDrill = CType(DrillDiaListCol.Item(Trim(key)), DrillInfo)
             tempDrill.ToolName = ToolName
-            DrillDiaListCol.Item(key) = tempDrill
+            DrillDiaListCol.Item(Trim(key)) = tempDrill
             Return True
         Catch ex As Exception
             Return False
@@ -572,6 +574,7 @@ ErrHandler:
     Public Function RemoveAllDrills() As Boolean
         ' Only the standard drill list is cleared; angular drills stay.
         DrillDiaListCol.Clear()
+        Return True
     End Function
 
     ''' <summary>
