@@ -650,6 +650,7 @@ Partial Public Class Manifold
 
                 FootPrintNode = Nothing
                 For Each FootPrintNode In PortNodes
+                    sDrill = New DrillInfo
                     If (FootPrintNode.Attributes.GetNamedItem("Diameter") IsNot Nothing) Then
                         If Not (FootPrintNode.Attributes.GetNamedItem("Diameter").InnerText = "") Then
                             sDrill.Diameter = ReadDoubleValueFromXML(FootPrintNode.Attributes.GetNamedItem("Diameter").InnerText)
@@ -716,6 +717,7 @@ Partial Public Class Manifold
 
                 FootPrintNode = Nothing
                 For Each FootPrintNode In PortNodes
+                    sDrill = New DrillInfo
                     If (FootPrintNode.Attributes.GetNamedItem("Diameter") IsNot Nothing) Then
                         If Not (FootPrintNode.Attributes.GetNamedItem("Diameter").InnerText = "") Then
                             sDrill.Diameter = ReadDoubleValueFromXML(FootPrintNode.Attributes.GetNamedItem("Diameter").InnerText)
@@ -821,6 +823,7 @@ Partial Public Class Manifold
                 cvty = New Cavity
                 xsectnode = Nothing
                 For Each xsectnode In PortNodes
+                    cvty = New Cavity
                     If (xsectnode.Attributes.GetNamedItem("Mounting_Face") IsNot Nothing) Then
                         cvty.FaceLocation = xsectnode.Attributes.GetNamedItem("Mounting_Face").InnerText
                     End If
@@ -1093,7 +1096,8 @@ Partial Public Class Manifold
                 '------------------------------------
                 ReDim NodeArray(0)
                 ' Flow_Tree is looked up inside Net_Information, not directly under Net.
-                FlowTreeElem = CType(PortNode.SelectSingleNode("Flow_Tree"), XmlElement)
+                FlowTreeElem = Nothing
+                If PortNode IsNot Nothing Then FlowTreeElem = CType(PortNode.SelectSingleNode("Flow_Tree"), XmlElement)
 
                 ' get child node for Tree_Node element
                 xmlNodeTemp = Nothing
@@ -1177,7 +1181,7 @@ Partial Public Class Manifold
 
                         ' if this flow tree key is already in colelction then, raise error
                         ' else add it
-                        If TreeNodeColl.Contains(CurrentNet.NetName) = False Then
+                        If TreeNodeColl.Contains(Trim(CurrentNet.NetName)) = False Then
 
                             TreeNodeColl.Add(NodeArray, Trim(CurrentNet.NetName))
 
