@@ -236,6 +236,7 @@ Partial Public Class Manifold
             Dim oChildAccessory As Accessory = Nothing
             If cAccessoryNode IsNot Nothing Then
                 For i As Integer = 0 To cAccessoryNode.ChildNodes.Count - 1
+                    If cAccessoryNode.ChildNodes.Item(i).NodeType <> XmlNodeType.Element Then Continue For
                     ' The recursion passes True, so it cannot descend past this level.
                     GetValvePropertyFromXMLElement(cAccessoryNode.ChildNodes.Item(i), True, oChildAccessory)
                     oAccessories.Add(oChildAccessory)
