@@ -65,7 +65,11 @@ Partial Public Class Manifold
     Public Function WriteToXML(ByVal fileName As String) As Boolean
         ' In VB, Nothing also equals "", so a null name returns False too.
         If fileName = "" Then Return False
-        Me.GetXmlDoc(True).Save(fileName)
+        Try
+            Me.GetXmlDoc(True).Save(fileName)
+        Catch ex As Exception
+            Return False
+        End Try
 
         If Err.Number <> 0 Then
             Return False
