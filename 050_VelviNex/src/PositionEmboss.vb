@@ -721,7 +721,7 @@ Public Class PositionEmboss
             'get data from manifold
             CollectDataFromManifold(objManifold)
         Catch ex As Exception
-
+            Throw
         End Try
         'arrange emboss place in sorted list
         Dim sl As New SortedList(Of Double, Object)
@@ -1296,7 +1296,7 @@ Public Class PositionEmboss
         ManifoldBoundingBoxC.FaceLocation = FaceLocation.C
         oRectangle = New Rectangle
         oRectangle.minPoint = New Point2D
-        oRectangle.minPoint.X = clearance
+        oRectangle.minPoint.X = modifiedClearance
         oRectangle.minPoint.Y = modifiedClearance
         oRectangle.maxPoint = New Point2D
         oRectangle.maxPoint.X = EvaluateToDouble(objManifold.BlockLength) - modifiedClearance
@@ -2637,7 +2637,7 @@ Public Class PositionEmboss
                 oEmboss.OriginY = Math.Round(oPoint.Y - EvaluateToDouble(oEmboss.TextHeight) * GetTextLength(oEmboss), 4)
             Case (180)
                 oEmboss.OriginY = oPoint.Y.ToString
-                oEmboss.OriginX = Math.Round(oPoint.X - EvaluateToDouble(oEmboss.TextHeight) * GetTextLength(oEmboss), 4)
+                oEmboss.OriginX = Math.Round(oPoint.X + EvaluateToDouble(oEmboss.TextHeight) * GetTextLength(oEmboss), 4)
             Case (270)
                 oEmboss.OriginY = oPoint.Y.ToString
                 oEmboss.OriginX = oPoint.X.ToString
