@@ -163,8 +163,9 @@ Partial Public Class Manifold
                                         oCavity.SetPortConnHoleSize(iSubC, dPortDia)
                                     End If
                                 End If
-                            Else
-                                If oCavity.IsFootPrint = True Then
+                            End If
+                        Next
+                    ElseIf oCavity.IsFootPrint = True Then
                                     If oCavity.CavityType = "DH" And oCavity.GetPortNetName(1) = strNetName Then
                                         If oCavity.GetPortConnHoleSize(1) < 0.001 And Not oCavity.GetIsPilotPort(1) And Not oCavity.GetIsDrainPort(1) Then
                                             dPortDia = EvaluateToDouble(oCavity.MaxCircle12Dia)
@@ -179,9 +180,6 @@ Partial Public Class Manifold
                                             End If
                                         End If
                                     End If
-                                End If
-                            End If
-                        Next
                     End If
                     oCavity = Nothing
                 Next 'Cavity
