@@ -33,9 +33,9 @@ Partial Public Class Manifold
 		Dim delimitor As String = ","
 
 		fw.WriteLine(mvarManifoldName & delimitor & CStr(Now))
-		fw.WriteLine("0" & delimitor & "6")
+		fw.WriteLine(CStr(CavityCollection.Count) & delimitor & "6")
 		' The block size is written as width, height, length, not in the order of the fields.
-		fw.WriteLine(CStr(Math.Round(CDbl(mvarBlockWidth), unitConvFactor)) & delimitor & CStr(Math.Round(CDbl(mvarBlockHeight), unitConvFactor)) & delimitor & CStr(Math.Round(CDbl(mvarBlockLength), unitConvFactor)))
+		fw.WriteLine(Math.Round(CDbl(mvarBlockWidth), unitConvFactor).ToString(System.Globalization.CultureInfo.InvariantCulture) & delimitor & Math.Round(CDbl(mvarBlockHeight), unitConvFactor).ToString(System.Globalization.CultureInfo.InvariantCulture) & delimitor & Math.Round(CDbl(mvarBlockLength), unitConvFactor).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
 		Dim cavityObj As Cavity
 		Dim cnt As Short = 1
@@ -71,8 +71,8 @@ Partial Public Class Manifold
 			Dim yoff As String
 			If locY = 0 Then yoff = "" Else yoff = CStr(Math.Round(locY, unitConvFactor))
 
-			Dim cornDia As String
-			Dim cornDepth As String
+			Dim cornDia As String = ""
+			Dim cornDepth As String = ""
 			' And binds tighter than Or, so the nonzero Circle0Dia and Circle12Dia checks apply
 			' only to BH. CV and PORT always take the counterbore from Circle0.
 			If UCase(cavityObj.PortApplicationName) = "CV" Or UCase(cavityObj.PortApplicationName) = "PORT" Or UCase(cavityObj.PortApplicationName) = "BH" And cavityObj.ThreadPitch1 <> "" And EvaluateToDouble(cavityObj.Circle0Dia) <> 0 And EvaluateToDouble(cavityObj.Circle12Dia) <> 0 Then
@@ -117,7 +117,7 @@ Partial Public Class Manifold
 			Else
 				If EvaluateToDouble(cavityObj.Circle12Angle) >= 89 Then
 					keepChamfer = "Yes"
-				ElseIf EvaluateToDouble(cavityObj.Circle12Angle) < 89 Then
+				ElseIf cavityObj.Circle12Angle <> "" Then
 					keepChamfer = "No"
 				ElseIf EvaluateToDouble(cavityObj.Circle0Angle) >= 89 Then
 					keepChamfer = "Yes"
@@ -128,10 +128,10 @@ Partial Public Class Manifold
 				End If
 			End If
 
-			Dim threadDepth As String
+			Dim threadDepth As String = ""
 			' The thread depth is taken from Circle0Depth, and only when a thread pitch is set.
 			If cavityObj.ThreadPitch1 <> "" Then threadDepth = cavityObj.Circle0Depth
-			If EvaluateToDouble(threadDepth) = 0 Then threadDepth = "" Else threadDepth = CStr(Math.Round(CDbl(threadDepth), unitConvFactor))
+			If EvaluateToDouble(threadDepth) = 0 Then threadDepth = "" Else threadDepth = CStr(Math.Round(EvaluateToDouble(threadDepth), unitConvFactor))
 
 			' Columns: counter, machining id, face, type, x, y, counterbore diameter, counterbore
 			' depth, bottom diameter, bottom depth, chamfer flag, thread depth.
