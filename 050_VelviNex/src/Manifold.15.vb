@@ -110,7 +110,7 @@ Partial Public Class Manifold
             Rx = CirclePosX + StampTextWidth * 2.0#
             Ty = CirclePosY
 
-            If StampTextIntersectWithOtherEntities(Lx, Rx, By, Ty, CurrentCavFace, AttachedToCavity.CavityID, StampTextIndex) = False Then
+            If StampTextIntersectWithOtherEntities(Lx, Rx, Ty, By, CurrentCavFace, AttachedToCavity.CavityID, StampTextIndex) = False Then
                 GetModelPointFromLocalXY(LocX, LocY, LocZ, Lx, By, CurrentCavFace)
                 Exit Sub
             End If
@@ -217,15 +217,15 @@ Partial Public Class Manifold
         DistanceToTopLine = DistanceFromPointToLine(cx, cy, Lx, Ty, Rx, Ty)
         DistanceToLeftLine = DistanceFromPointToLine(cx, cy, Lx, By, Lx, Ty)
 
-        ' Returns True as soon as R is below the distance from (cx, cy) to any one side, and False
-        ' only when R reaches all four distances.
-        If R < DistanceToBottomLine Then
+        ' Returns True as soon as the distance from (cx, cy) to any one side is below R, and False
+        ' only when all four distances reach R.
+        If DistanceToBottomLine < R Then
             Return True
-        ElseIf R < DistanceToRightLine Then
+        ElseIf DistanceToRightLine < R Then
             Return True
-        ElseIf R < DistanceToTopLine Then
+        ElseIf DistanceToTopLine < R Then
             Return True
-        ElseIf R < DistanceToLeftLine Then
+        ElseIf DistanceToLeftLine < R Then
             Return True
         Else
             Return False
@@ -303,7 +303,7 @@ Partial Public Class Manifold
                 CZ = CDbl(CurrentBlockW - Y)
             Case "B"                       'this is the Back side
                 CX = CDbl(X)
-                CY = CDbl(-1.0# * Y)
+                CY = CDbl(CurrentBlockH - Y)
                 CZ = CDbl(0.0#)
             Case "F"                           'this is the Right Side
                 CX = CDbl(CurrentBlockL - X)
