@@ -108,7 +108,7 @@ Partial Public Class CavityLibrary
                     If CDia.Contains(",") Then
                         CDia = CDia.Replace(",", ".")
                     End If
-                    oReturnValue = Double.Parse(CDia)
+                    oReturnValue = Double.Parse(CDia, System.Globalization.CultureInfo.InvariantCulture)
                 Else
                     If Not IsNumeric(CDia) And InStr(CDia, "/") = 0 Then
                         oReturnValue = Double.Parse(CDia)
