@@ -948,7 +948,7 @@ Module MDataInterface
     Function GetConvertedValue(ByVal oValue As String, ByVal ConversionFactor As Double, ByVal UnitPrecision As Integer) As String
         If oValue <> "" Then
             oValue = oValue.Replace(",", ".")
-            Dim oTemp As Double = Math.Round(CDbl(oValue) * ConversionFactor, UnitPrecision)
+            Dim oTemp As Double = Math.Round(Double.Parse(oValue, System.Globalization.CultureInfo.InvariantCulture) * ConversionFactor, UnitPrecision)
             GetConvertedValue = GetRoundOFConvertedValue(oTemp)
         Else
         End If
