@@ -513,10 +513,9 @@ End Module
         Private Sub onIdle(ByVal sender As Object, ByVal e As System.EventArgs)
             RemoveHandler System.Windows.Forms.Application.Idle, AddressOf onIdle
             idleHandled = False
-            ' Traced cases: hidden, not rolled up before or now gives True Xor False, so the event
-            ' is raised; visible, rolled up at the hide and still rolled up gives True Xor True,
-            ' so it is not.
-            If (Visible = False Or wasRolledUp = True) Xor RolledUp = True Then
+            ' Traced cases: hidden gives True, rolled up or not, so the event is raised; visible,
+            ' rolled up at the hide and still rolled up gives True Xor True, so it is not.
+            If Visible = False OrElse (wasRolledUp = True Xor RolledUp = True) Then
                 OnPaletteSetClosed()
             End If
         End Sub
