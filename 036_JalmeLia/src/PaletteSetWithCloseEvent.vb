@@ -75,10 +75,10 @@ Public Class PaletteSetWithCloseEvent
         RemoveHandler Application.Idle, AddressOf onIdle
         idleHandled = False
 
-        ' Worked cases: closed while expanded gives (True Or False) Xor False = True. Rolling up
-        ' an expanded set gives (False Or False) Xor True = True. Hiding a visible set that was
-        ' already rolled up gives (False Or True) Xor True = False, so no event is raised.
-        If (Not Visible Or wasRolledUp) Xor RolledUp Then
+        ' Worked cases: closed, rolled up or not, gives True. Rolling up an expanded set gives
+        ' False Xor True = True. Hiding a visible set that was already rolled up gives
+        ' True Xor True = False, so no event is raised.
+        If Not Visible OrElse (wasRolledUp Xor RolledUp) Then
             OnPaletteSetClosed()
         End If
     End Sub
