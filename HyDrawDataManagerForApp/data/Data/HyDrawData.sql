@@ -101,6 +101,7 @@ CREATE TABLE PumpMount(PumpMountID INTEGER PRIMARY KEY, PumpMount TEXT);
 INSERT INTO PumpMount VALUES(1,'SAE A'),(2,'SAE B');
 CREATE TABLE MotorFrameSize(FrameSizeID INTEGER PRIMARY KEY, FrameSize TEXT);
 INSERT INTO MotorFrameSize VALUES(1,'IEC 100'),(2,'IEC 132');
+CREATE TABLE ComponentFrameSize(FrameSizeID INTEGER PRIMARY KEY, FrameSize TEXT);
 CREATE TABLE PumpMotorAdaptor(AdaptorID INTEGER PRIMARY KEY, ModelCode TEXT, PartNumber TEXT, Manufacturer TEXT, FrameSize TEXT, PumpMount TEXT, FTFLength REAL, ApplicationID INTEGER);
 INSERT INTO PumpMotorAdaptor VALUES(1,'BH-100A','600100','Acme Hydraulics','IEC 100','SAE A',120,1),(2,'BH-132B','600200','Acme Hydraulics','IEC 132','SAE B',150,1);
 CREATE TABLE Orifice(OrificeID INTEGER PRIMARY KEY, ComponentTypeID INTEGER, ApplicationID INTEGER, Diameter REAL, Description TEXT);
