@@ -115,9 +115,9 @@ Partial Public Class AddSymbol
             If PromptRes.Status = PromptStatus.OK Then
                 Dim ResValue As String
                 ResValue = PromptRes.StringResult
-                ' Only a result exactly equal to the literal "Plugged" marks the port plugged. Any
+                ' Only the localized Plugged keyword marks the port plugged. Any
                 ' other keyword leaves it open.
-                If ResValue.Equals("Plugged") Then
+                If ResValue.Equals(resMan.GetString("Plugged")) Then
                     isPortPlugged = True
                 End If
             Else
