@@ -388,7 +388,7 @@ Public Class CavityAddOns
     End Function
 
     ''' <summary>
-    ''' Returns an open reader the caller must close, or Nothing when the query fails. While the
+    ''' Returns an open reader the caller must close, and throws when the query fails. While the
     ''' reader is open the connection is busy with it, so no other command in this class can run
     ''' until it is closed.
     ''' </summary>
@@ -400,7 +400,7 @@ Public Class CavityAddOns
             oDataReader = oColumnOrRowCommand.ExecuteReader
             Return oDataReader
         Catch ex As Exception
-            Return Nothing
+            Throw New IO.FileNotFoundException("Error while reading data from Cavity Library." & vbCrLf & ex.Message)
         Finally
             oColumnOrRowCommand = Nothing
         End Try
@@ -433,7 +433,7 @@ Public Class CavityAddOns
 
             Dim lResult As Integer = oCmd.ExecuteNonQuery
             If lResult = 1 Then
-                oCmd.CommandText = "select @@identity as CavityOringID"
+                oCmd.CommandText = "select CavityOringID from CavityOringGrooves where OringIndex=? and LibraryCode=? and CavityIndex=? and FootprintIndex=?"
                 lRows = oCmd.ExecuteScalar
             End If
         Catch ex As Exception
@@ -878,8 +878,8 @@ Public Class CavityAddOns
     ''' <summary>
     ''' Reader-based variant that ignores the built-in flag. The array grows by one element per row
     ''' with ReDim Preserve, so three rows give lengths 1, 2 and 3 in turn. No rows leaves the
-    ''' caller's array as passed. If the query fails, GetDataReader returns Nothing and the Read
-    ''' call raises NullReferenceException. The reader is closed only after the loop, and until then
+    ''' caller's array as passed. If the query fails, GetDataReader throws FileNotFoundException
+    ''' with the provider message. The reader is closed only after the loop, and until then
     ''' the connection can run nothing else.
     ''' </summary>
     Sub GetAllUnderCutIndicesForACavity(ByRef oUnderCuts As String(), ByVal LibraryCode As Integer, ByVal CavityIndex As Integer)
@@ -945,7 +945,7 @@ Public Class CavityAddOns
     ''' one generic Exception about a cavity reference, and the provider's message is dropped.
     ''' </summary>
     Function DeleteSlot(ByVal SlotIndex As Integer) As Boolean
-        Dim bAns As Boolean = True
+        Dim bAns As Boolean = False
         Try
             DeleteSlotsMachiningInfo(SlotIndex)
             Dim strDeleteQuery As String = "Delete From Slots where SlotIndex = " & SlotIndex
@@ -1055,9 +1055,8 @@ Public Class CavityAddOns
     End Function
     ''' <summary>
     ''' Rewrites all five fields of one slot. SlotIndex goes into the SQL text and the values into
-    ''' positional parameters in SET order. Unlike InsertSlot, SlotID here passes through
-    ''' GetCultureDependentDoubleStringValue, so a numeric-looking ID such as "010" is stored as
-    ''' "10". Returns False when no row has that index.
+    ''' positional parameters in SET order. As in InsertSlot, SlotID is stored exactly as given.
+    ''' Returns False when no row has that index.
     ''' </summary>
     Function UpdateSlot(ByRef oSlotsInfo As SlotProperty, ByVal SlotIndex As Integer) As Boolean
         Dim bAns As Boolean = True
@@ -1066,7 +1065,7 @@ Public Class CavityAddOns
         Try
             Dim oCmd As OleDbCommand
             oCmd = New OleDbCommand(strSQL, oDatabaseconn)
-            oCmd.Parameters.AddWithValue("@SlotID", GetCultureDependentDoubleStringValue(oSlotsInfo.SlotID))
+            oCmd.Parameters.AddWithValue("@SlotID", oSlotsInfo.SlotID)
             oCmd.Parameters.Item("@SlotID").DbType = DbType.String
             If Not Common_Data.UseSqlConnection Then
                 oCmd.Parameters.AddWithValue("@SlotDiameter", GetCultureDependentDoubleStringValue(oSlotsInfo.SlotDiameter))
@@ -1111,13 +1110,16 @@ Public Class CavityAddOns
 
     ''' <summary>
     ''' Machining steps are deleted first because UnderCutsMachiningInfo has a foreign key on
-    ''' UnderCutIndex. The UnderCuts delete fails while any CavityUnderCuts row still references the
-    ''' index. That failure becomes a generic Exception after the machining steps are already gone.
+    ''' UnderCutIndex. An undercut that any CavityUnderCuts row still references is refused with a
+    ''' generic Exception before its machining steps are deleted.
     ''' Returns True only when exactly one row was removed.
     ''' </summary>
     Function DeleteUnderCut(ByVal UnderCutIndex As Integer) As Boolean
         Dim bAns As Boolean = False
         Try
+            If GetIntegerValueUsingCommandExecuteScalar("Select count(*) from CavityUnderCuts where UnderCutIndex = " & UnderCutIndex) > 0 Then
+                Throw New Exception("UnderCut cannot be deleted as it referenced by a Cavity.")
+            End If
             DeleteUnderCutsMachiningInfo(UnderCutIndex)
             Dim strDeleteQuery As String = "Delete From UnderCuts where UnderCutIndex = " & UnderCutIndex
             Dim ocmd As OleDbCommand = New OleDbCommand(strDeleteQuery, oDatabaseconn)
@@ -1130,8 +1132,7 @@ Public Class CavityAddOns
     End Function
     ''' <summary>
     ''' Deletes every cavity link of the library, not a single undercut, and the UnderCuts rows
-    ''' stay. True only when exactly one row went, so removing three links returns False even though
-    ''' all three are deleted. Failures become a generic Exception.
+    ''' stay. True when at least one row went. Failures become a generic Exception.
     ''' </summary>
     Function DeleteUnderCutFromCavityUndercuts(ByVal LibraryCodeIndex As Integer) As Boolean
         Dim bAns As Boolean = False
@@ -1139,7 +1140,7 @@ Public Class CavityAddOns
             Dim strDeleteQuery As String = "Delete From CavityUnderCuts where LibraryCode = " & LibraryCodeIndex
             Dim ocmd As OleDbCommand = New OleDbCommand(strDeleteQuery, oDatabaseconn)
             Dim iAns As Integer = ocmd.ExecuteNonQuery
-            If iAns = 1 Then bAns = True
+            If iAns >= 1 Then bAns = True
         Catch ex As Exception
             Throw New Exception("UnderCut cannot be deleted.")
         End Try
@@ -1331,13 +1332,16 @@ Public Class CavityAddOns
 #Region "O-Ring Grooves"
 
     ''' <summary>
-    ''' Machining steps go first because ORingMachiningInfo has a foreign key on OringIndex. The
-    ''' OringGrooves delete fails while CavityOringGrooves still links the O-ring. That failure
-    ''' becomes a generic Exception after the steps are already deleted.
+    ''' Machining steps go first because ORingMachiningInfo has a foreign key on OringIndex. An
+    ''' O-ring that CavityOringGrooves still links is refused with a generic Exception before the
+    ''' steps are deleted.
     ''' </summary>
     Function DeleteOringGroove(ByVal OringIndex As Integer) As Boolean
         Dim bAns As Boolean = False
         Try
+            If GetIntegerValueUsingCommandExecuteScalar("Select count(*) from CavityOringGrooves where OringIndex = " & OringIndex) > 0 Then
+                Throw New Exception("O-ring cannot be deleted as it referenced by a cavity.")
+            End If
             DeleteOringMachiningInfo(OringIndex)
             Dim strDeleteQuery As String = "Delete From OringGrooves where OringIndex = " & OringIndex
             Dim ocmd As OleDbCommand = New OleDbCommand(strDeleteQuery, oDatabaseconn)
