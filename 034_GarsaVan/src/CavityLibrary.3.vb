@@ -164,9 +164,9 @@ Partial Public Class CavityLibrary
             oCavity.MaxCircle12Dia = GetCultureDependentDoubleStringValue(oRow.Item("MaxCircle12Dia"))
         End If
 
-        ' This column has no null check. Any value that does not compare equal to False sets the
+        ' A null reads as False. Any other value that does not compare equal to False sets the
         ' flag to True.
-        If oRow.Item("IsDimensionedFromThisCav") = False Then
+        If IsDBNull(oRow.Item("IsDimensionedFromThisCav")) OrElse oRow.Item("IsDimensionedFromThisCav") = False Then
             oCavity.IsDimensionedFromThisCav = False
         Else
             oCavity.IsDimensionedFromThisCav = True
