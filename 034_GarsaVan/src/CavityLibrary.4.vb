@@ -252,12 +252,14 @@ Partial Public Class CavityLibrary
         Else
             oCavity.MaxCircle12Dia = Me.GetCultureDependentDoubleStringValue(oRow("MaxCircle12Dia"))
         End If
-        ' This column has no DBNull guard, unlike its neighbours. Any value that does not compare
+        ' A null leaves the flag as it is, like its neighbours. Any value that does not compare
         ' equal to False sets the flag to True.
-        If (oRow.Item("IsDimensionedFromThisCav") = False) Then
-            oCavity.IsDimensionedFromThisCav = False
-        Else
-            oCavity.IsDimensionedFromThisCav = True
+        If Not IsDBNull(oRow.Item("IsDimensionedFromThisCav")) Then
+            If (oRow.Item("IsDimensionedFromThisCav") = False) Then
+                oCavity.IsDimensionedFromThisCav = False
+            Else
+                oCavity.IsDimensionedFromThisCav = True
+            End If
         End If
 
         '#2880 flanged footprint index 
@@ -408,16 +410,17 @@ Partial Public Class CavityLibrary
         LibraryCode = CStr(oDS.Tables(0).Rows(0)("LibraryCode"))
 
         ' Any failure in undercut removal is swallowed, so the deletion continues regardless.
+        Dim oCAddOn As CavityAddOns = Nothing
         Try ' 2037
-            Dim oCAddOn As CavityAddOns
             oCAddOn = New CavityAddOns(dbPath, dbUnit)
             oCAddOn.DeleteUnderCutFromCavityUndercuts(CInt(LibraryCode)) 'getting error due to library code : Invalid cast from String
+        Catch ex As Exception
+
+        Finally
             If Not oCAddOn Is Nothing Then
                 oCAddOn.CloseConn()
                 oCAddOn = Nothing
             End If
-        Catch ex As Exception
-
         End Try
 
         ' A failure here aborts the whole deletion before the index row or tables are touched, so
