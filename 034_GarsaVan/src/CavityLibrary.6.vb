@@ -322,14 +322,16 @@ Partial Public Class CavityLibrary
                         ' IsDimensionedFromThisCav=True", which Access reads as a boolean
                         ' literal. The command runs directly through ExecuteNonQuery, not
                         ' through the adapter's Update.
-                        obj_dataAdapter.UpdateCommand = New OleDb.OleDbCommand("Update " & Trim(sFootPrintTable) & " Set IsDimensionedFromThisCav=" & True & " Where PortApplicationName=?", oDatabaseconn)
+                        obj_dataAdapter.UpdateCommand = New OleDb.OleDbCommand("Update " & Trim(sFootPrintTable) & " Set IsDimensionedFromThisCav=" & True & " Where PortApplicationName=? And CavityIndex=?", oDatabaseconn)
                         obj_dataAdapter.UpdateCommand.Parameters.AddWithValue("@PortApplicationName", odr.Item("PortApplicationName"))
+                        obj_dataAdapter.UpdateCommand.Parameters.AddWithValue("@CavityIndex", Trim(sCavityIndex))
                         obj_dataAdapter.UpdateCommand.ExecuteNonQuery()
                     End If
                 Else
                     If odr.Item("IsDimensionedFromThisCav") = True Then
-                        obj_dataAdapter.UpdateCommand = New OleDb.OleDbCommand("Update " & Trim(sFootPrintTable) & " Set IsDimensionedFromThisCav=" & False & " Where PortApplicationName=?", oDatabaseconn)
+                        obj_dataAdapter.UpdateCommand = New OleDb.OleDbCommand("Update " & Trim(sFootPrintTable) & " Set IsDimensionedFromThisCav=" & False & " Where PortApplicationName=? And CavityIndex=?", oDatabaseconn)
                         obj_dataAdapter.UpdateCommand.Parameters.AddWithValue("@PortApplicationName", odr.Item("PortApplicationName"))
+                        obj_dataAdapter.UpdateCommand.Parameters.AddWithValue("@CavityIndex", Trim(sCavityIndex))
                         obj_dataAdapter.UpdateCommand.ExecuteNonQuery()
                     End If
                 End If
