@@ -660,7 +660,7 @@ Partial Public Class CavityLibrary
 
     ''' <summary>
     ''' Treats column 0 of each caller row as a cavity name and writes the result into column 1. The
-    ''' result is True when exactly one row with that name is found in the combined cavity list. The
+    ''' result is True when at least one row with that name is found in the combined cavity list. The
     ''' method returns False only when an exception occurs. Rows handled before the exception keep
     ''' the values already written.
     ''' </summary>
@@ -680,7 +680,7 @@ Partial Public Class CavityLibrary
                     ' Doubling quotes keeps the name a single literal in the DataTable.Select
                     ' expression.
                     FiltredDataRows = AllCavities.Select("CavityName = '" & CurrentCavityName.Replace("'", "''") & "'", "CavityName ASC")
-                    If FiltredDataRows.Length = 1 Then
+                    If FiltredDataRows.Length > 0 Then
                         CavitiesDataTable.Rows(CurrentRow).Item(1) = True
                     Else
                         CavitiesDataTable.Rows(CurrentRow).Item(1) = False
