@@ -205,8 +205,8 @@ Partial Public Class CavityLibrary : Inherits IOException
     End Function
 
     ''' <summary>
-    ''' Runs a query on the shared connection and returns its open reader, or Nothing if the command
-    ''' throws. The caller owns the reader and must close it.
+    ''' Runs a query on the shared connection and returns its open reader; a failure is passed on
+    ''' to the caller. The caller owns the reader and must close it.
     ''' </summary>
     Private Function GetDataReaderReader(ByVal sqlCommandText As String) As OleDbDataReader
         Dim dbcmddatareader As OleDbCommand
@@ -216,7 +216,7 @@ Partial Public Class CavityLibrary : Inherits IOException
             dbdatareader = dbcmddatareader.ExecuteReader
             GetDataReaderReader = dbdatareader
         Catch ex As Exception
-            GetDataReaderReader = Nothing
+            Throw
         Finally
             dbcmddatareader = Nothing
         End Try
