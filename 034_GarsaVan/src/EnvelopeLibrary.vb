@@ -124,19 +124,18 @@ Public Class EnvelopeLibrary
         Dim oDataEnv As New DataSet
         oDataAdapterEnvelope.Fill(oDataEnv)
         Dim iEnvCnt As Integer = 0
-        ' The result depends on row count, not on the column's presence: an empty table gives
-        ' Nothing, read as False, and a missing column makes Fill throw.
-        If oDataEnv.Tables(0).Rows.Count > 0 Then
+        ' An empty table still gives True, and a missing column makes Fill throw.
+        If oDataEnv.Tables(0).Columns.Contains("EnvelopeType") Then
             Return True
         Else
             Return Nothing
         End If
     End Function
     Public Function AddNewColumnIfNotExist(ByVal ColumnName As String) As Boolean
-        Dim strSql As String = "select " & ColumnName & " from AssemblyEnvelope"
+        Dim strSql As String = "select count(" & ColumnName & ") from AssemblyEnvelope"
         Dim oobj As Object
-        ' A Nothing result, from a failed query or from ExecuteScalar finding no rows, leads on to
-        ' the ALTER; any other value, DBNull included, counts as the column existing.
+        ' A Nothing result, from a failed query, leads on to the ALTER; any other value counts as
+        ' the column existing.
         oobj = GetValueUsingCommandExecuteScalar(strSql)
         If Not oobj Is Nothing Then Return True
         ' Access receives the default Custom unquoted and the column as nullable, while SQL
@@ -187,7 +186,7 @@ Public Class EnvelopeLibrary
         newRow = oDataEnv.Tables(0).NewRow()
         ' Columns are filled by position, name into the second and data into the third, so this
         ' depends on the table's column order.
-        newRow.Item(1) = CStr(EnvName)
+        newRow.Item(1) = Trim(EnvName)
         newRow.Item(2) = CStr(EnvData)
         oDataEnv.Tables(0).Rows.Add(newRow)
         oDataAdapterEnvelope.Update(oDataEnv)
