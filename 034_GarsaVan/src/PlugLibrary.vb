@@ -145,13 +145,13 @@ CONNECT_DB:
         'Check cavityName is exist then update no need to add new entry
         If IsCavityExists(CavityName) Then
             dataAdapter = New OleDb.OleDbDataAdapter("Select * from ConPlugTable where CavityNames =?", oDatabaseconn)
-            dataAdapter.SelectCommand.Parameters.AddWithValue("CavityNames", If(CavityName, ""))
+            dataAdapter.SelectCommand.Parameters.AddWithValue("CavityNames", Trim(CavityName))
             dtset = New DataSet
             cmdbuilder = New OleDb.OleDbCommandBuilder(dataAdapter)
             dataAdapter.Fill(dtset, "ConPlugTable")
             Dim rw As DataRow = dtset.Tables("ConPlugTable").Rows(0)
             rw.Item("FolderID") = FolderID
-            rw.Item("CavityNames") = CavityName
+            rw.Item("CavityNames") = Trim(CavityName)
             ' The file name is stored with a leading backslash so that GetFilePath can join it
             ' straight onto the stored folder. For example, "D:\Plugs" and "\C1.prt" give
             ' "D:\Plugs\C1.prt".
@@ -167,7 +167,7 @@ CONNECT_DB:
             dataAdapter.Fill(dtset)
             Row = dtset.Tables(0).NewRow()
             Row("FolderID") = FolderID
-            Row("CavityNames") = CavityName
+            Row("CavityNames") = Trim(CavityName)
             Row("PlugModel") = "\" + FileName
             dtset.Tables(0).Rows.Add(Row)
             dataAdapter.Update(dtset)
@@ -216,13 +216,13 @@ CONNECT_DB:
         'Check cavityName is exist then update no need to add new entry
         If IsCavityExists(CavityName) Then
             dataAdapter = New OleDb.OleDbDataAdapter("Select * from ConPlugTable where CavityNames =?", oDatabaseconn)
-            dataAdapter.SelectCommand.Parameters.AddWithValue("CavityNames", If(CavityName, ""))
+            dataAdapter.SelectCommand.Parameters.AddWithValue("CavityNames", Trim(CavityName))
             dtset = New DataSet
             cmdbuilder = New OleDb.OleDbCommandBuilder(dataAdapter)
             dataAdapter.Fill(dtset, "ConPlugTable")
             Dim rw As DataRow = dtset.Tables("ConPlugTable").Rows(0)
             rw.Item("FolderID") = FolderID
-            rw.Item("CavityNames") = CavityName
+            rw.Item("CavityNames") = Trim(CavityName)
             ' The leading backslash keeps stored names in the same form as the other overload.
             rw.Item("PlugModel") = "\" + Filename
             dtset.Tables("ConPlugTable").Rows(0).ItemArray = rw.ItemArray
@@ -236,7 +236,7 @@ CONNECT_DB:
             dataAdapter.Fill(dtset)
             Row = dtset.Tables(0).NewRow()
             Row("FolderID") = FolderID
-            Row("CavityNames") = CavityName
+            Row("CavityNames") = Trim(CavityName)
             Row("PlugModel") = "\" + Filename
             dtset.Tables(0).Rows.Add(Row)
             dataAdapter.Update(dtset)
