@@ -33,7 +33,7 @@ Public Class SqlDataConnection
         If TypeOf SQLDbParam Is VESTMDToolsSqlSetting Then
             UseSqlConnection = UseSQLDB
         End If
-        If UseSqlConnection Then
+        If UseSqlConnection AndAlso SQLDbParam IsNot Nothing Then
             SqlInchDB = SQLDbParam.InchDatabase
             SqlMMDB = SQLDbParam.MMDatabase
             SqlCommonData = SQLDbParam.CommonDatabase
@@ -66,7 +66,7 @@ Public Class SqlDataConnection
         If TypeOf SqlDbParam Is VESTMDToolsSqlSetting Then
             UseSqlConnection = SqlDbParam.LibraryMode
         End If
-        If UseSqlConnection Then
+        If UseSqlConnection AndAlso SqlDbParam IsNot Nothing Then
             SqlInchDB = SqlDbParam.InchDatabase
             SqlMMDB = SqlDbParam.MMDatabase
             SqlCommonData = SqlDbParam.CommonDatabase
