@@ -84,9 +84,10 @@ Public Class SqlSettings
 
         Catch ex As Exception
             ' This per-user ApplicationData branch runs only if building the common path or the
-            ' FileExists test throws. Errors inside it are ignored, and ConfigFilePath keeps its
-            ' earlier value.
+            ' FileExists test throws. Errors inside it are ignored, and ConfigFilePath is the
+            ' per-user folder.
             Dim strAppPath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+            ConfigFilePath = strAppPath & strFolderPath
             Try
                 If (Not (IO.Directory.Exists(strAppPath & MDToolsFolderPath64))) Then
                     IO.Directory.CreateDirectory(strAppPath & strFolderPath)
