@@ -177,7 +177,7 @@ Public Class ToolLibrary
             EvaluateCircleDia = CDbl(sStr)
         ElseIf Not IsNumeric(sStr) Then
             If InStr(sStr, "/") = 0 Then
-                EvaluateCircleDia = Double.Parse(sStr)
+                EvaluateCircleDia = 0
             End If
             Dim aryStr() As String
             Dim sPart1 As String
