@@ -31,9 +31,9 @@ Public Class UpgradeDatabase
             libraryPath = Trim(txtLibraryPath.Text)
             ' The default backup folder is the library path plus the current day-month-year and
             ' hour-minute, so two runs in the same minute get the same name.
-            TxtBackupPath.Text = libraryPath & "\BackUp_" & System.DateTime.Now.ToString("ddMMyyyy") & "_" & System.DateTime.Now.ToString("hhmm")
+            TxtBackupPath.Text = libraryPath & "\BackUp_" & System.DateTime.Now.ToString("ddMMyyyy") & "_" & System.DateTime.Now.ToString("HHmm")
 
-            Dim oVCavity As CavityAddOns
+            Dim oVCavity As CavityAddOns = Nothing
             ' Any failure to open or query the INCH database is swallowed, so DatabaseUpgraded
             ' keeps the False value that the text change gave it.
             Try
@@ -50,6 +50,11 @@ Public Class UpgradeDatabase
                 End If
             Catch ex As Exception
 
+            Finally
+                If Not oVCavity Is Nothing Then
+                    oVCavity.CloseConn()
+                End If
+                oVCavity = Nothing
             End Try
 
         End If
@@ -74,7 +79,7 @@ Public Class UpgradeDatabase
             ' separator.
             libraryPath = UnqualifyPath(libraryPath)
             txtLibraryPath.Text = libraryPath
-            TxtBackupPath.Text = libraryPath & "\BackUp_" & System.DateTime.Now.ToString("ddMMyyyy") & "_" & System.DateTime.Now.ToString("hhmm")
+            TxtBackupPath.Text = libraryPath & "\BackUp_" & System.DateTime.Now.ToString("ddMMyyyy") & "_" & System.DateTime.Now.ToString("HHmm")
 
 
             'Check if the INCH database is upgraded to v7.4.5
@@ -505,7 +510,7 @@ Public Class UpgradeDatabase
                 For intCounter = 0 To x - 1
                     If Not StrArr(2) = "" Then
                         ReDim Preserve ORingData(intCounter)
-                        ORingData(intCounter) = Split(Split(StrArr(2), vbCrLf)(intCounter), vbTab)
+                        ORingData(intCounter) = Split(Split(StrArr(2), vbLf)(intCounter).TrimEnd(ControlChars.Cr), vbTab)
                     End If
                 Next
             End If
