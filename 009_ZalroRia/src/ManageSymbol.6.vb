@@ -413,7 +413,7 @@ Public Class PaletteSetWithCloseEvent
         idleHandled = False
 
         ' Detect if we need to fire for a 'close' or rolled-up state
-        If (Not MyBase.Visible Or wasRolledUp) Xor MyBase.RolledUp Then
+        If Not MyBase.Visible OrElse (wasRolledUp Xor MyBase.RolledUp) Then
             OnPaletteSetClosed()
         End If
     End Sub
