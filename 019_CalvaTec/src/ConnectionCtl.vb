@@ -150,8 +150,9 @@ Public Class ConnectionCtl
         Dim rFlagSize As New Size
         Dim nCounter As Integer
         Dim LineDesc As String
-        ' Both item lists are emptied, while LineTypDict is left as it is.
+        ' Both item lists and LineTypDict are emptied.
         Me.ConnectionLineType.Items.Clear()
+        Me.LineTypDict.Clear()
         Me.ConnectionLayer.Items.Clear()
         Using acTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction
             Try
@@ -320,6 +321,7 @@ Public Class ConnectionCtl
     Public Sub LoadConnectionLines(ByVal oConnData As ConnectionConfig.Connections, ByVal acDoc As Document)
         ' Any exception inside ends the whole load in the outer Catch: the remaining rows are not
         ' added and Isloadcomplete stays False.
+        Isloadcomplete = False
         Try
             If Not (Me.oImperial) Then
                 oUnit = "mm"
@@ -438,7 +440,7 @@ Public Class ConnectionCtl
 
                     ' If the display string is not among the column items, the first item is shown
                     ' instead.
-                    If Me.ConnectionLineType.Items.Contains(LineTypDict(oType.LinePattern.ToUpper)) Then
+                    If Me.LineTypDict.ContainsKey(oType.LinePattern.ToUpper) AndAlso Me.ConnectionLineType.Items.Contains(LineTypDict(oType.LinePattern.ToUpper)) Then
                         Me.DGVConnections.Rows(index).Cells("ConnectionLineType").Value = LineTypDict(oType.LinePattern.ToUpper)
                     Else
                         Me.DGVConnections.Rows(index).Cells("ConnectionLineType").Value = Me.ConnectionLineType.Items(0)
@@ -615,14 +617,15 @@ Public Class ConnectionCtl
         Next
     End Sub
     ''' <summary>
-    ''' Works in two passes. First, types missing from the grid are deleted from oConnData. Then
+    ''' Works in two passes. First, when the last load completed, types missing from the grid are
+    ''' deleted from oConnData. Then
     ''' each grid row either updates its existing type, matched by InternalName, or is added as a
     ''' new one. Any exception ends the save silently and leaves oConnData partly updated.
     ''' </summary>
     Public Sub SaveConnectionLines(ByRef oConnData As ConnectionConfig.Connections)
         Try
             If Not (oConnData Is Nothing) Then
-                Me.DeleteConnectionLines(oConnData)
+                If Isloadcomplete Then Me.DeleteConnectionLines(oConnData)
                 For nRow As Integer = 0 To DGVConnections.RowCount - 1
                     If oConnData.ConnectionExists(CStr(DGVConnections.Rows(nRow).Cells("InternalName").Value)) Then
 
@@ -1004,13 +1007,14 @@ Public Class ConnectionCtl
                                         End If
                                         ' When the linetype loads, the row shows its LineTypDict
                                         ' string if one exists. Otherwise it shows the bare
-                                        ' upper-case name, added as an item so the cell can hold
-                                        ' it; on this path that name is not added to LineTypDict.
+                                        ' upper-case name, registered in LineTypDict and inserted
+                                        ' before Others so the cell can hold it.
                                         If Me.LoadLineType(oData.Rows(nRow).Item(4).ToString.ToUpper, Core.Application.DocumentManager.MdiActiveDocument) Then
                                             If Me.LineTypDict.ContainsKey(oData.Rows(nRow).Item(4).ToString.ToUpper) Then
                                                 Me.DGVConnections.Rows(index).Cells("ConnectionLineType").Value = LineTypDict(oData.Rows(nRow).Item(4).ToString.ToUpper)
                                             Else
-                                                Me.ConnectionLineType.Items.Add(oData.Rows(nRow).Item(4).ToString.ToUpper)
+                                                Me.LineTypDict.Add(oData.Rows(nRow).Item(4).ToString.ToUpper, oData.Rows(nRow).Item(4).ToString.ToUpper)
+                                                Me.ConnectionLineType.Items.Insert(Me.ConnectionLineType.Items.Count - 1, oData.Rows(nRow).Item(4).ToString.ToUpper)
                                                 Me.DGVConnections.Rows(index).Cells("ConnectionLineType").Value = oData.Rows(nRow).Item(4).ToString.ToUpper
                                             End If
 
@@ -1079,7 +1083,8 @@ Public Class ConnectionCtl
                                         If Me.LineTypDict.ContainsKey(oData.Rows(nRow).Item(4).ToString.ToUpper) Then
                                             Me.DGVConnections.Rows(index).Cells("ConnectionLineType").Value = LineTypDict(oData.Rows(nRow).Item(4).ToString.ToUpper)
                                         Else
-                                            Me.ConnectionLineType.Items.Add(oData.Rows(nRow).Item(4).ToString.ToUpper)
+                                            Me.LineTypDict.Add(oData.Rows(nRow).Item(4).ToString.ToUpper, oData.Rows(nRow).Item(4).ToString.ToUpper)
+                                            Me.ConnectionLineType.Items.Insert(Me.ConnectionLineType.Items.Count - 1, oData.Rows(nRow).Item(4).ToString.ToUpper)
                                             Me.DGVConnections.Rows(index).Cells("ConnectionLineType").Value = oData.Rows(nRow).Item(4).ToString.ToUpper
                                         End If
                                     Else
@@ -1134,7 +1139,7 @@ Public Class ConnectionCtl
                                     ' mapped to itself, so SaveConnectionLines can turn it back
                                     ' into a linetype name.
                                     Me.LineTypDict.Add(oData.Rows(nRow).Item(4).ToString.ToUpper, oData.Rows(nRow).Item(4).ToString.ToUpper)
-                                    Me.ConnectionLineType.Items.Add(oData.Rows(nRow).Item(4).ToString.ToUpper)
+                                    Me.ConnectionLineType.Items.Insert(Me.ConnectionLineType.Items.Count - 1, oData.Rows(nRow).Item(4).ToString.ToUpper)
                                     Me.DGVConnections.Rows(index).Cells("ConnectionLineType").Value = oData.Rows(nRow).Item(4).ToString.ToUpper
                                 End If
 
