@@ -69,7 +69,7 @@ Public Class ConnectionConfig
 
     ''' <summary>
     ''' Any failure, such as a missing file or XML that does not match the Connections shape, is
-    ''' swallowed and replaced with an empty Connections whose ConnectionTypes array is Nothing.
+    ''' swallowed and replaced with an empty Connections whose ConnectionTypes array is empty.
     ''' </summary>
     Public Sub ReadConnectionLineProperty()
 
@@ -78,8 +78,9 @@ Public Class ConnectionConfig
 
         'To read the file, create a FileStream.      
         Dim fileName As String = mvarConnectionLineFile
+        Dim fs As StreamReader = Nothing
         Try
-            Dim fs As New StreamReader(fileName)
+            fs = New StreamReader(fileName)
 
             'Call the Deserialize method and cast to the object type.      
             mvarConnLineProps = CType(x.Deserialize(fs), Connections)
@@ -87,7 +88,9 @@ Public Class ConnectionConfig
             x = Nothing
             fs = Nothing
         Catch ex As Exception
+            If fs IsNot Nothing Then fs.Close()
             mvarConnLineProps = New Connections
+            mvarConnLineProps.ConnectionTypes = New ConnectionType() {}
         End Try
     End Sub
 
