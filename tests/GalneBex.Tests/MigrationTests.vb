@@ -71,6 +71,8 @@ Public Class MigrationTests
     Public Sub MigrateSettingsMergesThePreviousSettingsAndMarksTheMigration()
         Registry.SetValue(Install, "Location", "/opt/HyDraw 2019")
         File.WriteAllText(Path.Combine(OldDir, "ProxySettings.dat"), "1;proxy.local;8080")
+        File.WriteAllText(Path.Combine(OldDir, "DocSettings.xml"), "<DocSettings />")
+        File.WriteAllText(Path.Combine(NewDir, "DocSettings.xml"), "<DocSettings />")
         Dim Lines As XDocument = XDocument.Load(Path.Combine(OldDir, "ConnectionLineProperty.xml"))
         Lines.Descendants("Layer").First().Value = "OldPressure"
         Lines.Save(Path.Combine(OldDir, "ConnectionLineProperty.xml"))
@@ -94,6 +96,9 @@ Public Class MigrationTests
         Assert.Equal(2, NewParts.Elements("Format").Count())
         Assert.Equal("True", Registry.GetValue(Flag, "IsMigrated", Nothing))
         Assert.False(Directory.Exists(Path.Combine(NewDir, "BackUp")))
+        ' The writability probes leave both releases' DocSettings.xml as they were.
+        Assert.Equal("<DocSettings />", File.ReadAllText(Path.Combine(OldDir, "DocSettings.xml")))
+        Assert.Equal("<DocSettings />", File.ReadAllText(Path.Combine(NewDir, "DocSettings.xml")))
     End Sub
 
     <Fact>
