@@ -259,7 +259,7 @@ Partial Public Class NewfSettings
 
                     Dim CollectionLayer As New Dictionary(Of String, Integer)
 
-                    Dim CurColor As Color = Color.FromColorIndex(ColorMethod.ByColor, 30)
+                    Dim CurColor As Color = Color.FromColorIndex(ColorMethod.ByAci, 30)
 
                     Dim acLyrTblRec As New LayerTableRecord
                     acLyrTblRec.Name = "ISO_LIN_PRE"
@@ -271,7 +271,7 @@ Partial Public Class NewfSettings
                     objTrans.AddNewlyCreatedDBObject(acLyrTblRec, True)
                     CollectionLayer.Add("ISO_LIN_PRE", 30)
 
-                    CurColor = Color.FromColorIndex(ColorMethod.ByColor, 140)
+                    CurColor = Color.FromColorIndex(ColorMethod.ByAci, 140)
                     acLyrTblRec = New LayerTableRecord
                     acLyrTblRec.Name = "ISO_LIN_RES"
                     acLyrTblRec.Color = CurColor
@@ -281,7 +281,7 @@ Partial Public Class NewfSettings
                     objTrans.AddNewlyCreatedDBObject(acLyrTblRec, True)
                     CollectionLayer.Add("ISO_LIN_RES", 140)
 
-                    CurColor = Color.FromColorIndex(ColorMethod.ByColor, 30)
+                    CurColor = Color.FromColorIndex(ColorMethod.ByAci, 30)
                     acLyrTblRec = New LayerTableRecord
                     acLyrTblRec.Name = "ISO_LIN_CON"
                     acLyrTblRec.Color = CurColor
@@ -305,7 +305,7 @@ Partial Public Class NewfSettings
                     objTrans.AddNewlyCreatedDBObject(acLyrTblRec, True)
                     CollectionLayer.Add("ISO_LIN_CON", 30)
 
-                    CurColor = Color.FromColorIndex(ColorMethod.ByColor, 140)
+                    CurColor = Color.FromColorIndex(ColorMethod.ByAci, 140)
                     acLyrTblRec = New LayerTableRecord
                     acLyrTblRec.Name = "ISO_LIN_DRA"
                     acLyrTblRec.Color = CurColor
@@ -326,7 +326,7 @@ Partial Public Class NewfSettings
 
                     acLineTypTbl.Dispose()
 
-                    CurColor = Color.FromColorIndex(ColorMethod.ByColor, 70)
+                    CurColor = Color.FromColorIndex(ColorMethod.ByAci, 70)
                     acLyrTblRec = New LayerTableRecord
                     acLyrTblRec.Name = "ISO_LIN_WOR"
                     acLyrTblRec.Color = CurColor
