@@ -540,7 +540,7 @@ Public Class CUtility
     End Property
     Public ReadOnly Property PI() As String
         Get
-            Return 22 / 7
+            Return Math.PI
         End Get
     End Property
     Public Property UseMDToolsData() As Boolean
@@ -2047,7 +2047,7 @@ Public Class CUtility
                     Return CStr(FirstPart & SecPartID.ToString())
                 Else
                     SecPartID = SecPartID + 1
-                    Return CStr(FirstPart & SecPartID.ToString())
+                    Return CStr(FirstPart & SecPartID.ToString().PadLeft(If(SecondPart.StartsWith("0"), SecondPart.Length, 0), "0"c))
                 End If
             Else
                 SecPartID = Convert.ToInt32(Convert.ToChar(SecondPart))
