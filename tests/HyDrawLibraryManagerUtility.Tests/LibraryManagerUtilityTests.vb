@@ -32,6 +32,7 @@ Public Class LibraryManagerUtilityTests
     <InlineData("", "1")>
     <InlineData("7", "8")>
     <InlineData("AB12", "AB13")>
+    <InlineData("AB009", "AB010")>
     Public Sub ItemIDsCountOn(current As String, expected As String)
         Assert.Equal(expected, CUtility.GetNewItemID(current))
     End Sub
