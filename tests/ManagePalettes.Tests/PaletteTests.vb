@@ -170,6 +170,25 @@ Public Class PaletteTests
         Assert.Equal(2, Found.Where(Function(f) f.StartsWith("BlockReference PORT")).Count())
     End Sub
 
+    <Fact>
+    Public Sub ManageSubSystems_AFolderDroppedOnAFolderBelowItsChildStaysWhereItIs()
+        Dim oHost As AcadHost.Host = StartHost("")
+        oHost.Execute("JalnoVikManageSubSystems")
+        Dim oTree As TreeView = Field(Of TreeView)(DrareRix.VESTCommands.mypalete, "TreeViewComponent")
+        Dim oFolder As TreeNode = oTree.Nodes(0)
+        Dim oGrandchild As TreeNode = oFolder.Nodes.Add("11", "Small").Nodes.Add("12", "Tandem")
+        oGrandchild.Parent.Tag = "11" : oGrandchild.Tag = "12"
+        oFolder.ExpandAll()
+        Dim Over As Drawing.Point = oTree.PointToScreen(New Drawing.Point(oGrandchild.Bounds.X + 2, oGrandchild.Bounds.Y + 2))
+        Dim Drop As New DragEventArgs(New DataObject(oFolder), 0, Over.X, Over.Y, DragDropEffects.Move, DragDropEffects.Move)
+        HostDialogs.Dialogs.Attach(Function() Nothing, New StringWriter(), Sub(l) Return) ' its question and message take their default button
+        Handle(DrareRix.VESTCommands.mypalete, "TreeViewComponent_DragOver", oTree, Drop)
+        Handle(DrareRix.VESTCommands.mypalete, "TreeViewComponent_DragDrop", oTree, Drop)
+        HostDialogs.Dialogs.Detach()
+        oHost.Stop()
+        Assert.Same(oFolder, oTree.Nodes(0)) ' refused: it would hang below its own grandchild, out of the tree
+    End Sub
+
     ''' <summary>FAssignOrifice keeps the disc chosen for a port symbol as the drawing's port shape.</summary>
     <Fact>
     Public Sub AssignOrifice_SavesAPortSymbolsDiscAsThePortShapeOfTheDrawing()
