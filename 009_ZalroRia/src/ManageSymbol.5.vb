@@ -453,9 +453,9 @@ Partial Public Class ManageSymbol
                     item = Me.ListViewExplorer.SelectedItems(0)
                     Dim arraySymbolPath() As String = ListViewExplorer.SelectedItems(0).Tag.ToString.Split("@")
                     ' Unlike GetSymbolPath, this path always uses the folder layout; the preview
-                    ' path is made by replacing every "dwg" in it with "gif".
+                    ' path uses the same layout with "gif".
                     symbolPath = oUtility.SymbolLibraryPath + arraySymbolPath(2) + "\" + arraySymbolPath(0) + "\" + arraySymbolPath(0) + "dwg\" + arraySymbolPath(1) + ".dwg"
-                    symbolPathGif = symbolPath.Replace("dwg", "gif")
+                    symbolPathGif = oUtility.SymbolLibraryPath + arraySymbolPath(2) + "\" + arraySymbolPath(0) + "\" + arraySymbolPath(0) + "gif\" + arraySymbolPath(1) + ".gif"
                     DrawingName = arraySymbolPath(1)
 
                     Dim objlibray As New TalvaBex.HyDrawGenData
