@@ -443,7 +443,7 @@ Partial Public Class ManageSymbol
                 StrSymbolName = selectedItemData(1)
                 mvrDrawingName = selectedSymbolPath
                 'build gif file path
-                strGifFilename = selectedSymbolPath.Replace("dwg", "gif")
+                strGifFilename = oUtility.SymbolLibraryPath + selectedItemData(2).Trim + "\" + selectedItemData(0) + "\" + selectedItemData(0) + "gif\" + selectedItemData(1) + ".gif"
                 ' Both the drawing and its preview must exist before anything is opened.
                 If System.IO.File.Exists(strGifFilename) And System.IO.File.Exists(mvrDrawingName) Then
                     Dim oData As New TalvaBex.HyDrawGenData
