@@ -53,10 +53,9 @@ Partial Public Class ManagePort
             StrSymbolName = strTag(1)
 
             mvrDrawingName = strDrawingName
-            ' Replace changes every case-sensitive "dwg", so both the folder and the extension
-            ' switch: "...\Valves\dwg\Flange.dwg" becomes "...\Valves\gif\Flange.gif". It also
-            ' changes any "dwg" inside the library path or the symbol name.
-            strGifFilename = strDrawingName.Replace("dwg", "gif")
+            ' The preview has the same layout: "...\Valves\dwg\Flange.dwg" pairs with
+            ' "...\Valves\gif\Flange.gif".
+            strGifFilename = TopLevelLibraryPath & strTag(2).Trim & "\gif\" & strTag(1) & ".gif"
 
             If Not File.Exists(strDrawingName) Then
                 MsgBox(resManager.GetString("DrawingFileNotExistOrUsingEvalVersion"), MsgBoxStyle.OkOnly, strCaption)
