@@ -358,10 +358,10 @@ Partial Public Class ManagePort
                             ' This path is always built in the folder form, whether or not the
                             ' Tag's first part is empty.
                             strSymbolPath = strTopLibraryPath + "\" + strArr(0) + "\" + strArr(0) + "dwg\" + strArr(1) + ".dwg"
-                            ' Every "dwg" in the path turns into "gif", so
-                            ' "...\Valves\Valvesdwg\Gate.dwg" becomes
+                            ' The preview has the same layout, so
+                            ' "...\Valves\Valvesdwg\Gate.dwg" pairs with
                             ' "...\Valves\Valvesgif\Gate.gif".
-                            strImagePath = strSymbolPath.Replace("dwg", "gif")
+                            strImagePath = strTopLibraryPath + "\" + strArr(0) + "\" + strArr(0) + "gif\" + strArr(1) + ".gif"
                             Dim Name As String = strArr(1)
                             Try
                                 'Delete symbol file and image file
