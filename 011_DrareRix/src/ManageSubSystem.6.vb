@@ -100,13 +100,17 @@ Partial Public Class ManageSubSystem
             BoundTop = PortBlockRef.GeometryExtentsBestFit.MaxPoint.TransformBy(BlkRef.BlockTransform).Y
             BoundBottom = PortBlockRef.GeometryExtentsBestFit.MinPoint.TransformBy(BlkRef.BlockTransform).Y
 
-            ' For any positive rotation the top and bottom bounds are swapped by arithmetic: with
-            ' top 10 and bottom 4, top becomes 14, bottom 10, then top 4. Left and right are not
-            ' swapped.
-            If BlkRef.Rotation > 0 Then
+            ' Bounds that the rotation leaves inverted are swapped by arithmetic, per axis: with
+            ' top 4 and bottom 10, top becomes 14, bottom 4, then top 10.
+            If BoundTop < BoundBottom Then
                 BoundTop = BoundBottom + BoundTop
                 BoundBottom = BoundTop - BoundBottom
                 BoundTop = BoundTop - BoundBottom
+            End If
+            If BoundRight < BoundLeft Then
+                BoundRight = BoundLeft + BoundRight
+                BoundLeft = BoundRight - BoundLeft
+                BoundRight = BoundRight - BoundLeft
             End If
 
             ' The port name is the fourth attribute of the port block; a port with fewer than four
