@@ -1992,13 +1992,17 @@ L1:
             BottomYValue = MainEntity.GeometryExtentsBestFit().MinPoint.TransformBy(BlkRef.BlockTransform).Y
 
             ''// If block reference port symbol is rotated
-            If BlkRef.Rotation > 0 Then
-                ' Swaps the two values without a temporary whenever the rotation is positive. With
-                ' top 10 and bottom 4, top becomes 14 and bottom 10, then top becomes 4, so the
-                ' values end swapped.
+            If TopYvalue < BottomYValue Then
+                ' Swaps the two values without a temporary when the rotation left them inverted. With
+                ' top 4 and bottom 10, top becomes 14 and bottom 4, then top becomes 10.
                 TopYvalue = BottomYValue + TopYvalue
                 BottomYValue = TopYvalue - BottomYValue
                 TopYvalue = TopYvalue - BottomYValue
+            End If
+            If RightXvalue < LeftXvalue Then
+                RightXvalue = LeftXvalue + RightXvalue
+                LeftXvalue = RightXvalue - LeftXvalue
+                RightXvalue = RightXvalue - LeftXvalue
             End If
             ''//To Verify whether the PortSymbol has PORT_NAME attribute Definition
             Dim blkReferenceId As ObjectId = MainEntity.AttributeCollection.Item(3)
