@@ -26,8 +26,8 @@ Public Class SaveForm
     Public Shared CurrentlyProcessing As Boolean = False
     ''' <summary>
     ''' Target of every lock and transaction in this class. It starts as the drawing passed in, is
-    ''' replaced by the document events, and is replaced again by the drawing that
-    ''' SaveImageAfterEdit opens.
+    ''' replaced by the document events, set back to the drawing passed in (BaseDoc) by save and
+    ''' discard, and is replaced again by the drawing that SaveImageAfterEdit opens.
     ''' </summary>
     Dim oActiveDocument As Document
     Dim oDocsManager As DocumentCollection
@@ -286,6 +286,7 @@ Public Class SaveForm
         ' Detached so that closing the edited drawing below does not close this form partway
         ' through. It is attached again at the end only if a document is still active.
         RemoveHandler oDocsManager.DocumentDestroyed, AddressOf oDocsManager_DocumentToBeDestroyed
+        oActiveDocument = BaseDoc
         If Not oActiveDocument Is Nothing Then
             ' With no command running, the drawing is saved under ManageSubSystem.mvrDrawingName
             ' and closed directly. Otherwise two Chr(3) characters and _CLOSE are queued through
@@ -777,6 +778,7 @@ Public Class SaveForm
     ''' DocumentDestroyed handler attached.
     ''' </summary>
     Private Sub DiscardChanges()
+        oActiveDocument = BaseDoc
         If Not oActiveDocument Is Nothing Then
             If oActiveDocument.CommandInProgress = "" Then
                 DocumentExtension.CloseAndDiscard(oActiveDocument)
