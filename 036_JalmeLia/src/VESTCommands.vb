@@ -215,6 +215,7 @@ Public Class VESTCommands
                 End If
 
             End If
+            Return True
         Catch ex As System.Exception
 
         End Try
