@@ -116,7 +116,7 @@ Public Class ConnectionDocCtl1
         End If
     End Sub
     ''' <summary>
-    ''' Any exception ends loading at the failing line with no message, and the fields after it keep
+    ''' Any exception ends loading at the failing line and shows its message, and the fields after it keep
     ''' their previous contents.
     ''' </summary>
     Public Sub LoadConnectionDocData()
@@ -145,7 +145,7 @@ Public Class ConnectionDocCtl1
             GroupLine2.Caption = resManager.GetString("LineIdProperties")
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgCaption)
         End Try
 
     End Sub
