@@ -38,8 +38,10 @@ Public Class DSelectPartColumns
         Me.CheckedListBox1.DisplayMember = "DisplayName"
         Me.CheckedListBox1.ValueMember = "InternalName"
         ' Nothing or empty-named entries are skipped, and Exit For stops at the first match. The
-        ' Quantity test sits inside this loop, so if the property table has no rows, the Quantity
-        ' box stays unticked even when "Quantity" was selected.
+        ' Quantity box is ticked by its own pass over the selected columns, whatever the table holds.
+        For count As Integer = 0 To selColumns.Length - 1
+            If selColumns(count) IsNot Nothing AndAlso selColumns(count).InternalName = "Quantity" Then ChkQuantity.Checked = True
+        Next
         For counter As Integer = 0 To CheckedListBox1.Items.Count - 1
             For count As Integer = 0 To selColumns.Length - 1
                 If selColumns(count) Is Nothing Then Continue For
