@@ -69,8 +69,8 @@ Public Class DSelectPortColumns
         SendMessageByNum(Me.chkListDesignProps.Handle, lB_SETITEMHEIGHT, 0, myFontHeight)
     End Sub
     ''' <summary>
-    ''' Both lists come from the general data object, which is opened first and disposed after both
-    ''' are filled.
+    ''' Both lists come from the general data object, which is opened first and disposed once loading
+    ''' ends, whether it succeeded or not.
     ''' </summary>
     Private Sub LoadPipe_TubeModel_DesignProperties(Listname As String)
         Dim modelStr As String = String.Empty
@@ -124,9 +124,10 @@ Public Class DSelectPortColumns
                     End If
                 Next
             Next
-            CommonFunc.DisposeHyDrawGenData()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            CommonFunc.DisposeHyDrawGenData()
         End Try
 
     End Sub
@@ -135,8 +136,9 @@ Public Class DSelectPortColumns
     ''' both lists.
     ''' </summary>
     Private Overloads Sub LoadPortModel_DesignProperties()
+        Dim objPortData As ExternalPortData = Nothing
         Try
-            Dim objPortData As New ExternalPortData
+            objPortData = New ExternalPortData
             Dim DT As DataTable = objPortData.GetProperties
             If DT IsNot Nothing Then
                 If DT.Rows.Count > 0 Then
@@ -172,11 +174,14 @@ Public Class DSelectPortColumns
                     End If
                 Next
             Next
-            ' The port data object is disposed only after both lists are filled and checked.
-            objPortData.Dispose()
-            objPortData = Nothing
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            ' The port data object is disposed once loading ends, whether it succeeded or not.
+            If objPortData IsNot Nothing Then
+                objPortData.Dispose()
+                objPortData = Nothing
+            End If
         End Try
 
     End Sub
@@ -209,11 +214,10 @@ Public Class DSelectPortColumns
     End Sub
 
     ''' <summary>
-    ''' Counts checked items in this list only, so the state of the design list has no effect on
-    ''' this handler.
+    ''' Counts checked items in both lists, so a selection in either list keeps OK enabled.
     ''' </summary>
     Private Sub CheckedListBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CheckedListBox1.SelectedIndexChanged
-        If Me.CheckedListBox1.CheckedItems.Count > 0 Then
+        If Me.CheckedListBox1.CheckedItems.Count > 0 OrElse Me.chkListDesignProps.CheckedItems.Count > 0 Then
             Me.OK_Button.Enabled = True
         Else
             Me.OK_Button.Enabled = False
@@ -229,10 +233,10 @@ Public Class DSelectPortColumns
     End Sub
 
     ''' <summary>
-    ''' Mirrors the model list rule, counting only design entries.
+    ''' Mirrors the model list rule, counting checked items in both lists.
     ''' </summary>
     Private Sub chkListDesignProps_SelectedIndexChanged(sender As Object, e As EventArgs) Handles chkListDesignProps.SelectedIndexChanged
-        If chkListDesignProps.CheckedItems.Count > 0 Then
+        If chkListDesignProps.CheckedItems.Count > 0 OrElse Me.CheckedListBox1.CheckedItems.Count > 0 Then
             Me.OK_Button.Enabled = True
         Else
             Me.OK_Button.Enabled = False
