@@ -379,7 +379,7 @@ Public Class DataPathCtl
                 opUtility.LocalSQLSubSystemLibrary = opUtility.SubSystemDataPath
                 opUtility.LocalSQLSymbolLibrary = opUtility.SQLSymbolLibrary
                 opUtility.LocalSQLEnableLibraryModification = opUtility.SQLEnableLibraryModification
-                opUtility.IsLocalData = True
+                opUtility.IsSQLLocalData = True
             Else
                 opUtility.CorporateSQLServerName = opUtility.SQLServerName
                 opUtility.CorporateSQLUserName = opUtility.SQLUserName
@@ -388,11 +388,12 @@ Public Class DataPathCtl
                 opUtility.CorporateSQLSubSystemLibrary = opUtility.SubSystemDataPath
                 opUtility.CorporateSQLSymbolLibrary = opUtility.SQLSymbolLibrary
                 opUtility.CorporateSQLEnableLibraryModification = opUtility.SQLEnableLibraryModification
-                opUtility.IsLocalData = False
+                opUtility.IsSQLLocalData = False
             End If
             opUtility.SaveConfigFile("")
             opUtility = Nothing
         Catch Ex As Exception
+            MsgBox(Ex.Message, , msgCaption)
         End Try
     End Sub
 
@@ -424,6 +425,7 @@ Public Class DataPathCtl
             opUtility = Nothing
 
         Catch Ex As Exception
+            MsgBox(Ex.Message, , msgCaption)
         End Try
     End Sub
 
@@ -539,6 +541,7 @@ Public Class DataPathCtl
 
             End If
         Catch Ex As Exception
+            MsgBox(Ex.Message, , msgCaption)
         End Try
     End Sub
 
