@@ -72,8 +72,8 @@ Public Class ERPPropertiesList
     ''' with the new entry at 3. Existing entries keep their order.
     ''' </summary>
     Public Sub AddColumn(ByVal oCol As ERPProperty)
-        Dim l As Integer = PropertiesField.Length
-        ReDim Preserve PropertiesField(PropertiesField.Length)
+        Dim l As Integer = If(PropertiesField Is Nothing, 0, PropertiesField.Length)
+        ReDim Preserve PropertiesField(l)
         PropertiesField(l) = oCol
     End Sub
 End Class
