@@ -95,7 +95,7 @@ Public Class ERPSettingsCtl
             ' the current UI culture.
             If tempUrlParts(0).ToUpper(oCultureInfo) <> "http".ToUpper(oCultureInfo) And _
                tempUrlParts(0).ToUpper(oCultureInfo) <> "https".ToUpper(oCultureInfo) Then
-                path = path.Replace(tempUrlParts(0), "http://")
+                path = "http" + path.Substring(tempUrlParts(0).Length)
             End If
         Else
             'To handle www instead of protocol
@@ -229,7 +229,7 @@ Public Class ERPSettingsCtl
             Exit Sub
         End If
         ' oExcelTable comes from the last sheet read; its count includes the header row.
-        If oExcelTable.Rows.Count = 0 Then
+        If oExcelTable.Rows.Count <= 1 Then
             MsgBox(resManager.GetString("ThereIsNoModelInTheSelectedSheet"), MsgBoxStyle.OkOnly, Me.Text)
             Exit Sub
         End If
@@ -315,7 +315,7 @@ Public Class ERPSettingsCtl
             If DataGridViewMapProp.Rows.Count > 0 Then
                 oPropertiesList = New ERPPropertiesList
                 Dim oERPProperty As ERPProperty
-                Dim oERPPropsArray(DataGridViewMapProp.Rows.Count) As ERPProperty
+                Dim oERPPropsArray(DataGridViewMapProp.Rows.Count - 1) As ERPProperty
                 For iRow As Integer = 0 To DataGridViewMapProp.Rows.Count - 1
                     ' Every row needs a non-empty mapped value; the first unmapped row shows a
                     ' message and leaves without saving anything.
@@ -406,9 +406,11 @@ Public Class ERPSettingsCtl
         Try
             Dim DeSerializer As New Xml.Serialization.XmlSerializer(GetType(ERPPropertiesList))
             Dim XmlPath = GetXMLPath(TxtLocalERPPath.Text)
-            Dim tr As New IO.StreamReader(XmlPath, System.Text.Encoding.UTF8)
-            Dim PropList As ERPPropertiesList = DirectCast(DeSerializer.Deserialize(tr), ERPPropertiesList)
-            tr.Close()
+            Dim PropList As ERPPropertiesList
+            Using tr As New IO.StreamReader(XmlPath, System.Text.Encoding.UTF8)
+                PropList = DirectCast(DeSerializer.Deserialize(tr), ERPPropertiesList)
+                tr.Close()
+            End Using
             DeSerializer = Nothing
             Return PropList
 
@@ -551,10 +553,12 @@ Public Class ERPSettingsCtl
             End If
 
         Catch ex As Exception
-
+            strArrayColumnHeaders = Nothing
+            ChkListBoxSelectColumn.Items.Clear()
+            MsgBox(resManager.GetString("FollowingErrorOccurredWhileOpeningExcel") & Environment.NewLine & ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' The workbook is closed whether or not the read succeeded, and any exception above is
-            ' swallowed, leaving the table as far as it got.
+            ' The workbook is closed whether or not the read succeeded; any exception above is
+            ' reported and the headers and column checklist are cleared.
             If oXLSWorkBook IsNot Nothing Then
                 oXLSWorkBook.Close()
             End If
@@ -683,10 +687,9 @@ Public Class ERPSettingsCtl
 
     ''' <summary>
     ''' Lets the user pick a workbook, saves its path and a companion ERPServiceConfiguration.xml
-    ''' path in the settings, returns to the column page and loads the sheet list off the calling
-    ''' thread.
+    ''' path in the settings, returns to the column page and loads the sheet list.
     ''' </summary>
-    Private Async Sub BtnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBrowse.Click
+    Private Sub BtnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBrowse.Click
         Try
             OpenFileDialog1.Filter = "Excel File (*.xls;*.xlsx)|*.xls;*.xlsx"
             OpenFileDialog1.Title = resManager.GetString("SelectLocalExcelErpPath")
@@ -715,9 +718,9 @@ Public Class ERPSettingsCtl
                 LblUpdateMsg.Visible = False
                 TTLabelPath.Hide(LblUpdateMsg)
                 PbUpdateMsg.Visible = False
-                ' After the Await, execution resumes on the UI thread, where the selection button
-                ' is enabled only if columns were found.
-                Await Task.Run(AddressOf PopulateSheetsList)
+                ' The sheet list is loaded on the UI thread, and the selection button is then
+                ' enabled only if columns were found.
+                PopulateSheetsList()
                 If ChkListBoxSelectColumn.Items.Count = 0 Then
                     BtnSelection.Enabled = False
                 Else
@@ -731,9 +734,9 @@ Public Class ERPSettingsCtl
 
     ''' <summary>
     ''' Sizes the control for the current DPI, shows the column page and, when a path is stored,
-    ''' loads its sheets in the background.
+    ''' loads its sheets.
     ''' </summary>
-    Private Async Sub ERPSettingsCtl_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub ERPSettingsCtl_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.Height = ChangeDimValueAccordingToDPI(410, Me)
         Me.Width = ChangeDimValueAccordingToDPI(620, Me)
         Me.Text = resManager.GetString("HydrawUpdateFromExcelInterfaceManager")
@@ -751,7 +754,7 @@ Public Class ERPSettingsCtl
         ' the checklist empty and the selection button disabled.
         TxtLocalERPPath.Text = CommonFunc.oUtility.ERPPath
         If TxtLocalERPPath.Text <> String.Empty Then
-            Await Task.Run(AddressOf PopulateSheetsList)
+            PopulateSheetsList()
         End If
         If ChkListBoxSelectColumn.Items.Count = 0 Then
             BtnSelection.Enabled = False
