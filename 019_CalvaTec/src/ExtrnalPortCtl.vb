@@ -37,6 +37,7 @@ Public Class ExtrnalPortCtl
         Try
             Dim dest As Graphics = CreateGraphics()
             Dim scale As Single = dest.DpiX / 96.0F
+            dest.Dispose()
             Dim newSize As Size = ScaleSizeDown(image.Size, scale)
             Dim bitmap As New Bitmap(newSize.Width, newSize.Height)
             Using g As Graphics = Graphics.FromImage(bitmap)
@@ -120,6 +121,7 @@ Public Class ExtrnalPortCtl
 
                     Dim grD As Graphics = Graphics.FromImage(bm)
                     grD.DrawImage(imag, New Point(0, 0))
+                    grD.Dispose()
                     ' With no argument, MakeTransparent makes the colour of the bottom-left pixel
                     ' transparent throughout the bitmap.
                     bm.MakeTransparent()
@@ -144,6 +146,7 @@ Public Class ExtrnalPortCtl
 
                     Dim grD As Graphics = Graphics.FromImage(bm)
                     grD.DrawImage(imag, New Point(0, 0))
+                    grD.Dispose()
                     bm.MakeTransparent()
 
                     cbi = New ComboImage("00148Elipse", bm)
@@ -167,6 +170,7 @@ Public Class ExtrnalPortCtl
 
                     Dim grD As Graphics = Graphics.FromImage(bm)
                     grD.DrawImage(imag, New Point(0, 0))
+                    grD.Dispose()
                     bm.MakeTransparent()
 
                     cbi = New ComboImage("00148Rectangle", bm)
@@ -189,6 +193,7 @@ Public Class ExtrnalPortCtl
 
                     Dim grD As Graphics = Graphics.FromImage(bm)
                     grD.DrawImage(imag, New Point(0, 0))
+                    grD.Dispose()
                     bm.MakeTransparent()
 
                     cbi = New ComboImage("00148Square", bm)
@@ -210,6 +215,7 @@ Public Class ExtrnalPortCtl
 
                     Dim grD As Graphics = Graphics.FromImage(bm)
                     grD.DrawImage(imag, New Point(0, 0))
+                    grD.Dispose()
                     bm.MakeTransparent()
 
                     cbi = New ComboImage("00148D Line", bm)
@@ -237,6 +243,8 @@ Public Class ExtrnalPortCtl
 
                         Dim grD As Graphics = Graphics.FromImage(bm)
                         grD.DrawImage(imag, New Point(0, 0))
+                        grD.Dispose()
+                        imag.Dispose()
                         bm.MakeTransparent()
                         cbi = New ComboImage(aryFi(i).Name.Replace(".gif", ""), bm)
                         .Items.Add(cbi)
