@@ -237,11 +237,11 @@ Partial Friend Class FSettings
 
     ''' <summary>
     ''' Returns True when the name belongs to the default catalog search properties or already
-    ''' appears as a Tag in column 0. The default check is a substring test on the joined list, so a
-    ''' name such as "Family" also counts as existing.
+    ''' appears as a Tag in column 0. The default check compares whole names from the joined list, so
+    ''' a name such as "Family" does not count as existing.
     ''' </summary>
     Private Function IsExistinDGV(ByVal InternalName As String) As Boolean
-        If "ModelCode,BaseFamily,Manufacturer,PartNumber".Contains(InternalName) Then
+        If Array.IndexOf("ModelCode,BaseFamily,Manufacturer,PartNumber".Split(","c), InternalName) >= 0 Then
             'Can not add those properties as they are default properties to search the catalog.
             Return True
         Else
@@ -434,6 +434,10 @@ Partial Friend Class FSettings
     ''' supplies for that cell.
     ''' </summary>
     Private Sub SearchCriteriaDataGridColumnView_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles SearchCriteriaDataGridColumnView.EditingControlShowing
+        Dim oTextBox As TextBox = TryCast(e.Control, TextBox)
+        If oTextBox IsNot Nothing Then
+            RemoveHandler oTextBox.KeyPress, AddressOf TextBox_keyPress
+        End If
         If SearchCriteriaDataGridColumnView.CurrentCell.ColumnIndex = 2 Then
             AddHandler CType(e.Control, TextBox).KeyPress, AddressOf TextBox_keyPress
         End If
