@@ -104,8 +104,8 @@ Partial Class FSettings
                         Try
                             ' And evaluates both sides, so UnitByInternalName runs even when the
                             ' list is empty; if it throws, the Catch below picks the first item.
-                            If ComboBoxCell1.Items.Count > 0 And ComboBoxCell1.Items.Contains(oUnitCategories.UnitCategories(i).UnitByInternalName(strPrimaryUnit).DisplayName.Trim) Then
-                                DataGridViewUnit.Rows(iRowIndex).Cells(1).Value = oUnitCategories.UnitCategories(i).UnitByInternalName(strPrimaryUnit).DisplayName.Trim
+                            If ComboBoxCell1.Items.Count > 0 And ComboBoxCell1.Items.Contains(ReplaceCharatersFromXmlString(oUnitCategories.UnitCategories(i).UnitByInternalName(strPrimaryUnit).DisplayName.Trim)) Then
+                                DataGridViewUnit.Rows(iRowIndex).Cells(1).Value = ReplaceCharatersFromXmlString(oUnitCategories.UnitCategories(i).UnitByInternalName(strPrimaryUnit).DisplayName.Trim)
                             Else
                                 If ComboBoxCell1.Items.Count > 0 Then
                                     DataGridViewUnit.Rows(iRowIndex).Cells(1).Value = ComboBoxCell1.Items(0)
@@ -142,8 +142,8 @@ Partial Class FSettings
                         DataGridViewUnit.Rows(iRowIndex).Cells(2).Value = ""
                     Else
                         Try
-                            If ComboBoxCell2.Items.Count > 0 And ComboBoxCell2.Items.Contains(oUnitCategories.UnitCategories(i).UnitByInternalName(sztrAlternateUnit).DisplayName.Trim) Then
-                                DataGridViewUnit.Rows(iRowIndex).Cells(2).Value = oUnitCategories.UnitCategories(i).UnitByInternalName(sztrAlternateUnit).DisplayName.Trim
+                            If ComboBoxCell2.Items.Count > 0 And ComboBoxCell2.Items.Contains(ReplaceCharatersFromXmlString(oUnitCategories.UnitCategories(i).UnitByInternalName(sztrAlternateUnit).DisplayName.Trim)) Then
+                                DataGridViewUnit.Rows(iRowIndex).Cells(2).Value = ReplaceCharatersFromXmlString(oUnitCategories.UnitCategories(i).UnitByInternalName(sztrAlternateUnit).DisplayName.Trim)
                             Else
                                 DataGridViewUnit.Rows(iRowIndex).Cells(2).Value = ""
                             End If
@@ -397,6 +397,7 @@ Partial Class FSettings
             Dim oCurrentUnitCat As New Collection
             Try
                 For i As Integer = 0 To DataGridViewUnit.RowCount - 1
+                    Try
                     ' Reset per row so a previous row's names cannot carry over into this one.
                     sztrPrimaryUnitInternalName = String.Empty
                     sztrAlternateUnitInternalName = String.Empty
@@ -479,9 +480,9 @@ Partial Class FSettings
                                         ' Here display names are mapped to internal names through
                                         ' the category's own units rather than through
                                         ' GetHyDrawGenData.
-                                        sztrAlternateUnitInternalName = oUnitCategories.UnitCategories(j).UnitByDisplayName(sztrAlternateUnit).InternalName
+                                        sztrAlternateUnitInternalName = UnitInternalNameByDisplayName(oUnitCategories.UnitCategories(j), sztrAlternateUnit)
                                     End If
-                                    sztrPrimaryUnitInternalName = oUnitCategories.UnitCategories(j).UnitByDisplayName(sztrPrimaryUnit.Trim).InternalName
+                                    sztrPrimaryUnitInternalName = UnitInternalNameByDisplayName(oUnitCategories.UnitCategories(j), sztrPrimaryUnit.Trim)
 
                                     If RadImperial.Checked Then
                                         oUnitCategories.UnitCategories(j).PrimaryUnitImperial = sztrPrimaryUnitInternalName
@@ -507,12 +508,14 @@ Partial Class FSettings
                         Next
 
                     End If
+                    Catch
+                    End Try
                 Next
             Catch ex As Exception
 
             End Try
-            ' A failure in the row loop skips the remaining rows but still reaches this point, so
-            ' the rows already processed are kept.
+            ' A failure in one row skips only that row; the other rows are still processed and
+            ' kept.
             Dim ouUnitCat As HyDrawCAD2024_Utility.HyDrawUnits.Units
             ouUnitCat = UnusedUnitCategory(oUnitCategories, oCurrentUnitCat)
             ' When the filter keeps nothing, for instance with an empty grid, the whole unfiltered
@@ -559,6 +562,15 @@ Partial Class FSettings
         s = s.Replace("??", "°")
         s = s.Replace("&mu;", "μ")
         Return s
+    End Function
+
+    Private Function UnitInternalNameByDisplayName(ByVal oCategory As HyDrawCAD2024_Utility.HyDrawUnits.UnitCategory, ByVal strDisplayName As String) As String
+        For Each oUnit As HyDrawCAD2024_Utility.HyDrawUnits.Unit In oCategory.Units
+            If ReplaceCharatersFromXmlString(oUnit.DisplayName.Trim) = strDisplayName.Trim Then
+                Return oUnit.InternalName
+            End If
+        Next
+        Return oCategory.UnitByDisplayName(strDisplayName).InternalName
     End Function
 
     ''' <summary>
