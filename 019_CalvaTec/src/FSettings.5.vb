@@ -238,8 +238,8 @@ Partial Friend Class FSettings
 
         If Me.ItemIDCtl1.OptionNameStyleISO.Checked Then
             oConfig.NamingStyle = Settings.EnumNamingStyle.ISO
-            ' Both values set here are overwritten a few lines below by the check boxes, so what
-            ' gets saved is what the check boxes show.
+            ' Both values set here stay False for ISO; the check boxes below are saved only for
+            ' the other styles.
             oConfig.CompGroupIdenticalItems = False
             oConfig.GroupByComponentCode = False
         ElseIf Me.ItemIDCtl1.OptionNameStyleSequential.Checked Then
@@ -259,10 +259,10 @@ Partial Friend Class FSettings
             End If
         End If
 
-        ' Runs for every style, after the ISO branch has cleared these values.
-        oConfig.CompGroupIdenticalItems = Me.ItemIDCtl1.chkCompIdenticalGrouping.Checked
+        ' Saves the check boxes for every style except ISO, which keeps the cleared values.
+        oConfig.CompGroupIdenticalItems = Me.ItemIDCtl1.chkCompIdenticalGrouping.Checked And Not Me.ItemIDCtl1.OptionNameStyleISO.Checked
 
-        oConfig.GroupByComponentCode = Me.ItemIDCtl1.ChkComponentCode.Checked
+        oConfig.GroupByComponentCode = Me.ItemIDCtl1.ChkComponentCode.Checked And Not Me.ItemIDCtl1.OptionNameStyleISO.Checked
         ' The start text is saved as typed. On the next load it decides, through IsNumeric,
         ' whether component-code grouping can be enabled in the sequential style.
         oConfig.CompItemIDStartWith = Me.ItemIDCtl1.TxtCompItemID.Text
@@ -415,11 +415,11 @@ Partial Friend Class FSettings
             Dim acLydRecord As Autodesk.AutoCAD.DatabaseServices.LayerTableRecord
             acLyrTbl = actTrans.GetObject(acDoc.Database.LayerTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
 
-            ' Linear scan of every layer record. The name comparison uses Visual Basic string
-            ' equality on the exact LayerName, unlike the upper-cased check above.
+            ' Linear scan of every layer record. The name comparison ignores case, like the
+            ' upper-cased check above.
             For Each objId As Autodesk.AutoCAD.DatabaseServices.ObjectId In acLyrTbl
                 acLydRecord = actTrans.GetObject(objId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
-                If acLydRecord.Name = LayerName Then
+                If String.Equals(acLydRecord.Name, LayerName, StringComparison.OrdinalIgnoreCase) Then
                     isExisting = True
                     Exit For
                 End If
