@@ -23,8 +23,12 @@ Partial Class FSettings
         ' SaveConnectionLines, and the edited value is then handed back through the property.
         Dim ConnectionLines As ConnectionConfig.Connections = ocon.ConnectionLines
         ConnectionCtl1.SaveConnectionLines(ConnectionLines)
-        oConfig.PressureLineVelocity = CInt(ConnectionCtl1.TxtPressureLineVelocity.Text.Trim())
-        oConfig.ReturnLineVelocity = CInt(ConnectionCtl1.TxtReturnLineVelocity.Text.Trim())
+        If IsNumeric(ConnectionCtl1.TxtPressureLineVelocity.Text.Trim()) Then
+            oConfig.PressureLineVelocity = CInt(ConnectionCtl1.TxtPressureLineVelocity.Text.Trim())
+        End If
+        If IsNumeric(ConnectionCtl1.TxtReturnLineVelocity.Text.Trim()) Then
+            oConfig.ReturnLineVelocity = CInt(ConnectionCtl1.TxtReturnLineVelocity.Text.Trim())
+        End If
         ' Assigning back through the property makes ConnectionConfig's setter receive the edited
         ' lines whether Connections is a reference type or a value type.
         ocon.ConnectionLines = ConnectionLines
@@ -60,26 +64,29 @@ Partial Class FSettings
     ''' source file is absent. Nothing here catches either exception.
     ''' </summary>
     Private Sub DrawRectAngleImages()
-        Dim outbmp As New Bitmap(24, 7)
-        Dim outgraph As Graphics = Graphics.FromImage(outbmp)
+        Using outbmp As New Bitmap(24, 7), outgraph As Graphics = Graphics.FromImage(outbmp)
 
-        Dim rect As New Rectangle(0, 0, 24, 7)
-        Dim cadcolor As Color = Color.Blue
-        Dim blubrush As New SolidBrush(cadcolor)
-        outgraph.FillRectangle(blubrush, rect)
-        ' A transparent pen leaves the pixels unchanged, so the bitmap written next is the solid
-        ' blue fill alone.
-        outgraph.DrawRectangle(Pens.Transparent, 0, 0, 24, 7)
+            Dim rect As New Rectangle(0, 0, 24, 7)
+            Dim cadcolor As Color = Color.Blue
+            Using blubrush As New SolidBrush(cadcolor)
+                outgraph.FillRectangle(blubrush, rect)
+            End Using
+            ' A transparent pen leaves the pixels unchanged, so the bitmap written next is the solid
+            ' blue fill alone.
+            outgraph.DrawRectangle(Pens.Transparent, 0, 0, 24, 7)
 
-        outbmp.Save("d:\sss.bmp")
+            outbmp.Save("d:\sss.bmp")
+        End Using
 
-        Dim inbitmap As New Bitmap(24, 24)
-        Dim inGraph As Graphics = Graphics.FromImage(inbitmap)
-        ' The image is drawn at (0, 0) at its own size, so any part beyond 24 by 24 pixels is cut
-        ' off.
-        inGraph.DrawImage(Image.FromFile("C:\Program Files\HyDraw V415\Pictures\OldConnectionLine.bmp"), 0, 0)
+        Using inbitmap As New Bitmap(24, 24), inGraph As Graphics = Graphics.FromImage(inbitmap)
+            ' The image is drawn at (0, 0) at its own size, so any part beyond 24 by 24 pixels is cut
+            ' off.
+            Using srcImage As Image = Image.FromFile("C:\Program Files\HyDraw V415\Pictures\OldConnectionLine.bmp")
+                inGraph.DrawImage(srcImage, 0, 0)
+            End Using
 
-        inbitmap.Save("d:\AAA.bmp")
+            inbitmap.Save("d:\AAA.bmp")
+        End Using
     End Sub
 
 #End Region
