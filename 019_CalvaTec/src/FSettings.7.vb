@@ -172,10 +172,10 @@ End Function
 			For Each oObjectId As ObjectId In oLayerConfig
 				oLayerTableRecord = CType(oTransaction.GetObject(oObjectId, OpenMode.ForRead), LayerTableRecord)
 
-				' Contains is a substring test on the joined list, so a layer whose name lies
-				' inside any listed name, such as "PORT" inside "PORT_SYM", is also left alone;
-				' every other layer is set to colour index 7.
-				If strPositive.Contains(oLayerTableRecord.Name) = False Then
+				' The joined list is split back into whole names, so only a layer whose name
+				' matches a listed name exactly is left alone; every other layer is set to
+				' colour index 7.
+				If Array.IndexOf(strPositive.Split(","c), oLayerTableRecord.Name) < 0 Then
 
 					oLayerTableRecord.UpgradeOpen()
 					oLayerTableRecord.Color = Color.FromColorIndex(ColorMethod.None, 7)
@@ -536,8 +536,11 @@ End Function
       If Not File.Exists(FileName) Then Exit Sub
       Dim oReader As StreamReader = Nothing
       oReader = New StreamReader(FileName)
-      SearchCriteriaSettings = oSearchCriteriaSerial.Deserialize(oReader)
-      oReader.Close()
+      Try
+        SearchCriteriaSettings = oSearchCriteriaSerial.Deserialize(oReader)
+      Finally
+        oReader.Close()
+      End Try
     Catch ex As Exception
     End Try
 
