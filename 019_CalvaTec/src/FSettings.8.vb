@@ -23,7 +23,7 @@ Partial Class FSettings
     Private LineWeightImperial As String() = New String() {"0.00", "0.002", "0.004", "0.005", "0.006", "0.007", "0.008",
                                                             "0.010", "0.012", "0.014", "0.016", "0.020", "0.021", "0.024",
                                                             "0.028", "0.031", "0.035", "0.039", "0.042", "0.047", "0.055",
-                                                             "0.062", "0,079", "0,083"}
+                                                             "0.062", "0.079", "0.083"}
 
     ''' <summary>
     ''' The XML is read into the form-level dispSettings, which PopulateDisplayList then reads. If
@@ -37,8 +37,11 @@ Partial Class FSettings
             Dim dispStreamReader As System.IO.StreamReader = Nothing
 
             dispStreamReader = New System.IO.StreamReader(dispFileName)
-            dispSettings = DirectCast(dispXmlSerializer.Deserialize(dispStreamReader), DisplaySettings)
-            dispStreamReader.Close()
+            Try
+                dispSettings = DirectCast(dispXmlSerializer.Deserialize(dispStreamReader), DisplaySettings)
+            Finally
+                dispStreamReader.Close()
+            End Try
             ' A file that parses but has no Properties element leaves all three grids empty rather
             ' than half filled.
             If (Not dispSettings.Properties Is Nothing) Then
@@ -333,12 +336,13 @@ Partial Class FSettings
         ' AndAlso stops at the first validator that returns False, so only the first failing tab's
         ' message is shown and the dialog stays open.
         If ValidateMiscData() AndAlso ValidateConnData() AndAlso ValidateData() AndAlso ValidateListsData() AndAlso validateConnSettinsData() AndAlso ValidateERPSettings() AndAlso ValidateItemIDTabSettings() AndAlso ValidateExternalPortSettings() AndAlso ValidateMDToolsData() Then
-            ' An exception from SaveSettings is discarded, and the drawing is still regenerated
-            ' and the dialog closed with OK.
+            ' An exception from SaveSettings is shown to the user, and the dialog stays open
+            ' without regenerating the drawing.
             Try
                 SaveSettings()
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Critical, msgCaption)
+                Return
             End Try
             acDoc.Editor.Regen()
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
