@@ -168,7 +168,7 @@ Partial Class FSettings
         If path.Contains("://") Then
             Dim tmp() As String = path.Split((":").ToCharArray)
             If tmp(0).ToUpper(ci) <> "http".ToUpper(ci) And tmp(0).ToUpper(ci) <> "https".ToUpper(ci) Then
-                path = path.Replace(tmp(0), "http://")
+                path = "http://" & path.Substring(path.IndexOf("://") + 3)
             End If
         Else
             path = "http://" & path
