@@ -65,7 +65,7 @@ Public Class GaugePortCtl
     ''' <summary>
     ''' Rebuilds the size list whenever the selected type changes, looking sizes up by the type's
     ''' text and oSettings.DrawingUnit, so the sizes follow the current unit system. Sizes are
-    ''' stored as strings from the PortSize column, and when a table comes back the first size is
+    ''' stored as strings from the PortSize column, and when any sizes come back the first one is
     ''' selected so the size combo is not left blank.
     ''' </summary>
     Private Sub cmbGaugePortType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbGaugePortType.SelectedIndexChanged
@@ -78,7 +78,7 @@ Public Class GaugePortCtl
             For intVar As Integer = 0 To dTable.Rows.Count - 1
                 cmbGaugePortSize.Items.Add(dTable.Rows(intVar)("PortSize").ToString)
             Next
-            cmbGaugePortSize.SelectedIndex = 0
+            If cmbGaugePortSize.Items.Count > 0 Then cmbGaugePortSize.SelectedIndex = 0
         End If
     End Sub
     ''' <summary>
@@ -100,6 +100,7 @@ Public Class GaugePortCtl
         Dim imgcopyWidth As Integer = 48
         Dim imgCopyHeight As Integer = 48
         With CmbOpenPort
+            .Items.Clear()
             .DrawMode = DrawMode.OwnerDrawVariable
             ' Fixed row height for the 48-pixel previews; the DrawItem handlers place each image
             ' 13 pixels below the row top.
@@ -110,6 +111,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148Circle", bmp)
                     .Items.Add(NoteImage)
@@ -123,6 +125,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148Elipse", bmp)
                     .Items.Add(NoteImage)
@@ -136,6 +139,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148Rectangle", bmp)
                     .Items.Add(NoteImage)
@@ -149,6 +153,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148Square", bmp)
                     .Items.Add(NoteImage)
@@ -161,6 +166,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148D Line", bmp)
                     .Items.Add(NoteImage)
@@ -180,6 +186,8 @@ Public Class GaugePortCtl
                         bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                         g = Graphics.FromImage(bmp)
                         g.DrawImage(timg, New Point(0, 0))
+                        g.Dispose()
+                        timg.Dispose()
                         bmp.MakeTransparent()
                         ' Replace is case-sensitive, so a file named "Valve.GIF" keeps its
                         ' extension in the item name, while its full path is still recorded.
@@ -208,6 +216,7 @@ Public Class GaugePortCtl
         ' A fresh path list is used for the plugged symbols, whose files carry a trailing 1 (for
         ' example 00148Circle1.gif), so the open list handed over above is left as it was.
         With CmbClosePort
+            .Items.Clear()
             .DrawMode = DrawMode.OwnerDrawVariable
             .ItemHeight = 50
             If CheckedPorts.ToUpperInvariant.Contains("CIRCLE") Then
@@ -216,6 +225,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148Circle1", bmp)
                     .Items.Add(NoteImage)
@@ -228,6 +238,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148Elipse1", bmp)
                     .Items.Add(NoteImage)
@@ -240,6 +251,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148Rectangle1", bmp)
                     .Items.Add(NoteImage)
@@ -252,6 +264,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148Square1", bmp)
                     .Items.Add(NoteImage)
@@ -264,6 +277,7 @@ Public Class GaugePortCtl
                     bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                     g = Graphics.FromImage(bmp)
                     g.DrawImage(timg, New Point(0, 0))
+                    g.Dispose()
                     bmp.MakeTransparent()
                     NoteImage = New ComboImage("00148D Line1", bmp)
                     .Items.Add(NoteImage)
@@ -282,6 +296,8 @@ Public Class GaugePortCtl
                         bmp = New Bitmap(imgcopyWidth, imgCopyHeight)
                         g = Graphics.FromImage(bmp)
                         g.DrawImage(timg, New Point(0, 0))
+                        g.Dispose()
+                        timg.Dispose()
                         bmp.MakeTransparent()
                         NoteImage = New ComboImage(filearr(i).Name.Replace(".gif", ""), bmp)
                         .Items.Add(NoteImage)
@@ -330,7 +346,7 @@ Public Class GaugePortCtl
 
     End Sub
     Private Sub CmbClosePort_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmbClosePort.MouseLeave
-        PanelOpen.Focus()
+        PanelClose.Focus()
     End Sub
     ''' <summary>
     ''' Despite its name, this handles SelectionChangeCommitted, which fires only when the user
@@ -393,7 +409,10 @@ Public Class GaugePortCtl
     ''' </summary>
     Private Function ScaleImageDown(ByVal image As Image) As Image
         Try
-            Dim ratio = Me.CreateGraphics().DpiX / 96
+            Dim ratio As Single
+            Using gDpi = Me.CreateGraphics()
+                ratio = gDpi.DpiX / 96
+            End Using
             Dim size = ScaleSizeDown(image.Size, ratio)
             Dim result As New Bitmap(size.Width, size.Height)
             Using g = Graphics.FromImage(result)
@@ -473,10 +492,10 @@ Public Class GaugePortCtl
             If CommonFunc.oConfig.GaugePortSize <> String.Empty Then
                 If cmbGaugePortSize.Items.Contains(CommonFunc.oConfig.GaugePortSize) Then
                     cmbGaugePortSize.SelectedItem = CommonFunc.oConfig.GaugePortSize
-                Else
+                ElseIf cmbGaugePortSize.Items.Count > 0 Then
                     cmbGaugePortSize.SelectedIndex = 0
                 End If
-            Else
+            ElseIf cmbGaugePortSize.Items.Count > 0 Then
                 cmbGaugePortSize.SelectedIndex = 0
             End If
 
