@@ -48,6 +48,7 @@ Public Class HeadingControl
 			Dim g As Graphics = CreateGraphics()
 			' 96 DPI is the 100% baseline, so 120 DPI gives 1.25 and 192 DPI gives 2.
 			Dim scale = g.DpiX / 96
+			g.Dispose()
 			Dim newSize = ScaleSize(image.Size, scale)
 			Dim newImage As New Bitmap(newSize.Width, newSize.Height)
 			Using g1 = Graphics.FromImage(newImage)
