@@ -134,6 +134,7 @@ Public Class HeadingControlBalloon
             Try
                 Dim currentGraphics As Graphics = Me.CreateGraphics()
                 Dim scaleFactor As Single = (CSng(currentGraphics.DpiX) / 96)
+                currentGraphics.Dispose()
                 Dim newSize As Size = Me.ScaleSize(image.Size, scaleFactor)
                 Dim newbmp As New Bitmap(newSize.Width, newSize.Height)
 
@@ -215,7 +216,7 @@ Public Class HeadingControlBalloon
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnCircle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnRoundedRectangle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
-        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
+        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnNone)
     End Sub
 
     Private Sub RadioButton2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RbtnOval.Click
@@ -240,7 +241,7 @@ Public Class HeadingControlBalloon
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnCircle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnRoundedRectangle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
-        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
+        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnNone)
     End Sub
 
     Private Sub RadioButton3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RbtnRectangle.Click
@@ -266,7 +267,7 @@ Public Class HeadingControlBalloon
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnCircle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnRoundedRectangle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
-        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
+        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnNone)
     End Sub
 
     Private Sub RadioButton4_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RbtnRoundedRectangle.Click
@@ -292,7 +293,7 @@ Public Class HeadingControlBalloon
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnCircle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnRoundedRectangle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
-        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
+        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnNone)
     End Sub
 
     Private Sub RadioButton5_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RbtnHexagon.Click
@@ -318,7 +319,7 @@ Public Class HeadingControlBalloon
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnCircle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnRoundedRectangle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
-        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
+        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnNone)
     End Sub
 
     ''' <summary>
@@ -350,7 +351,7 @@ Public Class HeadingControlBalloon
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnCircle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnRoundedRectangle)
         CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
-        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnHexagon)
+        CommonFunc.ChangeAppearanceOfCheckBoxForWin11ForBallon(RbtnNone)
     End Sub
 
     ''' <summary>
