@@ -203,9 +203,12 @@ Public Class ItemIDCtl
                     CmbItemIDSeparator.SelectedIndex = 0
                 End If
             ElseIf oUtil.ItemIDSeparator = Settings.EnumItemIDSeparator.kNone Then
-                ' There is no Contains check for None. If the list lacks it, setting SelectedItem
-                ' changes nothing and the earlier selection stays.
-                CmbItemIDSeparator.SelectedItem = resManager.GetString("None")
+                ' If the list lacks None, the first entry is taken instead.
+                If (CmbItemIDSeparator.Items.Contains(resManager.GetString("None"))) = True Then
+                    CmbItemIDSeparator.SelectedItem = resManager.GetString("None")
+                Else
+                    CmbItemIDSeparator.SelectedIndex = 0
+                End If
             Else
                 CmbItemIDSeparator.SelectedIndex = 0
             End If
@@ -482,6 +485,8 @@ Public Class ItemIDCtl
         Try
             If TxtHoseID.Text = String.Empty Then
                 lblHoseIDExample.Text = String.Empty
+                oUtil.HoseItemIDPrefix = String.Empty
+                Exit Sub
             End If
             Dim oLastItemID As String
             oLastItemID = TxtHoseID.Text
@@ -608,8 +613,8 @@ Public Class ItemIDCtl
     Private Sub TxtCompItemID_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TxtCompItemID.TextChanged
         If Not TxtCompItemID.Text = String.Empty Then
             If IsNumeric(TxtCompItemID.Text) = True Then
-                ChkComponentCode.Enabled = True
-                chkCompIdenticalGrouping.Enabled = True
+                ChkComponentCode.Enabled = Not OptionNameStyleISO.Checked
+                chkCompIdenticalGrouping.Enabled = Not OptionNameStyleISO.Checked
             ElseIf IsAlphabetic(TxtCompItemID.Text) = True Then
                 ChkComponentCode.Checked = False
                 ChkComponentCode.Enabled = False
