@@ -9,7 +9,7 @@ Partial Public Class ListsCtl
     ''' Copies each list's checked format node into that list's DefaultFormat, then writes all list
     ''' settings to the XML file. Each loop uses the checked node's position as the index into the
     ''' list's Format array, so the tree's child order has to match the array order. If no child is
-    ''' checked, DefaultFormat keeps its old value. Any exception ends the method silently. Defaults
+    ''' checked, DefaultFormat keeps its old value. Any exception passes up to the caller. Defaults
     ''' already assigned before the exception stay in memory, and the file is not written.
     ''' </summary>
     Public Sub SaveListsSettings()
@@ -90,6 +90,7 @@ Partial Public Class ListsCtl
             WriteListsSetttings()
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
