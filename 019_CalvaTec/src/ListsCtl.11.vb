@@ -228,6 +228,9 @@ Partial Public Class ListsCtl
                 If oColumns(index).InternalName = "LineID" Then
                     oCurrentColumn = New Columns
                     oCurrentColumn = oColumns(index)
+                    For shiftPos As Integer = oColumnIndex To 1 Step -1
+                        oColumn(shiftPos) = oColumn(shiftPos - 1)
+                    Next
                     oColumn(0) = oCurrentColumn
                     oColumnIndex += 1
                 ElseIf oColumns(index).IsDesignProperty Then
@@ -267,9 +270,10 @@ Partial Public Class ListsCtl
                         oCurrentColumn.ColAlignment = oColumns(index1).ColAlignment
                         oCurrentColumn.Name = oColumns(index1).Name
                         oCurrentColumn.SetWidthInCurrentUnit(oMFUnits, oColumns(index1).GetWidthinCurrentUnit(oMFUnits))
+                        Exit For
                     Else
                         oCurrentColumn.Name = item.item(2).ToString
-                        oCurrentColumn.ColAlignment = resManager.GetString("Left")
+                        oCurrentColumn.ColAlignment = "Left"
                         ' An estimated width is name length × text size, capped at the limit. With
                         ' a size of 0.125, "Material" (8 characters) gives 1.0, while a
                         ' 24-character heading gives 3.0, which is cut to 2.5.
@@ -311,7 +315,7 @@ Partial Public Class ListsCtl
                         oCurrentColumn.Name = oColumns(index1).Name
                     Else
                         oCurrentColumn.Name = item.item(2).ToString
-                        oCurrentColumn.ColAlignment = resManager.GetString("Left")
+                        oCurrentColumn.ColAlignment = "Left"
                     End If
                     ' Unlike port columns, design columns always get the estimated width, even
                     ' when an existing column with the same name matches.
@@ -320,6 +324,7 @@ Partial Public Class ListsCtl
                     Else
                         oCurrentColumn.SetWidthInCurrentUnit(oMFUnits, oCurrentColumn.Name.Length * oTextSize)
                     End If
+                    If oCurrentColumn.InternalName = oColumns(index1).InternalName Then Exit For
                 Next
                 oColumn(oColumnIndex) = oCurrentColumn
                 oColumnIndex += 1
@@ -349,6 +354,7 @@ Partial Public Class ListsCtl
             ListSettings.Lists("PipeAndTubeList").Format(oFormatIndex).Columns = oColumn
             PopulatePipe_TubeListSettingsValues(oFormatIndex)
         End If
+        oDSelectPortColumns.Dispose()
 
     End Sub
 
