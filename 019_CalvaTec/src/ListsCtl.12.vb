@@ -199,6 +199,9 @@ Partial Public Class ListsCtl
                 If amFcstColumns(i).InternalName = "LineID" Then
                     col = New Columns
                     col = amFcstColumns(i)
+                    For shiftPos As Integer = count To 1 Step -1
+                        newColumns(shiftPos) = newColumns(shiftPos - 1)
+                    Next
                     newColumns(0) = col
                     count += 1
                 Else
@@ -238,9 +241,10 @@ Partial Public Class ListsCtl
                         col.ColAlignment = amFcstColumns(iCol).ColAlignment
                         col.Name = amFcstColumns(iCol).Name
                         col.SetWidthInCurrentUnit(UnitType, amFcstColumns(iCol).GetWidthinCurrentUnit(UnitType))
+                        Exit For
                     Else
                         col.Name = item.Item(2).ToString
-                        col.ColAlignment = resManager.GetString("Left")
+                        col.ColAlignment = "Left"
                         ' Default width is name length × text size, capped at the default. Example
                         ' with text size 0.125: "Description" gives 11 × 0.125 = 1.375, while a
                         ' 25-character name gives 3.125, which is capped to 2.5.
@@ -279,9 +283,10 @@ Partial Public Class ListsCtl
                     If col.InternalName = amFcstColumns(iCol).InternalName Then
                         col.ColAlignment = amFcstColumns(iCol).ColAlignment
                         col.Name = amFcstColumns(iCol).Name
+                        Exit For
                     Else
                         col.Name = item.Item(2).ToString
-                        col.ColAlignment = resManager.GetString("Left")
+                        col.ColAlignment = "Left"
                     End If
                 Next
                 ' Design columns always get the name-length width, capped as above, even when an
@@ -324,6 +329,7 @@ Partial Public Class ListsCtl
             ListSettings.Lists("HoseConnectorList").Format(JustListIndex).Columns = newColumns
             PopulateHoseConnectorListSettingsValues(JustListIndex)
         End If
+        DSelectPortColumnsForm.Dispose()
     End Sub
 
     ''' <summary>
