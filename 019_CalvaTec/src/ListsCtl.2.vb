@@ -95,7 +95,7 @@ Partial Public Class ListsCtl
     Public Sub LoadListsTab()
         ' The order matters. Text localization, tooltips and alignment data come first, then
         ' ReadListSettingsFile fills ListSettings, which the default-node selection below reads.
-        ' An exception at any step skips every step after it, and the caller receives no signal.
+        ' An exception at any step skips every step after it, and the error is shown in a message box.
         Try
             resManager.UpdateContexControls(ContextMenuFolder)
             ' Nodes("key") looks a node up by its Name. A missing key returns Nothing, so setting
@@ -139,6 +139,7 @@ Partial Public Class ListsCtl
             HeadingCtlPort.ScaleControls()
             PartListGroup.Height = 481
         Catch ex As Exception
+            MessageBox.Show(ex.Message, msgCaption, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
