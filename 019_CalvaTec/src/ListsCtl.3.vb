@@ -142,6 +142,9 @@ Partial Public Class ListsCtl
                 ' CreateHyDrawDefaultListSettings adds every list through
                 ' ListSettings.Lists.AddFormats.
                 ListSettings = New ListSettings
+                If ReadText IsNot Nothing Then
+                    ReadText.Close()
+                End If
                 ' After this call all eight lists exist, each with one "HyDraw default" format. On
                 ' this path, therefore, the two Is Nothing branches for pipe-and-tube and hose
                 ' connectors below are never taken.
@@ -781,7 +784,7 @@ Partial Public Class ListsCtl
         ' Unchecking the siblings below raises AfterCheck again for each of them. Those nested
         ' calls see Checked = False and fall straight through, which keeps the handler from
         ' recursing without end.
-        If e.Node.Checked Then
+        If e.Node.Checked AndAlso e.Node.Parent IsNot Nothing Then
             If e.Node.Parent.Name = "PartsList" Then
                 ' Every sibling except the checked node is cleared, comparing by node Name. If two
                 ' siblings shared a Name, both would stay checked and the loop at the end would
