@@ -193,10 +193,13 @@ Partial Public Class ListsCtl
             rbtnPartListDescending.Checked = True
         End If
 
-        ' The template text box and its delete button are only touched when a path is stored.
+        ' The template text box shows the stored path, and its delete button is enabled only when a path is stored.
         If Not oPartList.TemplatePath = "" Then
             PartListExcelPathTxt.Text = oPartList.TemplatePath
             BtnDeletePath.Enabled = True
+        Else
+            PartListExcelPathTxt.Text = ""
+            BtnDeletePath.Enabled = False
         End If
 
         PartListStartRowTxt.Text = oPartList.StartRow
@@ -348,9 +351,9 @@ Partial Public Class ListsCtl
             PartListDeleteColumnBtn.Enabled = True
         End If
 
-        ' Checked last so it overrides every rule above. It reads the cell Value, the shown name,
-        ' while the earlier tests read the Tag holding the internal name.
-        If (PartListDataGridColumnView.Rows(PartListDataGridColumnView.SelectedRows(0).Index).Cells(0).Value = "ItemID") Then
+        ' Checked last so it overrides every rule above. Like the earlier tests, it reads the Tag
+        ' holding the internal name.
+        If (PartListDataGridColumnView.Rows(PartListDataGridColumnView.SelectedRows(0).Index).Cells(0).Tag = "ItemID") Then
 
             PartListMoveUpBtn.Enabled = False
             PartListMoveDownBtn.Enabled = False
@@ -418,6 +421,9 @@ Partial Public Class ListsCtl
                     '"itemid" column in HyDraw, always keep it first column in Parts List
                     col = New Columns
                     col = oColumns(PosI)
+                    For shiftPos As Integer = newColPos To 1 Step -1
+                        NewColumn(shiftPos) = NewColumn(shiftPos - 1)
+                    Next
                     NewColumn(0) = col
                     newColPos += 1
                     Continue For
@@ -481,9 +487,10 @@ Partial Public Class ListsCtl
                         col.ColAlignment = oColumns(pos).ColAlignment
                         col.Name = oColumns(pos).Name
                         col.SetWidthInCurrentUnit(OUnitType, oColumns(pos).GetWidthinCurrentUnit(OUnitType))
+                        Exit For
                     Else
                         col.Name = itm.item(2).ToString
-                        col.ColAlignment = resManager.GetString("Left")
+                        col.ColAlignment = "Left"
                         If col.Name.Length * TextSize > DefColMaxWidth Then
                             col.SetWidthInCurrentUnit(OUnitType, DefColMaxWidth)
                         Else
@@ -522,9 +529,10 @@ Partial Public Class ListsCtl
                         'DO NOT SET Column Name AND Column External Name
                         col.ColAlignment = oColumns(pos).ColAlignment
                         col.Name = oColumns(pos).Name
+                        Exit For
                     Else
                         col.Name = itm.item(2).ToString
-                        col.ColAlignment = resManager.GetString("Left")
+                        col.ColAlignment = "Left"
                     End If
                 Next
                 If col.Name.Length * TextSize > DefColMaxWidth Then
@@ -550,7 +558,7 @@ Partial Public Class ListsCtl
                     col = New Columns
                     col.Name = resManager.GetString("Quantity")
                     col.InternalName = "Quantity"
-                    col.ColAlignment = resManager.GetString("Left")
+                    col.ColAlignment = "Left"
                     If col.Name.Length * TextSize > DefColMaxWidth Then
                         col.SetWidthInCurrentUnit(OUnitType, DefColMaxWidth)
                     Else
@@ -576,17 +584,18 @@ Partial Public Class ListsCtl
             ListSettings.Lists("PartsList").Format(PartsIndex).Columns = NewColumn
             PopulatePartsListSettingsValues(PartsIndex)
         End If
+        DlgSelpartCol.Dispose()
         resManagerLLCls = Nothing
     End Sub
 
     ''' <summary>
-    ''' Finds checked entries whose item(1) is the same object as ItemToCheck (Is compares
-    ''' references, not text). It returns True when the first match's item(2) is not Nothing.
+    ''' Finds checked entries whose item(1) text equals the internal name of the column
+    ''' ItemToCheck, ignoring case. It returns True when the first match's item(2) is not Nothing.
     ''' Indexing the query calls ElementAtOrDefault, so no match gives Nothing and False.
     ''' </summary>
     Private Function ItemIsChecked(ItemToCheck As Object, ChkCollecn As CheckedListBox.CheckedItemCollection) As Boolean
         Dim ReturnValue = (From itm As Object In ChkCollecn
-                           Where itm.item(1) Is ItemToCheck
+                           Where String.Equals(itm.item(1).ToString, CType(ItemToCheck, Columns).InternalName, StringComparison.OrdinalIgnoreCase)
                            Select itm.item(2))
         Return If(ReturnValue(0) IsNot Nothing, True, False)
     End Function
@@ -660,8 +669,8 @@ Partial Public Class ListsCtl
 
     ''' <summary>
     ''' Swaps the selected column with the one below it; the last row is left where it is. After the
-    ''' rebuild, the moved row is selected at CurRowIndex + 1, and rows 0 and 2 are deselected
-    ''' first.
+    ''' rebuild, the moved row is selected at CurRowIndex + 1, and rows 0 and 2 (when it exists)
+    ''' are deselected first.
     ''' </summary>
     Private Sub PartListMoveDownBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PartListMoveDownBtn.Click
         If PartListDataGridColumnView.SelectedRows.Count = 0 Then PartListDataGridColumnView.CurrentRow.Selected = True
@@ -679,7 +688,7 @@ Partial Public Class ListsCtl
             ListSettings.Lists("PartsList").Format(PartsIndex).Columns = col1
             PopulatePartsListSettingsValues(PartsIndex)
             PartListDataGridColumnView.Rows(0).Selected = False
-            PartListDataGridColumnView.Rows(2).Selected = False
+            If PartListDataGridColumnView.Rows.Count > 2 Then PartListDataGridColumnView.Rows(2).Selected = False
             PartListDataGridColumnView.Rows(CurRowIndex + 1).Selected = True
         End If
 
