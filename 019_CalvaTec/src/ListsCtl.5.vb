@@ -327,9 +327,9 @@ Partial Public Class ListsCtl
         End If
 
 
-        ' This test uses the shown text (Value), not the internal name Tag, and disables all three
+        ' This test uses the internal name in the Tag, as the tests above do, and disables all three
         ' buttons.
-        If PortListDataGridView.Rows(PortListDataGridView.SelectedRows(0).Index).Cells(0).Value = "ItemID" Then
+        If PortListDataGridView.Rows(PortListDataGridView.SelectedRows(0).Index).Cells(0).Tag = "ItemID" Then
 
             PortListMoveUpBtn.Enabled = False
             PortListMoveDownBtn.Enabled = False
@@ -373,6 +373,9 @@ Partial Public Class ListsCtl
                 If oColumns(iIndex).InternalName = "ItemID" Then
                     arrColumns = New Columns
                     arrColumns = oColumns(iIndex)
+                    For shiftPos As Integer = index To 1 Step -1
+                        chkTotalItems(shiftPos) = chkTotalItems(shiftPos - 1)
+                    Next
                     chkTotalItems(0) = arrColumns
                     index += 1
                 Else
@@ -414,9 +417,10 @@ Partial Public Class ListsCtl
                         arrColumns.ColAlignment = oColumns(j).ColAlignment
                         arrColumns.Name = oColumns(j).Name
                         arrColumns.SetWidthInCurrentUnit(unit, oColumns(j).GetWidthinCurrentUnit(unit))
+                        Exit For
                     Else
                         arrColumns.Name = item.item(2).ToString()
-                        arrColumns.ColAlignment = resManager.GetString("Left")
+                        arrColumns.ColAlignment = "Left"
                         ' The estimated width is the name length times the text size, capped at
                         ' maxLen. For example, 30 characters × 0.125 = 3.75 inch, which is capped
                         ' to 2.5.
@@ -452,10 +456,10 @@ Partial Public Class ListsCtl
                     If arrColumns.InternalName = oColumns(j).InternalName Then
                         arrColumns.ColAlignment = oColumns(j).ColAlignment
                         arrColumns.Name = oColumns(j).Name
-
+                        Exit For
                     Else
                         arrColumns.Name = item.item(2).ToString()
-                        arrColumns.ColAlignment = resManager.GetString("Left")
+                        arrColumns.ColAlignment = "Left"
 
                     End If
 
@@ -485,6 +489,7 @@ Partial Public Class ListsCtl
             ' Redraws the grid from the new array, because the grid rows come only from Columns.
             PopulatePortsListSettingsValues(nodeindex)
         End If
+        dlgporttype.Dispose()
 
     End Sub
 
@@ -555,7 +560,7 @@ Partial Public Class ListsCtl
             ListSettings.Lists("PortsList").Format(nodeindex).Columns = oColumns
             PopulatePortsListSettingsValues(nodeindex)
             PortListDataGridView.Rows(0).Selected = False
-            PortListDataGridView.Rows(2).Selected = False
+            If PortListDataGridView.RowCount > 2 Then PortListDataGridView.Rows(2).Selected = False
             PortListDataGridView.Rows(iRow + 1).Selected = True
         End If
     End Sub
