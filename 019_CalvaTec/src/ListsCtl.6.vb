@@ -270,7 +270,9 @@ Partial Public Class ListsCtl
                     HoseAssemblyListDataGridView.Rows(e.RowIndex).Cells(3).Tag = HoseAssemblyListDataGridView.Rows(e.RowIndex).Cells(3).Value
                 End If
             End If
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, , msgCaption)
+            HoseAssemblyListDataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = HoseAssemblyListDataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex).Tag
         End Try
     End Sub
 
@@ -307,9 +309,9 @@ Partial Public Class ListsCtl
             HoseAssemblyListDeleteColumnBtn.Enabled = True
         End If
 
-        ' This last check tests the shown value of cell 0 rather than its Tag, and turns all three
+        ' This last check tests the Tag of cell 0, as the ones above do, and turns all three
         ' buttons off for that row.
-        If HoseAssemblyListDataGridView.Rows(HoseAssemblyListDataGridView.SelectedRows(0).Index).Cells(0).Value = "HoseID" Then
+        If HoseAssemblyListDataGridView.Rows(HoseAssemblyListDataGridView.SelectedRows(0).Index).Cells(0).Tag = "HoseID" Then
             HoseAssemblyListMoveUpBtn.Enabled = False
             HoseAssemblyListMoveDownBtn.Enabled = False
             HoseAssemblyListDeleteColumnBtn.Enabled = False
@@ -382,6 +384,9 @@ Partial Public Class ListsCtl
                 If ocol(iCount).InternalName.ToLowerInvariant = "hoseid" Then
                     ocollist = New Columns
                     ocollist = ocol(iCount)
+                    For shiftPos As Integer = ctr To 1 Step -1
+                        ccol(shiftPos) = ccol(shiftPos - 1)
+                    Next
                     ccol(0) = ocollist
                     ctr += 1
                 Else
@@ -426,7 +431,7 @@ Partial Public Class ListsCtl
             ' column or holds it twice.
             For Each pRow In objSelParts
                 Dim pobjcol() As Columns = ccol
-                Dim pcol As IEnumerable(Of Columns) = (From itm As Columns In pobjcol Where itm.InternalName.ToLowerInvariant.Equals(pRow.item(1).ToString.ToLowerInvariant))
+                Dim pcol As IEnumerable(Of Columns) = (From itm As Columns In pobjcol Where Not itm Is Nothing AndAlso itm.InternalName.ToLowerInvariant.Equals(pRow.item(1).ToString.ToLowerInvariant))
                 If Not pcol Is Nothing Then
                     If pcol.Count = 1 AndAlso pcol.Last.IsDesignProperty = False Then
                         Continue For
@@ -443,10 +448,11 @@ Partial Public Class ListsCtl
                         ocollist.ColAlignment = ocol(pnameIndex).ColAlignment
                         ocollist.Name = ocol(pnameIndex).Name
                         ocollist.SetWidthInCurrentUnit(oUnit, ocol(pnameIndex).GetWidthinCurrentUnit(oUnit))
+                        Exit For
                     Else
                         ocollist.Name = pRow.item(2).ToString
 
-                        ocollist.ColAlignment = resManager.GetString("Left")
+                        ocollist.ColAlignment = "Left"
 
                         ' New width is caption length times text size, capped at tempcolwidth;
                         ' e.g. 6 letters at size 0.125 give 0.75 in, while 30 letters give 3.75
@@ -470,7 +476,7 @@ Partial Public Class ListsCtl
             ' skipped when already present as a single design column or twice.
             For Each pRow In objSelParts
                 Dim pobjcol() As Columns = ccol
-                Dim pcol As IEnumerable(Of Columns) = (From itmd As Columns In pobjcol Where itmd.InternalName.ToLowerInvariant.Equals(pRow.item(1).ToString.ToLowerInvariant))
+                Dim pcol As IEnumerable(Of Columns) = (From itmd As Columns In pobjcol Where Not itmd Is Nothing AndAlso itmd.InternalName.ToLowerInvariant.Equals(pRow.item(1).ToString.ToLowerInvariant))
                 If Not pcol Is Nothing Then
                     If pcol.Count = 1 AndAlso pcol.Last.IsDesignProperty = True Then
                         Continue For
@@ -489,13 +495,14 @@ Partial Public Class ListsCtl
                         ocollist.Name = ocol(pnameIndex).Name
                     Else
                         ocollist.Name = pRow.item(2).ToString
-                        ocollist.ColAlignment = resManager.GetString("Left")
+                        ocollist.ColAlignment = "Left"
                     End If
                     If ocollist.Name.Length * txtSizeDbl > tempcolwidth Then
                         ocollist.SetWidthInCurrentUnit(oUnit, tempcolwidth)
                     Else
                         ocollist.SetWidthInCurrentUnit(oUnit, ocollist.Name.Length * txtSizeDbl)
                     End If
+                    If ocollist.InternalName = ocol(pnameIndex).InternalName Then Exit For
                 Next
 
                 ccol(ctr) = ocollist
@@ -516,7 +523,7 @@ Partial Public Class ListsCtl
                     ' The internal name is fixed as Quantity, the value the selection handler
                     ' tests in the cell 0 Tag.
                     ocollist.InternalName = "Quantity"
-                    ocollist.ColAlignment = resManager.GetString("Left")
+                    ocollist.ColAlignment = "Left"
 
                     If ocollist.Name.Length * txtSizeDbl > tempcolwidth Then
                         ocollist.SetWidthInCurrentUnit(oUnit, tempcolwidth)
@@ -539,6 +546,7 @@ Partial Public Class ListsCtl
             Me.ListSettings.Lists("HoseAssemblyList").Format(selFormatIndex).Columns = ccol
             PopulateHoseAssemblyListSettingsValues(selFormatIndex)
         End If
+        sCol.Dispose()
     End Sub
 
     ''' <summary>
