@@ -251,7 +251,7 @@ Partial Public Class ListsCtl
 
     ''' <summary>
     ''' Enables the move buttons from the position of the first selected row. The NetName row is
-    ''' pinned: it never gets Move Down, and if its shown text is NetName it gets neither button.
+    ''' pinned: it gets neither button.
     ''' </summary>
     Private Sub NetListDataGridView_SelectionChanged(sender As Object, e As EventArgs) Handles NetListDataGridView.SelectionChanged
         If Me.NetListDataGridView.SelectedRows.Count = 0 Then
@@ -270,7 +270,7 @@ Partial Public Class ListsCtl
         Else
             Me.NetListMoveDownBtn.Enabled = False
         End If
-        If Me.NetListDataGridView.Rows(Me.NetListDataGridView.SelectedRows(0).Index).Cells(0).Value = "NetName" Then
+        If Me.NetListDataGridView.Rows(Me.NetListDataGridView.SelectedRows(0).Index).Cells(0).Tag = "NetName" Then
             Me.NetListMoveUpBtn.Enabled = False
             Me.NetListMoveDownBtn.Enabled = False
         End If
@@ -326,7 +326,7 @@ Partial Public Class ListsCtl
             ' Rows 0 and 2 are cleared explicitly before the moved row is selected, so that
             ' selection is left on the moved row only.
             Me.NetListDataGridView.Rows(0).Selected = False
-            Me.NetListDataGridView.Rows(2).Selected = False
+            If Me.NetListDataGridView.Rows.Count > 2 Then Me.NetListDataGridView.Rows(2).Selected = False
             Me.NetListDataGridView.Rows(oRowIndex + 1).Selected = True
         End If
     End Sub
@@ -608,9 +608,8 @@ Partial Public Class ListsCtl
         Else
             Me.ActuationListMoveDownBtn.Enabled = False
         End If
-        ' The shown text is compared here, while the down-button test above compares the Tag with
-        ' SolenoidID.
-        If Me.ActuationDataGridView.Rows(Me.ActuationDataGridView.SelectedRows(0).Index).Cells(0).Value = "SolenoidID" Then
+        ' The Tag is compared here too, as in the down-button test above.
+        If Me.ActuationDataGridView.Rows(Me.ActuationDataGridView.SelectedRows(0).Index).Cells(0).Tag = "SolenoidID" Then
             Me.ActuationListMoveUpBtn.Enabled = False
             Me.ActuationListMoveDownBtn.Enabled = False
         End If
@@ -664,7 +663,7 @@ Partial Public Class ListsCtl
             ' Rows 0 and 2 are deselected before the moved row is selected, so the selection and
             ' button states follow the moved row.
             Me.ActuationDataGridView.Rows(0).Selected = False
-            Me.ActuationDataGridView.Rows(2).Selected = False
+            If Me.ActuationDataGridView.Rows.Count > 2 Then Me.ActuationDataGridView.Rows(2).Selected = False
             Me.ActuationDataGridView.Rows(oRowIndex + 1).Selected = True
         End If
     End Sub
