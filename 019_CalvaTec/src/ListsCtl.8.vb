@@ -76,8 +76,8 @@ Partial Public Class ListsCtl
                 Dim DispName As String
                 For x = 0 To oColumns.Length - 1
                     DispName = String.Empty
-                    ' Columns with an empty InternalName get no row, so rows match Columns only
-                    ' while every column has an InternalName.
+                    ' Columns with an empty InternalName get a plain row in the Else branch, so
+                    ' rows still match Columns.
                     If Not oColumns(x).InternalName = String.Empty Then
 
                         ' The later code writes to cells 1 to 3, so the grid must already have at
@@ -146,6 +146,11 @@ Partial Public Class ListsCtl
                         ' Keeps the last accepted width, so the edit handler can restore it when
                         ' the user types something that is not a number.
                         DesignListDataGridView.Rows(oRIdx).Cells(3).Tag = DesignListDataGridView.Rows(oRIdx).Cells(3).Value
+                    Else
+                        Dim oEmptyIdx As Integer = DesignListDataGridView.Rows.Add()
+                        DesignListDataGridView.Rows(oEmptyIdx).Cells(0).Value = oColumns(x).Name
+                        DesignListDataGridView.Rows(oEmptyIdx).Cells(1).Tag = oColumns(x).Name
+                        DesignListDataGridView.Rows(oEmptyIdx).Cells(1).Value = oColumns(x).Name
                     End If
                 Next
             End If
@@ -301,14 +306,14 @@ Partial Public Class ListsCtl
             DesignNoteMoveUpBtn.Enabled = False
         End If
         ' Cell 0 shows the display name but its Tag holds the InternalName, so this test and the
-        ' one below check different things.
+        ' one below check the Tag.
         If DesignListDataGridView.SelectedRows(0).Index < DesignListDataGridView.RowCount - 1 And DesignListDataGridView.SelectedRows(0).Cells(0).Tag <> "ItemID" Then
             DesignNoteMoveDownBtn.Enabled = True
         Else
             DesignNoteMoveDownBtn.Enabled = False
         End If
 
-        If DesignListDataGridView.Rows(DesignListDataGridView.SelectedRows(0).Index).Cells(0).Value = "ItemID" Then
+        If DesignListDataGridView.Rows(DesignListDataGridView.SelectedRows(0).Index).Cells(0).Tag = "ItemID" Then
             DesignNoteMoveUpBtn.Enabled = False
             DesignNoteMoveDownBtn.Enabled = False
         End If
@@ -356,7 +361,7 @@ Partial Public Class ListsCtl
             ListSettings.Lists("DesignNote").Format(oNodeIndex).Columns = oCols
             PopulateDesignsListSettingsValues(oNodeIndex)
             DesignListDataGridView.Rows(0).Selected = False
-            DesignListDataGridView.Rows(2).Selected = False
+            If DesignListDataGridView.Rows.Count > 2 Then DesignListDataGridView.Rows(2).Selected = False
             DesignListDataGridView.Rows(index + 1).Selected = True
         End If
     End Sub
