@@ -474,6 +474,10 @@ Partial Public Class ListsCtl
         ' The Tag is split as in rename: part 0 is the format node name and part 1 is the list
         ' name.
         Dim ParentName As String = TxtFormat.Tag
+        If ParentName Is Nothing Then
+            MsgBox(resManager.GetString("SelectAList"), MsgBoxStyle.OkOnly, msgCaption)
+            Return
+        End If
         Dim ChildParentName As String = String.Empty
         If ParentName.Contains(";") Then
             Dim strArray(2) As String
@@ -608,7 +612,7 @@ Partial Public Class ListsCtl
 
         ToolTipSettings.SetToolTip(HoseConnectorAddNewBtn, resManager.GetString("Add"))
         ToolTipSettings.SetToolTip(HoseConnectorDeleteColumnBtn, resManager.GetString("Delete"))
-        ToolTipSettings.SetToolTip(HoseAssemblyListMoveUpBtn, resManager.GetString("MoveUp"))
+        ToolTipSettings.SetToolTip(HoseConnectorMoveUpBtn, resManager.GetString("MoveUp"))
         ToolTipSettings.SetToolTip(HoseConnectorMoveDownBtn, resManager.GetString("MoveDown"))
 
     End Sub
