@@ -28,8 +28,8 @@ Public Class MDToolsLibraryCtl
         TextMDInch.Text = CommonFunc.oUtility.SQLInchMDToolDatabase
         TextMDMM.Text = CommonFunc.oUtility.SQLMMMDToolDatabase
         TextMDCommon.Text = CommonFunc.oUtility.SQLCommonMDToolDatabase
-        If CommonFunc.oUtility.MDToolsSQLPassword IsNot String.Empty And CommonFunc.oUtility.MDToolsSQLServerName IsNot String.Empty And CommonFunc.oUtility.MDToolsSQLUserName IsNot String.Empty Then
-            Dim sConnectionString = "Provider=" & CommonFunc.oUtility.SQLProvider & ";Data Source=" & CommonFunc.oUtility.MDToolsSQLServerName & ";User ID=" & CommonFunc.oUtility.MDToolsSQLUserName & ";Password=" & CommonFunc.oUtility.MDToolsSQLPassword & ";"
+        If Not String.IsNullOrEmpty(CommonFunc.oUtility.MDToolsSQLPassword) And Not String.IsNullOrEmpty(CommonFunc.oUtility.MDToolsSQLServerName) And Not String.IsNullOrEmpty(CommonFunc.oUtility.MDToolsSQLUserName) Then
+            Dim sConnectionString = "Provider=" & CommonFunc.oUtility.SQLProvider & ";Data Source=" & CommonFunc.oUtility.MDToolsSQLServerName & ";User ID=" & DecryptText(CommonFunc.oUtility.MDToolsSQLUserName) & ";Password=" & DecryptText(CommonFunc.oUtility.MDToolsSQLPassword) & ";"
             Dim connection As New System.Data.OleDb.OleDbConnection(sConnectionString)
             Try
                 connection.Open()
@@ -42,8 +42,8 @@ Public Class MDToolsLibraryCtl
             TxtMDToolsPwdSQL.Text = DecryptText(CommonFunc.oUtility.MDToolsSQLPassword)
             TxtMDToolsServerNameSQL.Text = CommonFunc.oUtility.MDToolsSQLServerName
             TxtMDToolsUserNameSQL.Text = DecryptText(CommonFunc.oUtility.MDToolsSQLUserName)
-        ElseIf CommonFunc.oUtility.SQLPassword IsNot String.Empty And CommonFunc.oUtility.SQLServerName IsNot String.Empty And CommonFunc.oUtility.SQLUserName IsNot String.Empty And CommonFunc.oUtility.SQLComponentData IsNot String.Empty Then
-            Dim sConnectionString = "Provider=" & CommonFunc.oUtility.SQLProvider & ";Data Source=" & CommonFunc.oUtility.SQLServerName & ";Initial Catalog=" & CommonFunc.oUtility.SQLComponentData & ";User ID=" & CommonFunc.oUtility.SQLUserName & ";Password=" & CommonFunc.oUtility.SQLPassword & ";"
+        ElseIf Not String.IsNullOrEmpty(CommonFunc.oUtility.SQLPassword) And Not String.IsNullOrEmpty(CommonFunc.oUtility.SQLServerName) And Not String.IsNullOrEmpty(CommonFunc.oUtility.SQLUserName) And Not String.IsNullOrEmpty(CommonFunc.oUtility.SQLComponentData) Then
+            Dim sConnectionString = "Provider=" & CommonFunc.oUtility.SQLProvider & ";Data Source=" & CommonFunc.oUtility.SQLServerName & ";Initial Catalog=" & CommonFunc.oUtility.SQLComponentData & ";User ID=" & DecryptText(CommonFunc.oUtility.SQLUserName) & ";Password=" & DecryptText(CommonFunc.oUtility.SQLPassword) & ";"
             Dim connection As New System.Data.OleDb.OleDbConnection(sConnectionString)
             Try
                 connection.Open()
