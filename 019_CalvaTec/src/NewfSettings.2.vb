@@ -107,6 +107,7 @@ Partial Public Class NewfSettings
             SearchCriteriaCtl1.LoadSearchCriteriaSettings()
             DrawingTemplateCtl1.LoadTitleBlock()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgCaption)
         Finally
             ' The tree is built inside Finally so both trees always have nodes. The default
             ' selections below apply only when no SettingName was given.
@@ -270,6 +271,7 @@ Partial Public Class NewfSettings
             xmlDoc.Save(oUtility.LocalSettingsPath & "\Units.xml")
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             xmlDoc = Nothing
         End Try
@@ -388,7 +390,7 @@ Partial Public Class NewfSettings
                                 If UnitsCtl1.ChkDualUnit.Checked = True Then
                                     If Not UnitsCtl1.DataGridViewUnit.Rows.Item(i).Cells(2).Value = "" Then
                                         sDualPrecision = CType(UnitsCtl1.DataGridViewUnit.Rows.Item(i).Cells(2).Value, String)
-                                        tempDualUnit = objAllHyDraunit.UnitCategories(count).UnitByDisplayName(sDualPrecision).InternalName
+                                        tempDualUnit = objAllHyDraunit.UnitCategories(count).UnitByDisplayName(sDualPrecision.Trim).InternalName
                                     End If
                                 End If
                                 tempPrimaryUnit = objAllHyDraunit.UnitCategories(count).UnitByDisplayName(sPrecision.Trim).InternalName
@@ -407,6 +409,7 @@ Partial Public Class NewfSettings
                                     End If
                                 End If
                             Catch ex As Exception
+                                MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
                             End Try
                             Exit For
