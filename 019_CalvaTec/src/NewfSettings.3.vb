@@ -89,7 +89,7 @@ Partial Public Class NewfSettings
             Try
                 ListsCtl1.PartListTextSize.Value = ListsCtl1.GetTextSize("PARTLIST", "INCH")
                 ListsCtl1.PortListTextSize.Value = ListsCtl1.GetTextSize("PORTLIST", "INCH")
-                ListsCtl1.HoseAssemblyListTextSize.Value = ListsCtl1.GetTextSize("HOSELIST", "INCH")
+                ListsCtl1.HoseAssemblyListTextSize.Value = ListsCtl1.GetTextSize("HOSEASSEMBLYLIST", "INCH")
                 ListsCtl1.NetListTextSize.Value = ListsCtl1.GetTextSize("NETLIST", "INCH")
                 ListsCtl1.ActuationListTextSize.Value = ListsCtl1.GetTextSize("ACTUATIONLIST", "INCH")
                 ListsCtl1.DesignNoteTextSize.Value = ListsCtl1.GetTextSize("DESIGNLIST", "INCH")
