@@ -273,7 +273,7 @@ Partial Public Class NewfSettings
                 Return False
             ElseIf MdToolsLibraryCtl1.TextMDCommon.Text.Trim() = String.Empty Then
                 MsgBox(resManager.GetString("MiscellaneousLibraryIsEmpty"), MsgBoxStyle.OkOnly, Me.Text)
-                MdToolsLibraryCtl1.TxtMDToolsPwdSQL.Focus()
+                MdToolsLibraryCtl1.TextMDCommon.Focus()
                 Return False
             End If
         End If
