@@ -362,7 +362,7 @@ Partial Public Class NewfSettings
     ' Miscellaneous Tab Save Settings
 
     Public Sub SaveMiscellaneousSettings()
-        ' Any exception ends the method silently, so fields after the failing line keep their
+        ' Any exception ends the method with a message, so fields after the failing line keep their
         ' previous oConfig values.
         Try
             ' ColorTranslator.ToOle turns the button's back colour into an OLE colour integer for
@@ -418,6 +418,7 @@ Partial Public Class NewfSettings
             ' Applied to the drawing right away, not deferred to SaveData.
             Call SetSymbolColor(MiscDocClt1.chkChangeSymbolColor.Checked)
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, CommonFunc.msgCaption)
         End Try
 
 
@@ -670,8 +671,8 @@ Partial Public Class NewfSettings
 
     ''' <summary>
     ''' The two distances go to the IN or MM fields according to the unit radio button; CDbl throws
-    ''' on non-numeric text, which aborts the rest of this method including the gauge prefix, type,
-    ''' size and shape names.
+    ''' on non-numeric text, which shows a message and skips the rest of this method, including the
+    ''' gauge prefix, type, size and shape names.
     ''' </summary>
     Private Sub SaveGaugePortSettings()
         Try
@@ -704,6 +705,8 @@ Partial Public Class NewfSettings
             End If
             oConfig.GaugeOpenPortShapeName = OpenPortName
             oConfig.GaugeClosePortShapeName = ClosePortName
+        Catch ex As InvalidCastException
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, CommonFunc.msgCaption)
         Catch ex As Exception
         End Try
 
