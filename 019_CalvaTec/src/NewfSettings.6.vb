@@ -40,10 +40,12 @@ Partial Public Class NewfSettings
                 End If
             End If
 
-            'Save the Component group identical item checkbox value 
-            CommonFunc.oConfig.CompGroupIdenticalItems = ItemIDCtl1.chkCompIdenticalGrouping.Checked
-            'Save the component group by Component Code
-            CommonFunc.oConfig.GroupByComponentCode = ItemIDCtl1.ChkComponentCode.Checked
+            If Not ItemIDCtl1.OptionNameStyleISO.Checked Then
+                'Save the Component group identical item checkbox value 
+                CommonFunc.oConfig.CompGroupIdenticalItems = ItemIDCtl1.chkCompIdenticalGrouping.Checked
+                'Save the component group by Component Code
+                CommonFunc.oConfig.GroupByComponentCode = ItemIDCtl1.ChkComponentCode.Checked
+            End If
             ' The start value is stored as raw text, so an empty box is saved as an empty string.
             CommonFunc.oConfig.CompItemIDStartWith = ItemIDCtl1.TxtCompItemID.Text
 
@@ -375,12 +377,14 @@ Partial Public Class NewfSettings
                     ' syntax, so "O'Ring" becomes 'O''Ring', and a Nothing name is treated as
                     ' empty.
                     InternalDT = SearchCriteriaCtl1.ModelProps.Select("InternalName ='" + If(_SearchValue.InternalName, "").Replace("'", "''") + "'")
-                    ' Only the first matching row is used. When no row matches, indexing throws
-                    ' into the catch, and then nothing at all is written for the search criteria.
-                    _SearchValue.UseMaster = InternalDT(0)("UseMasterList")
-                    _SearchValue.TableName = InternalDT(0)("TableName")
-                    _SearchValue.DataType = InternalDT(0)("PropertyDataType")
-                    _searchCriteria.AddProperty(_SearchValue)
+                    ' Only the first matching row is used. When no row matches, that grid row is
+                    ' not added to the search criteria.
+                    If InternalDT.Length > 0 Then
+                        _SearchValue.UseMaster = InternalDT(0)("UseMasterList")
+                        _SearchValue.TableName = InternalDT(0)("TableName")
+                        _SearchValue.DataType = InternalDT(0)("PropertyDataType")
+                        _searchCriteria.AddProperty(_SearchValue)
+                    End If
                 Next
             End If
             ' With neither radio button checked, SearchUsing keeps whatever value SearchCriteria
@@ -608,11 +612,12 @@ Partial Public Class NewfSettings
             Exit Sub
         End If
 
-        ' An exception from SaveSettings is swallowed, and the dialog still closes with OK.
+        ' An exception from SaveSettings is shown, and the dialog stays open.
         Try
             SaveSettings()
         Catch ex As Exception
-
+            MsgBox(ex.Message, vbOKOnly, CommonFunc.msgCaption)
+            Exit Sub
         End Try
         ' DialogResult is set before Close so the caller sees OK.
         Me.DialogResult = DialogResult.OK
