@@ -72,6 +72,14 @@ Public Class PortUserControl
     ''' </summary>
     Public Sub PopulatePorts()
         Dim imageExtensions As String = ".jpg.jpeg.png.bmp.tiff.gif"
+        For idx As Integer = PortPanel.Controls.Count - 1 To 0 Step -1
+            Dim oldCtl As Control = PortPanel.Controls(idx)
+            Dim oldImg As Image = oldCtl.BackgroundImage
+            oldCtl.Dispose()
+            If oldImg IsNot Nothing AndAlso oldImg IsNot BtnHeading.Image Then
+                oldImg.Dispose()
+            End If
+        Next
         PortPanel.Controls.Clear()
         Dim iRadioButtonCount As Integer = 0
         For Each obj In PortPanel.Controls
@@ -101,7 +109,9 @@ Public Class PortUserControl
 
 
             If Not i = imgList.Count Then
-                r1.BackgroundImage = ScaleImage(Image.FromFile(imgList(i)))
+                Using srcImg As Image = Image.FromFile(imgList(i))
+                    r1.BackgroundImage = ScaleImage(srcImg)
+                End Using
                 r1.BackgroundImageLayout = ImageLayout.Center
                 r1.Text = ""
                 Dim str As String
@@ -159,7 +169,11 @@ Public Class PortUserControl
     ''' </summary>
     Public Sub ScaleControls()
         For Each RadioBtn As Control In PortPanel.Controls
-            RadioBtn.BackgroundImage = ScaleImage(RadioBtn.BackgroundImage)
+            Dim oldImg As Image = RadioBtn.BackgroundImage
+            RadioBtn.BackgroundImage = ScaleImage(oldImg)
+            If oldImg IsNot Nothing AndAlso oldImg IsNot BtnHeading.Image Then
+                oldImg.Dispose()
+            End If
         Next
     End Sub
 
@@ -173,6 +187,7 @@ Public Class PortUserControl
             ' scale the image
             Dim graphics As Graphics = Me.CreateGraphics()
             Dim scale As Single = graphics.DpiX / 96
+            graphics.Dispose()
             Dim newSize As Size = ScaleSize(image.Size, scale)
 
             ' create bitmap
