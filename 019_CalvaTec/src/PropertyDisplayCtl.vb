@@ -22,9 +22,12 @@ Public Class PropertyDisplayCtl
             Dim fileStream As System.IO.StreamReader = Nothing
             'Build the filestream for *.xml file
             fileStream = New System.IO.StreamReader(DispsettingsFilename)
-            'Deserialize the xml file
-            CommonFunc.dispSettings = xmlReader.Deserialize(fileStream)
-            fileStream.Close()
+            Try
+                'Deserialize the xml file
+                CommonFunc.dispSettings = xmlReader.Deserialize(fileStream)
+            Finally
+                fileStream.Close()
+            End Try
             'build display property list
             If Not CommonFunc.dispSettings.Properties Is Nothing Then
                 Call PopulateDisplayList()
@@ -192,6 +195,8 @@ Public Class PropertyDisplayCtl
         Call ConnDataGridView.Rows.Clear()
         'Load display details
         Call LoadDisplayFormat()
+        BtnSelectDispProp.Text = CommonFunc.resManager.GetString("None")
+        BtnSelectDispProp.Tag = 0
         Return
 
     End Sub
@@ -207,12 +212,12 @@ Public Class PropertyDisplayCtl
         Dim CompDispDT As DataTable = Nothing
         Dim portDispDT As DataTable = Nothing
         Dim ConnDispDT As DataTable = Nothing
-        'Get the display properties
-        CompDispDT = ocomp.GetDisplayProperties()
-        portDispDT = oPort.GetDisplayProperties()
-        ConnDispDT = oConn.GetConnectionDisplayProperties()
-
         Try
+            'Get the display properties
+            CompDispDT = ocomp.GetDisplayProperties()
+            portDispDT = oPort.GetDisplayProperties()
+            ConnDispDT = oConn.GetConnectionDisplayProperties()
+
             'Populate component display properties
             If Not CompDispDT Is Nothing Then
                 For i As Integer = 0 To CompDispDT.Rows.Count - 1
