@@ -91,8 +91,9 @@ Public Class SearchCriteriaCtl
     ''' The tolerance column is edited through a TextBox, which gets the keystroke filter below.
     ''' </summary>
     Private Sub SearchCriteriaDataGridColumnView_EditingControlShowing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles SearchCriteriaDataGridColumnView.EditingControlShowing
+        Dim txt As TextBox = TryCast(e.Control, TextBox)
+        If txt IsNot Nothing Then RemoveHandler txt.KeyPress, AddressOf TextBox_keyPress
         If SearchCriteriaDataGridColumnView.CurrentCell.ColumnIndex = 2 Then
-            Dim txt As TextBox = e.Control
             AddHandler txt.KeyPress, AddressOf TextBox_keyPress
         End If
     End Sub
@@ -192,8 +193,11 @@ Public Class SearchCriteriaCtl
             If Not IO.File.Exists(SearchCriteriaSettingsFileName) Then Exit Sub
             Dim m_TextReader As IO.StreamReader = Nothing
             m_TextReader = New IO.StreamReader(SearchCriteriaSettingsFileName)
-            SearchCriteriaSettings = m_Serializer.Deserialize(m_TextReader)
-            m_TextReader.Close()
+            Try
+                SearchCriteriaSettings = m_Serializer.Deserialize(m_TextReader)
+            Finally
+                m_TextReader.Close()
+            End Try
         Catch ex As Exception
 
         End Try
