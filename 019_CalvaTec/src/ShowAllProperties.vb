@@ -50,6 +50,8 @@ Public Class ShowAllProperties
                 Next i
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.DialogResult = Windows.Forms.DialogResult.Cancel
         End Try
     End Sub
     Private Function GetScalingFactor() As Single
