@@ -89,9 +89,9 @@ Public Class UnitsCtl
                     ' DataGridViewUnit_CellMouseClick starts editing on the first click.
                     oDgComboBoxCellUnit.DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing
                     For j As Integer = 0 To .UnitCategories(i).Units.Length - 1
-                        ' Items hold the unescaped names, while the matches below compare the raw
-                        ' DisplayName, so a stored unit is found only when unescaping leaves its
-                        ' name unchanged; otherwise the first item is used.
+                        ' Items hold the unescaped names, and the matches below unescape the
+                        ' stored DisplayName the same way; when no item matches, the first item
+                        ' is used.
                         oDgComboBoxCellUnit.Items.Add(ReplaceCharatersFromXmlString(.UnitCategories(i).Units(j).DisplayName.Trim))
                     Next
                     ' Items are sorted, so the fallback Items(0) is the alphabetically first unit:
@@ -121,8 +121,8 @@ Public Class UnitsCtl
                             ' Both operands of And are always evaluated, so the lookup runs even
                             ' on an empty list; any exception it raises falls to the Catch below,
                             ' which uses the same first-item fallback.
-                            If ((oDgComboBoxCellUnit.Items.Count > 0) And (oDgComboBoxCellUnit.Items.Contains(.UnitCategories(i).UnitByInternalName(strDefaultUnit).DisplayName.Trim) = True)) Then
-                                DataGridViewUnit.Rows(iRow).Cells(1).Value = .UnitCategories(i).UnitByInternalName(strDefaultUnit).DisplayName.Trim
+                            If ((oDgComboBoxCellUnit.Items.Count > 0) And (oDgComboBoxCellUnit.Items.Contains(ReplaceCharatersFromXmlString(.UnitCategories(i).UnitByInternalName(strDefaultUnit).DisplayName.Trim)) = True)) Then
+                                DataGridViewUnit.Rows(iRow).Cells(1).Value = ReplaceCharatersFromXmlString(.UnitCategories(i).UnitByInternalName(strDefaultUnit).DisplayName.Trim)
                             Else
                                 If oDgComboBoxCellUnit.Items.Count > 0 Then
                                     DataGridViewUnit.Rows(iRow).Cells(1).Value = oDgComboBoxCellUnit.Items(0)
@@ -143,12 +143,12 @@ Public Class UnitsCtl
                     ' every name, so after sorting it is always Items(0).
                     oDgComboBoxCellAlternateUnit.Items.Add("")
                     For k As Integer = 0 To .UnitCategories(i).Units.Length - 1
-                        ' The unit chosen as primary is left out of the alternate list. Its raw
+                        ' The unit chosen as primary is left out of the alternate list. Its unescaped
                         ' display name is kept in Cells(2).Tag for the later swap.
                         If (ReplaceCharatersFromXmlString(.UnitCategories(i).Units(k).DisplayName.Trim) <> DataGridViewUnit.Rows(iRow).Cells(1).Value) Then
                             oDgComboBoxCellAlternateUnit.Items.Add(ReplaceCharatersFromXmlString(.UnitCategories(i).Units(k).DisplayName.Trim))
                         Else
-                            DataGridViewUnit.Rows(iRow).Cells(2).Tag = .UnitCategories(i).Units(k).DisplayName.Trim
+                            DataGridViewUnit.Rows(iRow).Cells(2).Tag = ReplaceCharatersFromXmlString(.UnitCategories(i).Units(k).DisplayName.Trim)
                         End If
                     Next
                     oDgComboBoxCellAlternateUnit.Sorted = True
@@ -160,8 +160,8 @@ Public Class UnitsCtl
                         DataGridViewUnit.Rows(iRow).Cells(2).Value = ""
                     Else
                         Try
-                            If ((oDgComboBoxCellAlternateUnit.Items.Count > 0) And (oDgComboBoxCellAlternateUnit.Items.Contains(.UnitCategories(i).UnitByInternalName(strAlternateUnit).DisplayName.Trim) = True)) Then
-                                DataGridViewUnit.Rows(iRow).Cells(2).Value = .UnitCategories(i).UnitByInternalName(strAlternateUnit).DisplayName.Trim
+                            If ((oDgComboBoxCellAlternateUnit.Items.Count > 0) And (oDgComboBoxCellAlternateUnit.Items.Contains(ReplaceCharatersFromXmlString(.UnitCategories(i).UnitByInternalName(strAlternateUnit).DisplayName.Trim)) = True)) Then
+                                DataGridViewUnit.Rows(iRow).Cells(2).Value = ReplaceCharatersFromXmlString(.UnitCategories(i).UnitByInternalName(strAlternateUnit).DisplayName.Trim)
                             Else
                                 DataGridViewUnit.Rows(iRow).Cells(2).Value = ""
                             End If
@@ -294,6 +294,7 @@ Public Class UnitsCtl
                 oReset = True
 
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Critical, msgCaption)
             End Try
         End If
     End Sub
