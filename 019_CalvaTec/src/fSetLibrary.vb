@@ -197,7 +197,13 @@ Public Class fSetLibrary
     ''' connection is always disposed.
     ''' </summary>
     Private Shared Function Checkconnection(ByVal SQLServerName As String, ByVal SQlDatabase As String, ByVal SQLUserName As String, ByVal SQLPwds As String) As Boolean
-        Dim sConnectionString As String = "Provider=" & CommonFunc.oUtility.SQLProvider & ";Data Source=" & SQLServerName & ";Initial Catalog=" & SQlDatabase & ";" & "User ID=" & SQLUserName & ";Password=" & SQLPwds & ";"
+        Dim oBuilder As New System.Data.OleDb.OleDbConnectionStringBuilder()
+        oBuilder.Provider = CommonFunc.oUtility.SQLProvider
+        oBuilder("Data Source") = SQLServerName
+        oBuilder("Initial Catalog") = SQlDatabase
+        oBuilder("User ID") = SQLUserName
+        oBuilder("Password") = SQLPwds
+        Dim sConnectionString As String = oBuilder.ConnectionString
 
         Dim oleConn As System.Data.OleDb.OleDbConnection = New System.Data.OleDb.OleDbConnection(sConnectionString)
         Try
