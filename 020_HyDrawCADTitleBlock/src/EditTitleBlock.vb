@@ -288,9 +288,9 @@ Public Class EditTitleBlock
                             Dim StrPromString As String = GetPromptString(acTrans, btr, ArrtRef)
                             Dim StrTag As String = ArrtRef.Tag
                             StrProperty = StrProperty & "<Property"
-                            StrProperty = StrProperty & " InternalName = " & """" & StrTag & """"
-                            StrProperty = StrProperty & " DisplayName = " & """" & StrPromString & """"
-                            StrProperty = StrProperty & " Value = " & """" & ArrtRef.TextString & """"
+                            StrProperty = StrProperty & " InternalName = " & """" & System.Security.SecurityElement.Escape(StrTag) & """"
+                            StrProperty = StrProperty & " DisplayName = " & """" & System.Security.SecurityElement.Escape(StrPromString) & """"
+                            StrProperty = StrProperty & " Value = " & """" & System.Security.SecurityElement.Escape(ArrtRef.TextString) & """"
                             StrProperty = StrProperty & "></Property>"
                         Next
                         StrProperty = StrProperty & "</TitleProperties>"
@@ -312,6 +312,7 @@ Public Class EditTitleBlock
                 acDoc.Editor.UpdateScreen()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 acTrans.Abort()
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
             Finally
                 acTrans.Dispose()
             End Try
@@ -414,16 +415,16 @@ Public Class EditTitleBlock
             If tempLine <> String.Empty Then
                 If tempLine.Contains("Block Name") Then
                     attributeNames = tempLine.Split(vbTab)
-                    tempLine = tempString(i + 1)
+                    If i + 1 < tempString.Length Then tempLine = tempString(i + 1) Else tempLine = String.Empty
                     attributeValues = tempLine.Split(vbTab)
                     For j As Integer = 0 To attributeNames.Length - 1
                         ' A column name that repeats keeps its first value. The "BLOCK NAME"
                         ' column, matched case-insensitively, replaces TitleBlock and looks that
                         ' block up in the drawing.
                         If Not attributeDict.ContainsKey(attributeNames(j)) Then
-                            attributeDict.Add(attributeNames(j), attributeValues(j))
+                            attributeDict.Add(attributeNames(j), If(j < attributeValues.Length, attributeValues(j), String.Empty))
                             If attributeNames(j).ToUpperInvariant = "BLOCK NAME" Then
-                                TitleBlock = attributeValues(j)
+                                TitleBlock = If(j < attributeValues.Length, attributeValues(j), String.Empty)
                                 acObjectIds = IsTitleBlockAvailable(TitleBlock)
                             End If
                         End If
