@@ -38,6 +38,7 @@ Public Class FInsertTitleBlock
     Dim StrTitleBlock As String = "HyDrawTitleBlock"
     Dim StrTitlePath As String
     Private TitleFileName As String
+    Private InsertFailed As Boolean
     ''' <summary>
     ''' Size-to-file list for the current unit, in the form "size@file;size@file", which
     ''' GetTitleFileName searches.
@@ -209,6 +210,7 @@ Public Class FInsertTitleBlock
         End If
         If File.Exists(TemplateFilePath) Then
             InsertTitleBlockToDrawingNew(TemplateFilePath)
+            If InsertFailed Then Exit Sub
             ' This runs after insertion because it tags layers named after TitleSize, which arrive
             ' with the cloned template entities.
             UpdateTemplateLayerXData()
@@ -608,10 +610,11 @@ Public Class FInsertTitleBlock
     ''' Used by OK. For each template model-space block reference whose name exists in the drawing,
     ''' this erases the drawing's model-space references of that exact name. For the title block,
     ''' their attribute text is first written onto the template's reference. Everything in template
-    ''' model space is then cloned with Replace. Exceptions are swallowed, and uncommitted
-    ''' transactions are discarded when their Using blocks end.
+    ''' model space is then cloned with Replace. Exceptions show their message, and the outer
+    ''' transaction then discards every change made to the drawing.
     ''' </summary>
     Private Sub InsertTitleBlockToDrawingNew(ByVal TitleBlockTemplatePath As String)
+        InsertFailed = False
         Try
             ' The active document is read again here instead of relying on the one stored at Load.
             oDocument = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -623,6 +626,7 @@ Public Class FInsertTitleBlock
 
             Dim oColl As New ObjectIdCollection
             Using acLckDoc As DocumentLock = oDocument.LockDocument()
+                Using acOuterTrans As Transaction = oDocument.TransactionManager.StartTransaction()
                 Using acDb As New Database(False, True)
                     acDb.ReadDwgFile(TitleBlockTemplatePath, System.IO.FileShare.Read, True, "")
 
@@ -683,9 +687,12 @@ Public Class FInsertTitleBlock
                         End Using
                     End Using
                 End Using
+                acOuterTrans.Commit()
+                End Using
             End Using
         Catch ex As Exception
-
+            InsertFailed = True
+            MsgBox(ex.Message, , Me.Text)
         End Try
 
 
@@ -778,7 +785,7 @@ Public Class FInsertTitleBlock
                         XdataBuffer.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, "HyDrawLayerData"))
                         XdataBuffer.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(1000, acLyrTblRcd.Color.ColorIndex.ToString))
                         XdataBuffer.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(1000, acLyrTblRcd.LineWeight.ToString))
-                        XdataBuffer.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(1000, acLyrTblRcd.LinetypeObjectId))
+                        XdataBuffer.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(1000, acLyrTblRcd.LinetypeObjectId.Handle.ToString))
                         acLyrTblRcd.XData = XdataBuffer
 
                     End If
