@@ -82,9 +82,11 @@ Module PublicModule
                 fs = New StreamReader(StrXMLFile)
 
                 ' Call the Deserialize method and cast to the object type.
-                dispSettings = CType(SerializerDisp.Deserialize(fs), DisplaySettings)
-
-                fs.Close()
+                Try
+                    dispSettings = CType(SerializerDisp.Deserialize(fs), DisplaySettings)
+                Finally
+                    fs.Close()
+                End Try
 
                 ' Only the first Properties entry is used; an empty list makes the index throw,
                 ' which the inner Catch swallows, leaving CompPropList as it was.
@@ -533,15 +535,16 @@ Module PublicModule
                         ' an empty first name, which becomes an empty-string key.
                         Dim sPropNameArray() As String = sStr.Split("|")
 
-                        sStr = sList(i + 1)
+                        If i + 1 < sList.Length Then sStr = sList(i + 1) Else sStr = String.Empty
                         Dim sPropValueArray() As String = sStr.Split("|")
 
                         For j As Integer = 0 To sPropNameArray.Length - 1
                             If Not ImportDict.ContainsKey(sPropNameArray(j)) Then
-                                ImportDict.Add(sPropNameArray(j), sPropValueArray(j))
+                                Dim sPropValue As String = If(j < sPropValueArray.Length, sPropValueArray(j), String.Empty)
+                                ImportDict.Add(sPropNameArray(j), sPropValue)
 
                                 If sPropNameArray(j).ToUpperInvariant = "BLOCKNAME" Then
-                                    Dim StrTBName As String = sPropValueArray(j)
+                                    Dim StrTBName As String = sPropValue
 
                                     idArray = IsTitleBlockAvailable(StrTBName)
 
@@ -659,7 +662,7 @@ Module PublicModule
                                 ' If the XML file property include the dictionary key
                                 If Not String.IsNullOrEmpty(keyName) Then
                                     'Using the Transaction to open the property block
-                                    blkRef.UpgradeOpen()
+                                    If Not blkRef.IsWriteEnabled Then blkRef.UpgradeOpen()
 
                                     For Each id As ObjectId In blkRef.AttributeCollection
                                         Dim attChild As AttributeReference = trans.GetObject(id, OpenMode.ForWrite)
@@ -761,9 +764,9 @@ Module PublicModule
                             Dim strTagValue As String = attRef.Tag
 
                             Str = Str & "<Property"
-                            Str = Str & " InternalName = " & """" & strTagValue & """"
-                            Str = Str & " DisplayName = " & """" & strTagPrompt & """"
-                            Str = Str & " Value = " & """" & attRef.TextString & """"
+                            Str = Str & " InternalName = " & """" & System.Security.SecurityElement.Escape(strTagValue) & """"
+                            Str = Str & " DisplayName = " & """" & System.Security.SecurityElement.Escape(strTagPrompt) & """"
+                            Str = Str & " Value = " & """" & System.Security.SecurityElement.Escape(attRef.TextString) & """"
                             Str = Str & ">"
                             Str = Str & "</Property>"
 
@@ -838,9 +841,9 @@ Module PublicModule
 
 
                     Str = Str & "<Property"
-                    Str = Str & " InternalName = " & """" & strTagValue & """"
-                    Str = Str & " DisplayName = " & """" & strTagPrompt & """"
-                    Str = Str & " Value = " & """" & attRef.TextString & """"
+                    Str = Str & " InternalName = " & """" & System.Security.SecurityElement.Escape(strTagValue) & """"
+                    Str = Str & " DisplayName = " & """" & System.Security.SecurityElement.Escape(strTagPrompt) & """"
+                    Str = Str & " Value = " & """" & System.Security.SecurityElement.Escape(attRef.TextString) & """"
                     Str = Str & ">"
                     Str = Str & "</Property>"
                 End If
