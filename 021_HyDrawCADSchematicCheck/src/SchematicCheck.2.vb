@@ -240,11 +240,11 @@ Partial Public Class SchematicCheck
             Dim oConnConfig As New ConnectionConfig
             Dim oConnDT As ConnectionConfig.Connections = oConnConfig.ConnectionLines
             For Each oConnection As Connection In oConnections.Connections.Values
-                Dim oConn1 As Polyline = oTransaction.GetObject(oConnection.ObjectId, OpenMode.ForWrite)
+                Dim oConn1 As Polyline = oTransaction.GetObject(oConnection.ObjectId, OpenMode.ForRead)
                 Dim ConnectionType1 As String = oConnProp.GetPropValue(oTransaction, oConn1, "InternalName", "InternalProperties")
                 Dim ConnectionInternalName1 As String = oConnDT.GetConnectionType(ConnectionType1)
                 If oConnection.isStartContsToConnection = True Then
-                    Dim oConn2 As Polyline = oTransaction.GetObject(oConnection.StartConnectedToConnectionID, OpenMode.ForWrite)
+                    Dim oConn2 As Polyline = oTransaction.GetObject(oConnection.StartConnectedToConnectionID, OpenMode.ForRead)
                     Dim ConnectionType2 As String = oConnProp.GetPropValue(oTransaction, oConn2, "InternalName", "InternalProperties")
                     Dim ConnectionInternalName2 As String = oConnDT.GetConnectionType(ConnectionType2)
 
@@ -253,7 +253,7 @@ Partial Public Class SchematicCheck
                 End If
 
                 If oConnection.isEndContsToConnection = True Then
-                    Dim oConn2 As Polyline = oTransaction.GetObject(oConnection.EndConnectedToConnectionID, OpenMode.ForWrite)
+                    Dim oConn2 As Polyline = oTransaction.GetObject(oConnection.EndConnectedToConnectionID, OpenMode.ForRead)
                     Dim ConnectionType2 As String = oConnProp.GetPropValue(oTransaction, oConn2, "InternalName", "InternalProperties")
                     Dim ConnectionInternalName2 As String = oConnDT.GetConnectionType(ConnectionType2)
                     ValidateConnectionType(ConnectionInternalName1, ConnectionInternalName2, oConnection.ObjectId)
@@ -416,24 +416,25 @@ Partial Public Class SchematicCheck
                             IntersectWith_seg1(StartPt1, EndPt1, StartPt2, EndPt2, oPointColl)
                         End If
 
-                        For Each oPoint As Autodesk.AutoCAD.Geometry.Point3d In oPointColl
+                        For k As Integer = oPointColl.Count - 1 To 0 Step -1
+                            Dim oPoint As Autodesk.AutoCAD.Geometry.Point3d = oPointColl(k)
                             Dim oRoundPoint As Autodesk.AutoCAD.Geometry.Point3d = ReturnRoundPoint(oPoint)
                             ' Points are compared after rounding X and Y to four decimals, so tiny
                             ' floating differences at a vertex still match.
                             If oRoundPoint = ReturnRoundPoint(StartPt1) Or oRoundPoint = ReturnRoundPoint(EndPt1) Or oRoundPoint = ReturnRoundPoint(StartPt2) Or oRoundPoint = ReturnRoundPoint(EndPt2) Then
-                                oPointColl.Remove(oPoint)
+                                oPointColl.RemoveAt(k)
                             End If
 
                         Next
                     Next
                 End If
             Next
-            For Each oPoint As Autodesk.AutoCAD.Geometry.Point3d In oPointColl
-                Dim oRoundPoint As Autodesk.AutoCAD.Geometry.Point3d = ReturnRoundPoint(oPoint)
+            For k As Integer = oPointColl.Count - 1 To 0 Step -1
+                Dim oRoundPoint As Autodesk.AutoCAD.Geometry.Point3d = ReturnRoundPoint(oPointColl(k))
                 ' Removes a point only when it equals both the start and the end, which can happen
                 ' only on a polyline whose ends coincide.
                 If oRoundPoint = ReturnRoundPoint(oPolyLine.StartPoint) And oRoundPoint = ReturnRoundPoint(oPolyLine.EndPoint) Then
-                    oPointColl.Remove(oPoint)
+                    oPointColl.RemoveAt(k)
                 End If
             Next
             oTransaction.Commit()
