@@ -147,29 +147,29 @@ Partial Public Class SchematicCheck
     Dim y1 As Double
     y1 = tNum02 / tDeno
 
-    ' A point is accepted at once, before the span checks, when the magnitude of each of its
-    ' coordinates is within 0.01 of the matching magnitude of an endpoint.
-    If Abs(Abs(x1) - Abs(A1.X)) <= 0.01 Then
-      If Abs(Abs(y1) - Abs(A1.Y)) <= 0.01 Then
+    ' A point is accepted at once, before the span checks, when each of its coordinates is
+    ' within 0.01 of an endpoint and it lies within 0.01 of the other segment's X and Y extents.
+    If Abs(x1 - A1.X) <= 0.01 Then
+      If Abs(y1 - A1.Y) <= 0.01 And IsNearSpan(x1, y1, minBx, maxBx, minBy, maxBy) Then
         oPointColl.Add(New Point3d(x1, y1, 0.0))
         Return True
       End If
     End If
-    If Abs(Abs(x1) - Abs(A2.X)) <= 0.01 Then
-      If Abs(Abs(y1) - Abs(A2.Y)) <= 0.01 Then
+    If Abs(x1 - A2.X) <= 0.01 Then
+      If Abs(y1 - A2.Y) <= 0.01 And IsNearSpan(x1, y1, minBx, maxBx, minBy, maxBy) Then
         oPointColl.Add(New Point3d(x1, y1, 0.0))
         Return True
       End If
     End If
 
-    If Abs(Abs(x1) - Abs(B1.X)) <= 0.01 Then
-      If Abs(Abs(y1) - Abs(B1.Y)) <= 0.01 Then
+    If Abs(x1 - B1.X) <= 0.01 Then
+      If Abs(y1 - B1.Y) <= 0.01 And IsNearSpan(x1, y1, minAx, maxAx, minAy, maxAy) Then
         oPointColl.Add(New Point3d(x1, y1, 0.0))
         Return True
       End If
     End If
-    If Abs(Abs(x1) - Abs(B2.X)) <= 0.01 Then
-      If Abs(Abs(y1) - Abs(B2.Y)) <= 0.01 Then
+    If Abs(x1 - B2.X) <= 0.01 Then
+      If Abs(y1 - B2.Y) <= 0.01 And IsNearSpan(x1, y1, minAx, maxAx, minAy, maxAy) Then
         oPointColl.Add(New Point3d(x1, y1, 0.0))
         Return True
       End If
@@ -301,6 +301,11 @@ Partial Public Class SchematicCheck
     Return False
   End Function
 
+  Private Function IsNearSpan(ByVal x As Double, ByVal y As Double, ByVal minX As Double, ByVal maxX As Double,
+                              ByVal minY As Double, ByVal maxY As Double) As Boolean
+    Return x >= minX - 0.01 AndAlso x <= maxX + 0.01 AndAlso y >= minY - 0.01 AndAlso y <= maxY + 0.01
+  End Function
+
   ''' <summary>
   ''' Returns True as soon as the given block reference intersects any terminator in
   ''' TerminatorInSymbol. Both come from the same block definition, so they are compared in that
@@ -388,7 +393,7 @@ Partial Public Class SchematicCheck
           ' first, nested port second.
           IsTerminatorInsideSymbol = chcekterminatorInsidesymbol(oSymblkRef, oSGblkRef)
 
-          If Not IsConnected And Not IsInsidePortConnected And Not IsTerminatorInsideSymbol Then
+          If Not IsConnected And Not IsInsidePortConnected And Not IsTerminatorInsideSymbol And Not IsTerminated Then
             If oSymbolproperty.IsPortSymbol(oPortblkRef) Then
               ' An error is recorded only from the second visit of the same handle on. The first
               ' visit just registers the handle, and a third visit appends the text again.
@@ -497,7 +502,7 @@ Partial Public Class SchematicCheck
   ''' returns Nothing.
   ''' </summary>
   Private Function GetPortName(ByVal acTrans As Transaction, ByVal objid As ObjectId, ByVal PortNameObjectID As String,
-                               ByVal IsTerminated As Boolean, ByRef TerminatorInSymbol As ObjectIdCollection)
+                               ByRef IsTerminated As Boolean, ByRef TerminatorInSymbol As ObjectIdCollection)
     Dim oBlkRef As BlockReference = acTrans.GetObject(objid, OpenMode.ForWrite)
     Dim blkDef As BlockTableRecord = acTrans.GetObject(oBlkRef.BlockTableRecord, OpenMode.ForRead)
     Dim en As BlockTableRecordEnumerator = blkDef.GetEnumerator()
