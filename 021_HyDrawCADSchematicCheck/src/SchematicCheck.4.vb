@@ -692,6 +692,10 @@ Partial Public Class SchematicCheck
                 End If
             Next
 
+            If Entity Is Nothing Then
+                Return False
+            End If
+
             'to get the second entity bounderies
             Dim MinMaxPt As Point3d = SecondEntity.GeometryExtentsBestFit.MaxPoint
             Dim MinMaxPt2 As Point3d = SecondEntity.GeometryExtentsBestFit.MinPoint
