@@ -357,13 +357,13 @@ Partial Public Class SchematicCheck
         objCollection = New ObjectIdCollection                          'Selected objects collection
 
         GetSelection()
+        ' CheckState converts to Boolean as nonzero = True, so both Checked and
+        ' Indeterminate become True here. The zoom box is switched off while the checks
+        ' run and is set back afterwards.
+        Dim CurZoomState As Boolean = chkZoom.CheckState
         Try
             If objCollection.Count > 0 Then
 
-                ' CheckState converts to Boolean as nonzero = True, so both Checked and
-                ' Indeterminate become True here. The zoom box is switched off while the checks
-                ' run and is set back afterwards.
-                Dim CurZoomState As Boolean = chkZoom.CheckState
                 chkZoom.Checked = False
 
                 CreateReport()
@@ -401,7 +401,8 @@ Partial Public Class SchematicCheck
                 chkZoom.Checked = CurZoomState
             End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
-
+            chkZoom.Checked = CurZoomState
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
         ' The cancel button's caption becomes Close after any run, including one where nothing was
         ' selected or a check threw.
@@ -491,12 +492,14 @@ Partial Public Class SchematicCheck
         While (Not Logviewd And Counter <= 5)
 
             If (Now.TimeOfDay.TotalSeconds - start.TotalSeconds > 0.8) Then
-                If Btn_ClearDots.BackColor = System.Drawing.SystemColors.Highlight Then
-                    Btn_ClearDots.BackColor = Me.BackColor
-                Else
-                    Btn_ClearDots.BackColor = System.Drawing.SystemColors.Highlight
-                    Counter = Counter + 1
-                End If
+                Me.Invoke(New System.Windows.Forms.MethodInvoker(Sub()
+                    If Btn_ClearDots.BackColor = System.Drawing.SystemColors.Highlight Then
+                        Btn_ClearDots.BackColor = Me.BackColor
+                    Else
+                        Btn_ClearDots.BackColor = System.Drawing.SystemColors.Highlight
+                        Counter = Counter + 1
+                    End If
+                End Sub))
                 start = Now.TimeOfDay
             End If
 
