@@ -84,8 +84,17 @@ Partial Public Class SchematicCheck
 
                     'Improved Performance
                     Dim acEnt As DBObject
-                    ' Terminator ids are gathered during this same walk, so a port is only tested
-                    ' against terminators met earlier in the definition's entity order.
+                    ' Terminator ids are gathered in a first walk over the definition, so each port
+                    ' is tested against every terminator whatever the entity order.
+                    For Each entId As ObjectId In acBlkTblRec
+                        Dim termBlkRef As BlockReference = TryCast(acTrans.GetObject(entId, OpenMode.ForRead), BlockReference)
+                        If termBlkRef IsNot Nothing Then
+                            Dim termName As String = termBlkRef.Name.ToLowerInvariant
+                            If termName = "portterminator" Or termName = "hydrawterminator" Or termName = "isoportterminator" Then
+                                SelSetObjId.Add(termBlkRef.ObjectId)
+                            End If
+                        End If
+                    Next
                     While (acBlkTblRecEnum.MoveNext())
 
                         acEnt = acTrans.GetObject(acBlkTblRecEnum.Current, OpenMode.ForRead)
@@ -101,7 +110,7 @@ Partial Public Class SchematicCheck
                             If PortBlkRef.Name.ToLowerInvariant = "portterminator" Or PortBlkRef.Name.ToLowerInvariant = "hydrawterminator" Or PortBlkRef.Name.ToLowerInvariant = "isoportterminator" Then
                                 ' Matching is case-insensitive; these three terminator names are
                                 ' the ones that count as internal terminators.
-                                SelSetObjId.Add(PortBlkRef.ObjectId)
+                                If Not SelSetObjId.Contains(PortBlkRef.ObjectId) Then SelSetObjId.Add(PortBlkRef.ObjectId)
                             End If
 
                             If PortBlkRef.Name.ToUpper = SymbolPortBlockName Then
@@ -173,8 +182,8 @@ Partial Public Class SchematicCheck
 
                     'Get each Entity
                     Dim PortBlkRef As BlockReference
-                    ' These two flags are overwritten for every PORT found, so the final test uses
-                    ' the values from the last port enumerated rather than from the chosen one.
+                    ' These two flags are overwritten for every PORT found, and are worked out again
+                    ' for the chosen port before the final test.
                     Dim IsPortConnectedToInternalPort As Boolean = False
                     Dim IsTerminatorAvilableinsidePort As Boolean = False
                     Dim OPostion As Point3d = Point3d.Origin
@@ -219,6 +228,8 @@ Partial Public Class SchematicCheck
                     ' nothing is flagged.
                     If ObjectIdForInternalPort.IsNull = False Then
                         PortBlkRef = acTrans.GetObject(ObjectIdForInternalPort, OpenMode.ForRead)
+                        IsPortConnectedToInternalPort = IsInsideSymbolPortConnected(acTrans, PortBlkRef, SelSetObjId)
+                        IsTerminatorAvilableinsidePort = chcekterminatorInsidesymbol(blkRef, PortBlkRef)
                         If IsSymbolPortConnected(blkRef, PortBlkRef, oConnections) = False And IsPortConnectedToInternalPort = False And IsTerminatorAvilableinsidePort = False Then
 
                             InsertErrorDot(blkRef.ObjectId, PortBlkRef.ObjectId)
@@ -280,10 +291,11 @@ Partial Public Class SchematicCheck
 
         ' Orientation 0 picks the lower port and 1 the upper; 2 picks the one with the larger X
         ' and 4 the one with the smaller.
+        Dim secondKeyIndex As Integer = Math.Min(1, oPointColl.Count - 1)
         If orientation = 0 Then
             If pt1.Y > pt2.Y Then
                 OPostion = pt2
-                ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(1)
+                ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(secondKeyIndex)
             Else
                 OPostion = pt1
                 ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(0)
@@ -294,7 +306,7 @@ Partial Public Class SchematicCheck
                 ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(0)
             Else
                 OPostion = pt2
-                ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(1)
+                ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(secondKeyIndex)
             End If
         ElseIf orientation = 2 Then
             If pt1.X > pt2.X Then
@@ -302,12 +314,12 @@ Partial Public Class SchematicCheck
                 ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(0)
             Else
                 OPostion = pt2
-                ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(1)
+                ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(secondKeyIndex)
             End If
         ElseIf orientation = 4 Then
             If pt1.X > pt2.X Then
                 OPostion = pt2
-                ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(1)
+                ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(secondKeyIndex)
             Else
                 OPostion = pt1
                 ObjectIdForInternalPort = oPointColl.Keys.ElementAtOrDefault(0)
@@ -397,7 +409,7 @@ Partial Public Class SchematicCheck
 
                 'ErrorDot appeared on Connection line, as connection line
                 'is touching symbol's port.
-                Dim CircleOnTerminator As New Circle(pt1, Vector3d.ZAxis, 0.01) '0.01 was taken as radius
+                Using CircleOnTerminator As New Circle(pt1, Vector3d.ZAxis, 0.01) '0.01 was taken as radius
 
                 ' Both the port id and the symbol id must match on the same end; a match on the
                 ' port alone is not enough.
@@ -448,7 +460,8 @@ Partial Public Class SchematicCheck
                     ' port position, and any intersection counts as connected.
                     For Each TermID As ObjectId In TerminatorsID
                         'Get the blockreference of each Terminator
-                        Dim OTerminator As BlockReference = acTrans.GetObject(TermID, OpenMode.ForRead)
+                        Dim OTerminator As BlockReference = TryCast(acTrans.GetObject(TermID, OpenMode.ForRead), BlockReference)
+                        If OTerminator Is Nothing Then Continue For
 
                         'Selection set has many objects including sideboard , Envelope etc
                         'Check only for the Terminator blockreference
@@ -459,6 +472,7 @@ Partial Public Class SchematicCheck
                         End If
                     Next
                 End If
+                End Using
 
                 acTrans.Commit()
             Catch
@@ -551,12 +565,12 @@ Partial Public Class SchematicCheck
                 Else
                     'block Is Not present In the drawing,
                     'import it From the drawing file.
-                    Dim oCadDb As New Database(False, True)
-                    oCadDb.ReadDwgFile(strCADFilePath, IO.FileShare.Read, True, "")
-                    ' Inserting with an empty name brings the whole dot drawing in as a new block
-                    ' definition, which is then renamed so later calls find it with Has.
-                    oBTID = oDoc.Database.Insert(String.Empty, oCadDb, True)
-                    oCadDb.Dispose()
+                    Using oCadDb As New Database(False, True)
+                        oCadDb.ReadDwgFile(strCADFilePath, IO.FileShare.Read, True, "")
+                        ' Inserting with an empty name brings the whole dot drawing in as a new block
+                        ' definition, which is then renamed so later calls find it with Has.
+                        oBTID = oDoc.Database.Insert(String.Empty, oCadDb, True)
+                    End Using
                     Dim newBTR As BlockTableRecord = oTrans.GetObject(oBTID, OpenMode.ForWrite)
                     newBTR.Name = strBlockname
                     newBTR.Dispose()
