@@ -54,12 +54,12 @@ Partial Public Class SchematicCheck
                 Dim ErrorFlagBlockRcd As BlockTableRecord = acTrans.GetObject(acBlkTbl(strBlockName), OpenMode.ForRead)
                 ErrorFlagBlockID = ErrorFlagBlockRcd.Id
             Else
-                Dim tmpDatabase As New Database(False, True)
+                Using tmpDatabase As New Database(False, True)
                 tmpDatabase.ReadDwgFile(DrawingPath, IO.FileShare.Read, True, "")
                 ' Inserts the dot drawing as a new block definition in this drawing, then renames
                 ' it below so the Has check above finds it on the next call.
                 ErrorFlagBlockID = oDoc.Database.Insert(String.Empty, tmpDatabase, True)
-                tmpDatabase.Dispose()
+                End Using
                 Dim ErrorFlagBlockRcd As BlockTableRecord = acTrans.GetObject(ErrorFlagBlockID, OpenMode.ForWrite)
                 ErrorFlagBlockRcd.Name = strBlockName
                 ErrorFlagBlockRcd.Dispose()
@@ -78,8 +78,9 @@ Partial Public Class SchematicCheck
             acTrans.AddNewlyCreatedDBObject(acBlkRef, True)
             AddXdataToErrorDot(acTrans, acBlkRef)
             acTrans.Commit()
-        Catch
+        Catch ex As System.Exception
             acTrans.Abort()
+            oDoc.Editor.WriteMessage(ex.Message + vbLf)
         Finally
             oDocLock.Dispose()
             acTrans.Dispose()
@@ -304,7 +305,7 @@ Partial Public Class SchematicCheck
             Dim Pt As Point3d = PortBlockRef.Position.TransformBy(SymbolBlk.BlockTransform)
             ' Circle of radius 10/1000 = 0.01 drawing units around the port, used only as an
             ' intersection probe and never added to the drawing.
-            Dim myCircle As New Circle(Pt, Vector3d.ZAxis, 10 / 1000)
+            Using myCircle As New Circle(Pt, Vector3d.ZAxis, 10 / 1000)
 
             For Each oconObj As Connection In oConnections.Connections.Values
                 If oconObj.EndConnectedToPortID.Equals(PortBlockRef.ObjectId) And oconObj.EndConnectedToSymbolID.Equals(SymbolBlk.ObjectId) Then
@@ -339,7 +340,7 @@ Partial Public Class SchematicCheck
                     End If
                 End If
                 For Each oblkObjID As ObjectId In TerminatorsID
-                    myBlockReference = Ac_Trs.GetObject(oblkObjID, OpenMode.ForRead)
+                    myBlockReference = TryCast(Ac_Trs.GetObject(oblkObjID, OpenMode.ForRead), BlockReference)
                     If myBlockReference Is Nothing Then
                         Continue For
                     End If
@@ -352,10 +353,12 @@ Partial Public Class SchematicCheck
                     End If
                 Next
             End If
+            End Using
             Ac_Trs.Commit()
-        Catch
+        Catch ex As System.Exception
 
             Ac_Trs.Abort()
+            oDoc.Editor.WriteMessage(ex.Message + vbLf)
         Finally
             Ac_Trs.Dispose()
 
@@ -385,10 +388,11 @@ Partial Public Class SchematicCheck
                 For Each oEntity As Entity In BlkRefCollection
                     ' Envelope polylines are skipped, so every entity cast to BlockReference below
                     ' comes from the block references GetSelection collected.
-                    If oSymbolproperty.IsEnvelope(oEntity) Then
+                    Dim oOpenEntity As Entity = oTr1.GetObject(oEntity.ObjectId, OpenMode.ForRead)
+                    If oSymbolproperty.IsEnvelope(oOpenEntity) Then
                         Continue For
                     End If
-                    blkRef2 = oEntity
+                    blkRef2 = oOpenEntity
                     ' A symbol is never compared with itself.
                     If blkRef1.ObjectId.Equals(blkRef2.ObjectId) Then Continue For
                     If col.Contains(blkRef2.ObjectId.ToString) Then Continue For
