@@ -38,6 +38,7 @@ Public Class ShowComponentReportUserControl
     ''' </summary>
     Private oSymbol As H.SymbolProperty
     Private _IsSubSection As Boolean = False
+    Private HighlightedConnectionId As ObjectId = ObjectId.Null
 
     Property Zoom() As Boolean
         Get
@@ -192,10 +193,10 @@ Public Class ShowComponentReportUserControl
                 Dim oBlocktable As BlockTable = oTrans.GetObject(odb.BlockTableId, OpenMode.ForRead)
                 Dim oBlocktableRec As BlockTableRecord = oTrans.GetObject(oBlocktable.Item(BlockTableRecord.ModelSpace), OpenMode.ForRead)
                 For Each ObjElem As ObjectId In oBlocktableRec
-                    ' Every entity is opened for write; if any open fails with an AutoCAD
-                    ' exception, such as an entity on a locked layer, the loop stops and the whole
+                    ' Every entity is opened for read, which is enough to unhighlight it; if any
+                    ' open fails with an AutoCAD exception, the loop stops and the whole
                     ' transaction is aborted.
-                    Dim ent As Entity = oTrans.GetObject(ObjElem, OpenMode.ForWrite)
+                    Dim ent As Entity = oTrans.GetObject(ObjElem, OpenMode.ForRead)
                     ent.Unhighlight()
                 Next
                 oTrans.Commit()
@@ -207,8 +208,8 @@ Public Class ShowComponentReportUserControl
 
     End Sub
     ''' <summary>
-    ''' Restores the saved lineweights on every model-space polyline and unhighlights them, so only
-    ''' one connection looks selected at a time.
+    ''' Restores the saved lineweight on the last highlighted connection and unhighlights every
+    ''' model-space polyline, so only one connection looks selected at a time.
     ''' </summary>
     Private Sub UnhighlightAllConnections()
         Dim oDoc As Document = AcadApplication.DocumentManager.MdiActiveDocument
@@ -219,17 +220,19 @@ Public Class ShowComponentReportUserControl
                 Dim oBlocktable As BlockTable = oTrans.GetObject(odb.BlockTableId, OpenMode.ForRead)
                 Dim oBlocktableRec As BlockTableRecord = oTrans.GetObject(oBlocktable.Item(BlockTableRecord.ModelSpace), OpenMode.ForRead)
                 For Each ObjElem As ObjectId In oBlocktableRec
-                    Dim ent As Entity = oTrans.GetObject(ObjElem, OpenMode.ForWrite)
+                    Dim ent As Entity = oTrans.GetObject(ObjElem, OpenMode.ForRead)
                     If TypeOf (ent) Is Polyline Then
 
                         If oSymbol.IsEnvelope(ent) Then
                             ' A saved value of 0 means HighlightConnection never stored a weight
                             ' of this kind, so the polyline keeps its current weight.
-                            If EnvLineweight <> 0 Then
+                            If EnvLineweight <> 0 AndAlso ObjElem = HighlightedConnectionId Then
+                                ent.UpgradeOpen()
                                 ent.LineWeight = CType(EnvLineweight, LineWeight)
                             End If
                         Else
-                            If EntLineweight <> 0 Then
+                            If EntLineweight <> 0 AndAlso ObjElem = HighlightedConnectionId Then
+                                ent.UpgradeOpen()
                                 ent.LineWeight = CType(EntLineweight, LineWeight)
                             End If
                         End If
@@ -255,6 +258,7 @@ Public Class ShowComponentReportUserControl
 
         ent.UpgradeOpen()
         ent.Highlight()
+        HighlightedConnectionId = ent.ObjectId
         If oSymbol.IsEnvelope(ent) Then
             ' A weight of 0 is not saved, so the previously saved value stays in use.
             If ent.LineWeight <> 0 Then
@@ -474,7 +478,7 @@ Public Class ShowComponentReportUserControl
             lblTitle.ImageIndex = 1
             If IssuesFound Then
                 ' At 96 DPI, a saved grid height of 52 expands the control to 76.
-                Me.Height = ChangeDimValueAccordingToDPI(DGVHeight + 24, Me)
+                Me.Height = DGVHeight + ChangeDimValueAccordingToDPI(24, Me)
             Else
                 Me.Height = ChangeDimValueAccordingToDPI(105, Me)
             End If
