@@ -385,7 +385,7 @@ Public Class ConnectionConfig
         ''' the same InternalName, so duplicates are kept and the lookups return the first one.
         ''' </summary>
         Public Sub AddConnectionType(ByVal Connection As ConnectionType)
-            Dim index As Integer = mvrConnectionTypes.Length
+            Dim index As Integer = If(mvrConnectionTypes Is Nothing, 0, mvrConnectionTypes.Length)
             ReDim Preserve mvrConnectionTypes(index)
             mvrConnectionTypes(index) = Connection
         End Sub
@@ -477,10 +477,12 @@ Public Class ConnectionConfig
         'restituisce indice di colore autocad e non il valore RGB
         Public Property LineColor() As Integer
             Get
-                ' The comparison is case-insensitive, and both ByLayer and ByBlock read back as
-                ' index 255.
-                If mvrLineColor.ToUpperInvariant = "BYLAYER" Or mvrLineColor.ToUpperInvariant = "BYBLOCK" Then
-                    Return 255
+                ' The comparison is case-insensitive; ByLayer reads back as index 256 and ByBlock
+                ' as index 0.
+                If mvrLineColor.ToUpperInvariant = "BYLAYER" Then
+                    Return 256
+                ElseIf mvrLineColor.ToUpperInvariant = "BYBLOCK" Then
+                    Return 0
                 Else
                     ' The stored text is converted to Integer for GetRGB, so text that isn't a
                     ' number fails here; the default "255" gives R 255, G 0, B 0.
