@@ -29,9 +29,9 @@ Imports HyDrawCAD2024_Utility
 Friend Class fInsertfromBOM
     Dim selectedFileName As String   'selected Excel file's name with whole path
     ''' <summary>
-    ''' Running count of leading filled cells that ConvertArraytoStringArray uses to size each row
-    ''' array. ReadExcelFile resets it to zero before reading the header row, and it is not reset
-    ''' between rows.
+    ''' Count of leading filled cells, taken from the first row read after a reset, that
+    ''' ConvertArraytoStringArray uses to size each row array. ReadExcelFile resets it to zero
+    ''' before reading the header row, and it is not reset between rows.
     ''' </summary>
     Dim usedColumnNumber As Integer
     ''' <summary>
@@ -337,20 +337,22 @@ Friend Class fInsertfromBOM
     End Sub
 
     ''' <summary>
-    ''' Turns one Excel row array into strings for a list item. It counts the leading non-empty
-    ''' cells into usedColumnNumber, which carries over from earlier calls, caps that count at the
-    ''' array length, and copies cells 1 to usedColumnNumber into a zero-based array. Starting from
+    ''' Turns one Excel row array into strings for a list item. While usedColumnNumber is 0 it
+    ''' counts the leading non-empty cells into it, and later calls reuse that count; it caps that
+    ''' count at the array length, and copies cells 1 to usedColumnNumber into a zero-based array. Starting from
     ''' 0 with cells A to C filled, the result holds three texts plus a trailing Nothing slot, since
     ''' Dim x(n) has n + 1 elements. It returns Nothing when no cell in that range holds a value.
     ''' </summary>
     Private Function ConvertArraytoStringArray(ByRef oArr As Array, rowNo As Integer) As String()
         Try
-            For i As Integer = 1 To oArr.Length
-                If oArr(1, i) Is Nothing Then
-                    Exit For
-                End If
-                usedColumnNumber = usedColumnNumber + 1
-            Next
+            If usedColumnNumber = 0 Then
+                For i As Integer = 1 To oArr.Length
+                    If oArr(1, i) Is Nothing Then
+                        Exit For
+                    End If
+                    usedColumnNumber = usedColumnNumber + 1
+                Next
+            End If
 
             If usedColumnNumber > oArr.Length Then
                 usedColumnNumber = oArr.Length
@@ -528,6 +530,8 @@ Friend Class fInsertfromBOM
                 Next
                 MiscMethods.acedPostCommandPrompt()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                LVBOM.SelectedItems(0).BackColor = Color.Red
+                MsgBox(ex.Message, Title:=DIALOGBOXCAPTION)
             Finally
                 Me.Visible = True
             End Try
@@ -545,12 +549,13 @@ Friend Class fInsertfromBOM
     Private Sub ButtInsertAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtInsertAll.Click
 
         ' Stays True unless a row or a check fails. Finally disposes the form while it is still
-        ' True, including after the early Exit Sub on an empty list.
+        ' True.
         Dim result As Boolean = True
 
         Try
             If LVBOM.Items.Count = 0 Then
                 MsgBox(resManager.GetString("NoItemToInsert"), Title:=Me.Text)
+                result = False
                 Exit Sub
             End If
 
@@ -739,7 +744,10 @@ Friend Class fInsertfromBOM
 
 
                             Catch ex As System.Exception
-
+                                AddLogText("Row No. " & (i + 1) & " : " & ex.Message)
+                                LVBOM.Items(i).BackColor = Color.Red
+                                result = False
+                                Exit For
                             End Try
 
                         Else
@@ -1175,7 +1183,7 @@ NoVariant:
         LoadPartslistFormats()
         Dim f As Formats = Nothing
         Dim DefaultFormatName As String = oPartsList.Lists("PartsList").DefaultFormat
-        Dim AllFormats() As Formats = oPartsList.Lists("PartsList").Format
+        Dim AllFormats() As Formats = If(oPartsList.Lists("PartsList").Format, New Formats() {})
         ' Formats are matched against the default format name after trimming, and the first match
         ' wins.
         For Fi As Integer = 0 To AllFormats.Length - 1
@@ -1184,9 +1192,9 @@ NoVariant:
                 Exit For
             End If
         Next
-        ' Filling TxtStartingRowNo raises its TextChanged handler. No rows are loaded yet and
-        ' LVBOM.Items.Count is 0, so the handler only validates the number.
-        If Not f.TemplatePath = "" Then
+        ' Filling TxtStartingRowNo swaps nothing, since no rows are loaded yet and
+        ' LVBOM.Items.Count is 0.
+        If f IsNot Nothing AndAlso Not f.TemplatePath = "" Then
             TxtStartingRowNo.Text = f.StartRow
             TxtModelCode.Text = f.StartColumn
         End If
@@ -1217,8 +1225,11 @@ NoVariant:
             x = New XmlSerializer(GetType(SearchCriteria))
             Dim reader As StreamReader = Nothing
             reader = New StreamReader(SearchCriteriaSettingsFile)
-            s = CType(x.Deserialize(reader), SearchCriteria)
-            reader.Close()
+            Try
+                s = CType(x.Deserialize(reader), SearchCriteria)
+            Finally
+                reader.Close()
+            End Try
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
         Return s
@@ -1241,6 +1252,8 @@ NoVariant:
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MsgBox(resManager.GetString("NoPartsListFormatExistsCreateAPartsListFormatAndTryAgain"))
             Exit Sub
+        Finally
+            reader.Close()
         End Try
         If oPartsList.Lists("PartsList").Format Is Nothing Then
             MsgBox(resManager.GetString("NoPartsListFormatExistsCreateAPartsListFormatAndTryAgain"))
@@ -1254,14 +1267,13 @@ NoVariant:
     ''' Validates the row box as a positive whole number. When rows are already listed, it swaps the
     ''' listed row at that position into the column captions. Example: typing 3 over 10 items puts
     ''' item 2's texts into the captions, removes that item and appends the old captions as a new
-    ''' last item. It runs on every keystroke, so typing 12 swaps for 1 first and then for 12.
+    ''' last item. It runs when the box loses focus, so typing 12 swaps once, for 12.
     ''' </summary>
-    Private Sub TxtStartingRowNo_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtStartingRowNo.TextChanged
+    Private Sub TxtStartingRowNo_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtStartingRowNo.Leave
 
         If TxtStartingRowNo.Text.Trim <> String.Empty Then
             Dim intValue As Integer = Nothing
-            ' Non-integers, and zero or negative numbers, are cleared, which raises this handler
-            ' again with empty text.
+            ' Non-integers, and zero or negative numbers, are cleared.
             If (Not Integer.TryParse(TxtStartingRowNo.Text, intValue)) Or TxtStartingRowNo.Text.Contains(".") = True Then
                 MsgBox(resManager.GetString("EnterAValidRowNumber"), Title:=DIALOGBOXCAPTION)
                 TxtStartingRowNo.Text = String.Empty
@@ -1298,25 +1310,24 @@ NoVariant:
                     For Each cHeader As ColumnHeader In LVBOM.Columns
                         cHeader.Text = uColumnSubHeaders(Ind)
                         If IsSearchByModelCode = False Then
-                            ' The fixed names are compared with the old captions and the localized
-                            ' name with the new ones. The last match in the active mode sets the
-                            ' zero-based column.
-                            If uColumnheaders(Ind).ToUpperInvariant = "PART NUMBER" Or uColumnheaders(Ind).ToUpperInvariant = "PARTNUMBER" Or uColumnSubHeaders(Ind).ToUpperInvariant = resManager.GetString("PartNumber").ToUpperInvariant Then
+                            ' The fixed and localized names are compared with the new captions.
+                            ' The last match in the active mode sets the zero-based column.
+                            If uColumnSubHeaders(Ind).ToUpperInvariant = "PART NUMBER" Or uColumnSubHeaders(Ind).ToUpperInvariant = "PARTNUMBER" Or uColumnSubHeaders(Ind).ToUpperInvariant = resManager.GetString("PartNumber").ToUpperInvariant Then
                                 columnNumberOfModelCode = Ind
                             Else
                                 'nothing
                             End If
                         Else
-                            If uColumnheaders(Ind).ToUpperInvariant = "MODEL CODE" Or uColumnheaders(Ind).ToUpperInvariant = "MODELCODE" Or uColumnSubHeaders(Ind).ToUpperInvariant = resManager.GetString("ModelCode").ToUpperInvariant Then
+                            If uColumnSubHeaders(Ind).ToUpperInvariant = "MODEL CODE" Or uColumnSubHeaders(Ind).ToUpperInvariant = "MODELCODE" Or uColumnSubHeaders(Ind).ToUpperInvariant = resManager.GetString("ModelCode").ToUpperInvariant Then
                                 columnNumberOfModelCode = Ind
                             Else
                                 'nothing
                             End If
                         End If
 
-                        ' QTY and the localized quantity name are compared with the old captions,
-                        ' and "QUANTITY" with the new ones; the result is stored 1-based.
-                        If uColumnheaders(Ind).ToUpperInvariant = "QTY" Or uColumnheaders(Ind).ToUpperInvariant = resManager.GetString("Quantity").ToUpperInvariant Or uColumnSubHeaders(Ind).ToUpperInvariant = "Quantity".ToUpperInvariant Then
+                        ' QTY, the localized quantity name and "QUANTITY" are compared with the
+                        ' new captions; the result is stored 1-based.
+                        If uColumnSubHeaders(Ind).ToUpperInvariant = "QTY" Or uColumnSubHeaders(Ind).ToUpperInvariant = resManager.GetString("Quantity").ToUpperInvariant Or uColumnSubHeaders(Ind).ToUpperInvariant = "Quantity".ToUpperInvariant Then
                             QTYColumnNo = Ind + 1
                         End If
                         Ind = Ind + 1
