@@ -186,7 +186,7 @@ Public Class AutoRename
 								BalloonType = Settings.EnumBalloonType.OvalBalloon
 							ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionREctangle") Then
 								BalloonType = Settings.EnumBalloonType.RectangleBalloon
-							ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionROunded") Then
+							ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionROundedRectangle") Then
 								BalloonType = Settings.EnumBalloonType.RoundedRectangleBalloon
 							ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionHexagon") Then
 								BalloonType = Settings.EnumBalloonType.HexagonBalloon
@@ -229,7 +229,7 @@ Public Class AutoRename
 												SubSystemBallooonType = Settings.EnumBalloonType.OvalBalloon
 											ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionREctangle") Then
 												SubSystemBallooonType = Settings.EnumBalloonType.RectangleBalloon
-											ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionROunded") Then
+											ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionROundedRectangle") Then
 												SubSystemBallooonType = Settings.EnumBalloonType.RoundedRectangleBalloon
 											ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionHexagon") Then
 												SubSystemBallooonType = Settings.EnumBalloonType.HexagonBalloon
@@ -281,7 +281,7 @@ Public Class AutoRename
 								AcceessoryBalloonType = Settings.EnumBalloonType.OvalBalloon
 							ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionREctangle") Then
 								AcceessoryBalloonType = Settings.EnumBalloonType.RectangleBalloon
-							ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionROunded") Then
+							ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionROundedRectangle") Then
 								AcceessoryBalloonType = Settings.EnumBalloonType.RoundedRectangleBalloon
 							ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionHexagon") Then
 								AcceessoryBalloonType = Settings.EnumBalloonType.HexagonBalloon
@@ -315,7 +315,7 @@ Public Class AutoRename
 										HoseBalloonType = Settings.EnumBalloonType.OvalBalloon
 									ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionREctangle") Then
 										HoseBalloonType = Settings.EnumBalloonType.RectangleBalloon
-									ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionROunded") Then
+									ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionROundedRectangle") Then
 										HoseBalloonType = Settings.EnumBalloonType.RoundedRectangleBalloon
 									ElseIf BalloonTypeRes.StringResult = oResManager.GetString("PromptoptionHexagon") Then
 										HoseBalloonType = Settings.EnumBalloonType.HexagonBalloon
