@@ -14,8 +14,8 @@ Partial Public Class FGenerateItem
     ''' Renumbers the accessories in two phases. First it fills, per slot, a prefix (SpecCode), a
     ''' running number (AccsCount) and a sub-index for repeated model codes (NumCount). Then it
     ''' visits each distinct symbol once, writes the new IDs into its accessory list and model
-    ''' object, and rewrites or adds the ID labels and balloons. Any exception ends the method
-    ''' silently and leaves the updates already made in place.
+    ''' object, and rewrites or adds the ID labels and balloons. Any exception ends the method,
+    ''' shows its message and leaves the updates already made in place.
     ''' </summary>
     Private Sub AssignComponentAccessoryID()
         ' AccsCount holds the number, NumCount the sub-index (0 means none) and SpecCode the
@@ -219,7 +219,7 @@ Partial Public Class FGenerateItem
                     ' ReadSymbolAccessories when the model object has none.
                     oModelObject = GetCompObject(acObjBlkRef)
                     oItem = New HyDrawSystem.Accessories
-                    oItem = oModelObject.Accessories
+                    If oModelObject IsNot Nothing Then oItem = oModelObject.Accessories Else oItem = Nothing
                     If oItem Is Nothing Then
                         oItem = ReadSymbolAccessories(oSymbolProperty, acObjBlkRef, acDoc)
                     End If
@@ -278,7 +278,7 @@ Partial Public Class FGenerateItem
                                         oItem(I).ItemID.Value = NewId.Trim
                                     End If
 
-                                    If oModelObject IsNot Nothing Then
+                                    If oModelObject IsNot Nothing AndAlso oModelObject.Accessories IsNot Nothing Then
                                         oModelObject.Accessories(oItem(I).NameID).ItemID.Value = NewId.Trim
                                     End If
                                     ' Marks the slot as used, so a second accessory with the same
@@ -507,7 +507,7 @@ Partial Public Class FGenerateItem
                 ItemIdStartAt = HyDrawCAD2024_Utility.CUtility.GetNewItemID(ItemIdStartAt)
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
