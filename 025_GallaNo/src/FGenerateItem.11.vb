@@ -130,6 +130,7 @@ Partial Public Class FGenerateItem
                     ElseIf OnamingStyle = Settings.EnumNamingStyle.Component Then
                         ' Component style also ignores grouping and the literal start ID here:
                         ' each position simply takes the next number.
+                        aryiNumberAtPosition(i) = NumberStartAt
                         NumberStartAt = NumberStartAt + 1
                         aryiNumberAtPosition(i + 1) = NumberStartAt
                         aryiIndexAtPosition(i + 1) = 0
@@ -247,9 +248,9 @@ Partial Public Class FGenerateItem
                                 strItem = CStr(aryiNumberAtPosition(j))
                             End If
                         Else
-                            ' Without an index, the literal ID is used whenever a start ID was
-                            ' given; otherwise the plain number is used.
-                            If Not ItemIdStartAt = String.Empty Then
+                            ' Without an index, the literal ID is used whenever this position
+                            ' has one; otherwise the plain number is used.
+                            If Not String.IsNullOrEmpty(strarySystemAcryItemID(j)) Then
                                 strItem = strarySystemAcryItemID(j)
                             Else
                                 strItem = CStr(aryiNumberAtPosition(j))
