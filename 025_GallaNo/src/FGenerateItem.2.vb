@@ -55,8 +55,8 @@ Partial Public Class FGenerateItem
     ''' <summary>
     ''' Validates input and collects the chosen balloon shapes and ID format. It then numbers
     ''' components, subsystem children, component accessories and system accessories in that order,
-    ''' before regenerating subsystems and refreshing the lists. Any exception is caught, and the
-    ''' Finally block closes the dialog in every case.
+    ''' before regenerating subsystems and refreshing the lists. Any exception is caught and
+    ''' reported, and the dialog then closes; a validation exit leaves it open for correction.
     ''' </summary>
     Private Sub CommandGenerateItem_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CommandGenerateItem.Click
         Try
@@ -73,8 +73,8 @@ Partial Public Class FGenerateItem
                 ' of spaces is stored as empty rather than as the spaces.
                 If TxtCircuit.Text = String.Empty Then
                     MsgBox(resManager.GetString("EnterCircuitNumber"), , Me.Text)
-                    ' Exit Sub inside the Try still runs the Finally block, so the dialog closes
-                    ' after this message too; the same holds for every validation exit below.
+                    ' Exit Sub leaves the dialog open after this message so the value can be
+                    ' corrected; the same holds for every validation exit below.
                     Exit Sub
                 Else
                     circuitNumber = TxtCircuit.Text
@@ -134,7 +134,7 @@ Partial Public Class FGenerateItem
                 IsSubsystem = CBool(ChkIncludeChild.CheckState)
             End If
             ' Both buttons stay disabled while numbering runs. They are re-enabled only on the
-            ' success path, and the Finally block closes the form either way.
+            ' success path, and the form is closed after the Try block either way.
             CommandCancel.Enabled = False
             CommandGenerateItem.Enabled = False
 
@@ -295,9 +295,9 @@ Partial Public Class FGenerateItem
             My.Settings.HoseChecked = CBool(ChkHoses.CheckState)
             My.Settings.Save()
         Catch ex As Exception
-        Finally
-            Me.Close()
+            MsgBox(ex.Message, , Me.Text)
         End Try
+        Me.Close()
     End Sub
     ''' <summary>
     ''' Copies the component, subsystem and accessory balloon types into the settings object and
