@@ -262,11 +262,14 @@ Partial Public Class FGenerateItem
 
           'Issue No. 08395 09.07.09
           Dim strAssemblyName As String = String.Empty
-          ' Everything before the last dot, "10-P3" in the example, is taken as the assembly name
+          ' Everything before the dot ahead of the count, "10-P3" in the example, is taken as the assembly name
           ' and saved to the drawing only when it differs from the stored ISO prefix. A dot at
           ' position 0 leaves the name empty.
           Dim strDWGAssemblyName As String = GetISOPrefix(acDoc)
           Dim iLastPos As Integer = ItemID.LastIndexOf(".")
+          If oHyDwSetting.DisplayItemIDAsNo1 = True And IsAccessoryPresent(objID) Then
+            iLastPos = ItemID.LastIndexOf(".", ItemID.LastIndexOf(ItemIdSeparator) - 1)
+          End If
           If iLastPos > 0 Then
             strAssemblyName = ItemID.Substring(0, iLastPos)
           End If
