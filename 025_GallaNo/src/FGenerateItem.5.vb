@@ -51,9 +51,10 @@ Partial Public Class FGenerateItem
                         If (ArrComponents(totalSymbol).ModelCode Is Nothing) Then ArrComponents(totalSymbol).ModelCode = String.Empty
                         Dim MaxPoint As Point3d = plEnvelope.GeometricExtents.MaxPoint
                         Dim MinPoint As Point3d = plEnvelope.GeometricExtents.MinPoint
-                        ' Takes the centre of the extents at Z 0. For example, min (10,20) and max
-                        ' (30,60) give (20,40,0).
-                        Dim pModelPos As New Point3d(MinPoint.X + (MaxPoint.X - MinPoint.X) / 2, MinPoint.Y + (MaxPoint.Y - MinPoint.Y) / 2, 0)
+                        ' Takes the centre of the extents at Z 0 and maps it into the space the
+                        ' subsystem is inserted in. For example, min (10,20) and max (30,60) give
+                        ' local (20,40,0).
+                        Dim pModelPos As Point3d = New Point3d(MinPoint.X + (MaxPoint.X - MinPoint.X) / 2, MinPoint.Y + (MaxPoint.Y - MinPoint.Y) / 2, 0).TransformBy(oSubSystem.BlockTransform)
                         ArrComponents(totalSymbol).SymbolObjID = plEnvelope.ObjectId
                         ArrComponents(totalSymbol).PinX = pModelPos.X
                         ArrComponents(totalSymbol).PinY = pModelPos.Y
@@ -122,11 +123,10 @@ Partial Public Class FGenerateItem
                                     ReDim Preserve ArrComponentAccessories(CompAccryCount)
                                     ArrComponentAccessories(CompAccryCount).ModelCode = oListAccessory.Item(i).ModelData.Item("ModelCode").Value
                                     ArrComponentAccessories(CompAccryCount).SymbolObjID = acBlkRef.ObjectId
-                                    ' These positions take the raw block-local insertion point,
-                                    ' not the BlockTransform-mapped one used for the component
-                                    ' record.
-                                    ArrComponentAccessories(CompAccryCount).PinX = acBlkRef.Position.X
-                                    ArrComponentAccessories(CompAccryCount).PinY = acBlkRef.Position.Y
+                                    ' These positions take the BlockTransform-mapped insertion
+                                    ' point, the same one used for the component record.
+                                    ArrComponentAccessories(CompAccryCount).PinX = acBlkRef.Position.TransformBy(oSubSystem.BlockTransform).X
+                                    ArrComponentAccessories(CompAccryCount).PinY = acBlkRef.Position.TransformBy(oSubSystem.BlockTransform).Y
                                     ArrComponentAccessories(CompAccryCount).AccessoryID = oListAccessory.Item(i).NameID
                                     ArrComponentAccessories(CompAccryCount).ComponentType = oListAccessory.Item(i).ComponentType
                                     ' Accessories inherit the type group of the block they hang
