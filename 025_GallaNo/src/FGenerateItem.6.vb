@@ -169,6 +169,7 @@ Partial Public Class FGenerateItem
                     oTrans.Commit()
                 Catch ex As Exception
                     oTrans.Abort()
+                    Throw
                 End Try
             End Using
         End With
@@ -249,6 +250,7 @@ Partial Public Class FGenerateItem
                 oTrans.Commit()
             Catch ex As Exception
                 oTrans.Abort()
+                Throw
             End Try
         End Using
 
