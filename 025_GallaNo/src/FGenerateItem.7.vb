@@ -51,7 +51,7 @@ Partial Public Class FGenerateItem
         CompAccryCount = 0
 
         ' This transaction only reads. If any exception is thrown while reading, the transaction
-        ' is aborted, and the entries gathered up to that point are still sorted below.
+        ' is aborted and the exception is passed on to the caller.
         Using acTrans = acDoc.Database.TransactionManager.StartTransaction()
             Dim isEnvelope As Boolean = False
 
@@ -243,6 +243,7 @@ Partial Public Class FGenerateItem
 
             Catch ex As System.Exception
                 acTrans.Abort()
+                Throw
             End Try
 
         End Using
@@ -349,9 +350,10 @@ Partial Public Class FGenerateItem
                 acTrans.Commit()
 
             Catch ex As System.Exception
-                ' On an exception, the order reached so far is kept and sorting goes on outside
-                ' the transaction.
+                ' On an exception, the transaction is aborted and the exception is passed on to
+                ' the caller.
                 acTrans.Abort()
+                Throw
             End Try
         End Using
 
@@ -474,7 +476,7 @@ Partial Public Class FGenerateItem
                         ' This grouping uses the accessory's ComponentType rather than a
                         ' ComponentCode XRecord. A blank type never pulls other accessories next
                         ' to it.
-                        If ArrComponentAccessories(p).ComponentType.Trim() <> String.Empty Then
+                        If ArrComponentAccessories(p).ComponentType IsNot Nothing AndAlso ArrComponentAccessories(p).ComponentType.Trim() <> String.Empty Then
                             If ArrComponentAccessories(p).ComponentType = ArrComponentAccessories(q).ComponentType And _
                                ArrComponentAccessories(p).IsSubSystem = ArrComponentAccessories(q).IsSubSystem Then
                                 tempArrayshape = ArrComponentAccessories(q)
@@ -496,8 +498,8 @@ Partial Public Class FGenerateItem
                 ' after the component-type grouping.
                 For q As Int16 = CType(p + 1, Int16) To j
                     ' ModelCode comes straight from the accessory's properties. If that value is
-                    ' Nothing, Trim throws, and the Catch below ends this pass.
-                    If ArrComponentAccessories(p).ModelCode.Trim() <> String.Empty Then
+                    ' Nothing, the entry is treated like a blank one.
+                    If ArrComponentAccessories(p).ModelCode IsNot Nothing AndAlso ArrComponentAccessories(p).ModelCode.Trim() <> String.Empty Then
                         If ArrComponentAccessories(p).ModelCode = ArrComponentAccessories(q).ModelCode And _
                            ArrComponentAccessories(p).IsSubSystem = ArrComponentAccessories(q).IsSubSystem Then
                             tempArrayshape = ArrComponentAccessories(q)
@@ -547,6 +549,7 @@ Partial Public Class FGenerateItem
 
         For i As Integer = 1 To n
             If ArrComponents(i).IsSubSystem = True Then
+                Dim bPlaced As Boolean = False
                 ' Get Block Information
                 Dim acEnt As Entity = CType(acTrans.GetObject(ArrComponents(i).SymbolObjID, OpenMode.ForRead), Entity)
                 ' A polyline's owner block and a block reference's owner block are both used the
@@ -570,8 +573,7 @@ Partial Public Class FGenerateItem
                     acSubBlkref = CType(acTrans.GetObject(blockReferenceCollectionId.Item(0), OpenMode.ForRead), BlockReference)
                     For j As Integer = 1 To n
                         ' The anchor is looked for among the entries already placed. If no placed
-                        ' entry matches, the subsystem entry is never inserted, and it drops out
-                        ' of the result.
+                        ' entry matches, the subsystem entry is added after the entries placed so far.
                         If arrTemps(j).SymbolObjID = acSubBlkref.ObjectId Then
                             For k As Integer = j To n
                                 ' When the anchor and the entry after it are both non-subsystem,
@@ -584,15 +586,21 @@ Partial Public Class FGenerateItem
                                     Next
                                     arrTemps(k + 1) = ArrComponents(i)
                                     iPos += 1
+                                    bPlaced = True
                                     Exit For
                                 End If
                                 ' parent has more children
-                                For k1 As Integer = n To iPos Step -1
+                                Dim kEnd As Integer = k + 1
+                                While kEnd <= iPos AndAlso arrTemps(kEnd).IsSubSystem = True
+                                    kEnd += 1
+                                End While
+                                For k1 As Integer = n To kEnd Step -1
                                     arrTemps(k1 + 1) = arrTemps(k1)
                                 Next
 
-                                arrTemps(iPos + 1) = ArrComponents(i)
+                                arrTemps(kEnd) = ArrComponents(i)
                                 iPos += 1
+                                bPlaced = True
                                 Exit For
 
                             Next
@@ -600,6 +608,11 @@ Partial Public Class FGenerateItem
                         End If
                     Next
 
+                End If
+
+                If Not bPlaced Then
+                    arrTemps(iPos + 1) = ArrComponents(i)
+                    iPos += 1
                 End If
 
             End If
