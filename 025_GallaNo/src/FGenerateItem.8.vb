@@ -103,11 +103,11 @@ Partial Public Class FGenerateItem
 
     End Sub
     ''' <summary>
-    ''' Scans every slot, unfilled ones included, and returns True at the first equal key.
+    ''' Scans every filled slot and returns True at the first equal key.
     ''' </summary>
     Private Function IsPrefixUsed(Prefix As String, LastUsedPrifix As String()) As Boolean
         For Indx As Integer = 0 To LastUsedPrifix.Length - 1
-            If Prefix = LastUsedPrifix(Indx) Then
+            If LastUsedPrifix(Indx) IsNot Nothing AndAlso Prefix = LastUsedPrifix(Indx) Then
                 Return True
             End If
         Next
