@@ -289,7 +289,7 @@ Partial Public Class FGenerateItem
                     ' from the symbol's stored data only when that object holds none.
                     Dim OSym As Object = GetCompObject(ObjID)
                     Dim Accessories As New Accessories
-                    Accessories = OSym.Accessories
+                    If OSym Is Nothing Then Accessories = Nothing Else Accessories = OSym.Accessories
                     If Accessories Is Nothing = True Then Accessories = ReadSymbolAccessories(oSymbolProperty, ObjID, acDoc) 'Get the symbol Accessories
                     ' Holds one visibility value for the whole symbol, which then applies to every
                     ' label and balloon drawn for it.
