@@ -96,8 +96,9 @@ Partial Public Class FGenerateItem
 
             trans.Commit()
         Catch ex As Exception
-            ' Any failure rolls back the whole change and is not reported to the caller.
+            ' Any failure rolls back the whole change and is passed on to the caller.
             trans.Abort()
+            Throw
         Finally
             oDoclock.Dispose()
             trans.Dispose()
