@@ -54,9 +54,11 @@ Module FunctionsAndVariables
     Friend Function SelectSymbols(ByVal acDoc As Autodesk.AutoCAD.ApplicationServices.Document, ByRef ObjIdCollection As ObjectIdCollection, ByVal oSymbolProperty As ObvaRia.SymbolProperty) As Boolean
         Dim oResManager As New VestLocalization.ResManager
 
-        Dim oTypeValues(1) As TypedValue
-        oTypeValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "VESTHyDraw"), 0)
-        oTypeValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "VESTHyDrawEnv"), 1)
+        Dim oTypeValues(3) As TypedValue
+        oTypeValues.SetValue(New TypedValue(DxfCode.Operator, "<OR"), 0)
+        oTypeValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "VESTHyDraw"), 1)
+        oTypeValues.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, "VESTHyDrawEnv"), 2)
+        oTypeValues.SetValue(New TypedValue(DxfCode.Operator, "OR>"), 3)
         Dim oSelectionFilter As New SelectionFilter(oTypeValues)
         Dim oSelectionOption As New PromptSelectionOptions
         oSelectionOption.MessageForAdding = oResManager.GetString("SelectSymbols")

@@ -339,22 +339,34 @@ namespace Autodesk.AutoCAD.EditorInput
         private static bool Like(string value, object pattern) =>
             Convert.ToString(pattern).Split(',').Any(p => Regex.IsMatch(value ?? "", "^" + Regex.Escape(p.Trim()).Replace("\\*", ".*").Replace("\\?", ".") + "$", RegexOptions.IgnoreCase));
 
-        /// <summary>Type (0), block name (2) and layer (8), with comma lists and * and ? wildcards.</summary>
+        /// <summary>Type (0), block name (2) and layer (8), with comma lists and * and ? wildcards;
+        /// values are ANDed, those between -4 "&lt;OR" and "OR&gt;" ORed.</summary>
         private static bool Passes(ObjectId id, SelectionFilter filter)
         {
             if (filter == null) return true;
             var e = (Entity)id.Target;
+            var outer = new Stack<List<bool>>();
+            var group = new List<bool>();
             foreach (var tv in filter.Values)
             {
-                switch (tv.TypeCode)
-                {
-                    case 0: if (!Like(dxfNames.TryGetValue(e.GetType().Name, out var n) ? n : e.GetType().Name.ToUpperInvariant(), tv.Value)) return false; break;
-                    case 2: if (!(e is BlockReference br) || !Like(br.Name, tv.Value)) return false; break;
-                    case 8: if (!Like(e.Layer, tv.Value)) return false; break;
-                    case 1001: if (e.XData == null || !e.XData.AsArray().Any(x => x.TypeCode == 1001 && Like(Convert.ToString(x.Value), tv.Value))) return false; break;
-                }
+                var op = tv.TypeCode == -4 ? Convert.ToString(tv.Value).Trim().ToUpperInvariant() : null;
+                if (op == null) group.Add(Passes(e, tv));
+                else if (op.StartsWith("<")) { outer.Push(group); group = new List<bool>(); }
+                else { var r = op == "OR>" ? group.Any(b => b) : group.All(b => b); group = outer.Pop(); group.Add(r); }
             }
-            return true;
+            return group.All(b => b);
+        }
+
+        private static bool Passes(Entity e, TypedValue tv)
+        {
+            switch (tv.TypeCode)
+            {
+                case 0: return Like(dxfNames.TryGetValue(e.GetType().Name, out var n) ? n : e.GetType().Name.ToUpperInvariant(), tv.Value);
+                case 2: return e is BlockReference br && Like(br.Name, tv.Value);
+                case 8: return Like(e.Layer, tv.Value);
+                case 1001: return e.XData != null && e.XData.AsArray().Any(x => x.TypeCode == 1001 && Like(Convert.ToString(x.Value), tv.Value));
+                default: return true;
+            }
         }
 
         private static PromptSelectionResult Selection(IEnumerable<ObjectId> ids)

@@ -144,7 +144,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public enum DxfCode
     {
-        Start = 0, Text = 1, BlockName = 2, ControlString = 102, BinaryChunk = 310, BinaryData = 310,
+        Operator = -4, Start = 0, Text = 1, BlockName = 2, ControlString = 102, BinaryChunk = 310, BinaryData = 310,
         ExtendedDataAsciiString = 1000, ExtendedDataRegAppName = 1001, ExtendedDataControlString = 1002,
         ExtendedDataLayerName = 1003, ExtendedDataBinaryChunk = 1004, ExtendedDataHandle = 1005,
         ExtendedDataXCoordinate = 1010, ExtendedDataReal = 1040, ExtendedDataDist = 1041,
