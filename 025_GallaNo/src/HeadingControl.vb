@@ -124,6 +124,7 @@ Public Class HeadingControl
             Dim g As Graphics = Me.CreateGraphics()
 
             Dim dpi As Single = g.DpiX / 96.0F
+            g.Dispose()
             If sourceImage IsNot Nothing Then
                 Dim scaledSize As Size = ScaleSize(sourceImage.Size, dpi)
                 ' A new bitmap is made on every call, so each call gives the caller a separate
@@ -167,16 +168,17 @@ Public Class HeadingControl
     Public Function CheckIfWindows11() As Boolean
         Try
             ' Open the registry key containing the Windows version information
-            Dim versionKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
+            Using versionKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
 
-            ' Get the current build number from the registry
-            If versionKey IsNot Nothing Then
-                Dim currentBuild As String = versionKey.GetValue("CurrentBuild")
+                ' Get the current build number from the registry
+                If versionKey IsNot Nothing Then
+                    Dim currentBuild As String = versionKey.GetValue("CurrentBuild")
 
-                ' Check if the build number corresponds to Windows 11
-                Dim buildNumber As Integer = Integer.Parse(currentBuild)
-                Return buildNumber >= 22000 ' Windows 11 starts from build 22000
-            End If
+                    ' Check if the build number corresponds to Windows 11
+                    Dim buildNumber As Integer = Integer.Parse(currentBuild)
+                    Return buildNumber >= 22000 ' Windows 11 starts from build 22000
+                End If
+            End Using
         Catch ex As Exception
             ' Ignore any errors while accessing the registry
         End Try
