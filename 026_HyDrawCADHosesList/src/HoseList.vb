@@ -181,6 +181,8 @@ Public Class HoseList
             oListSettings = CType(oListSerialize.Deserialize(streamReader), ListSettings)
         Catch
             Return Nothing
+        Finally
+            streamReader.Close()
         End Try
         ' Uses the default indexed property of Lists, which matches ListName case-insensitively
         ' and yields Nothing when no list has that name.
