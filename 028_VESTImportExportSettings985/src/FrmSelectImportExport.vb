@@ -21,6 +21,8 @@ Public Class FrmSelectImportExport
     Public Folderpath As String
     Private LocalAppDataPath As String
     Private XmlSettingDoc As XmlDocument
+    ' Set True by ExportSettings and ImportSettings only when they run to the end.
+    Private IsSettingsTransferred As Boolean
     ''' <summary>
     ''' Machining chart formats collected during one import. Names are matched after trimming and
     ''' ignoring case. An imported format removes the same-named one before it is added.
@@ -107,7 +109,7 @@ Public Class FrmSelectImportExport
                 Dim ExportedSettingFilePath As String = GetFileName(resManager.GetString("SaveXmlFile"), True, UCimportExport1.CmbSelectVer.SelectedItem)
                 If ExportedSettingFilePath <> String.Empty Then
                     ExportSettings(UCimportExport1.ChkCommnApp.Checked, UCimportExport1.ChkMachiningDrawing.Checked, UCimportExport1.ChkMachiningChart.Checked, UCimportExport1.ChkMachiningCallout.Checked, ExportedSettingFilePath, MdToolsVersion)
-                    If (MsgBox(resManager.GetString("MdtoolsSettingsHaveBeenSuccessfullyExported"), vbOKOnly, MSG_CAPTION) = vbOK) Then
+                    If IsSettingsTransferred AndAlso (MsgBox(resManager.GetString("MdtoolsSettingsHaveBeenSuccessfullyExported"), vbOKOnly, MSG_CAPTION) = vbOK) Then
                         Me.Close()
                         Exit Sub
                     End If
@@ -116,7 +118,7 @@ Public Class FrmSelectImportExport
 
             Else 'import
                 ImportSettings(UCimportExport1.ChkCommnApp.Checked, UCimportExport1.ChkMachiningDrawing.Checked, UCimportExport1.ChkMachiningChart.Checked, UCimportExport1.ChkMachiningCallout.Checked)
-                If (MsgBox(resManager.GetString("MdtoolsSettingsHaveBeenSuccessfullyUpdated"), vbOKOnly, MSG_CAPTION) = vbOK) Then
+                If IsSettingsTransferred AndAlso (MsgBox(resManager.GetString("MdtoolsSettingsHaveBeenSuccessfullyUpdated"), vbOKOnly, MSG_CAPTION) = vbOK) Then
                     Me.Close()
                     Exit Sub
                 End If
@@ -291,6 +293,7 @@ Public Class FrmSelectImportExport
     Sub ExportSettings(ByVal ChkcomnApp As Boolean, ByVal chkMachiningDrawing As Boolean, ByVal chkMachiningChart As Boolean, ByVal chkMachiningcallout As Boolean, ByVal ExportedSettingFilePath As String, ByVal MDToolsVersion As Short)
         Dim FSO As Scripting.IFileSystem3 = New Scripting.FileSystemObject
         Dim FileReadPath As String = Folderpath & "\" & UCimportExport1.CmbSelectVer.SelectedItem
+        IsSettingsTransferred = False
         ' Opening Settings.xml for append checks write access to the common folder, and it creates
         ' an empty file if none exists. If that fails, the settings are read from the version's
         ' folder under the ApplicationData folder instead.
@@ -305,7 +308,7 @@ Public Class FrmSelectImportExport
         Try
             ' The file is first written with an empty root and loaded back, so each section can be
             ' appended into one document. Only the final Save writes the sections. Any exception
-            ' in this block is caught silently, leaving the file as last written.
+            ' in this block is caught and shown, leaving the file as last written.
             Dim writer As XmlWriter = XmlWriter.Create(ExportedSettingFilePath)
             writer.WriteStartDocument()
             writer.WriteStartElement("MDToolsSettings")
@@ -394,7 +397,7 @@ Public Class FrmSelectImportExport
                     Try
                         Dim BoreChartStr As String
                         Try
-                            BoreChartStr = My.Computer.FileSystem.OpenTextFileReader(FileReadPath & "\BoreChartCfg.txt").ReadToEnd()
+                            BoreChartStr = My.Computer.FileSystem.ReadAllText(FileReadPath & "\BoreChartCfg.txt")
                             ' One trailing CRLF is dropped so the text does not end with an empty
                             ' line once import writes it back with WriteLine.
                             If BoreChartStr.EndsWith(vbCrLf) Then
@@ -428,8 +431,10 @@ Public Class FrmSelectImportExport
 
             End If
             xmlNewReadDoc.Save(ExportedSettingFilePath)
+            IsSettingsTransferred = True
 
         Catch ex As Exception
+            MsgBox(ex.Message, vbOKOnly, MSG_CAPTION)
         End Try
     End Sub
     Private Function GetMDToolsVersion(ByVal strVersion As String) As Integer
@@ -456,6 +461,7 @@ Public Class FrmSelectImportExport
     Sub ImportSettings(ByVal ChkcomnApp As Boolean, ByVal chkMachiningDrawing As Boolean, ByVal chkMachiningChart As Boolean, ByVal chkMachiningcallout As Boolean)
         Dim FSO As Scripting.IFileSystem3 = New Scripting.FileSystemObject
         Dim ImportedSettingFilePath As String = UCimportExport1.TbxFilePath.Text
+        IsSettingsTransferred = False
         Dim Folderpath As String
         If ImportedSettingFilePath <> String.Empty Then
             Folderpath = GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
@@ -547,6 +553,7 @@ Public Class FrmSelectImportExport
                 If Not IsAppdataFolderUsed Then
                     MakeADuplicateCopyOfSettingFile(Folderpath, LocalAppDataPath)
                 End If
+                IsSettingsTransferred = True
 
             Else
                 MsgBox(resManager.GetString("UnrecognizableFileFormat") + " " + ImportedSettingFilePath, vbOKOnly, MSG_CAPTION)
@@ -965,6 +972,7 @@ Public Class FrmSelectImportExport
             End If
         Next
         Dim NetNameNew As XmlNode = Node.NextSibling
+        If NetNameOld Is Nothing OrElse NetColorOld Is Nothing Then Exit Sub
         NetNameOld.RemoveAll()
         NetColorOld.RemoveAll()
 
@@ -1057,11 +1065,15 @@ Public Class FrmSelectImportExport
                     EEpressureUnitNodeOld.InnerText = v.InnerText
                 End If
             ElseIf Trim(v.Name).ToUpperInvariant = Trim("PressureNetOptions").ToUpperInvariant Then
-                EEPressureNetOptionsNodeOld.RemoveAll()
-                AppendChildV2(EEPressureNetOptionsNodeOld, v, XmlDoc)
+                If EEPressureNetOptionsNodeOld IsNot Nothing Then
+                    EEPressureNetOptionsNodeOld.RemoveAll()
+                    AppendChildV2(EEPressureNetOptionsNodeOld, v, XmlDoc)
+                End If
             ElseIf Trim(v.Name).ToUpperInvariant = Trim("TankNetOptions").ToUpperInvariant Then
-                EETankNetOptionsNodeOld.RemoveAll()
-                AppendChildV2(EETankNetOptionsNodeOld, v, XmlDoc)
+                If EETankNetOptionsNodeOld IsNot Nothing Then
+                    EETankNetOptionsNodeOld.RemoveAll()
+                    AppendChildV2(EETankNetOptionsNodeOld, v, XmlDoc)
+                End If
 
             End If
         Next
@@ -1218,7 +1230,7 @@ Public Class FrmSelectImportExport
                 ' sibling is pushed at the same depth. At the end of a sibling run, count + 1 more
                 ' names go.
                 ReDim Preserve ParentNodeNameList(ParentNodeNameList.Length - 2)
-                If count = i And oParentNode.NextSibling Is Nothing And i > 0 Then
+                If count = i AndAlso oParentNode IsNot Nothing AndAlso oParentNode.NextSibling Is Nothing AndAlso i > 0 Then
                     ReDim Preserve ParentNodeNameList(ParentNodeNameList.Length - count - 2)
                     If oParentNode.ParentNode.NextSibling Is Nothing And ParentNodeNameList.Length > 0 Then
                         ReDim Preserve ParentNodeNameList(ParentNodeNameList.Length - 2)
@@ -1257,7 +1269,7 @@ Public Class FrmSelectImportExport
         rootnode = oXmlDomObj.DocumentElement
         oChildNode = rootnode.SelectSingleNode(ParentNodeNameList(0))
         If oChildNode Is Nothing Then
-            If CurNode.ParentNode.Name.StartsWith("Net") Then
+            If CurNode IsNot Nothing AndAlso CurNode.ParentNode.Name.StartsWith("Net") Then
                 Dim newchildNode As XmlNode
                 newchildNode = oXmlDomObj.ImportNode(CurNode.ParentNode, True)
                 rootnode.InsertAfter(newchildNode, rootnode.LastChild)
@@ -1359,10 +1371,10 @@ Public Class FrmSelectImportExport
             For i = 1 To 11
                 index += 1
                 StrBase = Split(StrArr(index), "&")
-                ' A column's alignment is read from field (position + 11 + type number). For
-                ' example, a column in position 2 of type 3 takes its alignment from field 16. A
-                ' type code outside "1" to "11" yields no column.
-                SelectColumnName(StrBase(0), StrBase(1), iColumn, StrArr, index + 11, i, strWidth)
+                ' A column's alignment is read from field (position + 11). For example, a column
+                ' in position 2 takes its alignment from field 13. SelectColumnName adds the type
+                ' number, so it is taken off here. A type code outside "1" to "11" yields no column.
+                SelectColumnName(StrBase(0), StrBase(1), iColumn, StrArr, index + 11 - Val(StrBase(0)), i, strWidth)
                 If Not iColumn Is Nothing Then
                     ColumnsList.Add(iColumn)
                     iColumn = Nothing
@@ -1627,6 +1639,10 @@ Public Class FrmSelectImportExport
             If Not file Is Nothing Then
                 file.Close()
                 file = Nothing
+            End If
+            If Not MachiningChartFormats Is Nothing Then
+                MachiningChartFormats.Formats = Formats
+                MachiningChartFormats.SaveInXML(XMlpath)
             End If
 
         End Try
