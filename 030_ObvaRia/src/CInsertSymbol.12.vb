@@ -69,8 +69,9 @@ Partial Public Class CInsertSymbol
         Dim typevalues As Object() = New Object(0) {}
 
         Dim i As Integer = 0
+        Dim retBuf As New ResultBuffer
+        Dim retbuf1 As ResultBuffer = Nothing
         Try
-            Dim retBuf As New ResultBuffer
 
             ' An empty string is GenerateXMLString's signal that generation failed; leaving here
             ' writes nothing, and the Finally block still disposes the transaction.
@@ -88,7 +89,6 @@ Partial Public Class CInsertSymbol
             ' data.
             Dim byts(126) As Byte
             Dim bytpos As Integer = 0
-            Dim retbuf1 As ResultBuffer
             datachunk = utf8encoding.GetBytes(xmlstring)
             ' Number of chunks minus one; CInt rounds to nearest, but the loop still covers all
             ' bytes. For 300 bytes, 299/127 is about 2.35, giving 2, so three passes write 127,
@@ -132,12 +132,16 @@ Partial Public Class CInsertSymbol
             retbuf1 = ObvaRia.SymbolProperty.GetBufferFromString(CStr(GetxmlForXData()), "VESTHyDraw")
             ObvaRia.SymbolProperty.AddXDataToEntity(oDocument, oTransaction, oEntity, retbuf1, "VESTHyDraw")
             oTransaction.Commit()
+            AddProperties = True
         Catch ex As System.Exception
             ' Any failure in either write rolls back both, so the entity never keeps one without
             ' the other from this call.
             oTransaction.Abort()
+            strMsg = ex.Message
         Finally
             oTransaction.Dispose()
+            retBuf.Dispose()
+            If retbuf1 IsNot Nothing Then retbuf1.Dispose()
         End Try
     End Function
 
@@ -189,7 +193,7 @@ Partial Public Class CInsertSymbol
         xmlstring += " DisplayName = """ + "Symbol Name" + """"
         ' Only the text before the first dot is kept, so "Valve.dwg" gives "Valve" and
         ' "Pump.v2.dwg" gives "Pump".
-        xmlstring += " Value = """ + Me.DrawingName.Split(CChar("."))(0) + """"
+        xmlstring += " Value = """ + If(Me.DrawingName Is Nothing, String.Empty, ReplaceSpecialCharatersInXmlString(Me.DrawingName.Split(CChar("."))(0))) + """"
         xmlstring += " SortKey = """ + String.Empty + """"
         xmlstring += " DataType = """ + String.Empty + """"
         xmlstring += "></Property>"
@@ -326,7 +330,7 @@ Partial Public Class CInsertSymbol
                 str += "<Property"
                 str += " InternalName = """ + "SymbolName" + """"
                 str += " DisplayName = """ + "Symbol Name" + """"
-                str += " Value = """ + Me.DrawingName.Split(CChar("."))(0) + """"
+                str += " Value = """ + ReplaceSpecialCharatersInXmlString(Me.DrawingName.Split(CChar("."))(0)) + """"
                 str += " SortKey = """ + String.Empty + """"
                 str += " DataType = """ + String.Empty + """"
                 str += "></Property>"
@@ -337,7 +341,7 @@ Partial Public Class CInsertSymbol
                 str += "<Property"
                 str += " InternalName = """ + "LibraryName" + """"
                 str += " DisplayName = """ + "Library Name" + """"
-                str += " Value = """ + Me.DataLibrary + """"
+                str += " Value = """ + ReplaceSpecialCharatersInXmlString(Me.DataLibrary) + """"
                 str += " SortKey = """ + String.Empty + """"
                 str += " DataType = """ + String.Empty + """"
                 str += "></Property>"
