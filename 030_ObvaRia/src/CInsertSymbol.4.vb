@@ -316,8 +316,10 @@ Partial Public Class CInsertSymbol
                     Dim functionText = CType(LSTrans.GetObject(j, OpenMode.ForRead), DBText)
                     If functionText.TextString.Contains(newNumbers) Then
                         ' The text was opened for read, so it must be upgraded before its position
-                        ' and string can be set.
-                        functionText.UpgradeOpen()
+                        ' and string can be set, unless an earlier solenoid already upgraded it.
+                        If Not functionText.IsWriteEnabled Then
+                            functionText.UpgradeOpen()
+                        End If
                         functionText.Position = New Point3d(existingpoint.X, functionText.Position.Y, 0)
                         functionText.TextString = "S" & existingNumbers & "Function"
 
@@ -397,6 +399,9 @@ Line4:
                                 ' A height of 0 means no existing solenoid text was found, and the
                                 ' new texts keep their own height.
                                 If Not existingTextHright = 0 Then
+                                    If Not RecText.IsWriteEnabled Then
+                                        RecText.UpgradeOpen()
+                                    End If
                                     RecText.Height = existingTextHright
                                 End If
 
