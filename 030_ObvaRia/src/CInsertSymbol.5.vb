@@ -48,8 +48,9 @@ Partial Public Class CInsertSymbol
                 Dim oSymbolProperty As New SymbolProperty(oDocument)
                 Dim oConnectionProperty As New HyDrawCAD_Connections.ConnectionProperties(oDocument)
 
-                ' These values are declared outside the outer loop, so each keeps its last
-                ' assignment until a later symbol overwrites it.
+                ' These values are declared outside the outer loop. The SymbolID is cleared for
+                ' each symbol; the envelope handles keep their last assignment until a later
+                ' envelope overwrites them.
                 Dim strSymbolIDOfEnvelopeDispText As String
                 Dim strEnvelopeHandle As String
                 ' Holds the envelope's handle as a Handle, so the envelope can be reopened by
@@ -65,6 +66,7 @@ Partial Public Class CInsertSymbol
                                 ' The SymbolID lives in a binary chunk of the ComponentHandleStr
                                 ' xdata, which ByteArrayToStr turns into text that is then parsed
                                 ' as XML.
+                                strSymbolIDOfEnvelopeDispText = String.Empty
                                 Dim oResultBuffer As ResultBuffer = oEntity.GetXDataForApplication("ComponentHandleStr")
                                 If oResultBuffer IsNot Nothing Then
                                     Dim oResultBufferEnumerator As ResultBufferEnumerator = oResultBuffer.GetEnumerator()
@@ -357,6 +359,7 @@ Partial Public Class CInsertSymbol
                 ' Any exception not swallowed per typed value, such as a missing Tag, BalloonType
                 ' or DisplayText element, rolls back every change made in this call.
                 oDocTransaction.Abort()
+                oDocument.Editor.WriteMessage(vbLf & ex.Message)
             End Try
         End Using
     End Sub
