@@ -208,6 +208,9 @@ Partial Public Class CInsertSymbol
                                     Else
                                         YDist = 5
                                     End If
+                                    If objUtility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Imperial Then
+                                        YDist = YDist * (1 / 25.4)
+                                    End If
                                     objSymbolProperty.AddDisplayProperties(br1.ObjectId, oDs.Rows(i).Item(1), ApplicationID, ComponentType,
                                                                AttribTextSize, YDist, AddTextOnDrawing, "", False, False, False, Nothing)
                                     n = n + 1
@@ -299,7 +302,7 @@ Partial Public Class CInsertSymbol
                     DefAttrib.Visible = True
                     DefAttrib.TextString = oValue
 
-                    DefAttrib.Position = New Point3d(modScreen1DwgExtMin.X + 0.5, modScreen1DwgExtMin.Y + 0.5, 0)
+                    DefAttrib.Position = New Point3d(modScreen1DwgExtMin.X + 0.5, modScreen1DwgExtMin.Y + 0.5, 0).TransformBy(blkRef.BlockTransform.Inverse())
 
                     ' Dividing by the X scale makes the definition display at TextHeight once
                     ' scaled; for example, TextHeight 2.5 on a reference scaled by 2 gives a
@@ -339,6 +342,7 @@ Partial Public Class CInsertSymbol
                     oTr.Commit()
                 Catch
                     oTr.Abort()
+                    Throw
                 End Try
             End Using
         End Using
