@@ -347,8 +347,12 @@ Partial Public Class CInsertSymbol
                     result = False
                 End If
 
-                ' The transaction is committed whether or not the user cancelled.
-                tr.Commit()
+                ' The transaction is committed only when a reference was placed.
+                If result Then
+                    tr.Commit()
+                Else
+                    tr.Abort()
+                End If
             End Using
         End Using
         Return result
