@@ -449,12 +449,15 @@ Partial Public Class CInsertSymbol
                     End If
                 End If
                 ' Every ID yields exactly one pair; function texts never matched stay in funcList
-                ' and are not rewritten, although they were already erased.
+                ' and are not rewritten, so their erasure is undone after this loop.
                 lstOfPairedItems.Add(New KeyValuePair(Of DBText, DBText)(currentIdText, If(matchedFunction IsNot Nothing, matchedFunction, missingFuncDbText)))
                 If matchedFunction IsNot Nothing Then
                     ' Removing the match stops one function from being paired with a second ID.
                     funcList.Remove(matchedFunction)
                 End If
+            Next
+            For Each unmatchedFunc As DBText In funcList
+                unmatchedFunc.Erase(False)
             Next
 
             For Each item In lstOfPairedItems
@@ -497,6 +500,8 @@ Partial Public Class CInsertSymbol
                     AddOrUpdateSolenoidFunction(oBlockReferance, strFuncXdata, SolNo, "", item.Value.Position, IsFlipUsed, fliphorizontal, IsRotated, RotAngle, item.Value.TextString)
                 End If
             Next
+            missingIdDbText.Dispose()
+            missingFuncDbText.Dispose()
             ' Commit makes both the erasures and the changes the nested transactions made
             ' permanent.
             curTrans.Commit()
