@@ -297,7 +297,7 @@ Partial Public Class CInsertSymbol
                                                     ' lines.
                                                     Dim strSymID As String = oConProp.GetLineHandleOfDispText(oDispText)
                                                     If strOldCompID = strSymID Then
-                                                        oDispText.UpgradeOpen()
+                                                        If Not oDispText.IsWriteEnabled Then oDispText.UpgradeOpen()
                                                         oDispText.XData = New ResultBuffer(New TypedValue(1001, "HyDrawConText"))
 
                                                         TextBuff.Dispose()
@@ -333,7 +333,7 @@ Partial Public Class CInsertSymbol
     ''' <summary>
     ''' Pairs connector labels in two phases around the re-linking done by the caller. Both phases
     ''' compare every unordered pair (i, j) with j greater than i. Any exception ends the remaining
-    ''' pairs silently.
+    ''' pairs and is passed on to the caller.
     ''' </summary>
     Private Sub ProcessOtherSideDisplayText(ByVal TempObjIDCol As ObjectIdCollection, ByVal acTrans As Transaction, ByVal BeforeProcessing As Boolean)
         Try
@@ -346,7 +346,7 @@ Partial Public Class CInsertSymbol
                         ' Two labels with equal HyDrawConText data are treated as the two sides of
                         ' one connector. Each is given the other's handle under OtherDisplayText,
                         ' so the pairing survives once HyDrawConText on one of them is rewritten.
-                        If oText.GetXDataForApplication("HyDrawConText") = ctxText.GetXDataForApplication("HyDrawConText") Then
+                        If oText.GetXDataForApplication("HyDrawConText") IsNot Nothing AndAlso oText.GetXDataForApplication("HyDrawConText") = ctxText.GetXDataForApplication("HyDrawConText") Then
 
                             ' After this call the text is left open for write.
                             UpdateXdataForOtherDisplayText(oDocument, acTrans, oText, ctxText.Handle.Value.ToString)
@@ -367,14 +367,14 @@ Partial Public Class CInsertSymbol
                             ' The label without HyDrawConTextVisible is the other side; it
                             ' receives the already rewritten data from its partner.
                             If IsOtherSideDispText(oText) = True Then
-                                oText.UpgradeOpen()
+                                If Not oText.IsWriteEnabled Then oText.UpgradeOpen()
                                 ' The copied buffer starts with the application name, so assigning
                                 ' it replaces only that application's xdata on the other-side
                                 ' label.
                                 oText.XData = ctxText.GetXDataForApplication("HyDrawConText")
                                 oText.DowngradeOpen()
                             Else
-                                ctxText.UpgradeOpen()
+                                If Not ctxText.IsWriteEnabled Then ctxText.UpgradeOpen()
                                 ctxText.XData = oText.GetXDataForApplication("HyDrawConText")
                                 ctxText.DowngradeOpen()
                             End If
@@ -389,7 +389,7 @@ Partial Public Class CInsertSymbol
                 Next
             End If
         Catch ex As System.Exception
-
+            Throw
         End Try
     End Sub
 
