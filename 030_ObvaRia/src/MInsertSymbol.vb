@@ -55,6 +55,7 @@ Module MInsertSymbol
 
             Dim oUnitCategory As HyDrawUnits.UnitCategory
             oUnitCategory = oHyDrawUnits.Categories.UnitCategory(CategoryID)
+            If IsNothing(oUnitCategory) Then Return String.Empty
 
             If IsNothing(ObjSettingsutility) Then
                 ObjSettingsutility = CUtility.ReadData(oDocument)
