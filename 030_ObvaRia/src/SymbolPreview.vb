@@ -189,7 +189,7 @@ Public Class SymbolPreview
             Do
                 ' Drag runs the jig, calling Sampler and WorldDraw repeatedly until the user picks
                 ' a point, enters a keyword, presses Enter or presses Esc.
-                res = Editor.Drag(Me)
+                If res Is Nothing OrElse res.Status <> PromptStatus.Cancel Then res = Editor.Drag(Me)
                 If IsInsertAfterBuild Then
                     If res.Status = PromptStatus.Cancel Then
                         ' After Esc: choosing OK in the box keeps the Cancel result, so the loop
@@ -226,9 +226,11 @@ Public Class SymbolPreview
                         Return True
                     ElseIf res.Status = PromptStatus.None Then
                         Exit While
+                    ElseIf res.Status = PromptStatus.Cancel Then
+                        Exit While
                     End If
                 End While
-            Loop While res.Status = PromptStatus.OK
+            Loop While res.Status = PromptStatus.Cancel AndAlso IsInsertAfterBuild
         Catch
         End Try
         ' Reached on Enter, Esc, any other keyword result, or any exception swallowed by the empty
@@ -237,12 +239,13 @@ Public Class SymbolPreview
     End Function
     Public Function GetStringFromUser() As String
         Dim Editor As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
-        ' The Double entered is returned through an implicit conversion to String. The result's
-        ' status is not checked before Value is read.
+        ' The Double entered is returned through an implicit conversion to String. When no value
+        ' was entered, an empty string is returned.
         Dim opts As New PromptDoubleOptions(vbLf & "Enter Angle: ")
 
         Dim dblres As PromptDoubleResult
         dblres = Editor.GetDouble(opts)
+        If dblres.Status <> PromptStatus.OK Then Return String.Empty
         Return dblres.Value
     End Function
 
@@ -378,7 +381,7 @@ Public Class SymbolPreview
         ' throws. WorldDraw still returns True, so a failed frame simply draws nothing.
         Dim TransactionManager As Transaction = MInsertSymbol.oDocument.Database.TransactionManager.StartTransaction()
         Using TransactionManager
-            Dim blkRef As BlockReference
+            Dim blkRef As BlockReference = Nothing
             Try
                 ' A fresh in-memory reference is built every frame and is never added to the
                 ' database. Its own rotation and mirroring therefore start over each time. The
@@ -468,6 +471,7 @@ Public Class SymbolPreview
                 blkRef.Dispose()
                 TransactionManager.Commit()
             Catch ex As System.Exception
+                If blkRef IsNot Nothing AndAlso Not blkRef.IsDisposed Then blkRef.Dispose()
                 TransactionManager.Abort()
             End Try
         End Using
@@ -493,7 +497,7 @@ Public Class SymbolPreview
 
                         If TypeOf ent Is DBText Then ' to check the EQPM not intersect with other object
                             Dim txt As DBText = ent
-                            Dim res As ResultBuffer = txt.XData
+                            Using res As ResultBuffer = txt.XData
                             If res IsNot Nothing Then
                                 For Each restype As TypedValue In res
                                     If restype.TypeCode = 1001 Then
@@ -508,10 +512,12 @@ Public Class SymbolPreview
                                             txt.Visible = False
                                             txt.DowngradeOpen()
                                             txt.Dispose()
+                                            Exit For
                                         End If
                                     End If
                                 Next
                             End If
+                            End Using
                         End If
                     Next
                     tr.Commit()
@@ -567,6 +573,7 @@ Public Class SymbolPreview
                     If Not IsSubSys Then
                         Dim bltrecObject As BlockTableRecord = tr.GetObject(blkRef.BlockTableRecord, OpenMode.ForWrite)
                         Dim ent1 As BlockTableRecordEnumerator = bltrecObject.GetEnumerator
+                        Dim PumpSymRotatedBefore As Boolean = IsPumpSymRotated
                         While ent1.MoveNext
                             Dim ent As Entity = tr.GetObject(ent1.Current, OpenMode.ForWrite)
                             Dim IsFlipOfFunctionPerformed As Boolean = False
@@ -624,6 +631,7 @@ Public Class SymbolPreview
                                     Next
 
                                 End If
+                                IsPumpSymRotated = PumpSymRotatedBefore
                                 FlipPumpSymbol(blkRef1, FlipHorizontal)
                             ElseIf TypeOf ent Is MText Then
                                 ' MText entities are skipped, and DBText also gets no change here.
@@ -940,8 +948,8 @@ Public Class SymbolPreview
             PtMax = blkRef.GeometryExtentsBestFit().MaxPoint
             PtMin = blkRef.GeometryExtentsBestFit().MinPoint
 
-            Dim ExtAfter As Extents3d = blkRef.GeometricExtents
-            blkRef.Position = GetLocationAfterReset(blkRef.Position, ExtAfter, blkRef.GeometricExtents)
+            Dim ExtBefore As Extents3d = New Extents3d(centerPt, centerPt)
+            blkRef.Position = GetLocationAfterReset(blkRef.Position, ExtBefore, blkRef.GeometricExtents)
 
             tr.Commit()
 

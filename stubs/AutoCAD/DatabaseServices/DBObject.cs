@@ -70,7 +70,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
         public void UpgradeOpen() { Database?.TransactionManager.Touch(this); IsWriteEnabled = true; }
         public void DowngradeOpen() => IsWriteEnabled = false;
-        public void Dispose() { }
+        public bool IsDisposed { get; private set; }
+        public void Dispose() { IsDisposed = true; }
 
         /// <summary>Lets the top transaction keep the state to restore on abort.</summary>
         internal void Modifying() => Database?.TransactionManager.Touch(this);
