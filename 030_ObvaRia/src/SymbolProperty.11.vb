@@ -375,6 +375,7 @@ Partial Public Class SymbolProperty
             ' The Finally runs on both the success and the failure path, once the commit or abort
             ' has happened.
             If acEntity IsNot Nothing Then acEntity.Dispose()
+            acTrans.Dispose()
         End Try
 
         Return XMLString
@@ -627,9 +628,9 @@ Partial Public Class SymbolProperty
                 ' "TRUE".
                 Dim temp = xmlnode.Attributes.GetNamedItem(strDisplayInDrawing).InnerText
                 If temp.ToUpperInvariant = "TRUE" Then
-                    objModelProperty.Displayable = False
-                Else
                     objModelProperty.Displayable = True
+                Else
+                    objModelProperty.Displayable = False
                 End If
             Catch ex As Exception
 
