@@ -269,9 +269,9 @@ Partial Public Class SymbolProperty
                         xMainNode.AppendChild(xDocFrag)
                     Else
                         xMainNode = xDoc.ChildNodes.Item(0)
-                        For J As Integer = 0 To xDocFrag.ChildNodes.Count - 1
-                            xMainNode.AppendChild(xDocFrag.ChildNodes.Item(J))
-                        Next
+                        Do While xDocFrag.HasChildNodes
+                            xMainNode.AppendChild(xDocFrag.FirstChild)
+                        Loop
                     End If
                     bolAppended = True
                     Exit For
@@ -290,9 +290,8 @@ Partial Public Class SymbolProperty
     End Function
 
     ''' <summary>
-    ''' Deletes the first root child named SectionName, but only when it has children. An empty
-    ''' section element is kept, so a later AppendProperty still finds it and takes its Accessories
-    ''' branch. Invalid XML returns an empty string.
+    ''' Deletes the first root child named SectionName, clearing its children first when it has
+    ''' any. Invalid XML returns an empty string.
     ''' </summary>
     Private Function RemovePropertiesSection(ByVal Str As String, ByVal SectionName As String) As String
         Dim retStr As String
@@ -308,11 +307,11 @@ Partial Public Class SymbolProperty
             If xDoc.ChildNodes.Item(0).ChildNodes.Item(I).Name = SectionName Then
                 If xDoc.ChildNodes.Item(0).ChildNodes.Item(I).HasChildNodes Then
                     xDoc.ChildNodes.Item(0).ChildNodes.Item(I).RemoveAll()
-                    xDoc.ChildNodes.Item(0).RemoveChild(xDoc.ChildNodes.Item(0).ChildNodes.Item(I))
-
-                    retStr = xDoc.InnerXml
-                    Return retStr
                 End If
+                xDoc.ChildNodes.Item(0).RemoveChild(xDoc.ChildNodes.Item(0).ChildNodes.Item(I))
+
+                retStr = xDoc.InnerXml
+                Return retStr
             End If
         Next
         retStr = xDoc.InnerXml
@@ -452,13 +451,11 @@ Partial Public Class SymbolProperty
             SysAcc = xDoc.InnerXml
             AccRecData = GetBufferFromString(SysAcc, "VESTHyDraw")
             xDoc = Nothing
-            Dim acLckDocSS As DocumentLock
-            ' The document is locked only around the dictionary write and released before the
-            ' commit.
-            acLckDocSS = acDocument.LockDocument(acApp.DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
-            AddSystemAccessoriesToExtDictionary(oTrans, acDocument.Database.NamedObjectsDictionaryId, "SystemAccesory", AccRecData)
-            acLckDocSS.Dispose()
-            oTrans.Commit()
+            ' The document is locked around the dictionary write and the commit.
+            Using acLckDocSS As DocumentLock = acDocument.LockDocument(acApp.DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
+                AddSystemAccessoriesToExtDictionary(oTrans, acDocument.Database.NamedObjectsDictionaryId, "SystemAccesory", AccRecData)
+                oTrans.Commit()
+            End Using
         Catch ex As Exception
             oTrans.Abort()
         Finally
@@ -477,11 +474,10 @@ Partial Public Class SymbolProperty
             Dim AccRecData As ResultBuffer = ReadSystemAccessory(acDocument, "SystemAccesory")
 
             Dim NewXRecData As ResultBuffer = GetBufferFromString(strAcces, "VESTHyDraw")
-            Dim acLckDocSS As DocumentLock
-            acLckDocSS = acDocument.LockDocument(acApp.DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
-            AddSystemAccessoriesToExtDictionary(oTrans, acDocument.Database.NamedObjectsDictionaryId, "SystemAccesory", NewXRecData)
-            acLckDocSS.Dispose()
-            oTrans.Commit()
+            Using acLckDocSS As DocumentLock = acDocument.LockDocument(acApp.DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
+                AddSystemAccessoriesToExtDictionary(oTrans, acDocument.Database.NamedObjectsDictionaryId, "SystemAccesory", NewXRecData)
+                oTrans.Commit()
+            End Using
         Catch ex As Exception
             oTrans.Abort()
         Finally
@@ -533,8 +529,8 @@ Partial Public Class SymbolProperty
                 acTrans.AddNewlyCreatedDBObject(oRecord, True)
             End Try
         Catch
-            ' Any other failure aborts the transaction the caller passed in.
-            acTrans.Abort()
+            ' Any other failure goes back to the caller, which aborts its transaction.
+            Throw
         End Try
 
     End Sub

@@ -247,9 +247,9 @@ Partial Public Class SymbolProperty
 
             ' The document is locked only around the write into the named objects dictionary.
             ' The lock is released right after.
-            Dim oDocLock As DocumentLock = acDocument.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
-            AddSystemAccessoriesToExtDictionary(oTrans, acDocument.Database.NamedObjectsDictionaryId, "SystemAccesory", oResultBuffer)
-            oDocLock.Dispose()
+            Using oDocLock As DocumentLock = acDocument.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
+                AddSystemAccessoriesToExtDictionary(oTrans, acDocument.Database.NamedObjectsDictionaryId, "SystemAccesory", oResultBuffer)
+            End Using
         End If
     End Sub
     ''' <summary>
