@@ -382,20 +382,20 @@ Partial Public Class SymbolProperty
 
 	End Sub
 	''' <summary>
-	''' Same update, but the generated accessories XML is cached per ObjectId. The first call for an
-	''' entity reads and stores it, and later calls reuse that text without reading the entity
-	''' again. The edited XML is not put back into the cache.
+	''' Same update, but when useaccessdict is True the generated accessories XML is cached per
+	''' ObjectId. The first call for an entity reads and stores it, and later calls reuse that text
+	''' without reading the entity again. The edited XML is put back into the cache after commit.
 	''' </summary>
 	Public Sub SaveAccessoryItemID(ByVal oEntity As Entity, ByVal AcceryID As String, ByVal ItemID As String, ByVal oCompData As TalvaBex.ComponentData, ByRef accessdict As Dictionary(Of ObjectId, String), ByVal useaccessdict As Boolean)
 
 		Dim oAccessories As HyDrawSystem.Accessories
 		Dim PropXMLStr As String
-		If accessdict.Keys.Contains(oEntity.ObjectId) Then
+		If useaccessdict AndAlso accessdict.Keys.Contains(oEntity.ObjectId) Then
 			PropXMLStr = accessdict(oEntity.ObjectId)
 		Else
 			oAccessories = ReadAccessory(oEntity)
 			PropXMLStr = GetAccessoriesString(oAccessories, oCompData)
-			accessdict(oEntity.ObjectId) = PropXMLStr
+			If useaccessdict Then accessdict(oEntity.ObjectId) = PropXMLStr
 		End If
 		Dim accessoryXmlTrans As Transaction = oTransactionManager.StartTransaction()
 		Using accessoryXmlTrans
@@ -431,6 +431,7 @@ Partial Public Class SymbolProperty
 				AddXRecordData(accessoryXmlTrans, oEntity, rsltBuf)
 				xmlDoc = Nothing
 				accessoryXmlTrans.Commit()
+				If useaccessdict Then accessdict(oEntity.ObjectId) = resxmlString
 
 			Catch ex As Exception
 				accessoryXmlTrans.Abort()
