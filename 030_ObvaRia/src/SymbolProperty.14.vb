@@ -24,8 +24,8 @@ Partial Public Class SymbolProperty
     ''' <summary>
     ''' Registers AppName in the drawing first and only then sets the entity's extended data,
     ''' because AutoCAD rejects extended data whose application name is not yet registered. Any
-    ''' exception from either step is caught and discarded, so the caller gets no sign that the
-    ''' data was not written. The entity must already be open for write within oTrans.
+    ''' exception from either step is passed on to the caller, so a failed write is not mistaken
+    ''' for a successful one. The entity must already be open for write within oTrans.
     ''' </summary>
     Friend Shared Sub AddXDataToEntity(acDocument As Document, oTrans As Transaction, selEnt As Entity, BufferIn As ResultBuffer, AppName As String)
         Try
@@ -34,6 +34,7 @@ Partial Public Class SymbolProperty
             selEnt.XData = BufferIn
 
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
