@@ -44,7 +44,7 @@ Partial Public Class SymbolProperty
                 ' The definition is created with the accessory tag and a height divided by the
                 ' reference's X scale, because text in the block definition is scaled again by
                 ' the reference.
-                If Not AtrbDefinitionExist(AttributeDefObjId, strItemIDTag, acBlkTblRec, acTrans) Then 'if AccessoryItemId attribute definiton is not exist
+                If Not AtrbDefinitionExist(AttributeDefObjId, strItemIDTag, acBlkTblRec, acTrans) AndAlso Not AtrbDefinitionExist(AttributeDefObjId, AttributeTag, acBlkTblRec, acTrans) Then 'if AccessoryItemId attribute definiton is not exist
                     AttributeDefObjId = New AttributeDefinition
                     AttributeDefObjId.Tag = AttributeTag
                     AttributeDefObjId.Visible = True
@@ -332,7 +332,7 @@ Partial Public Class SymbolProperty
 
     ''' <summary>
     ''' The tests are strict, so a label on either centre line keeps the BOTTOM|RIGHT default.
-    ''' In reference-edit mode only the extents are transformed, not ItemIDPosition.
+    ''' In reference-edit mode the extents and ItemIDPosition are transformed together.
     ''' </summary>
     Private Function GetQuadrantForEnvelopeItemID(ByVal acTrans As Transaction, ByVal SymObjId As ObjectId, ByVal ItemIDPosition As Point3d) As String
 
@@ -350,6 +350,7 @@ Partial Public Class SymbolProperty
         If parentblockref IsNot Nothing Then
             PinNumBorderExtentMinPnt = PinNumBorderExtentMinPnt.TransformBy(parentblockref.BlockTransform)
             PinNumBorderExtentMaxPnt = PinNumBorderExtentMaxPnt.TransformBy(parentblockref.BlockTransform)
+            ItemIDPosition = ItemIDPosition.TransformBy(parentblockref.BlockTransform)
         End If
 
         Dim pntSymbolCenter As Point3d = New Point3d((PinNumBorderExtentMinPnt.X + PinNumBorderExtentMaxPnt.X) / 2, (PinNumBorderExtentMinPnt.Y + PinNumBorderExtentMaxPnt.Y) / 2, 0)
@@ -389,6 +390,8 @@ Partial Public Class SymbolProperty
             acTrans.Commit()
         Catch ex As System.Exception
             acTrans.Abort()
+        Finally
+            acTrans.Dispose()
         End Try
     End Sub
 
