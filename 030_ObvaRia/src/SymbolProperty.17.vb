@@ -258,7 +258,9 @@ Partial Public Class SymbolProperty
                             If oEnvEntXdataBuffer IsNot Nothing Then
                                 Dim oLineHandle As String = oConProp.GetLineHandleOfDispText(oTempText)
                                 If strConSymId = oLineHandle Then
-                                    oTempText.UpgradeOpen()
+                                    If oTempText.IsWriteEnabled = False Then
+                                        oTempText.UpgradeOpen()
+                                    End If
                                     ' Clears the old HyDrawConText data before the connection
                                     ' data of the new line is written onto the text.
                                     oTempText.XData = New ResultBuffer(New TypedValue(1001, "HyDrawConText"))
@@ -298,7 +300,7 @@ Partial Public Class SymbolProperty
                         Dim oText2 As MText = CType(acTrans.GetObject(TempObjIDCol.Item(j), OpenMode.ForRead), MText)
                         ' Two texts are treated as the two ends of one connection when their
                         ' HyDrawConText buffers compare equal.
-                        If oText1.GetXDataForApplication("HyDrawConText") = oText2.GetXDataForApplication("HyDrawConText") Then
+                        If oText1.GetXDataForApplication("HyDrawConText") IsNot Nothing AndAlso oText1.GetXDataForApplication("HyDrawConText") = oText2.GetXDataForApplication("HyDrawConText") Then
                             ' Written in both directions, so either text of a pair can find
                             ' its partner through GetOtherDisplayTextHandle.
                             UpdateXdataForOtherDisplayText(oDocument, acTrans, oText1, oText2.Handle.Value.ToString)
