@@ -46,10 +46,11 @@ Partial Public Class SymbolProperty
                 'GET ALL BALLOON TEXT AND DISPLAY TEXT INSIDE THE SUBSYSYTEM
                 GetBalloonTextCollectionInsideSubSystem(acTrans, oChildEnumerator2, oColBalloonTexts, oColBalloonHandles, oColDisplayTextHandles)
 
-                ' Not reset per child, so a child without a SymbolID in its XML is passed the
-                ' value found for an earlier child, or Nothing if none was found yet.
+                ' Reset for each child, so a child without a SymbolID in its XML is passed
+                ' Nothing.
                 Dim strsymbolID As String
                 While oChildEnumerator.MoveNext
+                    strsymbolID = Nothing
                     Dim oChildEnt As Entity = acTrans.GetObject(oChildEnumerator.Current, OpenMode.ForRead)
                     ' Only symbols and connectors inside the sub-system get their link data
                     ' updated; other child entities are skipped.
@@ -124,11 +125,11 @@ Partial Public Class SymbolProperty
                 Dim xEleDisplayText As XElement = xmlDocument.Descendants(strDisplayText)(0)
                 If Not xEleDisplayText Is Nothing Then
                     ' The existing attribute is looked up by the oIntName argument; if it is
-                    ' absent, a new attribute named DisplayText is added, otherwise the found
+                    ' absent, a new attribute with that name is added, otherwise the found
                     ' attribute's value is overwritten with the handle value.
                     Dim xattrIDName As XAttribute = xEleDisplayText.Attributes(oIntName)(0)
                     If xattrIDName Is Nothing Then
-                        xEleDisplayText.Add(New XAttribute(strDisplayText, oTextHandle.Value))
+                        xEleDisplayText.Add(New XAttribute(oIntName, oTextHandle.Value))
                     Else
                         xattrIDName.Value = oTextHandle.Value
                     End If
