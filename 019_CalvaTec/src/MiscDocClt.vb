@@ -160,8 +160,8 @@ Public Class MiscDocClt
 
             For Each acLayrTblId In acLayrTbl
                 acLayrTblRcd = acTrans.GetObject(acLayrTblId, OpenMode.ForRead)
-                ' The name comparison here is case-sensitive, unlike the check above.
-                If acLayrTblRcd.Name = LayerName Then
+                ' The name comparison here ignores case, like the check above.
+                If acLayrTblRcd.Name.ToUpper = LayerName.ToUpper Then
                     bExist = True
                     Exit For
                 End If
