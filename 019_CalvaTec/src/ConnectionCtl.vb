@@ -237,13 +237,12 @@ Public Class ConnectionCtl
                             ' Any other linetype uses its Comments text, read from the end
                             ' backwards and prepended one character at a time, so the preview is
                             ' the rightmost part of the description that is just wide enough. If
-                            ' the description is too short to reach that width, nCounter goes
-                            ' below zero, the indexer throws, and the Catch aborts with the lists
-                            ' only partly filled.
+                            ' the description is too short to reach that width, the whole
+                            ' description is used.
                             nCounter = acLineTypeTblRec.Comments.Length - 1
                             LineDesc = String.Empty
                             rFlagSize.Width = 0
-                            While rFlagSize.Width <= oTextSize.Width
+                            While rFlagSize.Width <= oTextSize.Width AndAlso nCounter >= 0
                                 LineDesc = acLineTypeTblRec.Comments(nCounter) + LineDesc
                                 nCounter = nCounter - 1
                                 rFlagSize = TextRenderer.MeasureText(LineDesc, sFont)
@@ -264,6 +263,7 @@ Public Class ConnectionCtl
                 acTrans.Abort()
             End Try
         End Using
+        sFont.Dispose()
     End Sub
 
     ''' <summary>
@@ -487,6 +487,7 @@ Public Class ConnectionCtl
             ' dropdown arrows.
             Me.DGVConnections.ClearSelection()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgCaption)
         End Try
     End Sub
     ''' <summary>
@@ -513,9 +514,10 @@ Public Class ConnectionCtl
                     If acLineTypeTblRec.Name.ToUpper = oconn.LinePattern.ToUpper Then
                         nCount = acLineTypeTblRec.Comments.Length - 1
                         LineDesc = String.Empty
-                        ' rFlagSize starts at zero width, so the loop runs at least once; it walks
-                        ' Comments backwards in the same way as PopulateLayerAndLineType.
-                        While rFlagSize.Width <= oTextSize.Width
+                        ' rFlagSize starts at zero width, so the loop runs at least once unless
+                        ' Comments is empty; it walks Comments backwards in the same way as
+                        ' PopulateLayerAndLineType.
+                        While rFlagSize.Width <= oTextSize.Width AndAlso nCount >= 0
                             LineDesc = acLineTypeTblRec.Comments(nCount) + LineDesc
                             nCount = nCount - 1
                             rFlagSize = TextRenderer.MeasureText(LineDesc, sFont)
@@ -531,6 +533,7 @@ Public Class ConnectionCtl
                 acTrans.Abort()
             End Try
         End Using
+        sFont.Dispose()
     End Sub
 
     ''' <summary>
@@ -620,7 +623,7 @@ Public Class ConnectionCtl
     ''' Works in two passes. First, when the last load completed, types missing from the grid are
     ''' deleted from oConnData. Then
     ''' each grid row either updates its existing type, matched by InternalName, or is added as a
-    ''' new one. Any exception ends the save silently and leaves oConnData partly updated.
+    ''' new one. Any exception ends the save with a message and leaves oConnData partly updated.
     ''' </summary>
     Public Sub SaveConnectionLines(ByRef oConnData As ConnectionConfig.Connections)
         Try
@@ -743,6 +746,7 @@ Public Class ConnectionCtl
 
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgCaption)
         End Try
     End Sub
     ''' <summary>
@@ -799,7 +803,7 @@ Public Class ConnectionCtl
                             oColor = Autodesk.AutoCAD.Colors.Color.FromRgb(R, G, B)
                         End If
 
-                        acLyrTblRec.Color = oColor
+                        If Not oColor.IsByLayer Then acLyrTblRec.Color = oColor
 
                         ' Any weight other than the text "9999" gives the new layer
                         ' ByLineWeightDefault, and only "9999" gives ByLayer; the weight number
@@ -908,9 +912,8 @@ Public Class ConnectionCtl
                 Dim index As Integer
                 Me.DGVConnections.ClearSelection()
                 ' Maps a connection display name to a linetype that LoadLineType could not load,
-                ' for the closing message. Keys are display names, so two failures with the same
-                ' display name make Add throw; the outer Catch swallows that and the reset stops
-                ' there.
+                ' for the closing message. Keys are display names, so a later failure with the same
+                ' display name replaces the earlier entry.
                 Dim otemp As New Dictionary(Of String, String)
                 Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
                 If Not (oData Is Nothing) Then
@@ -1019,7 +1022,7 @@ Public Class ConnectionCtl
                                             End If
 
                                         Else
-                                            otemp.Add(CStr(oData.Rows(nRow).Item(1)), oData.Rows(nRow).Item(4).ToString.ToUpper)
+                                            otemp(CStr(oData.Rows(nRow).Item(1))) = oData.Rows(nRow).Item(4).ToString.ToUpper
 
                                         End If
 
@@ -1088,7 +1091,7 @@ Public Class ConnectionCtl
                                             Me.DGVConnections.Rows(index).Cells("ConnectionLineType").Value = oData.Rows(nRow).Item(4).ToString.ToUpper
                                         End If
                                     Else
-                                        otemp.Add(CStr(oData.Rows(nRow).Item(1)), oData.Rows(nRow).Item(4).ToString.ToUpper)
+                                        otemp(CStr(oData.Rows(nRow).Item(1))) = oData.Rows(nRow).Item(4).ToString.ToUpper
                                     End If
                             End Select
                         Else
@@ -1147,7 +1150,7 @@ Public Class ConnectionCtl
                                 ' An unloadable linetype shows the first item and is recorded for
                                 ' the message.
                                 Me.DGVConnections.Rows(index).Cells("ConnectionLineType").Value = Me.ConnectionLineType.Items(0)
-                                otemp.Add(oData.Rows(nRow).Item(1).ToString, oData.Rows(nRow).Item(4).ToString.ToUpper)
+                                otemp(oData.Rows(nRow).Item(1).ToString) = oData.Rows(nRow).Item(4).ToString.ToUpper
 
                             End If
 
@@ -1214,6 +1217,7 @@ Public Class ConnectionCtl
                     MsgBox(ostr + Environment.NewLine + builderstr + " " + resManager.GetString("ForConnectionLine") + Environment.NewLine + builder + ".")
                 End If
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgCaption)
             End Try
         End If
     End Sub
@@ -1642,7 +1646,7 @@ Public Class ConnectionCtl
                             Dim nCount As Integer = acLineTypeTblRec.Comments.Length - 1
 
                             LineDesc = String.Empty
-                            While rFlagSize.Width <= oTextSize.Width
+                            While rFlagSize.Width <= oTextSize.Width AndAlso nCount >= 0
                                 LineDesc = acLineTypeTblRec.Comments(nCount) + LineDesc
                                 nCount = nCount - 1
                                 rFlagSize = TextRenderer.MeasureText(LineDesc, sFont)
