@@ -220,4 +220,24 @@ Public Class OptionsTests
         Assert.DoesNotContain(SavedListSettings().Lists("PartsList").Format(0).Columns, Function(c) c.InternalName = removed)
     End Sub
 
+    ''' <summary>In SQL mode the data page copies SQL settings that differ from the stored local ones into them
+    ''' and leaves the Access library's local or corporate choice as it was.</summary>
+    <Fact>
+    Public Sub DataPageMigratesSQLSettingsAndKeepsTheAccessChoice()
+        Dim utility As New CUtility()
+        Try
+            utility.UseSQLLibrary = True
+            utility.IsLocalData = False
+            utility.IsSQLLocalData = True
+            utility.LocalSQLServerName = "Server2"
+            utility.SaveConfigFile("")
+            FormsShownBy(Sub() Call New DataPathCtl().LoadDataPath())
+            Assert.False(New CUtility().IsLocalData)
+            Assert.Equal("", New CUtility().LocalSQLServerName)
+        Finally
+            utility.UseSQLLibrary = False
+            utility.IsLocalData = True
+        End Try
+    End Sub
+
 End Class
