@@ -161,9 +161,13 @@ Partial Public Class NewfSettings
             ' on SaveConnectionLines itself.
             Call ConnectionAppCtl1.SaveConnectionLines(oLines.ConnectionLines)
             ' CInt parses the trimmed text and rounds fractions, so "12.6" is stored as 13.
-            ' Non-numeric or empty text throws, which skips every assignment below.
-            CommonFunc.oConfig.PressureLineVelocity = CInt(ConnectionDocCtl1.TxtPressureLineVelocity.Text.Trim)
-            CommonFunc.oConfig.ReturnLineVelocity = CInt(ConnectionDocCtl1.TxtReturnLineVelocity.Text.Trim)
+            ' Non-numeric or empty text keeps the stored velocity.
+            If IsNumeric(ConnectionDocCtl1.TxtPressureLineVelocity.Text.Trim) Then
+                CommonFunc.oConfig.PressureLineVelocity = CInt(ConnectionDocCtl1.TxtPressureLineVelocity.Text.Trim)
+            End If
+            If IsNumeric(ConnectionDocCtl1.TxtReturnLineVelocity.Text.Trim) Then
+                CommonFunc.oConfig.ReturnLineVelocity = CInt(ConnectionDocCtl1.TxtReturnLineVelocity.Text.Trim)
+            End If
 
             oLines = Nothing
 
