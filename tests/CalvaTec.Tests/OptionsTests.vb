@@ -240,4 +240,15 @@ Public Class OptionsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub OptionsSaveTheConnectionPageWithABlankVelocity()
+        Dim before As Settings = CUtility.ReadData(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+        Dim saved As Settings = SaveThroughOptions(Sub(dialog)
+                                                       Find(Of TextBox)(dialog, "TxtPressureLineVelocity").Text = ""
+                                                       Find(Of CheckBox)(dialog, "chkGridSquare").Checked = Not before.GridSquare
+                                                   End Sub)
+        Assert.Equal(Not before.GridSquare, saved.GridSquare)
+        Assert.Equal(before.PressureLineVelocity, saved.PressureLineVelocity)
+    End Sub
+
 End Class
