@@ -251,4 +251,18 @@ Public Class OptionsTests
         Assert.Equal(before.PressureLineVelocity, saved.PressureLineVelocity)
     End Sub
 
+    <Fact>
+    Public Sub OptionsSaveTheSearchCriteriaBesideAPropertyTheLibraryLacks()
+        Dim stored As New SearchCriteria With {.SearchUsing = "MODELCODE"}
+        stored.AddProperty(New oPropertyy With {.DisplayName = "Retired", .InternalName = "RetiredProperty", .Condition = ">="})
+        Dim serializer As New Xml.Serialization.XmlSerializer(GetType(SearchCriteria))
+        Using writer As New StreamWriter(New CUtility().SearchCriteriaSettingsFile)
+            serializer.Serialize(writer, stored)
+        End Using
+        SaveThroughOptions(Sub(dialog) Find(Of RadioButton)(dialog, "RadPartNo").Checked = True)
+        Using reader As New StreamReader(New CUtility().SearchCriteriaSettingsFile)
+            Assert.Equal("PARTNUMBER", DirectCast(serializer.Deserialize(reader), SearchCriteria).SearchUsing)
+        End Using
+    End Sub
+
 End Class
