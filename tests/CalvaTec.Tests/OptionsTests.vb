@@ -265,4 +265,35 @@ Public Class OptionsTests
         End Using
     End Sub
 
+    ''' <summary>Presses the dialog's add-columns button, lets pick() change the picker's property list, and presses OK.</summary>
+    Private Shared Sub PickPartColumns(ByVal dialog As NewfSettings, ByVal pick As Action(Of CheckedListBox))
+        Using timer As New Timer With {.Interval = 300}
+            AddHandler timer.Tick, Sub()
+                                       Dim picker As DSelectPartColumns = Application.OpenForms.OfType(Of DSelectPartColumns)().FirstOrDefault()
+                                       If picker Is Nothing Then Return
+                                       timer.Stop()
+                                       pick(Find(Of CheckedListBox)(picker, "CheckedListBox1"))
+                                       Click(Find(Of Button)(picker, "OK_Button"))
+                                   End Sub
+            timer.Start()
+            Click(Find(Of Button)(dialog, "PartListAddNewBtn"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SelectPartColumnsKeepsTheOrderOfTheColumnsStillPicked()
+        Dim moved As New List(Of String)
+        SaveThroughOptions(Sub(dialog)
+                               ' The property listed after the last one ticked is added, moved above that one, and OK is pressed again with no change.
+                               PickPartColumns(dialog, Sub(list) list.SetItemChecked(Enumerable.Range(0, list.Items.Count).Last(Function(i) list.GetItemChecked(i)) + 1, True))
+                               Dim grid As DataGridView = Find(Of DataGridView)(dialog, "PartListDataGridColumnView")
+                               grid.CurrentCell = grid.Rows(grid.Rows.Count - 2).Cells(0)
+                               Click(Find(Of Button)(dialog, "PartListMoveDownBtn"))
+                               moved.AddRange(grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Tag)))
+                               PickPartColumns(dialog, Sub(list)
+                                                       End Sub)
+                           End Sub)
+        Assert.Equal(moved, SavedListSettings().Lists("PartsList").Format(0).Columns.Select(Function(c) c.InternalName))
+    End Sub
+
 End Class
