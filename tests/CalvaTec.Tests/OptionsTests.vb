@@ -296,4 +296,27 @@ Public Class OptionsTests
         Assert.Equal(moved, SavedListSettings().Lists("PartsList").Format(0).Columns.Select(Function(c) c.InternalName))
     End Sub
 
+    ''' <summary>A port shape toggled on the external port page reloads the gauge port page: its symbol lists keep one entry a shape.</summary>
+    <Fact>
+    Public Sub GaugePortListsKeepOneEntryAShapeWhenAPortShapeIsToggled()
+        Dim gifs As String = Path.Combine(New CUtility().SymbolLibraryPath, "Miscellaneous Symbols", "Custom", "gif")
+        Directory.CreateDirectory(gifs)
+        Using gif As New Drawing.Bitmap(48, 48)
+            gif.Save(Path.Combine(gifs, "Valve.gif"), Drawing.Imaging.ImageFormat.Gif)
+        End Using
+        Try
+            Using dialog As New NewfSettings(0, "")
+                FormsShownBy(Sub() dialog.Show(), dialog)
+                Find(Of CheckBox)(dialog, "ChkCustom").Checked = True
+                Dim circle As CheckBox = Find(Of CheckBox)(dialog, "chkCircle")
+                circle.Checked = Not circle.Checked
+                Dim gauge As Control = Find(Of Control)(dialog, "GaugePortCtl1")
+                Assert.Equal(1, Find(Of ComboBox)(gauge, "CmbOpenPort").Items.Count)
+                Assert.Equal(1, Find(Of ComboBox)(gauge, "CmbClosePort").Items.Count)
+            End Using
+        Finally
+            Directory.Delete(Path.GetDirectoryName(gifs), True)
+        End Try
+    End Sub
+
 End Class
