@@ -340,8 +340,8 @@ Public Class FInsertTitleBlock
                     Dim Promptstr As String = GetPromptString(acTrans, acBlkTableRec, attRef)
 
                     titlePropertiesString &= "<Property"
-                    titlePropertiesString &= " InternalName = " & Chr(34) & attRef.Tag.ToUpperInvariant & Chr(34)
-                    titlePropertiesString &= " DisplayName = " & Chr(34) & Promptstr & Chr(34)
+                    titlePropertiesString &= " InternalName = " & Chr(34) & System.Security.SecurityElement.Escape(attRef.Tag.ToUpperInvariant) & Chr(34)
+                    titlePropertiesString &= " DisplayName = " & Chr(34) & System.Security.SecurityElement.Escape(Promptstr) & Chr(34)
                     ' Without earlier XML, the attribute's text is recorded as it stands and the
                     ' attribute is not changed. A regen runs first when the attribute holds
                     ' fields.
@@ -350,7 +350,7 @@ Public Class FInsertTitleBlock
                             oDocument.Editor.Regen()
                         End If
 
-                        titlePropertiesString &= " Value = " & Chr(34) & DirectCast(attRef, DBText).TextString & Chr(34)
+                        titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(DirectCast(attRef, DBText).TextString) & Chr(34)
                     Else
                         ' With earlier XML, the stored value for this tag replaces the attribute's
                         ' text, with three exceptions. Field attributes keep their text. Tags
@@ -361,14 +361,14 @@ Public Class FInsertTitleBlock
                         attRef.UpgradeOpen()
                         If attRef.HasFields Then
                             oDocument.Editor.Regen()
-                            titlePropertiesString &= " Value = " & Chr(34) & DirectCast(attRef, DBText).TextString & Chr(34)
+                            titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(DirectCast(attRef, DBText).TextString) & Chr(34)
                         Else
                             If oNewTitle Is Nothing Then
 
-                                titlePropertiesString &= " Value = " & Chr(34) & DirectCast(attRef, DBText).TextString & Chr(34)
+                                titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(DirectCast(attRef, DBText).TextString) & Chr(34)
                                 DirectCast(attRef, DBText).TextString = DirectCast(attRef, DBText).TextString
                             Else
-                                titlePropertiesString &= " Value = " & Chr(34) & oNewTitle & Chr(34)
+                                titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(oNewTitle) & Chr(34)
                                 DirectCast(attRef, DBText).TextString = oNewTitle
                             End If
 
