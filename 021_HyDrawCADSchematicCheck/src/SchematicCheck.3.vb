@@ -446,7 +446,7 @@ Partial Public Class SchematicCheck
         Dim intobject As IntPtr
         intobject = New IntPtr()
         pt3d = PortBlockRef.Position.TransformBy(SymbolBlk.BlockTransform)
-        Dim cr1 As New Circle(pt3d, Vector3d.ZAxis, 0.01)
+        Using cr1 As New Circle(pt3d, Vector3d.ZAxis, 0.01)
         Dim Terminatorsids As ObjectIdCollection = IsSymbolHasTerminators(DocumenTtransAction, SymbolBlk)
         If Not Terminatorsids Is Nothing And Terminatorsids.Count > 0 Then
           For Each objid As ObjectId In Terminatorsids
@@ -468,6 +468,7 @@ Partial Public Class SchematicCheck
           Next
 
         End If
+        End Using
 
         DocumenTtransAction.Commit()
       Catch
@@ -574,19 +575,21 @@ Partial Public Class SchematicCheck
       End If
     End If
 
-    Dim cr1 As New Circle(cPoint, Vector3d.ZAxis, 0.01)
+    Using cr1 As New Circle(cPoint, Vector3d.ZAxis, 0.01)
     Dim intobject As IntPtr
     intobject = New IntPtr()
     Dim Point3dColl As New Point3dCollection
 
     For Each objid As ObjectId In TerminatorsID
       Dim oTerminatorBlkRef As BlockReference
-      oTerminatorBlkRef = acTrans.GetObject(objid, OpenMode.ForRead)
+      oTerminatorBlkRef = TryCast(acTrans.GetObject(objid, OpenMode.ForRead), BlockReference)
+      If oTerminatorBlkRef Is Nothing Then Continue For
       oTerminatorBlkRef.IntersectWith(cr1, Intersect.OnBothOperands, Point3dColl, intobject, intobject)
       If Point3dColl.Count > 0 Then
         Return True
       End If
     Next
+    End Using
     Return False
   End Function
 
