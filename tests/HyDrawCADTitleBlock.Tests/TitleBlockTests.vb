@@ -84,9 +84,9 @@ Public Class TitleBlockTests
 
     ''' <summary>Inserts the A3 template in an empty drawing (HyDrawInsertTitleBlock), then edits two attributes
     ''' (HyDrawEditTitleBlock) and saves: behind the commands' licence check, the dialogs driven by typed lines as in the host.</summary>
-    Private Shared Function InsertAndEdit(ByVal saved As String) As Database
+    Private Shared Function InsertAndEdit(ByVal saved As String, Optional ByVal title As String = "Pump station hydraulic schematic") As Database
         Dim typed As New StringReader(String.Join(vbLf, {"choose dgvSheetSizes A3.dwg", "click CmdOk", "choose DGVTitleBlock ""title prompt"" PropertyValue",
-            "set DGVTitleBlock ""Pump station hydraulic schematic""", "choose DGVTitleBlock ""drawnby prompt"" PropertyValue", "set DGVTitleBlock """"",
+            "set DGVTitleBlock """ & title & """", "choose DGVTitleBlock ""drawnby prompt"" PropertyValue", "set DGVTitleBlock """"",
             "click CmdOk", "SAVE " & saved}) & vbLf)
         Dim host = StartHost(typed, Nothing)
         Dim said As New StringWriter
@@ -138,6 +138,20 @@ Public Class TitleBlockTests
                 Dim layer As LayerTableRecord = tr.GetObject(lt("Template A3"), OpenMode.ForRead)
                 Dim layerData = layer.GetXDataForApplication("HyDrawLayerData").AsArray()
                 Assert.Equal("7", layerData(1).Value)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>An edited value holding an ampersand and angle brackets is kept in the XData as XML that still reads back.</summary>
+    <Fact>
+    Public Sub Edit_ValueWithMarkupCharactersStaysReadableInTheXData()
+        Using db As Database = InsertAndEdit(Path.Combine(Dir, "markup.dwg"), "Pump & valve <A>")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim title = ModelSpace(tr, db).OfType(Of BlockReference)().Single(Function(b) b.Name = "HyDraw Title Block")
+                Dim chunks = title.GetXDataForApplication("HyDrawTitleBlock").AsArray().Where(Function(v) v.TypeCode = 1004).Select(Function(v) CType(v.Value, Byte()))
+                Dim xml As New Xml.XmlDocument()
+                xml.LoadXml(Encoding.UTF8.GetString(chunks.SelectMany(Function(c) c).ToArray()))
+                Assert.Equal("Pump & valve <A>", xml.SelectSingleNode("//Property[@InternalName='TITLE']/@Value").Value)
             End Using
         End Using
     End Sub
