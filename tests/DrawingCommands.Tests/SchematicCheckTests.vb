@@ -39,4 +39,28 @@ Public Class SchematicCheckTests
             Assert.All(Dots, Sub(d) Assert.Equal(CType(tr.GetObject(oIds(0), OpenMode.ForRead), BlockReference).ScaleFactors.X, d.ScaleFactors.X, 6))
         End Using
     End Sub
+
+    ''' <summary>A loose connection whose last segment, carried on as a line, would meet the first one's line at the
+    ''' mirror of its end vertex (2 against -2) is reported hanging, and not as crossing itself.</summary>
+    <Fact>
+    Public Sub Run_ConnectionThatDoesNotCrossItselfIsOnlyHanging()
+        ItemIDTests.ThreeValves()
+        Dim oDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oLine As New Polyline
+            For Each oPoint As Point2d In {New Point2d(-6, 100), New Point2d(-2, 100), New Point2d(-3, 99), New Point2d(7, 101)}
+                oLine.AddVertexAt(oLine.NumberOfVertices, oPoint, 0, 0, 0)
+            Next
+            CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oLine)
+            tr.AddNewlyCreatedDBObject(oLine, True)
+            Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+            tr.Commit()
+        End Using
+        BehindTheCheck(GetType(HyDrawCAD_SchematicCheck.SchematicCheckCommand), "ShowSchematicCheck")
+        Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_SchematicCheck.SchematicCheck).Single()
+        CType(oForm.Controls.Find("BtnRun", True)(0), Button).PerformClick()
+        Dim oReport As DataGridView = oForm.Controls.Find("ConUC", True)(0).Controls.Find("ShowReportDatagrid", True)(0)
+        Assert.Equal("Hanging connection", oReport.Rows(0).Cells(1).Value)
+        oForm.Close()
+    End Sub
 End Class
