@@ -105,4 +105,19 @@ Public Class ModelTests
         Assert.Equal(oPortIds(0), oConnection.EndConnectedToPortID)
         Assert.False(oConnection.isStartContsToConnection)
     End Sub
+
+    ''' <summary>As the property manager assigns the item IDs of a model's two accessories, with its cache of their XML.</summary>
+    <Fact>
+    Public Sub EachAccessoryKeepsTheItemIDAssignedThroughTheCache()
+        Dim oSymbols As New SymbolProperty(oDoc)
+        Dim oAccessories As New HyDrawSystem.Accessories
+        For Each NameID As String In {"AccessoryID0", "AccessoryID1"}
+            oAccessories.Add(New HyDrawSystem.Accessory With {.NameID = NameID, .ComponentType = "Filter", .Application = "Hydraulic"})
+        Next
+        oSymbols.SaveAccessories(oValves(0), oAccessories)
+        Dim oCache As New Dictionary(Of ObjectId, String)
+        oSymbols.SaveAccessoryItemID(oValves(0), "AccessoryID0", "F-1", Nothing, oCache, True)
+        oSymbols.SaveAccessoryItemID(oValves(0), "AccessoryID1", "F-2", Nothing, oCache, True)
+        Assert.Equal({"F-1", "F-2"}, oSymbols.ReadAccessory(oValves(0)).Select(Function(a) CStr(a.ItemID.Value)))
+    End Sub
 End Class
