@@ -228,8 +228,8 @@ Partial Public Class FGenerateItem
     End If
 
 
-    ' Any exception in the second pass is caught and ignored. Symbols after the failing one keep
-    ' their old IDs, but the next-number step after the Try still runs.
+    ' Any exception in the second pass is caught and its message shown. Symbols after the failing
+    ' one keep their old IDs, but the next-number step after the Try still runs.
     Try
       Dim objID As ObjectId
       Dim ItemID As String = String.Empty
@@ -574,6 +574,7 @@ Partial Public Class FGenerateItem
       Next i
       'set NumberStartAt to next available Item ID
     Catch ex As System.Exception ' error while updating ItemID
+      MessageBox.Show(ex.Message)
     End Try
     ' Prepares the next start value. Without grouping, the start ID or NumberStartAt is advanced
     ' one past the last one used, so start 5 with three ungrouped, different components uses 5, 6,
