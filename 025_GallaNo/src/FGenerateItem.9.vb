@@ -305,7 +305,7 @@ Partial Public Class FGenerateItem
                                 ' and the label pass below only changes their prefix.
                                 If ChkAssmblyID.Checked = False Then
                                     Accessories.Item(i).ItemID.Value = m_ItemID(AccIndex)
-                                    If Not OSym Is Nothing Then
+                                    If Not OSym Is Nothing AndAlso OSym.Accessories IsNot Nothing Then
                                         ' Also writes into the component object's collection,
                                         ' keyed by NameID, so that object reports the new ID as
                                         ' well.
