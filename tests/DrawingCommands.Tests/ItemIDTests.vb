@@ -61,6 +61,18 @@ Public Class ItemIDTests
         Return oIds.Cast(Of ObjectId).Select(Function(id) oProps.GetItemID(id)).ToArray()
     End Function
 
+    ''' <summary>The command's symbol selection takes picked symbols that carry only the symbol xdata.</summary>
+    <Fact>
+    Public Sub SelectSymbolsTakesThePickedValves()
+        Dim oIds As ObjectIdCollection = ThreeValves()
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim oHost As New AcadHost.Host(New StringReader(String.Join(" ", oIds.Cast(Of ObjectId).Select(Function(id) id.Handle.ToString())) & vbLf & vbLf), New StringWriter())
+        Dim Args() As Object = {oDoc, New ObjectIdCollection, New ObvaRia.SymbolProperty(oDoc)}
+        Dim oSelect As System.Reflection.MethodInfo = GetType(GallaNo.AutoRename).Assembly.GetType("GallaNo.FunctionsAndVariables").GetMethod("SelectSymbols", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Static)
+        Assert.True(oSelect.Invoke(Nothing, Args))
+        Assert.Equal(3, CType(Args(1), ObjectIdCollection).Count)
+    End Sub
+
     <Fact>
     Public Sub AssignItemID_NumbersTheSymbolsFromTheStartID()
         Dim oIds As ObjectIdCollection = ThreeValves()
