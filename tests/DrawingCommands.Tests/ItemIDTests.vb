@@ -80,6 +80,29 @@ Public Class ItemIDTests
         Assert.Equal({"5", "6", "7"}, Assign(oIds, oSettings, "5"))
     End Sub
 
+    ''' <summary>An empty start ID is refused with a message, and the dialog stays open for the correction.</summary>
+    <Fact>
+    Public Sub AnEmptyStartIDKeepsTheDialogOpen()
+        Dim oIds As ObjectIdCollection = ThreeValves()
+        Dim Shown As New List(Of String)
+        Dim oClose As EventHandler = Sub()
+                                         For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm").ToArray
+                                             Shown.Add(f.Text)
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler System.Windows.Forms.Application.Idle, oClose
+        GallaNo.FGenerateItem.SetResourceManager(New VestLocalization.ResManager)
+        Dim oForm As New GallaNo.FGenerateItem(oIds, CUtility.ReadData(Application.DocumentManager.MdiActiveDocument))
+        oForm.Show()
+        oForm.Controls.Find("txtStartWith", True)(0).Text = ""
+        CType(oForm.Controls.Find("CommandGenerateItem", True)(0), Button).PerformClick()
+        RemoveHandler System.Windows.Forms.Application.Idle, oClose
+        Assert.Single(Shown)
+        Assert.True(oForm.Visible)
+        oForm.Close()
+    End Sub
+
     ''' <summary>ISO: installation number, dash, circuit number, full stop, count (the start ID is not used).</summary>
     <Fact>
     Public Sub ISOItemIDsJoinInstallationAndCircuitNumbers()
