@@ -76,9 +76,9 @@ Partial Public Class CInsertSymbol
                         Dim oModelSpace As BlockTableRecord = DirectCast(Transaction.GetObject(oblkRef.BlockTableRecord, OpenMode.ForWrite), BlockTableRecord)
                         Dim PrevASSymbolAttPosition As Point3d = New Point3d()
                         Dim NewASDefinition As AttributeDefinition = Nothing
-                        ' An attribute counts as already present only when both its tag and its
-                        ' text equal the requested ones. In that case only its height and
-                        ' visibility are refreshed and the search stops early.
+                        ' An attribute counts as already present when its tag equals the
+                        ' requested one. In that case its text, height and visibility are
+                        ' refreshed and the search stops early.
                         For Each ObjID As ObjectId In oblkRef.AttributeCollection
                             Dim oBlkAtrRef As AttributeReference = DirectCast(Transaction.GetObject(ObjID, OpenMode.ForWrite), AttributeReference)
 
@@ -90,7 +90,11 @@ Partial Public Class CInsertSymbol
                                     IsAttributeModified = True
                                     Exit For
                                 Else
-                                    IsAttributeModified = False
+                                    DirectCast(oBlkAtrRef, DBText).TextString = Propvalue
+                                    DirectCast(oBlkAtrRef, DBText).Height = DisplaySolenoidTextSize
+                                    oBlkAtrRef.Invisible = Not (show)
+                                    IsAttributeModified = True
+                                    Exit For
                                 End If
 
 
@@ -100,8 +104,7 @@ Partial Public Class CInsertSymbol
                         Next
 
                         ' When no matching attribute was found, a definition is ensured on the
-                        ' block and a fresh reference is appended to this insert, even if a
-                        ' reference with the same tag but different text exists.
+                        ' block and a fresh reference is appended to this insert.
                         If IsAttributeModified = False Then
                             If AtrbDefinitionExist(NewASDefinition, SolenoidTagForModification, oModelSpace, Transaction) = False Then
                                 NewASDefinition = New AttributeDefinition()
