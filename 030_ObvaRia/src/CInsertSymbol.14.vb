@@ -264,7 +264,7 @@ Partial Public Class CInsertSymbol
     End Sub
     'after flip, relocate text or attributes after rotation
     Public Sub TranslateItemidINBE(ByVal attrdef As AttributeDefinition, ByVal fliphorizontal As Boolean, ByVal basepoint As Point3d)
-        Dim ipInsert As Point3d = attrdef.AlignmentPoint
+        Dim ipInsert As Point3d = If(attrdef.Justify = AttachmentPoint.BaseLeft, attrdef.Position, attrdef.AlignmentPoint)
         Dim oVectorTranslation1 As Autodesk.AutoCAD.Geometry.Matrix3d
         'after mirror the text set new location as to make text easy to read
         If fliphorizontal Then
@@ -301,9 +301,13 @@ Partial Public Class CInsertSymbol
 
         End If
         Try
-            ' The displacement is applied to the current alignment point. An assignment the entity
-            ' rejects is silently ignored.
-            attrdef.AlignmentPoint = attrdef.AlignmentPoint.TransformBy(oVectorTranslation1)
+            ' The displacement is applied to the current alignment point, or to the position for
+            ' base-left text. An assignment the entity rejects is silently ignored.
+            If attrdef.Justify = AttachmentPoint.BaseLeft Then
+                attrdef.Position = attrdef.Position.TransformBy(oVectorTranslation1)
+            Else
+                attrdef.AlignmentPoint = attrdef.AlignmentPoint.TransformBy(oVectorTranslation1)
+            End If
         Catch ex As Exception
 
         End Try
