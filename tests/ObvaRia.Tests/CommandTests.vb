@@ -218,4 +218,26 @@ Public Class CommandTests
             Assert.Equal(oTerminator.Handle.Value.ToString(), Read(Of BlockReference)(tr, oDoc, Port).GetXDataForApplication("TerminatorHandle").AsArray()(1).Value.ToString())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub EscAtTheInsertionPointLeavesNoSymbolDefinitionBehind()
+        Dim oHost As New AcadHost.Host(New StringReader("^C" & vbLf), New StringWriter())
+        oHost.Start({PlugIn}, DrawingPath)
+        Try
+            Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
+            Dim Definitions As Func(Of Integer) = Function()
+                                                      Using tr As Transaction = db.TransactionManager.StartTransaction()
+                                                          Return CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable).Cast(Of ObjectId)().Count()
+                                                      End Using
+                                                  End Function
+            Dim Before As Integer = Definitions()
+            Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = True, .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = "Valve",
+                .DrawingName = "RELIEF_VALVE.dwg", .DrawingFolderPath = Path.Combine(Library, "Symbols", "Hydraulic Symbols", "Symbols", "Valves", "Valvesdwg")}
+            Dim SymbolId As ObjectId, Message As String = ""
+            Assert.False(oInsert.InsertSymbol(SymbolId, Message, False, ObjectId.Null))
+            Assert.Equal(Before, Definitions())
+        Finally
+            oHost.Stop()
+        End Try
+    End Sub
 End Class
