@@ -44,9 +44,9 @@ Public Class SearchCriteriaCtl
                     Dim dRows As DataRow()
                     ' Single quotes are doubled so the name stays one literal inside the DataTable
                     ' filter, e.g. O'Ring becomes 'O''Ring'. The first matching row is taken as
-                    ' the property's definition.
+                    ' the property's definition; a property the library lacks leaves the row as it is.
                     dRows = ModelProps.Select("InternalName ='" & Replace(InternalName, "'", "''") & "'")
-                    Dim DataType As Integer = dRows(0)("PropertyDataType")
+                    Dim DataType As Integer = If(dRows.Length > 0, dRows(0)("PropertyDataType"), 0)
                     If DataType = 2 Then
                         SearchCriteriaDataGridColumnView.Rows(e.RowIndex).Cells(2).Value = "10"
                         SearchCriteriaDataGridColumnView.Rows(e.RowIndex).Cells(2).ReadOnly = False
@@ -157,11 +157,10 @@ Public Class SearchCriteriaCtl
 
     ''' <summary>
     ''' Returns True to block adding a name. It blocks when the name already tags a row, or when it
-    ''' occurs anywhere inside the fixed list. That test is a substring check, so e.g. "Family" or
-    ''' an empty name is also blocked.
+    ''' is a whole name of the fixed list, so e.g. "Family" is not blocked.
     ''' </summary>
     Private Function IsExistinDGV(ByVal InternalName As String) As Boolean
-        If "ModelCode,BaseFamily,Manufacturer,PartNumber".Contains(InternalName) = False Then    ' Not Add these Properties
+        If Array.IndexOf("ModelCode,BaseFamily,Manufacturer,PartNumber".Split(","c), InternalName) < 0 Then    ' Not Add these Properties
             Dim i As Integer = 0
             For i = 0 To SearchCriteriaDataGridColumnView.RowCount - 1
                 If SearchCriteriaDataGridColumnView.Rows(i).Cells(0).Tag = InternalName Then Return True
