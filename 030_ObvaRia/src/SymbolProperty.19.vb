@@ -403,6 +403,7 @@ Partial Public Class SymbolProperty
                 acOpenCloneTrans.Abort()
             End Try
         End Using
+        Return BalloonTyperet
 
     End Function
 
@@ -561,13 +562,15 @@ Partial Public Class SymbolProperty
                         Case Settings.EnumBalloonType.kOval
 
                             ' The ratio passed to the Ellipse constructor comes from the
-                            ' unpadded Height/Width and is raised to at least 0.5. The major
-                            ' half-axis is half the padded width. Example: width 10, height 3,
+                            ' unpadded Height/Width, raised to at least 0.5 and capped at 1. The
+                            ' major half-axis is half the larger padded dimension. Example: width 10, height 3,
                             ' unit not 1: 0.3 becomes 0.5, and the padded width 12 gives a
                             ' major radius of 6, so the minor radius is 3.
                             Dim YRadius As Double = Height / Width
                             If YRadius < 0.5 Then
                                 YRadius = 0.5
+                            ElseIf YRadius > 1 Then
+                                YRadius = 1
                             End If
 
                             ' Width receives the margin twice, once for each side, before the
@@ -575,7 +578,7 @@ Partial Public Class SymbolProperty
                             Width = Width + dblExtendlen * 2
                             Height = Height + dblExtendlen * 2
 
-                            BalloonEllipse = New Ellipse(center, Vector3d.ZAxis, New Vector3d(Width / 2, 0, 0), YRadius, 0, 0)
+                            BalloonEllipse = New Ellipse(center, Vector3d.ZAxis, New Vector3d(Math.Max(Width, Height) / 2, 0, 0), YRadius, 0, 0)
                             BalloonEllipse.LayerId = LayerIDEnv
                             If (IsSubSystemChild) Then
                                 Dim SubSystemBlock As BlockTableRecord = acTrans.GetObject(oEntity.OwnerId, OpenMode.ForRead)
