@@ -420,7 +420,7 @@ Partial Public Class SymbolProperty
                 tr.Commit()
             Catch ex As Exception
                 tr.Abort()
-                Return False
+                Return String.Empty
             End Try
         End Using
         Return strAssyID
