@@ -202,6 +202,7 @@ Partial Public Class SymbolProperty
             Next
 
         Catch ex As System.Exception
+            Throw
         End Try
 
     End Sub
@@ -494,7 +495,7 @@ Partial Public Class SymbolProperty
             Next
 
         Catch ex As System.Exception
-
+            Throw
         End Try
 
     End Sub
