@@ -412,8 +412,8 @@ Partial Public Class SymbolProperty
     ''' Puts every balloon of blkRef back on the attribute it labels. Each balloon is moved so the
     ''' center of its extents lands on that attribute's position. Any balloon that actually moved,
     ''' other than the item number balloon, is then passed to RelocateAccessoryBalloons to stack it
-    ''' clear of the balloons it now touches. An exception ends the pass without being reported, and
-    ''' balloons moved before it keep their new positions in acTrans.
+    ''' clear of the balloons it now touches. An exception ends the pass and is passed on to the caller,
+    ''' and balloons moved before it keep their new positions in acTrans.
     ''' </summary>
     Public Sub ReLocateSymbolsBalloons(acTrans As Transaction, _
                                         blkRef As BlockReference)
@@ -456,6 +456,7 @@ Partial Public Class SymbolProperty
                 Next
             End If
         Catch ex As Exception
+            Throw
 
         End Try
 
