@@ -65,8 +65,8 @@ Partial Public Class SymbolProperty
 
     ''' <summary>
     ''' Works inside the caller's transaction and erases every balloon found for the entity's
-    ''' handle. An exception stops the loop silently; erasures already made stay pending in the
-    ''' caller's transaction.
+    ''' handle. An exception stops the loop and is passed on to the caller, whose transaction
+    ''' decides whether erasures already made are kept.
     ''' </summary>
     Public Sub DeleteAllBalloons(ByVal acTrans As Transaction, ByVal blkRef As Entity)
         Try
@@ -78,6 +78,7 @@ Partial Public Class SymbolProperty
                 Next
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -215,7 +216,9 @@ Partial Public Class SymbolProperty
         Try
             Dim intclickedAccID As Integer = AccessryID.Replace(strAccessoryID, String.Empty)
             Dim ballDictCol As Collection = Nothing
-            Dim ParentIDCollection As ObjectIdCollection = GetSymbolBalloonIDs(acTrans, oEnvelope.Handle, ballDictCol, False)
+            Dim oEnvelopeRef As Entity = Nothing
+            If IsRefEditMode(acDocument) Then oEnvelopeRef = ReadChildDataUsingParentOrigin(oEnvelope, acDocument)
+            Dim ParentIDCollection As ObjectIdCollection = GetSymbolBalloonIDs(acTrans, If(oEnvelopeRef IsNot Nothing, oEnvelopeRef.Handle, oEnvelope.Handle), ballDictCol, False)
             Dim SameParentUpperLayBalloon As New ObjectIdCollection
             Dim SameParenLowerLayBalloon As New ObjectIdCollection
             For Each parentId As ObjectId In ParentIDCollection
@@ -250,7 +253,7 @@ Partial Public Class SymbolProperty
             ' referenced entity found by ReadChildDataUsingParentOrigin, so its ownership follows
             ' that entity. When no match is found, it falls back to the polyline's own handle.
             If IsRefEditMode(acDocument) Then
-                Dim oEnvelopeRef As Entity = ReadChildDataUsingParentOrigin(oEnvelope, acDocument)
+                oEnvelopeRef = ReadChildDataUsingParentOrigin(oEnvelope, acDocument)
                 If oEnvelopeRef IsNot Nothing Then
                     AddXdataToBalloon(oBalloonId, oEnvelopeRef.Handle, BalloonType, AccessryID)
                     RePositionEnvelopeBalloonToAlign(acTrans, alignedBalloonId, AccessryID, oBalloonId, oEnvelope, False, oEnvelopeRef)
@@ -269,7 +272,7 @@ Partial Public Class SymbolProperty
                 AlignBalloonsForEnvelope(acTrans, UpperParentBallDic, oBalloonId, ballDictCol, SameParentUpperLayBalloon, oEnvelope)
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
