@@ -14,10 +14,11 @@ Partial Public Class SymbolProperty
     ''' <summary>
     ''' Same replace-and-redraw sequence as DrawAccssryBalloon, but for an envelope polyline. It
     ''' uses the envelope geometry routines, passes True where the block version passes IsSubSys,
-    ''' and runs entirely inside the caller's transaction without committing. Any exception ends it
-    ''' silently.
+    ''' and runs entirely inside the caller's transaction without committing. An exception before any
+    ''' balloon is erased ends it silently; a later one is passed on to the caller.
     ''' </summary>
     Public Sub DrawEnvelopeAccssryBalloonForChild(acTrans As Transaction, oEnvelope As Polyline, AccessryID As String, BalloonType As Settings.EnumBalloonType)
+        Dim blnErased As Boolean = False
         Try
             Dim intCurID As Integer
             ' If AccessryID is not the prefix followed by an integer, CInt throws and the catch
@@ -54,6 +55,7 @@ Partial Public Class SymbolProperty
                 ' needed. Only the first duplicate serves as the reference even if several share
                 ' the ID.
                 ColAlignedBalloonsDistFromSymbol = GetAlignedBalloonIds(acTrans, ReferenceToPreExistingIDBalloons, EleToEraseIds(0))
+                blnErased = True
                 For Each ObjEraseID As ObjectId In EleToEraseIds
                     ' Opened for write only long enough to erase, then downgraded. The erase lives
                     ' in the caller's transaction and disappears if that transaction is aborted.
@@ -79,6 +81,7 @@ Partial Public Class SymbolProperty
             RePositionEnvelopeBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, oEnvelope, True, Nothing)
 
         Catch ex As System.Exception
+            If blnErased Then Throw
         End Try
     End Sub
 
@@ -89,6 +92,7 @@ Partial Public Class SymbolProperty
     ''' followed the replaced one.
     ''' </summary>
     Public Sub DrawAccssryBalloon(acTrans As Transaction, blkRef As BlockReference, AccessryID As String, BalloonType As Settings.EnumBalloonType)
+        Dim blnErased As Boolean = False
         Try
             ' The lock allows writes to the database when this is reached outside a normal command
             ' context. The Using block releases it even when an exception is caught.
@@ -134,6 +138,7 @@ Partial Public Class SymbolProperty
                     ' Captured before erasing, while the old balloon can still be opened as the
                     ' reference for the stored distances.
                     ColAlignedBalloonsDistFromSymbol = GetAlignedBalloonIds(acTrans, ReferenceToPreExistingIDBalloons, EleToEraseIds(0))
+                    blnErased = True
                     For Each ObjEraseID As ObjectId In EleToEraseIds
                         Dim AcadObj As Entity = CType(acTrans.GetObject(ObjEraseID, OpenMode.ForWrite), Entity)
                         AcadObj.Erase()
@@ -177,6 +182,7 @@ Partial Public Class SymbolProperty
 
             End Using
         Catch ex As System.Exception
+            If blnErased Then Throw
         End Try
     End Sub
 
@@ -256,7 +262,7 @@ Partial Public Class SymbolProperty
 
         End If
 
-        Dim curAccryIDAttrib As AttributeReference = acTrans.GetObject(AttributeObjId, OpenMode.ForWrite)
+        Dim curAccryIDAttrib As AttributeReference = acTrans.GetObject(AttributeObjId, OpenMode.ForRead)
         Dim oEcurBalloonFrameObj As Entity
         ' A zero handle means no balloon frame was drawn, so the new balloon is measured from its
         ' attribute, with the same "W" measurement for empty text.
@@ -280,6 +286,7 @@ Partial Public Class SymbolProperty
 
 
         End If
+        curAccryIDAttrib.UpgradeOpen()
         ' For subsystems both boxes are moved by the transform of the first block reference to the
         ' symbol's owning definition, so they are compared in that reference's space.
         If IsSubSys Then
