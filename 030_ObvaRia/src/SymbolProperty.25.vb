@@ -109,9 +109,9 @@ Partial Public Class SymbolProperty
                     Dim pritempEnvhandle = GetEnvHandleOfDisplayText(oNewDBText)
                     If pritempEnvhandle = strEnvHandle Then
                         If oNewDBText.TextString.Trim <> String.Empty And strtempInternalName = strItemIDName Then
-                            ' With Temp_dblmaxZ at 0, the text is kept only when its X is
-                            ' positive; either way the loop ends at the first name match.
-                            If oNewDBText.Position.X > Temp_dblmaxZ Then
+                            ' The first name match is kept whatever its X, and the loop ends
+                            ' there.
+                            If ObjectBalloonHandle Is Nothing OrElse oNewDBText.Position.X > Temp_dblmaxZ Then
                                 ObjectBalloonHandle = oNewDBText
                             End If
                             Exit For
@@ -120,6 +120,7 @@ Partial Public Class SymbolProperty
                 End If
             End If
         Next
+        If ObjectBalloonHandle Is Nothing Then Exit Sub
         ' A balloon from GetBalloonObjectIDs takes priority as the alignment target, and only the
         ' first ID is measured.
         Dim objBalloons = objIDs
@@ -163,12 +164,10 @@ Partial Public Class SymbolProperty
                 MaxaccpointAlgn = AccessoryIDtext.GeometricExtents.MaxPoint
                 MinaccpointAlgn = AccessoryIDtext.GeometricExtents.MinPoint
             Else
-                AccessoryIDtext.UpgradeOpen()
                 AccessoryIDtext.TextString = "W"
                 MaxaccpointAlgn = AccessoryIDtext.GeometricExtents.MaxPoint
                 MinaccpointAlgn = AccessoryIDtext.GeometricExtents.MinPoint
                 AccessoryIDtext.TextString = String.Empty
-                AccessoryIDtext.DowngradeOpen()
             End If
         Else
             ' With a balloon, the balloon's extents define the accessory's size and midpoint, and
@@ -242,7 +241,7 @@ Partial Public Class SymbolProperty
                         RelocateConnectedIDsForEnvelope(acTrans, AccessoryID, ObjectAccBalloon, OriginalEntity, accMv, oEnvelope)
                     End If
                 ElseIf strquadrant = "TOP|LEFT" Then
-                    If Math.Round(Math.Abs(minpt.X - MinaccpointAlgn.X), 2) < Math.Round(balloonWidth + AccBalloonWidth, 4) Then      'Check the width
+                    If Math.Round(Math.Abs(minpt.X - MinaccpointAlgn.X), 4) < Math.Round(balloonWidth + AccBalloonWidth, 4) Then      'Check the width
                         ' Left-hand placement mirrors the right: midpoint X 12 minus 2 minus 1.5
                         ' gives 8.5, which puts the accessory's right edge at 10, the target's
                         ' left edge.
