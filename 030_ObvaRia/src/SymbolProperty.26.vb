@@ -85,11 +85,10 @@ Partial Public Class SymbolProperty
                 acAttRefAccID.TextString = String.Empty
                 acAttRefAccID.DowngradeOpen()
             End If
-            ' Re-reads the attribute's extents and maps them through the parent reference's
-            ' BlockTransform, replacing the values just measured.
+            ' Maps the values just measured through the parent reference's BlockTransform.
             If BlkRefModelSpace IsNot Nothing Then
-                MaxPoint = acAttRefAccID.GeometricExtents.MaxPoint.TransformBy(BlkRefModelSpace.BlockTransform)
-                MinPoint = acAttRefAccID.GeometricExtents.MinPoint.TransformBy(BlkRefModelSpace.BlockTransform)
+                MaxPoint = MaxPoint.TransformBy(BlkRefModelSpace.BlockTransform)
+                MinPoint = MinPoint.TransformBy(BlkRefModelSpace.BlockTransform)
             End If
         End If
 
@@ -132,12 +131,10 @@ Partial Public Class SymbolProperty
                 MaxPoint_Of_Block = acAttRef_To_Be_Moved.GeometricExtents.MaxPoint
                 MinPoint_Of_Block = acAttRef_To_Be_Moved.GeometricExtents.MinPoint
             Else
-                acAttRef_To_Be_Moved.UpgradeOpen()
                 acAttRef_To_Be_Moved.TextString = "W"
                 MaxPoint_Of_Block = acAttRef_To_Be_Moved.GeometricExtents.MaxPoint
                 MinPoint_Of_Block = acAttRef_To_Be_Moved.GeometricExtents.MinPoint
                 acAttRef_To_Be_Moved.TextString = String.Empty
-                acAttRef_To_Be_Moved.DowngradeOpen()
             End If
         Else
             AccryQtyBaloon = acTrans.GetObject(AccryBalloonObjID, OpenMode.ForWrite)
