@@ -77,8 +77,8 @@ Partial Public Class SymbolProperty
             ' Only the attribute-text branch is mapped through the parent reference; balloon
             ' extents are used as returned.
             If Not refBlock Is Nothing Then
-                MaxPt = AccessoryAttribute.GeometricExtents.MaxPoint.TransformBy(refBlock.BlockTransform)
-                MinPt = AccessoryAttribute.GeometricExtents.MinPoint.TransformBy(refBlock.BlockTransform)
+                MaxPt = MaxPt.TransformBy(refBlock.BlockTransform)
+                MinPt = MinPt.TransformBy(refBlock.BlockTransform)
             End If
         End If
 
@@ -114,12 +114,10 @@ Partial Public Class SymbolProperty
                 MaxPt1 = ObjAccrbalun.GeometricExtents.MaxPoint
                 MinPt1 = ObjAccrbalun.GeometricExtents.MinPoint
             Else
-                ObjAccrbalun.UpgradeOpen()
                 ObjAccrbalun.TextString = "W"
                 MaxPt1 = ObjAccrbalun.GeometricExtents.MaxPoint
                 MinPt1 = ObjAccrbalun.GeometricExtents.MinPoint
                 ObjAccrbalun.TextString = String.Empty
-                ObjAccrbalun.DowngradeOpen()
             End If
         Else
             balloon = acTrans.GetObject(AccryBalloonObjID, OpenMode.ForWrite)
@@ -403,7 +401,7 @@ Partial Public Class SymbolProperty
                 End If
             End If
         Catch ex As Exception
-
+            Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & ex.Message)
         End Try
     End Sub
     ''' <summary>
@@ -466,7 +464,7 @@ Partial Public Class SymbolProperty
                 End If
             Next
         Catch ex As Exception
-
+            Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & ex.Message)
         End Try
     End Sub
 
