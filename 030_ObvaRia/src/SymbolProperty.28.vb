@@ -171,6 +171,7 @@ Partial Public Class SymbolProperty
                                     Dim attrext As Autodesk.AutoCAD.DatabaseServices.Extents3d = attrcl.GeometricExtents
                                     Dim maxpoint As Autodesk.AutoCAD.Geometry.Point3d = attrext.MaxPoint
                                     Dim minpoint As Autodesk.AutoCAD.Geometry.Point3d = attrext.MinPoint
+                                    attrcl.Dispose()
 
                                     ' Text that lives directly in model space already has world
                                     ' extents, so the refedit transform below applies only to text
@@ -284,6 +285,7 @@ Partial Public Class SymbolProperty
                 Dim attrext As Autodesk.AutoCAD.DatabaseServices.Extents3d = attrcl.GeometricExtents
                 Dim maxpoint As Autodesk.AutoCAD.Geometry.Point3d = attrext.MaxPoint
                 Dim minpoint As Autodesk.AutoCAD.Geometry.Point3d = attrext.MinPoint
+                attrcl.Dispose()
                 Width = maxpoint.X - minpoint.X
                 Height = maxpoint.Y - minpoint.Y
                 ballooncenter = New Point3d(minpoint.X + Width / 2, minpoint.Y + Height / 2, 0)
