@@ -434,8 +434,7 @@ Partial Public Class SymbolProperty
                         objBTRObj.Erase()
                     End If
                     If ItemIdDic.ContainsKey(SymbolHandle) Then
-                        objBTRObj.UpgradeOpen()
-                        objBTRObj.Erase()
+                        If Not objBTRObj.IsErased Then objBTRObj.UpgradeOpen() : objBTRObj.Erase()
                     Else
                         ItemIdDic.Add(SymbolHandle, sDisplayText)
                     End If
@@ -473,8 +472,7 @@ Partial Public Class SymbolProperty
                     ' The first balloon seen for a handle is recorded and kept; every later
                     ' balloon with the same handle is erased.
                     If ItemIdDic.ContainsKey(SymbolHandle) Then
-                        objBTRObj.UpgradeOpen()
-                        objBTRObj.Erase()
+                        If Not objBTRObj.IsErased Then objBTRObj.UpgradeOpen() : objBTRObj.Erase()
                     Else
                         ItemIdDic.Add(SymbolHandle, sDisplayText)
                     End If
