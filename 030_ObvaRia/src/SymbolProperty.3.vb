@@ -278,7 +278,7 @@ Partial Public Class SymbolProperty
             ' Group code 1001 opens the application's XData section, and 1000 holds a string
             ' value.
             resbuf.Add(New TypedValue(1001, "HyDrawDesignNotesIcons"))
-            resbuf.Add(New TypedValue(1000, blkRef.Handle.Value))
+            resbuf.Add(New TypedValue(1000, blkRef.Handle.Value.ToString))
             AttDef.UpgradeOpen()
             ' The XData sits on the attribute definition inside the block table record, which
             ' every reference of the block shares. Each call therefore replaces the handle stored
