@@ -485,9 +485,10 @@ Partial Public Class SymbolProperty
                     Dim PortSymbol As BlockReference = CType(acTrans.GetObject(SymbolId, OpenMode.ForRead), BlockReference)
 
 
-                    UpdateEntityDisplayText(acTrans, PortSymbol, PropDisplayName, PropInternalName, Text)
+                    Dim Updated As Boolean = UpdateEntityDisplayText(acTrans, PortSymbol, PropDisplayName, PropInternalName, Text)
 
                     acTrans.Commit()
+                    Success = Updated
 
                 Catch ex As System.Exception
                     acTrans.Abort()
