@@ -339,10 +339,13 @@ Partial Public Class SymbolProperty
                         atrbDef = Nothing
 
                         ' atrbDef starts as Nothing and is handed to AtrbDefinitionExist with the
-                        ' ITEM# tag. Only when that returns False is a new definition built here
-                        ' and added to the block, giving AddNewAttributeReference a definition to
-                        ' copy from.
+                        ' ITEM# tag, then with the property tag. Only when neither is found is a
+                        ' new definition built here and added to the block, giving
+                        ' AddNewAttributeReference a definition to copy from.
                         Dim IsAtrbDefinitionExist As Boolean = AtrbDefinitionExist(atrbDef, strItemIDTag, btrBlock, acTrans)
+                        If IsAtrbDefinitionExist = False Then
+                            IsAtrbDefinitionExist = AtrbDefinitionExist(atrbDef, PropInternalName, btrBlock, acTrans)
+                        End If
                         Dim ItemIDExtents As Extents3d
 
                         If IsAtrbDefinitionExist = False Then
@@ -409,6 +412,7 @@ Partial Public Class SymbolProperty
                         acTrans.Commit()
                     Catch ex As System.Exception
                         acTrans.Abort()
+                        Throw
                     End Try
                 End Using
             End Using
