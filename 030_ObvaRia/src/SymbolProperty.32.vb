@@ -173,6 +173,7 @@ Partial Public Class SymbolProperty
 
                 Catch ex As Exception
                     acTrans.Abort()
+                    Throw
                 End Try
             End Using
         End Using
