@@ -59,6 +59,10 @@ Partial Public Class SymbolProperty
 
                     oResBuf = Nothing
 
+                    oTransaction.Commit()
+
+                    Exit Sub
+
                 End If
 
                 Dim DictDisProps As DBDictionary = DirectCast(oTransaction.GetObject(oSymbol.ExtensionDictionary, OpenMode.ForRead), DBDictionary)
