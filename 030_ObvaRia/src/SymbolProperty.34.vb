@@ -158,11 +158,11 @@ Partial Public Class SymbolProperty
                                                     If val >= 0 Then
                                                     Else
                                                         MsgBox(GetResmanagerObject.GetString("InvalidValueEnterANumericValueGreaterThanZeroFor") & " " & GetResmanagerObject.GetString("Attribute") & " '" & strIntName & "'.")
-                                                        newstrvalue = CType(OldCompData.ModelData.Item(PropName), Object).Value
+                                                        newstrvalue = CType(If(isdesignProp, OldCompData.DesignData.Item(PropName), OldCompData.ModelData.Item(PropName)), Object).Value
                                                     End If
                                                 Else
                                                     MsgBox(GetResmanagerObject.GetString("InvalidValueEnterANumericValueGreaterThanZeroFor") & " " & GetResmanagerObject.GetString("Attribute") & " '" & strIntName & "'.")
-                                                    newstrvalue = CType(OldCompData.ModelData.Item(PropName), Object).Value
+                                                    newstrvalue = CType(If(isdesignProp, OldCompData.DesignData.Item(PropName), OldCompData.ModelData.Item(PropName)), Object).Value
                                                 End If
                                                 updateDualDisplayValue = DisplayDualUnit(newstrvalue, primaryUnit, AlternateUnit, ChNode.Attributes("PmUnitInternalName").Value, ChNode.Attributes("AltUnitInternalName").Value, showunit)
                                                 If updateDualDisplayValue <> "" Then
@@ -179,7 +179,7 @@ Partial Public Class SymbolProperty
                                                     finalstr = finalstr & newstrvalue
                                                 Catch ex As System.Exception
                                                     MsgBox(GetResmanagerObject.GetString("InvalidValueEnterANumericValueFor") & " " & GetResmanagerObject.GetString("Attribute") & " '" & strIntName & "'.")
-                                                    newstrvalue = CType(OldCompData.ModelData.Item(PropName), Object).Value
+                                                    newstrvalue = CType(If(isdesignProp, OldCompData.DesignData.Item(PropName), OldCompData.ModelData.Item(PropName)), Object).Value
                                                 End Try
                                             Else
                                                 finalstr = finalstr & newstrvalue
@@ -251,6 +251,7 @@ Partial Public Class SymbolProperty
                     tr.Commit()
                 Catch ex As System.Exception
                     tr.Abort()
+                    Throw
                 End Try
             End Using
         End Using
