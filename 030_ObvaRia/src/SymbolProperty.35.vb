@@ -183,6 +183,9 @@ Partial Public Class SymbolProperty
 
                 If IsPortSymbol(OuterBlockReference) Then
                     Dim DataBuffer As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = OuterBlockReference.GetXDataForApplication("EnvelopeData")
+                    If Not DataBuffer Is Nothing Then
+                        SetAttibuteAlignment(tr, OuterBlockReference)
+                    End If
 
                 End If
 
@@ -247,9 +250,12 @@ Partial Public Class SymbolProperty
             Dim xmlSerializer As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(CalvaTec.DisplaySettings))
             Dim filePath As String = ObjCutility.DispSettingsFile
             Dim sReader As StreamReader = Nothing
-            sReader = New StreamReader(filePath)
-            oDisp = CType(xmlSerializer.Deserialize(sReader), CalvaTec.DisplaySettings)
-            sReader.Close()
+            Try
+                sReader = New StreamReader(filePath)
+                oDisp = CType(xmlSerializer.Deserialize(sReader), CalvaTec.DisplaySettings)
+            Finally
+                If sReader IsNot Nothing Then sReader.Close()
+            End Try
 
             If Not oDisp.Properties Is Nothing Then
                 Dim PortProp As CalvaTec.oProperty()
