@@ -39,11 +39,12 @@ Partial Public Class SymbolProperty
                     Try
                         Dim ent As Entity = TR.GetObject(SymbolId, OpenMode.ForWrite)
 
+                        Dim acExtensionDictionary As DBDictionary = Nothing
                         If ent.ExtensionDictionary.IsNull Then
                             oResultBuffer = Nothing
+                        Else
+                            acExtensionDictionary = TR.GetObject(ent.ExtensionDictionary, OpenMode.ForRead)
                         End If
-
-                        Dim acExtensionDictionary As DBDictionary = TR.GetObject(ent.ExtensionDictionary, OpenMode.ForRead)
                         Dim oDispPropIdfromObject As ObjectId
                         Dim oDispPropfromObject As Xrecord
                         ' A missing DisplayProperty entry makes GetAt throw; that case is treated
@@ -89,7 +90,7 @@ Partial Public Class SymbolProperty
                                     Dim PropDispName As String = oDocumentold.ChildNodes.Item(0).ChildNodes.Item(Pcount).Attributes(strDisplayName).Value
                                     Dim PropString As String = "<DisplayProperty"
                                     PropString = PropString & " InternalName = " & ChrW(34) & PropInternalName & ChrW(34)
-                                    PropString = PropString & " DisplayName = " & ChrW(34) & PropDispName & ChrW(34)
+                                    PropString = PropString & " DisplayName = " & ChrW(34) & ReplaceSpecialCharatersInXmlString(PropDispName) & ChrW(34)
                                     PropString = PropString & ">"
                                     oxmlNode = oDocumentold.ChildNodes.Item(0).ChildNodes.Item(Pcount)
                                     PropString = PropString & oxmlNode.InnerXml
@@ -163,7 +164,7 @@ Partial Public Class SymbolProperty
                             End If
                             Dim PropString As String = "<DisplayProperty"
                             PropString = PropString & " InternalName = " & ChrW(34) & InternalName & ChrW(34)
-                            PropString = PropString & " DisplayName = " & ChrW(34) & PropDisplayName & ChrW(34)
+                            PropString = PropString & " DisplayName = " & ChrW(34) & ReplaceSpecialCharatersInXmlString(PropDisplayName) & ChrW(34)
                             PropString = PropString & ">"
                             PropString = PropString & PropValuefromLibrary & "</DisplayProperty>"
                             ' A library property the entity has never stored is written to the XML
@@ -263,6 +264,7 @@ Partial Public Class SymbolProperty
                         ' The commit covers the Xrecord and any envelope labels created through
                         ' TR.
                         TR.Commit()
+                        Return True
                     Catch ex As System.Exception
                         TR.Abort()
                     End Try
@@ -318,6 +320,7 @@ Partial Public Class SymbolProperty
                     Dim envprophandle As String = GetEnvHandleOfDisplayText(oDbText)
                     If envprophandle = ent.Handle.Value().ToString Then
                         oDbText.Erase()
+                        deleted = True
                     End If
                     oDbText.Dispose()
                 End If
