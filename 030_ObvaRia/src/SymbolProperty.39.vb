@@ -258,8 +258,8 @@ Partial Public Class SymbolProperty
                 rb.Add(New TypedValue(1001, "EnvelopeData"))
 
                 rb.Add(New TypedValue(1000, newHandle.Value))
-                rb.Add(New TypedValue(1040, oPosition))
-                rb.Add(New TypedValue(1041, AlignMiddle))
+                rb.Add(New TypedValue(1040, CDbl(oPosition)))
+                rb.Add(New TypedValue(1041, If(AlignMiddle, 1.0, 0.0)))
 
 
                 Dim acRegAppTbl As RegAppTable = acTrans.GetObject(acDocument.Database.RegAppTableId,
