@@ -43,12 +43,11 @@ Partial Public Class SymbolProperty
         If strPropertiesXMLStringFromEntity <> String.Empty Then
             Dim docXray As New XmlDocument
             Try
-                ' A string that fails to parse leaves docXray without nodes, so the later
-                ' ChildNodes.Item(0) access throws and the branch's outer Catch ends the node
-                ' processing.
+                ' A string that fails to parse ends the method here, so the entity's stored
+                ' property string is left as it is.
                 docXray.LoadXml(strPropertiesXMLStringFromEntity)
             Catch ex As Exception
-
+                Return
             End Try
 
             Dim strPrimaryUnitInternalName As String = String.Empty, strAlternateUnitInternalName As String = String.Empty
@@ -156,12 +155,9 @@ Partial Public Class SymbolProperty
                                 ' Each child of Accessories is a container, not a property node,
                                 ' and it is inspected through its first child only.
                                 For Each node As XmlNode In docXray.ChildNodes.Item(0).ChildNodes(i).ChildNodes
-                                    ' An accessory container with no children makes ChildNodes(0)
-                                    ' Nothing, so .Name throws. No per-node Try guards this loop,
-                                    ' so the branch's outer Catch ends all remaining section
-                                    ' processing, while changes already made are still saved at
-                                    ' the end.
-                                    If node.ChildNodes(0).Name.ToUpperInvariant() = strModelData.ToUpperInvariant() Then
+                                    ' An accessory container with no children is passed over,
+                                    ' and processing goes on with its siblings.
+                                    If node.ChildNodes.Count > 0 AndAlso node.ChildNodes(0).Name.ToUpperInvariant() = strModelData.ToUpperInvariant() Then
                                         ' Only the accessory's ModelData block is upgraded; a
                                         ' DesignData block in an accessory, or one placed after
                                         ' its first child, is never visited.
@@ -203,7 +199,7 @@ Partial Public Class SymbolProperty
                     End If
 
                 Catch
-
+                    Return
                 Finally
 
                 End Try
@@ -275,10 +271,10 @@ Partial Public Class SymbolProperty
                                 Next
                             ElseIf docXray.ChildNodes.Item(0).ChildNodes.Item(i).Name.ToUpperInvariant() = strAccessories.ToUpperInvariant() Then
                                 ' As in the connector branch, only the first child of each
-                                ' accessory container is examined, and an empty container ends the
-                                ' branch through the outer Catch.
+                                ' accessory container is examined, and an empty container is
+                                ' passed over.
                                 For Each node As XmlNode In docXray.ChildNodes.Item(0).ChildNodes(i).ChildNodes
-                                    If node.ChildNodes(0).Name.ToUpperInvariant() = strModelData.ToUpperInvariant() Then
+                                    If node.ChildNodes.Count > 0 AndAlso node.ChildNodes(0).Name.ToUpperInvariant() = strModelData.ToUpperInvariant() Then
                                         For Each node1 As XmlNode In node.ChildNodes(0).ChildNodes
                                             Try
                                                 If CDbl(node1.Attributes.GetNamedItem(strDataType).Value) = 2 Then
@@ -314,7 +310,7 @@ Partial Public Class SymbolProperty
                     End If
 
                 Catch
-
+                    Return
                 Finally
 
                 End Try
