@@ -84,6 +84,7 @@ Partial Public Class SymbolProperty
                 Try
                     oXMLDoc.LoadXml(strDispDataXML)
                 Catch ex As Exception
+                    Exit Sub
                 End Try
                 ' Scans the root's children for the DisplayProperty element by
                 ' case-insensitive name. Each of its children describes one displayed
@@ -190,6 +191,7 @@ Partial Public Class SymbolProperty
             Try
                 oXMLDoc.LoadXml(strSysXML)
             Catch ex As Exception
+                Exit Sub
             End Try
 
             ' Only the first child of each accessory entry is checked for being the ModelData
@@ -319,8 +321,8 @@ Partial Public Class SymbolProperty
     ''' </summary>
     Public Sub SetIncludeInPartList(ByRef ObjID As ObjectId, ByVal Value As String)
         Dim acTrans As Transaction = acDocument.Database.TransactionManager.StartTransaction()
-        Dim oBlkRef As Entity = DirectCast(acTrans.GetObject(ObjID, OpenMode.ForWrite), Entity)
         Try
+            Dim oBlkRef As Entity = DirectCast(acTrans.GetObject(ObjID, OpenMode.ForWrite), Entity)
             Dim oSpec As New HyDrawSystem.PropertySpec
             oSpec.Name = "IncludedinPartsList"
             oSpec.InternalName = "IncludedinPartsList"
