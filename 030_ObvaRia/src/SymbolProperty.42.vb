@@ -38,7 +38,7 @@ Partial Public Class SymbolProperty
         End If
 
         'Get BoundigBox of Display Property
-        Dim oPoly1 As New Polyline
+        Dim oPoly1 As Polyline
         ' An empty label is given a single wide character for a moment so that it still gets a box
         ' one character in size. The text is set back to empty before the method reads anything
         ' else from it.
@@ -51,42 +51,47 @@ Partial Public Class SymbolProperty
         End If
 
         'Get BoundigBox of Existing Display Property
-        Dim oPoly2 As New Polyline
+        Dim oPoly2 As Polyline
         ' The existing attribute is measured as it stands, with no placeholder for empty text.
         oPoly2 = GetBoundingBox(ExistingDispProp.GeometricExtents)
-        Dim oPointColl As New Point3dCollection
-        ' Any point added means some tested edge of one rectangle meets an edge of the other.
-        IntersectWith(oPoly1, oPoly2, oPointColl)
+        Try
+            Dim oPointColl As New Point3dCollection
+            ' Any point added means some tested edge of one rectangle meets an edge of the other.
+            IntersectWith(oPoly1, oPoly2, oPointColl)
 
 
-        ' Edge crossings cannot detect one box lying wholly inside the other. So when no crossing
-        ' is found, the boxes' extents are compared directly.
-        If oPointColl.Count > 0 Then
-            Return True
-        ElseIf oPointColl.Count = 0 Then
-            ' Three corners are built per box: lower-left, lower-right and upper-left.
-            ' PointsIntersectsWith only reads min X and min Y from the first, max X from the
-            ' second and max Y from the third.
-            Dim maxPt1 As Point3d = oPoly1.GeometricExtents.MaxPoint
-            Dim minPt1 As Point3d = oPoly1.GeometricExtents.MinPoint
-            Dim BPPoint11 As Point3d = New Point3d(minPt1.X, minPt1.Y, 0)
-            Dim BPPoint12 As Point3d = New Point3d(maxPt1.X, minPt1.Y, 0)
-            Dim BPPoint13 As Point3d = New Point3d(minPt1.X, maxPt1.Y, 0)
-
-            Dim maxPt21 As Point3d = oPoly2.GeometricExtents.MaxPoint
-            Dim minPt21 As Point3d = oPoly2.GeometricExtents.MinPoint
-            Dim BPPoint21 As Point3d = New Point3d(minPt21.X, minPt21.Y, 0)
-            Dim BPPoint22 As Point3d = New Point3d(maxPt21.X, minPt21.Y, 0)
-            Dim BPPoint23 As Point3d = New Point3d(minPt21.X, maxPt21.Y, 0)
-            ' Example: box 1 spans X 0..4 and Y 0..1, box 2 spans X 1..2 and Y 0.2..0.8 (inside
-            ' box 1). No edges cross, but 0<2.05, 1<4.05, 0<0.85 and 0.2<1.05 all hold, so the
-            ' result is True.
-            If PointsIntersectsWith(BPPoint11, BPPoint12, BPPoint13, BPPoint21, BPPoint22, BPPoint23) Then
+            ' Edge crossings cannot detect one box lying wholly inside the other. So when no crossing
+            ' is found, the boxes' extents are compared directly.
+            If oPointColl.Count > 0 Then
                 Return True
-            End If
-        End If
+            ElseIf oPointColl.Count = 0 Then
+                ' Three corners are built per box: lower-left, lower-right and upper-left.
+                ' PointsIntersectsWith only reads min X and min Y from the first, max X from the
+                ' second and max Y from the third.
+                Dim maxPt1 As Point3d = oPoly1.GeometricExtents.MaxPoint
+                Dim minPt1 As Point3d = oPoly1.GeometricExtents.MinPoint
+                Dim BPPoint11 As Point3d = New Point3d(minPt1.X, minPt1.Y, 0)
+                Dim BPPoint12 As Point3d = New Point3d(maxPt1.X, minPt1.Y, 0)
+                Dim BPPoint13 As Point3d = New Point3d(minPt1.X, maxPt1.Y, 0)
 
-        Return False
+                Dim maxPt21 As Point3d = oPoly2.GeometricExtents.MaxPoint
+                Dim minPt21 As Point3d = oPoly2.GeometricExtents.MinPoint
+                Dim BPPoint21 As Point3d = New Point3d(minPt21.X, minPt21.Y, 0)
+                Dim BPPoint22 As Point3d = New Point3d(maxPt21.X, minPt21.Y, 0)
+                Dim BPPoint23 As Point3d = New Point3d(minPt21.X, maxPt21.Y, 0)
+                ' Example: box 1 spans X 0..4 and Y 0..1, box 2 spans X 1..2 and Y 0.2..0.8 (inside
+                ' box 1). No edges cross, but 0<2.05, 1<4.05, 0<0.85 and 0.2<1.05 all hold, so the
+                ' result is True.
+                If PointsIntersectsWith(BPPoint11, BPPoint12, BPPoint13, BPPoint21, BPPoint22, BPPoint23) Then
+                    Return True
+                End If
+            End If
+
+            Return False
+        Finally
+            oPoly1.Dispose()
+            oPoly2.Dispose()
+        End Try
 
     End Function
     ''' <summary>
@@ -644,7 +649,7 @@ Partial Public Class SymbolProperty
     ''' Parses the XRecord XML and, inside every InternalProperties element under the root, sets the
     ''' Value attribute of the first element whose InternalName equals InternalName. It then writes
     ''' the whole document back through AddXRecordData in the caller's transaction. Unparseable XML
-    ''' leaves the XRecord untouched, and write failures are swallowed.
+    ''' leaves the XRecord untouched, and write failures are passed on to the caller.
     ''' </summary>
     Public Sub SetPropertyStoredInXRecordToOEM(selEnt As Entity, InternalName As String, valueToUpdate As String, ByRef actrans As Transaction)
         Dim resultBuff As ResultBuffer
@@ -688,6 +693,7 @@ Partial Public Class SymbolProperty
         Try
             AddXRecordData(actrans, selEnt, outResBuff)
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
@@ -706,8 +712,8 @@ Partial Public Class SymbolProperty
     ''' Opens the symbol for write in a new transaction, optionally marks it as OEM first, then
     ''' stores ManufacturerName, and commits both edits together. The ByRef parameters are not
     ''' reassigned here. Most helper failures are swallowed inside the helpers, so Abort is reached
-    ''' mainly when GetObject fails or an XML attribute lookup throws during the ManufacturerName
-    ''' update.
+    ''' mainly when GetObject fails or an XML attribute lookup or the XRecord write throws during
+    ''' the ManufacturerName update.
     ''' </summary>
     Public Sub SetOEMName(ObjID As ObjectId, ByRef ManufacturerName As String, Optional ByRef alsoUpdateSymbolSourceToOEM As Boolean = False)
         Dim acTrans As Transaction
