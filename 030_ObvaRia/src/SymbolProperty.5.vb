@@ -135,6 +135,7 @@ Partial Public Class SymbolProperty
                                         tr.Commit()
                                     Catch ex As Exception
                                         tr.Abort()
+                                        Throw
                                     End Try
                                 End Using
                                 Exit Sub
@@ -144,6 +145,7 @@ Partial Public Class SymbolProperty
                 Next
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -187,6 +189,7 @@ Partial Public Class SymbolProperty
                                         tr.Commit()
                                     Catch ex As Exception
                                         tr.Abort()
+                                        Throw
                                     End Try
                                 End Using
                                 ' The method stops after the first node whose internal name
@@ -198,6 +201,7 @@ Partial Public Class SymbolProperty
                 Next
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 #End Region
@@ -482,11 +486,11 @@ Partial Public Class SymbolProperty
     End Sub
     Public Sub UpdateEnvelopeItemID(ByRef SymbolID As ObjectId, ByVal ItemID As String)
         Dim tr As Transaction = oTransactionManager.StartTransaction()
-        ' The symbol is opened read-only in this method's own transaction, and the same
-        ' transaction is handed to AddXRecordToEnvelope.
-        Dim Envelope As Entity = tr.GetObject(SymbolID, OpenMode.ForRead)
-        Dim resultStr As String = GetPropertiesXMLStringFromEntity(Envelope)
         Using tr
+            ' The symbol is opened read-only in this method's own transaction, and the same
+            ' transaction is handed to AddXRecordToEnvelope.
+            Dim Envelope As Entity = tr.GetObject(SymbolID, OpenMode.ForRead)
+            Dim resultStr As String = GetPropertiesXMLStringFromEntity(Envelope)
             Try
                 Dim xmlDoc As New XmlDocument
                 Try
@@ -524,11 +528,11 @@ Partial Public Class SymbolProperty
     End Sub
     Public Sub UpadateEnvelopeAssemblyID(ByRef SymbolID As ObjectId, ByVal AssyID As String)
         Dim tr As Transaction = oTransactionManager.StartTransaction()
-        ' Same flow as UpdateEnvelopeItemID: open read-only, read the XML, then search all
-        ' sections.
-        Dim Envelope As Entity = tr.GetObject(SymbolID, OpenMode.ForRead)
-        Dim resultStr As String = GetPropertiesXMLStringFromEntity(Envelope)
         Using tr
+            ' Same flow as UpdateEnvelopeItemID: open read-only, read the XML, then search all
+            ' sections.
+            Dim Envelope As Entity = tr.GetObject(SymbolID, OpenMode.ForRead)
+            Dim resultStr As String = GetPropertiesXMLStringFromEntity(Envelope)
             Try
                 Dim xmlDoc As New XmlDocument
                 Try
