@@ -248,7 +248,7 @@ Partial Public Class SymbolProperty
                 SymAccessry = ReadAccessory(compblkRef)
 
                 Dim acAttCol As AttributeCollection = compblkRef.AttributeCollection
-                Dim nVarText As String
+                Dim nVarText As String = OldItemID
                 If acAttCol.Count > 0 Then
                     For Each obj As Object In acAttCol
                         Dim acAttId As ObjectId = DirectCast(obj, ObjectId)
@@ -362,10 +362,9 @@ Partial Public Class SymbolProperty
         '===================== Strip out the Assembly ID if ment to =======================================================
         Dim sAssemblyID As String
         sAssemblyID = GetAssemblyID(blkRef)
-        ' Any non-zero length counts as True. The label is expected to begin with the assembly ID
-        ' plus one separator character, and exactly length + 1 characters are skipped without
-        ' checking them. For example, assembly "A12" with label "A12.7" or "A12-7" gives "7".
-        If sAssemblyID.Length Then
+        ' The prefix is stripped only when the label begins with the assembly ID followed by a
+        ' dash or a period. For example, assembly "A12" with label "A12.7" or "A12-7" gives "7".
+        If sAssemblyID.Length > 0 AndAlso blkRefItemID.Length > sAssemblyID.Length AndAlso blkRefItemID.StartsWith(sAssemblyID) AndAlso (blkRefItemID(sAssemblyID.Length) = "-"c OrElse blkRefItemID(sAssemblyID.Length) = "."c) Then
             Dim iNdx As Integer = sAssemblyID.Length
             blkRefItemID = blkRefItemID.Substring(iNdx + 1, (blkRefItemID.Length - (iNdx + 1)))
 
@@ -435,7 +434,7 @@ Partial Public Class SymbolProperty
         End If
         With ObjSettingsutility
             ' Reads ItemIDSeparator, not the component setting. An unrecognised value gives an
-            ' empty separator, which takes the non-Period branches below.
+            ' empty separator, which takes the branches below that use a period.
             Select Case .ItemIDSeparator
                 Case HyDrawCAD2024_Utility.Settings.EnumItemIDSeparator.Dash
                     ItemIDTextSeperator = "-"
@@ -449,12 +448,12 @@ Partial Public Class SymbolProperty
             Dim strAccessryDisplayText As String = String.Empty
             ' The stored envelope item ID is the source text, not the label currently shown.
             Dim strAccessryItemID As String = GetEnvelopeItemID(oEntityID)
-            Dim strAccessryItemIDonly As String
-            ' With a non-empty new assembly, the old prefix is swapped for the new one. Under a
-            ' non-Period setting, old "A1", item "A1.4" and new "B2" give "B2.4". Under the Period
-            ' setting the dash form applies, so "A1-4" gives "B2-4".
+            Dim strAccessryItemIDonly As String = strAccessryItemID
+            ' With a non-empty new assembly, the old prefix is swapped for the new one. Under the
+            ' Dash setting, old "A1", item "A1-4" and new "B2" give "B2-4". Otherwise the period
+            ' form applies, so "A1.4" gives "B2.4".
             If Not NewValue.Trim = "" Then
-                If ItemIDTextSeperator = "." Then
+                If ItemIDTextSeperator = "-" Then
                     If strAccessryItemID.StartsWith(oldAsseyID.ToString & "-") Then
                         ' Replace removes the old prefix wherever it appears in the ID, not only
                         ' at the start.
@@ -482,7 +481,7 @@ Partial Public Class SymbolProperty
             Else
                 ' With an empty new assembly, the old prefix is stripped if present; otherwise the
                 ' stored ID is shown unchanged. DisplayAssemblyID is not consulted in this branch.
-                If ItemIDTextSeperator = "." Then
+                If ItemIDTextSeperator = "-" Then
                     If strAccessryItemID.StartsWith(oldAsseyID.ToString & "-") Then
                         strAccessryItemIDonly = strAccessryItemID.Replace(oldAsseyID & "-", "")
                         strAccessryDisplayText = strAccessryItemIDonly
