@@ -126,6 +126,7 @@ Partial Public Class SymbolProperty
 
                 acText.DowngradeOpen()
                 acText.Dispose()
+                TextHanldeValue = TextHandle
             End If
             acTrans.Commit()
         Catch
@@ -417,7 +418,7 @@ Partial Public Class SymbolProperty
         Dim acText As Entity
         Dim acbText As DBText
         Dim SHandle As String
-        Dim PrvItemx As Integer
+        Dim PrvItemx As Double = Double.MinValue
         For Each tgtHandle In TextHandleslist
             idTextObj = GetObjectIDFromHandle(tgtHandle)
             If Not idTextObj.IsNull And Not idTextObj.IsErased Then
