@@ -241,6 +241,7 @@ Partial Public Class SymbolProperty
                 If TextAddEnvHandle = CurrentEnvHandle Then
                     Dim oResultBuffer As Asd.ResultBuffer = DBTextAdd.GetXDataForApplication("HyDrawEnvelopeItem")
                     If oResultBuffer IsNot Nothing Then
+                        oResultBuffer.Dispose()
                         Return DBTextAdd
                     End If
                 End If
@@ -277,8 +278,13 @@ Partial Public Class SymbolProperty
             If PropSpec.InternalName.ToUpperInvariant = "ITEMID" Then
                 ' Width is measured before the EnvLineType style is applied below, so it reflects
                 ' the database default style.
-                Dim TxtExt As Asd.Extents3d = oDBText.GeometricExtents()
-                oDBText.Position = GetEnvItemIDTextPosition(oEnvelope, size, TxtExt.MaxPoint.X - TxtExt.MinPoint.X)
+                If oDBText.TextString <> String.Empty Then
+                    Dim TxtExt As Asd.Extents3d = oDBText.GeometricExtents()
+                    oDBText.Position = GetEnvItemIDTextPosition(oEnvelope, size, TxtExt.MaxPoint.X - TxtExt.MinPoint.X)
+                Else
+                    oDBText.Position = GetEnvItemIDTextPosition(oEnvelope, size, size)
+                    oDBText.TextString = " "
+                End If
                 oDBText.LayerId = GetLayer(acDocument, acTrans, "ISO_TEX_POS")
             Else
                 If oDBText.TextString <> String.Empty Then
@@ -339,8 +345,13 @@ Partial Public Class SymbolProperty
             oDBText.Rotation = 0
 
             If PropSpec.InternalName.ToUpperInvariant = "ITEMID" Then
-                Dim TxtExt As Asd.Extents3d = oDBText.GeometricExtents()
-                oDBText.Position = GetEnvItemIDTextPosition(oEnvelope, size, TxtExt.MaxPoint.X - TxtExt.MinPoint.X)
+                If oDBText.TextString <> String.Empty Then
+                    Dim TxtExt As Asd.Extents3d = oDBText.GeometricExtents()
+                    oDBText.Position = GetEnvItemIDTextPosition(oEnvelope, size, TxtExt.MaxPoint.X - TxtExt.MinPoint.X)
+                Else
+                    oDBText.Position = GetEnvItemIDTextPosition(oEnvelope, size, size)
+                    oDBText.TextString = " "
+                End If
                 oDBText.LayerId = GetLayer(acDocument, acTrans, "ISO_TEX_POS")
             Else
                 If oDBText.TextString <> String.Empty Then
@@ -364,9 +375,10 @@ Partial Public Class SymbolProperty
             oDBText.Justify = Asd.AttachmentPoint.MiddleCenter
             oDBText.AlignmentPoint = oDBText.Position
             ' While a reference is edited in place, the link uses the child envelope's handle. If
-            ' none is found, reading its handle throws and the method returns an empty string.
+            ' none is found, the given envelope's handle is used.
             If IsRefEditMode(acDocument) Then
                 Dim oNewEnvelope As Asd.Polyline = ReadChildDataUsingParentOrigin(oEnvelope, acDocument)
+                If oNewEnvelope Is Nothing Then oNewEnvelope = oEnvelope
 
                 AddEnvXdataToDisplayText(acDocument, acTrans, oDBText, oNewEnvelope.Handle.Value.ToString, PropSpec.InternalName)
             Else
@@ -421,8 +433,11 @@ Partial Public Class SymbolProperty
 
                 ' Opens a file and uses it to read in the previously saved settings.
                 sr = New System.IO.StreamReader(file)
-                setting = CType(xs.Deserialize(sr), DisplaySettings)
-                sr.Close()
+                Try
+                    setting = CType(xs.Deserialize(sr), DisplaySettings)
+                Finally
+                    sr.Close()
+                End Try
 
                 If (setting.Properties IsNot Nothing) Then
 
