@@ -47,9 +47,10 @@ Partial Public Class SymbolProperty
 
             End If
         Catch
+            Throw
         End Try
-        ' Every path ends here with an empty string. Callers learn nothing from the return value,
-        ' and any parse or drawing error has already been swallowed by the empty Catch.
+        ' A normal run ends here with an empty string. Callers learn nothing from the return value,
+        ' and any parse or drawing error is passed on to the caller by the Catch.
         Return String.Empty
     End Function
 
