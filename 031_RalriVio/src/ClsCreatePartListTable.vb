@@ -88,7 +88,7 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
     End Sub
 
     Public Sub Terminate() Implements IExtensionApplication.Terminate
-        Overrule.RemoveOverrule(RXObject.GetClass(GetType(Autodesk.AutoCAD.DatabaseServices.Polyline)), myDrawPartList)
+        Overrule.RemoveOverrule(RXObject.GetClass(GetType(Table)), myDrawPartList)
         ' Setting Overruling to False turns off every overrule in the session, not only the one
         ' registered by this add-in.
         Overrule.Overruling = False
@@ -103,6 +103,8 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
         If e.Document Is Nothing Then Exit Sub
         acDocument = e.Document
         UpdateSetting()
+        RemoveHandler acDocument.CommandEnded, AddressOf CommandEndedHandler
+        RemoveHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
         AddHandler acDocument.CommandEnded, AddressOf CommandEndedHandler
         AddHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
     End Sub
@@ -124,10 +126,10 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
     ''' </summary>
     Private Sub DocsManager_DocumentTobeDestroyed(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
         Try
-            ' A NullReferenceException here, for example when acDocument is Nothing, is swallowed,
+            ' A NullReferenceException here, for example when e.Document is Nothing, is swallowed,
             ' so closing a drawing does not raise an error from this handler.
             RemoveHandler e.Document.CommandEnded, AddressOf CommandEndedHandler
-            RemoveHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
+            RemoveHandler e.Document.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
         Catch ex As NullReferenceException
 
         End Try
@@ -192,6 +194,7 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
             ' This message box appears once for every item examined in the loop, not only for
             ' items that were removed.
             MsgBox("Deleted")
+            If bPopMenuExists Then Exit For
         Next
     End Sub
 
@@ -268,6 +271,8 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
             listSetting = DirectCast(serializer.Deserialize(reader), ListSettings)
         Catch ex As Exception
             Return Nothing
+        Finally
+            reader.Close()
         End Try
         ' When the PartsList entry has no Format array, there is nothing to choose from, so
         ' Nothing is returned.
@@ -314,7 +319,9 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
 
             ' On OK, the selected IDs are stored and the loop exits. On Cancel, IsEscape stops the
             ' loop and ImpliedSelectedObjIDs keeps its previous value.
-            Dim Ss As PromptSelectionResult = acdoc.Editor.GetSelection
+            Dim PromptSelOpts As New PromptSelectionOptions
+            PromptSelOpts.MessageForAdding = PromptSelectionOpts.Message
+            Dim Ss As PromptSelectionResult = acdoc.Editor.GetSelection(PromptSelOpts, sFilter)
             Dim Trans As Transaction = acdoc.Database.TransactionManager.StartTransaction
             Using Trans
                 Try
@@ -372,7 +379,10 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
                         ' A selected table without this application's xdata ends the whole command
                         ' here. The Finally block then disposes the transaction without a commit,
                         ' so nothing from this run is saved.
-                        If xrecBuffer Is Nothing Then Exit Sub
+                        If xrecBuffer Is Nothing Then
+                            ImpliedSelectedObjIDs = Nothing
+                            Exit Sub
+                        End If
                         Try
                             ' These flags are shared by all rows of the current table.
                             ' SystemAccessoriesUpdated ensures system accessory rows are rebuilt
@@ -402,6 +412,14 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
                                         ' Only the text TRUE, in any case, counts as changed. Any
                                         ' other stored value leaves the row as it is.
                                         If CType(mPartListTable.Rows(nRow), CellRange).GetCustomData(ConIsChanged).ToString.ToUpper = "TRUE" Then
+                                            ItemQuantity = 0
+                                            For nQtyCol As Integer = 0 To mPartListTable.Columns.Count - 1
+                                                Try
+                                                    Dim qtyColName As String = CStr(CType(mPartListTable.Columns(nQtyCol), CellRange).GetCustomData(ConColumnName))
+                                                    If qtyColName.ToUpper = "QTY" Or qtyColName.ToUpper = "QUANTITY" Then ItemQuantity = CInt(mPartListTable.Cells(nRow, nQtyCol).Value)
+                                                Catch
+                                                End Try
+                                            Next
                                             For nColIndex As Integer = 0 To mPartListTable.Columns.Count - 1
                                                 Dim HasCustomData As Boolean = True
                                                 Dim colName As String
@@ -433,7 +451,7 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
                                                         ' cell text. For example, text "250 (mm)" with data
                                                         ' "300" becomes "300 (mm)", because everything from
                                                         ' the last "(" onward is kept.
-                                                        If Not oPartListFormat.HeaderUnit Then
+                                                        If oPartListFormat IsNot Nothing AndAlso Not oPartListFormat.HeaderUnit Then
                                                             If mPartListTable.Cells(nRow, nColIndex).Value.ToString.Contains("(") = True Then
                                                                 oMultilineText = oMultilineText & " " & mPartListTable.Cells(nRow, nColIndex).Value.ToString.Remove(0, mPartListTable.Cells(nRow, nColIndex).Value.ToString.LastIndexOf("("))
                                                             End If
@@ -613,10 +631,11 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
 
     ''' <summary>
     ''' Looks up the column's ColAlignment in the format by InternalName, ignoring case, and maps it
-    ''' to a middle-row alignment.
+    ''' to a middle-row alignment; with no format, MiddleLeft.
     ''' </summary>
     Private Function GetAlignment(ByVal Format As Formats, ByVal ColName As String) As CellAlignment
         Dim Alignment As String = String.Empty
+        If Format Is Nothing Then Return CellAlignment.MiddleLeft
         For j As Integer = 0 To Format.Columns.Length - 1
             If Format.Columns(j).InternalName.ToUpper = ColName.ToUpper Then
                 Alignment = Format.Columns(j).ColAlignment
@@ -741,10 +760,10 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
                     For nPRow As Integer = mPartListTable.Rows.Count - 1 To 0 Step -1
                         Try
                             ' A row is deleted when its Handle data contains both ACCESSORY and
-                            ' this handle text. This is a substring test, so "1234" also matches
+                            ' this handle as a whole KEY<number>_ entry, so "1234" does not match
                             ' an entry such as "KEY12345".
                             If CType(mPartListTable.Rows(nPRow), CellRange).GetCustomData("Handle").ToString.ToUpper.Contains("ACCESSORY") And _
-                        CType(mPartListTable.Rows(nPRow), CellRange).GetCustomData("Handle").ToString.ToUpper.Contains(strHandle) Then
+                        CType(mPartListTable.Rows(nPRow), CellRange).GetCustomData("Handle").ToString.ToUpper.Contains("KEY" & strHandle & "_") Then
                                 mPartListTable.DeleteRows(nPRow, 1)
                                 IsErasedRow = True
                             End If
@@ -1113,7 +1132,7 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
     Public Shared Function ByteArrayToStr(ByVal dBytes() As Byte) As String
         ' The method is Shared, so the outer class calls it without an instance. The nested class
         ' has its own instance method of the same name.
-        ByteArrayToStr = New System.Text.ASCIIEncoding().GetString(dBytes)
+        ByteArrayToStr = New System.Text.UTF8Encoding().GetString(dBytes)
     End Function
 
     ''' <summary>
@@ -1156,6 +1175,7 @@ Public Class ClsCreatePartListTable : Implements IExtensionApplication
                     ' Rows whose custom data is missing throw on GetCustomData. The empty catches
                     ' skip them, so title and header rows get no marker.
                     For nRow As Integer = 0 To ptable.Rows.Count - 1
+                        IsTableRowErased = False
                         Try
                             ' An erased row gets the marker, and the IsChanged check below is
                             ' skipped for it.
