@@ -802,7 +802,6 @@ Public Class CUtility
             Else
                 PathConfiguration.IsLocalDataPermission = value
             End If
-            PathConfiguration.IsLocalDataPermission = value
             SaveConfigFile()
         End Set
     End Property
@@ -1114,7 +1113,7 @@ Public Class CUtility
         Dim tmpSymbolLibraryPath As String = SymbolLibraryPath
         Dim tmpSubsystemDataPath As String = SubSystemDataPath
 
-        If tmpDataPath.Trim = String.Empty Then
+        If tmpDataPath Is Nothing OrElse tmpDataPath.Trim = String.Empty Then
             If UseSQLLibrary Then
                 Return True
             Else
@@ -1122,10 +1121,10 @@ Public Class CUtility
             End If
 
         End If
-        If tmpSymbolLibraryPath.Trim = String.Empty Then
+        If tmpSymbolLibraryPath Is Nothing OrElse tmpSymbolLibraryPath.Trim = String.Empty Then
             Return False
         End If
-        If tmpSubsystemDataPath.Trim = String.Empty Then
+        If tmpSubsystemDataPath Is Nothing OrElse tmpSubsystemDataPath.Trim = String.Empty Then
             Return False
         End If
         ''V1.61.4 -04/29/2013 – Adapted the check to accept a “non existent” MyStacksData file
@@ -1301,10 +1300,10 @@ Public Class CUtility
         Dim x As XmlSerializer = New XmlSerializer(GetType(Settings))
         Dim myFilePath As String = _util.SettingsFile
         Try
-            Dim SR As StreamReader = New StreamReader(myFilePath)
-            objSettings = CType(x.Deserialize(SR), Settings)
-            SR.Close()
-            SR = Nothing
+            Using SR As StreamReader = New StreamReader(myFilePath)
+                objSettings = CType(x.Deserialize(SR), Settings)
+                SR.Close()
+            End Using
             x = Nothing
         Catch ex As Exception
             objSettings = New Settings
@@ -1728,38 +1727,48 @@ Public Class CUtility
         Try
             Dim myXrecord As Xrecord = tr.GetObject(DictionaryIn.GetAt(XRecordName), OpenMode.ForRead)
             city = GetStrFromBuffer(myXrecord.Data, XRecordName)
+            tr.Commit()
         Catch ex As System.Exception
+        Finally
+            tr.Dispose()
         End Try
         Return city
     End Function
 
     Private Shared Sub SaveDocSetting(ByVal obj As Settings, ByVal Doc As Autodesk.AutoCAD.ApplicationServices.Document)
         Doc.PushDbmod()
-        Dim _util As New CUtility
+        Try
+            Dim _util As New CUtility
 
-        Dim myFilePath As String = _util.SettingsFile
+            Dim myFilePath As String = _util.SettingsFile
 
-        Dim myfile As New System.IO.FileInfo(myFilePath)
-        Dim myResBuffer As ResultBuffer
-        myResBuffer = New ResultBuffer(New TypedValue(1, myfile.Name))
+            Dim myfile As New System.IO.FileInfo(myFilePath)
+            Dim myResBuffer As ResultBuffer
+            myResBuffer = New ResultBuffer(New TypedValue(1, myfile.Name))
 
-        myResBuffer.Add(New TypedValue(102, "{"))
-        Dim myBinReader As BinaryReader = New BinaryReader(myfile.Open(FileMode.Open))
-        Dim myLine As Byte()
-        myLine = myBinReader.ReadBytes(127)
-        While myLine.Length > 0
-            myResBuffer.Add(New TypedValue(310, myLine))
-            myLine = myBinReader.ReadBytes(127)
-        End While
-        myBinReader.Close()
+            myResBuffer.Add(New TypedValue(102, "{"))
+            Dim myBinReader As BinaryReader = New BinaryReader(myfile.Open(FileMode.Open))
+            Try
+                Dim myLine As Byte()
+                myLine = myBinReader.ReadBytes(127)
+                While myLine.Length > 0
+                    myResBuffer.Add(New TypedValue(310, myLine))
+                    myLine = myBinReader.ReadBytes(127)
+                End While
+            Finally
+                myBinReader.Close()
+            End Try
 
-        myResBuffer.Add(New TypedValue(102, "}"))
-        Dim lDocLock As DocumentLock = Doc.LockDocument
-
-        AddToExtDictionary(Doc.Database.NamedObjectsDictionaryId, "HyDrawSettings", myResBuffer)
-
-        lDocLock.Dispose()
-        Doc.PopDbmod()
+            myResBuffer.Add(New TypedValue(102, "}"))
+            Dim lDocLock As DocumentLock = Doc.LockDocument
+            Try
+                AddToExtDictionary(Doc.Database.NamedObjectsDictionaryId, "HyDrawSettings", myResBuffer)
+            Finally
+                lDocLock.Dispose()
+            End Try
+        Finally
+            Doc.PopDbmod()
+        End Try
     End Sub
 
     Public Shared Sub AddToExtDictionary(ByVal EntityID As ObjectId, ByVal EntryName As String, _
@@ -1795,7 +1804,7 @@ Public Class CUtility
 
         For Each item As TypedValue In myResBuffer
 
-            If XRecordName = "ItemID" Then
+            If XRecordName.StartsWith("ItemID", StringComparison.Ordinal) Then
                 If item.TypeCode = 1 Then
                     strDrive = item.Value.ToString
                     Exit For
@@ -1901,7 +1910,7 @@ Public Class CUtility
     End Sub
 
     Public Shared Function ByteArrayToStr(ByVal dBytes As Byte()) As String
-        Return New System.Text.ASCIIEncoding().GetString(dBytes)
+        Return New System.Text.UTF8Encoding().GetString(dBytes)
 
     End Function
     Public Shared Sub SaveLastItemIDUsed(ByVal LastItemIDUsed As String, ByVal Doc As Autodesk.AutoCAD.ApplicationServices.Document)
@@ -2048,10 +2057,10 @@ Public Class CUtility
     Public Shared Sub SaveLastComponentCodeItemIDUsed(ByVal Doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal componentType As String, ByVal ComponentCode As String, ByVal itemID As String)
         Dim _isComponentFound As Boolean = False
         Dim _newComponentType As String
-        componentType = componentType.Replace(" ", "")
+        componentType = XmlConvert.EncodeLocalName(componentType.Replace(" ", ""))
         _newComponentType = "<" & componentType
 
-        _newComponentType = _newComponentType & " ComponentCode = " & Chr(34) & ComponentCode & Chr(34)
+        _newComponentType = _newComponentType & " ComponentCode = " & Chr(34) & System.Security.SecurityElement.Escape(ComponentCode) & Chr(34)
         _newComponentType = _newComponentType & " LastUsedID = " & Chr(34) & itemID & Chr(34)
         _newComponentType = _newComponentType & "></"
         _newComponentType = _newComponentType & componentType & ">"
@@ -2136,7 +2145,7 @@ Public Class CUtility
     Public Shared Function GetLastComponentCodeID(ByVal ComponentsItemIDXdata As String, ByVal componentType As String, ByVal ComponentCode As String)
 
         Dim _doc As New XmlDocument
-        componentType = componentType.Replace(" ", "")
+        componentType = XmlConvert.EncodeLocalName(componentType.Replace(" ", ""))
         Try
             _doc.LoadXml(ComponentsItemIDXdata)
         Catch ex As Exception
@@ -2434,6 +2443,7 @@ Public Class CUtility
                 SR.Close()
 
             Catch ex As Exception
+                SR.Close()
                 PathConfiguration = New PathConfig
             End Try
 
@@ -2489,6 +2499,8 @@ Public Class CUtility
             If UserSpecifiedPath <> String.Empty Then
                 If IsFolderExist(IO.Directory.GetParent(UserSpecifiedPath).FullName) Then
                     SW = New StreamWriter(UserSpecifiedPath)
+                Else
+                    Throw New DirectoryNotFoundException(IO.Directory.GetParent(UserSpecifiedPath).FullName)
                 End If
             Else
 
@@ -2503,6 +2515,7 @@ Public Class CUtility
             SW = Nothing
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "HyDraw CAD")
 
         End Try
 
