@@ -44,8 +44,8 @@ Partial Public Class Settings
     End Enum
     Public Enum EnumConnectorSize
         kSmall = 0
-        kMedium = 0
-        kLarge = 0
+        kMedium = 1
+        kLarge = 2
     End Enum
     Public Enum EnumConnectionPoint
         kOff = 0
