@@ -331,11 +331,12 @@ Public Class ChangeTextHeight
                     ' The commit happens only after every selected object has been processed,
                     ' so the changes made through this transaction land together.
                     acTrans.Commit()
-                Catch ex As Autodesk.AutoCAD.Runtime.Exception
-                    ' An AutoCAD runtime error anywhere in the loop rolls back this
-                    ' transaction's changes. The exception is absorbed with no message to the
-                    ' user.
+                Catch ex As System.Exception
+                    ' An error anywhere in the loop rolls back this
+                    ' transaction's changes. The exception message is shown on the command
+                    ' line.
                     acTrans.Abort()
+                    acdoc.Editor.WriteMessage(vbLf & ex.Message)
                 End Try
             End Using
         End Using
@@ -350,14 +351,10 @@ Public Class ChangeTextHeight
     ''' </summary>
     Private Sub ChangeTextHeightForChildItems(ByVal acDoc As Document, ByVal oSymbolProperty As SymbolProperty, ByVal acTrans As Transaction, ByVal oSubSys As BlockReference, ByVal rsltTextHeight As String, ByVal IncludeChildItems As Boolean, ByVal UpdateItemID As Boolean, ByVal UpdatePropertyText As Boolean, ByVal UpdateSolenoidText As Boolean, ByVal UpdateHoseID As Boolean)
         ' Only the X scale is used. For a requested height of 2.5, a scale of 0.5 gives 2.5 /
-        ' 0.5 = 5 and a scale of 2 gives 2.5 * 2 = 5. A scale of exactly 1 leaves the height
+        ' 0.5 = 5 and a scale of 2 gives 2.5 / 2 = 1.25. A scale of exactly 1 leaves the height
         ' unchanged.
         Dim sf As Double = oSubSys.ScaleFactors.X
-        If sf < 1 Then
-            rsltTextHeight = CDbl(rsltTextHeight) / sf
-        Else
-            rsltTextHeight = CDbl(rsltTextHeight) * sf
-        End If
+        rsltTextHeight = CDbl(rsltTextHeight) / sf
         ' Iterating the block table record yields the ObjectIds of the entities that make up
         ' the subsystem definition.
         Dim oSubSysBlkTbl As BlockTableRecord = acTrans.GetObject(oSubSys.BlockTableRecord, OpenMode.ForRead)
