@@ -440,8 +440,8 @@ Partial Public Class CavityLibrary
         End Try
         Dim sqlString As String = "Delete from LibraryNameIndex Where LibraryName=?"
         Dim queryCommand As OleDbCommand = New OleDbCommand(sqlString, Me.oDatabaseconn)
-        ' The delete matches the trimmed name, while the lookup above matched the name untrimmed.
-        queryCommand.Parameters.AddWithValue("@LibraryName", Trim(LibraryName))
+        ' The delete matches the name exactly as the lookup above did.
+        queryCommand.Parameters.AddWithValue("@LibraryName", If(LibraryName, ""))
         queryCommand.ExecuteNonQuery()
         queryCommand = Nothing
 
