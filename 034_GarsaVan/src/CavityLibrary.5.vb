@@ -50,12 +50,12 @@ Partial Public Class CavityLibrary
         ' because that row is deleted below.
         sCavIndex = oDs.Tables(0).Rows(0).Item("CavityIndex")
         bIsFootprint = oDs.Tables(0).Rows(0).Item("IsFootprint")
-        ' Any exception from removing the attached seal and undercut entries is swallowed, so the
-        ' cavity row is still deleted even if that step fails.
+        ' Any exception from removing the attached seal and undercut entries is passed on to the
+        ' caller, so the cavity row is not deleted if that step fails.
         Try
             DeleteORingOrUnderCutsAttachedToThisCavity(LibCode, sCavIndex)
         Catch ex As Exception
-
+            Throw
         End Try
 
         ' This removes every row with this cavity name, not just the first row read above.
