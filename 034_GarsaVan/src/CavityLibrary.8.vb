@@ -109,7 +109,7 @@ Partial Public Class CavityLibrary : Inherits IOException
         Dim retTableName As String
         If TempLibName <> "" Then
             strText = "Select CavityDataTableName,FootprintDataTableName,LibraryName,LibraryCode from LibraryNameIndex where LibraryName='" _
-            & Replace(TempLibName, "'", "''") & " '"
+            & Replace(TempLibName, "'", "''") & "'"
         Else
             strText = "Select CavityDataTableName,FootprintDataTableName,LibraryName,LibraryCode  from LibraryNameIndex"
         End If
@@ -236,7 +236,7 @@ Partial Public Class CavityLibrary : Inherits IOException
             retValue = GetStringValueUsingCommandExecuteScalar(sqlCommand)
             Return retValue
         End If
-        Return False
+        Return String.Empty
     End Function
     'added for lobster-154
     Public Function GetLibraryCodeCavityIndexAndFootPrintIndex(ByVal CavityName As String, ByVal PortApplicationName As String) As String
@@ -455,7 +455,7 @@ Partial Public Class CavityLibrary : Inherits IOException
         If CavityTableName <> String.Empty Then
             strText = "Select " & QuoteColumnName(ColumnName) & " From " & CavityTableName & " " & "Where CavityName ='" & Replace(CavityName, "'", "''") & "'"
             retValue = GetValueUsingCommandExecuteScalar(strText)
-            If retValue IsNot Nothing Then
+            If retValue IsNot Nothing OrElse ColumnExists(CavityTableName, ColumnName) Then
                 Return True
             End If
             'add new column to footprint data table
@@ -484,6 +484,14 @@ Partial Public Class CavityLibrary : Inherits IOException
     ''' </summary>
     Private Function QuoteColumnName(ByVal name As String) As String
         Return "[" & Replace(name, "]", "]]") & "]"
+    End Function
+
+    ''' <summary>
+    ''' Reports whether the connection's schema lists the column in the given table.
+    ''' </summary>
+    Private Function ColumnExists(ByVal TableName As String, ByVal ColumnName As String) As Boolean
+        Dim schema As System.Data.DataTable = oDatabaseconn.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, TableName, ColumnName})
+        Return schema IsNot Nothing AndAlso schema.Rows.Count > 0
     End Function
 #End Region
 End Class
