@@ -226,12 +226,13 @@ Partial Public Class CavityLibrary
         oleDbDataAdapter1 = New System.Data.OleDb.OleDbDataAdapter("Select CavityName From " & CavityTableName & " order by CavityName", oDatabaseconn)
         oleDbDataAdapter1.Fill(Ds)
         Count = 0
+        Erase collCavity
 
         Dim dtTable As System.Data.DataTable
         For Each dtTable In Ds.Tables
             For Each dtrow As System.Data.DataRow In dtTable.Rows
-                ' The caller's array is not cleared first. With no rows it is left as it was,
-                ' possibly Nothing; otherwise it ends up exactly as long as the row count.
+                ' The caller's array is cleared first. With no rows it is left as Nothing;
+                ' otherwise it ends up exactly as long as the row count.
                 ReDim Preserve collCavity(Count)
                 collCavity(Count) = dtrow("CavityName").ToString
                 Count = Count + 1
