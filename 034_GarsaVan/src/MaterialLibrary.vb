@@ -348,9 +348,8 @@ Public Class MaterialLibrary
             CmdSelect.SelectCommand.Parameters.AddWithValue("@MaterialName", MaterialName)
             Dim dSet As New DataSet
             CmdSelect.Fill(dSet)
-            ' If the material has no index row, or a DROP fails, the message is shown and
-            ' execution continues. The index row DELETE below still runs, and it affects zero rows
-            ' if there was no match.
+            ' If the material has no index row, or a DROP fails, the message is shown and the
+            ' method returns without deleting the index row.
             Try
                 Dim strXSectionTableIN As String = dSet.Tables(0).Rows(0)("MaterialSizeTableNameInch").ToString
                 strSQL = "DROP TABLE " & QuoteTableName(strXSectionTableIN) & ""
@@ -365,6 +364,7 @@ Public Class MaterialLibrary
                 cmd = Nothing
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Critical, "VEST Database Utility")
+                Exit Sub
             End Try
             strSQL = "DELETE FROM MaterialTableNameIndex WHERE MaterialName=?"
             cmd = New OleDbCommand(strSQL, oDatabaseconn)
@@ -381,6 +381,12 @@ Public Class MaterialLibrary
         ' The whole rename is skipped if newMaterialName already exists. This includes the case
         ' where it equals the old name.
         If Not IsMaterialexists(newMaterialName) Then
+            Dim CmdSelect As New Data.OleDb.OleDbDataAdapter("Select * from MaterialTableNameIndex where MaterialName=?", oDatabaseconn)
+            CmdSelect.SelectCommand.Parameters.AddWithValue("@MaterialName", If(oldMaterialName, String.Empty))
+            Dim dSet As New DataSet
+            CmdSelect.Fill(dSet)
+            Dim oldxSectionNameIN As String = dSet.Tables(0).Rows(0)("MaterialSizeTableNameInch").ToString
+            Dim oldxSectionNameMM As String = dSet.Tables(0).Rows(0)("MaterialSizeTableNameMM").ToString
             Dim strSQL As String = "UPDATE MaterialTableNameIndex  SET MaterialName = ? WHERE MaterialName = ?"
             Dim cmd As New OleDbCommand(strSQL, oDatabaseconn)
             ' If() replaces Nothing with an empty string, so each parameter always has a value.
@@ -389,11 +395,10 @@ Public Class MaterialLibrary
             cmd.ExecuteNonQuery()
             cmd = Nothing
 
-            ' The table names are rebuilt from the raw names with an "Inch" suffix and no
-            ' character replacement. The UPDATE below changes only index rows whose stored table
-            ' name equals this rebuilt text under the database's comparison rules.
-            Dim xSectionNameIN As String = "MaterialSize_" & newMaterialName & "Inch"
-            Dim oldxSectionNameIN As String = "MaterialSize_" & oldMaterialName & "Inch"
+            ' The old table names are the ones stored in the index row, and the new names are
+            ' built the way AddMaterial builds them. The UPDATE below changes only index rows
+            ' whose stored table name equals the old name.
+            Dim xSectionNameIN As String = SizeTableName(newMaterialName, "INCH")
 
             strSQL = "UPDATE MaterialTableNameIndex  SET MaterialSizeTableNameInch = ? WHERE MaterialSizeTableNameInch = ?"
 
@@ -403,8 +408,7 @@ Public Class MaterialLibrary
             cmd.ExecuteNonQuery()
             cmd = Nothing
 
-            Dim xSectionNameMM As String = "MaterialSize_" & newMaterialName & "MM"
-            Dim oldxSectionNameMM As String = "MaterialSize_" & oldMaterialName & "MM"
+            Dim xSectionNameMM As String = SizeTableName(newMaterialName, "MM")
 
             strSQL = "UPDATE MaterialTableNameIndex  SET MaterialSizeTableNameMM = ? WHERE MaterialSizeTableNameMM = ?"
 
@@ -422,8 +426,12 @@ Public Class MaterialLibrary
                 ' OLE DB connection, while that connection stays open. Indexing TableDefs with a
                 ' name that has no table throws.
                 access_db = access.Workspaces(0).OpenDatabase(oDatabaseconn.DataSource)
-                access_db.TableDefs(oldxSectionNameIN).Name = xSectionNameIN
-                access_db.TableDefs(oldxSectionNameMM).Name = xSectionNameMM
+                Try
+                    access_db.TableDefs(oldxSectionNameIN).Name = xSectionNameIN
+                    access_db.TableDefs(oldxSectionNameMM).Name = xSectionNameMM
+                Finally
+                    access_db.Close()
+                End Try
             Else
                 ' Single quotes are doubled, so a name containing ' stays one string literal
                 ' inside the EXEC text.
@@ -536,13 +544,14 @@ Public Class MaterialLibrary
             End If
         Next
         ' If nothing matched, xsecId keeps its default of 0 and the DELETE targets ID 0. Any error
-        ' here is swallowed.
+        ' here is passed on to the caller.
         Try
             strSQL = "DELETE FROM " & QuoteTableName(strXSectionTable) & " WHERE ID =" & xsecId
             Dim cmd As New OleDb.OleDbCommand(strSQL, oDatabaseconn)
             cmd.ExecuteNonQuery()
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -627,6 +636,19 @@ Public Class MaterialLibrary
         ' Any closing bracket is doubled so it stays inside the identifier. For example, "a]b"
         ' becomes "[a]]b]".
         Return "[" & Replace(TableName, "]", "]]") & "]"
+    End Function
+    ''' <summary>
+    ''' Builds a size table name from a material name in the same way as AddMaterial
+    ''' </summary>
+    ''' <param name="MaterialName">Material name</param>
+    ''' <param name="Suffix">Table name suffix</param>
+    ''' <returns>Size table name</returns>
+    Private Function SizeTableName(ByVal MaterialName As String, ByVal Suffix As String) As String
+        Dim s As String = "MaterialSize_" & String.Join("_", MaterialName.Split) & Suffix
+        For Each c As String In New String() {".", ",", "<", ">", ":", "?", """", "/", "{", "[", "}", "]", "`", "~", "!", "@", "#", "$", "%", "^", "&", "*", "(", ")", "-", "+", "=", "|", " ", "\"}
+            s = Replace(s, c, "_")
+        Next
+        Return s
     End Function
     ''' <summary>
     ''' Returns closest x-section match based on Material Name and part dimension
