@@ -10,25 +10,25 @@ Public Class SelectLibrary
 
     Private Sub Cmdok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cmdok.Click
 
-        If TxtServerName.Text.Trim() = "" Then
+        If ChkUseSqlLibrary.Checked AndAlso TxtServerName.Text.Trim() = "" Then
             MsgBox("Server Name cannot be blank", MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
             TxtServerName.Focus()
             Exit Sub
         End If
 
-        If TxtInchDB.Text.Trim() = "" Then
+        If ChkUseSqlLibrary.Checked AndAlso TxtInchDB.Text.Trim() = "" Then
             MsgBox("Cavity Library (Inch) name cannot be blank", MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
             TxtInchDB.Focus()
             Exit Sub
         End If
 
-        If TxtMMDB.Text.Trim() = "" Then
+        If ChkUseSqlLibrary.Checked AndAlso TxtMMDB.Text.Trim() = "" Then
             MsgBox("Cavity Library (Metric) name cannot be blank", MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
             TxtMMDB.Focus()
             Exit Sub
         End If
 
-        If TxtCommonDB.Text.Trim() = "" Then
+        If ChkUseSqlLibrary.Checked AndAlso TxtCommonDB.Text.Trim() = "" Then
             MsgBox("Miscellaneous Library name cannot be blank", MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
             TxtCommonDB.Focus()
             Exit Sub
