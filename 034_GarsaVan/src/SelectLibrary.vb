@@ -47,7 +47,12 @@ Public Class SelectLibrary
             sqlsetting.LibraryMode = CInt(VESTMDToolsSqlSetting.LIBRARY_MODE.LOCAL_LIBRARY)
         End If
         Dim settings As New GarsaVan.SqlSettings
-        settings.SaveSettings(sqlsetting)
+        Try
+            settings.SaveSettings(sqlsetting)
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
+            Exit Sub
+        End Try
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()

@@ -6,9 +6,9 @@ Imports PrideLia
 ''' Locates, reads and writes the SQL settings XML file under the machine-wide application data
 ''' folder. GetConfigFilePath picks a subfolder from the installation mode and stores its result in
 ''' ConfigFilePath, which SaveSettings reuses. GetSettings and SaveSettings both append the fixed
-''' file name to that result, so all three must agree on the name. Read and write failures are
-''' swallowed: GetSettings returns Nothing and SaveSettings returns silently, so callers must test
-''' the result instead of catching exceptions.
+''' file name to that result, so all three must agree on the name. Read failures are swallowed:
+''' GetSettings returns Nothing, so callers must test its result. SaveSettings passes write
+''' failures on to its caller as exceptions.
 ''' </summary>
 Public Class SqlSettings
     Dim ConfigFilePath As String
@@ -58,7 +58,7 @@ Public Class SqlSettings
             serializer = Nothing
             myStreamWriter = Nothing
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
