@@ -164,7 +164,12 @@ Public Class VESTMDToolsSqlSetting
         memStream = New MemoryStream(cipherText)
         cryptStream = New CryptoStream(memStream, decryptor, CryptoStreamMode.Read)
         ReDim decryptedBytes(cipherText.Length)
-        plainTextBytes = cryptStream.Read(decryptedBytes, 0, decryptedBytes.Length)
+        Dim readCount As Integer
+        plainTextBytes = 0
+        Do
+            readCount = cryptStream.Read(decryptedBytes, plainTextBytes, decryptedBytes.Length - plainTextBytes)
+            plainTextBytes += readCount
+        Loop While readCount > 0
 
         memStream.Close()
         cryptStream.Close()
