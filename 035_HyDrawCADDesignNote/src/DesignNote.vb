@@ -251,7 +251,7 @@ Public Class DesignNote
                     End If
 
                     oResultBuff.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, "HyDrawDesignNotesIcons"))
-                    oResultBuff.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, PortBlockRef.Handle.Value))
+                    oResultBuff.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, PortBlockRef.Handle.Value.ToString()))
                     ' AtrbDefinitionExist opened the definition for read, so it must be upgraded
                     ' before XData is written.
                     atrbDef.UpgradeOpen()
