@@ -343,9 +343,12 @@ Public Class HelperClass
                     ' The file is read into a separate database with no document attached and
                     ' inserted into the active drawing as a block definition. The separate
                     ' database is then disposed, since only the copied definition is kept.
-                    dwgDatabase.ReadDwgFile(strPath, IO.FileShare.Read, True, "")
-                    extObjId = acDoc.Database.Insert(String.Empty, dwgDatabase, True)
-                    dwgDatabase.Dispose()
+                    Try
+                        dwgDatabase.ReadDwgFile(strPath, IO.FileShare.Read, True, "")
+                        extObjId = acDoc.Database.Insert(String.Empty, dwgDatabase, True)
+                    Finally
+                        dwgDatabase.Dispose()
+                    End Try
                     ' Every call imports a fresh copy, and appending the object id text to the new
                     ' name keeps each imported definition's name distinct.
                     Dim oImportedBtr As BlockTableRecord = objTransaction.GetObject(extObjId, OpenMode.ForWrite)
@@ -497,7 +500,7 @@ Public Class HelperClass
                             width = height * 1.666
                         End If
 
-                        oText.Dispose()
+                        acDBText.Dispose()
 
                     End If
                 End If
