@@ -124,7 +124,7 @@ Partial Public Class AddSymbol
                 strTemplateFile = "HyDraw Imperial.dwt"
                 bImperialUnit = True
             End If
-            Dim acTempDoc As Document
+            Dim acTempDoc As Document = Nothing
             writeLog("AddSubsystem: base point is " & ptinsertionPoint.ToString)
             Try
                 Try
@@ -153,6 +153,9 @@ Partial Public Class AddSymbol
                     CUtil = Nothing
                     If File.Exists(strFileName) = True Then
                         acTempDoc = oDocsManager.Add(strFileName)
+                    Else
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, resManager.GetString("ManageSubsystems"))
+                        Throw
                     End If
                 End Try
                 Dim oDestinationSymProp As New SymbolProperty(acTempDoc)
@@ -241,6 +244,7 @@ Partial Public Class AddSymbol
                             ZoomToExtents(acTempDoc, minBoundryExt, maxBoundryExt)
                             acTempDoc.Database.SaveAs(strSubsystemFullPath, DwgVersion.Current)
                             oSymDB.AddNewSymbolData(strDwgName, FolderID, Date.Now.Year.ToString, ComponentType, ApplicationType, False)
+                            oSymDB.Dispose()
                             SelectedDrawing = strDwgName
                         End If
                     End If
@@ -249,6 +253,7 @@ Partial Public Class AddSymbol
                 Catch ex As System.Exception
                     writeLog("AddSubSystem copy exception: " & ex.ToString)
                     oTrans.Abort()
+                    Throw
                 Finally
                     ' The lock is released here, before the temporary document is closed further
                     ' down.
@@ -263,6 +268,7 @@ Partial Public Class AddSymbol
                     SaveImage(acTempDoc, bImperialUnit)
                     MakePreviousDocumentCurrent()
                     acTempDoc.CloseAndDiscard()
+                    acTempDoc = Nothing
                     oActiveDocument = CurrentDocument
                     oActiveDocument.Window.WindowState = Autodesk.AutoCAD.Windows.Window.State.Maximized
                     oDocsManager.CurrentDocument = oActiveDocument
@@ -287,6 +293,7 @@ Partial Public Class AddSymbol
                 Else
                     MakePreviousDocumentCurrent()
                     acTempDoc.CloseAndDiscard()
+                    acTempDoc = Nothing
                     ' On the cancel path the source is taken as whatever drawing is MDI-active
                     ' after the close, not the saved CurrentDocument.
                     oActiveDocument = oDocsManager.MdiActiveDocument
@@ -300,6 +307,16 @@ Partial Public Class AddSymbol
                 End If
             Catch ex As System.Exception
                 writeLog("AddSubSystem exception: " & ex.ToString)
+                If acTempDoc IsNot Nothing Then
+                    Try
+                        MakePreviousDocumentCurrent()
+                        acTempDoc.CloseAndDiscard()
+                    Catch exClose As System.Exception
+                        writeLog("AddSubSystem close exception: " & exClose.ToString)
+                    End Try
+                End If
+                SelectedEntities = Nothing
+                Return
             End Try
         Else
             MsgBox(resManager.GetString("SelectAComponentTypeForTheSubsystemAndTryAgain"), MsgBoxStyle.Exclamation, resManager.GetString("ManageSubsystems"))
@@ -411,9 +428,9 @@ Partial Public Class AddSymbol
         Dim oPanelBtrEnum As BlockTableRecordEnumerator
 
         Dim ScalingMatrix As Matrix3d
-        ' Scales about BasePoint by the reciprocal rounded to one decimal; for example, 0.039370
-        ' gives 25.4 and 2 gives 0.5.
-        ScalingMatrix = Matrix3d.Scaling(Math.Round(1.0 / ScaleFactor, 1), BasePoint)
+        ' Scales about BasePoint by the reciprocal, rounded to one decimal for factors below 0.1;
+        ' for example, 0.039370 gives 25.4 and 2 gives 0.5.
+        ScalingMatrix = Matrix3d.Scaling(If(ScaleFactor > 1.0, 1.0 / ScaleFactor, Math.Round(1.0 / ScaleFactor, 1)), BasePoint)
         oPanelBtrEnum = btr.GetEnumerator()
         While oPanelBtrEnum.MoveNext()
             ent = CType(oTrans.GetObject(oPanelBtrEnum.Current, OpenMode.ForWrite), Entity)
