@@ -58,14 +58,17 @@ Partial Public Class AddSymbol
                     acAttRef.DowngradeOpen()
                 End If
                 SolenoidID = acAttRef.TextString
-                ' This Add sits outside the Try. A second attribute with the same text throws here
-                ' and leaves the method before its function entries are made.
-                SolPositionDictionary.Add(SolenoidID, acAttRef.Position)
+                ' A second attribute with the same text keeps the position already recorded.
+                If Not SolPositionDictionary.ContainsKey(SolenoidID) Then
+                    SolPositionDictionary.Add(SolenoidID, acAttRef.Position)
+                End If
                 SolFuncID = acAttRef.TextString & "Function"
                 ' The function label sits two text heights lower, with Z forced to zero. An
                 ' attribute at (10, 20) with height 2.5 gives (10, 15, 0).
                 Dim FuctionPosition As New Point3d(acAttRef.Position.X, acAttRef.Position.Y - (2 * acAttRef.Height), 0.0)
-                SolFuncPositionDictionary.Add(SolFuncID, FuctionPosition)
+                If Not SolFuncPositionDictionary.ContainsKey(SolFuncID) Then
+                    SolFuncPositionDictionary.Add(SolFuncID, FuctionPosition)
+                End If
                 ' A duplicate key in these two Adds is swallowed, so any earlier entry is kept.
                 Try
                     SolDictionary.Add(SolenoidID, acAttRef.TextString)
@@ -78,9 +81,9 @@ Partial Public Class AddSymbol
 
     ''' <summary>
     ''' Picks the ID alignment by comparing the text's extents midpoint with the block reference's
-    ''' extents midpoint. Left or bottom wins ties. The text is measured only when it is empty: the
-    ''' ID is written in, measured, and then blanked again. When the text already has content, both
-    ''' solenoid midpoints stay at zero, so the comparison is made against the origin.
+    ''' extents midpoint. Left or bottom wins ties. When the text is empty, the ID is written in,
+    ''' measured, and then blanked again. When the text already has content, its current extents
+    ''' are measured.
     ''' </summary>
     Private Sub GetTextAlignmentPosition(ByVal acTrans As Transaction, ByVal ParentShape As BlockReference, ByVal SolShape As DBText, ByRef Vertical As String, ByRef Horizontal As String, ByVal IDText As String)
         Dim XMidPointSymbol As Double, YMidPointSymbol As Double, XMidPointSolenoid As Double, YMidPointSolenoid As Double
@@ -101,6 +104,9 @@ Partial Public Class AddSymbol
                     XMidPointSolenoid = (SolShape.GeometricExtents.MaxPoint.X + SolShape.GeometricExtents.MinPoint.X) / 2
                     YMidPointSolenoid = (SolShape.GeometricExtents.MaxPoint.Y + SolShape.GeometricExtents.MinPoint.Y) / 2
                 End If
+            Else
+                XMidPointSolenoid = (SolShape.GeometricExtents.MaxPoint.X + SolShape.GeometricExtents.MinPoint.X) / 2
+                YMidPointSolenoid = (SolShape.GeometricExtents.MaxPoint.Y + SolShape.GeometricExtents.MinPoint.Y) / 2
             End If
             ' If the symbol spans X 0 to 20 (midpoint 10) and the text midpoint is 14, the result
             ' is RIGHT. A text midpoint of 10 gives LEFT.
@@ -159,7 +165,7 @@ Partial Public Class AddSymbol
                     rb.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, appName))
                     rb.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, "a"))
                     rb.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, "b"))
-                    rb.Add(New TypedValue(1071, show))
+                    rb.Add(New TypedValue(1071, If(show, 1, 0)))
                     Dim acRegAppTable As RegAppTable = acTempDoc.Database.RegAppTableId.GetObject(OpenMode.ForWrite)
                     ' The application name must exist in the RegAppTable before XData under it can
                     ' be assigned, so it is registered first when missing.
@@ -330,7 +336,7 @@ Partial Public Class AddSymbol
             Do While enumer.MoveNext
                 ' Every entity in the definition is opened for write, not only attribute
                 ' definitions.
-                Dim obj = acTrans.GetObject(enumer.Current, OpenMode.ForWrite)
+                Dim obj = acTrans.GetObject(enumer.Current, OpenMode.ForWrite, False, True)
                 If TypeOf (obj) Is AttributeDefinition Then
                     Dim oAttr As AttributeDefinition = DirectCast(obj, AttributeDefinition)
                     If Not oAttr.Tag.Equals("ITEM#") Then
