@@ -163,8 +163,8 @@ Partial Public Class AddSymbol
 
         ' A coordinate within 0.01 of a grid line on either side counts as on the grid. Only when
         ' both X and Y pass is the point returned unchanged, keeping its Z.
-        If (((tempPoint.X Mod GridSpacingWidth) < 0.01) Or ((tempPoint.X Mod GridSpacingWidth) >= GridSpacingWidth - 0.01)) And
-           (((tempPoint.Y Mod GridSpacingHeight) < 0.01) Or ((tempPoint.Y Mod GridSpacingHeight) >= GridSpacingHeight - 0.01)) Then
+        If ((Math.Abs(tempPoint.X Mod GridSpacingWidth) < 0.01) Or (Math.Abs(tempPoint.X Mod GridSpacingWidth) >= GridSpacingWidth - 0.01)) And
+           ((Math.Abs(tempPoint.Y Mod GridSpacingHeight) < 0.01) Or (Math.Abs(tempPoint.Y Mod GridSpacingHeight) >= GridSpacingHeight - 0.01)) Then
 
             Return tempPoint
         Else
