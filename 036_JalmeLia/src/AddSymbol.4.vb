@@ -105,8 +105,8 @@ Partial Public Class AddSymbol
                         oDocsManager = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
                         ' The template is first opened by bare name. If that throws, it is retried
                         ' from the local settings folder. If that file is also missing, oNewdoc
-                        ' stays Nothing; the next step throws and the outer empty Catch ends the
-                        ' work without saving.
+                        ' stays Nothing; the next step throws and the outer Catch reports the error
+                        ' and ends the work without saving.
                         oNewdoc = DocumentCollectionExtension.Add(oDocsManager, "HyDraw Metric.dwt")
                     Catch ex As Exception
                         Dim oUtility As New CUtility()
@@ -388,15 +388,22 @@ Partial Public Class AddSymbol
                         ' The drawing file and its library record are written only when an ITEM#
                         ' attribute exists. The save happens while the transaction is still open,
                         ' before the commit.
-                        If Not insertItemIDStatus.IsNull Then
-                            ZoomToExtents(oNewdoc, minBoundryExt, maxBoundryExt)
-                            oNewdoc.Database.SaveAs(strDwgFileName, DwgVersion.AC1032)
-                            ' Registers the symbol under FolderID with its preview file name,
-                            ' component type and application type.
-                            oSymbolLibraryData.AddNewSymbolData(strDwgName, FolderID, strSymbolFileName, ComponentType, ApplicationType, False)
-                            oSymbolLibraryData.Dispose()
-                            oSymbolLibraryData = Nothing
-                        End If
+                        Try
+                            If Not insertItemIDStatus.IsNull Then
+                                GetBoundingBox(oNewdoc, True)
+                                ZoomToExtents(oNewdoc, minBoundryExt, maxBoundryExt)
+                                oNewdoc.Database.SaveAs(strDwgFileName, DwgVersion.AC1032)
+                                ' Registers the symbol under FolderID with its preview file name,
+                                ' component type and application type.
+                                oSymbolLibraryData.AddNewSymbolData(strDwgName, FolderID, strSymbolFileName, ComponentType, ApplicationType, False)
+                                oSymbolLibraryData.Dispose()
+                                oSymbolLibraryData = Nothing
+                            End If
+                        Finally
+                            If oSymbolLibraryData IsNot Nothing Then
+                                oSymbolLibraryData.Dispose()
+                            End If
+                        End Try
                         oBTR.Dispose()
                         oTs.Commit()
                     Catch ex As System.Exception
@@ -444,6 +451,8 @@ Partial Public Class AddSymbol
                         InsertSymbolInDrawing(idCol, ValidSymbolCount)
                     End If
                 Catch ex As System.Exception
+                    WriteLog("HLE add symbol exception " & ex.Message)
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation, MsgHeading)
                 End Try
             Else
                 MsgBox(resManager.GetString("SelectAComponentTypeForTheSymbolAndTryAgain"), MsgBoxStyle.Exclamation, MsgHeading)
@@ -535,6 +544,14 @@ Partial Public Class AddSymbol
 
         Catch ex As Exception
             oTs.Abort()
+            If Not objBlkt.IsNull AndAlso objBlkt.IsValid AndAlso Not objBlkt.IsErased Then
+                Using oUndoTs As Transaction = oActiveDocument.Database.TransactionManager.StartTransaction()
+                    oUndoTs.GetObject(objBlkt, OpenMode.ForWrite).Erase()
+                    oUndoTs.Commit()
+                End Using
+            End If
+            WriteLog("HLE insert symbol exception " & ex.Message)
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, MsgHeading)
         Finally
             oTs.Dispose()
         End Try
