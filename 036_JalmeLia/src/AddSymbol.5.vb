@@ -40,6 +40,7 @@ Partial Public Class AddSymbol
             Dim croppedImage As Bitmap = originalImage.Clone(cropRectangle,
                                                              originalImage.PixelFormat)
 
+            originalImage.Dispose()
             Return croppedImage
         Catch ex As Exception
             Return originalImage
@@ -495,8 +496,8 @@ Partial Public Class AddSymbol
                         End If
 
                     Else
-                        ' An entity cannot be both DBText and an AttributeReference, so this test
-                        ' passes for every non-block entity, text included.
+                        ' AttributeReference derives from DBText, so only attribute references are
+                        ' left out. Plain text counts, as it does in the inserted symbol's extents.
                         If Not TypeOf ActiveEnt Is DBText Or Not TypeOf ActiveEnt Is AttributeReference Then
                             ExtentsMinPoint = ActiveEnt.GeometricExtents.MinPoint
                             If firstPoint Then
