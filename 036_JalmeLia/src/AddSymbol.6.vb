@@ -132,6 +132,7 @@ Partial Public Class AddSymbol
 
                     End If
                 Next
+                acPoly.Dispose()
             End If
             acBlkTblRec.DowngradeOpen()
             acBlkTblRec.Dispose()
@@ -219,7 +220,7 @@ Partial Public Class AddSymbol
                     'Remove attributes from cloned (acTempDoc) doc because thay can disturb the image either small size or large size
                     acEnt.UpgradeOpen()
                     acEnt.Erase()
-                ElseIf TypeOf acEnt Is DBText Then
+                ElseIf TypeOf acEnt Is DBText AndAlso IsSolenoidTextEntity(acEnt) Then
                     'Get solenoid signes from cloned (acTempDoc) doc.
                     If IsSolenoidTextEntity(acEnt) Then
                         ' Solenoid text is erased from the temporary document, so it neither
@@ -252,6 +253,8 @@ Partial Public Class AddSymbol
             acTransData.Commit()
         Catch ex As System.Exception
             acTransData.Abort()
+            writeLog("SaveImage exception: " + ex.Message.ToString())
+            Exit Sub
         Finally
             DocLock.Dispose()
             acTransData.Dispose()
@@ -263,10 +266,10 @@ Partial Public Class AddSymbol
         Symwidth = Math.Abs(maxExt(0) - minExt(0))
         height = Math.Abs(maxExt(1) - minExt(1))
         If IsImperial = True Then
-            ' Converts inches to millimetres, so a rounded width of 2 becomes 50.8, which is
-            ' stored as 51.
-            Symwidth *= 25.4
-            height *= 25.4
+            ' Converts inches to millimetres from the measured extents, so a width of 1.6 becomes
+            ' 40.64, which is stored as 41.
+            Symwidth = Math.Abs(maxExt(0) - minExt(0)) * 25.4
+            height = Math.Abs(maxExt(1) - minExt(1)) * 25.4
         End If
         Dim SymAspectRatio As Double
         ' Width is normalized into three bands: up to 20.32 it becomes 36; up to 45.72 it becomes
@@ -288,21 +291,23 @@ Partial Public Class AddSymbol
         Symwidth = (Symwidth + 0.508) * 4
         height = (height + 0.508) * 4
         Dim prevBackgroundColor As UInteger
+        Dim currentValue As Object = Nothing
         Try
             ' The previous background color is saved before the white one is set, and the Finally
-            ' block restores it, because errors from the capture are swallowed by the empty Catch.
+            ' block restores it, because errors from the capture are logged by the Catch and not rethrown.
             prevBackgroundColor = CUInt(Application.Preferences.Display.GraphicsWinModelBackgrndColor)
             Application.Preferences.Display.GraphicsWinModelBackgrndColor = System.Convert.ToUInt32(ColorTranslator.ToOle(Color.White))
-            Dim currentValue As Object = GetSystemVariable("LINESMOOTHING")
+            currentValue = GetSystemVariable("LINESMOOTHING")
             ' LINESMOOTHING is turned off only for the duration of CaptureImage and then put back
             ' to the value read just before.
             SetSystemVariable("LINESMOOTHING", 0)
             ' The False argument marks a symbol image, as opposed to the port capture in
             ' SavePortImage.
             CaptureImage(Symwidth, height, False)
-            SetSystemVariable("LINESMOOTHING", currentValue)
-        Catch
+        Catch ex As System.Exception
+            writeLog("SaveImage exception: " + ex.Message.ToString())
         Finally
+            If currentValue IsNot Nothing Then SetSystemVariable("LINESMOOTHING", currentValue)
             Application.Preferences.Display.GraphicsWinModelBackgrndColor = prevBackgroundColor
         End Try
     End Sub
@@ -338,10 +343,10 @@ Partial Public Class AddSymbol
             ' the allowed range and is kept.
             Symwidth *= 3.9
             height *= 3.9
-            ' Widths above 256 are capped at 256, and height is multiplied by the old width over
-            ' 256. For width 312 and height 156, height becomes 156 × 312 / 256 ≈ 190.
+            ' Widths above 256 are capped at 256, and height is multiplied by 256 over the old
+            ' width. For width 312 and height 156, height becomes 156 × 256 / 312 = 128.
             If Symwidth > 256 Then
-                height = height * Symwidth / 256
+                height = height * 256 / Symwidth
                 Symwidth = 256
             ElseIf Symwidth < 116 Then
                 Symwidth = 116
@@ -350,17 +355,19 @@ Partial Public Class AddSymbol
             ' produce a usable image.
             If height < 40 Then height = 40
             Dim prevBackgroundColor As UInteger
+            Dim currentValue As Object = Nothing
             Try
                 prevBackgroundColor = CUInt(Application.Preferences.Display.GraphicsWinModelBackgrndColor)
                 Application.Preferences.Display.GraphicsWinModelBackgrndColor = System.Convert.ToUInt32(ColorTranslator.ToOle(Color.White))
-                Dim currentValue As Object = GetSystemVariable("LINESMOOTHING")
+                currentValue = GetSystemVariable("LINESMOOTHING")
                 SetSystemVariable("LINESMOOTHING", 0)
                 ' The capture runs while the transaction is still open, so the attribute erasures
                 ' are visible in the image even though they are committed only afterwards.
                 CaptureImage(Symwidth, height, True)
-                SetSystemVariable("LINESMOOTHING", currentValue)
-            Catch
+            Catch ex As System.Exception
+                writeLog("SavePortImage exception: " + ex.Message.ToString())
             Finally
+                If currentValue IsNot Nothing Then SetSystemVariable("LINESMOOTHING", currentValue)
                 Application.Preferences.Display.GraphicsWinModelBackgrndColor = prevBackgroundColor
             End Try
             ' If an exception escapes the inner block, this commit is skipped and the outer Catch
