@@ -91,6 +91,7 @@ Partial Public Class AddSymbol
         Dim bmp As Bitmap = acTempDoc.CapturePreviewImage(CType(Me.Width, UInt32),
             CType(Me.Height, UInt32))
         bmp.Save(sBmp)
+        bmp.Dispose()
 
         ' Ensure the BMP file was created before proceeding
         If System.IO.File.Exists(sBmp) Then
@@ -102,8 +103,10 @@ Partial Public Class AddSymbol
             ' The bitmap file is read fully into memory first, so the image decoded from the
             ' stream holds no lock on the file and the delete below can run.
             Using ms As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(sBmp))
-                Using resizedImage As Image = RemoveWhiteSpaceFromImage(Image.FromStream(ms))
-                    resizedImage.Save(gifFilePath)
+                Using srcImage As Image = Image.FromStream(ms)
+                    Using resizedImage As Image = RemoveWhiteSpaceFromImage(srcImage)
+                        resizedImage.Save(gifFilePath, System.Drawing.Imaging.ImageFormat.Gif)
+                    End Using
                 End Using
             End Using
 
@@ -188,6 +191,7 @@ Partial Public Class AddSymbol
                     CType(h / 3, UInt32))
 
         bmp.Save(sBmp)
+        bmp.Dispose()
 
         ' Ensure the BMP file was created before proceeding
         If System.IO.File.Exists(sBmp) Then
@@ -199,8 +203,10 @@ Partial Public Class AddSymbol
             ' Same in-memory read as in AddPreviewImageSubsystem, so the BMP can be deleted after
             ' the GIF is written.
             Using ms As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(sBmp))
-                Using resizedImage As Image = RemoveWhiteSpaceFromImage(Image.FromStream(ms))
-                    resizedImage.Save(gifFilePath)
+                Using srcImage As Image = Image.FromStream(ms)
+                    Using resizedImage As Image = RemoveWhiteSpaceFromImage(srcImage)
+                        resizedImage.Save(gifFilePath, System.Drawing.Imaging.ImageFormat.Gif)
+                    End Using
                 End Using
             End Using
 
@@ -277,6 +283,7 @@ Partial Public Class AddSymbol
                     CType(oheight, UInt32))
 
         bmp.Save(sBmp)
+        bmp.Dispose()
 
         ' Ensure the BMP file was created before proceeding
         If System.IO.File.Exists(sBmp) Then
@@ -286,8 +293,10 @@ Partial Public Class AddSymbol
             ' Read the BMP file into memory before deleting it
             Dim gifFilePath As String = strGifFilename
             Using ms As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(sBmp))
-                Using resizedImage As Image = RemoveWhiteSpaceFromImage(Image.FromStream(ms))
-                    resizedImage.Save(gifFilePath)
+                Using srcImage As Image = Image.FromStream(ms)
+                    Using resizedImage As Image = RemoveWhiteSpaceFromImage(srcImage)
+                        resizedImage.Save(gifFilePath, System.Drawing.Imaging.ImageFormat.Gif)
+                    End Using
                 End Using
             End Using
 
@@ -307,7 +316,7 @@ Partial Public Class AddSymbol
     ''' <summary>
     ''' Works through the COM AcadDocument of the active document: it hides and resizes the window,
     ''' zooms to extents with command strings, exports all model space entities as a BMP, then trims
-    ''' it into strGifFilename; any exception ends the method without a log entry.
+    ''' it into strGifFilename; any exception ends the method with a log entry.
     ''' </summary>
     Public Sub CaptureImage(ByVal width As Integer, ByVal height As Integer, ByVal IsPort As Boolean)
         Try
@@ -412,11 +421,11 @@ Partial Public Class AddSymbol
             File.Delete(sBmp & ".bmp")
 
             ' The trimmed image is written to the GIF path and then disposed.
-            resizedImage.Save(strGifFilename)
+            resizedImage.Save(strGifFilename, System.Drawing.Imaging.ImageFormat.Gif)
             resizedImage.Dispose()
 
         Catch ex As Exception
-
+            writeLog("CaptureImage error: " & ex.Message)
         End Try
     End Sub
 
@@ -455,11 +464,10 @@ Partial Public Class AddSymbol
         End Using
 
         If ltscale > 4 Then
-            Application.SetSystemVariable("LTSCALE", 4)
+            ltscale = 4
         End If
 
-        ' Whichever branch ran above, the value written last is the derived ltscale, so with a
-        ' dash length of 0.25 LTSCALE ends at 8.
+        ' The derived ltscale is capped at 4, so with a dash length of 0.25 LTSCALE ends at 4.
         Application.SetSystemVariable("LTSCALE", ltscale)
     End Sub
 
