@@ -284,7 +284,7 @@ Partial Public Class AddSymbol
 
     ''' <summary>
     ''' Gathers the X and Y values of both extents corners of every selected entity except PORT
-    ''' blocks, attribute references and texts. It sorts them and returns the midpoint of the
+    ''' blocks, attribute references, texts and entities without extents. It sorts them and returns the midpoint of the
     ''' overall box with Z set to 0. For a line (0,0)-(10,4) and a circle with extents (8,2)-(14,6),
     ''' X runs 0..14 and Y runs 0..6, giving (7,3,0). No lock is taken because it only reads.
     ''' </summary>
@@ -320,12 +320,15 @@ Partial Public Class AddSymbol
                 ElseIf (TypeOf (selectedEnt) Is DBText) Then
 
                 Else
-                    MaxPt = selectedEnt.GeometricExtents.MaxPoint
-                    MinPt = selectedEnt.GeometricExtents.MinPoint
-                    MinXPtList.Add(MaxPt.X)
-                    MinXPtList.Add(MinPt.X)
-                    MinYPtList.Add(MaxPt.Y)
-                    MinYPtList.Add(MinPt.Y)
+                    Dim entBounds As Extents3d? = selectedEnt.Bounds
+                    If entBounds.HasValue Then
+                        MaxPt = entBounds.Value.MaxPoint
+                        MinPt = entBounds.Value.MinPoint
+                        MinXPtList.Add(MaxPt.X)
+                        MinXPtList.Add(MinPt.X)
+                        MinYPtList.Add(MaxPt.Y)
+                        MinYPtList.Add(MinPt.Y)
+                    End If
                 End If
 
             Next
