@@ -65,6 +65,7 @@ Public Class BuildSymbol
             BuildSymbolFromBlockEditor(EditMode.IsAddMaster, oDoc)
             SetDefaultApplicationAndComponentType(LibraryType, oResManager)
         Catch ex As Exception
+            ShowAlertDialog(ex.Message)
         End Try
     End Sub
 
@@ -81,10 +82,12 @@ Public Class BuildSymbol
             Using docLcok As DocumentLock = oDoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
                 OpenSymbolInBlockEditor(oDoc, oEditMode, LibraryType, blkId, Nothing)
             End Using
-        Catch
+        Catch ex As Exception
+            ShowAlertDialog(ex.Message)
+            Exit Sub
         End Try
-        ' Sits outside the Try, so extension data is written even when creating or opening the
-        ' block throws.
+        ' Sits outside the Try, and is reached only when creating and opening the block
+        ' succeed.
         AddExtensionData(oDoc, "", oEditMode, LibraryType, False)
     End Sub
 
