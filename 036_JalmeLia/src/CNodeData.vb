@@ -61,13 +61,16 @@ Friend Class CNodeData
     Public Function GetSymbolDetailsByDrawingName(ByVal strDatabasePath As String, ByVal strDrawingName As String, ByRef strPath As String, ByRef strSymbolType As String, ByRef strCompType As String, ByRef strMsg As String) As Boolean
         Dim ocommand As New TalvaBex.SymbolLibraryData(strDatabasePath)
         Dim dt As DataTable
-        dt = ocommand.GetSymbolDetailsByDrawingName(strDrawingName)
-        ' The library data object is disposed right after this query, so only the returned
-        ' DataTable is read below.
-        If Not ocommand Is Nothing Then
-            ocommand.Dispose()
-            ocommand = Nothing
-        End If
+        Try
+            dt = ocommand.GetSymbolDetailsByDrawingName(strDrawingName)
+        Finally
+            ' The library data object is disposed right after this query, so only the returned
+            ' DataTable is read below.
+            If Not ocommand Is Nothing Then
+                ocommand.Dispose()
+                ocommand = Nothing
+            End If
+        End Try
         Dim oHyDrawGenData As New TalvaBex.HyDrawGenData
         Dim oComponent As New TalvaBex.ComponentData
         Try
@@ -80,6 +83,7 @@ Friend Class CNodeData
                 Return True
             Next
         Catch ex As Exception
+            strMsg = ex.Message
             Return False
         Finally
             If Not oComponent Is Nothing Then
