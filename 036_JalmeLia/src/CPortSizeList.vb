@@ -215,6 +215,7 @@ Option Explicit On
 		Dim j, k As Integer
 		Dim sTemp As String
 		Dim iTemp As Integer
+		Dim bTemp As Boolean
 
 		For j = 1 To mvarCount
 			For k = j + 1 To mvarCount
@@ -255,6 +256,22 @@ Option Explicit On
 					sTemp = mvarCavityFootprintName(j)
 					mvarCavityFootprintName(j) = mvarCavityFootprintName(k)
 					mvarCavityFootprintName(k) = sTemp
+					'--Switch Mounting
+					sTemp = mvarMounting(j)
+					mvarMounting(j) = mvarMounting(k)
+					mvarMounting(k) = sTemp
+					'--Switch NominalID
+					sTemp = mvarNominalID(j)
+					mvarNominalID(j) = mvarNominalID(k)
+					mvarNominalID(k) = sTemp
+					'--Switch WithOring
+					bTemp = mvarWithOring(j)
+					mvarWithOring(j) = mvarWithOring(k)
+					mvarWithOring(k) = bTemp
+					'--Switch WithThroughBoltHoles
+					bTemp = mvarWithThroughBoltHoles(j)
+					mvarWithThroughBoltHoles(j) = mvarWithThroughBoltHoles(k)
+					mvarWithThroughBoltHoles(k) = bTemp
 				End If
 			Next
 		Next
