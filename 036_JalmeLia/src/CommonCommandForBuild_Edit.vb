@@ -398,6 +398,8 @@ Public Class CommonCommandForBuild_Edit
             transaction.Commit()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             transaction.Abort()
+            EditingDocument.Editor.WriteMessage(ex.Message & vbCr)
+            Exit Sub
         Finally
             transaction.Dispose()
         End Try
