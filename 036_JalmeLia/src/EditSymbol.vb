@@ -169,7 +169,9 @@ Public Class EditSymbol
             AddUserDataInDoc(oDocs, "LibraryID", LibraryExplorer.oLibraryID)
 
             'if Nested component opened for edit get list of solenoind text and change its name and function for all occurance
-            ChangeSolenoidNameAndFunction(oIdCol, oDocs)
+            Using oDocs.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
+                ChangeSolenoidNameAndFunction(oIdCol, oDocs)
+            End Using
 
             ' The block is built at the origin from every collected entity; a null id means no
             ' block was made, and then the editor is not opened.
@@ -188,7 +190,7 @@ Public Class EditSymbol
                 End If
             End If
         Catch ex As Exception
-
+            Application.ShowAlertDialog(ex.Message)
         End Try
     End Sub
     ''' <summary>
@@ -221,7 +223,7 @@ Public Class EditSymbol
                                             'remove < and > and Solenoid from text
                                             dbtext.TextString = dbtext.TextString.Replace("<", "")
                                             dbtext.TextString = dbtext.TextString.Replace(">", "")
-                                            dbtext.TextString = dbtext.TextString.Replace("Solenoid", "")
+                                            dbtext.TextString = System.Text.RegularExpressions.Regex.Replace(dbtext.TextString, "Solenoid", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                                             ' If the replacements leave the text empty, Chars(0)
                                             ' throws; the inner Catch skips only this entity, and
                                             ' the replacements already made stay in the
