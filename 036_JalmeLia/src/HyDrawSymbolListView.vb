@@ -242,11 +242,17 @@ Public Class HyDrawSymbolListView
 
                         ' The image is read through a stream that is closed right after use, so
                         ' the file is not held open while the list is shown.
-                        Dim szImgShow As Image = RemoveWhiteSpaceFromImage(Image.FromStream(fs))
+                        Dim szImgShow As Image
+                        Try
+                            szImgShow = RemoveWhiteSpaceFromImage(Image.FromStream(fs))
 
-                        szImgShow = ScaleImage(szImgShow)
-                        fs.Close()
-                        fs.Dispose()
+                            szImgShow = ScaleImage(szImgShow)
+                        Catch ex As Exception
+                            szImgShow = My.Resources.MissingSymbol
+                        Finally
+                            fs.Close()
+                            fs.Dispose()
+                        End Try
                         SymbWidth = szImgShow.Width
                         SymbHeight = szImgShow.Height
 
@@ -293,8 +299,6 @@ Public Class HyDrawSymbolListView
                     Else
                         DirName = LibrarayPath & SymbNames(2).Trim
                     End If
-                    ' This pass always uses root + part 2 as the directory, whatever the mode.
-                    DirName = LibrarayPath & SymbNames(2).Trim
                     If SymbNames.Length > 3 Then
                         mvrFolderID = SymbNames(3)
                     End If
@@ -314,10 +318,16 @@ Public Class HyDrawSymbolListView
                         Dim fs As FileStream = New System.IO.FileStream  _
                           (ImageFileName, IO.FileMode.Open, IO.FileAccess.Read)
 
-                        Dim szImgShow As Image = RemoveWhiteSpaceFromImage(Image.FromStream(fs))
-                        szImgShow = ScaleImage(szImgShow)
-                        fs.Close()
-                        fs.Dispose()
+                        Dim szImgShow As Image
+                        Try
+                            szImgShow = RemoveWhiteSpaceFromImage(Image.FromStream(fs))
+                            szImgShow = ScaleImage(szImgShow)
+                        Catch ex As Exception
+                            szImgShow = My.Resources.MissingSymbol
+                        Finally
+                            fs.Close()
+                            fs.Dispose()
+                        End Try
 
                         'Create a new bitmap image that will contain the scaled
                         'version of the original image.  Set the size of this
@@ -344,6 +354,7 @@ Public Class HyDrawSymbolListView
                             End If
                             grSymb.DrawImage(szImgShow, 0, 0, CInt(szImgShow.Width * ratio) - 1, CInt(szImgShow.Height * ratio) - 1)
                         End If
+                        grSymb.Dispose()
 
                         ' Each bitmap is added at the position that the item's image index refers
                         ' to.
@@ -377,6 +388,7 @@ Public Class HyDrawSymbolListView
                         'version of the original image on the bitmap object
                         'originals associated bounding box
                         grSymb.DrawImage(Smbm, New Point(0, 0))
+                        grSymb.Dispose()
 
                         iLASa.Images.Add(bmpSymb)
 
@@ -521,6 +533,7 @@ Public Class HyDrawSymbolListView
 
                     iLASa.Images.Add(bmpSymb)
 
+                    grSymb.Dispose()
                     Dim LitvwItmSym As ListViewItem = New ListViewItem("", loop1)
                     ' OEM Tags have five parts: Path@DrawingName@LibraryPath@NodeID@CompType.
                     ' GetSymbolPath treats a five-part Tag specially and uses part 2 as a complete
@@ -553,9 +566,11 @@ Public Class HyDrawSymbolListView
         ' image becomes 150x60. The original is returned when either scaled side would exceed 256
         ' or when anything throws.
         Try
-            Dim g As Graphics = CreateGraphics()
-            'set the scale
-            Dim scale As Single = g.DpiX / 96.0F
+            Dim scale As Single
+            Using g As Graphics = CreateGraphics()
+                'set the scale
+                scale = g.DpiX / 96.0F
+            End Using
             '
             ' Get the image's scaled size
             ''''''''''''''''''''''''''''''''''''''''''''''
@@ -576,7 +591,6 @@ Public Class HyDrawSymbolListView
                 g2.InterpolationMode = interpolation
                 g2.DrawImage(image, New Rectangle(Point.Empty, newSize))
             End Using
-            g.Dispose()
             Return returnImage
         Catch ex As Exception
             Return image
@@ -616,6 +630,7 @@ Public Class HyDrawSymbolListView
         'version of the original image on the bitmap object
         'originals associated bounding box
         grSymb.DrawImage(Smbm, New Point(0, 0))
+        grSymb.Dispose()
 
         iLASa.Images.Add(bmpSymb)
 
@@ -1338,7 +1353,7 @@ Public Class HyDrawSymbolListView
             Dim PortSymbol() As String
             ' Keywords are matched case-insensitively. Unknown words add nothing.
             PortSymbol = myProfile.PortSymbol.Split(";")
-            If PortSymbol(0) Is Nothing Then
+            If String.IsNullOrEmpty(PortSymbol(0)) Then
                 PortSymbol(0) = "Circle"
             End If
 
@@ -1368,7 +1383,7 @@ Public Class HyDrawSymbolListView
                     instDwg = oUtility.SymbolLibraryPath + "\Miscellaneous Symbols\Custom\dwg"
                     Dim srcDir As System.IO.DirectoryInfo = My.Computer.FileSystem.GetDirectoryInfo(instDwg)
                     Dim allFiles() As System.IO.FileInfo
-                    allFiles = srcDir.GetFiles()
+                    allFiles = If(srcDir.Exists, srcDir.GetFiles(), New System.IO.FileInfo() {})
                     For cnt = 0 To allFiles.Length - 1
                         If allFiles(cnt).Name.Contains(".dwg") Then
                             tmpclass.Add("@" + allFiles(cnt).Name.Replace(allFiles(cnt).Extension, "") + "@\Miscellaneous Symbols\Custom")
@@ -1455,6 +1470,9 @@ Public Class HyDrawSymbolListView
 
                             Catch ex As Exception
 
+                                MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, MsgCaption)
+                                DeleteListviewSymol.Selected = False
+                                Continue For
                             End Try
 
 
@@ -2164,9 +2182,11 @@ Public Class HyDrawSymbolListView
         If SearchedFrom.ToUpperInvariant().Equals("SEARCHSUBSYSTEM") Then
             EditSubSysToolStripMenuItem.Enabled = True
             EditSubSysToolStripMenuItem.PerformClick()
+            IsSeachedSymbol = False
             Exit Sub
         End If
         If CheckAlreadyOpenINBE(True) = True Then
+            IsSeachedSymbol = False
             Exit Sub
         End If
 
@@ -2450,7 +2470,7 @@ Public Class HyDrawSymbolListView
 
                     End Select
                 End If
-                If e.KeyCode = Keys.Delete Then
+                If e.KeyCode = Keys.Delete AndAlso oUtility.IsLocalDataPermission AndAlso Not LibraryExplorer.ChildLibrary Then
                     DeleteSymbolToolStripMenuItem_Click(DeleteSymbolToolStripMenuItem, Nothing)
 
                 End If
