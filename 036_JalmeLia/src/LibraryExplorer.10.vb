@@ -28,7 +28,7 @@ Partial Public Class LibraryExplorer
         Dim MinPt As Point3d = bref.GeometryExtentsBestFit().MinPoint
         Dim MaxPt As Point3d = bref.GeometryExtentsBestFit().MaxPoint
 
-        ' The centre is the midpoint of the best-fit world extents, with Z forced to 0; unlike
+        ' The centre is the midpoint of the best-fit world extents, with Z forced to 0; as in
         ' CheckPortPosition, this centre is passed on without the block transform.
         Dim SymCenterPt As Point3d = New Point3d((MinPt.X + MaxPt.X) / 2, (MinPt.Y + MaxPt.Y) / 2, 0)
 
@@ -79,9 +79,9 @@ Partial Public Class LibraryExplorer
         Dim MaxPt As Point3d = bref.GeometryExtentsBestFit().MaxPoint
 
         Dim SymCenterPt As Point3d = New Point3d((MinPt.X + MaxPt.X) / 2, (MinPt.Y + MaxPt.Y) / 2, 0)
-        ' Here the extents centre is passed through BlockTransform before being compared with the
-        ' port point.
-        Dim SymCenterPtNew As Point3d = SymCenterPt.TransformBy(bref.BlockTransform)
+        ' Here the extents centre is already in world space and is compared with the port point
+        ' as is.
+        Dim SymCenterPtNew As Point3d = SymCenterPt
 
         While acBlkRecEnumr.MoveNext
             acEnt = acTrans.GetObject(acBlkRecEnumr.Current, OpenMode.ForRead)
@@ -202,7 +202,7 @@ Partial Public Class LibraryExplorer
                 Dim MinPt As Point3d = symbol.GeometryExtentsBestFit().MinPoint
                 Dim MaxPt As Point3d = symbol.GeometryExtentsBestFit().MaxPoint
                 Dim SymCenterPt As Point3d = New Point3d((MinPt.X + MaxPt.X) / 2, (MinPt.Y + MaxPt.Y) / 2, 0)
-                Dim SymCenterPtNew As Point3d = SymCenterPt.TransformBy(symbol.BlockTransform)
+                Dim SymCenterPtNew As Point3d = SymCenterPt
                 Dim otherPos As String = String.Empty
                 Dim otherPosTopBottom As String = String.Empty
 
@@ -223,9 +223,6 @@ Partial Public Class LibraryExplorer
                             ' other port; for a two-port symbol this is the port named
                             ' otherPortText.
                             If Not String.Equals(attRef.TextString, PortText, StringComparison.OrdinalIgnoreCase) Then
-                                ' Left/right uses the transformed centre and top/bottom uses the
-                                ' raw one, matching CheckPortPosition and
-                                ' CheckPortPositionTopBottom respectively.
                                 otherPos = IsPortLeftRight(SymCenterPtNew, PortPt)
                                 otherPosTopBottom = IsPortTopBottom(SymCenterPt, PortPt)
                                 Exit While
@@ -412,15 +409,6 @@ Partial Public Class LibraryExplorer
             If balloonType.ToUpper() = itemIdType.ToUpper() Then
                 Dim balloonEnt As Entity = trans.GetObject(balloonId, OpenMode.ForWrite)
                 balloonEnt.TransformBy(oDisp)
-                Dim balloonRef As BlockReference = TryCast(balloonEnt, BlockReference)
-                If balloonRef IsNot Nothing Then
-                    For Each attId As ObjectId In balloonRef.AttributeCollection
-                        Dim attRef As AttributeReference = trans.GetObject(attId, OpenMode.ForWrite)
-                        ' Attribute references are moved one by one, alongside the block reference
-                        ' itself.
-                        attRef.TransformBy(oDisp)
-                    Next
-                End If
                 ' The balloon's extents centre is then moved onto the label centre, so it ends
                 ' over the label whatever oDisp did.
                 If isItemIdCenterFound Then AlignBalloonOverItemId(trans, balloonEnt, itemIdCenter)
@@ -438,10 +426,10 @@ Partial Public Class LibraryExplorer
             Dim attRef As AttributeReference = TryCast(trans.GetObject(attId, OpenMode.ForWrite), AttributeReference)
             If attRef IsNot Nothing AndAlso attRef.Tag.ToUpperInvariant() = "ITEM#" Then
                 Dim targetCenter As Point3d = ReplaceOldItemIdCenter
-                ' Unset target: the label is moved by oDisp alone; for example, centre (10,5)
-                ' moved by (+2,0) gives (12,5). When ReplaceOldItemIdCenter is set, the label goes
+                ' Unset target: the label keeps the place the symbol's own move gave it. When
+                ' ReplaceOldItemIdCenter is set, the label goes
                 ' straight there, whatever the rotation or mirroring.
-                If targetCenter = Point3d.Origin Then targetCenter = GetEntityCenterPoint(attRef).TransformBy(oDisp)
+                If targetCenter = Point3d.Origin Then targetCenter = GetEntityCenterPoint(attRef)
                 Dim currentCenter As Point3d = GetEntityCenterPoint(attRef)
                 ' The displacement runs from the label's current extents centre, so the label's
                 ' centre lands exactly on the target.
@@ -462,12 +450,6 @@ Partial Public Class LibraryExplorer
         If Not TryGetEntityCenter(balloonEnt, balloonCenter) Then Return
         Dim oDisp As Matrix3d = Matrix3d.Displacement(balloonCenter.GetVectorTo(itemIdCenter))
         balloonEnt.TransformBy(oDisp)
-        Dim balloonRef As BlockReference = TryCast(balloonEnt, BlockReference)
-        If balloonRef Is Nothing Then Return
-        For Each attId As ObjectId In balloonRef.AttributeCollection
-            Dim attRef As AttributeReference = TryCast(trans.GetObject(attId, OpenMode.ForWrite), AttributeReference)
-            If attRef IsNot Nothing Then attRef.TransformBy(oDisp)
-        Next
     End Sub
 
     ''' <summary>
