@@ -144,7 +144,7 @@ Partial Public Class LibraryExplorer
                 Dim pline As Polyline = otrans.GetObject(key, OpenMode.ForRead)
                 Dim isStartPointfirst As Boolean
                 isStartPointfirst = String.Equals(strarr(0), "StartPoint", StringComparison.OrdinalIgnoreCase)
-                If strarr(0) = "StartPoint" Then
+                If isStartPointfirst Then
                     pline.UpgradeOpen()
                     pline.SetPointAt(0, New Point2d(position.X, position.Y))
                 Else
@@ -344,6 +344,7 @@ Partial Public Class LibraryExplorer
             oExternalPortData = Nothing
         End If
 
+        drawOtherPortSymbols = False
         If Not dtPortType Is Nothing Then
             Dim ind As Integer
             For ind = 0 To dtPortType.Rows.Count - 1
@@ -354,7 +355,6 @@ Partial Public Class LibraryExplorer
                 End If
             Next
         End If
-        drawOtherPortSymbols = False
 
         If drawOtherPortSymbols = True Then
             Me.DataGridPort.Rows(2).Cells(1).Value = defaultPortType
