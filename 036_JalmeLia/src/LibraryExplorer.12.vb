@@ -74,9 +74,13 @@ Partial Public Class LibraryExplorer
                     ' The external drawing is read into a side database and inserted as an
                     ' anonymous block definition, which is then renamed to the GUID; the side
                     ' database is disposed as soon as the insert returns.
-                    db.ReadDwgFile(SymbolLibPath, IO.FileShare.Read, True, "")
-                    Dim PortBlkIdToClone As ObjectId = oActiveDocument.Database.Insert(String.Empty, db, True)
-                    db.Dispose()
+                    Dim PortBlkIdToClone As ObjectId
+                    Try
+                        db.ReadDwgFile(SymbolLibPath, IO.FileShare.Read, True, "")
+                        PortBlkIdToClone = oActiveDocument.Database.Insert(String.Empty, db, True)
+                    Finally
+                        db.Dispose()
+                    End Try
                     Dim btr As BlockTableRecord = CType(trans.GetObject(PortBlkIdToClone, OpenMode.ForWrite), BlockTableRecord)
                     btr.Name = oBlockName
                     blockId = btr.Id
@@ -346,6 +350,8 @@ Partial Public Class LibraryExplorer
             ' Any exception rolls back everything done through this transaction and is not
             ' reported to the user.
             trans.Abort()
+            oPortBlockRef = New ObjectId
+            oInsertPort = False
 
         Finally
 
