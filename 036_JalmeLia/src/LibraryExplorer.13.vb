@@ -354,11 +354,10 @@ Partial Public Class LibraryExplorer
         ClearPortData = ChkClearData.Checked
         ExternalPortItemID = TxtPortName.Text.Trim
         ' Rows 0 and 1 of column 1 hold the pressure and flow values. If either cell is empty,
-        ' ToString on Nothing throws, the catch leaves that field and any later one at their
-        ' previous values, and execution continues.
+        ' that field is set to an empty string.
         Try
-            ExternalPortOpPressure = DataGridPort.Rows(0).Cells(1).Value.ToString
-            ExternalPortFlow = DataGridPort.Rows(1).Cells(1).Value.ToString
+            ExternalPortOpPressure = Convert.ToString(DataGridPort.Rows(0).Cells(1).Value)
+            ExternalPortFlow = Convert.ToString(DataGridPort.Rows(1).Cells(1).Value)
         Catch ex As System.NullReferenceException
         End Try
         If ChkClearData.Checked Then
@@ -505,9 +504,9 @@ Partial Public Class LibraryExplorer
                 Dim HydrawComponentService As New HyDrawComponentDataService()
                 FPTComponentGroup = HydrawComponentService.GetCompTypeGroup(Applicationid, False, False, IsFirstTime)
                 If Not FPTComponentGroup Is Nothing Then
-                    ' Online types are loaded only when more than one group row comes back,
-                    ' whereas OEM types below need just one row.
-                    If FPTComponentGroup.Rows.Count > 1 Then
+                    ' Online types are loaded when at least one group row comes back, as OEM
+                    ' types below are.
+                    If FPTComponentGroup.Rows.Count > 0 Then
                         FPTComponentType = HydrawComponentService.GetTableData("ComponentTypes")
                     End If
                 End If
@@ -550,7 +549,7 @@ Partial Public Class LibraryExplorer
                 For count As Integer = 0 To oComponentType.Rows.Count - 1
                     ' The group lookup takes its display text from column 0, while the all-types
                     ' table below uses column 1.
-                    CombCompType.Items.Add(oComponentType.Rows(count)(0))
+                    CombCompType.Items.Add(oComponentType.Rows(count)(If(Group.Trim = "", 1, 0)))
                 Next
                 ' Index 0 is the "all" entry added by the caller, and the caller then resets the
                 ' selection again.
