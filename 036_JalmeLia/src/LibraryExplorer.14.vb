@@ -26,12 +26,12 @@ Partial Public Class LibraryExplorer
             ' table has one, so the text shown in CombCompGroup finds its row in either language.
             If (Language.Equals("it-IT")) Then
                 If CompGroup.Columns.Contains("GroupDisplayName_IT") Then
-                    compgroudID = CompGroup.Select("GroupDisplayName_IT='" + CombCompGroup.Text + "'")
+                    compgroudID = CompGroup.Select("GroupDisplayName_IT='" + CombCompGroup.Text.Replace("'", "''") + "'")
                 Else
-                    compgroudID = CompGroup.Select("GroupDisplayName='" + CombCompGroup.Text + "'")
+                    compgroudID = CompGroup.Select("GroupDisplayName='" + CombCompGroup.Text.Replace("'", "''") + "'")
                 End If
             Else
-                compgroudID = CompGroup.Select("GroupDisplayName='" + CombCompGroup.Text + "'")
+                compgroudID = CompGroup.Select("GroupDisplayName='" + CombCompGroup.Text.Replace("'", "''") + "'")
             End If
 
             ' A group whose GroupInternalName is blank takes the whole type table unfiltered. Any
@@ -147,12 +147,12 @@ Partial Public Class LibraryExplorer
                 Dim compgroudID() As DataRow
                 If (Language.Equals("it-IT")) Then
                     If FPTComponentGroup.Columns.Contains("GroupDisplayName_IT") Then
-                        compgroudID = FPTComponentGroup.Select("GroupDisplayName_IT='" + CombCompGroup.Text + "'")
+                        compgroudID = FPTComponentGroup.Select("GroupDisplayName_IT='" + CombCompGroup.Text.Replace("'", "''") + "'")
                     Else
-                        compgroudID = FPTComponentGroup.Select("GroupDisplayName='" + CombCompGroup.Text + "'")
+                        compgroudID = FPTComponentGroup.Select("GroupDisplayName='" + CombCompGroup.Text.Replace("'", "''") + "'")
                     End If
                 Else
-                    compgroudID = FPTComponentGroup.Select("GroupDisplayName='" + CombCompGroup.Text + "'")
+                    compgroudID = FPTComponentGroup.Select("GroupDisplayName='" + CombCompGroup.Text.Replace("'", "''") + "'")
                 End If
                 ' As in PopulateComponentTypes, a group with a blank GroupInternalName copies
                 ' every online type without filtering or sorting.
@@ -187,9 +187,9 @@ Partial Public Class LibraryExplorer
                         If (Language.Equals("it-IT")) Then
                             ' This all-groups filter compares ApplicationID, HasSymbol and
                             ' IsSubSystems as quoted values, unlike the grouped filter above.
-                            SortedCompTypes = FPTComponentType.Select("ApplicationID='" + Applicationid.ToString + "' AND HasSymbol <> '0' AND IsSubSystems <> '0'", "ComponentType_IT ASC")
+                            SortedCompTypes = FPTComponentType.Select("ApplicationID='" + Applicationid.ToString + "' AND HasSymbol <> '0' AND IsSubSystems = '0'", "ComponentType_IT ASC")
                         Else
-                            SortedCompTypes = FPTComponentType.Select("ApplicationID='" + Applicationid.ToString + "' AND HasSymbol <> '0' AND IsSubSystems <> '0'", "ComponentType ASC")
+                            SortedCompTypes = FPTComponentType.Select("ApplicationID='" + Applicationid.ToString + "' AND HasSymbol <> '0' AND IsSubSystems = '0'", "ComponentType ASC")
                         End If
                         For Each tipo As DataRow In SortedCompTypes
                             oComponentType.Rows.Add(tipo.ItemArray)
@@ -252,6 +252,7 @@ Partial Public Class LibraryExplorer
         ' PopulateManufacturerCombo checks that field and then does nothing.
         If dataComponent.ErrorInConnection = True Then
             ErrorinConnection = True
+            dataComponent.Dispose()
             Exit Sub
         End If
         Dim oComponentGroup As DataTable
@@ -451,7 +452,7 @@ Partial Public Class LibraryExplorer
                 If CheckedComboBoxManufacturer.Items.Count > 1 Then
                     CheckedComboBoxManufacturer.Text = resManager.GetString("All")
 
-                Else
+                ElseIf CheckedComboBoxManufacturer.Items.Count = 1 Then
                     ' With a single item, which for local and online data is "All", that item
                     ' becomes the displayed text.
                     CheckedComboBoxManufacturer.Text = CheckedComboBoxManufacturer.Items(0)
@@ -507,9 +508,10 @@ Partial Public Class LibraryExplorer
         Try
             If System.IO.File.Exists(filePath) Then
                 Dim reader As New System.Xml.Serialization.XmlSerializer(GetType(TalvaBex.ManufacturersSettings))
-                Dim file As New System.IO.StreamReader(filePath)
-                mvarVESTOnlineDataSettings = CType(reader.Deserialize(file), TalvaBex.ManufacturersSettings)
-                file.Close()
+                Using file As New System.IO.StreamReader(filePath)
+                    mvarVESTOnlineDataSettings = CType(reader.Deserialize(file), TalvaBex.ManufacturersSettings)
+                    file.Close()
+                End Using
             Else
                 mvarVESTOnlineDataSettings = New TalvaBex.ManufacturersSettings()
             End If
