@@ -162,8 +162,8 @@ Partial Public Class LibraryExplorer
     ''' <summary>
     ''' Binds the subsystem search table to DGVSubSystem, sets localized headers with auto-filter
     ''' cells, orders the key column by the search mode and then looks up the linked symbols. Any
-    ''' exception is swallowed, so a failure partway, such as a missing column name, silently skips
-    ''' the remaining steps, including the symbol lookup.
+    ''' exception is shown to the user in a message, and a failure partway, such as a missing column
+    ''' name, skips the remaining steps, including the symbol lookup.
     ''' </summary>
     Private Sub PopulateListWithSubSystemSearchResults(searchby As String, dataComponent As ComponentData)
 
@@ -209,7 +209,7 @@ Partial Public Class LibraryExplorer
             SearchLinkedSymbolForSubSys(searchby)
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, vbCritical, MsgCaption)
         End Try
     End Sub
     ''' <summary>
@@ -235,8 +235,8 @@ Partial Public Class LibraryExplorer
     ''' <summary>
     ''' Rebuilds DGVBaseModels from BaseSearchDataTable. It drops blank columns, sets unit-aware
     ''' headers, orders and sizes the columns, and for manufacturer searches caches the symbol
-    ''' images of the listed models. Errors are swallowed, so a failure leaves the grid partly built
-    ''' and the populate flag False.
+    ''' images of the listed models. Errors are shown to the user in a message; a failure leaves the
+    ''' grid partly built and the populate flag False.
     ''' </summary>
     Private Sub PopulateListWithBaseSearchResults(searchby As String, BaseModel As String, dataComponent As ComponentData, ShowModelFamilyCol As Boolean)
         Dim oUnitCategory As DataTable
@@ -406,6 +406,7 @@ Partial Public Class LibraryExplorer
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message, vbCritical, MsgCaption)
         End Try
     End Sub
 
@@ -493,6 +494,7 @@ Partial Public Class LibraryExplorer
             If LibraryName.Trim <> String.Empty Then
                 GetDatabaseNamebyLibraryName(LibraryName, localdbName, databaseName)
                 scrPath = objCUtility.SymbolLibraryPath & databaseName
+                If oSymbolLibData IsNot Nothing Then oSymbolLibData.Dispose()
                 oSymbolLibData = New SymbolLibraryData(scrPath)
             End If
             If oSymbolLibData IsNot Nothing Then
