@@ -55,13 +55,16 @@ Partial Public Class LibraryExplorer
             ' during this check is ignored, and insertion continues.
             If RbtOEM.Checked Then
                 Dim AccessSql = New ComponentData
-                If Not AccessSql.CheckIfCompTypeExists(SymbolFileName.Split("\"c)(4), OEMApplicationID) Then
-                    MsgBox(resManager.GetString("ComponentType") & " '" & SymbolFileName.Split("\"c)(4) & "' " & resManager.GetString("OEMCompTypeNotExist"), MsgBoxStyle.Exclamation, MsgCaption)
-                    ' Leaves without setting a result, so the caller gets False and the drop
-                    ' handler stops before queuing any command.
-                    Exit Function
-                End If
-                AccessSql.Dispose()
+                Try
+                    If Not AccessSql.CheckIfCompTypeExists(SymbolFileName.Split("\"c)(4), OEMApplicationID) Then
+                        MsgBox(resManager.GetString("ComponentType") & " '" & SymbolFileName.Split("\"c)(4) & "' " & resManager.GetString("OEMCompTypeNotExist"), MsgBoxStyle.Exclamation, MsgCaption)
+                        ' Leaves without setting a result, so the caller gets False and the drop
+                        ' handler stops before queuing any command.
+                        Exit Function
+                    End If
+                Finally
+                    AccessSql.Dispose()
+                End Try
             End If
         Catch ex As Exception
         End Try
@@ -90,9 +93,11 @@ Partial Public Class LibraryExplorer
                         ' Cancelling the picker aborts the whole drop by returning False.
                         If LinkedModelCodePopup.DialogResult = DialogResult.Cancel Then
                             LinkedModelCodePopup.Close()
+                            LinkedModelCodePopup.Dispose()
                             Return False
                         Else
                             SelectedModelCode = ModelCodeReturn
+                            LinkedModelCodePopup.Dispose()
                         End If
                     End If
                 End If
@@ -184,6 +189,7 @@ Partial Public Class LibraryExplorer
                 ' Leaving here returns Nothing instead of an empty table, which
                 ' InsertSearchedSymbol treats the same as having no linked codes.
                 If ModelFamily Is Nothing Then
+                    DataComponent.Dispose()
                     Exit Function
                 End If
                 DrawingSettings = CUtility.ReadData(oActiveDocument)
@@ -235,10 +241,10 @@ Partial Public Class LibraryExplorer
                 End If
             End If
         ElseIf RbtOEM.Checked Then
-            ' For OEM symbols, the component type is the last path segment, and the library name
-            ' is the second-to-last segment without its extension.
-            Dim CompType As String = SymbolName(SymbolName.Length - 1)
-            Dim libraryname As String = IO.Path.GetFileNameWithoutExtension(SymbolName(SymbolName.Length - 2))
+            ' For OEM symbols, the component type is the second-to-last path segment, and the
+            ' library name is the last segment without its extension.
+            Dim CompType As String = SymbolName(SymbolName.Length - 2)
+            Dim libraryname As String = IO.Path.GetFileNameWithoutExtension(SymbolName(SymbolName.Length - 1))
 
             Dim typeIDArray(0) As Integer
             ' The OEM database name comes from the combobox's current index, so results follow
@@ -284,6 +290,7 @@ Partial Public Class LibraryExplorer
                 End If
             End If
         End If
+        DataComponent.Dispose()
         Return FilteredData
     End Function
 
@@ -420,10 +427,9 @@ Partial Public Class LibraryExplorer
                 Dim SearchRecord = 1
                 For y = 0 To fnproperties.Count - 1
                     Dim pSpec As HyDrawSystem.PropertySpec = fnproperties.Item(y)
-                    ' The test is a substring search on the joined list, so any internal name
-                    ' found inside it, such as "Model", is skipped along with the four listed
-                    ' names.
-                    If "ModelCode,BaseModel,Manufaturer,PartNumber".Contains(pSpec.InternalName) = False Then
+                    ' The test matches whole names in the joined list, so only the four listed
+                    ' names are skipped.
+                    If Array.IndexOf("ModelCode,BaseModel,Manufaturer,PartNumber".Split(","c), pSpec.InternalName) < 0 Then
                         If SearchCriteriaSettings.IsContains(pSpec.InternalName) Then
                             Dim SearchString = pSpec.InternalName
                             strsc.Add(SearchString)
