@@ -240,8 +240,8 @@ Partial Public Class LibraryExplorer
             Dim ObjSubsystems As New TalvaBex.Subsystems
 
             ' Any exception from the grid setup or the fill calls, including a null reference, is
-            ' swallowed here. The lists after the failing call stay unfilled, but the panel is
-            ' still shown. The Finally block disposes the three data objects in every case.
+            ' shown in a message here. The lists after the failing call stay unfilled, but the
+            ' panel is still shown. The Finally block disposes the three data objects in every case.
             Try
                 ' The tree-view row height is raised to 24 only when the screen reports exactly
                 ' 144 dots per inch horizontally. At any other DPI, the designer height stays.
@@ -292,7 +292,9 @@ Partial Public Class LibraryExplorer
                 PopulateSubSystemTreeView("Subsystems")
                 PopulateComponentType(True, True)
             Catch ex As NullReferenceException
+                MsgBox(ex.Message)
             Catch ex As Exception
+                MsgBox(ex.Message)
             Finally
                 If ObjVestComponentData IsNot Nothing Then
                     ObjVestComponentData.Dispose()
@@ -461,6 +463,8 @@ Partial Public Class LibraryExplorer
         Else
             oLibraryID = ObjGetLibId.GetLibraryID(ComLibrary.Text)
         End If
+        ObjGetLibId.Dispose()
+        ObjGetLibId = Nothing
         LsSearchedSymbol.LibraryID = oLibraryID
         LSviewMenuSymbol.LibraryID = oLibraryID
         ListViewSusSystem.LibraryID = oLibraryID
@@ -602,10 +606,8 @@ Partial Public Class LibraryExplorer
             Else
                 For i As Integer = 0 To PropList.Count - 1
                     Dim PropSpec As HyDrawSystem.PropertySpec = PropList.Item(i)
-                    ' This is a substring test on the joined text, so besides the four listed
-                    ' names it also skips any internal name contained in that text, such as
-                    ' "Model" or "Number".
-                    If "ModelCode,BaseModel,Manufacturer,PartNumber".Contains(PropSpec.InternalName) = True Then
+                    ' Only whole names are compared, so just the four listed names are skipped.
+                    If Array.IndexOf("ModelCode,BaseModel,Manufacturer,PartNumber".Split(","c), PropSpec.InternalName) >= 0 Then
                         Continue For
                     End If
                     If SearchCriteriaSettings IsNot Nothing Then
