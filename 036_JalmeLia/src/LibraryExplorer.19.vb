@@ -102,11 +102,14 @@ Partial Public Class LibraryExplorer
             If (System.IO.File.Exists(grpSettingsFile)) Then
                 Dim streamReader As System.IO.StreamReader = Nothing
                 streamReader = New System.IO.StreamReader(grpSettingsFile)
-                ' Deserializes the whole file into the ByRef argument, which also hides the field
-                ' of the same name. A missing file yields Nothing, so callers must check for
-                ' Nothing. Any exception is caught silently, which leaves the argument as it was.
-                SearchCriteriaSettings = CType(serializer.Deserialize(streamReader), CalvaTec.SearchCriteria)
-                streamReader.Close()
+                Try
+                    ' Deserializes the whole file into the ByRef argument, which also hides the field
+                    ' of the same name. A missing file yields Nothing, so callers must check for
+                    ' Nothing. Any exception is caught silently, which leaves the argument as it was.
+                    SearchCriteriaSettings = CType(serializer.Deserialize(streamReader), CalvaTec.SearchCriteria)
+                Finally
+                    streamReader.Close()
+                End Try
             Else
                 SearchCriteriaSettings = Nothing
             End If
@@ -300,6 +303,11 @@ Partial Public Class LibraryExplorer
                     FPDataShow.PopulateData(oProps)
                     FPDataShow.ShowDialog(Me)
                 End If
+            End If
+
+            If Not dataComponent Is Nothing Then
+                dataComponent.Dispose()
+                dataComponent = Nothing
             End If
 
         End If
@@ -633,7 +641,7 @@ Partial Public Class LibraryExplorer
             symbolCount = 200
         End If
 
-        Dim NamesOfSymbols As String() = drawingNames.AsEnumerable().Select(Function(row) row.Field(Of String)("SymbolName")).ToArray()
+        Dim NamesOfSymbols As String() = drawingNames.AsEnumerable().Select(Function(row) row.Field(Of String)("SymbolName")).Take(symbolCount).ToArray()
 
         Dim onlineSymbolsDict As Dictionary(Of String, BindingList(Of ImageData))
 
