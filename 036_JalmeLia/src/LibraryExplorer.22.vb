@@ -25,6 +25,7 @@ Partial Public Class LibraryExplorer
                     Dim Component As New ComponentData
                     For i = 0 To BaseSearchDataTable.Rows.Count - 1 Step 1
 
+                        ModifiedSymbolTableTemp = Nothing
                         If SearchBy.Contains("Base") Then
                             ModifiedSymbolTableTemp = Component.GetSymbolNamesFromBaseModel(BaseSearchDataTable.Rows(i)(0))
                         Else
@@ -39,7 +40,7 @@ Partial Public Class LibraryExplorer
                         ' {S1,S2} then {S2,S3} give S1,S2,S3. After the copy, later rowIDs of that
                         ' same table are skipped because their names are already keys. Later
                         ' tables append only names not seen before.
-                        If ModifiedSymbolTableTemp.Rows.Count > 0 Then
+                        If ModifiedSymbolTableTemp IsNot Nothing AndAlso ModifiedSymbolTableTemp.Rows.Count > 0 Then
                             For rowID = 0 To ModifiedSymbolTableTemp.Rows.Count - 1 Step 1
                                 If ModifiedSymbolTable Is Nothing Then
                                     ModifiedSymbolTable = ModifiedSymbolTableTemp.Copy
@@ -149,7 +150,7 @@ Partial Public Class LibraryExplorer
 
                     ' Same merge as in SearchLinkedSymbol: the first non-empty table is copied and
                     ' registered, and later tables only add names that are not already keys.
-                    If ModifiedSymbolTableTemp.Rows.Count > 0 Then
+                    If ModifiedSymbolTableTemp IsNot Nothing AndAlso ModifiedSymbolTableTemp.Rows.Count > 0 Then
                         For rowId = 0 To ModifiedSymbolTableTemp.Rows.Count - 1 Step 1
                             If ModifiedSymbolTable Is Nothing Then
                                 ModifiedSymbolTable = ModifiedSymbolTableTemp.Copy
@@ -203,8 +204,11 @@ Partial Public Class LibraryExplorer
         ' The library is opened for this one query and disposed right away, so no connection is
         ' held between searches.
         Dim SymbolDb As New SymbolLibraryData(SymbolLibraryPath)
-        SymbolsDataTable = SymbolDb.SearchSymbols(CompTypeIDList)
-        SymbolDb.Dispose()
+        Try
+            SymbolsDataTable = SymbolDb.SearchSymbols(CompTypeIDList)
+        Finally
+            SymbolDb.Dispose()
+        End Try
         SymbolDb = Nothing
         lblResultStatus.Visible = False
         If SymbolsDataTable.Rows.Count > 0 Then
@@ -241,7 +245,7 @@ Partial Public Class LibraryExplorer
     ''' </summary>
     Private Sub SearchWithModelCode(ModelCode As String)
         SaveSettings()
-        Dim HelpTextBackup As String = String.Empty
+        Dim HelpTextBackup As String = LblHelp.Text
         Me.chkReplaceByModel.Visible = True
         ' rowsDisplay is reset to 10 on every new search.
         rowsDisplay = 10
@@ -263,8 +267,7 @@ Partial Public Class LibraryExplorer
                         Dim Tempblnvalid As Boolean = False
                         LblHelp.Text = resManager.GetString("ConnectingToCydevikCom")
                         ValidOnlineDataUser = HydrawComponentDataService.ValidateVESTOnlineDataUser(HyDrawLicenceSerialNo, Tempblnvalid, SubscriptionStartDate, SubscriptionExpiryDate, SubscriptionExpired)
-                        ' HelpTextBackup is always String.Empty here, so the help label ends up
-                        ' blank after the connection message.
+                        ' Restores the help text that was shown before the connection message.
                         LblHelp.Text = HelpTextBackup
                         HydrawComponentDataService = Nothing
                         LblHelp.Text = HelpTextBackup
