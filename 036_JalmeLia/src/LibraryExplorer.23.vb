@@ -135,7 +135,7 @@ Partial Public Class LibraryExplorer
                     End If
 
 
-                    If Me.SplitContainerMain.Panel1Collapsed Then Me.PanelAdvSearch.Visible = False
+                    Me.PanelAdvSearch.Visible = False
                     ' FixedPanel.Panel1 keeps the top panel's height when the control is resized.
                     ' Edit mode uses the DPI-adjusted 42 for the splitter, and the browse layout
                     ' uses 25.
