@@ -177,7 +177,7 @@ Partial Public Class LibraryExplorer
     ''' Runs the symbol-library component type search and switches the library view to the filtered
     ''' tree. An empty searchString does nothing at all. Rename and Delete Folder are disabled
     ''' first, because the filtered tree holds no folder to act on. When the search reports no
-    ''' result through ExitYN, it returns before the panes or the help text change. By then the
+    ''' result through ExitYN, it puts the help text back and returns before the panes change. By then the
     ''' search has already cleared the tree.
     ''' </summary>
     Private Sub SearchComponentType(Optional ByRef searchString As String = "")
@@ -191,6 +191,7 @@ Partial Public Class LibraryExplorer
             Dim ExitYN As Boolean
             SearchTreeWithCoponentType(ExitYN, searchString)
             If ExitYN Then
+                LblHelp.Text = LblTemp
                 IsCompTypeTreeSearch = True
                 Cursor.Current = Cursors.Default
                 Exit Sub
@@ -408,7 +409,7 @@ Partial Public Class LibraryExplorer
         If Not OEMPageWComp Is Nothing Then
             Dim DtFiltered As DataRow() = OEMPageWComp.Select()
             If Not PartialCompType.Trim() = String.Empty Then
-                DtFiltered = DtFiltered.Where(Function(row) WildcardSearch(CStr(row("ItemDescription")), PartialCompType)).ToArray()
+                DtFiltered = DtFiltered.Where(Function(row) WildcardSearch(row("ItemDescription").ToString(), PartialCompType)).ToArray()
             End If
             If DtFiltered.Count() = 0 Then
                 DtFiltered = OEMPageWComp.Select()
@@ -600,7 +601,7 @@ Partial Public Class LibraryExplorer
             PopulateSearchTreeView(newDt, True)
 
         ElseIf dtMenu.Rows.Count = 0 Then
-            SearchAndNavigatorCompType.Focus()
+            SearchAndNavigatorSubsystem.Focus()
             TreeViewSubSystem.Nodes.Clear()
             ExitYN = True
             Exit Sub
@@ -629,6 +630,7 @@ Partial Public Class LibraryExplorer
             Dim nodeLeft As Integer = rect.Left
             Dim p As New SolidBrush(Color.LightSkyBlue)
             e.Graphics.FillRectangle(p, rect)
+            p.Dispose()
 
             rect.X = rect.X - CUtility.ChangeDimValueAccordingToDPI(35, Me)
         End If
@@ -652,6 +654,7 @@ Partial Public Class LibraryExplorer
                 Dim grx As Graphics = Graphics.FromImage(folderImage)
                 Dim hdcnn As IntPtr = grx.GetHdc()
                 grx.ReleaseHdc()
+                grx.Dispose()
 
                 e.Graphics.DrawImage(folderImage, minusBoxLocation)
 
@@ -668,6 +671,7 @@ Partial Public Class LibraryExplorer
                 grx = Graphics.FromImage(cTreeNodeImage)
                 hdcnn = grx.GetHdc()
                 grx.ReleaseHdc()
+                grx.Dispose()
 
                 e.Graphics.DrawImage(cTreeNodeImage, folderLocation)
 
