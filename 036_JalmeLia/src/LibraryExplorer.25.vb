@@ -163,8 +163,8 @@ Partial Public Class LibraryExplorer
     ''' <summary>
     ''' A single left click on a folder with children only toggles it open or shut. A click on a
     ''' leaf loads that folder's symbols into the list view and swaps the split container to the
-    ''' list panel. Any exception raised on the way ends the handler through the empty Catch,
-    ''' leaving whatever was already changed.
+    ''' list panel. Any exception raised on the way ends the handler through the Catch, which
+    ''' shows its message, leaving whatever was already changed.
     ''' </summary>
     Private Sub TreeViewSubSystem_NodeMouseClick(sender As Object, e As TreeNodeMouseClickEventArgs) Handles TreeViewSubSystem.NodeMouseClick
         Try
@@ -196,7 +196,7 @@ Partial Public Class LibraryExplorer
                     End If
                     mvrSubsystemFolderID = e.Node.Tag
                     ' The Tag must convert to a Short, which means a value from -32768 to 32767.
-                    ' Anything outside that range raises an overflow, which the Catch swallows, so
+                    ' Anything outside that range raises an overflow, which the Catch reports, so
                     ' the list is not filled.
                     PopulateImagesWithDisplayOrderInSubSys(CShort(e.Node.Tag), tempTable, False, "")
                     ' Collapsing Panel1 and expanding Panel2 leaves only the symbol list visible
@@ -216,8 +216,8 @@ Partial Public Class LibraryExplorer
                 SetMoveUpMoveDownButtonStateSubsys(e.Node)
             End If
 
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, resManager.GetString("LibraryExplorer"))
         End Try
     End Sub
 
@@ -409,9 +409,9 @@ Partial Public Class LibraryExplorer
             Dim ColLeft As New Point(150, 15)
             For i As Integer = 0 To PropertiesInsertSymbol.Count - 1
                 Dim oPropSpec As HyDrawSystem.PropertySpec = PropertiesInsertSymbol.Item(i)
-                ' This is a substring test against the comma-joined list, so any internal name
-                ' found inside that text is excluded from the dynamic rows.
-                If "ModelCode,BaseModel,Manufacturer,PartNumber".Contains(oPropSpec.InternalName) Then
+                ' This is an exact match against the entries of the comma-joined list, so only
+                ' those internal names are excluded from the dynamic rows.
+                If Array.IndexOf("ModelCode,BaseModel,Manufacturer,PartNumber".Split(","c), oPropSpec.InternalName) >= 0 Then
                     Continue For
                 End If
                 If Not SearchCriteriaSettings Is Nothing Then
@@ -725,7 +725,7 @@ Partial Public Class LibraryExplorer
         ' Check for the ALT key + DownArrow and if it is being 
         ' held down and the DownArrow key is pressed, show the drop-down list.
         If e.Alt AndAlso (e.KeyCode = Keys.Down OrElse
-            e.KeyCode = Keys.Up) Then
+            e.KeyCode = Keys.Up) AndAlso DGVSubSystem.CurrentCell IsNot Nothing Then
             Dim header As VESTDataGridViewAutoFilter.DataGridViewAutoFilterColumnHeaderCell = TryCast(DGVSubSystem.CurrentCell.OwningColumn.HeaderCell, VESTDataGridViewAutoFilter.DataGridViewAutoFilterColumnHeaderCell)
             If header IsNot Nothing Then
                 header.ShowDropDownList()
