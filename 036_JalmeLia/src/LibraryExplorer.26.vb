@@ -258,8 +258,11 @@ Partial Public Class LibraryExplorer
                 HyDrawSubSysListViewSearch.ClearDisplayedItems()
             End If
         Catch ex As System.Exception
+            Dim mHyDrawException As HyDrawCAD_Exception.HyDrawException = New HyDrawCAD_Exception.HyDrawException
+            mHyDrawException.ShowHyDrawMessage(ex.Message)
+            mHyDrawException = Nothing
         Finally
-            ' Any exception in the display step is swallowed. HyDrawGenData is still disposed
+            ' Any exception in the display step is shown to the user. HyDrawGenData is still disposed
             ' here.
             mHyDrawGenData?.Dispose()
             mHyDrawGenData = Nothing
@@ -352,6 +355,7 @@ Partial Public Class LibraryExplorer
                 Try
                     DisplyOrder = menuDataTable.Rows(i).Item("DisplayOrder")
                 Catch ex As InvalidCastException
+                    DisplyOrder = 0
                 End Try
                 If DisplyOrder = 0 Then
                     oDrawingData.AddDrawingData(menuDataTable.Rows(i).Item("DrawingName"), menuDataTable.Rows(i).Item("Path"), 0)
@@ -408,6 +412,9 @@ Partial Public Class LibraryExplorer
             ' Recorded only after the list has been displayed or cleared without an exception.
             mvrSubsystemFolderID = NodeID
         Catch ex As System.Exception
+            Dim mHyDrawException As HyDrawCAD_Exception.HyDrawException = New HyDrawCAD_Exception.HyDrawException
+            mHyDrawException.ShowHyDrawMessage(ex.Message)
+            mHyDrawException = Nothing
         Finally
             mHyDrawGenData?.Dispose()
             mHyDrawGenData = Nothing
@@ -615,6 +622,9 @@ Partial Public Class LibraryExplorer
             LblHelp.Text = Searchtext
         End If
 
+        If srcDataTable IsNot Nothing Then
+            NoofItemsFound = srcDataTable.Rows.Count
+        End If
         If NoofItemsFound > 200 Then
             Dim mHyDrawException As HyDrawCAD_Exception.HyDrawException = New HyDrawCAD_Exception.HyDrawException
             mHyDrawException.ShowHyDrawMessage(resManager.GetString("ThereAre") & NoofItemsFound & " " & resManager.GetString("ItemsMatchingToSearchCriteriaFirst200ItemsAreDisplayed"))
