@@ -44,6 +44,7 @@ Partial Public Class LibraryExplorer
                 Dim odbNmae As String = GetDatabaseNamebyLibraryName(LibraryCategory, DBPath, LibraryName)
                 LibraryName = "\MenuData\" & odbNmae
                 SubSysPath = oUtility.SubSystemDataPath & LibraryName
+                If ObjSubSyss IsNot Nothing Then ObjSubSyss.Dispose()
                 ObjSubSyss = New SymbolLibraryData(SubSysPath)
             End If
 
@@ -122,6 +123,7 @@ Partial Public Class LibraryExplorer
             HyDrawSubSysListViewSearch.DisplaySymbols(oUtility.SubSystemDataPath, DrawingNameArray, False, "", False, Nothing)
             LblHelp.Text = InsertStatusMsg
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, FPtMsgCaption)
         Finally
 
         End Try
@@ -246,11 +248,11 @@ Partial Public Class LibraryExplorer
                 ' ObjId with the new object.
                 If clearSymbol Then
                     If ObjSymbolInsert.InsertExplodedSymbol(ObjId, Path, False) = False Then
-
+                        Exit Sub
                     End If
                 Else
                     If ObjSymbolInsert.InsertSymbol(ObjId, Path, False) = False Then
-
+                        Exit Sub
                     End If
                 End If
 
@@ -273,7 +275,8 @@ Partial Public Class LibraryExplorer
             End Using
 
         Catch ex As AutoCAD.Runtime.Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, FPtMsgCaption)
+            Exit Sub
         End Try
 
         ' Runs outside the insertion transaction. Only for block insertions, it updates child
@@ -333,9 +336,10 @@ Partial Public Class LibraryExplorer
     Sub TempBalloon(ByVal SymbID As ObjectId)
 
         Try
-            Dim trans As Autodesk.AutoCAD.DatabaseServices.Transaction = oActiveDocument.Database.TransactionManager.StartTransaction()
-            Dim vsnBlkRef As BlockReference = DirectCast(trans.GetObject(SymbID, OpenMode.ForWrite), BlockReference)
-            trans.Commit()
+            Using trans As Autodesk.AutoCAD.DatabaseServices.Transaction = oActiveDocument.Database.TransactionManager.StartTransaction()
+                Dim vsnBlkRef As BlockReference = DirectCast(trans.GetObject(SymbID, OpenMode.ForWrite), BlockReference)
+                trans.Commit()
+            End Using
         Catch exx As AutoCAD.Runtime.Exception
         End Try
 
