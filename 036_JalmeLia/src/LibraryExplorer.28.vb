@@ -35,6 +35,7 @@ Partial Public Class LibraryExplorer
         If RetIsStack = True Then
             Dim oblkRef As BlockReference = oTrans.GetObject(ReplaceSymbolObjectId, OpenMode.ForRead)
             RetResultbuffer = oblkRef.GetXDataForApplication(oStackData)
+            If RetResultbuffer IsNot Nothing Then RetResultbuffer.Dispose()
 
 
             ' The XData is transferred before any geometry moves: the old symbol is removed from
@@ -98,6 +99,7 @@ Partial Public Class LibraryExplorer
                         CountRotation = oT.Value
                     End If
                 Next
+                oFlipAndRotRef.Dispose()
             End If
 
 
