@@ -205,9 +205,9 @@ Partial Public Class LibraryExplorer
                 BtnEditMode.Enabled = False
             End If
 
-            ' Runs after the block above. When IsOpenINBE is false and a visible MC option is
-            ' unchecked, the button ends enabled even if IsOpen disabled it.
-            If Not PublicModule.IsOpenINBE() And (Not RbtMC.Checked AndAlso RbtMC.Visible) Then
+            ' Runs after the block above. When nothing is open, IsOpenINBE is false and a visible
+            ' MC option is unchecked, the button ends enabled.
+            If Not IsOpen AndAlso Not PublicModule.IsOpenINBE() And (Not RbtMC.Checked AndAlso RbtMC.Visible) Then
                 If Me.PanelEditControls.Visible Then
                     ExpandedEditModeComponent(True, False)
                     ExpandedEditPort(True)
@@ -484,6 +484,7 @@ Partial Public Class LibraryExplorer
     ''' </summary>
     Private Sub TreeViewComponent_DragDrop(sender As Object, e As DragEventArgs) Handles TreeViewComponent.DragDrop
 
+        Dim objSymbollib As SymbolLibraryData = Nothing
         Try
 
             If RbtLocalDB.Checked Then
@@ -509,7 +510,7 @@ Partial Public Class LibraryExplorer
                 Dim newParentFolder As String = String.Empty
                 ' Resolves the local database name that SymbolLibraryData opens.
                 GetDatabaseNamebyLibraryName(SelectedLibraryName, DatasourceName, DatabaseName)
-                Dim objSymbollib As New SymbolLibraryData(DatabaseName)
+                objSymbollib = New SymbolLibraryData(DatabaseName)
                 If obj IsNot Nothing Then
                     ' Dropping onto the folder already shown is ignored. Otherwise the symbol is
                     ' reassigned by its file name without path or extension, then removed from the
@@ -534,14 +535,15 @@ Partial Public Class LibraryExplorer
                                 itemnode.Nodes.Add(draggedNode)
                                 objSymbollib.ChangeParentFolder(SelectedParentFolderTag, draggedNode.Tag)
                             Else
-                                ' Refuses a drop onto one of the dragged folder's direct children
-                                ' by comparing the target's parent tag with the dragged tag.
-                                If itemnode.Parent.Tag.ToString.Trim <> draggedNode.Tag.ToString.Trim() Then
+                                ' Refuses a drop onto any folder inside the dragged folder's
+                                ' subtree.
+                                If Not IsNodeInSubtree(itemnode, draggedNode) Then
                                     draggedNode.Remove()
                                     itemnode.Nodes.Add(draggedNode)
                                     objSymbollib.ChangeParentFolder(SelectedParentFolderTag, draggedNode.Tag)
                                 Else
                                     MsgBox(resManager.GetString("ParentFolderCanNotMoveToItsOwnChildFolder"), MsgBoxStyle.Information, MsgCaption)
+                                    objSymbollib.Dispose()
                                     objSymbollib = Nothing
                                     ' Clears the drop highlight before returning.
                                     DragSelectedNode.ImageIndex = 0
@@ -559,7 +561,10 @@ Partial Public Class LibraryExplorer
 
             End If
         Catch ex As Exception
-
+            If objSymbollib IsNot Nothing Then
+                objSymbollib.Dispose()
+                objSymbollib = Nothing
+            End If
         End Try
     End Sub
     Private Sub TreeViewComponent_DragEnter(sender As Object, e As DragEventArgs) Handles TreeViewComponent.DragEnter
@@ -596,6 +601,14 @@ Partial Public Class LibraryExplorer
         TreeViewComponent.DoDragDrop(e.Item, DragDropEffects.Move)
 
     End Sub
+    Private Shared Function IsNodeInSubtree(node As TreeNode, root As TreeNode) As Boolean
+        Dim current As TreeNode = node
+        While current IsNot Nothing
+            If current Is root Then Return True
+            current = current.Parent
+        End While
+        Return False
+    End Function
 #End Region
 #Region "Component Element"
     ''' <summary>
