@@ -317,9 +317,9 @@ Partial Public Class LibraryExplorer
                 ContextMenuListViewMenu.Items(0).Enabled = False ' Add Base
                 ContextMenuListViewMenu.Items(1).Enabled = True ' Edit Base
                 If rbLocalComponentData.Checked Then
-                    ' ModelCode is taken from the grid's current row, and Open is enabled only
-                    ' when IsCatalogPresent finds that code.
-                    Dim nIndex = DGVBaseModels.CurrentRow.Index
+                    ' ModelCode is taken from the right-clicked row (the current row for a header),
+                    ' and Open is enabled only when IsCatalogPresent finds that code.
+                    Dim nIndex = If(e.RowIndex >= 0, e.RowIndex, DGVBaseModels.CurrentRow.Index)
                     ' Without a ModelCode column, Open keeps whatever enabled state it had before.
                     If DGVBaseModels.Columns.Contains("ModelCode") Then
                         Dim ansIndex = DGVBaseModels.Columns("ModelCode").Index
@@ -511,6 +511,10 @@ Partial Public Class LibraryExplorer
     ''' data, or anything else for OEM when the service is up.
     ''' </summary>
     Private Sub BackgroundWorker1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(Sub() BackgroundWorker1_DoWork(sender, e)))
+            Return
+        End If
         FPTComponentsFetched = False
         ' update radiobutton oem text
         RbtOEM.Text = resManager.GetString("OEMCertified")
@@ -546,7 +550,8 @@ Partial Public Class LibraryExplorer
     ''' </summary>
     Private Sub BgBringCompTypeTable_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BgBringCompTypeTable.DoWork
         If OEMLibList.ServiceNotAvailable = False Then
-            OEMPageWComp = hydrawOEMServices.GetPagedataWithComptypeOEM(OEMLibList.GetOEMDatabaseName(ComLibrary.SelectedIndex), OEMLibList.GetOEMSymbolData(ComLibrary.SelectedIndex))
+            Dim libIndex As Integer = CInt(Me.Invoke(New Func(Of Integer)(Function() ComLibrary.SelectedIndex)))
+            OEMPageWComp = hydrawOEMServices.GetPagedataWithComptypeOEM(OEMLibList.GetOEMDatabaseName(libIndex), OEMLibList.GetOEMSymbolData(libIndex))
         End If
     End Sub
 
