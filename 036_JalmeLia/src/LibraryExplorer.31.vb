@@ -59,8 +59,10 @@ Partial Public Class LibraryExplorer
             End If
 
             ' The Cut menu item gives mode 1 and any other sender gives 0; this is set before the
-            ' selection check, so even an empty selection changes the mode.
-            cutSymbol = If(sender.Equals(LSviewMenuSymbol.CutSymbolToolStripMenuItem), 1, 0)
+            ' selection check, so an empty selection changes the mode only for copy.
+            If selectedItemsCount > 0 OrElse Not sender.Equals(LSviewMenuSymbol.CutSymbolToolStripMenuItem) Then
+                cutSymbol = If(sender.Equals(LSviewMenuSymbol.CutSymbolToolStripMenuItem), 1, 0)
+            End If
             curNodeId = TreeViewComponent.SelectedNode.Tag
 
             If (Not LSviewMenuSymbol.ListViewExplorer.SelectedItems Is Nothing) AndAlso (selectedItemsCount > 0) Then
@@ -84,36 +86,39 @@ Partial Public Class LibraryExplorer
                 If (cutSymbol = 1) Then
                     ' BeginUpdate/EndUpdate batch the thumbnail swaps into one repaint.
                     LSviewMenuSymbol.ListViewExplorer.BeginUpdate()
-                    LSviewMenuSymbol.ListViewExplorer.LargeImageList.ColorDepth = ColorDepth.Depth32Bit
-                    For Each oLvile As ListViewItem In LSviewMenuSymbol.ListViewExplorer.SelectedItems
-                        Dim bmptest As Bitmap
-                        Dim imgIndx As Int32 = oLvile.ImageIndex
+                    Try
+                        LSviewMenuSymbol.ListViewExplorer.LargeImageList.ColorDepth = ColorDepth.Depth32Bit
+                        For Each oLvile As ListViewItem In LSviewMenuSymbol.ListViewExplorer.SelectedItems
+                            Dim bmptest As Bitmap
+                            Dim imgIndx As Int32 = oLvile.ImageIndex
 
-                        bmptest = CType(LSviewMenuSymbol.ListViewExplorer.LargeImageList.Images(imgIndx), Bitmap)
-                        itemIndxNImage.Add(imgIndx, bmptest)
-                        ' The untouched bitmap stays in itemIndxNImage while a clone tinted with
-                        ' ControlLight replaces it in the image list, which makes cut items look
-                        ' greyed.
-                        LSviewMenuSymbol.ListViewExplorer.LargeImageList.Images(imgIndx) = changeSymbolColor(CType(bmptest.Clone(), Bitmap), SystemColors.ControlLight)
+                            bmptest = CType(LSviewMenuSymbol.ListViewExplorer.LargeImageList.Images(imgIndx), Bitmap)
+                            itemIndxNImage.Add(imgIndx, bmptest)
+                            ' The untouched bitmap stays in itemIndxNImage while a clone tinted with
+                            ' ControlLight replaces it in the image list, which makes cut items look
+                            ' greyed.
+                            LSviewMenuSymbol.ListViewExplorer.LargeImageList.Images(imgIndx) = changeSymbolColor(CType(bmptest.Clone(), Bitmap), SystemColors.ControlLight)
 
-                        ' The drawing name is the preview file name without extension; library
-                        ' rows and model links are keyed by it.
-                        Dim filename As String = LSviewMenuSymbol.GetSymbolImagePath(oLvile.Tag.ToString)
-                        Dim dwgname As String = Path.GetFileNameWithoutExtension(filename)
+                            ' The drawing name is the preview file name without extension; library
+                            ' rows and model links are keyed by it.
+                            Dim filename As String = LSviewMenuSymbol.GetSymbolImagePath(oLvile.Tag.ToString)
+                            Dim dwgname As String = Path.GetFileNameWithoutExtension(filename)
 
-                        ' Model links are captured now so paste can re-link the same model codes
-                        ' to a new copy.
-                        Dim dt1 As DataTable = DataComponent.GetModelDataLinkedToSymbol(dwgname, CInt(libID))
+                            ' Model links are captured now so paste can re-link the same model codes
+                            ' to a new copy.
+                            Dim dt1 As DataTable = DataComponent.GetModelDataLinkedToSymbol(dwgname, CInt(libID))
 
-                        dwgsList.Add(dwgname)
-                        SymbolDictionry.Add(filename, False)
+                            dwgsList.Add(dwgname)
+                            SymbolDictionry.Add(filename, False)
 
-                        copiedSymbolsGif.Add(filename, dt1)
-                    Next
-                    ' The selection is cleared after a cut so the greyed items are not left
-                    ' highlighted.
-                    LSviewMenuSymbol.ListViewExplorer.SelectedItems.Clear()
-                    LSviewMenuSymbol.ListViewExplorer.EndUpdate()
+                            copiedSymbolsGif.Add(filename, dt1)
+                        Next
+                        ' The selection is cleared after a cut so the greyed items are not left
+                        ' highlighted.
+                        LSviewMenuSymbol.ListViewExplorer.SelectedItems.Clear()
+                    Finally
+                        LSviewMenuSymbol.ListViewExplorer.EndUpdate()
+                    End Try
                 Else
                     ' Copy fills the same collections but leaves the thumbnails alone.
                     For Each oLvile As ListViewItem In LSviewMenuSymbol.ListViewExplorer.SelectedItems
@@ -479,17 +484,17 @@ Partial Public Class LibraryExplorer
                 ' arrFoundRows(0) throws if the anchor's drawing has no row in the page table.
                 arrFoundRows = menuDataTable1.Select("DrawingName = '" & LiStview.GetSymbolName(selectedItem.Tag.ToString) & "'")
 
-                ' Example: anchor DisplayOrder 5 gives 4 with idx at the anchor, so the anchor
+                ' Example: anchor DisplayOrder 5 gives 5 with idx at the anchor, so the anchor
                 ' itself is shifted; in the right half it becomes 6 with idx one past the anchor.
                 If Not String.IsNullOrWhiteSpace(arrFoundRows(0)("DisplayOrder").ToString) Then
-                    newDispOrder = CInt(arrFoundRows(0)("DisplayOrder").ToString) - 1
+                    newDispOrder = CInt(arrFoundRows(0)("DisplayOrder").ToString)
                 Else
                     newDispOrder = selectedItem.Index
                 End If
                 idx = selectedItem.Index
 
                 If (pt1.X >= selectedItem.Position.X + (itmlcnBnds.Width / 2)) Then
-                    newDispOrder = newDispOrder + 2
+                    newDispOrder = newDispOrder + 1
                     idx = idx + 1
                 End If
 
@@ -530,7 +535,7 @@ Partial Public Class LibraryExplorer
                     Else
                         ' Otherwise the paste goes just before the last item, which is the only
                         ' one shifted.
-                        newDispOrder = ldispOrder - 1
+                        newDispOrder = ldispOrder
                         idx = btm
                     End If
                 Else
@@ -638,32 +643,35 @@ Partial Public Class LibraryExplorer
 
                 If (cutSymbolsubsys = 1) Then
                     ListViewSusSystem.ListViewExplorer.BeginUpdate()
-                    For Each oLvile As ListViewItem In ListViewSusSystem.ListViewExplorer.SelectedItems
-                        Dim bmptest As Bitmap
-                        Dim imgIndx As Int32 = oLvile.ImageIndex
-                        bmptest = CType(ListViewSusSystem.ListViewExplorer.LargeImageList.Images(imgIndx), Bitmap)
-                        itemIndxNImagesubsys.Add(imgIndx, bmptest)
+                    Try
+                        For Each oLvile As ListViewItem In ListViewSusSystem.ListViewExplorer.SelectedItems
+                            Dim bmptest As Bitmap
+                            Dim imgIndx As Int32 = oLvile.ImageIndex
+                            bmptest = CType(ListViewSusSystem.ListViewExplorer.LargeImageList.Images(imgIndx), Bitmap)
+                            itemIndxNImagesubsys.Add(imgIndx, bmptest)
 
-                        ' The original bitmap stays in itemIndxNImagesubsys while a tinted clone
-                        ' greys the thumbnail.
-                        ListViewSusSystem.ListViewExplorer.LargeImageList.Images(imgIndx) = changeSymbolColor(CType(bmptest.Clone(), Bitmap), SystemColors.ControlLight)
-
-
-                        Dim filename As String = ListViewSusSystem.GetSymbolImagePath(oLvile.Tag.ToString)
-                        Dim dwgname As String = Path.GetFileNameWithoutExtension(filename)
+                            ' The original bitmap stays in itemIndxNImagesubsys while a tinted clone
+                            ' greys the thumbnail.
+                            ListViewSusSystem.ListViewExplorer.LargeImageList.Images(imgIndx) = changeSymbolColor(CType(bmptest.Clone(), Bitmap), SystemColors.ControlLight)
 
 
-                        ' CInt throws if the looked-up id is not numeric; the catch disables the
-                        ' subsystem Paste item.
-                        Dim dt1 As DataTable = DataComponent.GetModelDataLinkedToSymbol(dwgname, CInt(LibID))
+                            Dim filename As String = ListViewSusSystem.GetSymbolImagePath(oLvile.Tag.ToString)
+                            Dim dwgname As String = Path.GetFileNameWithoutExtension(filename)
 
-                        dwgsListsubsys.Add(dwgname)
-                        SymbolDictionrysubsys.Add(filename, False)
 
-                        copiedSymbolsGifsubsys.Add(filename, dt1)
-                    Next
-                    ListViewSusSystem.ListViewExplorer.SelectedItems.Clear()
-                    ListViewSusSystem.ListViewExplorer.EndUpdate()
+                            ' CInt throws if the looked-up id is not numeric; the catch disables the
+                            ' subsystem Paste item.
+                            Dim dt1 As DataTable = DataComponent.GetModelDataLinkedToSymbol(dwgname, CInt(LibID))
+
+                            dwgsListsubsys.Add(dwgname)
+                            SymbolDictionrysubsys.Add(filename, False)
+
+                            copiedSymbolsGifsubsys.Add(filename, dt1)
+                        Next
+                        ListViewSusSystem.ListViewExplorer.SelectedItems.Clear()
+                    Finally
+                        ListViewSusSystem.ListViewExplorer.EndUpdate()
+                    End Try
                 Else
                     For Each oLvile As ListViewItem In ListViewSusSystem.ListViewExplorer.SelectedItems
 
@@ -711,6 +719,14 @@ Partial Public Class LibraryExplorer
             ListViewSusSystem.PasteSubSysToolStripMenuItem.Enabled = True
 
         Catch ex As Exception
+            If (Not DataComponent Is Nothing) Then
+                DataComponent.Dispose()
+                DataComponent = Nothing
+            End If
+            If (Not HydGenData Is Nothing) Then
+                HydGenData.Dispose()
+                HydGenData = Nothing
+            End If
             ListViewSusSystem.PasteSubSysToolStripMenuItem.Enabled = False
         Finally
             ListViewSusSystem.ListViewExplorer.Focus()
