@@ -256,8 +256,8 @@ Partial Public Class SymbolProperty
             If Not ParentSymbol Is Nothing Then
                 ' Applied only on the attribute fallback path, since frame entities are already
                 ' measured where they stand.
-                OtherBalloonFrameEntityMaxPt = AccryIDAttrib.GeometricExtents.MaxPoint.TransformBy(ParentSymbol.BlockTransform)
-                OtherBalloonFrameEntityMinPt = AccryIDAttrib.GeometricExtents.MinPoint.TransformBy(ParentSymbol.BlockTransform)
+                OtherBalloonFrameEntityMaxPt = OtherBalloonFrameEntityMaxPt.TransformBy(ParentSymbol.BlockTransform)
+                OtherBalloonFrameEntityMinPt = OtherBalloonFrameEntityMinPt.TransformBy(ParentSymbol.BlockTransform)
             End If
 
         End If
