@@ -240,4 +240,22 @@ Public Class CommandTests
             oHost.Stop()
         End Try
     End Sub
+
+    ''' <summary>An accessory of an envelope drawn left of the origin, whose item number lies at a negative X, gets its balloon.</summary>
+    <Fact>
+    Public Sub AnEnvelopeLeftOfTheOriginGetsItsAccessoryBalloon()
+        Dim oDoc As Document = Run("Env" & vbLf & "-10,-5" & vbLf & "-4,-1" & vbLf)
+        Dim oSymbols As New ObvaRia.SymbolProperty(oDoc), oEnvelope As Polyline
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            oEnvelope = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForWrite)).OfType(Of Polyline)().Single(Function(p) p.GetXDataForApplication("VESTHyDrawEnv") IsNot Nothing)
+            oSymbols.AddEnvelopeDisplayTextHandle(oEnvelope, "AccessoryID0", oSymbols.AddEnvelopeAccessoryItemIDText(tr, oEnvelope, 0, "F-1", 0.1, True))
+            tr.Commit()
+        End Using
+        oSymbols.DrawEnvelopeAccssryBalloon(oEnvelope.ObjectId, "AccessoryID0", HyDrawCAD2024_Utility.Settings.EnumBalloonType.kCircle)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oTags As Collection = Nothing
+            oSymbols.GetSymbolBalloonIDs(tr, oEnvelope.Handle, oTags, False)
+            Assert.Contains("AccessoryID0", oTags.Cast(Of String)())
+        End Using
+    End Sub
 End Class
