@@ -257,7 +257,7 @@ Partial Public Class SymbolProperty
                 Dim rb As New ResultBuffer
                 rb.Add(New TypedValue(1001, "EnvelopeData"))
 
-                rb.Add(New TypedValue(1000, newHandle.Value))
+                rb.Add(New TypedValue(1000, newHandle.Value.ToString()))
                 rb.Add(New TypedValue(1040, CDbl(oPosition)))
                 rb.Add(New TypedValue(1041, If(AlignMiddle, 1.0, 0.0)))
 
