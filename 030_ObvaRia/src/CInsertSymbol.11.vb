@@ -496,9 +496,9 @@ err:
             ' The RegApp check below reads that first item.
             Dim oResultBuffer As New ResultBuffer
             oResultBuffer.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataRegAppName, "EnvelopeData"))
-            oResultBuffer.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataAsciiString, oEnvelopeID.Handle.Value))
-            oResultBuffer.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataReal, Positon))
-            oResultBuffer.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataDist, PortAlignment))
+            oResultBuffer.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataAsciiString, oEnvelopeID.Handle.Value.ToString()))
+            oResultBuffer.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataReal, CDbl(Positon)))
+            oResultBuffer.Add(New TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataDist, If(PortAlignment, 1.0, 0.0)))
 
             ' AutoCAD rejects xdata for an app name missing from the RegApp table, so the name is
             ' added here the first time.
