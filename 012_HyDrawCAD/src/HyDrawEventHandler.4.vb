@@ -491,7 +491,7 @@ Partial Public Class HyDrawEventHandler
                     buffer.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, "EnvelopeData"))
                     buffer.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, olEnvelope.Handle.Value.ToString()))
                     buffer.Add(New TypedValue(DxfCode.ExtendedDataReal, PortLocation))
-                    buffer.Add(New TypedValue(DxfCode.ExtendedDataDist, True))
+                    buffer.Add(New TypedValue(DxfCode.ExtendedDataDist, 1.0))
                     ' Assigning XData with the EnvelopeData application name replaces that
                     ' application's earlier data on the port.
                     Portref.XData = buffer
