@@ -1062,9 +1062,9 @@ Public Class InsertOrificeDisk
             ' flag (1041), rotation (1042); GetPortAlignment and GetEnvelopeHandle read the first
             ' two back.
             oResultBuffer.Add(New TypedValue(1001, "EnvelopeData"))
-            oResultBuffer.Add(New TypedValue(1000, CType(SelectedLineHandle.Value, System.Object)))
+            oResultBuffer.Add(New TypedValue(1000, SelectedLineHandle.Value.ToString()))
             oResultBuffer.Add(New TypedValue(1040, PortAlignmentWithEnvelope))
-            oResultBuffer.Add(New TypedValue(1041, IsAttachedtoEnvelop))
+            oResultBuffer.Add(New TypedValue(1041, If(IsAttachedtoEnvelop, 1.0, 0.0)))
             oResultBuffer.Add(New TypedValue(1042, Rotation))
 
             Dim rt As RegAppTable = oActiveDocument.Database.RegAppTableId.GetObject(OpenMode.ForWrite)
