@@ -197,7 +197,7 @@ Partial Public Class SymbolProperty
             ' Only the first child of each accessory entry is checked for being the ModelData
             ' element.
             For Each xn As System.Xml.XmlNode In oXMLDoc.ChildNodes.Item(0).ChildNodes
-                If xn.ChildNodes(0).Name.ToUpperInvariant = strModelData.ToUpperInvariant Then
+                If xn.ChildNodes.Count > 0 AndAlso xn.ChildNodes(0).Name.ToUpperInvariant = strModelData.ToUpperInvariant Then
                     For Each oChildNode As Xml.XmlNode In xn.ChildNodes(0).ChildNodes
                         Try
                             ' DataType is read as a Double. A node without it throws and is
