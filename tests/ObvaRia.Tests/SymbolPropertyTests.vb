@@ -51,4 +51,30 @@ Public Class SymbolPropertyTests
         Assert.False(oSymbols.IsValidSymbol(oConnection.ObjectId))
         Assert.False(oSymbols.IsPortSymbol(oConnection.ObjectId))
     End Sub
+
+    <Fact>
+    Public Sub GetItemIDOnlyLeavesABareNumberWhole()
+        ' A subsystem in assembly "A12" whose label shows only its number, as when assembly IDs are hidden.
+        Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
+        Dim oParent As New BlockReference(New Point3d(0, 0, 0), oDoc.Database.BlockTableId)
+        Add(oDoc, oParent, HyDrawXData("SubSystem"))
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oItemID As New AttributeReference With {.Tag = "ITEM#", .TextString = "7"}
+            oParent.UpgradeOpen()
+            oParent.AttributeCollection.AppendAttribute(oItemID)
+            tr.AddNewlyCreatedDBObject(oItemID, True)
+            oParent.CreateExtensionDictionary()
+            Dim Record As String = "<Component><InternalProperties><Property InternalName=""AssemblyID"" Value=""A12"" /></InternalProperties></Component>"
+            Dim oRecord As New Xrecord With {.Data = New ResultBuffer(New TypedValue(1001, "VESTHyDraw"), New TypedValue(1004, System.Text.Encoding.UTF8.GetBytes(Record)))}
+            CType(tr.GetObject(oParent.ExtensionDictionary, OpenMode.ForWrite), DBDictionary).SetAt("VESTHyDraw", oRecord)
+            tr.AddNewlyCreatedDBObject(oRecord, True)
+            tr.Commit()
+        End Using
+        Dim oSymbols As New SymbolProperty(oDoc)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.Equal("A12", oSymbols.GetAssemblyID(oParent))
+            Assert.Equal("7", oSymbols.GetItemIDOnly(oParent, tr))
+            tr.Commit()
+        End Using
+    End Sub
 End Class
