@@ -77,4 +77,31 @@ Public Class SymbolPropertyTests
             tr.Commit()
         End Using
     End Sub
+
+    ''' <summary>Writes the same display text twice, as the display-format dialog and the refresh do, on a valve
+    ''' whose block holds a line and no ITEM# definition: the block gains one definition and the valve one label.</summary>
+    <Fact>
+    Public Sub DisplayTextWrittenTwiceAddsOneDefinitionToTheBlock()
+        Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
+        Dim oValveDef As New BlockTableRecord With {.Name = "Valve"}
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            CType(tr.GetObject(oDoc.Database.BlockTableId, OpenMode.ForWrite), BlockTable).Add(oValveDef)
+            tr.AddNewlyCreatedDBObject(oValveDef, True)
+            Dim oOutline As New Line(New Point3d(-5, -5, 0), New Point3d(5, 5, 0))
+            oValveDef.AppendEntity(oOutline)
+            tr.AddNewlyCreatedDBObject(oOutline, True)
+            tr.Commit()
+        End Using
+        Dim oValve As Entity = Add(oDoc, New BlockReference(New Point3d(0, 0, 0), oValveDef.ObjectId), HyDrawXData("Valve"))
+        Dim oSymbols As New SymbolProperty(oDoc)
+        oSymbols.AddDisplayPropertyTextEntity(oValve.ObjectId, "FlowRate", "10", 2.5, 5, True)
+        oSymbols.AddDisplayPropertyTextEntity(oValve.ObjectId, "FlowRate", "20", 2.5, 5, True)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oDefinitions = CType(tr.GetObject(oValveDef.ObjectId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+                Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of AttributeDefinition)()
+            Assert.Equal({"FlowRate"}, oDefinitions.Select(Function(a) a.Tag).ToArray())
+            Dim oLabels = CType(oValve, BlockReference).AttributeCollection.Cast(Of ObjectId)().Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), AttributeReference))
+            Assert.Equal({"20"}, oLabels.Select(Function(a) a.TextString).ToArray())
+        End Using
+    End Sub
 End Class
