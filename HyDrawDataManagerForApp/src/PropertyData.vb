@@ -173,7 +173,8 @@ Public MustInherit Class PropertyData
     End Function
 
     Public Function GetDisplayPropertyWithUnitCategory() As DataTable
-        Return oConn.Table("SELECT d.InternalName, p.UnitCategory FROM DisplayProperty d JOIN DisplayPropertyInfo i ON i.DisplayPropID=d.DisplayPropID JOIN Properties p ON p.PropertyID=i.PropertyID WHERE d.Scope=@p0", Scope)
+        Return oConn.Table("SELECT d.InternalName, d.DisplayName, d.DisplayPropID, i.PropertyID, i.IsDesignProp AS isDesignProperty, i.Prefix, i.Suffix, i.ShowUnit, i.PropIndex, " &
+                           "p.InternalName AS PropertyInternalName, p.DisplayName AS PropertyDisplayName, p.UnitCategory FROM DisplayProperty d JOIN DisplayPropertyInfo i ON i.DisplayPropID=d.DisplayPropID JOIN Properties p ON p.PropertyID=i.PropertyID WHERE d.Scope=@p0", Scope)
     End Function
 End Class
 
