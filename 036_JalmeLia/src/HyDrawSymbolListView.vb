@@ -2439,9 +2439,7 @@ Public Class HyDrawSymbolListView
 
                     End Select
                 End If
-                ' Delete calls the handler directly, so it runs even when the menu item is
-                ' disabled.
-                If e.KeyCode = Keys.Delete Then
+                If e.KeyCode = Keys.Delete AndAlso oUtility.IsLocalDataPermission Then
                     DeleteSubSysToolStripMenuItem_Click(DeleteSubSysToolStripMenuItem, Nothing)
 
                 End If
