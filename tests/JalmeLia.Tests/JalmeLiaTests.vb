@@ -503,4 +503,25 @@ Public Class LibraryExplorerTests
         End Using
         oHost.Stop()
     End Sub
+
+    ''' <summary>The side a symbol's port faces, read when a replace keeps the symbol's orientation, is read in the drawing:
+    ''' the check valve's port 2 is on its right at the origin and still on its right once the valve is moved to (100,50).</summary>
+    <Fact>
+    Public Sub PortSideOfAMovedSymbolStaysTheSame()
+        Dim oHost As AcadHost.Host = StartHost("", New StringWriter)
+        Dim oPalette As LibraryExplorer = NewPalette()
+        oPalette.PopulateLibraryExplorer()
+        GetType(LibraryExplorer).GetField("SelectedSymbolName", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, "CHECK_VALVE.dwg")
+        GetType(LibraryExplorer).GetField("PortText", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, "2")
+        Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim oValve As BlockReference = CType(tr.GetObject(InsertChosenSymbol(), OpenMode.ForWrite), BlockReference)
+            Assert.Equal("RIGHT", CStr(oPalette.CheckPortPosition(oValve, tr)))
+            oValve.TransformBy(Matrix3d.Displacement(New Vector3d(100, 50, 0)))
+            Assert.Equal("RIGHT", CStr(oPalette.CheckPortPosition(oValve, tr)))
+        End Using
+        GetType(LibraryExplorer).GetField("PortText", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, String.Empty)
+        oHost.Stop()
+    End Sub
+
 End Class
