@@ -524,4 +524,17 @@ Public Class LibraryExplorerTests
         oHost.Stop()
     End Sub
 
+    ''' <summary>The drawing's default port type (SAE O-ring, set in its settings) is the port type the palette's port panel shows.</summary>
+    <Fact>
+    Public Sub PortPanelShowsTheDrawingsDefaultPortType()
+        Dim oHost As AcadHost.Host = StartHost("", New StringWriter)
+        Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim oSettings As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(doc)
+        oSettings.DefaultPortType = "SAE O-ring"
+        HyDrawCAD2024_Utility.CUtility.SaveData(oSettings, doc)
+        Dim oPalette As LibraryExplorer = NewPalette()
+        oPalette.PopulateLibraryExplorer()
+        Assert.Equal("SAE O-ring", Find(Of DataGridView)(oPalette, "DataGridPort").Rows(2).Cells(1).Value)
+        oHost.Stop()
+    End Sub
 End Class
