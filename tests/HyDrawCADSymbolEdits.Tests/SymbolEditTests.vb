@@ -168,4 +168,30 @@ Public Class SymbolEditTests
             Assert.Equal({"", "", "DN50"}, Enumerable.Range(0, oRead.PropertyCount).Select(Function(i) CStr(oRead.Item(i).Value)))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ChangeTextHeightForChildItems_DividesByTheSubsystemScale()
+        Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
+        Dim oSubSystem As BlockReference = AddSymbol(oDoc, New Point3d(0, 0, 0))
+        Dim oChildBlock As BlockReference = AddSymbol(oDoc, New Point3d(0, 0, 0))
+        Dim oChild As BlockReference
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            ' The subsystem inserted at X scale 2, its definition holding a child with a solenoid ID.
+            Dim oWrite As BlockReference = tr.GetObject(oSubSystem.ObjectId, OpenMode.ForWrite)
+            oWrite.ScaleFactors = New Scale3d(2, 2, 1)
+            oWrite.XData = New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), "VESTHyDraw"),
+                                            New TypedValue(1004, System.Text.Encoding.UTF8.GetBytes("<Properties><Property InternalName=""IsSubSystem"" Value=""True"" /></Properties>")))
+            oChild = New BlockReference(New Point3d(1, 1, 0), oChildBlock.BlockTableRecord)
+            CType(tr.GetObject(oSubSystem.BlockTableRecord, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oChild)
+            tr.AddNewlyCreatedDBObject(oChild, True)
+            Dim oAttribute As New AttributeReference With {.Tag = "SolenoidID", .TextString = "A", .Height = 2.5}
+            oChild.AttributeCollection.AppendAttribute(oAttribute)
+            tr.AddNewlyCreatedDBObject(oAttribute, True)
+            tr.Commit()
+        End Using
+        Dim oCommand As New HyDrawCAD_ChangeTextHeight.ChangeTextHeight
+        Invoke(oCommand, oCommand.GetType, "ChangeSymbolTextHeight", oDoc, New ObjectIdCollection({oSubSystem.ObjectId}), False, False, True, False, "4", True)
+        ' Shown at 2 x 2 = 4, the requested height.
+        Assert.Equal(2, Height(oChild, "SolenoidID"))
+    End Sub
 End Class
