@@ -125,6 +125,8 @@ Public Class ClsCreatePartListTable
         If e.Document Is Nothing Then Exit Sub
         acDocument = e.Document
         UpdateSetting()
+        RemoveHandler acDocument.CommandEnded, AddressOf CommandEndedHandler
+        RemoveHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
         AddHandler acDocument.CommandEnded, AddressOf CommandEndedHandler
         AddHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
     End Sub
@@ -143,13 +145,13 @@ Public Class ClsCreatePartListTable
 
     ''' <summary>
     ''' Detaches the handlers when a drawing is about to close. A NullReferenceException, for
-    ''' example when acDocument was never set, is swallowed so that closing the drawing is never
+    ''' example when e.Document is Nothing, is swallowed so that closing the drawing is never
     ''' interrupted by this handler.
     ''' </summary>
     Private Sub DocsManager_DocumentTobeDestroyed(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
         Try
             RemoveHandler e.Document.CommandEnded, AddressOf CommandEndedHandler
-            RemoveHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
+            RemoveHandler e.Document.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
         Catch ex As NullReferenceException
         End Try
     End Sub
@@ -277,6 +279,8 @@ Public Class ClsCreatePartListTable
             oListSettings = CType(oSerializer.Deserialize(oReader), CalvaTec.ListSettings)
         Catch ex As Exception
             Return Nothing
+        Finally
+            oReader.Close()
         End Try
         If oListSettings.Lists.Formats("PartsList").Format Is Nothing Then
             Return Nothing
@@ -359,7 +363,7 @@ Public Class ClsCreatePartListTable
                                         If IschgFlag Then
                                             If myTable.Rows(i).GetCustomData("IsChanged").ToString.ToUpperInvariant = "TRUE" Then
                                                 'chg for Qty
-                                                Dim intQTY As Integer
+                                                Dim intQTY As Integer = 0
                                                 Dim strColumnname As String
                                                 ' The row quantity comes from the first column whose
                                                 ' ColumnName custom data is qty or quantity, in any
@@ -405,10 +409,9 @@ Public Class ClsCreatePartListTable
                                                             ' than in the header, the unit suffix of the old
                                                             ' text is carried over, taken from the last "(" to
                                                             ' the end: old "250 (bar)" and stored "300" give
-                                                            ' "300 (bar)". The format is used here without a
-                                                            ' Nothing check, so with no format every cell lands
-                                                            ' in the Catch and keeps its old text.
-                                                            If oPartListFormats.HeaderUnit = False Then
+                                                            ' "300 (bar)". With no format the text is kept as
+                                                            ' stored.
+                                                            If oPartListFormats IsNot Nothing AndAlso oPartListFormats.HeaderUnit = False Then
                                                                 If myTable.Cells(i, j).Value.ToString.Contains("(") Then
                                                                     strNewValue = strNewValue & " " & myTable.Cells(i, j).Value.ToString.Remove(0, myTable.Cells(i, j).Value.ToString.LastIndexOf("("))
                                                                 End If
@@ -758,7 +761,7 @@ Public Class ClsCreatePartListTable
     ''' Rebuilds component-accessory rows when one of them was erased. Each ";"-separated entry of
     ''' the row's Handle is cut at "_", KEY is removed from the first part and the rest is parsed as
     ''' a decimal handle, so KEY1234_X gives handle 1234. For each distinct object found, every
-    ''' accessory row whose Handle contains that number is deleted. FPartsList then builds accessory
+    ''' accessory row whose Handle holds a KEY1234_ entry is deleted. FPartsList then builds accessory
     ''' rows for those objects, and they are inserted at oRowNo. oRowNo and IsErasedRow go back to
     ''' the caller by reference.
     ''' </summary>
@@ -788,13 +791,13 @@ Public Class ClsCreatePartListTable
                 If oObjectIDCollections.Contains(ObjID) = False Then
                     oObjectIDCollections.Add(ObjID)
 
-                    ' Rows are matched by substring, so any accessory row whose Handle text
-                    ' contains this number is removed. oRowNo drops by one for each deleted row:
+                    ' Rows are matched on the whole KEY<number>_ entry, so KEY12_ does not
+                    ' match KEY123_. oRowNo drops by one for each deleted row:
                     ' starting at 7 with matches at rows 7 and 5, it ends at 5, which is where the
                     ' new rows will be inserted.
                     For j As Integer = mPartListTable.Rows.Count - 1 To 0 Step -1
                         Try
-                            If (mPartListTable.Rows(j).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY")) And (mPartListTable.Rows(j).GetCustomData("Handle").ToString.ToUpperInvariant.Contains(strHdl)) Then
+                            If (mPartListTable.Rows(j).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY")) And (mPartListTable.Rows(j).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("KEY" & strHdl & "_")) Then
                                 mPartListTable.DeleteRows(j, 1)
                                 IsErasedRow = True
                                 oRowNo = oRowNo - 1
@@ -1187,12 +1190,12 @@ Public Class ClsCreatePartListTable
         Return mStr
     End Function
     ''' <summary>
-    ''' Turns the concatenated chunk bytes back into text with ASCII decoding; being Shared, it is
+    ''' Turns the concatenated chunk bytes back into text with UTF-8 decoding; being Shared, it is
     ''' the decoder used by the outer GetStrFromBuffer.
     ''' </summary>
     Public Shared Function ByteArrayToStr(ByVal dBytes() As Byte) As String
         Dim StrContent As String
-        Dim utf As New System.Text.ASCIIEncoding()
+        Dim utf As New System.Text.UTF8Encoding()
         StrContent = utf.GetString(dBytes)
         Return StrContent
     End Function
