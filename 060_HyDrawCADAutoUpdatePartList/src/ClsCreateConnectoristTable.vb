@@ -145,6 +145,8 @@ Public Class ClsCreateConnectoristTable
         End If
         acDocument = e.Document
         UpdateSetting()
+        RemoveHandler acDocument.CommandEnded, AddressOf CommandEndedHandler
+        RemoveHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
         AddHandler acDocument.CommandEnded, AddressOf CommandEndedHandler
         AddHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
 
@@ -163,14 +165,13 @@ Public Class ClsCreateConnectoristTable
         AddHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
     End Sub
     ''' <summary>
-    ''' Detaches handlers before a drawing closes. CommandEnded is removed from the closing
-    ''' document, and the idle handler from the document last stored in acDocument. A null reference
-    ''' from either is ignored.
+    ''' Detaches handlers from the drawing that is closing. A null reference from either is
+    ''' ignored.
     ''' </summary>
     Private Sub DocsManager_DocumentTobeDestroyed(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
         Try
             RemoveHandler e.Document.CommandEnded, AddressOf CommandEndedHandler
-            RemoveHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
+            RemoveHandler e.Document.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
         Catch ex As System.NullReferenceException
         End Try
     End Sub
@@ -407,6 +408,16 @@ Public Class ClsCreateConnectoristTable
                                         ' under the upper-cased column name holds the value the
                                         ' cell should show.
                                         If mConnectorListTable.Rows(row).GetCustomData("IsChanged").ToString.ToUpperInvariant = "TRUE" Then
+                                            ' The row's quantity is read before its columns; with no
+                                            ' quantity column it is 0.
+                                            Dim Qty As Integer = 0
+                                            For qtyCol As Integer = 0 To mConnectorListTable.Columns.Count - 1
+                                                Try
+                                                    Dim qtyColumnName As String = mConnectorListTable.Columns(qtyCol).GetCustomData("ColumnName")
+                                                    If qtyColumnName.ToUpperInvariant = "QTY" Or qtyColumnName.ToUpperInvariant = "QUANTITY" Then Qty = mConnectorListTable.Cells(row, qtyCol).Value
+                                                Catch
+                                                End Try
+                                            Next
                                             For col As Integer = 0 To mConnectorListTable.Columns.Count - 1
                                                 Dim IsNumeric As Boolean = True
                                                 Dim oColumnName As String
@@ -421,12 +432,6 @@ Public Class ClsCreateConnectoristTable
                                                 If Not IsNumeric Then
                                                     Continue For
                                                 Else
-                                                    ' Qty is declared without an initializer, so in VB
-                                                    ' it keeps its value from earlier iterations.
-                                                    ' Columns to the right of the quantity column in
-                                                    ' this row see this row's quantity, while columns
-                                                    ' before it see whatever value was left over.
-                                                    Dim Qty As Integer
                                                     If oColumnName.ToUpperInvariant = "QTY" Or oColumnName.ToUpperInvariant = "QUANTITY" Then
                                                         ' The quantity cell is converted to Integer
                                                         ' implicitly. Text that is not numeric raises an
@@ -449,7 +454,7 @@ Public Class ClsCreateConnectoristTable
                                                         ' runs from the last "(" to the end of the cell
                                                         ' text. Example: cell "12.5 (mm)" and stored "12.5"
                                                         ' give the expected value "12.5 (mm)".
-                                                        If Not myformat.HeaderUnit Then
+                                                        If myformat IsNot Nothing AndAlso Not myformat.HeaderUnit Then
                                                             If mConnectorListTable.Cells(row, col).Value.ToString.Contains("(") Then
                                                                 ovalue = ovalue & " " & mConnectorListTable.Cells(row, col).Value.ToString.Remove(0, mConnectorListTable.Cells(row, col).Value.ToString.LastIndexOf("("))
                                                             End If
@@ -632,6 +637,8 @@ Public Class ClsCreateConnectoristTable
             Setting = CType(s.Deserialize(sr), ListSettings)
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Return Nothing
+        Finally
+            sr.Close()
         End Try
 
         Dim listname As String
@@ -1208,7 +1215,7 @@ Public Class ClsCreateConnectoristTable
     ''' Rebuilds the component accessory rows for the owners named in the current row's Handle. Each
     ''' ";" group is split at "_" and its first part, with "KEY" stripped, is the owner handle; for
     ''' example "KEY451_X" gives 451. Every row whose Handle contains both "ACCESSORY" and that
-    ''' owner text is deleted, with oRowNo decremented for each deletion. Fresh rows for the
+    ''' owner's whole "KEY451_" entry is deleted, with oRowNo decremented for each deletion. Fresh rows for the
     ''' resolved owners are then inserted at oRowNo. oRowNo is ByRef, so the caller resumes from the
     ''' adjusted index.
     ''' </summary>
@@ -1233,7 +1240,7 @@ Public Class ClsCreateConnectoristTable
                     ' current one that belong to the same owner are all removed.
                     For compindex As Integer = mConnectorListTable.Rows.Count - 1 To 0 Step -1
                         Try
-                            If (mConnectorListTable.Rows(compindex).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY")) And (mConnectorListTable.Rows(compindex).GetCustomData("Handle").ToString.ToUpperInvariant.Contains(myhand)) Then
+                            If (mConnectorListTable.Rows(compindex).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY")) And (mConnectorListTable.Rows(compindex).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("KEY" & myhand & "_")) Then
                                 mConnectorListTable.DeleteRows(compindex, 1)
                                 IsErasedRow = True
                                 oRowNo = oRowNo - 1
@@ -1321,10 +1328,11 @@ Public Class ClsCreateConnectoristTable
                 Dim item As Table = CType(drawable, Table)
                 Dim acDoc As Document = acadApp.DocumentManager.GetDocument(item.Database)
                 Try
-                    ' Once the first erased row is found this flag is never reset. From that row
-                    ' on, changed flags are no longer checked, and only erased rows get markers.
+                    ' Reset for each row, so a changed row after an erased one still gets its
+                    ' marker.
                     Dim IsErasedRowExit As Boolean = False
                     For row As Integer = 0 To item.Rows.Count - 1
+                        IsErasedRowExit = False
                         Try
                             ' A row with no IsErased custom data throws, and the per-row handler
                             ' skips to the changed check.
@@ -1681,10 +1689,11 @@ Public Class ClsCreateConnectoristTable
                 Dim item As Table = CType(drawable, Table)
                 Dim acDoc As Document = acadApp.DocumentManager.GetDocument(item.Database)
                 Try
-                    ' Not reset between rows, so after the first erased row only erased rows are
-                    ' marked.
+                    ' Reset for each row, so a changed row after an erased one still gets its
+                    ' marker.
                     Dim IsErasedRowExit As Boolean = False
                     For row As Integer = 0 To item.Rows.Count - 1
+                        IsErasedRowExit = False
                         Try
                             If Not (item.Rows(row).GetCustomData("IsErased") Is Nothing) Then
                                 If item.Rows(row).GetCustomData("IsErased").ToString.ToUpperInvariant = "TRUE" Then
@@ -2028,10 +2037,11 @@ Public Class ClsCreateConnectoristTable
                 Dim item As Table = CType(drawable, Table)
                 Dim acDoc As Document = acadApp.DocumentManager.GetDocument(item.Database)
                 Try
-                    ' After the first erased row this stays True, so later rows are marked only
-                    ' when erased.
+                    ' Reset for each row, so a changed row after an erased one still gets its
+                    ' marker.
                     Dim IsErasedRowExit As Boolean = False
                     For row As Integer = 0 To item.Rows.Count - 1
+                        IsErasedRowExit = False
                         Try
                             If Not (item.Rows(row).GetCustomData("IsErased") Is Nothing) Then
                                 If item.Rows(row).GetCustomData("IsErased").ToString.ToUpperInvariant = "TRUE" Then
@@ -2363,10 +2373,11 @@ Public Class ClsCreateConnectoristTable
                 Dim item As Table = CType(drawable, Table)
                 Dim acDoc As Document = acadApp.DocumentManager.GetDocument(item.Database)
                 Try
-                    ' Shared across the row loop and never cleared, so after an erased row
-                    ' changed-only rows are no longer marked.
+                    ' Reset for each row, so a changed row after an erased one still gets its
+                    ' marker.
                     Dim IsErasedRowExit As Boolean = False
                     For row As Integer = 0 To item.Rows.Count - 1
+                        IsErasedRowExit = False
                         Try
                             If Not (item.Rows(row).GetCustomData("IsErased") Is Nothing) Then
                                 If item.Rows(row).GetCustomData("IsErased").ToString.ToUpperInvariant = "TRUE" Then
