@@ -106,6 +106,8 @@ Public Class ClsCreateHoseListTable
 
         acDocument = e.Document
         UpdateSetting()
+        RemoveHandler acDocument.CommandEnded, New Autodesk.AutoCAD.ApplicationServices.CommandEventHandler(AddressOf CommandEndedHandler)
+        RemoveHandler acDocument.Editor.EnteringQuiescentState, New EventHandler(AddressOf onEnteringQuiescentState)
         AddHandler acDocument.CommandEnded, New Autodesk.AutoCAD.ApplicationServices.CommandEventHandler(AddressOf CommandEndedHandler)
         AddHandler acDocument.Editor.EnteringQuiescentState, New EventHandler(AddressOf onEnteringQuiescentState)
 
@@ -131,7 +133,7 @@ Public Class ClsCreateHoseListTable
     Private Sub DocsManager_DocumentTobeDestroyed(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
         Try
             RemoveHandler e.Document.CommandEnded, New Autodesk.AutoCAD.ApplicationServices.CommandEventHandler(AddressOf CommandEndedHandler)
-            RemoveHandler acDocument.Editor.EnteringQuiescentState, New EventHandler(AddressOf onEnteringQuiescentState)
+            RemoveHandler e.Document.Editor.EnteringQuiescentState, New EventHandler(AddressOf onEnteringQuiescentState)
         Catch ex As NullReferenceException
 
         End Try
@@ -279,10 +281,9 @@ Public Class ClsCreateHoseListTable
 
                                 Dim blnPropertiesChanged As Boolean = False
                                 Dim blnErasedRowFound As Boolean = False
-                                ' intQuantity is declared outside the row and column loops, so it
-                                ' keeps the last quantity read. Within a row it reflects that row
-                                ' only when the QTY or QUANTITY column comes before the columns
-                                ' that use it.
+                                ' intQuantity is read for each changed row from its QTY or
+                                ' QUANTITY column before the columns are compared; with no such
+                                ' column it is 0.
                                 Dim intQuantity As Integer
 
                                 ' Rows are walked from the bottom up because CheckForGrouping and
@@ -310,6 +311,14 @@ Public Class ClsCreateHoseListTable
                                             ' the string TRUE, in any case, marks the row for
                                             ' refresh.
                                             If acTable.Rows(lngR).GetCustomData("IsChanged").ToString.ToUpperInvariant = "TRUE" Then
+                                                intQuantity = 0
+                                                For lngQ As Integer = 0 To acTable.Columns.Count - 1
+                                                    Try
+                                                        Dim QtyColumnName As String = CType(acTable.Columns(lngQ).GetCustomData("ColumnName"), String)
+                                                        If QtyColumnName.ToUpperInvariant = "QTY" Or QtyColumnName.ToUpperInvariant = "QUANTITY" Then intQuantity = acTable.Cells(lngR, lngQ).Value
+                                                    Catch
+                                                    End Try
+                                                Next
                                                 For lngC As Integer = 0 To acTable.Columns.Count - 1
 
                                                     Dim ColNew As Boolean = True
@@ -342,7 +351,7 @@ Public Class ClsCreateHoseListTable
 
 
                                                             'measurement unit problem
-                                                            If Not oHoseListFormat.HeaderUnit Then
+                                                            If oHoseListFormat IsNot Nothing AndAlso Not oHoseListFormat.HeaderUnit Then
                                                                 ' When units are not shown in the header, the unit
                                                                 ' suffix of the current cell text, from its last "("
                                                                 ' to the end, is appended to the new value. For
@@ -560,6 +569,8 @@ Public Class ClsCreateHoseListTable
             ' Only AutoCAD runtime exceptions are mapped to Nothing; other exceptions from reading
             ' or deserializing reach the caller.
             Return Nothing
+        Finally
+            file.Close()
         End Try
 
         If hoselistSetting.Lists.Formats("HoseAssemblyList").Format Is Nothing Then Return Nothing
@@ -952,10 +963,10 @@ Public Class ClsCreateHoseListTable
                     'getfirst delete the rows which have thier post fix as  _string.dwg on erased component accessories.
                     For lngR As Integer = mHoseListTable.Rows.Count - 1 To 0 Step -1
                         Try
-                            ' Rows are matched by substring: their Handle text must contain
-                            ' ACCESSORY and the handle text. Each deletion sets IsErasedRow so the
+                            ' Rows are matched when their Handle text contains ACCESSORY and
+                            ' the whole KEY<handle>_ entry. Each deletion sets IsErasedRow so the
                             ' caller knows the table changed.
-                            If mHoseListTable.Rows(lngR).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY") And mHoseListTable.Rows(lngR).GetCustomData("Handle").ToString.ToUpperInvariant.Contains(EntityHandle) Then
+                            If mHoseListTable.Rows(lngR).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY") And mHoseListTable.Rows(lngR).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("KEY" & EntityHandle & "_") Then
                                 mHoseListTable.DeleteRows(lngR, 1)
                                 IsErasedRow = True
                                 oRowNo -= 1
@@ -1067,12 +1078,12 @@ Public Class ClsCreateHoseListTable
 
                             Try
 
-                                ' blnIsErasedFound is never reset inside the loop. After the first
-                                ' erased row, IsChanged markers are no longer drawn for later
-                                ' rows, though erased rows still get theirs.
+                                ' blnIsErasedFound is reset for each row, so a changed row after
+                                ' an erased one still gets its marker.
                                 Dim blnIsErasedFound As Boolean = False
 
                                 For lngR As Integer = 0 To mHoseListTable.Rows.Count - 1
+                                    blnIsErasedFound = False
 
                                     'To know if any row is deleted from the drawing
                                     Try
