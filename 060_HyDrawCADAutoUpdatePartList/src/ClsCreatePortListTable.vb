@@ -101,6 +101,8 @@ Public Class ClsCreatePortListTable
         If Not e.Document Is Nothing Then
             acDocument = e.Document
             UpdateSetting()
+            RemoveHandler acDocument.CommandEnded, AddressOf CommandEndedHandler
+            RemoveHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
             AddHandler acDocument.CommandEnded, AddressOf CommandEndedHandler
             AddHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
         End If
@@ -120,12 +122,12 @@ Public Class ClsCreatePortListTable
     End Sub
     ''' <summary>
     ''' Detaches the handlers before the document goes away; a NullReferenceException, such as when
-    ''' acDocument is Nothing, is swallowed so that closing goes on.
+    ''' e.Document is Nothing, is swallowed so that closing goes on.
     ''' </summary>
     Private Sub DocsManager_DocumentTobeDestroyed(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
         Try
             RemoveHandler e.Document.CommandEnded, AddressOf CommandEndedHandler
-            RemoveHandler acDocument.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
+            RemoveHandler e.Document.Editor.EnteringQuiescentState, AddressOf onEnteringQuiescentState
         Catch ex As NullReferenceException
         End Try
 
@@ -319,6 +321,14 @@ Public Class ClsCreatePortListTable
                                             ' column, with the values stored in its cells' custom
                                             ' data.
                                             If DirectCast(mPortListTable.Rows(rowIndex), CellRange).GetCustomData("IsChanged").ToString.ToUpperInvariant = "TRUE" Then
+                                                AQty = 0
+                                                For qtyColumn As Integer = 0 To mPortListTable.Columns.Count - 1
+                                                    Try
+                                                        Dim QtyColName As String = CStr(DirectCast(mPortListTable.Columns(qtyColumn), CellRange).GetCustomData("ColumnName"))
+                                                        If QtyColName.ToUpperInvariant = "QTY" Or QtyColName.ToUpperInvariant = "QUANTITY" Then AQty = CInt(mPortListTable.Cells(rowIndex, qtyColumn).Value)
+                                                    Catch
+                                                    End Try
+                                                Next
                                                 For column As Integer = 0 To mPortListTable.Columns.Count - 1
                                                     Dim OK1 As Boolean = True
                                                     Dim ACol_Name As String
@@ -330,11 +340,8 @@ Public Class ClsCreatePortListTable
 
                                                     If OK1 Then
                                                         Dim AAttRotation As String
-                                                        ' AQty carries over between columns and between
-                                                        ' rows. The quantity read here is used for DATATYPE
-                                                        ' 3 columns to the right of the quantity column, and
-                                                        ' for rows handled later, until another quantity is
-                                                        ' read.
+                                                        ' AQty, read for the row before its columns, scales
+                                                        ' DATATYPE 3 columns; with no quantity column it is 0.
                                                         If ACol_Name.ToUpperInvariant = "QTY" Or ACol_Name.ToUpperInvariant = "QUANTITY" Then
                                                             AQty = CInt(mPortListTable.Cells(rowIndex, column).Value)
                                                         End If
@@ -343,7 +350,7 @@ Public Class ClsCreatePortListTable
                                                             ' The expected text is the cell's custom data stored
                                                             ' under the upper-cased column name.
                                                             AAttRotation = CStr(DirectCast(mPortListTable.Cells(rowIndex, column), CellRange).GetCustomData(ACol_Name.ToUpperInvariant))
-                                                            If Not pFormat.HeaderUnit Then
+                                                            If pFormat IsNot Nothing AndAlso Not pFormat.HeaderUnit Then
                                                                 ' When the header does not carry the unit, the unit
                                                                 ' suffix shown in the cell, taken from its last
                                                                 ' opening parenthesis on, is added to the expected
@@ -540,6 +547,8 @@ Public Class ClsCreatePortListTable
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             ReadPortListFormat = Nothing
             Return ReadPortListFormat
+        Finally
+            myStreamReader.Close()
         End Try
 
         If Formatssettings.Lists.Formats("PortsList").Format Is Nothing Then
@@ -925,9 +934,9 @@ Public Class ClsCreatePortListTable
                     PortObjectIDs.Add(ObjId)
                     For index As Integer = mPortListTable.Rows.Count - 1 To 0 Step -1
                         Try
-                            ' The match is a substring test on the upper-cased Handle, so a key of
-                            ' 42 also matches a row whose handle contains 142.
-                            If DirectCast(mPortListTable.Rows(index), CellRange).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY") And DirectCast(mPortListTable.Rows(index), CellRange).GetCustomData("Handle").ToString.ToUpperInvariant.Contains(KeyHandle) Then
+                            ' The match is on the whole KEY<key>_ entry of the upper-cased Handle,
+                            ' so a key of 42 does not match a row of KEY142_.
+                            If DirectCast(mPortListTable.Rows(index), CellRange).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY") And DirectCast(mPortListTable.Rows(index), CellRange).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("KEY" & KeyHandle & "_") Then
                                 mPortListTable.DeleteRows(index, 1)
                                 IsErasedRow = True
                                 ' oRowNo is decremented once for each deleted row.
