@@ -437,7 +437,6 @@ Public Class CUtility
                 PathConfiguration.IsLocalDataPermission = value
             End If
 
-            PathConfiguration.IsLocalDataPermission = value
             SaveConfigFile()
         End Set
     End Property
@@ -785,15 +784,15 @@ Public Class CUtility
 
 
     Public Function IsValidLibraryPaths() As Boolean
-        If Me.DataPath.Trim() = String.Empty Then
+        If Me.DataPath Is Nothing OrElse Me.DataPath.Trim() = String.Empty Then
             If Me.UseSQLLibrary = True Then
                 Return True
             Else
                 Return False
             End If
-        ElseIf Me.SymbolLibraryPath.Trim() = String.Empty Then
+        ElseIf Me.SymbolLibraryPath Is Nothing OrElse Me.SymbolLibraryPath.Trim() = String.Empty Then
             Return False
-        ElseIf Me.SubSystemDataPath.Trim() = String.Empty Then
+        ElseIf Me.SubSystemDataPath Is Nothing OrElse Me.SubSystemDataPath.Trim() = String.Empty Then
             Return False
         Else
             If Directory.Exists(DataPath) = False Then
@@ -961,11 +960,9 @@ Public Class CUtility
 
         Try
             'Pass the file path and the file stream to the Deserialize.
-            Dim fStream As New StreamReader(SettingsFile)
-            AppSetting = CType(serializer.Deserialize(fStream), Settings)
-
-            fStream.Close()
-            fStream = Nothing
+            Using fStream As New StreamReader(SettingsFile)
+                AppSetting = CType(serializer.Deserialize(fStream), Settings)
+            End Using
             serializer = Nothing
         Catch
             AppSetting = New Settings
@@ -1166,7 +1163,7 @@ Public Class CUtility
                 End If
 
             Catch ex As Exception
-
+                If fStream IsNot Nothing Then fStream.Close()
             End Try
 
             serializer = Nothing
@@ -1514,7 +1511,6 @@ Public Class CUtility
     End Sub
     Private Shared Sub SaveDocSetting(ByVal obj As Settings, ByVal Doc As Document)
 
-        Doc.PushDbmod()
         Dim SettingsFile As String = String.Empty
         If MUtility.AppLocalSettingsPath = String.Empty Then
             Dim Util As New CUtility
@@ -1535,6 +1531,7 @@ Public Class CUtility
         Loop
         br.Close()
         SettingsFileBuffer.Add(New TypedValue(102, "}"))
+        Doc.PushDbmod()
         Dim lock As Autodesk.AutoCAD.ApplicationServices.DocumentLock
         lock = Doc.LockDocument()
         AddToExtDictionary(Doc.Database.NamedObjectsDictionaryId, "HyDrawSettings", SettingsFileBuffer)
@@ -1580,7 +1577,7 @@ Public Class CUtility
         Dim FileCount As Integer = 1
         Dim CurrValueStr As String = String.Empty
         For Each item As TypedValue In myResBuffer
-            If XRecordName = "ItemID" Then
+            If XRecordName.StartsWith("ItemID", StringComparison.Ordinal) Then
                 If item.TypeCode = 1 Then
                     CurrValueStr = item.Value.ToString()
                     Exit For
@@ -1681,7 +1678,7 @@ Public Class CUtility
     End Sub
 
     Public Shared Function ByteArrayToStr(ByVal dBytes() As Byte) As String
-        Dim enc As ASCIIEncoding = New ASCIIEncoding
+        Dim enc As UTF8Encoding = New UTF8Encoding
         Return enc.GetString(dBytes)
     End Function
 
@@ -1892,9 +1889,9 @@ Public Class CUtility
         Dim ItemExist As Boolean = False
         Dim ComponentItemIDXML As String = String.Empty
         Dim ComponentItemIDAsBuffer As String = String.Empty
-        componentType = componentType.Replace(" ", "")
+        componentType = XmlConvert.EncodeLocalName(componentType.Replace(" ", ""))
         ComponentItemIDXML = "<" & componentType
-        ComponentItemIDXML = ComponentItemIDXML & " " & "ComponentCode = " & """" & ComponentCode & """"
+        ComponentItemIDXML = ComponentItemIDXML & " " & "ComponentCode = " & """" & SecurityElement.Escape(ComponentCode) & """"
         ComponentItemIDXML = ComponentItemIDXML & " " & "LastUsedID = " & """" & itemID & """"
         ComponentItemIDXML = ComponentItemIDXML & "></"
         ComponentItemIDXML = ComponentItemIDXML & componentType & ">"
@@ -1978,7 +1975,7 @@ Public Class CUtility
     Public Shared Function GetLastComponentCodeID(ByVal ComponentsItemIDXdata As String, ByVal componentType As String, ByVal ComponentCode As String)
         Dim ComponentItemIDAsBuffer As String = String.Empty
         Dim xmlDoc As New XmlDocument()
-        componentType = componentType.Replace(" ", "")
+        componentType = XmlConvert.EncodeLocalName(componentType.Replace(" ", ""))
         Try
             xmlDoc.LoadXml(ComponentsItemIDXdata)
         Catch ex As Exception
@@ -2318,7 +2315,7 @@ Public Class CUtility
             serializer = Nothing
             fStream = Nothing
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "HyDraw CAD")
         End Try
         rMan = Nothing
 
