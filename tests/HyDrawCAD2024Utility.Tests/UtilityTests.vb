@@ -95,4 +95,12 @@ Public Class UtilityTests
             Return CType(tr.GetObject(layers("ISO_LIN_FLU"), OpenMode.ForRead), LayerTableRecord).Color.ColorIndex
         End Using
     End Function
+
+    <Fact>
+    Public Sub ItemIDsCountOnPerMediumCode()
+        ' As the property manager numbers an item of the medium H.
+        Dim doc As Document = NewDrawing()
+        CUtility.SaveLastItemIDUsedWithMediumCode("H4", doc, "H")
+        Assert.Equal("H5", CUtility.GetNewItemIDMediumCode(doc, "H"))
+    End Sub
 End Class
