@@ -37,9 +37,6 @@ Public Class UtilityTests
         Dim util As New CUtility
         File.WriteAllText(util.SettingsFile, "not xml")
         Assert.Equal(New Settings().DrawingUnit, CUtility.ReadData(Nothing).DrawingUnit)
-        ' ReadData leaves the unreadable file open; let the collector close it for the other tests.
-        GC.Collect()
-        GC.WaitForPendingFinalizers()
         File.Delete(util.SettingsFile)
     End Sub
 
