@@ -349,4 +349,39 @@ Public Class UpdateListTests
         oHost.Stop()
         Assert.Equal("Command: HyDrawConnectorsList|Command:", Output.ToString().Trim().Replace(Environment.NewLine, "|"))
     End Sub
+
+    ''' <summary>An erased accessory row of one symbol is rebuilt without taking the accessory row of a symbol whose handle begins with the same digits.</summary>
+    <Fact>
+    Public Sub UpdatePartList_KeepsTheAccessoryRowOfAnotherSymbolWithALongerHandle()
+        Directory.CreateDirectory(Dir)
+        Dim DrawingPath As String = Path.Combine(Dir, "partaccessories.dwg")
+        Dim TableHandle, Kept As String
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                RegApps(tr, db, "VESTHyDraw", "VESTHyDrawPartsList")
+                Dim ms As BlockTableRecord = ModelSpace(tr, db)
+                Dim Owner As BlockReference = AddSymbol(tr, ms, 0, "Valve", "1", "Check valve")
+                ' Points until the next handle is ten times the owner's, so the owner's digits begin the other's.
+                Dim oPoint As DBPoint
+                Do
+                    oPoint = New DBPoint
+                    ms.AppendEntity(oPoint)
+                    tr.AddNewlyCreatedDBObject(oPoint, True)
+                Loop While oPoint.Handle.Value < Owner.Handle.Value * 10 - 1
+                Dim Other As BlockReference = AddSymbol(tr, ms, 20, "Valve", "2", "Ball valve")
+                Kept = "KEY" & Other.Handle.Value & "_ACCESSORY"
+                Dim oTable As Table = AddTable(tr, ms, "VESTHyDrawPartsList", {"ItemID", "Quantity", "Description"}, {
+                    New String() {"KEY" & Owner.Handle.Value & "_ACCESSORY", "A1", "1", "FILTER"},
+                    New String() {Kept, "A2", "1", "GAUGE"}})
+                oTable.Rows(1).SetCustomData("IsErased", "True")
+                TableHandle = oTable.Handle.ToString()
+                tr.Commit()
+            End Using
+            db.SaveAs(DrawingPath, DwgVersion.Current)
+        End Using
+        Dim Output As String = Nothing
+        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath, "VESTHyDrawPartsList", "UpdatePartList" & vbLf & TableHandle & vbLf, Output, Sub(oDoc) Return)
+        Assert.DoesNotContain("Error in command", Output)
+        Assert.Equal({Kept}, Rows.Select(Function(r) r(0)))
+    End Sub
 End Class
