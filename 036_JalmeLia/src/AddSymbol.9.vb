@@ -211,13 +211,15 @@ Partial Public Class AddSymbol
             Dim isEntityScaleUp As Boolean = False
             Dim OutPortLength As Double = 1
             Dim ItemIdofAddSymbol As ObjectId = Nothing
+            Dim oSrcDoc As Document = Nothing
+            Dim isPortAdded As Boolean = False
 
             Try
                 'Create a new document to store the selected objects to insert
                 oDocsManager = Application.DocumentManager
                 ' A fresh drawing from the named template receives the copied port. oSymProperty
                 ' is bound to this new document, not to the active one.
-                Dim oSrcDoc As Document = oDocsManager.Add("JalnoVik Metric.dwt")
+                oSrcDoc = oDocsManager.Add("JalnoVik Metric.dwt")
                 Dim oSymProperty As New ObvaRia.SymbolProperty(oSrcDoc)
 
                 With oSrcDoc.Database
@@ -276,11 +278,11 @@ Partial Public Class AddSymbol
                                         End If
                                     End While
                                     ' Moves the picked insertion point to the origin. Scaling
-                                    ' about the origin by 1/scale rounded to one decimal follows.
-                                    ' A PORT at scale 2 gives 0.5; scale 4 gives 0.3 after
-                                    ' rounding 0.25 to one decimal.
+                                    ' about the origin by 1/scale follows, rounded to one decimal
+                                    ' only for scales below 1. A PORT at scale 2 gives 0.5; scale 4
+                                    ' gives 0.25.
                                     Dim mtNew As Matrix3d = Matrix3d.Displacement(InsPoint1.GetVectorTo(InsPoint))
-                                    Dim mtScaleNew As Matrix3d = Matrix3d.Scaling(Math.Round(1.0 / OutPortLength, 1), InsPoint)
+                                    Dim mtScaleNew As Matrix3d = Matrix3d.Scaling(If(OutPortLength > 1.0, 1.0 / OutPortLength, Math.Round(1.0 / OutPortLength, 1)), InsPoint)
 
                                     ' Now move and scale every item in the temp drawing.
                                     oSrcEntEnum = oSrcBlockTblRcd.GetEnumerator()
@@ -379,9 +381,10 @@ Partial Public Class AddSymbol
                                 oSrcTrans.Commit()
                             Catch ex As System.Exception
                                 ' Any failure inside the copy, transform or save steps rolls back
-                                ' the template changes. A file already written by SaveAs stays on
-                                ' disk.
+                                ' the template changes and is reported below. A file already
+                                ' written by SaveAs stays on disk.
                                 oSrcTrans.Abort()
+                                Throw
 
                             End Try
                         End Using
@@ -397,6 +400,8 @@ Partial Public Class AddSymbol
                     PublicModule.MakePreviousDocumentCurrent()
 
                     oSrcDoc.CloseAndDiscard()
+                    oSrcDoc = Nothing
+                    isPortAdded = True
 
                     ' In build mode the source drawing is discarded too, because the whole drawing
                     ' was consumed as the port.
@@ -408,16 +413,28 @@ Partial Public Class AddSymbol
                     oActiveDocument.Window.WindowState = Autodesk.AutoCAD.Windows.Window.State.Maximized
 
                 Catch
-
+                    Throw
                 End Try
-            Catch
-
+            Catch ex As System.Exception
+                ' The template copy is closed and the error reported; the library is not told of
+                ' a port that was not written.
+                If oSrcDoc IsNot Nothing Then
+                    Try
+                        PublicModule.MakePreviousDocumentCurrent()
+                        oSrcDoc.CloseAndDiscard()
+                    Catch exClose As System.Exception
+                        writeLog("AddPort close exception: " & exClose.ToString)
+                    End Try
+                End If
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, MsgHeading)
             End Try
-            ' Reached after success and also after any error swallowed by the catches above. The
-            ' event is raised either way, with the name generated for this run.
+            ' Reached after success and also after an error reported by the catch above. The
+            ' event is raised only once the port drawing and preview were written.
             IsProcessing = False
             entList = Nothing
-            RaiseEvent UpdateImageinLE(True, strFileName, LibraryType, False)
+            If isPortAdded Then
+                RaiseEvent UpdateImageinLE(True, strFileName, LibraryType, False)
+            End If
         End With
     End Sub
 
@@ -588,13 +605,13 @@ Partial Public Class AddSymbol
         Else
             counter = 0
             ' The first pass checks the plain year folder. Each retry names a folder
-            ' "<year>-<counter>", appends it to the current symbolPath and creates it if needed.
+            ' "<year>-<counter>", places it under the symbols root and creates it if needed.
             ' The loop stops at the first folder with fewer than 1000 files, or after counter 20,
             ' keeping the last path.
             Do
                 If Not counter = 0 Then
                     NewFolder = DateTime.Now.Year.ToString() & "-" & counter
-                    symbolPath = symbolPath & "\" & NewFolder
+                    symbolPath = strSymbolLibraryPath & "\" & NewFolder
                     If Not Directory.Exists(symbolPath) Then
                         Directory.CreateDirectory(symbolPath)
                     End If
