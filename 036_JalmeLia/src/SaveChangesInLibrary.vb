@@ -519,7 +519,7 @@ Public Class SaveChangesInLibrary
             ' The temporary BMP is deleted after its stream is closed, leaving only the picture at
             ' strGifFilename.
             File.Delete(oImagefileName & ".bmp")
-            oimage.Save(strGifFilename)
+            oimage.Save(strGifFilename, Drawing.Imaging.ImageFormat.Gif)
             oimage.Dispose()
         Catch ex As Exception
 
