@@ -598,6 +598,7 @@ Module PublicModule
             ' is (4, 9, 91, 61). That covers rows 9 to 69 and columns 4 to 94.
             Dim temprec As New Rectangle(startY, EndY, EndX - startY, startX - EndY)
             TrimedImage = OriginalImage.Clone(temprec, myImage.PixelFormat)
+            OriginalImage.Dispose()
         Catch ex As Exception
             TrimedImage = OriginalImage
         End Try
