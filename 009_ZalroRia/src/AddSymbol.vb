@@ -326,7 +326,7 @@ Public Class AddSymbol
                     resultBuffer.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, oTag))
                     resultBuffer.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, "a"))
                     resultBuffer.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, "b"))
-                    resultBuffer.Add(New TypedValue(1071, show)) 'if false hide in plot and true show in plot and print
+                    resultBuffer.Add(New TypedValue(1071, If(show, 1, 0))) 'if false hide in plot and true show in plot and print
 
                     ' Create a RegApp table record if necessary
                     Dim acRegAppTbl As RegAppTable
