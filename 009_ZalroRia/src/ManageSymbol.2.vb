@@ -539,7 +539,7 @@ Partial Public Class ManageSymbol
 
                     xdataText.Add(New TypedValue(1000, "a"))
                     xdataText.Add(New TypedValue(1000, "b"))
-                    xdataText.Add(New TypedValue(1071, show))
+                    xdataText.Add(New TypedValue(1071, If(show, 1, 0)))
 
                     Dim oRegAppTbl As RegAppTable
                     oRegAppTbl = acTempDoc.Database.RegAppTableId.GetObject(OpenMode.ForWrite)
