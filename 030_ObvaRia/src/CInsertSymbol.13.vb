@@ -150,7 +150,7 @@ Partial Public Class CInsertSymbol
                             _atrXdata.Add(New TypedValue(1001, SolenoidTagForModification))
                             _atrXdata.Add(New TypedValue(1000, SolUSName))
                             _atrXdata.Add(New TypedValue(1000, SolEUName))
-                            _atrXdata.Add(New TypedValue(1071, show))
+                            _atrXdata.Add(New TypedValue(1071, If(show, 1, 0)))
 
                             SymbolProperty.AddXDataToEntity(MInsertSymbol.oDocument, Transaction, oAttributeReference, _atrXdata, SolenoidTagForModification)
 
