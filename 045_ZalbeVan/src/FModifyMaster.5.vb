@@ -237,7 +237,7 @@ Partial Class FModifyMaster
                             oResultBuffer.Add(New TypedValue(1001, xCode)) ' 1001: begins Application-defined XData
                             oResultBuffer.Add(New TypedValue(1000, SolUSName)) ' 1000: begins a string whose maximum length is 255 bytes
                             oResultBuffer.Add(New TypedValue(1000, SolEUName)) ' 1000: begins a string whose maximum length is 255 bytes
-                            oResultBuffer.Add(New TypedValue(1071, show)) ' 1071: begins a 32-bit integer
+                            oResultBuffer.Add(New TypedValue(1071, If(show, 1, 0))) ' 1071: begins a 32-bit integer
 
                             ' The application name must be in the RegApp table before XData that
                             ' uses it is assigned, or the assignment fails. It is registered only
