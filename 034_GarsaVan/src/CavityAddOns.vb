@@ -444,7 +444,7 @@ Public Class CavityAddOns
     Function InsertCavityOringGroove(ByRef CavityOringGroovesInfo As CavityOringGrooveProperty) As Integer
 
         If GetOringIndexForCavity(CavityOringGroovesInfo.LibraryCode, CavityOringGroovesInfo.CavityIndex, CavityOringGroovesInfo.FootprintIndex) = CavityOringGroovesInfo.OringIndex Then
-            Return CavityOringGroovesInfo.OringIndex
+            Return CInt(GetLongValueUsingCommandExecuteScalar("Select CavityOringID from CavityOringGrooves where LibraryCode=? and CavityIndex=? and FootprintIndex=? and OringIndex=?", CavityOringGroovesInfo.LibraryCode, CavityOringGroovesInfo.CavityIndex, CavityOringGroovesInfo.FootprintIndex, CavityOringGroovesInfo.OringIndex))
         End If
 
         Dim lRows = -1
