@@ -315,7 +315,7 @@ Partial Public Class CavityLibrary
                 ' Writes happen only where a value actually changes. Example: footprints A, B
                 ' and C with B flagged, and C selected: B is set False, C is set True and A is
                 ' left alone.
-                If odr.Item("PortApplicationName") = SeletedCavityName Then
+                If Not IsDBNull(odr.Item("PortApplicationName")) AndAlso odr.Item("PortApplicationName") = SeletedCavityName Then
                     If odr.Item("IsDimensionedFromThisCav") = False Then
 
                         ' Joining True into the string produces "Set
