@@ -390,9 +390,10 @@ Partial Public Class CavityLibrary
             End If
 
 
-            ' Data-set rows are written starting at index Length - 1. With the initial one-slot
-            ' array that index is 0, so row i lands at index i.
+            ' Data-set rows are written after the last footprint name. With the initial one-slot
+            ' array holding Nothing, row i lands at index i.
             NoOfFootprintCavities = oCavitiesName.Length - 1
+            If oCavitiesName(NoOfFootprintCavities) IsNot Nothing Then NoOfFootprintCavities = oCavitiesName.Length
 
             'Adding cavity combinations to the list box
             sTempval = ""
@@ -451,8 +452,7 @@ Partial Public Class CavityLibrary
 
         strSelect = "Select CT1.CavityName, CavityIndexWithCavityTypeCount.NoOfPorts from " & oCavityTableName & " as CT1 Inner Join (" & QueryForCountOfCavityTypeInAFootprint & ") as CavityIndexWithCavityTypeCount on CT1.CavityIndex =CavityIndexWithCavityTypeCount.CavityIndex"
 
-        ' Any error from the query is swallowed. The result then stays a one-element array holding
-        ' Nothing.
+        ' Any error from the query is passed on to the caller.
         ReDim oCavitiesName(0)
         Try
             oCavitiesDA = New OleDbDataAdapter(strSelect, oDatabaseconn)
@@ -478,6 +478,7 @@ Partial Public Class CavityLibrary
             oCavitiesDS.Dispose()
             oCavitiesDS = Nothing
         Catch ex As Exception
+            Throw
         End Try
         Return oCavitiesName
     End Function
@@ -564,8 +565,8 @@ Partial Public Class CavityLibrary
 
     ''' <summary>
     ''' Runs the same composed query as GetFootprintCavities and returns its row count. That count
-    ''' equals the number of names GetFootprintCavities would list. Query errors are swallowed and
-    ''' give 0.
+    ''' equals the number of names GetFootprintCavities would list. Query errors are passed on to
+    ''' the caller.
     ''' </summary>
     Public Function CalculateFootprintCavitiesCount(ByVal NoOfPorts As Integer, ByVal oCavityTableName As String, ByVal oLibraryTableName As String) As Integer
         Dim strSelect As String
@@ -603,6 +604,7 @@ Partial Public Class CavityLibrary
             oCavitiesDS.Dispose()
             oCavitiesDS = Nothing
         Catch ex As Exception
+            Throw
         End Try
         Return NoOfFootprintCavities
     End Function
