@@ -122,13 +122,17 @@ Public Class EnvelopeLibrary
         Dim oDataAdapterEnvelope As New  _
         OleDb.OleDbDataAdapter("Select EnvelopeType from AssemblyEnvelope", oDatabaseconn)
         Dim oDataEnv As New DataSet
-        oDataAdapterEnvelope.Fill(oDataEnv)
+        Try
+            oDataAdapterEnvelope.Fill(oDataEnv)
+        Catch ex As OleDb.OleDbException
+            Return False
+        End Try
         Dim iEnvCnt As Integer = 0
-        ' An empty table still gives True, and a missing column makes Fill throw.
+        ' An empty table still gives True, and a missing column makes Fill fail, which gives False.
         If oDataEnv.Tables(0).Columns.Contains("EnvelopeType") Then
             Return True
         Else
-            Return Nothing
+            Return False
         End If
     End Function
     Public Function AddNewColumnIfNotExist(ByVal ColumnName As String) As Boolean
