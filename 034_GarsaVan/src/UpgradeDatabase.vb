@@ -121,15 +121,19 @@ Public Class UpgradeDatabase
         Try
             i = 0
             Dim blnCreated As Boolean = False
-            ' Up to 60 attempts: each failed CreateDirectory appends the counter, so a base X that
-            ' fails twice becomes X_1 and then X_1_2; setting i to 60 ends the loop after the
-            ' first success.
+            ' Up to 60 attempts: each existing folder or failed CreateDirectory appends the counter,
+            ' so a base X that fails twice becomes X_1 and then X_1_2; setting i to 60 ends the loop
+            ' after the first success.
             While i < 60
                 Try
                     i = i + 1
-                    My.Computer.FileSystem.CreateDirectory(BackUpPath)
-                    blnCreated = True
-                    i = 60
+                    If Not My.Computer.FileSystem.DirectoryExists(BackUpPath) Then
+                        My.Computer.FileSystem.CreateDirectory(BackUpPath)
+                        blnCreated = True
+                        i = 60
+                    Else
+                        BackUpPath = BackUpPath & "_" & i.ToString()
+                    End If
                 Catch ex As Exception
                     BackUpPath = BackUpPath & "_" & i.ToString()
                 End Try
@@ -138,7 +142,7 @@ Public Class UpgradeDatabase
             If blnCreated = True Then
                 BackUpPath = BackUpPath & "\"
                 For i = 0 To str.Length - 1
-                    ' Overwrite is True, so files already in a reused backup folder are replaced.
+                    ' The backup folder is new, so Overwrite True replaces no earlier backup.
                     My.Computer.FileSystem.CopyFile(str(i), BackUpPath & My.Computer.FileSystem.GetName(str(i)), True)
                 Next
             End If
@@ -184,6 +188,7 @@ Public Class UpgradeDatabase
         End If
 
         'Upgrade database to v7.4.5 for both INCH and MM.
+        DatabaseUpgraded = False
         If DatabaseUpgraded = False Then
             Dim DatabaseUpgradedInchOK As Boolean = False
             Dim DatabaseUpgradedMMOK As Boolean = False
@@ -290,8 +295,8 @@ Public Class UpgradeDatabase
             End Try
 
         Else
-            ' Reached when a browse or load check had already found the INCH database upgraded;
-            ' the backup above has still been made.
+            ' Not reached, since the flag is cleared above and both databases are checked in the
+            ' first branch.
             DatabaseUpgraded = True
             MsgBox("Selected MDTools library already migrated.", , DIALOGBOXCAPTION)
         End If
@@ -356,6 +361,7 @@ Public Class UpgradeDatabase
             End If
         Catch ex As Exception
             blnResult = False
+            orgOLnUnit = oLnUnit
         End Try
 
         oLnUnit = "MM"
@@ -364,10 +370,13 @@ Public Class UpgradeDatabase
             strIsOK = PopulateApplicableOrings(oLnUnit)
             If strIsOK = False Then
                 blnResult = False
-                orgOLnUnit = orgOLnUnit & " and " & oLnUnit
+                If orgOLnUnit <> "" Then orgOLnUnit = orgOLnUnit & " and "
+                orgOLnUnit = orgOLnUnit & oLnUnit
             End If
         Catch ex As Exception
             blnResult = False
+            If orgOLnUnit <> "" Then orgOLnUnit = orgOLnUnit & " and "
+            orgOLnUnit = orgOLnUnit & oLnUnit
         End Try
 
         If blnResult = False Then
@@ -480,7 +489,7 @@ Public Class UpgradeDatabase
                 For intCounter = 0 To x - 1
                     If Not StrArr(1) = "" Then
                         ReDim Preserve a(intCounter)
-                        a(intCounter) = Split(Split(StrArr(1), vbLf)(intCounter), vbTab)
+                        a(intCounter) = Split(Split(StrArr(1), vbLf)(intCounter).TrimEnd(ControlChars.Cr), vbTab)
                     End If
                 Next
             End If
