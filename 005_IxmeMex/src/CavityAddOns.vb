@@ -395,10 +395,16 @@ Public Class CavityAddOns
     End Function
 
     Public Function InsertCavityOringGroove(ByRef CavityOringGroovesInfo As CavityOringGrooveProperty) As Integer
-        ' If this cavity and footprint already link this O-ring, nothing is inserted. Only the
-        ' first distinct OringIndex returned is compared, and -1 means there is no link yet.
+        ' If this cavity and footprint already link this O-ring, nothing is inserted and the
+        ' existing link's CavityOringID is returned. Only the first distinct OringIndex returned is
+        ' compared, and -1 means there is no link yet.
         If GetOringIndexForCavity(CavityOringGroovesInfo.LibraryCode, CavityOringGroovesInfo.CavityIndex, CavityOringGroovesInfo.FootprintIndex) = CavityOringGroovesInfo.OringIndex Then
-            Return CInt(CavityOringGroovesInfo.OringIndex)
+            Dim linkCmd As New OleDbCommand("select CavityOringID from CavityOringGrooves where LibraryCode=? and CavityIndex=? and FootprintIndex=? and OringIndex=?", oDatabaseconn)
+            linkCmd.Parameters.AddWithValue("@LibraryCode", CavityOringGroovesInfo.LibraryCode).DbType = DbType.Int32
+            linkCmd.Parameters.AddWithValue("@CavityIndex", CavityOringGroovesInfo.CavityIndex).DbType = DbType.Int32
+            linkCmd.Parameters.AddWithValue("@FootprintIndex", CavityOringGroovesInfo.FootprintIndex).DbType = DbType.Int32
+            linkCmd.Parameters.AddWithValue("@OringIndex", CavityOringGroovesInfo.OringIndex).DbType = DbType.Int32
+            Return CInt(linkCmd.ExecuteScalar())
         End If
         Dim result As Integer = -1
         ' LibraryCode must already exist in LibraryNameIndex and OringIndex in OringGrooves.
