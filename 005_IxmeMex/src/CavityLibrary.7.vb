@@ -128,7 +128,7 @@ Partial Public Class CavityLibrary
             For Each MyDataTable As DataTable In CavityDoS.Tables
                 For Each FPRow As DataRow In MyDataTable.Rows
 
-                    If FPRow("PortApplicationName") = SeletedCavityName Then
+                    If Not IsDBNull(FPRow("PortApplicationName")) AndAlso FPRow("PortApplicationName") = SeletedCavityName Then
                         If FPRow("IsDimensionedFromThisCav") = False Then
                             ' With a SQL connection the flag is written through
                             ' GetBooleanIntegerValue. Otherwise the Visual Basic True or False is
