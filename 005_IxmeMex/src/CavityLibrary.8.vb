@@ -162,8 +162,8 @@ Partial Public Class CavityLibrary
         Dim sSQL As String = "Select CT1.CavityName, CavityIndexWithCavityTypeCount.NoOfPorts from " & oCavityTableName & " as CT1 " & _
                              "Inner Join (" & SqlCocavityindexofflangestvalidate & ") " & _
                              "as CavityIndexWithCavityTypeCount on CT1.CavityIndex =CavityIndexWithCavityTypeCount.CavityIndex"
-        ' Stays a single Nothing slot when the join yields no rows or the query fails;
-        ' GetCavitiesInALibrary treats that slot as empty.
+        ' Stays a single Nothing slot when the join yields no rows, which GetCavitiesInALibrary
+        ' treats as empty. A failed query is passed on to the caller.
         Dim FootprintCavities(0) As String
         Try
             Dim Odataadapter As New OleDbDataAdapter(sSQL, oDatabaseconn)
@@ -190,7 +190,7 @@ Partial Public Class CavityLibrary
             oDS.Dispose()
             oDS = Nothing
         Catch ex As Exception
-            Debug.Print(ex.Message)
+            Throw
         End Try
         Return FootprintCavities
     End Function
@@ -297,7 +297,7 @@ Partial Public Class CavityLibrary
         Dim sSQL As String = "Select CT1.CavityName, CavityIndexWithCavityTypeCount.NoOfPorts from " & oCavityTableName & " as CT1 " & _
                              "Inner Join (" & SqlCocavityindexofflangestvalidate & ") " & _
                              "as CavityIndexWithCavityTypeCount on CT1.CavityIndex =CavityIndexWithCavityTypeCount.CavityIndex"
-        ' Returns 0 both when no footprint matches and when the query throws.
+        ' Returns 0 when no footprint matches. A failed query is passed on to the caller.
         Try
             Dim Odataadapter As New OleDbDataAdapter(sSQL, oDatabaseconn)
             Dim oDS As New DataSet
@@ -309,7 +309,7 @@ Partial Public Class CavityLibrary
             oDS.Dispose()
             oDS = Nothing
         Catch ex As Exception
-            Debug.Print(ex.Message)
+            Throw
         End Try
         Return nCount
     End Function
