@@ -95,10 +95,14 @@ Public Class EnvelopeLibrary
 
         Dim oAdapter As New OleDb.OleDbDataAdapter("Select EnvelopeType from AssemblyEnvelope", oDatabaseconn)
         Dim oDataset As New DataSet
-        oAdapter.Fill(oDataset)
+        Try
+            oAdapter.Fill(oDataset)
+        Catch ex As OleDb.OleDbException
+            Return False
+        End Try
 
-        ' An empty table still returns True. A missing column makes Fill throw to the
-        ' caller.
+        ' An empty table still returns True. A missing column makes Fill fail, which returns
+        ' False.
         If oDataset.Tables(0).Columns.Contains("EnvelopeType") Then
             Return True
         End If
