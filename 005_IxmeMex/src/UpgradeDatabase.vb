@@ -94,11 +94,12 @@ Public Class UpgradeDatabase
         BackupLibPath = Trim(TxtBackupPath.Text)
         Try
             iloop = 0
-            ' Suffixes build up on each failure. After two failed attempts "BackUp_x" has become
-            ' "BackUp_x_1_2". Setting iloop to 60 ends the loop on success.
+            ' Suffixes build up on each failure or existing folder. After two failed attempts
+            ' "BackUp_x" has become "BackUp_x_1_2". Setting iloop to 60 ends the loop on success.
             While iloop < 60       ' In case of error in directory creation appened _1 _2 etc.
                 Try
                     iloop = iloop + 1
+                    If My.Computer.FileSystem.DirectoryExists(BackupLibPath) Then Throw New IOException(BackupLibPath)
                     My.Computer.FileSystem.CreateDirectory(BackupLibPath)
                     oCreated = True
                     iloop = 60
@@ -109,7 +110,7 @@ Public Class UpgradeDatabase
             If oCreated = True Then
                 BackupLibPath = BackupLibPath & "\"
                 For iloop = 0 To FilesInFolder.Length - 1
-                    ' Existing files of the same name in the backup folder are overwritten.
+                    ' The backup folder is new, so no earlier backup is overwritten.
                     My.Computer.FileSystem.CopyFile(FilesInFolder(iloop), BackupLibPath & My.Computer.FileSystem.GetName(FilesInFolder(iloop)), True)
                 Next
             End If
@@ -146,6 +147,9 @@ Public Class UpgradeDatabase
         If BackupFiles(libraryPath) = False Then
             Exit Sub
         End If
+        ' The browse and load checks look at the inch database only, so both units are checked
+        ' again here.
+        DatabaseUpgraded = False
         If Not DatabaseUpgraded Then
             Dim ufDone As Boolean = False
             Dim mmDone As Boolean = False
@@ -277,8 +281,7 @@ Public Class UpgradeDatabase
         Dim failedUnits As String = ""
 
         ' Each unit is imported independently, so an inch failure does not stop MM. An exception
-        ' marks failure but adds no unit to failedUnits. If both return False, the message ends
-        ' "INCH and MM".
+        ' names its unit as a False result does. If both fail, the message ends "INCH and MM".
         IsSuccess = True
         oLnUnit = "INCH"
         Try
@@ -289,6 +292,7 @@ Public Class UpgradeDatabase
             End If
         Catch ex As Exception
             IsSuccess = False
+            failedUnits = oLnUnit
         End Try
 
         oLnUnit = "MM"
@@ -296,10 +300,11 @@ Public Class UpgradeDatabase
             retval = PopulateApplicableOrings(oLnUnit)
             If retval = False Then
                 IsSuccess = False
-                failedUnits = failedUnits & " and " & oLnUnit
+                failedUnits = If(failedUnits = "", oLnUnit, failedUnits & " and " & oLnUnit)
             End If
         Catch ex As Exception
             IsSuccess = False
+            failedUnits = If(failedUnits = "", oLnUnit, failedUnits & " and " & oLnUnit)
         End Try
         If IsSuccess = False Then
             MsgBox("Error in migrating O-ring Groove library for " & failedUnits, , DIALOGBOXCAPTION)
@@ -426,7 +431,7 @@ Public Class UpgradeDatabase
                 For iloop = 0 To NoOfColumns - 1
                     If DetailsTab(1) <> "" Then
                         ReDim Preserve garray(iloop)
-                        garray(iloop) = Split(Split(DetailsTab(1), vbLf)(iloop), vbTab)
+                        garray(iloop) = Split(Split(DetailsTab(1), vbLf)(iloop).TrimEnd(ControlChars.Cr), vbTab)
                     End If
                 Next
             End If
