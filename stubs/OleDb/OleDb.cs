@@ -122,6 +122,8 @@ namespace System.Data.OleDb
 
         public OleDbParameter AddWithValue(string parameterName, object value)
         {
+            // A repeated name, such as "?" for each marker, still adds a parameter of its own.
+            if (inner.Contains(parameterName)) parameterName += ";" + inner.Count;
             return new OleDbParameter(inner[inner.Add(new SqliteParameter(parameterName, value))]);
         }
 
