@@ -86,4 +86,32 @@ Public Class LibraryAccessTests
             Directory.Delete(folder, True)
         End Try
     End Sub
+    ''' <summary>
+    ''' A footprint child whose port name was cleared (stored as null) does not stop a sibling from
+    ''' becoming the one the footprint is dimensioned from.
+    ''' </summary>
+    <Fact>
+    Public Sub FootprintChildWithoutPortNameLetsASiblingBecomeDimensioned()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "vest005-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        For Each libraryFile As String In Directory.GetFiles(Path.Combine(Path.GetDirectoryName(GetType(CavityLibrary).Assembly.Location), "MDToolsLibrary"))
+            File.Copy(libraryFile, Path.Combine(folder, Path.GetFileName(libraryFile)))
+        Next
+        Dim oLibrary As New CavityLibrary(folder, "MM")
+        Try
+            Dim children() As VelviNex.Cavity = Nothing
+            oLibrary.GetSelectedCavityV2("Standard", "D03", children, True)
+            Dim boltHole As VelviNex.Cavity = children.First(Function(c) c.PortApplicationName = "BH1")
+            boltHole.PortApplicationName = ""
+            oLibrary.UpdateFootprintV2("Standard", "5", boltHole, True)
+            Dim portA As VelviNex.Cavity = children.First(Function(c) c.PortApplicationName = "A")
+            portA.IsDimensionedFromThisCav = True
+            oLibrary.UpdateFootprintV2("Standard", "2", portA, True)
+            oLibrary.GetSelectedCavityV2("Standard", "D03", children, True)
+            Assert.Equal({"A"}, children.Where(Function(c) c.IsDimensionedFromThisCav).Select(Function(c) c.PortApplicationName).ToArray())
+        Finally
+            oLibrary.CloseConn()
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class
