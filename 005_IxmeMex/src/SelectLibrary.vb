@@ -42,7 +42,12 @@ Public Class SelectLibrary
 
         Dim settingsStore As SqlSettings
         settingsStore = New SqlSettings
-        settingsStore.SaveSettings(SqlSetting)
+        Try
+            settingsStore.SaveSettings(SqlSetting)
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
+            Exit Sub
+        End Try
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
 

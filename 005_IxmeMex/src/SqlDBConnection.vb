@@ -139,7 +139,8 @@ Public Class SqlSettings
     End Function
 
     ''' <summary>
-    ''' Any failure is swallowed, so the caller gets no sign that the file was not written.
+    ''' Any failure is passed on to the caller, so a settings file that was not written is not
+    ''' taken as saved.
     ''' </summary>
     Public Sub SaveSettings(ByVal obj As VESTMDToolsSqlSetting)
         Dim WriteFile As StreamWriter
@@ -159,6 +160,7 @@ Public Class SqlSettings
             WriteFile.Close()
             WriteFile = Nothing
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
