@@ -221,6 +221,7 @@ Partial Public Class LibraryExplorer
             Dim ExitYN As Boolean
             SearchTreeWithCoponentTypeSubsystem(ExitYN, searchString)
             If ExitYN Then
+                LblHelp.Text = LblTemp
                 IsCompTypeTreeSearch = True
                 Cursor.Current = Cursors.Default
                 Exit Sub
