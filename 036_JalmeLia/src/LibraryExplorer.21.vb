@@ -90,6 +90,7 @@ Partial Public Class LibraryExplorer
             Dim xst As Integer = OverDimentions.Left
             Dim br As New SolidBrush(Color.LightSkyBlue)
             e.Graphics.FillRectangle(br, OverDimentions)
+            br.Dispose()
             OverDimentions.X = CInt(OverDimentions.X - CUtility.ChangeDimValueAccordingToDPI(35, Me))
         End If
 
@@ -111,6 +112,7 @@ Partial Public Class LibraryExplorer
                 G = Graphics.FromImage(ExpandImage)
                 BitmapImagePointer = G.GetHdc()
                 G.ReleaseHdc()
+                G.Dispose()
                 e.Graphics.DrawImage(ExpandImage, indicatorLocation)
 
                 'EndOfTheBlock
@@ -125,6 +127,7 @@ Partial Public Class LibraryExplorer
                 G = Graphics.FromImage(FolderImage)
                 BitmapImagePointer = G.GetHdc()
                 G.ReleaseHdc()
+                G.Dispose()
                 e.Graphics.DrawImage(FolderImage, imageOffset)
                 'EndOffTheBlock
 
