@@ -623,7 +623,9 @@ Partial Public Class LibraryExplorer
             End If
 
             ' Only CutSubSysToolStripMenuItem gives mode 1; any other sender is treated as copy.
-            cutSymbolsubsys = If(sender.Equals(ListViewSusSystem.CutSubSysToolStripMenuItem), 1, 0)
+            If selectedItemsCount > 0 OrElse Not sender.Equals(ListViewSusSystem.CutSubSysToolStripMenuItem) Then
+                cutSymbolsubsys = If(sender.Equals(ListViewSusSystem.CutSubSysToolStripMenuItem), 1, 0)
+            End If
             curNodeIdsubsys = TreeViewSubSystem.SelectedNode.Tag
 
             If (Not ListViewSusSystem.ListViewExplorer.SelectedItems Is Nothing) AndAlso (selectedItemsCount > 0) Then
