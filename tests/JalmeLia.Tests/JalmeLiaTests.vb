@@ -168,7 +168,7 @@ Public Class BlockEditorTests
 
     ''' <summary>A copy of the shipped symbol library in the temp folder, made the symbol library (Options)
     ''' for this test (the next test's constructor points back at the shipped one).</summary>
-    Private Shared Function CopyOfTheLibrary() As String
+    Friend Shared Function CopyOfTheLibrary() As String
         Dim Copy As String = Path.Combine(Path.GetTempPath(), "jalmelia-lib-" & Guid.NewGuid.ToString("N"))
         For Each f As String In Directory.GetFiles(Path.Combine(Library, "Symbols"), "*", SearchOption.AllDirectories)
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(Copy, f.Substring(Library.Length + 1))))
@@ -535,6 +535,30 @@ Public Class LibraryExplorerTests
         Dim oPalette As LibraryExplorer = NewPalette()
         oPalette.PopulateLibraryExplorer()
         Assert.Equal("SAE O-ring", Find(Of DataGridView)(oPalette, "DataGridPort").Rows(2).Cells(1).Value)
+        oHost.Stop()
+    End Sub
+
+    ''' <summary>A folder dragged onto a folder two levels inside itself (Valves onto a folder in Check Valves, in a copy
+    ''' of the library) is refused: it stays in the tree where it was.</summary>
+    <Fact>
+    Public Sub AFolderDroppedIntoItsOwnSubtreeStaysInTheTree()
+        Dim oHost As AcadHost.Host = StartHost("", New StringWriter)
+        HostDialogs.Dialogs.Attach(Function() Nothing, New StringWriter, Sub(Line) Return)
+        BlockEditorTests.CopyOfTheLibrary()
+        Dim oPalette As LibraryExplorer = NewPalette()
+        oPalette.PopulateLibraryExplorer()
+        Dim oTree As TreeView = Find(Of TreeView)(oPalette, "TreeViewComponent")
+        Dim Valves As TreeNode = oTree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Valves")
+        Dim Inner As TreeNode = Valves.Nodes(0).Nodes.Add("Inner")
+        Inner.Tag = "999"
+        Inner.EnsureVisible()
+        Dim At As System.Drawing.Point = oTree.PointToScreen(New System.Drawing.Point(Inner.Bounds.X + 2, Inner.Bounds.Y + 2))
+        Try
+            Handle(oPalette, "TreeViewComponent_DragDrop", oTree, New DragEventArgs(New DataObject(Valves), 0, At.X, At.Y, DragDropEffects.Move, DragDropEffects.Move))
+        Finally
+            HostDialogs.Dialogs.Detach()
+        End Try
+        Assert.Same(oTree, Valves.TreeView)
         oHost.Stop()
     End Sub
 End Class
