@@ -184,8 +184,10 @@ Partial Public Class LibraryExplorer
     Private Function ScaleImage(ByVal srcImage As Image) As Image
         Try
             ' The control's Graphics object is used only to read DpiX for the scale factor.
-            Dim graphicsObject As Graphics = Me.CreateGraphics()
-            Dim scaleFactor As Single = graphicsObject.DpiX / 96.0F
+            Dim scaleFactor As Single
+            Using graphicsObject As Graphics = Me.CreateGraphics()
+                scaleFactor = graphicsObject.DpiX / 96.0F
+            End Using
 
             Dim scaledSize As Size = ScaleSize(srcImage.Size, scaleFactor)
 
@@ -276,6 +278,7 @@ Partial Public Class LibraryExplorer
         Catch ex As Exception
             'Image could not be loaded, die gracefully.
         Finally
+            If fs IsNot Nothing Then fs.Dispose()
             fs = Nothing
         End Try
         Return newImg
@@ -327,7 +330,7 @@ Partial Public Class LibraryExplorer
                         Dim DWGFilePath As String = Path.GetDirectoryName(key)
                         DWGFilePath = DWGFilePath.Remove(DWGFilePath.Length - 3, 3) & "dwg\" & tempFileName & ".dwg"
 
-                        libMenuData.DeleteSymbolDrawingName(tempFileName)
+                        libSubsystemMenuData.DeleteSymbolDrawingName(tempFileName)
                         System.IO.File.Delete(key)
                         System.IO.File.Delete(DWGFilePath)
                     Catch ex As Exception
@@ -690,9 +693,11 @@ Public Class LightBorderPanel
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         MyBase.OnPaint(e)
-        ' The 2-pixel rectangle follows e.ClipRectangle, the area being repainted in this
-        ' pass, which is smaller than the panel on partial repaints.
-        e.Graphics.DrawRectangle(New Pen(New SolidBrush(colorBorder), 2), e.ClipRectangle)
+        ' The 2-pixel rectangle follows the panel's client area, whatever part is being
+        ' repainted in this pass.
+        Using borderPen As New Pen(colorBorder, 2)
+            e.Graphics.DrawRectangle(borderPen, Me.ClientRectangle)
+        End Using
     End Sub
 
     ''' <summary>
