@@ -162,6 +162,7 @@ Partial Public Class LibraryExplorer
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
         Finally
             rootnode = Nothing
@@ -331,15 +332,15 @@ Partial Public Class LibraryExplorer
                         tsbDeleteFolderBut.Enabled = False
                         Btn_DeleteFolder_Component.Enabled = False
                         Btn_AddNewFolder_Component.Enabled = False
-                        Btn_RenameFolder_Component.Enabled = True
+                        Btn_RenameFolder_Component.Enabled = False
                         tsbMoveUp.Enabled = False
                         tsbMoveDown.Enabled = False
 
                     End If
                 End If
-                ' Rename and the separator are enabled for any selected node, after the branches
-                ' above.
-                tsbRenameFolder.Enabled = True
+                ' Rename is enabled for any selected node outside an online catalogue, and the
+                ' separator for any selected node, after the branches above.
+                tsbRenameFolder.Enabled = Not RbtMC.Checked
                 tsbFolderSeperator.Enabled = True
             End If
 
@@ -501,6 +502,7 @@ Partial Public Class LibraryExplorer
                 End If
 
             Catch ex As Exception
+                LsSearchedSymbol.ClearDisplayedItems()
 
             End Try
 
@@ -608,6 +610,7 @@ Partial Public Class LibraryExplorer
                     End If
 
                 Catch ex As Exception
+                    LSviewMenuSymbol.ClearDisplayedItems()
 
                 End Try
 
@@ -773,7 +776,7 @@ Partial Public Class LibraryExplorer
 #Region "For SubSystem Chk AutoInsert "
 
     Private Sub ChkReplaceSymbol_CheckedChanged(sender As Object, e As EventArgs) Handles ChkReplaceSymbol.CheckedChanged
-        LSviewMenuSymbol.ReplaceSymbol = chkReplaceByModel.Checked
+        LSviewMenuSymbol.ReplaceSymbol = ChkReplaceSymbol.Checked
     End Sub
     ''' <summary>
     ''' The setting is saved at once, so the choice to explode subsystems persists across sessions.
