@@ -229,6 +229,9 @@ Partial Public Class LibraryExplorer
             ' The direction is read from the port end toward vertex 2, or toward NumberOfVertices
             ' - 3 when the end is connected. Either read needs a polyline of at least three
             ' vertices.
+            If pline.NumberOfVertices < 3 Then
+                Return pline.ObjectId
+            End If
             If IsStart Then
                 startPoint = pline.StartPoint
                 secondPoint = pline.GetPoint3dAt(2)
@@ -306,12 +309,12 @@ Partial Public Class LibraryExplorer
             Dim secondPoint As Point3d = If(isStartPoint, line.GetPoint3dAt(2), line.GetPoint3dAt(line.NumberOfVertices - 3))
 
             If startPoint.X = secondPoint.X Then
-                ' This mapping runs opposite to GetConnectedLine's. Start (10,0) with second
-                ' (10,-4) gives TOP here, and second (10,4) gives BOTTOM. A second point to the
-                ' right gives LEFT.
-                alignment = If(secondPoint.Y > startPoint.Y, "BOTTOM", "TOP")
+                ' This mapping matches GetConnectedLine's. Start (10,0) with second
+                ' (10,-4) gives BOTTOM here, and second (10,4) gives TOP. A second point to the
+                ' right gives RIGHT.
+                alignment = If(secondPoint.Y > startPoint.Y, "TOP", "BOTTOM")
             ElseIf startPoint.Y = secondPoint.Y Then
-                alignment = If(secondPoint.X > startPoint.X, "LEFT", "RIGHT")
+                alignment = If(secondPoint.X > startPoint.X, "RIGHT", "LEFT")
             End If
 
             ' The first matching line is returned even when it is diagonal. In that case alignment
@@ -360,9 +363,9 @@ Partial Public Class LibraryExplorer
             Dim secondPoint As Point3d = If(isStartPoint, line.GetPoint3dAt(2), line.GetPoint3dAt(line.NumberOfVertices - 3))
 
             If startPoint.X = secondPoint.X Then
-                alignment = If(secondPoint.Y > startPoint.Y, "BOTTOM", "TOP")
+                alignment = If(secondPoint.Y > startPoint.Y, "TOP", "BOTTOM")
             ElseIf startPoint.Y = secondPoint.Y Then
-                alignment = If(secondPoint.X > startPoint.X, "LEFT", "RIGHT")
+                alignment = If(secondPoint.X > startPoint.X, "RIGHT", "LEFT")
             End If
 
             Return line.ObjectId
@@ -419,11 +422,11 @@ Partial Public Class LibraryExplorer
             End If
 
             ' Same mapping as the saved-line searches: a second point above the port end gives
-            ' BOTTOM, below gives TOP, to the right gives LEFT and to the left gives RIGHT.
+            ' TOP, below gives BOTTOM, to the right gives RIGHT and to the left gives LEFT.
             If startPoint.X = secondPoint.X Then
-                alignStr = If(secondPoint.Y > startPoint.Y, "BOTTOM", "TOP")
+                alignStr = If(secondPoint.Y > startPoint.Y, "TOP", "BOTTOM")
             ElseIf startPoint.Y = secondPoint.Y Then
-                alignStr = If(secondPoint.X > startPoint.X, "LEFT", "RIGHT")
+                alignStr = If(secondPoint.X > startPoint.X, "RIGHT", "LEFT")
             End If
 
             ' A diagonal or zero-length segment yields no direction, so that line contributes
@@ -705,6 +708,7 @@ Partial Public Class LibraryExplorer
                     ' Any failure while reading abandons the transaction but not the function,
                     ' which still returns whatever item number was read before the failure.
                     acTrans.Abort()
+                    Log(ex.Message)
                 End Try
             End Using
             Return sItem
