@@ -83,9 +83,9 @@ Partial Public Class LibraryExplorer
     Private Sub SaveDWGFiles(ByVal filePath As String, ByVal imgOrVisio As Byte())
         Try
             If Not imgOrVisio Is Nothing Then
-                Dim fstr As FileStream = New FileStream(filePath, System.IO.FileMode.Create)
-                fstr.Write(imgOrVisio, 0, imgOrVisio.GetLength(0))
-                fstr.Close()
+                Using fstr As FileStream = New FileStream(filePath, System.IO.FileMode.Create)
+                    fstr.Write(imgOrVisio, 0, imgOrVisio.GetLength(0))
+                End Using
                 ' Lets the panel process pending window messages after the write before control
                 ' returns to the insert.
                 System.Windows.Forms.Application.DoEvents()
@@ -379,6 +379,8 @@ Partial Public Class LibraryExplorer
                 End If
             End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            isReplace = False
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgCaption)
         End Try
         ' Runs even when the insert failed or found no symbol. It collects the ids the command
         ' object returns for the new insert and redraws them.
