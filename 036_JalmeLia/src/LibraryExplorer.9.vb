@@ -270,6 +270,9 @@ Partial Public Class LibraryExplorer
                                 If SymFlipVert = True Then
                                     e.MirrorSymbol(SymbolObjId, False)
                                     SymFlipVert = False
+                                    ptMin = oBlkRef.GeometryExtentsBestFit.MinPoint
+                                    ptMax = oBlkRef.GeometryExtentsBestFit.MaxPoint
+                                    tempMidPoint = New Point3d((ptMin.X + ptMax.X) / 2, (ptMin.Y + ptMax.Y) / 2, 0)
                                 End If
                                 Dim displacementMatrix1 As [Autodesk].AutoCAD.Geometry.Matrix3d = [Autodesk].AutoCAD.Geometry.Matrix3d.Displacement(tempMidPoint.GetVectorTo(midPoint))
                                 oBlkRef.TransformBy(displacementMatrix1)
@@ -299,6 +302,9 @@ Partial Public Class LibraryExplorer
                                 If SymFlipVert = True Then
                                     e.MirrorSymbol(SymbolObjId, False)
                                     SymFlipVert = False
+                                    ptMin = oBlkRef.GeometryExtentsBestFit.MinPoint
+                                    ptMax = oBlkRef.GeometryExtentsBestFit.MaxPoint
+                                    tempMidPoint = New Point3d((ptMin.X + ptMax.X) / 2, (ptMin.Y + ptMax.Y) / 2, 0)
                                 End If
                                 Dim displacementMatrix1 As [Autodesk].AutoCAD.Geometry.Matrix3d = [Autodesk].AutoCAD.Geometry.Matrix3d.Displacement(tempMidPoint.GetVectorTo(midPoint))
                                 oBlkRef.TransformBy(displacementMatrix1)
@@ -369,6 +375,9 @@ Partial Public Class LibraryExplorer
                                 If SymFlipVert = True Then
                                     e.MirrorSymbol(SymbolObjId, False)
                                     SymFlipVert = False
+                                    ptMin = oBlkRef.GeometryExtentsBestFit.MinPoint
+                                    ptMax = oBlkRef.GeometryExtentsBestFit.MaxPoint
+                                    tempMidPoint = New Point3d((ptMin.X + ptMax.X) / 2, (ptMin.Y + ptMax.Y) / 2, 0)
                                 End If
                                 Dim displacementMatrix1 As [Autodesk].AutoCAD.Geometry.Matrix3d = [Autodesk].AutoCAD.Geometry.Matrix3d.Displacement(tempMidPoint.GetVectorTo(midPoint))
                                 oBlkRef.TransformBy(displacementMatrix1)
@@ -398,6 +407,9 @@ Partial Public Class LibraryExplorer
                                 If SymFlipVert = True Then
                                     e.MirrorSymbol(SymbolObjId, False)
                                     SymFlipVert = False
+                                    ptMin = oBlkRef.GeometryExtentsBestFit.MinPoint
+                                    ptMax = oBlkRef.GeometryExtentsBestFit.MaxPoint
+                                    tempMidPoint = New Point3d((ptMin.X + ptMax.X) / 2, (ptMin.Y + ptMax.Y) / 2, 0)
                                 End If
                                 Dim displacementMatrix1 As [Autodesk].AutoCAD.Geometry.Matrix3d = [Autodesk].AutoCAD.Geometry.Matrix3d.Displacement(tempMidPoint.GetVectorTo(midPoint))
                                 oBlkRef.TransformBy(displacementMatrix1)
