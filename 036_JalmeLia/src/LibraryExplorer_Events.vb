@@ -240,12 +240,8 @@ Partial Public Class LibraryExplorer
                                                        ReplaceSymbolObjectId) = False Then
                             Exit Sub
                         End If
-                        ' Opened for read and then upgraded, so its balloons can be deleted before
-                        ' the block reference itself is erased in this same transaction.
-                        Dim replacedsymbol As BlockReference = CType(ActiveDWGTrans.GetObject(ReplaceSymbolObjectId, OpenMode.ForRead), BlockReference)
-                        replacedsymbol.UpgradeOpen()
-                        oSymbolProperty.DeleteAllBalloons(ActiveDWGTrans, replacedsymbol)
-                        replacedsymbol.Erase()
+                        ' The old symbol and its balloons are erased by GetDWGOrientationForReplace
+                        ' below, as in the OEM branch.
                         ' An empty or whitespace-only assembly ID leaves whatever the insert
                         ' assigned.
                         If AcceIDSymbolReplace.Trim <> "" Then
@@ -448,6 +444,7 @@ Partial Public Class LibraryExplorer
             oActiveDocument.Editor.UpdateScreen()
         Catch ex As System.Exception
             ActiveDWGTrans.Abort()
+            HasReplacedWithHose = False
         Finally
             ActiveDWGTrans.Dispose()
             oInsertSymbol = Nothing
