@@ -107,15 +107,15 @@ Public Class SelectSubSystemPropFromMaster
             If mvarPropertyInternalName = "Category" Then
                 isExists = mvarSubsystemData.IsCategoryExist(txtPropertyName.Text.Trim)
             Else
-                isExists = mvarSubsystemData.IsMasterPropertyValueExists("Manufacturer", "Manufacturer", txtPropertyName.Text.Trim)
+                isExists = mvarSubsystemData.IsMasterPropertyValueExists(mvarPropertyInternalName, mvarPropertyInternalName, txtPropertyName.Text.Trim)
             End If
             ' On a duplicate, the typed text is left in place so the user can change it.
             If isExists Then
                 MsgBox(txtPropertyName.Text & " " & resManager.GetString("AlreadyExistEnterADifferentName"), MsgBoxStyle.ApplicationModal, Me.Text)
             Else
-                mvarSubsystemData.InsertMasterPropertyValue(mvarPropertyInternalName, txtPropertyName.Text)
+                mvarSubsystemData.InsertMasterPropertyValue(mvarPropertyInternalName, txtPropertyName.Text.Trim)
                 ' The list is extended directly rather than reloaded from the data layer.
-                lsbValues.Items.Add(txtPropertyName.Text)
+                lsbValues.Items.Add(txtPropertyName.Text.Trim)
                 txtPropertyName.Text = String.Empty
             End If
         Else
