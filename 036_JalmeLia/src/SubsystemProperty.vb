@@ -98,7 +98,7 @@ Public Class SubsystemProperty
             ListBoxProperty.SelectedItem = Nothing
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, MsgCaption)
         End Try
     End Sub
 
