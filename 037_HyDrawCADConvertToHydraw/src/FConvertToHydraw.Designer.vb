@@ -241,7 +241,7 @@ Partial Class FConvertToHydraw
         '
         Me.LblStatus.AccessibleName = "LblStatus"
         Me.LblStatus.ForeColor = System.Drawing.Color.Blue
-        Me.LblStatus.Location = New System.Drawing.Point(6, 361)
+        Me.LblStatus.Location = New System.Drawing.Point(6, 282)
         Me.LblStatus.Name = "LblStatus"
         Me.LblStatus.Size = New System.Drawing.Size(193, 27)
         Me.LblStatus.TabIndex = 5
