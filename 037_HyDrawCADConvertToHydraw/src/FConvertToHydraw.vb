@@ -56,7 +56,7 @@ Public Class FConvertToHydraw
     Public ImpliedSelectedObjIDs() As ObjectId
     ''' <summary>
     ''' Collection form of the same selection. It is replaced by a new collection on every selection
-    ''' attempt. CheckforHyDrawEntity validates it, CreateBlk clones it (and may append to it),
+    ''' attempt. CheckforHyDrawEntity validates it, CreateBlk clones it,
     ''' ConvertSymbol erases its members, and InsertPort appends the port it creates.
     ''' </summary>
     Public objIdColl As New ObjectIdCollection
@@ -279,9 +279,12 @@ Public Class FConvertToHydraw
                 mvrDrawingName = blkName
                 Dim objectId As New ObjectId
                 ' objectId starts as a null ID and is what the item-ID update and SelectSymbol use
-                ' afterwards. On failure the error is only shown, and the remaining steps still
-                ' run.
-                If Not oInsertSymbol.InsertSymbol(objectId, ErrorStr, id) Then MsgBox(ErrorStr, , MsgCaption)
+                ' afterwards. On failure the error is shown and the source entities are kept.
+                If Not oInsertSymbol.InsertSymbol(objectId, ErrorStr, id) Then
+                    MsgBox(ErrorStr, , MsgCaption)
+                    ImpliedSelectedObjIDs = Nothing
+                    Exit Sub
+                End If
                 ' The item ID is optional. Whitespace-only text counts as empty and skips the
                 ' attribute update, the balloon redraw and the saving of the last used ID.
                 If Trim(TxtItmId.Text) <> "" Then
@@ -353,7 +356,7 @@ Public Class FConvertToHydraw
         Dim oConnectionProperties As New HyDrawCAD_Connections.ConnectionProperties(acDoc)
         Dim oCreateConntion As New HyDrawCAD_Connections.CreateConnection
         Dim jumperArc As New ObjectIdCollection
-        ' Counts the non-null entries processed in the second loop and serves as the array index
+        ' Counts every entry visited in the second loop and serves as the array index
         ' where the ID of a newly created polyline is written.
         Dim connectionId As Integer = 0 'Connection ID
         Dim db As Database = acDoc.Database
@@ -420,15 +423,16 @@ Public Class FConvertToHydraw
                                 End If
                             End If
                             objEnt.Dispose()
-                            connectionId += 1
                         End If
+                        connectionId += 1
                     Next
                 End If
                 acTrans.Commit()
             Catch ex As System.Exception
-                ' Any failure rolls back every conversion in the selection; the jumper phase below
-                ' still runs on the array as it stands.
+                ' Any failure rolls back every conversion in the selection and is passed on to the
+                ' caller, so the jumper phase below does not run.
                 acTrans.Abort()
+                Throw
             End Try
         End Using
 
@@ -548,11 +552,12 @@ Public Class FConvertToHydraw
 
                 '..Change All line arc to connector
                 Dim oCreateConnection As New HyDrawCAD_Connections.CreateConnection()
+                Dim oSymbolProperty As New ObvaRia.SymbolProperty(acDoc)
 
                 For Each ObjID As ObjectId In idArry
                     If Not IsNothing(ObjID) Then
                         Dim acEnt As Entity = acTrans.GetObject(ObjID, OpenMode.ForRead)
-                        If TypeOf acEnt Is Polyline Then
+                        If TypeOf acEnt Is Polyline AndAlso Not oSymbolProperty.IsEnvelope(acEnt) Then
                             Dim lineArc As Polyline = acEnt
                             '..Task-7490
                             lineArc.UpgradeOpen()
@@ -678,7 +683,10 @@ Public Class FConvertToHydraw
                 '..ITEM ID..
                 Dim Item_objIDColl As ObjectIdCollection
                 '..ITEM ID..
-                Item_objIDColl = ids
+                Item_objIDColl = New ObjectIdCollection()
+                For Each selId As ObjectId In ids
+                    Item_objIDColl.Add(selId)
+                Next
                 Dim objEntity As Entity
                 '..Task-7485
                 If Item_objIDColl.Count = 1 Then
@@ -1130,7 +1138,7 @@ Public Class FConvertToHydraw
         objecttype = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
         Dim PortName As String = Nothing
         Dim OtherName As String = Nothing
-        Dim BtrName As String = Nothing
+        Dim BtrName As String = System.IO.Path.GetFileNameWithoutExtension(strFilename)
         If objecttype.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.EnumUnitmm Then
             ' Math.Round(0.03937007874015748, 6) = 0.03937 is the scale used in metric drawings;
             ' otherwise the scale is 1.0.
@@ -1334,8 +1342,7 @@ Public Class FConvertToHydraw
         ' The controls are re-enabled before converting, so a failed conversion still leaves the
         ' dialog usable.
         ConvertSymbol()
-        ' objIdColl still holds the IDs of the source entities ConvertSymbol erased, plus any
-        ' item-ID IDs CreateBlk appended.
+        ' objIdColl still holds the IDs of the source entities ConvertSymbol erased.
         HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdateActiveHyDrawSystem(objIdColl, False)
         Btn_ConvertComp.Enabled = False
 
