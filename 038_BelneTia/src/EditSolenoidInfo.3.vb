@@ -75,7 +75,7 @@ Partial Class EditSolenoidInfo
                             ' Removes the "item-" prefix so that a bare number is compared with
                             ' the tag's digits.
                             Dim strNumber As String = solenoidIds(solenoidIndex).Replace(strItemID & "-", "")
-                            If strNumber <> attRef.Tag.Replace("Solenoid", "").Replace("Function", "") Then
+                            If strNumber <> attRef.Tag.ToLowerInvariant().Replace("solenoid", "").Replace("function", "") Then
                                 Continue For
                             End If
                         End If
@@ -129,7 +129,7 @@ Partial Class EditSolenoidInfo
     ''' possible tag spellings. Any values read from xdata are kept in cell Tags so they are
     ''' available to other code.
     ''' </summary>
-    Private Sub ReadSolenoidIDForComponent(oEntityObjectID As ObjectId, acTrans As Transaction, oEntity As Entity)
+    Private Sub ReadSolenoidIDForComponent(ByRef oEntityObjectID As ObjectId, acTrans As Transaction, oEntity As Entity)
         Dim strSolenoidName As String = String.Empty
         Dim strFirstValue As String = String.Empty
         Dim strSecondValue As String = String.Empty
@@ -269,7 +269,7 @@ Partial Class EditSolenoidInfo
     ''' when the xdata names are blank; otherwise it is the second value under the Alphabetic style,
     ''' or the first value under any other style.
     ''' </summary>
-    Private Sub ReadSolenoidIDForSubSystem(chObjId As ObjectId, acTrans As Transaction, chEntity As BlockReference)
+    Private Sub ReadSolenoidIDForSubSystem(ByRef chObjId As ObjectId, acTrans As Transaction, chEntity As BlockReference)
         Dim strSolenoidNumber As String = String.Empty
         Dim strFirstValue As String = String.Empty
         Dim strSecondValue As String = String.Empty
@@ -291,6 +291,8 @@ Partial Class EditSolenoidInfo
                 Dim strFunctionTag As String = "Solenoid" & strItemID & "-" & strSolenoidNumber & "Function"
                 Dim colFunctions As Collection = PublicMethods.ReadSolenoidFunctions(acDoc, chEntity, strFunctionTag)
                 chObjId = attId
+                strFirstValue = String.Empty
+                strSecondValue = String.Empty
 
                 Dim xData As ResultBuffer
                 Dim valueIndex As Integer = 0
@@ -439,6 +441,7 @@ Partial Class EditSolenoidInfo
                 acTrans.Dispose()
             End Try
         End Using
+        Return oSolenoidId
     End Function
 
     ''' <summary>
