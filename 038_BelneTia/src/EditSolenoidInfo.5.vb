@@ -285,8 +285,14 @@ Partial Public Class EditSolenoidInfo
                             newattr.LayerId = layerId1
                             newattr.Rotation = 0
 
+                            '3. Add the reference to the block
+                            currentBlkRef.AttributeCollection.AppendAttribute(newattr)
+                            ' The commit that follows covers both the possible new definition and
+                            ' the new reference.
+                            actrans.AddNewlyCreatedDBObject(newattr, True)
+
                             ' The XData is the same SOLENOID record as in the sub-system variant,
-                            ' but here it is attached before the attribute is appended to the
+                            ' and here it is attached after the attribute is appended to the
                             ' block reference.
                             Dim rb As New ResultBuffer
                             rb.Add(New TypedValue(1001, "SOLENOID"))
@@ -294,12 +300,6 @@ Partial Public Class EditSolenoidInfo
                             rb.Add(New TypedValue(1000, SolEUName))
                             rb.Add(New TypedValue(1071, Convert.ToInt32(show)))
                             AddXData(acDoc, newattr.ObjectId, rb)
-
-                            '3. Add the reference to the block
-                            currentBlkRef.AttributeCollection.AppendAttribute(newattr)
-                            ' The commit that follows covers both the possible new definition and
-                            ' the new reference.
-                            actrans.AddNewlyCreatedDBObject(newattr, True)
                         End If
                         actrans.Commit()
 
@@ -388,9 +388,9 @@ Partial Public Class EditSolenoidInfo
                 Dim xInsertText As Double
                 Dim yInsertText As Double
 
-                ' yInsertText starts at zero and is never set from an alignment, so the new
-                ' attribute lands at x 0 and y equal to minus one line space. At height 2.5 and
-                ' scale 1, that is y -6.25.
+                ' The insertion point comes from the alignment position, and the new attribute
+                ' lands one line space below it. At height 2.5 and scale 1, that is 6.25 lower.
+                GetTextLocationForSol(TextAlignmentPosition, xInsertText, yInsertText)
                 yInsertText = yInsertText - atrbLineSpace
                 Dim solenoidIndex = 1
                 Dim bExistingSolenoidFound As Boolean = False
