@@ -39,19 +39,21 @@ Partial Public Class EditSolenoidInfo
         ' the left side.
         attRef.Justify = AttachmentPoint.BaseLeft
         If textAlignment <> "" Then
+            Dim lclMText As MText = attRef.MTextAttribute
             If textAlignment.ToLowerInvariant.Contains("top") Then
                 If textAlignment.ToLowerInvariant.Contains("left") Then
-                    attRef.MTextAttribute.Attachment = AttachmentPoint.TopLeft
+                    lclMText.Attachment = AttachmentPoint.TopLeft
                 Else
-                    attRef.MTextAttribute.Attachment = AttachmentPoint.TopRight
+                    lclMText.Attachment = AttachmentPoint.TopRight
                 End If
             Else
                 If textAlignment.ToLowerInvariant.Contains("left") Then
-                    attRef.MTextAttribute.Attachment = AttachmentPoint.BottomLeft
+                    lclMText.Attachment = AttachmentPoint.BottomLeft
                 Else
-                    attRef.MTextAttribute.Attachment = AttachmentPoint.BottomLeft
+                    lclMText.Attachment = AttachmentPoint.BottomRight
                 End If
             End If
+            attRef.MTextAttribute = lclMText
 
         End If
         ' These modes are set after Justify, so they are the values left on the attribute.
@@ -311,7 +313,10 @@ Partial Public Class EditSolenoidInfo
                     Try
                         lclCollection = SolDictionary("Solenoid" & internalNumber.ToString)
                     Catch
-                        lclCollection = SolDictionary("Solenoid" & internalNumber.ToString & "ID")
+                        Try
+                            lclCollection = SolDictionary("Solenoid" & internalNumber.ToString & "ID")
+                        Catch
+                        End Try
                     End Try
 
                 End If
@@ -405,9 +410,9 @@ Partial Public Class EditSolenoidInfo
                         Next
 
                         ' The label position is in drawing coordinates; the definition position is
-                        ' the block insertion point minus that point.
+                        ' that point minus the block insertion point.
                         Dim SolenoidFuncTextLocation As New Point3d(SolCoordX, SolCoordY, 0)
-                        Dim SolenoidFunctionAttDefLocation As New Point3d(blkRef.Position.X - SolenoidFuncTextLocation.X, blkRef.Position.Y - SolenoidFuncTextLocation.Y, 0)
+                        Dim SolenoidFunctionAttDefLocation As New Point3d(SolenoidFuncTextLocation.X - blkRef.Position.X, SolenoidFuncTextLocation.Y - blkRef.Position.Y, 0)
 
                         ''Create a new Attribute Definition for the first Attribute textSolenoidFunction  ------------------
 
@@ -455,13 +460,13 @@ Partial Public Class EditSolenoidInfo
                         attRef1.Tag = "Solenoid" & (SolIndex + 1).ToString & "Function"
                         attRef1.Justify = AttachmentPoint.BaseLeft
 
+                        attRef1.SetDatabaseDefaults(Me.acDoc.Database)
                         Dim LayerID_Att_Ref As ObjectId = GetLayer(acDoc, acTrans, "ISO_TEX_DES")
                         attRef1.LayerId = LayerID_Att_Ref
 
                         ' Matches the block's rotation so the label turns with the symbol.
                         attRef1.Rotation = blkRef.Rotation
                         '' update final
-                        attRef1.SetDatabaseDefaults(Me.acDoc.Database)
                         ' Multiline, so the newline-joined names display on separate lines.
                         attRef1.IsMTextAttribute = True
                         attRef1.UpdateMTextAttribute()
