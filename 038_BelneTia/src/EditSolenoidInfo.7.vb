@@ -264,7 +264,7 @@ Partial Public Class EditSolenoidInfo
         ' Nothing to delete on an empty grid, so no confirmation is asked.
         If DGVFunctionalDesc.RowCount = 0 Then Return
         Dim uconfirmation As Integer
-        uconfirmation = MsgBox(resManager.GetString("AreYouSureYouWantToDeleteTheSelectedItem"), MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.Critical, Me.Text)
+        uconfirmation = MsgBox(resManager.GetString("AreYouSureYouWantToDeleteTheSelectedItem"), MsgBoxStyle.YesNo + MsgBoxStyle.Question, Me.Text)
         If uconfirmation = MsgBoxResult.Yes Then
             ' Only the first selected row is removed; the collection drops it when
             ' SaveSolenoidFunctions rebuilds from the grid.
@@ -452,9 +452,8 @@ Partial Public Class EditSolenoidInfo
                             If Not SolDictionary("Solenoid" & DGVSolenoidName.CurrentRow.Index + 1).Contains(LbFunctions.SelectedItems(0).InternalName) Then
                                 butAddSelected.Enabled = True
                             End If
-                        Catch cx As Autodesk.AutoCAD.Runtime.Exception
-                            ' This last fallback runs only when the second lookup raises an
-                            ' AutoCAD runtime exception.
+                        Catch
+                            ' This last fallback runs when the second lookup fails.
                             If Not SolDictionary("Solenoid" & internalNumber).Contains(LbFunctions.SelectedItems(0).InternalName) Then
                                 butAddSelected.Enabled = True
                             End If
@@ -512,8 +511,8 @@ Partial Public Class EditSolenoidInfo
         XMLString = "<SolenoidFunction>"
         For Each Func As SolenoidInfo.SolenoidFunction In LbFunctions.Items
             XMLString &= "<Function"
-            XMLString &= " DisplayName = """ & Func.Name & """"
-            XMLString &= " InternalName = """ & Func.InternalName & """"
+            XMLString &= " DisplayName = """ & System.Security.SecurityElement.Escape(Func.Name) & """"
+            XMLString &= " InternalName = """ & System.Security.SecurityElement.Escape(Func.InternalName) & """"
             XMLString &= "></Function>"
         Next
         XMLString &= "</SolenoidFunction>"
@@ -531,7 +530,7 @@ Partial Public Class EditSolenoidInfo
 
             DocLock.Dispose()
             acTrans.Commit()
-        Catch Ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch Ex As System.Exception
             acTrans.Abort()
         Finally
             acTrans.Dispose()
@@ -578,8 +577,8 @@ Partial Public Class EditSolenoidInfo
             End Try
 
         Catch
-            ' Any other failure aborts the caller's transaction.
-            acTrans.Abort()
+            ' Any other failure is rethrown so the caller does not commit.
+            Throw
         End Try
 
     End Sub
