@@ -42,7 +42,8 @@ Partial Public Class EditSolenoidInfo
         pDocument.XmlResolver = Nothing
         Try
             pDocument.LoadXml(xmlStrDic)
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As Xml.XmlException
+            Exit Sub
         End Try
         If pDocument.ChildNodes.Count > 0 Then
             ' Only the first top-level node's children are read, and each child's second attribute
