@@ -102,6 +102,7 @@ Public Class MasterFunctionList
     Private Sub ButtModifyFunc_Click(sender As Object, e As EventArgs) Handles ButtModifyFunc.Click
         ' Only Name changes on the selected object, and this is the same object held in the master
         ' Collection, so the rename reaches the caller.
+        If TxtfuncName.Text.Trim = String.Empty Then Exit Sub
         LbFunctions.SelectedItem.Name = TxtfuncName.Text.Trim
         TxtfuncName.Text = String.Empty
         LbFunctions.Refresh()
