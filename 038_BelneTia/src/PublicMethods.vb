@@ -210,7 +210,7 @@ Public Module PublicMethods
                 ' the first of such entries is kept, because Collection keys must be unique.
                 oSolFunction.InternalName = oSolFunction.Name.Replace(" ", String.Empty)
                 ' Test if is active
-                If oDrawingValue.Trim.Contains(SplitStored(Counter).Trim) Then
+                If Array.Exists(oDrawingValue.Split(Environment.NewLine), Function(s As String) s.Trim = oSolFunction.Name) Then
                     oSolFunction.Show = True
                 Else
                     oSolFunction.Show = False
@@ -339,12 +339,16 @@ Public Module PublicMethods
                         If vAttRef.Tag = oAttTagName Then
                             ' Only the first string entry is taken as the stored list of names.
                             Dim oResult As ResultBuffer = vAttRef.GetXDataForApplication(oAttTagName)
-                            For Each xd As TypedValue In oResult
-                                If xd.TypeCode = 1000 Then ' value
-                                    CodeDBText = CStr(xd.Value)
-                                    Exit For
-                                End If
-                            Next
+                            If Not oResult Is Nothing Then
+                                For Each xd As TypedValue In oResult
+                                    If xd.TypeCode = 1000 Then ' value
+                                        CodeDBText = CStr(xd.Value)
+                                        Exit For
+                                    End If
+                                Next
+                            Else
+                                CodeDBText = vAttRef.TextString
+                            End If
                             ' Re-Arrange The collection
                             Dim oColToUpdate As Collection = GetSolCollectionFromXdata(CodeDBText, vAttRef.TextString)
                             For Each oFunction As SolenoidInfo.SolenoidFunction In oColToUpdate
