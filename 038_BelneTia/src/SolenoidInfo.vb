@@ -109,8 +109,9 @@ Public Class SolenoidInfo
                                        ByRef SolNameUS As String, ByRef SolNameEU As String) As AcadDb.ObjectId
         Dim SolID As String = "Solenoid1ID"
         If SolIndex = 2 Then SolID = "Solenoid2ID"
-        ' Returns the ObjectId found by ReadSolenoidID and fills the ByRef outputs through it.
-        Return ReadSolenoidID(acDoc, Symbol, ID, Visible, SolNameUS, SolNameEU)
+        ' Returns the ObjectId found by ReadSolenoidID and fills the ByRef outputs through it; the
+        ' other solenoid's ID attribute is passed over.
+        Return ReadSolenoidID(acDoc, Symbol, ID, Visible, SolNameUS, SolNameEU, If(SolIndex = 2, "SOLENOID1ID", "SOLENOID2ID"))
     End Function
     Public Sub UpdatFunctionNameInSymbol(ByVal acDoc As Document, ByVal ShapeToUpdate As AcadDb.Entity, ByVal solFunction As SolenoidFunction)
         PublicMethods.UpdatFunctionName(acDoc, ShapeToUpdate, solFunction, SolInt)
@@ -119,7 +120,7 @@ Public Class SolenoidInfo
     End Sub
     Public Function ReadSolenoidID(ByVal acDoc As Document, ByVal oEntity As Entity, _
                                    ByRef ID As String, ByRef oVisible As Boolean, _
-                                   ByRef SolNameUS As String, ByRef SolNameEU As String) As ObjectId
+                                   ByRef SolNameUS As String, ByRef SolNameEU As String, Optional ByVal SkipTag As String = Nothing) As ObjectId
         ' A null ObjectId is returned when the entity is not a block reference or when no
         ' attribute tag matches.
         ReadSolenoidID = New ObjectId
@@ -140,7 +141,8 @@ Public Class SolenoidInfo
                             ' A tag qualifies when it contains SOLENOID but not FUNCTION, ignoring
                             ' case, so Solenoid1ID matches and Solenoid1Function does not; if
                             ' several tags match, the last one read sets the outputs.
-                            If acAttRef.Tag.ToUpperInvariant.Contains("SOLENOID") And acAttRef.Tag.ToUpperInvariant.Contains("FUNCTION") = False Then
+                            If acAttRef.Tag.ToUpperInvariant.Contains("SOLENOID") And acAttRef.Tag.ToUpperInvariant.Contains("FUNCTION") = False _
+                                And acAttRef.Tag.ToUpperInvariant <> SkipTag Then
                                 ID = acAttRef.TextString
                                 ReadSolenoidID = ObjID
                                 ' Counts string entries so that the first goes to the US name and
@@ -149,28 +151,29 @@ Public Class SolenoidInfo
                                 ' Xdata registered under the SOLENOID application name; when the
                                 ' attribute has none, the names are left as the caller passed
                                 ' them.
-                                Dim oXdataCol As ResultBuffer = acAttRef.GetXDataForApplication("SOLENOID")
-                                If IsNothing(oXdataCol) = False Then
-                                    Dim oEnumerator = oXdataCol.GetEnumerator
-                                    Dim oxResBufItem As TypedValue
-                                    While oEnumerator.MoveNext
-                                        oxResBufItem = oEnumerator.Current
-                                        ' Group code 1071 is a 32-bit integer in xdata, read here
-                                        ' as a Boolean, so any non-zero value gives True.
-                                        If oxResBufItem.TypeCode = 1071 Then
-                                            oVisible = CBool(oxResBufItem.Value)  'CANNOT SAY IT IS North American because we do not know which drawing template was used
-                                        End If
-                                        If oxResBufItem.TypeCode = 1000 Then 'SolenoidName stored below
-                                            If NameCount = 0 Then
-                                                SolNameUS = CStr(oxResBufItem.Value)
-                                                NameCount += 1
-                                            ElseIf NameCount = 1 Then
-                                                SolNameEU = CStr(oxResBufItem.Value)
-                                                NameCount += 1
+                                Using oXdataCol As ResultBuffer = acAttRef.GetXDataForApplication("SOLENOID")
+                                    If IsNothing(oXdataCol) = False Then
+                                        Dim oEnumerator = oXdataCol.GetEnumerator
+                                        Dim oxResBufItem As TypedValue
+                                        While oEnumerator.MoveNext
+                                            oxResBufItem = oEnumerator.Current
+                                            ' Group code 1071 is a 32-bit integer in xdata, read here
+                                            ' as a Boolean, so any non-zero value gives True.
+                                            If oxResBufItem.TypeCode = 1071 Then
+                                                oVisible = CBool(oxResBufItem.Value)  'CANNOT SAY IT IS North American because we do not know which drawing template was used
                                             End If
-                                        End If
-                                    End While
-                                End If
+                                            If oxResBufItem.TypeCode = 1000 Then 'SolenoidName stored below
+                                                If NameCount = 0 Then
+                                                    SolNameUS = CStr(oxResBufItem.Value)
+                                                    NameCount += 1
+                                                ElseIf NameCount = 1 Then
+                                                    SolNameEU = CStr(oxResBufItem.Value)
+                                                    NameCount += 1
+                                                End If
+                                            End If
+                                        End While
+                                    End If
+                                End Using
                                 ' The attribute itself decides the visibility returned: blank or
                                 ' whitespace-only text gives False, otherwise the inverse of its
                                 ' Invisible flag.
