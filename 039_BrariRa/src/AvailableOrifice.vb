@@ -322,15 +322,16 @@ Public Class AvailableOrifice
             MsgBox(oResManager.GetString("CouldNotFindOrificeDiscSymbol"), MsgBoxStyle.OkOnly, DialogCaption)
             Dim table As DataTable = AddOrificeFromList(oSymData)
             FAssignOrifice.SetResourceManager(oResManager)
-            Dim objForm As New FAssignOrifice(DrawingSettings, table, oDoc, Ortho)
-            ' On OK the port shape name is read again from the settings object after the dialog;
-            ' on any other result the name that was not found is returned unchanged.
-            If objForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                DwgName = DrawingSettings.OrificePortDiscShapeName
-                Return DwgName
-            Else
-                Return DwgName
-            End If
+            Using objForm As New FAssignOrifice(DrawingSettings, table, oDoc, Ortho)
+                ' On OK the port shape name is read again from the settings object after the dialog;
+                ' on any other result the name that was not found is returned unchanged.
+                If objForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                    DwgName = DrawingSettings.OrificePortDiscShapeName
+                    Return DwgName
+                Else
+                    Return DwgName
+                End If
+            End Using
         Else
             Return DwgName
         End If
