@@ -181,10 +181,10 @@ Public Class FAssignOrifice
             End If
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         Finally
-            ' Any exception raised while reading rows or drawing thumbnails is swallowed by the
-            ' empty Catch, so the list simply shows whatever was added before the failure.
+            ' Any exception raised while reading rows or drawing thumbnails is reported by the
+            ' Catch, and the list shows whatever was added before the failure.
             If Not oGenDBComp Is Nothing Then
                 oGenDBComp.Dispose()
                 oGenDBComp = Nothing
@@ -243,6 +243,7 @@ Public Class FAssignOrifice
                     Dim img As System.Drawing.Image = RemoveWhiteSpaceFromImage(OrgImage)
                     fs.Close()
                     fs.Dispose()
+                    OrgImage.Dispose()
 
                     actualWidth = img.Width
                     actualHeight = img.Height
@@ -252,6 +253,7 @@ Public Class FAssignOrifice
                     If (actualHeight > 256) Then actualHeight = 256
                     If (actualWidth > maxWidth) Then maxWidth = actualWidth
                     If (actualHeight > maxHeight) Then maxHeight = actualHeight
+                    img.Dispose()
 
                 Else
                 End If
@@ -277,6 +279,7 @@ Public Class FAssignOrifice
 
                     fs.Close()
                     fs.Dispose()
+                    OrgImage.Dispose()
 
                     'Creating fit bitmap and drawing resized image
                     Dim bitmap As New Bitmap(maxWidth, maxHeight)
@@ -295,6 +298,7 @@ Public Class FAssignOrifice
                         graphic.DrawImage(img, 0, 0, CInt(img.Width * factor) - 1, CInt(img.Height * factor) - 1)
                     End If
 
+                    graphic.Dispose()
                     ImageList1.Images.Add(bitmap)
                     img.Dispose()
                     ' The image index i matches the position of the bitmap just added, as long as
@@ -313,6 +317,7 @@ Public Class FAssignOrifice
                     Dim bitmap As New Bitmap(maxWidth, maxHeight)
                     Dim graphic As Graphics = Graphics.FromImage(bitmap)
                     graphic.DrawImage(img, New Point(0, 0))
+                    graphic.Dispose()
 
                     ImageList1.Images.Add(bitmap)
                     Col = New System.Windows.Forms.ListViewItem("", i)
