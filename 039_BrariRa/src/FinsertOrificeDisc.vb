@@ -67,7 +67,7 @@ Public Class FinsertOrificeDisc
 
     ''' <summary>
     ''' Rebuilds the grid from tempTable. A column is created only when its InternalName has a
-    ''' non-blank DisplayName in the property table. Then one grid row is added per table row,
+    ''' non-blank DisplayName in the property table. Then, if any column was created, one grid row is added per table row,
     ''' copying only the non-blank values whose column exists. If tempTable has no rows, the grid is
     ''' left without columns.
     ''' </summary>
@@ -104,6 +104,7 @@ Public Class FinsertOrificeDisc
 
             Dim row As Integer
             Dim er As New Integer
+            If LVComp.Columns.Count = 0 Then Return False
 
             For row = 0 To tempTable.Rows.Count - 1
                 ' Rows.Add returns the new row's index, which addresses the cells filled below.
@@ -303,12 +304,15 @@ Public Class FinsertOrificeDisc
 
             If IO.File.Exists(fileNameGIF) Then
                 Dim loFileStream As New IO.FileStream(fileNameGIF, IO.FileMode.Open, IO.FileAccess.Read)
-                Dim myImage As System.Drawing.Image = RemoveWhiteSpaceFromImage(Image.FromStream(loFileStream))
+                Dim loStreamImage As System.Drawing.Image = Image.FromStream(loFileStream)
+                Dim myImage As System.Drawing.Image = RemoveWhiteSpaceFromImage(loStreamImage)
+                loStreamImage.Dispose()
                 loFileStream.Close()
                 loFileStream.Dispose()
 
                 imageWidth = myImage.Width
                 imageHeight = myImage.Height
+                myImage.Dispose()
                 ' ImageList accepts image sizes only up to 256, hence the cap. For example, crops
                 ' of 30x20 and 300x60 give a cell size of 256x60.
                 If imageWidth > 256 Then
@@ -341,7 +345,9 @@ Public Class FinsertOrificeDisc
             End If
             If IO.File.Exists(fileNameGIF) Then
                 Dim loFileStream As New IO.FileStream(fileNameGIF, IO.FileMode.Open, IO.FileAccess.Read)
-                Dim myOriginalImage As Image = RemoveWhiteSpaceFromImage(Image.FromStream(loFileStream))
+                Dim loStreamImage As System.Drawing.Image = Image.FromStream(loFileStream)
+                Dim myOriginalImage As Image = RemoveWhiteSpaceFromImage(loStreamImage)
+                loStreamImage.Dispose()
                 loFileStream.Close()
                 loFileStream.Dispose()
 
@@ -372,6 +378,7 @@ Public Class FinsertOrificeDisc
                     g.DrawImage(myOriginalImage, 0, 0, CInt(imageWidth * scaleImage) - 1, CInt(imageHeight * scaleImage) - 1)
                 End If
 
+                g.Dispose()
                 oImageList.Images.Add(bmp)
                 myOriginalImage.Dispose()
 
@@ -389,6 +396,7 @@ Public Class FinsertOrificeDisc
                 Dim bmp As New Bitmap(columnWidth, columnHeight)
                 Dim g As Graphics = Graphics.FromImage(bmp)
                 g.DrawImage((missSym), New Point(0, 0))
+                g.Dispose()
                 oImageList.Images.Add(bmp)
                 Dim oListItem As ListViewItem
                 oListItem = New ListViewItem("", count)
@@ -425,6 +433,7 @@ Public Class FinsertOrificeDisc
             ' fails, and the uncropped copy is returned instead.
             Dim myRect As New Rectangle(Height, Left, Right - Height, Width - Left)
             Dim croppedImage As Image = myBmp.Clone(myRect, myBmp.PixelFormat)
+            myBmp.Dispose()
             Return croppedImage
         Catch ex As Exception
             Return myBmp
