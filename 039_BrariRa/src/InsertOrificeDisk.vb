@@ -215,18 +215,20 @@ Public Class InsertOrificeDisk
                                     If pp1.Y > pp2.Y Then
                                         oConnectedPortObjID = oConnection.ObjectId
                                         oPortPosition = oPortPositions(oConnection.StartConnectedToPortID)
+                                        IsStartPoint = True
                                     End If
                                 Else
                                     If pp1.X > pp2.X Then
                                         oConnectedPortObjID = oConnection.ObjectId
                                         oPortPosition = oPortPositions(oConnection.StartConnectedToPortID)
+                                        IsStartPoint = True
                                     End If
                                 End If
                             Else
                                 oConnectedPortObjID = oConnection.ObjectId
                                 oPortPosition = oPortPositions(oConnection.StartConnectedToPortID)
+                                IsStartPoint = True
                             End If
-                            IsStartPoint = True
                             i += 1
                         End If
                     End If
@@ -246,18 +248,20 @@ Public Class InsertOrificeDisk
                                     If pp1.Y > pp2.Y Then
                                         oConnectedPortObjID = oConnection.ObjectId
                                         oPortPosition = oPortPositions(oConnection.EndConnectedToPortID)
+                                        IsStartPoint = False
                                     End If
                                 Else
                                     If pp1.X > pp2.X Then
                                         oConnectedPortObjID = oConnection.ObjectId
                                         oPortPosition = oPortPositions(oConnection.EndConnectedToPortID)
+                                        IsStartPoint = False
                                     End If
                                 End If
                             Else
                                 oConnectedPortObjID = oConnection.ObjectId
                                 oPortPosition = oPortPositions(oConnection.EndConnectedToPortID)
+                                IsStartPoint = False
                             End If
-                            IsStartPoint = False
                             i += 1
                         End If
                     End If
@@ -378,6 +382,7 @@ Public Class InsertOrificeDisk
                     iCompTypeID = TypeID
                     ' Exit Try jumps past the fallback assignment below, so the matching type ID
                     ' is what gets returned.
+                    cmpData.Dispose()
                     Exit Try
                 End If
             Next
@@ -515,8 +520,10 @@ Public Class InsertOrificeDisk
                 End If
                 ' Cancel ends the command through the Finally block, with the transaction disposed
                 ' uncommitted.
+                odialog.Dispose()
                 Exit Try
             End If
+            odialog.Dispose()
 
             'to do algin to port symbol
             Dim oBasePoint As Point3d = GetConnectedLineWithAllignment(trans, oActiveDocument, selectedPortBlkRef, oGap, TextJustification, IsPortSymbol)
@@ -580,7 +587,7 @@ Public Class InsertOrificeDisk
             Dim InsertSymbolLength As Double = (oMaxXY.Y - oMinXY.Y)
             ' newBlkRefObjID was filled by the inserter; the new disc reference is reopened here
             ' in this command's transaction.
-            Dim newblkref As BlockReference = CType(trans.GetObject(newBlkRefObjID, OpenMode.ForRead), BlockReference)
+            Dim newblkref As BlockReference = CType(trans.GetObject(newBlkRefObjID, OpenMode.ForWrite), BlockReference)
             newblkref.Position = oBasePoint
 
             ' Extents are taken after the disc has moved to the base point, so the offsets below
@@ -735,7 +742,7 @@ Public Class InsertOrificeDisk
             Orificedata.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, "OrificeDisk"))
             Orificedata.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(1000, SymbolBlockObjID.Handle.Value))
             Orificedata.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(1040, 1))
-            newblkref.UpgradeOpen()
+            If Not newblkref.IsWriteEnabled Then newblkref.UpgradeOpen()
             newblkref.XData = Orificedata
 
             ' Symbol side of the cross-link: the handle value of the new disc followed by a real
@@ -1274,9 +1281,9 @@ Public Class InsertOrificeDisk
                     blkRef = CType(trans.GetObject(SymbolObjectID, OpenMode.ForRead), BlockReference)
                     oResultBuffer = blkRef.GetXDataForApplication("EnvelopeData")
                     If (oResultBuffer Is Nothing) = True Then
-                        ' The scan stops at the first port without EnvelopeData, so ports after it
-                        ' in the collection are not checked.
-                        Exit For
+                        ' A port without EnvelopeData is skipped and the scan goes on with the
+                        ' next port in the collection.
+                        Continue For
                     Else
                         Dim portBufferEnumerator As ResultBufferEnumerator = oResultBuffer.GetEnumerator
                         While portBufferEnumerator.MoveNext
@@ -1295,6 +1302,7 @@ Public Class InsertOrificeDisk
                             ' corner.
                             Dim minPoint As Point3d = blkRef.GeometryExtentsBestFit().MaxPoint
                             Dim maxPoint As Point3d = blkRef.GeometryExtentsBestFit().MinPoint
+                            oPline = New Polyline
                             oPline.AddVertexAt(0, New Point2d(maxPoint.X, maxPoint.Y), 0, 0, 0)
                             oPline.AddVertexAt(1, New Point2d(minPoint.X, maxPoint.Y), 0, 0, 0)
                             oPline.AddVertexAt(2, New Point2d(minPoint.X, minPoint.Y), 0, 0, 0)
@@ -1364,7 +1372,7 @@ Public Class InsertOrificeDisk
                 If oOptions.ConnectionTypes(i).ConnectionLineColor.ToUpperInvariant = "BYLAYER" Then
                     acColor = acDoc.Database.Cecolor
                 Else
-                    acColor = Color.FromColorIndex(ColorMethod.None, oOptions.ConnectionTypes(i).LineColor)
+                    acColor = Color.FromColorIndex(ColorMethod.ByAci, oOptions.ConnectionTypes(i).LineColor)
                 End If
                 oNewPolyLine.Color = acColor
                 ' Line weight BYLAYER is matched case-sensitively; any other text must convert to
