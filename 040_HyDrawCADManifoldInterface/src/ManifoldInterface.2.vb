@@ -225,10 +225,11 @@ Partial Public Class ManifoldInterface
                     acTrans.Commit()
 
                 Catch ex As Exception
-                    ' An exception stops the loop at the failing symbol; whatever was added to
-                    ' the collections before it stays there, and the method still goes on to
-                    ' the warnings.
+                    ' An exception stops the loop at the failing symbol; the read is aborted,
+                    ' the error is shown and the method returns False.
                     acTrans.Abort()
+                    MsgBox(ex.Message, vbOKOnly, msgBoxCaption)
+                    Return False
 
                 End Try
             End Using
@@ -522,6 +523,8 @@ Partial Public Class ManifoldInterface
             ' The displayed port text is the name used whenever the attribute has no xdata
             ' and, for non-orifice symbols, also when it does.
             Dim PortShapeText As String = oattref.TextString
+            oPortName = PortShapeText
+            oPortInternalName = PortShapeText
             oattref.UpgradeOpen()
             Dim rb As ResultBuffer = oattref.GetXDataForApplication("DualPortName")
             If rb IsNot Nothing Then 'imno-955 10/23/2023
