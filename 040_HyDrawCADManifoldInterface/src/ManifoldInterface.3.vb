@@ -461,7 +461,7 @@ Partial Public Class ManifoldInterface
 
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, vbOKOnly, msgBoxCaption)
         End Try
     End Sub
 
