@@ -407,7 +407,7 @@ Partial Public Class ManifoldInterface
                        ' This read catches any exception, so a missing or failing coil torque
                        ' lookup leaves the field as it was.
                        Try
-                           AccessoryModelData.TighteningTorqueAluminum = Accessory.ModelData("CoilTorque").Value
+                           AccessoryModelData.CoilTorque = Accessory.ModelData("CoilTorque").Value
                        Catch ex As Exception
 
                        End Try
@@ -480,6 +480,7 @@ Partial Public Class ManifoldInterface
                acTrans.Commit()
            Catch ex As Exception
                acTrans.Abort()
+               MsgBox(ex.Message, vbOKOnly, msgBoxCaption)
            Finally
                acTrans.Dispose()
            End Try
