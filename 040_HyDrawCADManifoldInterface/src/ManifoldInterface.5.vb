@@ -58,16 +58,24 @@ Partial Public Class ManifoldInterface
             End Try
             Try
                 ' GPM and LPM are both filled from the same RatedFlow entry, and BAR and PSI below
-                ' from the same RatedPressure entry.
+                ' from the same RatedPressure entry; in an inch drawing LPM and BAR are converted.
                 oModelData.MaximumFlowGPM = oAccessory.ModelData.Item("RatedFlow").Value
             Catch ex As NullReferenceException
             End Try
             Try
-                oModelData.MaximumFlowLPM = oAccessory.ModelData.Item("RatedFlow").Value
+                If drgSettig.DrawingUnit = Settings.EnumUnitType.Inches AndAlso IsNumeric(oAccessory.ModelData.Item("RatedFlow").Value) Then
+                    oModelData.MaximumFlowLPM = CDbl(oAccessory.ModelData.Item("RatedFlow").Value) * 3.785411784
+                Else
+                    oModelData.MaximumFlowLPM = oAccessory.ModelData.Item("RatedFlow").Value
+                End If
             Catch ex As NullReferenceException
             End Try
             Try
-                oModelData.MaximumPressureBAR = oAccessory.ModelData.Item("RatedPressure").Value
+                If drgSettig.DrawingUnit = Settings.EnumUnitType.Inches AndAlso IsNumeric(oAccessory.ModelData.Item("RatedPressure").Value) Then
+                    oModelData.MaximumPressureBAR = CDbl(oAccessory.ModelData.Item("RatedPressure").Value) / 14.5037738
+                Else
+                    oModelData.MaximumPressureBAR = oAccessory.ModelData.Item("RatedPressure").Value
+                End If
             Catch ex As NullReferenceException
             End Try
             Try
