@@ -69,7 +69,7 @@ Partial Public Class ManifoldInterface
     ''' For each symbol in ManifoldLists, it collects the symbol's linked geometry files and those
     ''' of any stacked partners into oCADFiles, and partner cavity properties into a StackValve. It
     ''' then stores both on the cavity matching the symbol's component ID. Everything runs in one
-    ''' transaction, which is committed at the end or aborted on any exception.
+    ''' transaction, which is committed at the end. A symbol that fails is reported and skipped.
     ''' </summary>
     Private Sub ReadStackData()
 
@@ -83,59 +83,63 @@ Partial Public Class ManifoldInterface
             ' whole run.
             CheckedSymbol.Clear()
             For i = 0 To ManifoldLists.Count - 1
-                oComp = New HyDrawSystem.Component
-                oBlkRef = CType(acTrans.GetObject(ManifoldLists(i), OpenMode.ForRead), BlockReference)
-                HyDrawInsertSymb.ReadData(oBlkRef, oComp)
+                Try
+                    oComp = New HyDrawSystem.Component
+                    oBlkRef = CType(acTrans.GetObject(ManifoldLists(i), OpenMode.ForRead), BlockReference)
+                    HyDrawInsertSymb.ReadData(oBlkRef, oComp)
 
-                Dim oDwgDocument As PrideLia.Cavity.Documents
-                oCADFiles = New Collection
+                    Dim oDwgDocument As PrideLia.Cavity.Documents
+                    oCADFiles = New Collection
 
-                ' Both the Nothing check and the Count check are needed before iterating. A symbol
-                ' without geometries leaves oCADFiles empty, not Nothing.
-                If oComp.LinkedData.LinkedGeometries IsNot Nothing Then
-                    If oComp.LinkedData.LinkedGeometries.Count > 0 Then
-                        For Each oDocument In oComp.LinkedData.LinkedGeometries
-                            oDwgDocument = New Cavity.Documents
-                            oDwgDocument.FileName = oDocument.FileName
-                            oDwgDocument.FolderPath = oDocument.FolderPath
-                            oDwgDocument.Description = oDocument.Description
-                            oCADFiles.Add(oDwgDocument)
-                        Next
+                    ' Both the Nothing check and the Count check are needed before iterating. A symbol
+                    ' without geometries leaves oCADFiles empty, not Nothing.
+                    If oComp.LinkedData.LinkedGeometries IsNot Nothing Then
+                        If oComp.LinkedData.LinkedGeometries.Count > 0 Then
+                            For Each oDocument In oComp.LinkedData.LinkedGeometries
+                                oDwgDocument = New Cavity.Documents
+                                oDwgDocument.FileName = oDocument.FileName
+                                oDwgDocument.FolderPath = oDocument.FolderPath
+                                oDwgDocument.Description = oDocument.Description
+                                oCADFiles.Add(oDwgDocument)
+                            Next
+                        End If
                     End If
-                End If
-                Dim oStackValve As New StackValve
+                    Dim oStackValve As New StackValve
 
-                ' A symbol already taken as a partner of an earlier symbol skips the partner
-                ' search. Its cavity still gets its own files and an empty StackValve.
-                If CheckedSymbol.Contains(oBlkRef.ObjectId.ToString) = False Then
-                    CheckedSymbol.Add(oBlkRef, oBlkRef.ObjectId.ToString)
-                    CheckStackSymbols(acTrans, oBlkRef.ObjectId, oCADFiles, oStackValve)
-                End If
-
-                Dim ComponentID As String
-                ComponentID = HyDrawInsertSymb.GetItemID(oBlkRef.ObjectId)
-
-                Dim oCavity As Cavity
-                oCavity = ObjManifold.GetCavityByComponentID(ComponentID)
-                Dim CompPrpty As New Cavity.ValveProperty
-                If oCavity Is Nothing = False Then
-                    ' A footprint cavity whose CavityID differs from its FootPrintID is
-                    ' redirected, so the data is stored on the cavity named by FootPrintID.
-                    If oCavity.IsFootPrint = True And oCavity.CavityID <> oCavity.FootPrintID Then
-                        oCavity = ObjManifold.GetCavityByCavityID(oCavity.FootPrintID)
-                        CompPrpty = oCavity.ComponentProperties
-                        CompPrpty.LinkedCADFiles = oCADFiles
-                        oCavity.StackValves = oStackValve
-                        ' Written back through a fresh lookup of the same cavity. StackValves is
-                        ' set on the looked-up object directly.
-                        ObjManifold.GetCavityByCavityID(oCavity.FootPrintID).ComponentProperties = CompPrpty
-                    Else
-                        CompPrpty = oCavity.ComponentProperties
-                        CompPrpty.LinkedCADFiles = oCADFiles
-                        oCavity.StackValves = oStackValve
-                        ObjManifold.GetCavityByComponentID(ComponentID).ComponentProperties = CompPrpty
+                    ' A symbol already taken as a partner of an earlier symbol skips the partner
+                    ' search. Its cavity still gets its own files and an empty StackValve.
+                    If CheckedSymbol.Contains(oBlkRef.ObjectId.ToString) = False Then
+                        CheckedSymbol.Add(oBlkRef, oBlkRef.ObjectId.ToString)
+                        CheckStackSymbols(acTrans, oBlkRef.ObjectId, oCADFiles, oStackValve)
                     End If
-                End If
+
+                    Dim ComponentID As String
+                    ComponentID = HyDrawInsertSymb.GetItemID(oBlkRef.ObjectId)
+
+                    Dim oCavity As Cavity
+                    oCavity = ObjManifold.GetCavityByComponentID(ComponentID)
+                    Dim CompPrpty As New Cavity.ValveProperty
+                    If oCavity Is Nothing = False Then
+                        ' A footprint cavity whose CavityID differs from its FootPrintID is
+                        ' redirected, so the data is stored on the cavity named by FootPrintID.
+                        If oCavity.IsFootPrint = True And oCavity.CavityID <> oCavity.FootPrintID Then
+                            oCavity = ObjManifold.GetCavityByCavityID(oCavity.FootPrintID)
+                            CompPrpty = oCavity.ComponentProperties
+                            CompPrpty.LinkedCADFiles = oCADFiles
+                            oCavity.StackValves = oStackValve
+                            ' Written back through a fresh lookup of the same cavity. StackValves is
+                            ' set on the looked-up object directly.
+                            ObjManifold.GetCavityByCavityID(oCavity.FootPrintID).ComponentProperties = CompPrpty
+                        Else
+                            CompPrpty = oCavity.ComponentProperties
+                            CompPrpty.LinkedCADFiles = oCADFiles
+                            oCavity.StackValves = oStackValve
+                            ObjManifold.GetCavityByComponentID(ComponentID).ComponentProperties = CompPrpty
+                        End If
+                    End If
+                Catch ex As System.Exception
+                    acDoc.Editor.WriteMessage(vbLf & "{0}", ex.Message)
+                End Try
             Next
             ' Nothing is written to the drawing database. Commit only ends the read-only
             ' transaction. If no cavity matches, the symbol is skipped without error.
