@@ -388,7 +388,7 @@ Partial Public Class ManifoldInterface
                 If Not xDataResBuffer Is Nothing Then
                     Dim strSymbolPortID As String = GetPortHandlefromSybol(acTrans, Symbol, PortName)
                     Dim strTerminatorPortID As String = GetTerminatorPortID(xDataResBuffer)
-                    If strSymbolPortID = strTerminatorPortID Then
+                    If strSymbolPortID <> String.Empty AndAlso strSymbolPortID = strTerminatorPortID Then
                         Return True
                     End If
                 End If
