@@ -60,60 +60,62 @@ Partial Public Class ManifoldInterface
 
                 ' The first touching line whose XML carries an InternalName entry decides the
                 ' result, so drawing order matters when several lines meet the port.
-                For Each ObjID In allconnectionlines
-                    Dim item As Entity = DirectCast(trans.GetObject(ObjID, OpenMode.ForRead), Entity)
-                    If TypeOf item Is Polyline Then
-                        PolyLine1 = DirectCast(item, Polyline)
+                Using cire As Circle = New Circle(point, Vector3d.ZAxis, 0.01)
+                    For Each ObjID In allconnectionlines
+                        Dim item As Entity = DirectCast(trans.GetObject(ObjID, OpenMode.ForRead), Entity)
+                        If TypeOf item Is Polyline Then
+                            PolyLine1 = DirectCast(item, Polyline)
 
-                        ' A circle of radius 0.01 around the port is used only as test geometry
-                        ' and is never added to the database; a polyline ending at (10, 5.005)
-                        ' touches a port at (10, 5) because it lies within 0.01.
-                        Dim cire As Circle = New Circle(point, Vector3d.ZAxis, 0.01)
-                        cire.IntersectWith(PolyLine1, Intersect.OnBothOperands, Pts, ptrFromArcIntPts, ptrGDI)
-                        If Pts.Count > 0 Then
-                            ' The line's XML is stored as binary chunks in its "VESTHyDraw"
-                            ' Xrecord and is joined back into text before parsing.
-                            Dim mResBuffer As ResultBuffer = GetXRecordData(trans, PolyLine1)
-                            Dim StrDecode As String = GetStrFromBuffer(mResBuffer)
-                            Dim xMldoc As New XmlDocument
+                            ' A circle of radius 0.01 around the port is used only as test geometry
+                            ' and is never added to the database; a polyline ending at (10, 5.005)
+                            ' touches a port at (10, 5) because it lies within 0.01.
+                            Pts.Clear()
+                            cire.IntersectWith(PolyLine1, Intersect.OnBothOperands, Pts, ptrFromArcIntPts, ptrGDI)
+                            If Pts.Count > 0 Then
+                                ' The line's XML is stored as binary chunks in its "VESTHyDraw"
+                                ' Xrecord and is joined back into text before parsing.
+                                Dim mResBuffer As ResultBuffer = GetXRecordData(trans, PolyLine1)
+                                Dim StrDecode As String = GetStrFromBuffer(mResBuffer)
+                                Dim xMldoc As New XmlDocument
 
-                            ' A parse failure is swallowed here; the later access to the root then
-                            ' throws, and the outer Catch ends the search with an empty result.
-                            Try
-                                xMldoc.LoadXml(StrDecode)
-                            Catch ex As Exception
+                                ' A parse failure is swallowed here; the later access to the root then
+                                ' throws, and the outer Catch ends the search with an empty result.
+                                Try
+                                    xMldoc.LoadXml(StrDecode)
+                                Catch ex As Exception
 
-                            End Try
+                                End Try
 
-                            'check ChildNodes.Count >0 before using the below loop
-                            If xMldoc.ChildNodes.Item(0).ChildNodes.Count > 0 Then
-                                Dim i As Integer
-                                Dim oNode As XmlNode
-                                oNode = Nothing
-                                ' Only the root element's direct children are scanned, looking for
-                                ' the InternalProperties section.
-                                For i = 0 To xMldoc.ChildNodes.Item(0).ChildNodes.Count - 1
-                                    If xMldoc.ChildNodes.Item(0).ChildNodes.Item(i).Name = "InternalProperties" Then
-                                        For Each oNode In xMldoc.ChildNodes.Item(0).ChildNodes.Item(i).ChildNodes
-                                            ' An entry is chosen by its InternalName attribute
-                                            ' having the text "InternalName".
-                                            If oNode.Attributes.GetNamedItem("InternalName").InnerText = "InternalName" Then
-                                                ' The value is read by position, as the third
-                                                ' attribute of that entry.
-                                                Dim InternalName As String = oNode.Attributes.Item(2).Value
-                                                ConType = GetConnectionType(InternalName, oConnectionConfig)
-                                                Return ConType
-                                            End If
-                                        Next
-                                    End If
-                                Next
+                                'check ChildNodes.Count >0 before using the below loop
+                                If xMldoc.ChildNodes.Item(0).ChildNodes.Count > 0 Then
+                                    Dim i As Integer
+                                    Dim oNode As XmlNode
+                                    oNode = Nothing
+                                    ' Only the root element's direct children are scanned, looking for
+                                    ' the InternalProperties section.
+                                    For i = 0 To xMldoc.ChildNodes.Item(0).ChildNodes.Count - 1
+                                        If xMldoc.ChildNodes.Item(0).ChildNodes.Item(i).Name = "InternalProperties" Then
+                                            For Each oNode In xMldoc.ChildNodes.Item(0).ChildNodes.Item(i).ChildNodes
+                                                ' An entry is chosen by its InternalName attribute
+                                                ' having the text "InternalName".
+                                                If oNode.Attributes.GetNamedItem("InternalName").InnerText = "InternalName" Then
+                                                    ' The value is read by position, as the third
+                                                    ' attribute of that entry.
+                                                    Dim InternalName As String = oNode.Attributes.Item(2).Value
+                                                    ConType = GetConnectionType(InternalName, oConnectionConfig)
+                                                    Return ConType
+                                                End If
+                                            Next
+                                        End If
+                                    Next
 
+                                End If
                             End If
+
                         End If
 
-                    End If
-
-                Next
+                    Next
+                End Using
             Catch ex As Exception
                 ' The exception is not rethrown, so callers see only the empty return below.
                 trans.Abort()
@@ -465,6 +467,7 @@ Partial Public Class ManifoldInterface
         Dim ReturnValue As String
         Dim objPortValue As String
         Dim objPortNetName As String
+        Dim FallbackNetName As String = Nothing
 
 
         Dim xmlConNodelist As XmlDocument = New XmlDocument()
@@ -486,16 +489,16 @@ Partial Public Class ManifoldInterface
                     If PortName = objPortValue Then
                         Return objPortNetName
                     Else
-                        ' A node for PORT1 or PORT2 returns its net even when another port was
-                        ' asked for, so with nodes [PORT2 to N5, A to N7] a request for "A" gives
-                        ' N5 because the PORT2 node is met first.
+                        ' The first node for PORT1 or PORT2 supplies its net when no node matches
+                        ' the requested port, so with nodes [PORT2 to N5, B to N7] a request for
+                        ' "A" gives N5.
                         If objPortValue = "PORT1" Or objPortValue = "PORT2" Then
-                            Return objPortNetName
+                            If FallbackNetName Is Nothing Then FallbackNetName = objPortNetName
                         End If
                     End If
                 End If
             Next
-            Return String.Empty
+            Return If(FallbackNetName, String.Empty)
         Else
             Return String.Empty
         End If
