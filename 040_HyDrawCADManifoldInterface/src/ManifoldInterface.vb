@@ -86,7 +86,7 @@ Partial Public Class ManifoldInterface
                 If dlgSaveFile.ShowDialog = DialogResult.OK Then
                     ' The folder is saved to the user settings at once, so it is kept for later
                     ' sessions even if the write below fails.
-                    My.Settings.InitialDirectoryPath = dlgSaveFile.InitialDirectory
+                    My.Settings.InitialDirectoryPath = System.IO.Path.GetDirectoryName(dlgSaveFile.FileName)
                     My.Settings.Save()
                     ' Any failure while writing the XML is shown to the user in a message box and
                     ' is not passed on to AutoCAD.
