@@ -26,39 +26,42 @@ Public Class ReadVESTProducts
             For Each oProduct As Object In oproductsetting.Products.Product
                 Dim opuductVersions As ProductVersion() = oProduct.ProductVersion
                 For count As Integer = 0 To opuductVersions.Count - 1
-                    Dim oProductVersion = opuductVersions(count)
+                    Try
+                        Dim oProductVersion = opuductVersions(count)
 
-                    Dim prodVrsn As String = oProductVersion.VersionName.Trim
-                    Dim regPath As String = oProductVersion.RegistryPath
+                        Dim prodVrsn As String = oProductVersion.VersionName.Trim
+                        Dim regPath As String = oProductVersion.RegistryPath
 
-                    If String.IsNullOrWhiteSpace(prodVrsn) OrElse String.IsNullOrWhiteSpace(regPath) Then Continue For
+                        If String.IsNullOrWhiteSpace(prodVrsn) OrElse String.IsNullOrWhiteSpace(regPath) Then Continue For
 
-                    ' The value is lower-cased before RemoveParentKey because that function's
-                    ' patterns are lower-case and Replace is case-sensitive. The result is
-                    ' relative to keyName.
-                    regPath = RemoveParentKey(regPath.Trim.ToLower)
-                    ' For a repeated version name, the first catalogue entry wins.
-                    If Not prodKeyList.ContainsKey(prodVrsn) Then prodKeyList.Add(prodVrsn, {regPath, oProductVersion.Version})
+                        ' The value is lower-cased before RemoveParentKey because that function's
+                        ' patterns are lower-case and Replace is case-sensitive. The result is
+                        ' relative to keyName.
+                        regPath = RemoveParentKey(regPath.Trim.ToLower)
+                        ' For a repeated version name, the first catalogue entry wins.
+                        If Not prodKeyList.ContainsKey(prodVrsn) Then prodKeyList.Add(prodVrsn, {regPath, oProductVersion.Version})
 
-                    Dim patchDtl As New List(Of String())
-                    ' HyDrawCAD and HLM2021 get no update list because their build number is read
-                    ' from installed files in GetVESTProductUpdates.
-                    If prodVrsn.ToLower.Contains("hydrawcad") OrElse prodVrsn.ToLower.Contains("hlm2021") Then
-                        patchLst.Add({prodVrsn, regPath}, Nothing)
-                    Else
-                        If oProductVersion.Updates.Update IsNot Nothing Then
-                            For Each oUpdate As Object In oProductVersion.Updates.Update
-                                If String.IsNullOrWhiteSpace(oUpdate.RegistryPath) OrElse String.IsNullOrWhiteSpace(oUpdate.UpdateInstallInfo) Then Continue For
-                                ' The update path is made relative to the product key, for example
-                                ' "<product path>\Patches\X" becomes "Patches\X".
-                                Dim updtRegPath As String = oUpdate.RegistryPath.Replace(oProductVersion.RegistryPath + "\", String.Empty).Trim
-                                patchDtl.Add({updtRegPath, oUpdate.UpdateInstallInfo, oUpdate.Buildnumber})
-                            Next
+                        Dim patchDtl As New List(Of String())
+                        ' HyDrawCAD and HLM2021 get no update list because their build number is read
+                        ' from installed files in GetVESTProductUpdates.
+                        If prodVrsn.ToLower.Contains("hydrawcad") OrElse prodVrsn.ToLower.Contains("hlm2021") Then
+                            patchLst.Add({prodVrsn, regPath}, Nothing)
+                        Else
+                            If oProductVersion.Updates.Update IsNot Nothing Then
+                                For Each oUpdate As Object In oProductVersion.Updates.Update
+                                    If String.IsNullOrWhiteSpace(oUpdate.RegistryPath) OrElse String.IsNullOrWhiteSpace(oUpdate.UpdateInstallInfo) Then Continue For
+                                    ' The update path is made relative to the product key, for example
+                                    ' "<product path>\Patches\X" becomes "Patches\X".
+                                    Dim updtRegPath As String = oUpdate.RegistryPath.Replace(oProductVersion.RegistryPath + "\", String.Empty).Trim
+                                    patchDtl.Add({updtRegPath, oUpdate.UpdateInstallInfo, oUpdate.Buildnumber})
+                                Next
+                            End If
+                            ' A product with no usable updates gets no patchLst entry, so it never
+                            ' appears in GetVESTProductUpdates.
+                            If patchDtl.Count > 0 Then patchLst.Add({prodVrsn, regPath}, patchDtl)
                         End If
-                        ' A product with no usable updates gets no patchLst entry, so it never
-                        ' appears in GetVESTProductUpdates.
-                        If patchDtl.Count > 0 Then patchLst.Add({prodVrsn, regPath}, patchDtl)
-                    End If
+                    Catch
+                    End Try
                 Next
             Next
         Catch
@@ -83,17 +86,21 @@ Public Class ReadVESTProducts
     ''' state, so every caller resets it to empty afterwards.
     ''' </summary>
     Private Function OpenRegKey(keyAdrs As String, Optional parentKey As RegistryKey = Nothing) As RegistryKey
+        Dim baseKey As RegistryKey = Nothing
         Try
             If IsNothing(parentKey) Then
                 Dim regView = If(Environment.Is64BitOperatingSystem, Microsoft.Win32.RegistryView.Registry64, Microsoft.Win32.RegistryView.Registry32)
                 parentKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, regView)
+                baseKey = parentKey
             End If
             Dim cKey = parentKey.OpenSubKey(keyAdrs, RegistryKeyPermissionCheck.ReadSubTree)
             If cKey IsNot Nothing Then
                 If Not String.IsNullOrWhiteSpace(rmvdPart) Then
                     rmvdPart = rmvdPart.Replace("\" + keyAdrs, String.Empty)
                     rmvdPart = If(rmvdPart.StartsWith("\"), rmvdPart.Remove(0, 1), rmvdPart)
-                    Return If(Not rmvdPart.Equals(String.Empty), OpenRegKey(rmvdPart, cKey), Nothing)
+                    Dim tailKey = If(Not rmvdPart.Equals(String.Empty), OpenRegKey(rmvdPart, cKey), Nothing)
+                    cKey.Close()
+                    Return tailKey
                 Else
                     Return cKey
                 End If
@@ -108,14 +115,17 @@ Public Class ReadVESTProducts
             Return OpenRegKey(keyAdrs, parentKey)
         Catch
             Return Nothing
+        Finally
+            If baseKey IsNot Nothing Then baseKey.Close()
         End Try
     End Function
 
     Public Function GetVESTProducts() As List(Of String)
+        Dim productsKey As RegistryKey = Nothing
         Try
             VESTProducts = New List(Of String)
 
-            Dim productsKey = OpenRegKey(keyName)
+            productsKey = OpenRegKey(keyName)
             rmvdPart = String.Empty
 
             ' Exit Function leaves the result as Nothing rather than an empty list when the
@@ -129,6 +139,7 @@ Public Class ReadVESTProducts
                     prdVrsn = prdVrsn.ToLower
                     Dim prodKey As RegistryKey = productsKey.OpenSubKey(installKeyPath)
                     If prodKey Is Nothing Then Continue For
+                    prodKey.Close()
 
                     ' Names are classified by substring, and the first match wins.
                     If prdVrsn.Contains("hydrawcad") Then
@@ -156,12 +167,15 @@ Public Class ReadVESTProducts
                 End Try
             Next
         Catch
+        Finally
+            If productsKey IsNot Nothing Then productsKey.Close()
         End Try
 
         Return VESTProducts
     End Function
 
     Public Function GetVESTProductVersions() As Dictionary(Of String, List(Of String))
+        Dim productsKey As RegistryKey = Nothing
         Try
             VESTProductVersions = New Dictionary(Of String, List(Of String))
             mdTools7Vrsns = New List(Of String)
@@ -170,7 +184,7 @@ Public Class ReadVESTProducts
             mdToolsVrsns = New List(Of String)
             HLMVrsns = New List(Of String)
             HCADVrsns = New List(Of String)
-            Dim productsKey = OpenRegKey(keyName)
+            productsKey = OpenRegKey(keyName)
             rmvdPart = String.Empty
 
             ' Exit Function returns Nothing here, not an empty dictionary.
@@ -214,19 +228,23 @@ Public Class ReadVESTProducts
             If Not VESTProductVersions.ContainsKey("HLM") AndAlso HLMVrsns.Count > 0 Then VESTProductVersions.Add("HLM", HLMVrsns)
             If Not VESTProductVersions.ContainsKey("HyDrawCAD") AndAlso HCADVrsns.Count > 0 Then VESTProductVersions.Add("HyDrawCAD", HCADVrsns)
         Catch
+        Finally
+            If productsKey IsNot Nothing Then productsKey.Close()
         End Try
 
         Return VESTProductVersions
     End Function
 
     Public Function GetVESTProductUpdates() As Dictionary(Of String, List(Of String()))
+        Dim productsKey As RegistryKey = Nothing
         Try
             VESTProductUpdates = New Dictionary(Of String, List(Of String()))
 
-            Dim productsKey = OpenRegKey(keyName)
+            productsKey = OpenRegKey(keyName)
             rmvdPart = String.Empty
 
-            Dim prodKey As RegistryKey
+            Dim prodKey As RegistryKey = Nothing
+            Dim instalProps As RegistryKey = Nothing
             Dim patchDtl As List(Of String())
             Dim prodNm = String.Empty
 
@@ -242,13 +260,14 @@ Public Class ReadVESTProducts
 
                     ' InstallLocation is concatenated directly with file names, so it is expected
                     ' to end with a backslash.
-                    Dim instalLocn As String = prodKey.OpenSubKey("InstallProperties").GetValue("InstallLocation")
+                    instalProps = prodKey.OpenSubKey("InstallProperties")
+                    Dim instalLocn As String = instalProps.GetValue("InstallLocation")
 
                     If prodNm.ToLower.Contains("hydrawcad") Then
                         Dim prodVrsn As String = GetProductDetails(instalLocn)
                         ' Language 1033 is reported as English, and every other language is
                         ' reported as Italian.
-                        If prodKey.OpenSubKey("InstallProperties").GetValue("Language").ToString = "1033" Then
+                        If instalProps.GetValue("Language").ToString = "1033" Then
                             If Not prodVrsn.Equals(String.Empty) Then patchDtl.Add({"english", prodVrsn})
                         Else
                             If Not prodVrsn.Equals(String.Empty) Then patchDtl.Add({"italian", prodVrsn})
@@ -270,18 +289,24 @@ Public Class ReadVESTProducts
                             For Each patchInfo In patchLst(ProdInfo)
                                 Dim patchKey As RegistryKey = prodKey.OpenSubKey(patchInfo(0))
                                 If patchKey Is Nothing Then Continue For
+                                patchKey.Close()
                                 Dim patchVrsn = patchInfo(1).Trim
-                                Dim buildNum = patchInfo(2).Trim
+                                Dim buildNum = If(patchInfo(2), String.Empty).Trim
                                 patchDtl.Add({patchVrsn, buildNum})
                             Next
                         End If
                     End If
                     If Not VESTProductUpdates.ContainsKey(prodNm) AndAlso patchDtl.Count > 0 Then VESTProductUpdates.Add(prodNm, patchDtl)
                 Catch ex As Exception
+                Finally
+                    If instalProps IsNot Nothing Then instalProps.Close()
+                    If prodKey IsNot Nothing Then prodKey.Close()
                 End Try
                 patchDtl = Nothing
             Next
         Catch ex As Exception
+        Finally
+            If productsKey IsNot Nothing Then productsKey.Close()
         End Try
 
         Return VESTProductUpdates
