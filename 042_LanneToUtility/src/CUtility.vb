@@ -128,7 +128,7 @@ Public Class CUtility
         Try
             ' Initialize objects.
             permSet = New Security.PermissionSet(Security.Permissions.PermissionState.None)
-            specificPath1 = 35 & "\SampleVendor"
+            specificPath1 = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\SampleVendor"
             specificPath2 = "C:\"
             Try
                 permSet.AddPermission(New Security.Permissions.FileIOPermission(Security.Permissions.FileIOPermissionAccess.Write, specificPath1))
@@ -368,7 +368,7 @@ Public Class CUtility
     End Property
     Public ReadOnly Property PI() As String
         Get
-            Return (22 / 7)
+            Return (Math.PI)
         End Get
     End Property
     Public Property UseMDToolsData() As Boolean
@@ -644,7 +644,7 @@ Public Class CUtility
                 RetFilePath += aryStr(i) + "\"
             Next
             Dim splitcol As String() = aryStr
-            If splitcol(splitcol.Length - 1).StartsWith("Custom_") Then
+            If splitcol.Length > 2 AndAlso splitcol(splitcol.Length - 1).StartsWith("Custom_") Then
                 If splitcol(splitcol.Length - 3).ToUpper = "CUSTOM" Then
                     Return RetFilePath
                 End If
@@ -729,6 +729,7 @@ Public Class CUtility
             sr = Nothing
             ser = Nothing
         Catch ex As Exception
+            If sr IsNot Nothing Then sr.Close()
             AppSettings = New Settings
         End Try
 
@@ -814,6 +815,7 @@ Public Class CUtility
                     bolResVal = PathConfig.IsCorporateDataPermission
                 End If
             Catch
+                If objRead IsNot Nothing Then objRead.Close()
             End Try
             ser = Nothing
             objRead = Nothing
@@ -1142,9 +1144,11 @@ Public Class CUtility
             myResBuffer = Dxfitem.Data
             'IT GETS THE DETAILS OF THE FETCHED RECORDS LIKE VALUE,TYPE ETC
             ResultBuffer = GetStrFromBuffer(myResBuffer, XRecordName)
+            DB.Commit()
         Catch ex As Exception
 
         Finally
+            DB.Dispose()
         End Try
         Return ResultBuffer
     End Function
@@ -1291,7 +1295,7 @@ Public Class CUtility
     End Sub
     Public Shared Function ByteArrayToStr(ByVal dBytes() As Byte) As String
         ' Converts a Byte array to a string
-        Dim ByteConverter As New System.Text.ASCIIEncoding()
+        Dim ByteConverter As New System.Text.UTF8Encoding()
         ByteArrayToStr = ByteConverter.GetString(dBytes)
     End Function
     Public Shared Sub SaveLastItemIDUsed(ByVal LastItemIDUsed As String, ByVal Doc As Document)
@@ -1404,11 +1408,11 @@ Public Class CUtility
             Dim Num As Int32
             Num = Convert.ToInt32(Convert.ToChar(RetVal))
             If Num > 64 And Num < 90 Then
-                Return Convert.ToChar(Num + 1)
+                Return FPart.Substring(0, FPart.Length - 1) & Convert.ToChar(Num + 1)
             ElseIf Num = 90 Then
                 Return FPart + "A"
             ElseIf Num > 96 And Num < 122 Then
-                Return Convert.ToChar(Num + 1)
+                Return FPart.Substring(0, FPart.Length - 1) & Convert.ToChar(Num + 1)
             ElseIf Num = 122 Then
                 Return FPart + "a"
             End If
@@ -1528,6 +1532,7 @@ Public Class CUtility
                 PathConfiguration = ser.Deserialize(objRead)
                 objRead.Close()
             Catch ex As Exception
+                If objRead IsNot Nothing Then objRead.Close()
                 PathConfiguration = New PathConfig
             End Try
             ser = Nothing
