@@ -155,8 +155,8 @@ Public Class CNetList
     ''' <summary>
     ''' Handle values of the connection lines already visited by ScanConnector. The recursive walk
     ''' checks this collection before doing anything else, which is what stops it looping on lines
-    ''' that join each other in a ring. It is created once, in the constructor, and keeps its
-    ''' contents for the life of the instance.
+    ''' that join each other in a ring. It is created in the constructor and emptied at the start
+    ''' of every CreateNetList call.
     ''' </summary>
     Private oProcessedConn As VB.Collection
     ''' <summary>
@@ -214,8 +214,8 @@ Public Class CNetList
 
 #Region "Contruction/Destruction"
     ''' <summary>
-    ''' Creates the point tolerance and the visited-line collection. oProcessedConn is created only
-    ''' here, so it keeps its contents across calls on the same instance.
+    ''' Creates the point tolerance and the visited-line collection. CreateNetList empties
+    ''' oProcessedConn at the start of each call.
     ''' </summary>
     Sub New()
         PointisEqTol = New Tolerance(0.01, 0.01)
@@ -455,13 +455,14 @@ Public Class CNetList
     ''' <param name="objectIdColl">Object ids of the selected objects to be used to generate net list</param>
     ''' <returns>Netlists for the selected objects</returns>
     Public Function CreateNetList(objectIdColl As ObjectIdCollection, Optional ByVal objSymbolproperty As ObvaRia.SymbolProperty = Nothing, Optional ByVal oSettings As HyDrawCAD2024_Utility.Settings = Nothing, Optional ByVal objConnections As HyDrawCAD_Connections.Connections = Nothing) As NetLists
-        ' Full rebuild from the geometry, and the order matters. Previous error dots are hidden
-        ' first so that only this run's dots stay visible. Connections and symbols are then read,
+        ' Full rebuild from the geometry, and the order matters. Previous error dots are erased
+        ' first so that only this run's dots remain. Connections and symbols are then read,
         ' and duplicate port connections and item IDs are checked, either of which throws. Only
         ' then are lines walked into nets. StoreBoundingBoxdata must precede
         ' CheckSymbolsConnection, and PopulateSlipinAlignBoxData must precede the final
         ' display-name step.
         count = 0
+        oProcessedConn.Clear()
         mvarNetLists = New NetLists
         SymbolBoundingBoxColl = New VB.Collection
         ' The document is fetched only when it or the editor is missing, so an instance keeps
@@ -490,7 +491,7 @@ Public Class CNetList
         If oSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.Metric Then ConRad = 0.254 Else ConRad = 0.01
         oSettings = Nothing
 
-        ' Hides the previous run's markers before any new dot is placed.
+        ' Erases the previous run's markers before any new dot is placed.
         DeleteErrorDots()
 
         PopulateShapes(objectIdColl)
@@ -923,8 +924,8 @@ Public Class CNetList
     End Sub
 
     ''' <summary>
-    ''' Hides every hatch in model space rather than erasing it. Every entity is opened for write,
-    ''' so a single failure aborts the transaction and leaves all hatches as they were. The document
+    ''' Erases every error-dot block reference in model space. A single failure aborts the
+    ''' transaction and leaves all dots as they were. The document
     ''' lock allows writing when the call comes from outside a command, such as from a modeless
     ''' dialog.
     ''' </summary>
@@ -940,9 +941,10 @@ Public Class CNetList
             acBlkTblRec = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
             Dim oEnum As BlockTableRecordEnumerator = acBlkTblRec.GetEnumerator()
             While oEnum.MoveNext = True
-                Dim acEnt As Entity = acTrans.GetObject(oEnum.Current, OpenMode.ForWrite)
-                If TypeOf (acEnt) Is Hatch Then
-                    acEnt.Visible = False
+                Dim acEnt As Entity = acTrans.GetObject(oEnum.Current, OpenMode.ForRead)
+                If TypeOf (acEnt) Is BlockReference AndAlso CType(acEnt, BlockReference).Name = "HyDrawNetListErrorDot" Then
+                    acEnt.UpgradeOpen()
+                    acEnt.Erase()
                 End If
                 acEnt = Nothing
             End While
@@ -955,7 +957,7 @@ Public Class CNetList
             acDocLock.Dispose()
             acTrans.Dispose()
         End Try
-        ' Redraws so that the hidden hatches disappear from the screen at once.
+        ' Redraws so that the erased dots disappear from the screen at once.
         oEditor.UpdateScreen()
     End Sub
 
@@ -1592,7 +1594,7 @@ Public Class CNetList
             'Save Symbols Netinfo
             Dim count As Integer = varSymbols.Count
             For i As Integer = 1 To count
-                Dim oBlockRef As BlockReference = CType(varSymbols(i), BlockReference)
+                Dim oBlockRef As BlockReference = acTrans.GetObject(CType(varSymbols(i), BlockReference).ObjectId, OpenMode.ForRead)
 
                 'Save Symbol's NetInfo
                 Dim NetInfoStr As String = SaveNetInfoInSymbol(oBlockRef)
@@ -1746,9 +1748,9 @@ Public Class CNetList
                 If (oNetElement.ComponentHandle = oBlockRef.ObjectId.Handle.ToString And oNetElement.ItemID = oSymbolproperty.GetItemID(oBlockRef.ObjectId)) Then
                     NetInfoStr &= "<port"
                     NetInfoStr &= " ID = " & """" & oNetElement.PortID & """"
-                    NetInfoStr &= " PortName = " & """" & oNetElement.PortName & """"
-                    NetInfoStr &= " PortInternalName = " & """" & oNetElement.PortInternalName & """"
-                    NetInfoStr &= " NetName = " & """" & oNetList.NetName & """"
+                    NetInfoStr &= " PortName = " & """" & System.Security.SecurityElement.Escape(oNetElement.PortName) & """"
+                    NetInfoStr &= " PortInternalName = " & """" & System.Security.SecurityElement.Escape(oNetElement.PortInternalName) & """"
+                    NetInfoStr &= " NetName = " & """" & System.Security.SecurityElement.Escape(oNetList.NetName) & """"
                     NetInfoStr &= " NetPressure = " & """" & oNetList.NetPressure & """"
                     NetInfoStr &= " NetUnit = " & """" & oNetList.NetUnit & """"
                     NetInfoStr &= "/>"
@@ -3109,7 +3111,7 @@ Public Class CNetList
                                                                     End If
                                                                     If Not modeldata Is Nothing Then
                                                                         If modeldata("RatedPressure").Value <> String.Empty Then
-                                                                            RatedPress = NetList.NetPressure
+                                                                            RatedPress = modeldata("RatedPressure").Value
                                                                         End If
                                                                     End If
                                                                     If (NewPressure <= RatedPress) Then
