@@ -142,9 +142,9 @@ Public Class FShowNetList
     Private LineWeightDict As New System.Collections.Generic.Dictionary(Of ObjectId, LineWeight)
 
     ''' <summary>
-    ''' Creates the form on the first call only; every later call returns Nothing, because
-    ''' myInstance is assigned only here, so callers must treat Nothing as meaning the form already
-    ''' exists.
+    ''' Creates the form when none is open; while it stays open, every later call returns Nothing,
+    ''' so callers must treat Nothing as meaning the form already exists. FormClosed clears
+    ''' myInstance.
     ''' </summary>
     Public Shared Function GetInstance() As FShowNetList
         If myInstance Is Nothing Then
@@ -189,109 +189,112 @@ Public Class FShowNetList
         oXL.Visible = False
 
         Dim oWB As Microsoft.Office.Interop.Excel.Workbook
+        Dim oSheet As Microsoft.Office.Interop.Excel.Worksheet = Nothing
+        Dim oRange As Microsoft.Office.Interop.Excel.Range = Nothing
         Try
             ' Wrapped so that a failure to turn off alerts does not stop the export.
             oXL.DisplayAlerts = False
         Catch
         End Try
-        If oXL.ActiveWorkbook Is Nothing Then
-            oXL.Workbooks.Add()
-        End If
-
-        If oXL.ActiveWorkbook.Sheets.Count = 0 Then
-            oXL.ActiveWorkbook.Sheets.Add()
-        End If
-        Dim oSheet As Microsoft.Office.Interop.Excel.Worksheet
-        oSheet = oXL.ActiveWorkbook.Sheets(1) ' Excel index start from 1 not zero
-
-
-        ' Clears a fixed block of cells before writing, so that nothing from a reused sheet stays
-        ' in that range.
-        oSheet.Range("A1:Z1000").Clear()
-
-        Dim oRange As Microsoft.Office.Interop.Excel.Range
-        oRange = oSheet.Cells
-        Dim startTitleRow As Integer = 1
-        Dim startDataRow As Integer = startTitleRow
-        Dim startDataColumn As Integer
-        Dim startTitleColumn As Integer = 0
-        Dim headerFlag As Boolean = True
-        Dim startCol As Integer
-        ' Header placement follows the format. Above puts headers on row 1 and data from row 2.
-        ' Below puts data from row 1 and headers after the last row: with 5 rows, data goes on
-        ' rows 1 to 5 and headers on row 6. NoHeader writes no header row.
-        If CurrentFormat.Heading = "Above" Then
-            startCol = startTitleRow
-            startDataRow = startTitleRow + 1
-        ElseIf CurrentFormat.Heading = "Below" Then
-            startCol = startTitleRow + NetListDataGridView.Rows.Count
-            startDataRow = startTitleRow
-
-        ElseIf CurrentFormat.Heading = "NoHeader" Then
-            headerFlag = False
-        End If
-        For intColumn = 0 To NetListDataGridView.Columns.Count - 2
-
-            If (headerFlag) Then
-                oRange(startCol, startTitleColumn + intColumn + 1) = NetListDataGridView.Columns(intColumn).HeaderText
-                oRange(startCol, startTitleColumn + intColumn + 1).Font.FontStyle = "Bold"
-                oRange(startCol, startTitleColumn + intColumn + 1).Font.Size = 10
+        Try
+            If oXL.ActiveWorkbook Is Nothing Then
+                oXL.Workbooks.Add()
             End If
-        Next
 
-        For intRow = 0 To NetListDataGridView.Rows.Count - 1
+            If oXL.ActiveWorkbook.Sheets.Count = 0 Then
+                oXL.ActiveWorkbook.Sheets.Add()
+            End If
+            oSheet = oXL.ActiveWorkbook.Sheets(1) ' Excel index start from 1 not zero
+
+
+            ' Clears a fixed block of cells before writing, so that nothing from a reused sheet stays
+            ' in that range.
+            oSheet.Range("A1:Z1000").Clear()
+
+            oRange = oSheet.Cells
+            Dim startTitleRow As Integer = 1
+            Dim startDataRow As Integer = startTitleRow
+            Dim startDataColumn As Integer
+            Dim startTitleColumn As Integer = 0
+            Dim headerFlag As Boolean = True
+            Dim startCol As Integer
+            ' Header placement follows the format. Above puts headers on row 1 and data from row 2.
+            ' Below puts data from row 1 and headers after the last row: with 5 rows, data goes on
+            ' rows 1 to 5 and headers on row 6. NoHeader writes no header row.
+            If CurrentFormat.Heading = "Above" Then
+                startCol = startTitleRow
+                startDataRow = startTitleRow + 1
+            ElseIf CurrentFormat.Heading = "Below" Then
+                startCol = startTitleRow + NetListDataGridView.Rows.Count
+                startDataRow = startTitleRow
+
+            ElseIf CurrentFormat.Heading = "NoHeader" Then
+                headerFlag = False
+            End If
             For intColumn = 0 To NetListDataGridView.Columns.Count - 2
-                ' Empty cells are skipped and stay blank in the sheet.
-                If NetListDataGridView.Rows(intRow).Cells(intColumn).Value IsNot Nothing Then
-                    If NetListDataGridView.Rows(intRow).Cells(intColumn).Value IsNot Nothing Then
-                        oRange(startDataRow + intRow, startDataColumn + intColumn + 1) = NetListDataGridView.Rows(intRow).Cells(intColumn).Value.ToString
-                    End If
 
+                If (headerFlag) Then
+                    oRange(startCol, startTitleColumn + intColumn + 1) = NetListDataGridView.Columns(intColumn).HeaderText
+                    oRange(startCol, startTitleColumn + intColumn + 1).Font.FontStyle = "Bold"
+                    oRange(startCol, startTitleColumn + intColumn + 1).Font.Size = 10
                 End If
             Next
-        Next
 
-        ' AutoFit measures only the first rows, as many as the grid has, across columns A to Z.
-        oSheet.Range("A1:Z" & NetListDataGridView.Rows.Count).Columns.AutoFit()
+            For intRow = 0 To NetListDataGridView.Rows.Count - 1
+                For intColumn = 0 To NetListDataGridView.Columns.Count - 2
+                    ' Empty cells are skipped and stay blank in the sheet.
+                    If NetListDataGridView.Rows(intRow).Cells(intColumn).Value IsNot Nothing Then
+                        If NetListDataGridView.Rows(intRow).Cells(intColumn).Value IsNot Nothing Then
+                            oRange(startDataRow + intRow, startDataColumn + intColumn + 1) = NetListDataGridView.Rows(intRow).Cells(intColumn).Value.ToString
+                        End If
 
-        SaveFileDialog1.DefaultExt = ".xls;.xlsx"
-        SaveFileDialog1.FileName = resManager.GetString("NetList")
+                    End If
+                Next
+            Next
 
-        SaveFileDialog1.Title = resManager.GetString("SaveNetList")
+            ' AutoFit measures only the first rows, as many as the grid has, across columns A to Z.
+            oSheet.Range("A1:Z" & NetListDataGridView.Rows.Count).Columns.AutoFit()
 
-        SaveFileDialog1.AddExtension = True
-        SaveFileDialog1.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-        SaveFileDialog1.Filter = "Excel Workbook (.xlsx)|*.xlsx|Excel 97-2003 Workbook (.xls)|*.xls|Excel Macro Enabled Workbook (*.xlsm)|*.xlsm"
-        ' The file format follows the chosen extension; an unknown extension or none is saved in
-        ' the older .xls format.
-        Dim xlFormat As Long
-        Try
-            ' Cancelling the dialog saves nothing, but Excel is still shut down below.
-            If SaveFileDialog1.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            SaveFileDialog1.DefaultExt = ".xls;.xlsx"
+            SaveFileDialog1.FileName = resManager.GetString("NetList")
 
-                Select Case Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant
+            SaveFileDialog1.Title = resManager.GetString("SaveNetList")
 
-                    Case ".xls"
-                        xlFormat = Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8
-                    Case ".xlsx"
-                        xlFormat = Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook
-                    Case ".xlsm"
-                        xlFormat = Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbookMacroEnabled
-                    Case Else   'if the file has no or some other extension, then format it with ".xls"
-                        xlFormat = Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8
-                End Select
+            SaveFileDialog1.AddExtension = True
+            SaveFileDialog1.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+            SaveFileDialog1.Filter = "Excel Workbook (.xlsx)|*.xlsx|Excel 97-2003 Workbook (.xls)|*.xls|Excel Macro Enabled Workbook (*.xlsm)|*.xlsm"
+            ' The file format follows the chosen extension; an unknown extension or none is saved in
+            ' the older .xls format.
+            Dim xlFormat As Long
+            Try
+                ' Cancelling the dialog saves nothing, but Excel is still shut down below.
+                If SaveFileDialog1.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
 
-                oSheet.SaveAs(SaveFileDialog1.FileName, xlFormat)
-            End If
-        Catch eNunEuc As UnauthorizedAccessException
-            'catch user cancelled exception
-        Catch ex As Exception
-            MsgBox(ex.Message & System.Environment.NewLine & resManager.GetString("ItMayBeOpenInAnotherApplication"), MsgBoxStyle.OkOnly, Me.Text)
+                    Select Case Path.GetExtension(SaveFileDialog1.FileName).ToLowerInvariant
+
+                        Case ".xls"
+                            xlFormat = Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8
+                        Case ".xlsx"
+                            xlFormat = Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook
+                        Case ".xlsm"
+                            xlFormat = Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbookMacroEnabled
+                        Case Else   'if the file has no or some other extension, then format it with ".xls"
+                            xlFormat = Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8
+                    End Select
+
+                    oSheet.SaveAs(SaveFileDialog1.FileName, xlFormat)
+                End If
+            Catch eNunEuc As UnauthorizedAccessException
+                'catch user cancelled exception
+            Catch ex As Exception
+                MsgBox(ex.Message & System.Environment.NewLine & resManager.GetString("ItMayBeOpenInAnotherApplication"), MsgBoxStyle.OkOnly, Me.Text)
+            End Try
+
+        Finally
+            ' Quits Excel, drops every reference and forces a collection so that the runtime wrappers
+            ' holding the Excel process are released.
+            oXL.Quit()
         End Try
-
-        ' Quits Excel, drops every reference and forces a collection so that the runtime wrappers
-        ' holding the Excel process are released.
-        oXL.Quit()
 
         oXL = Nothing
         oWB = Nothing
@@ -388,7 +391,8 @@ Public Class FShowNetList
 
     ''' <summary>
     ''' Saves the net information into the drawing and pushes the net pressures onto the entities
-    ''' before the highlighting is undone; the form closes even when one of these calls throws.
+    ''' before the highlighting is undone; when one of these calls throws, its message is shown and
+    ''' the form closes.
     ''' </summary>
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         Try
@@ -398,6 +402,7 @@ Public Class FShowNetList
             oEditor.UpdateScreen()
             Me.Close()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgCaption)
             Me.Close()
         End Try
     End Sub
@@ -426,6 +431,9 @@ Public Class FShowNetList
                     If oNetLists(strNewNetName) Is Nothing Then
                         oNetLists(strOldNetName).NetName = strNewNetName
                         NetListDataGridView.Rows(e.RowIndex).Cells("NetName").Tag = strNewNetName
+                        If strOldNetName.Equals(NetListDataGridView.Columns("NetName").Tag) Then
+                            NetListDataGridView.Columns("NetName").Tag = strNewNetName
+                        End If
                     Else
                         MsgBox(strNewNetName & " " & resManager.GetString("AlreadyExistsEnterADifferentName"), MsgBoxStyle.OkOnly, MsgCaption)
                         NetListDataGridView.Rows(e.RowIndex).Cells("NetName").Value = strOldNetName
@@ -435,7 +443,7 @@ Public Class FShowNetList
         ElseIf e.ColumnIndex = NetListDataGridView.Columns("NetPressure").Index And e.RowIndex >= 0 Then
             Dim strNetName As String = NetListDataGridView.Rows(e.RowIndex).Cells("NetName").Tag.ToString
             oNetLists(strNetName).NetPressure = NetListDataGridView.Rows(e.RowIndex).Cells("NetPressure").Value
-            oNetLists(strNetName).NetUnit = NetListDataGridView.Columns("NetPressure").Tag
+            oNetLists(strNetName).NetUnit = NetListDataGridView.Rows(e.RowIndex).Cells("NetPressure").Tag
         End If
     End Sub
 
@@ -480,7 +488,7 @@ Public Class FShowNetList
         '1) on the current selected cell current cell 
         Try
             If NetListDataGridView.CurrentRow IsNot Nothing Then
-                Dim NewStrNetName As String = NetListDataGridView.CurrentRow.Cells("NetName").Value
+                Dim NewStrNetName As String = NetListDataGridView.CurrentRow.Cells("NetName").Tag
                 Dim oldStrNetname As String = NetListDataGridView.Columns("NetName").Tag
 
                 If oldStrNetname <> "" Then UnHighLightNet(oldStrNetname)
@@ -675,6 +683,9 @@ Public Class FShowNetList
             Close()
         Finally
             CNetList.isinitialize = False
+            If myInstance Is Me Then
+                myInstance = Nothing
+            End If
             If acDoc IsNot Nothing AndAlso acDoc.Database IsNot Nothing Then
                 If acDoc.UserData.ContainsKey("NetListOpen") Then
                     acDoc.UserData.Remove("NetListOpen")
@@ -727,12 +738,8 @@ Public Class FShowNetList
         While Logviewd = False And CountTimes <= 5
             If Now.TimeOfDay.TotalSeconds - TimeToEvaluation.TotalSeconds > 0.8 Then
 
-                If cmdClearDots.BackColor = SystemColors.Highlight Then
-                    cmdClearDots.BackColor = Me.BackColor
-                Else
-                    cmdClearDots.BackColor = SystemColors.Highlight
+                If CBool(Me.Invoke(New Func(Of Boolean)(AddressOf ToggleClearDotsColour))) Then
                     CountTimes += 1
-
                 End If
                 TimeToEvaluation = Now.TimeOfDay
 
@@ -742,6 +749,15 @@ Public Class FShowNetList
         End While
 
     End Sub
+
+    Private Function ToggleClearDotsColour() As Boolean
+        If cmdClearDots.BackColor = SystemColors.Highlight Then
+            cmdClearDots.BackColor = Me.BackColor
+            Return False
+        End If
+        cmdClearDots.BackColor = SystemColors.Highlight
+        Return True
+    End Function
 
 
     ''' <summary>
@@ -803,15 +819,15 @@ Public Class FShowNetList
                 Catch
                 End Try
 
-                ' Index 3 is the Status image column only when the format has exactly three data
-                ' columns before it.
+                ' The Status image column is reached by name, whatever the number of data columns
+                ' before it.
                 If oNewNet.ErrorInNet = True Then
-                    NetListDataGridView.Rows(rowIndex).Cells(3).Value = My.Resources.NetErr
+                    NetListDataGridView.Rows(rowIndex).Cells("Status").Value = My.Resources.NetErr
                     bErrorInNet = True
-                    NetListDataGridView.Rows(rowIndex).Cells(3).ToolTipText = resManager.GetString("NetListHasChanged")
+                    NetListDataGridView.Rows(rowIndex).Cells("Status").ToolTipText = resManager.GetString("NetListHasChanged")
                 Else
-                    NetListDataGridView.Rows(rowIndex).Cells(3).Value = My.Resources.GreenTick
-                    NetListDataGridView.Rows(rowIndex).Cells(3).ToolTipText = String.Empty
+                    NetListDataGridView.Rows(rowIndex).Cells("Status").Value = My.Resources.GreenTick
+                    NetListDataGridView.Rows(rowIndex).Cells("Status").ToolTipText = String.Empty
                 End If
 
             End If
@@ -849,11 +865,16 @@ Public Class FShowNetList
 
     End Sub
     ''' <summary>
-    ''' Counts down from the total number of nets, including those not named NET-. For example, P1,
-    ''' NET-3, NET-1 becomes P1, NET-3, NET-2.
+    ''' Counts down from the number of NET- names, so the last one is NET-1. For example, P1,
+    ''' NET-3, NET-1 becomes P1, NET-2, NET-1.
     ''' </summary>
     Private Sub RenameNetsSeriallyDecending()
-        Dim iCount As Integer = oNetLists.Count
+        Dim iCount As Integer = 0
+        For counter As Integer = 0 To oNetLists.Count - 1
+            If oNetLists(counter).NetName.Contains("NET-") Then
+                iCount += 1
+            End If
+        Next
         For counter As Integer = 0 To oNetLists.Count - 1
             Dim oNewNet As NetList = oNetLists(counter)
             Dim strNewNetName As String = "NET-" & iCount.ToString
@@ -1020,7 +1041,7 @@ Public Class FShowNetList
     End Function
 
     Private Sub EnableRecreate()
-        Dim TimeToEvaluation As TimeSpan = Now.TimeOfDay
+        Dim TimeToEvaluation As TimeSpan = TimeSpan.MinValue
 
         If Now.TimeOfDay.TotalSeconds - TimeToEvaluation.TotalSeconds > 0.8 Then
             If BtnRecreate.BackColor = SystemColors.Highlight Then
@@ -1120,7 +1141,8 @@ Public Class FShowNetList
         Catch
         End Try
 
-        oCreateNets = New CNetList()
+        Dim oNewCreateNets As New CNetList()
+        Dim oNewNetLists As NetLists = Nothing
         ' The original selection is reused, and a new one is made only when none was kept.
         If objectIdColl Is Nothing Then
             objectIdColl = SelectSymbolsPortConnectionLines(acDoc, True, True, True, False, "")
@@ -1132,7 +1154,7 @@ Public Class FShowNetList
             Try
                 ' This always builds fresh nets, never reads the stored ones, so nets flagged as
                 ' changed are derived again from the drawing.
-                oNetLists = oCreateNets.CreateNetList(objectIdColl, Nothing, Nothing, Nothing)
+                oNewNetLists = oNewCreateNets.CreateNetList(objectIdColl, Nothing, Nothing, Nothing)
             Catch ex As CreateNetException
                 MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
                 Exit Sub
@@ -1141,11 +1163,13 @@ Public Class FShowNetList
                 Me.Enabled = True
             End Try
             ' When no nets result, the message is shown and the grid keeps its previous contents.
-            If oNetLists.Count = 0 Then
+            If oNewNetLists.Count = 0 Then
 
                 MsgBox(resManager.GetString("NoNetToDispaySelectedSymbolsAreNotConnected"), MsgBoxStyle.OkOnly, MsgCaption)
                 Exit Sub
             End If
+            oCreateNets = oNewCreateNets
+            oNetLists = oNewNetLists
             cmdClearDots.Enabled = True
 
             ' populateDataGridNet consumes OldNetPressure, and clearing it afterwards makes later
@@ -1482,8 +1506,11 @@ Public Class FShowNetList
             acTrans.Commit()
         Catch ex As Exception
 
-            ' Any error discards this table and its style changes together.
+            ' Any error discards this table and its style changes together, is reported, and ends
+            ' the insert loop.
             acTrans.Abort()
+            UserCancelled = True
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgCaption)
         Finally
             ' Dispose of any non-managed objects we can
             DocLock.Dispose()
@@ -1862,6 +1889,10 @@ Public Class FShowNetList
         Catch ex As Exception
             MsgBox(resManager.GetString("NoNetsListFormatExistsCreateAPartsListFormatAndTryAgain"))
             Exit Sub
+        Finally
+            If ofilestream IsNot Nothing Then
+                ofilestream.Close()
+            End If
         End Try
 
         If oNetsListSetting.Lists.Formats Is Nothing Then
@@ -2002,11 +2033,15 @@ Public Class FShowNetList
 
 
     ''' <summary>
-    ''' Runs for whichever document is closing, not only this form's document. acDoc is pointed at
-    ''' that document before a visible form is closed.
+    ''' Runs for whichever document is closing, not only this form's document; only the closing of
+    ''' this form's own document closes a visible form.
     ''' </summary>
     Private Sub docmanager_DocumentToBeDestroyed(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs) Handles docmanager.DocumentToBeDestroyed
         If e.Document Is Nothing Then
+            Exit Sub
+        End If
+
+        If e.Document IsNot acDoc Then
             Exit Sub
         End If
 
