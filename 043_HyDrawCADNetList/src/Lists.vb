@@ -67,6 +67,7 @@ End Class
         Get
             Dim varReturn As ListFormats
             Dim iCtr As Integer
+            If Me.itemsLists Is Nothing Then Return Nothing
             For iCtr = 0 To Me.itemsLists.Length - 1
                 If Me.itemsLists(iCtr).ListName.ToUpperInvariant = oListName.ToUpperInvariant Then
                     varReturn = Me.itemsLists(iCtr)
@@ -408,7 +409,7 @@ End Class
     Public ReadOnly Property IntColAlignment() As String
         Get
             Dim myUSCultureInfo As New System.Globalization.CultureInfo("en-US")
-            If mvrcolAlignment.ToUpper(myUSCultureInfo) = "LEFT" Then
+            If mvrcolAlignment Is Nothing OrElse mvrcolAlignment.ToUpper(myUSCultureInfo) = "LEFT" Then
                 Return 0
             ElseIf mvrcolAlignment.ToUpper(myUSCultureInfo) = "CENTER" Then
                 Return 1
