@@ -145,11 +145,17 @@ Public Class ISOBuilingBlocks
                 ' The stream can be closed right after trimming because RemoveWhiteSpaceFromImage
                 ' works on a new Bitmap copied from the loaded image.
                 ImageStream = New FileStream(sImagePath, FileMode.Open, FileAccess.Read)
-                imgIcon = RemoveWhiteSpaceFromImage(Image.FromStream(ImageStream))
-                ImageStream.Close()
-                ImageStream.Dispose()
+                Try
+                    Using decodedImage As Image = Image.FromStream(ImageStream)
+                        imgIcon = RemoveWhiteSpaceFromImage(decodedImage)
+                    End Using
+                Finally
+                    ImageStream.Close()
+                    ImageStream.Dispose()
+                End Try
                 actWidth = imgIcon.Width
                 actHeight = imgIcon.Height
+                imgIcon.Dispose()
 
                 If actWidth > 256 Then
                     actWidth = 256
@@ -181,9 +187,14 @@ Public Class ISOBuilingBlocks
             End If
             If IO.File.Exists(sImagePath) Then
                 ImageStream = New FileStream(sImagePath, FileMode.Open, FileAccess.Read)
-                Img = RemoveWhiteSpaceFromImage(Image.FromStream(ImageStream))
-                ImageStream.Close()
-                ImageStream.Dispose()
+                Try
+                    Using decodedImage As Image = Image.FromStream(ImageStream)
+                        Img = RemoveWhiteSpaceFromImage(decodedImage)
+                    End Using
+                Finally
+                    ImageStream.Close()
+                    ImageStream.Dispose()
+                End Try
                 Dim bmp As New Bitmap(Width, Height)
                 Dim g As Graphics = Graphics.FromImage(bmp)
                 ' Images that fit the cell are centred at their own size; larger ones are drawn
@@ -198,8 +209,9 @@ Public Class ISOBuilingBlocks
                     If (Ratio > Height / Img.Height) Then
                         Ratio = Height / Img.Height
                     End If
-                    g.DrawImage(Img, CInt(Width / 2 - Img.Width / 2), CInt(Height / 2 - Img.Height / 2), CInt(Img.Width * Ratio) - 1, CInt(Img.Height * Ratio) - 1)
+                    g.DrawImage(Img, CInt(Width / 2 - Img.Width * Ratio / 2), CInt(Height / 2 - Img.Height * Ratio / 2), CInt(Img.Width * Ratio) - 1, CInt(Img.Height * Ratio) - 1)
                 End If
+                g.Dispose()
                 ImageBrowser.Images.Add(bmp)
 
                 ' The item's image index is its position in symbolsNames. The Tag holds the
@@ -276,8 +288,9 @@ Public Class ISOBuilingBlocks
         Try
             Dim rect As Rectangle = New Rectangle(LeftMargin, TopMargin, RightMargin - LeftMargin, BottomMargin - TopMargin)
             Dim cropped As Bitmap = bmp.Clone(rect, bmp.PixelFormat)
+            bmp.Dispose()
             Return cropped
-        Catch generatedExceptionName As Autodesk.AutoCAD.Runtime.Exception
+        Catch generatedExceptionName As System.Exception
             Return bmp
         End Try
     End Function
@@ -381,8 +394,8 @@ Public Class ISOBuilingBlocks
                     Dim iCounter As Integer = 0
                     For i = 0 To fileList.Length - 1
                         strSymbolName = fileList(i).FullName
-                        ' Replace changes every ".dwg" in the full path, not only the extension.
-                        strImagePath = strSymbolName.Replace(".dwg", ".gif")
+                        ' Only the file extension is changed, whatever its letter case.
+                        strImagePath = System.IO.Path.ChangeExtension(strSymbolName, ".gif")
                         If IO.File.Exists(strImagePath) Then
                             ' ReDim to iCounter + 1 always leaves one spare element at the end.
                             ' After n matches the array length is n + 1 and the last element is
@@ -391,7 +404,7 @@ Public Class ISOBuilingBlocks
                             strPath(iCounter) = strSymbolName + "@" + strImagePath
                             iCounter = iCounter + 1
                         Else
-                            strImagePath = strSymbolName.Replace(".dwg", ".bmp")
+                            strImagePath = System.IO.Path.ChangeExtension(strSymbolName, ".bmp")
                             If IO.File.Exists(strImagePath) Then
                                 ReDim Preserve strPath(iCounter + 1)
                                 strPath(iCounter) = strSymbolName + "@" + strImagePath
@@ -473,9 +486,9 @@ Public Class ISOBuilingBlocks
             ' else.
             ObjISOUCLocal = PanelFill.Controls.Item(index)
             If ObjISOUCLocal.ListViewISOBuildingBlocks.Items.Count = 0 Then
-                ' The first section without items ends the whole loop, so sections after it are
-                ' not resized.
-                Return
+                ' A section without items is skipped, and the following sections are still
+                ' resized.
+                Continue For
             End If
             ' Only sections whose label has image index 1 are resized; all others keep their
             ' current height.
