@@ -59,6 +59,8 @@ Public Class VESTCommands
         ISOBuilingBlocksPaletteSet.Style = PaletteSetStyles.ShowCloseButton + PaletteSetStyles.ShowPropertiesMenu + PaletteSetStyles.ShowAutoHideButton
         ' These handlers are attached on every run of the command, whether or not the palette set
         ' was just created.
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseISOBuilingBlocksPalette
         AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
         AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseISOBuilingBlocksPalette
     End Sub
