@@ -122,7 +122,7 @@ Public Class ExternalPort
                             Dim oAttObjID As ObjectId
                             For Each oAttObjID In oAttColl
                                 Dim oAttDef As AttributeReference
-                                oAttDef = oTrans.GetObject(oAttObjID, OpenMode.ForRead)
+                                oAttDef = oTrans.GetObject(oAttObjID, OpenMode.ForWrite)
                                 If oAttDef.Tag.ToUpper = "PORT_NAME" Then
                                     oAttDef.TextString = ""
                                 End If
@@ -227,7 +227,7 @@ Public Class ExternalPort
     ''' Prompts for entities and a base point, checks for a connection point, copies the selection
     ''' into a temporary document, removes display text, normalises scale, makes sure an ITEM# tag
     ''' exists, saves the DWG under a GUID name, then captures a GIF preview. Returns True only when
-    ''' the temporary transaction commits; a cancelled prompt or failed check returns False.
+    ''' the temporary transaction commits with the DWG and GIF saved; a cancelled prompt or failed check returns False.
     ''' </summary>
     Public Function CreatExternalPort() As Boolean
         Dim ArrId() As ObjectId = Nothing
@@ -364,11 +364,10 @@ Public Class ExternalPort
                             End If
                         Next
                         If Not oSymbolScale.Equals(1.0) Then
-                            ' Scales every entity about the picked point by the inverse scale
-                            ' rounded to one decimal: a port at scale 0.5 gives 2.0, while a scale
-                            ' of 3 gives 1/3 rounded to 0.3, so the result is only close to unit
-                            ' size.
-                            Dim oTransMatrix As Matrix3d = Matrix3d.Scaling(Math.Round(1.0 / oSymbolScale, 1), Point)
+                            ' Scales every entity about the picked point by the inverse scale,
+                            ' rounded to one decimal below unit scale: a port at scale 0.5 gives
+                            ' 2.0, one at 0.03937 gives 25.4, and a scale of 3 gives 1/3.
+                            Dim oTransMatrix As Matrix3d = Matrix3d.Scaling(If(oSymbolScale > 1.0, 1.0 / oSymbolScale, Math.Round(1.0 / oSymbolScale, 1)), Point)
                             For Each idB As ObjectId In acBlkTblRec
                                 entB = SymTrans.GetObject(idB, OpenMode.ForWrite)
                                 entB.TransformBy(oTransMatrix)
@@ -377,6 +376,7 @@ Public Class ExternalPort
                         End If
                         Dim ItemID As ObjectId
                         Dim bFirst As Boolean = True
+                        Dim bCaptureFailed As Boolean = False
                         ' Builds the XY bounding box of every visible entity except attribute
                         ' definitions, and remembers the ITEM# definition if the selection already
                         ' has one. The box feeds both the tag position and the preview size.
@@ -445,8 +445,8 @@ Public Class ExternalPort
                             End If
                         End If
                         ' Without an ITEM# definition, for example when ItemID.dwg is missing,
-                        ' nothing is saved, yet the transaction still commits and the method
-                        ' reports success.
+                        ' nothing is saved; the transaction still commits but the method
+                        ' reports failure.
                         If Not ItemID.IsNull Then
                             ' Saved before the tag is erased below, so the library DWG keeps the
                             ' ITEM# tag while the preview image does not show it.
@@ -480,14 +480,14 @@ Public Class ExternalPort
                                     iheight = Math.Abs(ExtMax(1) - ExtMin(1))
 
                                     ' Image size is 3.9 pixels per drawing unit. A width of 100
-                                    ' gives 390, above 256, so the height is multiplied by 390 and
-                                    ' divided by 256 before the width is clamped to 256; a 30-unit
-                                    ' height (117 pixels) becomes 178. Widths under 116 pixels are
+                                    ' gives 390, above 256, so the height is multiplied by 256 and
+                                    ' divided by 390 before the width is clamped to 256; a 30-unit
+                                    ' height (117 pixels) becomes 77. Widths under 116 pixels are
                                     ' raised to 116 and heights under 40 to 40.
                                     iwidth = iwidth * 3.9
                                     iheight = iheight * 3.9
                                     If iwidth > 256 Then
-                                        iheight = iheight * iwidth / 256
+                                        iheight = iheight * 256 / iwidth
                                         iwidth = 256
                                     ElseIf iwidth < 116 Then
                                         iwidth = 116
@@ -496,8 +496,8 @@ Public Class ExternalPort
                                         iheight = 40
                                     End If
                                     ' HQGEOM and LINESMOOTHING are turned off only for the capture
-                                    ' and set back to their earlier values right after it; an
-                                    ' exception during the capture skips that restore.
+                                    ' and set back to their earlier values right after it, even
+                                    ' when the capture throws.
                                     Dim bHQGEOM As Object = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("HQGEOM")
                                     If bHQGEOM = 1 Then
 
@@ -505,11 +505,15 @@ Public Class ExternalPort
                                     End If
                                     Dim iLINESMOOTHING As Object = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("LINESMOOTHING")
                                     Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LINESMOOTHING", 0)
-                                    MModifySymbol.CaptureImage(acTempDoc, GIFFolder, iwidth, iheight)
-                                    Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LINESMOOTHING", iLINESMOOTHING)
-                                    Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("HQGEOM", bHQGEOM)
+                                    Try
+                                        MModifySymbol.CaptureImage(acTempDoc, GIFFolder, iwidth, iheight)
+                                    Finally
+                                        Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LINESMOOTHING", iLINESMOOTHING)
+                                        Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("HQGEOM", bHQGEOM)
+                                    End Try
 
                                 Catch ex As Exception
+                                    bCaptureFailed = True
                                 End Try
 
                                 Try
@@ -527,7 +531,7 @@ Public Class ExternalPort
                         ' bolSuccess is set only after the commit, so any exception in the steps
                         ' above aborts the transaction and leaves the result False.
                         SymTrans.Commit()
-                        bolSuccess = True
+                        bolSuccess = Not ItemID.IsNull AndAlso Not bCaptureFailed
                     Catch ex As Exception
                         SymTrans.Abort()
                     Finally
@@ -619,11 +623,14 @@ Public Class ExternalPort
         acAcadApp.ZoomExtents()
         Dim bm As Bitmap
         bm = acTempDoc.CapturePreviewImage(519, 319)
-        bm.Save(GifFilepath, System.Drawing.Imaging.ImageFormat.Gif)
-        bm.Dispose()
         Try
-            Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor = lBackgorund
-        Catch ex As Exception
+            bm.Save(GifFilepath, System.Drawing.Imaging.ImageFormat.Gif)
+        Finally
+            bm.Dispose()
+            Try
+                Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor = lBackgorund
+            Catch ex As Exception
+            End Try
         End Try
 
     End Sub
