@@ -147,8 +147,8 @@ Partial Friend Class FAddSymbol
     ''' </summary>
     Dim SolDictionary As Dictionary(Of String, String) = New Dictionary(Of String, String)
     ''' <summary>
-    ''' Keyed by the attribute text, not the tag, so two solenoid attributes with the same text
-    ''' would make Add throw.
+    ''' Keyed by the attribute text, not the tag, so a later solenoid ID with the same text replaces
+    ''' the earlier position, while two function attributes with the same text would make Add throw.
     ''' </summary>
     Dim PositionDictionary As Dictionary(Of String, Point3d) = New Dictionary(Of String, Point3d)
     ''' <summary>
@@ -184,7 +184,7 @@ Partial Friend Class FAddSymbol
 				' The ID counter is incremented first, so the first ID tag is stored as
 				' "Solenoid1ID", the second as "Solenoid2ID", and so on.
 				SolDictionary.Add("Solenoid" & SolCount & "ID", oAttRef.TextString)
-				PositionDictionary.Add(oAttRef.TextString, oAttRef.Position)
+				PositionDictionary(oAttRef.TextString) = oAttRef.Position
                 GetTextAlignmentPosition(acTrans, blkRef, oAttRef, v_alignment, h_alignment, IDText)
 				SolAlignmentDictionary.Add("Solenoid" & SolCount & "ID", h_alignment & "|" & v_alignment)
             ElseIf oAttRef.Tag.ToUpper().Contains("FUNCTION") Then
@@ -266,12 +266,13 @@ Partial Friend Class FAddSymbol
             Dim acBlkRef As Entity = acTrans.GetObject(EntityID, OpenMode.ForWrite)
 			
 			' Assigning XData replaces the entity's xdata for the applications present in the
-			' buffer; any exception aborts the transaction and is swallowed.
+			' buffer; any exception aborts the transaction and is passed on to the caller.
 			acBlkRef.XData = BufferIn
 			
 			acTrans.Commit()
 		Catch ex As Exception
 			acTrans.Abort()
+			Throw
 		Finally
 			acTrans.Dispose()
 			docLock1.Dispose()
@@ -392,11 +393,11 @@ Partial Friend Class FAddSymbol
 		Width = Width * 3.9
 		Height = Height * 3.9
 		
-		' Height is multiplied by Width/256 before Width is capped. For example, 390 x 78 becomes
-		' 78*390/256 ≈ 118.8, rounded to 119, giving 256 x 119. Widths below 116 are raised to 116
+		' Height is multiplied by 256/Width before Width is capped. For example, 390 x 78 becomes
+		' 78*256/390 ≈ 51.2, rounded to 51, giving 256 x 51. Widths below 116 are raised to 116
 		' and heights below 40 to 40.
 		If Width > 256 Then
-			Height = Height * Width / 256
+			Height = Height * 256 / Width
 			Width = 256
 		ElseIf Width < 116 Then 
 			Width = 116
@@ -564,8 +565,8 @@ Partial Friend Class FAddSymbol
 	End Function
 	
 	''' <summary>
-	''' Turns off the description-text layers before the capture. Exit For stops at the first of the
-	''' two names found, so when both layers exist only one of them is turned off.
+	''' Turns off the description-text layers before the capture; when both layers exist, both of
+	''' them are turned off.
 	''' </summary>
 	Private Sub ChangeSolinoidLayer(ByVal acTempDoc As Document)
 		Dim acTrans As Transaction = acTempDoc.Database.TransactionManager.StartTransaction()
@@ -579,7 +580,6 @@ Partial Friend Class FAddSymbol
 				If layerDef.Name = "ISO_TEX_DES_EU" Or layerDef.Name = "ISO_TEX_DES_US" Then
                     layerDef.UpgradeOpen()
                     layerDef.IsOff = True
-                    Exit For
                 End If
 			Next
 			
@@ -756,7 +756,7 @@ Partial Friend Class FAddSymbol
 		
 		If Width > 256 Then
 			' Uses the same size rules as the other SaveImage; see the worked numbers there.
-			Height = Height * Width / 256
+			Height = Height * 256 / Width
 			Width = 256
 		ElseIf Width < 116 Then 
 			Width = 116
@@ -781,7 +781,8 @@ Partial Friend Class FAddSymbol
 		Dim oldLINESMOOTHING As Object
 		oldLINESMOOTHING = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("LINESMOOTHING")
         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LINESMOOTHING", 0)
-        ' LINESMOOTHING and HQGEOM are set back to their saved values immediately.
+		MModifySymbol.CaptureImage(acTempDoc, GifFilepath, (Width), (Height))
+        ' LINESMOOTHING and HQGEOM are set back to their saved values right after the capture.
         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LINESMOOTHING", oldLINESMOOTHING)
         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("HQGEOM", oldHQGEOM)
 		
@@ -858,6 +859,14 @@ Partial Friend Class FAddSymbol
 			Adef.Position = New Point3d
 			Adef.Height = 5
 			Adef.Preset = False
+			
+			Dim acBlkDef As New BlockTableRecord()
+			acBlkDef.Name = "*U"
+			acBlkTbl.UpgradeOpen()
+			ItemBlkID = acBlkTbl.Add(acBlkDef)
+			acTrans.AddNewlyCreatedDBObject(acBlkDef, True)
+			acBlkDef.AppendEntity(Adef)
+			acTrans.AddNewlyCreatedDBObject(Adef, True)
 			
 			Dim acBlkRef As New BlockReference(New Point3d, ItemBlkID)
 			acBlkTblRec.AppendEntity(acBlkRef)
