@@ -143,11 +143,14 @@ Partial Friend Class FModifyMaster
                     ' A side database with no default drawing and no document, used only to read
                     ' the library DWG and copy it in.
                     Dim objDatabase As New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
-                    objDatabase.ReadDwgFile(PortSymbloFilePath, FileShare.Read, True, "")
-                    ' Database.Insert copies the library drawing into this database as a new block
-                    ' definition and returns its id. The side database can then be disposed.
-                    btrOfInsertblkId = acDoc.Database.Insert(String.Empty, objDatabase, True)
-                    objDatabase.Dispose()
+                    Try
+                        objDatabase.ReadDwgFile(PortSymbloFilePath, FileShare.Read, True, "")
+                        ' Database.Insert copies the library drawing into this database as a new block
+                        ' definition and returns its id. The side database can then be disposed.
+                        btrOfInsertblkId = acDoc.Database.Insert(String.Empty, objDatabase, True)
+                    Finally
+                        objDatabase.Dispose()
+                    End Try
                     btrOfInsertblk = DirectCast(trans.GetObject(btrOfInsertblkId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
                     ' Renaming the new definition to Port lets later insertions find it through
                     ' bt.Has and skip the file read.
@@ -191,6 +194,7 @@ Partial Friend Class FModifyMaster
 
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 trans.Abort()
+                MsgBox(ex.Message, , msgboxCap)
 
             Finally
                 docLck.Dispose()
