@@ -90,7 +90,7 @@ Partial Friend Class FModifyMaster
     Private Sub FModifyMaster_Load(eventSender As System.Object, eventArgs As System.EventArgs) Handles MyBase.Load
         ToolTip1.SetToolTip(BtnAddSol, resManager.GetString("AddNewSolenoid"))
         ToolTip1.SetToolTip(butAddUpdateSolInfo, resManager.GetString("AddOrUpdateSolenoidInformation"))
-        Me.CreateGraphics()
+        Me.CreateGraphics().Dispose()
         ' The splitter position, list height and form widths below are design sizes at 96 DPI,
         ' passed through the DPI scaling so the layout keeps its proportions on high-DPI screens.
         SplitContainer1.SplitterDistance = ChangeDimValueAccordingToDPI(262, Me)
@@ -217,11 +217,12 @@ Partial Friend Class FModifyMaster
                             myTrans.Commit()
                         Catch exMyblkRefArr As Autodesk.AutoCAD.Runtime.Exception
                             myTrans.Abort()
+                            Exit Sub
                         End Try
                     End Using
                 End If
             End If
-            ' Runs only when INSBASE was not already the origin.
+            ' Runs only when INSBASE was not already the origin and the moves were not aborted.
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("INSBASE", ptToPnt)
         End If
     End Sub
@@ -465,10 +466,10 @@ Partial Friend Class FModifyMaster
         ' and the height to 40.
         endWidth = endWidth * 3.9
         endHeight = endHeight * 3.9
-        ' When the width is over 256, the height is multiplied by endWidth/256 and the width is
+        ' When the width is over 256, the height is multiplied by 256/endWidth and the width is
         ' then set to exactly 256.
         If endWidth > 256 Then
-            endHeight = endHeight * endWidth / 256
+            endHeight = endHeight * 256 / endWidth
             endWidth = 256
         ElseIf endWidth < 116 Then
             endWidth = 116
