@@ -95,6 +95,7 @@ Partial Class FModifyMaster
                         ' succeeded.
                         trans.Commit()
                     Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                        MsgBox(ex.Message)
                         trans.Abort()
                     End Try
                 End Using
@@ -203,6 +204,7 @@ Partial Class FModifyMaster
         ' Assigning XData replaces any earlier "DualPortName" group on this attribute, so the
         ' stored names always match the last save.
         oAttr.XData = ocoll
+        ocoll.Dispose()
     End Sub
 
     ''' <summary>
@@ -312,8 +314,8 @@ Partial Class FModifyMaster
     ''' no XData exists, it seeds XData with the current text as the first name, an empty second
     ''' name and a mode taken from the checkboxes. Either way it then redraws the attribute text for
     ''' that mode. Example: text "A1", no XData, both boxes ticked gives XData ("A1", "", 2) and the
-    ''' text stays "A1". Any exception is swallowed, and the outputs keep whatever values they
-    ''' already had.
+    ''' text stays "A1". An AutoCAD exception is passed on to Readports, which shows it; any other
+    ''' is swallowed.
     ''' </summary>
     Private Sub GetPortNameOfShape(oTrans As Transaction, oattref As AttributeReference, ByRef PortName As String, ByRef OtherName As String, ByRef Display As Double)
         Try
@@ -363,6 +365,7 @@ Partial Class FModifyMaster
                 PortName = oattref.TextString
                 OtherName = String.Empty
             End If
+            squeryBuffer.Dispose()
             ' The text is cleared first so that each mode below starts from empty.
             oattref.TextString = String.Empty
             If Display = 0 Then
@@ -378,8 +381,9 @@ Partial Class FModifyMaster
             Else
                 oattref.TextString = String.Empty
             End If
+        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Throw
         Catch ex As Exception
-
         End Try
     End Sub
 
@@ -426,12 +430,12 @@ Partial Class FModifyMaster
         End If
         ' The comparison is in upper case, so a change such as "p1" to "P1" skips the duplicate
         ' check.
-        If DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value.ToString.ToUpper() <> DataGridViewPorts.Rows(e.RowIndex).Cells(1).Tag.ToString.ToUpper() Then
+        If DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value.ToString.ToUpper() <> Convert.ToString(DataGridViewPorts.Rows(e.RowIndex).Cells(1).Tag).ToUpper() Then
             Dim nCount As Integer = 0
             For i As Integer = 0 To DataGridViewPorts.RowCount - 1
                 ' The edited row counts itself, so a count above 1 means another row holds the
                 ' same name. Hidden rows are counted too, and this comparison is case-sensitive.
-                If DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value = DataGridViewPorts.Rows(i).Cells(1).Value.ToString() Then
+                If DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value = Convert.ToString(DataGridViewPorts.Rows(i).Cells(1).Value) Then
                     nCount += 1
                 End If
             Next
