@@ -145,11 +145,13 @@ Partial Class FModifyMaster
                 Additionalinfo(1) = String.Empty
                 ' The cell's Tag is passed as the alignment text. The US and EU names are always
                 ' empty strings here, so a newly created ID label stores empty names in its XData.
-                AddOrUpdateSolenoidID(i + 1, DataGridViewSolenoid.Rows(i).Cells(1).Value, True, DataGridViewSolenoid.Rows(i).Cells(1).Tag, Additionalinfo(0), Additionalinfo(1))
+                Dim oIdText As Object = AddOrUpdateSolenoidID(i + 1, DataGridViewSolenoid.Rows(i).Cells(1).Value, True, DataGridViewSolenoid.Rows(i).Cells(1).Tag, Additionalinfo(0), Additionalinfo(1))
                 AddOrUpdateSolenoidFunction(i + 1, DataGridViewSolenoid.Rows(i).Cells(1).Tag)
                 ' After both labels are written, the Tag takes the current ID. LoadSolenoidInfo
                 ' also keeps the ID in the Tag.
-                DataGridViewSolenoid.Rows(i).Cells(1).Tag = DataGridViewSolenoid.Rows(i).Cells(1).Value
+                If oIdText IsNot Nothing Then
+                    DataGridViewSolenoid.Rows(i).Cells(1).Tag = DataGridViewSolenoid.Rows(i).Cells(1).Value
+                End If
             End If
         Next
     End Sub
@@ -259,6 +261,7 @@ Partial Class FModifyMaster
                         End If
 
                         Tr.Commit()
+                        txtname = aText
 
                     Catch ex As Exception
                         ' A failure inside the transaction rolls back both the text and any new
@@ -301,8 +304,8 @@ Partial Class FModifyMaster
 
                 ' Hidden entities do not widen the box, so labels are placed against visible
                 ' geometry only.
-                If acEntity.Visible Then
-                    Dim entExt As Extents3d = acEntity.GeometricExtents
+                If acEntity.Visible AndAlso acEntity.Bounds.HasValue Then
+                    Dim entExt As Extents3d = acEntity.Bounds.Value
                     ' The first visible entity seeds all four values. Later ones only push the
                     ' minimums down or the maximums up. With one entity, its own extents are the
                     ' box.
@@ -529,7 +532,7 @@ Partial Class FModifyMaster
 
 
     ''' <summary>
-    ''' Counts model-space DBText entities whose XData application names do not contain "Function".
+    ''' Counts model-space DBText entities whose XData application names have the form "Solenoid&lt;n&gt;ID".
     ''' Every such 1001 entry counts once. So a text tagged "Solenoid1ID" adds 1, one tagged
     ''' "Solenoid1Function" adds 0, and one carrying two such names adds 2. On any failure it
     ''' returns the count reached so far.
@@ -561,7 +564,7 @@ Partial Class FModifyMaster
                                     ' Type code 1001 starts each application's XData group. Its
                                     ' value is the application name used by the label methods.
                                     If oTypedValue.TypeCode = 1001 Then
-                                        If Not CType(oTypedValue.Value, String).Contains("Function") Then
+                                        If CType(oTypedValue.Value, String).StartsWith("Solenoid") AndAlso CType(oTypedValue.Value, String).EndsWith("ID") Then
                                             noSolenoids = noSolenoids + 1
                                         End If
                                     End If
@@ -602,7 +605,7 @@ Partial Class FModifyMaster
                         For Each arrId As ObjectId In oAttColl
                             Dim oAttRef As AttributeReference = Tr.GetObject(arrId, OpenMode.ForRead)
                             If oAttRef.Tag.ToUpper.Contains("SOLENOID") And Not oAttRef.Tag.ToUpper.Contains("FUNCTION") Then
-                                If Not dicReturn.ContainsKey(oAttRef.TextString.Trim) Then
+                                If Not dicReturn.ContainsValue(oAttRef.TextString.Trim) Then
                                     ' Keys are numbered from the current entry count, so they
                                     ' follow the order in which attributes pass the filter.
                                     dicReturn.Add("SOLENOID" & dicReturn.Count + 1, oAttRef.TextString.Trim)
