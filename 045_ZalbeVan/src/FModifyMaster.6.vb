@@ -282,6 +282,7 @@ Partial Friend Class FModifyMaster
                         acAttDef = CType(acEnt, AttributeDefinition)
                         If acAttDef.Tag.ToUpper = PropInternalName.ToUpper Then
                             'Means prop found , just rotate
+                            acAttDef.UpgradeOpen()
                             acAttDef.TextString = (oText & " " & GetUnitsString(PropDisplayName)).Trim
                             acAttDef.Height = TextHeight
                             acAttDef.Invisible = Not Visible
@@ -423,7 +424,6 @@ Partial Friend Class FModifyMaster
                 acEnt = acTrans.GetObject(objId, OpenMode.ForRead)
                 If TypeOf acEnt Is AttributeDefinition Then
                     Dim acAttDef As AttributeDefinition = CType(acEnt, AttributeDefinition)
-                    acAttDef.UpgradeOpen()
                     If acAttDef.Tag.ToUpper = InternalName.ToUpper Then
                         Return True
                     End If
