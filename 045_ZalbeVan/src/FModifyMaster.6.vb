@@ -525,7 +525,12 @@ Partial Friend Class FModifyMaster
             Dim SmNo As Integer = CStr(DataGridViewSolenoid.SelectedRows(0).Cells(1).Value).Replace("S", "")
             Dim SolNameID = "Solenoid" & SmNo & "ID"
             Dim SolNamefunc = "Solenoid" & SmNo & "Function"
-            DeleteSolenoidNameAndFunction(SolNameID, SolNamefunc)
+            Try
+                DeleteSolenoidNameAndFunction(SolNameID, SolNamefunc)
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                MsgBox(ex.Message)
+                Exit Sub
+            End Try
             ' The row is removed only after DeleteSolenoidNameAndFunction returns, so an exception
             ' there leaves the grid unchanged.
             DataGridViewSolenoid.Rows.RemoveAt(DataGridViewSolenoid.SelectedRows(0).Index)

@@ -51,7 +51,7 @@ Partial Class FModifyMaster
             ' Aborting rolls back any erasures already made in this loop, so the drawing is never
             ' left with only some labels removed.
             tr.Abort()
-            Return
+            Throw
         Finally
             ' These steps run on success and failure alike: the screen is refreshed, then the lock
             ' and the transaction are disposed.
