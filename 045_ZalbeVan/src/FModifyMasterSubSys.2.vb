@@ -95,6 +95,7 @@ Partial Friend Class FModifyMasterSubSys
             ' Restores the command line prompt after the point prompt.
             HyDrawCAD_CommonFunction.MiscMethods.acedPostCommandPrompt()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            MsgBox(ex.Message, , msgboxCap)
         Finally
             Me.Visible = True
 
@@ -168,11 +169,11 @@ Partial Friend Class FModifyMasterSubSys
                 Else
                     ' A side database with no default objects and no document holds the library
                     ' drawing only long enough to be copied in.
-                    Dim newDb As New Database(False, True)
-                    newDb.ReadDwgFile(PortSymbolPath, System.IO.FileShare.Read, True, "")
+                    Using newDb As New Database(False, True)
+                        newDb.ReadDwgFile(PortSymbolPath, System.IO.FileShare.Read, True, "")
 
-                    objblkRefId = acDoc.Database.Insert(String.Empty, newDb, True)
-                    newDb.Dispose()
+                        objblkRefId = acDoc.Database.Insert(String.Empty, newDb, True)
+                    End Using
 
                     objBlkRecord = CType(acTrans.GetObject(objblkRefId, OpenMode.ForWrite), BlockTableRecord)
                     ' Renaming the new definition to Port is what makes the Has check find it on
@@ -225,6 +226,9 @@ Partial Friend Class FModifyMasterSubSys
 
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 acTrans.Abort()
+                TxtPortName.Text = PortName
+                TxtOtherName.Text = PortOtherName
+                MsgBox(ex.Message, , msgboxCap)
             Finally
                 acLockDoc.Dispose()
                 acTrans.Dispose()
