@@ -170,6 +170,7 @@ Partial Friend Class FModifyMasterSubSys
 
             If File.Exists(mvrDwgPath) = False Then
                 MsgBox(resManager.GetString("DrawingFileNotExistOrUsingEvalVersion"),, msgboxCap)
+                acDoc = Nothing
                 Me.Close()
                 Exit Sub
             End If
@@ -181,13 +182,15 @@ Partial Friend Class FModifyMasterSubSys
 				acDocMgr = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
 
 				' Opening the drawing reassigns acDoc, and a zoom to extents is queued for it. If
-				' Open throws, acDoc still refers to the earlier active document, and the layer
-				' changes below act on that document.
+				' Open throws, acDoc is cleared and the form closes without loading.
 				acDoc = acDocMgr.Open(mvrDwgPath)
 				acDoc.SendStringToExecute("_Zoom" & vbCr & "_E" & vbCr, True, False, False)
 
 			Catch exp As Autodesk.AutoCAD.Runtime.Exception
 				MsgBox(resManager.GetString("UnableToOpenDrawing"),, msgboxCap)
+				acDoc = Nothing
+				Me.Close()
+				Exit Sub
 			End Try
 
             ' Style 1 turns the EU solenoid label layer on and the US one off; any other value
@@ -444,14 +447,14 @@ Partial Friend Class FModifyMasterSubSys
 
 		' The extents are rounded to whole units, scaled by 3.9 and clamped. For example, 50 by 20
 		' gives 195 by 78, which is kept as is. For 100 by 40 the result is 390 by 156; the width
-		' is capped at 256 and the height becomes 156*390/256, about 238. For 20 by 5 the result
+		' is capped at 256 and the height becomes 156*256/390, about 102. For 20 by 5 the result
 		' is 78 by 20, which is raised to 116 by 40. With no visible entities both extents are 0,
 		' which also gives 116 by 40.
 		ImageWidth = ImageWidth * 3.9
 		ImageHeight = ImageHeight * 3.9
 
 		If ImageWidth > 256 Then
-			ImageHeight = (ImageHeight * ImageWidth) / 256
+			ImageHeight = (ImageHeight * 256) / ImageWidth
 			ImageWidth = 256
 		Else
 			If ImageWidth < 116 Then
