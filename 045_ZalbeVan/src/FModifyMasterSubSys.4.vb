@@ -13,13 +13,14 @@ Partial Class FModifyMasterSubSys
     ''' <summary>
     ''' Writes every grid row back to the drawing: for each row it scans model space for blocks
     ''' named PORT whose handle equals the row Tag and updates the PORT_NAME, PORT_TYPE, FREE1 and
-    ''' FREE2 attributes. An AutoCAD error inside a row aborts only that row's transaction and the
-    ''' loop goes on, so the function still returns True; False comes only from an AutoCAD error
-    ''' outside those inner blocks.
+    ''' FREE2 attributes. An AutoCAD error inside a row is shown, aborts only that row's transaction
+    ''' and the loop goes on, but the function then returns False; it also returns False on an
+    ''' AutoCAD error outside those inner blocks.
     ''' </summary>
     Private Function SavePortName() As Boolean
         Try
             Dim i As Integer
+            Dim allSaved As Boolean = True
             For i = 0 To DataGridViewPorts.RowCount - 1
                 Dim j As Integer
                 ' A new lock and transaction per row means each row is committed on its own, so a
@@ -105,15 +106,17 @@ Partial Class FModifyMasterSubSys
                             Next
                             acTrans.Commit()
                         Catch oException As Autodesk.AutoCAD.Runtime.Exception
-                            ' The exception is not reported, so the user gets no sign that this
-                            ' row was skipped.
+                            ' The exception is reported, so the user knows that this row was
+                            ' skipped.
+                            MsgBox(oException.Message)
                             acTrans.Abort()
+                            allSaved = False
                         End Try
                     End Using
                 End Using
 
             Next
-            Return True
+            Return allSaved
         Catch oException As Autodesk.AutoCAD.Runtime.Exception
             Return False
         End Try
@@ -286,6 +289,8 @@ Partial Class FModifyMasterSubSys
                                                 ' first stored string and lands in column 1,
                                                 ' matching the order SaveDualPortName writes and
                                                 ' reads them.
+                                                PortName = String.Empty
+                                                OtherName = String.Empty
                                                 Call GetPortNameOfShape(acTrans, attref, OtherName, PortName, Display)
                                                 DataGridViewPorts.Rows(r).Cells(0).Value = r
                                                 DataGridViewPorts.Rows(r).Cells(1).Value = OtherName
@@ -340,7 +345,7 @@ Partial Class FModifyMasterSubSys
     ''' <summary>
     ''' Reads a port attribute's DualPortName extended data into the ByRef names and display code,
     ''' creating that data when it is missing, then rewrites the attribute text from them. An
-    ''' AutoCAD error is swallowed, leaving the ByRef values as the caller passed them.
+    ''' AutoCAD error is shown in a message box, leaving the ByRef values as the caller passed them.
     ''' </summary>
     Private Sub GetPortNameOfShape(ByVal oTrans As Transaction, ByVal oattref As AttributeReference, ByRef PortName As String, ByRef OtherName As String, ByRef Display As Double)
         Try
@@ -414,6 +419,7 @@ Partial Class FModifyMasterSubSys
                 oattref.TextString = String.Empty
             End If
         Catch oException As Autodesk.AutoCAD.Runtime.Exception
+            MsgBox(oException.Message)
         End Try
     End Sub
     ''' <summary>
@@ -457,10 +463,10 @@ Partial Class FModifyMasterSubSys
         ElseIf DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value.ToString.Trim = String.Empty Then
             Call MsgBox(resManager.GetString("PortNameCanNotBeBlank"), MsgBoxStyle.OkOnly, msgboxCap)
             Exit Sub
-        ElseIf DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value.ToString.ToUpper <> DataGridViewPorts.Rows(e.RowIndex).Cells(1).Tag.ToString.ToUpper Then
+        ElseIf DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value.ToString.ToUpper <> Convert.ToString(DataGridViewPorts.Rows(e.RowIndex).Cells(1).Tag).ToUpper Then
             Dim countName As Integer = 0
             For i = 0 To DataGridViewPorts.RowCount - 1
-                If DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value = DataGridViewPorts.Rows(i).Cells(1).Value.ToString Then
+                If DataGridViewPorts.Rows(i).Visible AndAlso DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value = Convert.ToString(DataGridViewPorts.Rows(i).Cells(1).Value) Then
                     countName = countName + 1
                 End If
             Next
