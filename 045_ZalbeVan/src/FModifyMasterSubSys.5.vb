@@ -164,20 +164,21 @@ Partial Class FModifyMasterSubSys
 
                 ' The description cell's Tag is passed as the alignment string. New ID labels get
                 ' empty naming strings and a show flag of True in their XData.
-                AddOrUpdateSolenoidID(Iii + 1, DataGridViewSolenoid.Rows(Iii).Cells(1).Value, True, DataGridViewSolenoid.Rows(Iii).Cells(1).Tag, SUSName, EUSName)
+                Dim idText As Object = AddOrUpdateSolenoidID(Iii + 1, DataGridViewSolenoid.Rows(Iii).Cells(1).Value, True, DataGridViewSolenoid.Rows(Iii).Cells(1).Tag, SUSName, EUSName)
 
                 AddOrUpdateSolenoidFunction(Iii + 1, DataGridViewSolenoid.Rows(Iii).Cells(1).Tag)
 
                 ' Records the description just written in the Tag, which the next run then passes
                 ' as the alignment string.
-                DataGridViewSolenoid.Rows(Iii).Cells(1).Tag = DataGridViewSolenoid.Rows(Iii).Cells(1).Value
+                If idText IsNot Nothing Then DataGridViewSolenoid.Rows(Iii).Cells(1).Tag = DataGridViewSolenoid.Rows(Iii).Cells(1).Value
             End If
         Next
     End Sub
     ''' <summary>
     ''' Finds the DBText whose XData is registered under "Solenoid{n}ID" and changes only its text,
     ''' keeping its position and XData. If no such text exists, it creates one at the corner given
-    ''' by the alignment string. Every exception is swallowed.
+    ''' by the alignment string. Every exception is swallowed and Nothing is returned; on success
+    ''' the label text is returned.
     ''' </summary>
     Private Function AddOrUpdateSolenoidID(ByVal SolIndex As Integer, ByVal Propvalue As String, ByVal show As Boolean, ByVal TextAlignmentPosition As String, ByVal SolUSName As String, ByVal SolEUName As String) As Object
         Dim SolTextEnt As Entity = Nothing
@@ -255,7 +256,7 @@ Partial Class FModifyMasterSubSys
                         ResultBuf.Add(New TypedValue(1001, Prop))
                         ResultBuf.Add(New TypedValue(1000, SolUSName))
                         ResultBuf.Add(New TypedValue(1000, SolEUName))
-                        ResultBuf.Add(New TypedValue(1071, show))
+                        ResultBuf.Add(New TypedValue(1071, If(show, 1, 0)))
 
                         ' An XData application name must be registered in the RegAppTable before
                         ' XData using it is assigned, or the assignment fails.
@@ -278,6 +279,7 @@ Partial Class FModifyMasterSubSys
                     End If
 
                     tr.Commit()
+                    SolTextEnt = DbTxt
                 Catch ex As Exception
                     tr.Abort()
                 Finally
@@ -523,10 +525,10 @@ Partial Class FModifyMasterSubSys
         End If
     End Sub
     ''' <summary>
-    ''' Counts every 1001 application-name entry in the XData of model-space texts whose name does
-    ''' not contain "Function". For example, ID labels for solenoids 1 and 2 plus their two function
-    ''' labels return 2. Any other application name on a text also counts. On an exception the
-    ''' transaction aborts and the count reached so far is returned.
+    ''' Counts every 1001 application-name entry in the XData of model-space texts whose name starts
+    ''' with "Solenoid" and ends with "ID". For example, ID labels for solenoids 1 and 2 plus their
+    ''' two function labels return 2. Other application names on a text are not counted. On an
+    ''' exception the transaction aborts and the count reached so far is returned.
     ''' </summary>
     Public Function SolenoidIdNum() As Integer
         Dim nRtn As Integer = 0
@@ -549,7 +551,7 @@ Partial Class FModifyMasterSubSys
                                     ' DxfCode.ExtendedDataRegAppName is group code 1001, the entry
                                     ' that names an XData application.
                                     If resbuf.TypeCode = CInt(DxfCode.ExtendedDataRegAppName) Then
-                                        If Not CStr(resbuf.Value).Contains("Function") Then
+                                        If Not CStr(resbuf.Value).Contains("Function") AndAlso CStr(resbuf.Value).StartsWith("Solenoid") AndAlso CStr(resbuf.Value).EndsWith("ID") Then
                                             nRtn += 1
                                         End If
                                     End If
