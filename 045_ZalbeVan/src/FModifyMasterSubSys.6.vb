@@ -40,7 +40,7 @@ Partial Friend Class FModifyMasterSubSys
 
                             ' Example: tags "SOLENOID_A" and "Solenoid2" pass the test, while
                             ' "SOLENOID_FUNCTION" is rejected because of the FUNCTION test.
-                            If (oAttRef.Tag.ToUpper.Contains("SOLENOID") And Not oAttRef.Tag.ToUpper.Contains("FUNCTION")) AndAlso Not SolenoidIDColl.ContainsKey(oAttRef.TextString.Trim) Then
+                            If (oAttRef.Tag.ToUpper.Contains("SOLENOID") And Not oAttRef.Tag.ToUpper.Contains("FUNCTION")) AndAlso Not SolenoidIDColl.ContainsValue(oAttRef.TextString.Trim) Then
                                 ' The key number is the current count plus one, so the first
                                 ' accepted attribute gets "SOLENOID1" and the third gets
                                 ' "SOLENOID3".
@@ -397,6 +397,7 @@ Partial Friend Class FModifyMasterSubSys
                             ' The tag match ends the scan. ITEM# positions are therefore recorded
                             ' only from definitions met before the match.
                             If oAttributeDefinition.Tag.ToUpper = PropInternalName.ToUpper Then
+                                oAttributeDefinition.UpgradeOpen()
                                 oAttributeDefinition.TextString = (oText & " " & GetUnitsString(PropDisplayName)).Trim
                                 oAttributeDefinition.Height = TextHeight
                                 oAttributeDefinition.Invisible = Not Visible
@@ -569,7 +570,6 @@ Partial Friend Class FModifyMasterSubSys
 
                 If (TypeOf (acEnt) Is AttributeDefinition) Then
                     oAttributeDefinition = CType(acEnt, AttributeDefinition)
-                    oAttributeDefinition.UpgradeOpen()
                     If oAttributeDefinition.Tag.ToUpper = InternalName.ToUpper Then
                         Return True
                     End If
