@@ -84,7 +84,7 @@ Partial Friend Class FModifyMasterSubSys
     End Sub
 
     ''' <summary>
-    ''' Walks model space with an explicit enumerator and erases every DBText whose BlockName equals
+    ''' Walks model space with an explicit enumerator and erases every DBText that carries XData under
     ''' either given name, within one locked transaction. Failure handling is the same as in the
     ''' property delete.
     ''' </summary>
@@ -101,7 +101,7 @@ Partial Friend Class FModifyMasterSubSys
                 acEnt = tr.GetObject(entId, OpenMode.ForRead)
                 If TypeOf acEnt Is DBText Then
                     Dim dbText As DBText = DirectCast(acEnt, DBText)
-                    If (dbText.BlockName = SolNameU) Or (dbText.BlockName = FuncNameU) Then
+                    If dbText.GetXDataForApplication(SolNameU) IsNot Nothing Or dbText.GetXDataForApplication(FuncNameU) IsNot Nothing Then
                         dbText.UpgradeOpen()
                         dbText.Erase()
                     End If
