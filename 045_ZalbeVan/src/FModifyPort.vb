@@ -232,10 +232,13 @@ Friend Class FModifyPort
             Else
                 Dim oNestedSymbol As New Database(False, True)
                 ' The file is opened with shared read access. The side database is disposed once
-                ' Insert has copied its contents into the drawing.
-                oNestedSymbol.ReadDwgFile(dwgFileName, FileShare.Read, True, "")
-                blockId = acDoc.Database.Insert(String.Empty, oNestedSymbol, True)
-                oNestedSymbol.Dispose()
+                ' reading and inserting are done, whether or not they succeed.
+                Try
+                    oNestedSymbol.ReadDwgFile(dwgFileName, FileShare.Read, True, "")
+                    blockId = acDoc.Database.Insert(String.Empty, oNestedSymbol, True)
+                Finally
+                    oNestedSymbol.Dispose()
+                End Try
 
                 nestedBlkTblRec = acTrans.GetObject(blockId, OpenMode.ForWrite)
                 nestedBlkTblRec.Name = oBlockName
@@ -281,6 +284,7 @@ Friend Class FModifyPort
             addNewPortToList(strPortName, acBlkRef)
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             acTrans.Abort()
+            MsgBox(ex.Message, , msgboxCap)
         Finally
             oDocLock.Dispose()
             acTrans.Dispose()
@@ -324,13 +328,14 @@ Friend Class FModifyPort
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
 
-        ' Once the symbol drawing and the preview document are closed, acDoc is pointed at
-        ' whichever document is now active. That document is maximised and made current before the
-        ' dialog closes.
-        acDoc = Me.acDocMgr.MdiActiveDocument
-        acDoc.Window.WindowState = Autodesk.AutoCAD.Windows.Window.State.Maximized
+        ' Once the symbol drawing and the preview document are closed, whichever document is now
+        ' active is maximised and made current. acDoc is cleared before the dialog closes, so
+        ' FormClosed leaves that document open.
+        Dim oActiveDoc As Document = Me.acDocMgr.MdiActiveDocument
+        oActiveDoc.Window.WindowState = Autodesk.AutoCAD.Windows.Window.State.Maximized
 
-        acDocMgr.CurrentDocument = acDoc
+        acDocMgr.CurrentDocument = oActiveDoc
+        acDoc = Nothing
 
         Me.Close()
     End Sub
@@ -433,11 +438,13 @@ Friend Class FModifyPort
             ' This flag is Shared, so it switches off the cross-thread check for every control in
             ' the process, not just this form.
             Control.CheckForIllegalCrossThreadCalls = False
-            ' If the drawing file is missing, Load stops here. acDoc stays the previously active
-            ' document, the grid is not filled and PageLoad stays False.
+            ' If the drawing file is missing, Load stops here. acDoc is cleared so the previously
+            ' active document is left alone, the grid is not filled and PageLoad stays False.
             If File.Exists(mvrDwgPath) = False Then
                 MsgBox(resManager.GetString("DrawingFileNotExistOrUsingEvalVersion"), _
                     MsgBoxStyle.OkOnly, msgboxCap)
+                acDoc = Nothing
+                cmdInsert.Enabled = False
                 Exit Sub
             Else
                 Try
@@ -448,10 +455,13 @@ Friend Class FModifyPort
                     acDoc = acDocMgr.Open(mvrDwgPath, False)
                     acDoc.SendStringToExecute("_Zoom" & vbCr & "_E" & vbCr, True, False, False)
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
-                    ' When Open fails, acDoc still holds the previously active document, and the
-                    ' steps below read ports from that document.
+                    ' When Open fails, acDoc is cleared so the previously active document is left
+                    ' alone, and Load stops here.
+                    acDoc = Nothing
+                    cmdInsert.Enabled = False
                     MsgBox(resManager.GetString("UnableToOpenDrawing"), _
                         MsgBoxStyle.OkOnly, msgboxCap)
+                    Exit Sub
                 End Try
             End If
 
@@ -664,14 +674,14 @@ Friend Class FModifyPort
 
         ' Assigning to UInteger rounds to whole units before the 3.9 scale. Example: a width of
         ' 40.3 becomes 40, then 156. A scaled width over 256 is clamped to 256 while the height is
-        ' multiplied by width/256. Example: 312 by 78 becomes 256 by 95. A width under 116 is
+        ' multiplied by 256/width. Example: 312 by 78 becomes 256 by 64. A width under 116 is
         ' raised to 116, and a height under 40 to 40.
         gifWidth = Math.Abs(maxExt(0) - minExt(0))
         gifHeight = Math.Abs(maxExt(1) - minExt(1))
         gifWidth = gifWidth * 3.9
         gifHeight = gifHeight * 3.9
         If gifWidth > 256 Then
-            gifHeight = CUInt(gifHeight * gifWidth / 256)
+            gifHeight = CUInt(gifHeight * 256 / gifWidth)
             gifWidth = 256
         ElseIf gifWidth < 116 Then
             gifWidth = 116
