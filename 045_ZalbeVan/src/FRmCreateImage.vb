@@ -80,10 +80,10 @@ Public Class FRmCreateImage
                     SubFolderName = subdr.Name
                     FileInfo(subdr)
                 Else
-                    For Each subdr2 As System.IO.DirectoryInfo In mySubDir.GetDirectories()
+                    For Each subdr2 As System.IO.DirectoryInfo In subdr.GetDirectories()
                         fullFolderPath = subdr2.FullName
                         SubFolderName = subdr2.Name
-                        FileInfo(mySubDir)
+                        FileInfo(subdr2)
                     Next subdr2
                 End If
             Next subdr
@@ -115,6 +115,7 @@ Public Class FRmCreateImage
                 Try
                     ' The second argument False opens the drawing for writing, which the purge,
                     ' layer and erase steps need.
+                    acTempDoc = Nothing
                     acTempDoc = docMgr.Open(FileFullName, False)
 
                     ' Purging runs before attribute definitions are erased, and both run before
@@ -136,6 +137,12 @@ Public Class FRmCreateImage
                     ' Only AutoCAD exceptions are caught; the message is shown and the loop moves
                     ' on to the next file.
                     MsgBox(Ex.Message)
+                    If acTempDoc IsNot Nothing Then
+                        Try
+                            acTempDoc.CloseAndDiscard()
+                        Catch
+                        End Try
+                    End If
                 End Try
             End If
         Next
@@ -177,7 +184,7 @@ Public Class FRmCreateImage
                     ChangeBlockEnityColorToMonoChrome(acTrans, BlkObj)
                 End If
             End While
-            BlkObj.Dispose()
+            If BlkObj IsNot Nothing Then BlkObj.Dispose()
 
             Dim acLyrTbl As LayerTable
             acLyrTbl = acTrans.GetObject(CurrentDocs.Database.LayerTableId, OpenMode.ForRead)
@@ -197,6 +204,7 @@ Public Class FRmCreateImage
                 acLyrTblRec.Dispose()
             Next
             acTrans.Commit()
+            acLockDoc0.Dispose()
         End Using
     End Sub
 
@@ -307,17 +315,19 @@ Public Class FRmCreateImage
             Dim maxY As Double
             Dim minY As Double
             Dim count As Integer = 0
+            Dim hasBounds As Boolean = False
             While BlkObjEnum.MoveNext
                 BlkObj = acTrans.GetObject(BlkObjEnum.Current, OpenMode.ForWrite)
                 ' Hidden entities are left out so they do not widen the box.
                 If BlkObj.Visible = True Then
                     Dim acExtents As Extents3d = BlkObj.GeometricExtents
 
-                    ' A bound still at 0 is treated as not yet set and takes the entity's value.
-                    If maxX = 0 Or maxX < acExtents.MaxPoint.X Then maxX = acExtents.MaxPoint.X
-                    If minX = 0 Or minX > acExtents.MinPoint.X Then minX = acExtents.MinPoint.X
-                    If maxY = 0 Or maxY < acExtents.MaxPoint.Y Then maxY = acExtents.MaxPoint.Y
-                    If minY = 0 Or minY > acExtents.MinPoint.Y Then minY = acExtents.MinPoint.Y
+                    ' The first visible entity sets the bounds; later ones only widen them.
+                    If Not hasBounds Or maxX < acExtents.MaxPoint.X Then maxX = acExtents.MaxPoint.X
+                    If Not hasBounds Or minX > acExtents.MinPoint.X Then minX = acExtents.MinPoint.X
+                    If Not hasBounds Or maxY < acExtents.MaxPoint.Y Then maxY = acExtents.MaxPoint.Y
+                    If Not hasBounds Or minY > acExtents.MinPoint.Y Then minY = acExtents.MinPoint.Y
+                    hasBounds = True
 
 
                 End If
@@ -493,7 +503,7 @@ Public Class FRmCreateImage
             If zFactor > 1 Then
                 zFactor = 1
             End If
-            acadDoc.SendCommand("ZOOM" & vbCr & "_Scale" & vbCr & zFactor & "x" & vbCr)
+            acadDoc.SendCommand("ZOOM" & vbCr & "_Scale" & vbCr & zFactor.ToString(System.Globalization.CultureInfo.InvariantCulture) & "x" & vbCr)
             acTempDoc.Editor.Regen()
             acadDoc.Regen(AcRegenType.acActiveViewport)
 
@@ -527,11 +537,17 @@ Public Class FRmCreateImage
             Dim fsBitmap As New System.IO.FileStream(gifNoExtension + ".bmp", FileMode.Open, FileAccess.Read)
             ' RemoveWhiteSpaceFromImage copies the pixels into a new Bitmap, so the stream can be
             ' closed and the temporary file deleted afterwards.
-            Dim bImage As System.Drawing.Image = RemoveWhiteSpaceFromImage(System.Drawing.Image.FromStream(fsBitmap))
-            fsBitmap.Close()
-            fsBitmap.Dispose()
+            Dim bImage As System.Drawing.Image
+            Try
+                Using srcImage As System.Drawing.Image = System.Drawing.Image.FromStream(fsBitmap)
+                    bImage = RemoveWhiteSpaceFromImage(srcImage)
+                End Using
+            Finally
+                fsBitmap.Close()
+                fsBitmap.Dispose()
+            End Try
             System.IO.File.Delete(gifNoExtension + ".bmp")
-            bImage.Save(GifFileFullName)
+            bImage.Save(GifFileFullName, ImageFormat.Gif)
             bImage.Dispose()
 
             Try
@@ -589,9 +605,9 @@ Public Class FRmCreateImage
 
 
             Dim bmp As Bitmap = acTempDoc.CapturePreviewImage(Convert.ToUInt32(sz.Width), Convert.ToUInt32(sz.Height))
-            ' Keeps the text before the first dot, so "Pump.dwg" yields "Pump", to which ".gif" is
+            ' Drops the file's extension, so "Pump.dwg" yields "Pump", to which ".gif" is
             ' added.
-            Dim AArray As String() = GifFullName.Split(".".ToCharArray())
+            Dim AArray As String() = {Path.ChangeExtension(GifFullName, Nothing)}
 
             bmp.Save(AArray(0) + ".gif", ImageFormat.Gif)
             bmp.Dispose()
@@ -629,7 +645,7 @@ Public Class FRmCreateImage
 
             ' An all-white image makes every scan return 0, so the width is 0 and the uncropped
             ' copy is returned.
-            If imgRectangle.Width And -imgRectangle.Height Then
+            If imgRectangle.Width > 0 And imgRectangle.Height > 0 Then
                 Return myBitmap.Clone(imgRectangle, myImage.PixelFormat)
             Else
                 Return myBitmap
