@@ -406,7 +406,9 @@ Public Class LibraryEditPort
             ' The icon is then drawn offset 7 pixels right and 3 pixels down inside the cell.
             e.Paint(e.CellBounds, DataGridViewPaintParts.All)
 
-            e.Graphics.DrawImage(My.Resources.DeleteSmall, e.CellBounds.Left + 7, e.CellBounds.Top + 3)
+            Using oDeleteImage As Image = My.Resources.DeleteSmall
+                e.Graphics.DrawImage(oDeleteImage, e.CellBounds.Left + 7, e.CellBounds.Top + 3)
+            End Using
             ' Handled stops the grid from painting the cell again and covering the icon.
             e.Handled = True
         End If
@@ -544,6 +546,7 @@ Public Class LibraryEditPort
                             For Each Row As DataGridViewRow In DGVPorts.Rows
 
                                 Dim oBlkrefId As ObjectId = Row.Tag
+                                If oBlkrefId.IsNull OrElse oBlkrefId.IsErased Then Continue For
 
                                 ' The reference is opened ForWrite even for visible rows, so that
                                 ' a hidden row's reference can be erased without reopening it.
@@ -590,15 +593,17 @@ Public Class LibraryEditPort
                     acDoc.Editor.Regen()
 
                     acTrans.Commit()
+                    Return True
 
                 Catch ex As System.Exception
                     acTrans.Abort()
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
                 End Try
             End Using
         End Using
 
 
-        ' Returns False on every path, and cmdSave_Click ignores the result.
+        ' Returns False when the save did not commit, and cmdSave_Click then keeps the form open.
         Return False
 
     End Function
@@ -743,7 +748,7 @@ Public Class LibraryEditPort
     Private Sub cmdSave_Click(sender As Object, e As EventArgs) Handles cmdSave.Click
         ' Save runs before Close, so the rows and check boxes are still available while the
         ' drawing is updated.
-        SavePortNameAdd()
+        If Not SavePortNameAdd() Then Return
         Me.Close()
         ClosedFrmGUI = True
     End Sub
@@ -827,8 +832,8 @@ Public Class LibraryEditPort
 
     ''' <summary>
     ''' Rewrites the text and XData of model-space PORT_NAME attributes using SaveDualPortName and
-    ''' the current check boxes. A row is applied when its Tag compares equal to the PORT
-    ''' reference's handle value. Everything runs in one transaction.
+    ''' the current check boxes. A row is applied when its Tag equals the PORT reference's
+    ''' ObjectId. Everything runs in one transaction.
     ''' </summary>
     Private Sub DiplayDualPortName()
 
@@ -867,7 +872,7 @@ Public Class LibraryEditPort
                                         ' values. Empty cells pass Nothing, which SaveDualPortName
                                         ' turns into empty strings.
                                         For i As Integer = 0 To DGVPorts.Rows.Count - 1
-                                            If acBlkRef.Handle.Value = DGVPorts.Rows(i).Tag Then
+                                            If acBlkRef.ObjectId.Equals(DGVPorts.Rows(i).Tag) Then
                                                 SaveDualPortName(acTrans, oAttRef, DGVPorts.Rows(i).Cells(1).Value, DGVPorts.Rows(i).Cells(2).Value)
                                             End If
                                         Next
