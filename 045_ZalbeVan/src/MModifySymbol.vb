@@ -258,6 +258,7 @@ Module MModifySymbol
                 Return objBmp
             Else
                 Dim tt As Bitmap = objBmp.Clone(myRect, objBmp.PixelFormat)
+                objBmp.Dispose()
                 Return tt
             End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
@@ -516,9 +517,15 @@ Module MModifySymbol
             ' RemoveWhiteSpaceFromImage returns a new Bitmap copied from the loaded image, and
             ' that copy does not need the stream.
             Dim myStream As New System.IO.FileStream(BMPFileName + ".bmp", IO.FileMode.Open, System.IO.FileAccess.Read)
-            Dim myimage As Bitmap = RemoveWhiteSpaceFromImage(System.Drawing.Image.FromStream(myStream))
-            myStream.Close()
-            myStream.Dispose()
+            Dim myimage As Bitmap = Nothing
+            Try
+                Using srcImage As System.Drawing.Image = System.Drawing.Image.FromStream(myStream)
+                    myimage = RemoveWhiteSpaceFromImage(srcImage)
+                End Using
+            Finally
+                myStream.Close()
+                myStream.Dispose()
+            End Try
             IO.File.Delete(BMPFileName + ".bmp")
 
             myimage.Save(GifFileFullName)
@@ -561,13 +568,16 @@ Module MModifySymbol
         acadApp.Regen(Autodesk.AutoCAD.Interop.Common.AcRegenType.acActiveViewport)
 
         'create Image
-        Dim bmp As Bitmap = acTempDoc.CapturePreviewImage(owidth, oheight)
-        bmp.Save(GifFilepath, Drawing.Imaging.ImageFormat.Gif)
-        bmp.Dispose()
         Try
-            'Save background color back
-            Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor = color
-        Catch ex As Exception
+            Dim bmp As Bitmap = acTempDoc.CapturePreviewImage(owidth, oheight)
+            bmp.Save(GifFilepath, Drawing.Imaging.ImageFormat.Gif)
+            bmp.Dispose()
+        Finally
+            Try
+                'Save background color back
+                Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor = color
+            Catch ex As Exception
+            End Try
         End Try
 
     End Sub
@@ -600,7 +610,7 @@ Module MModifySymbol
                     ChangeBlockEnityColorToMonoChrome(acTrans, CType(acEntity, BlockReference))
                 End If
             Next
-            acEntity.Dispose()
+            If acEntity IsNot Nothing Then acEntity.Dispose()
 
             Dim acLyrTbl As LayerTable
             acLyrTbl = acTrans.GetObject(CurrentDocs.Database.LayerTableId, OpenMode.ForRead)
