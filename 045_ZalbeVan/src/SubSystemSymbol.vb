@@ -51,8 +51,8 @@ Public Class SubSystemSymbol
     End Sub
     ''' <summary>
     ''' Single-pass variant of the build. An empty selection shows a message and exits without a
-    ''' return value, which yields False. Every other path reaches the final Return True, even when
-    ''' a transaction was aborted.
+    ''' return value, which yields False. A failure during the build aborts the transaction and
+    ''' returns False; every other path reaches the final Return True.
     ''' </summary>
     Public Function CreateSubSystemSymbol1(ByVal SymbolName As String, _
                                   ByVal SeletedEntities() As ObjectId, _
@@ -289,10 +289,10 @@ Public Class SubSystemSymbol
                         oheight = 768
                     End If
                 End If
-                bow.Dispose()
                 oTrans.Commit()
             Catch ex As Exception
                 oTrans.Abort()
+                Throw
             Finally
                 oTrans.Dispose()
                 acDocLock.Dispose()
@@ -309,18 +309,19 @@ Public Class SubSystemSymbol
 
             End Try
 
+            CreateImage(acTempDoc, gifile, owidth, oheight)
+
             Try
                 Application.Preferences.Display.GraphicsWinModelBackgrndColor = pre
             Catch
 
             End Try
 
-            db.Dispose()
-
             trans1.Commit()
 
         Catch ex As Exception
             trans1.Abort()
+            Return False
         Finally
             trans1.Dispose()
 
@@ -413,28 +414,29 @@ Public Class SubSystemSymbol
         ' The template is named without a path, so it is resolved through the application's
         ' template search.
         Dim actempDoc As Document = Application.DocumentManager.Add("HyDraw Metric.dwt")
+        Try
 
-        Dim ScaleFactor As Double = 1
-        Dim Settings As Settings
-        ' Metric source drawings get a 25.4 scale factor, which GetHeightWidth applies to every
-        ' entity in model space.
-        Settings = CUtility.ReadData(acDoc)
-        If (Settings.DrawingUnit = Settings.EnumUnitType.Metric) Then
-            ScaleFactor = 25.4
-        End If
-        'set the data where to store a environment 
-        Settings.DrawingUnit = Settings.EnumUnitType.Imperial
-        CUtility.SaveData(Settings, actempDoc)
+            Dim ScaleFactor As Double = 1
+            Dim Settings As Settings
+            ' Metric source drawings get a 25.4 scale factor, which GetHeightWidth applies to every
+            ' entity in model space.
+            Settings = CUtility.ReadData(acDoc)
+            If (Settings.DrawingUnit = Settings.EnumUnitType.Metric) Then
+                ScaleFactor = 25.4
+            End If
+            'set the data where to store a environment 
+            Settings.DrawingUnit = Settings.EnumUnitType.Imperial
+            CUtility.SaveData(Settings, actempDoc)
 
-        ' Rebound to the temporary document because the relinking below reads and writes the
-        ' clones there.
-        oSymbolProperty = New SymbolProperty(actempDoc)
-        oConnProperty = New ConnectionProperties(actempDoc)
-        Using docLock As DocumentLock = actempDoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, _
-                                                        Nothing, Nothing, False)
-            Using tran As Transaction = actempDoc.Database.TransactionManager.StartTransaction()
+            ' Rebound to the temporary document because the relinking below reads and writes the
+            ' clones there.
+            oSymbolProperty = New SymbolProperty(actempDoc)
+            oConnProperty = New ConnectionProperties(actempDoc)
+            Using docLock As DocumentLock = actempDoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, _
+                                                            Nothing, Nothing, False)
+                Using tran As Transaction = actempDoc.Database.TransactionManager.StartTransaction()
 
-                Using acbow As Database = actempDoc.Database
+                    Dim acbow As Database = actempDoc.Database
                     ' The clones keep their source coordinates; setting the insertion base to the
                     ' picked point makes the saved drawing insert relative to it.
                     acbow.Insbase = basepoint
@@ -444,8 +446,8 @@ Public Class SubSystemSymbol
                                 OpenMode.ForWrite)
                     Dim acIdMap1 As New IdMapping()
                     ' The two groups are cloned in separate calls with separate maps, so
-                    ' UpdatefromMaping can tell which group each clone came from. Envelope and
-                    ' connection display texts are looked up in the plain geometry map.
+                    ' UpdatefromMaping can tell which group each clone came from. Envelope display
+                    ' texts are looked up in the plain geometry map, connection display texts in both.
                     acbow.WblockCloneObjects(objIdColl, acBlkTblRec.ObjectId, acIdMap1, _
                                              DuplicateRecordCloning.Ignore, False)
                     Dim acIdMap2 As New IdMapping()
@@ -468,10 +470,13 @@ Public Class SubSystemSymbol
                     tran.Commit()
                 End Using
             End Using
-        End Using
 
-        'capture image of the symbol and save it to file
-        CreateImage(actempDoc, GifFilepath, oWidth, oHeight)
+            'capture image of the symbol and save it to file
+            CreateImage(actempDoc, GifFilepath, oWidth, oHeight)
+        Catch
+            actempDoc.CloseAndDiscard()
+            Throw
+        End Try
         ' Closing discards the temporary document; the DWG and GIF already on disk stay.
         actempDoc.CloseAndDiscard()
 
@@ -542,8 +547,7 @@ Public Class SubSystemSymbol
     ''' <summary>
     ''' Indexes the clones by the decimal text of their source handle, then re-points balloons,
     ''' ports, connection texts and envelope texts at the clones. Dictionary.Add throws on a
-    ''' repeated key, and the outer Catch absorbs any failure, so a problem silently stops all the
-    ''' relinking that follows.
+    ''' repeated key, and the outer Catch passes any failure on to the caller.
     ''' </summary>
     Private Sub UpdatefromMaping(ByVal oTrans As Transaction, _
                                  ByVal SymbolAndConnID As ObjectIdCollection, _
@@ -560,7 +564,7 @@ Public Class SubSystemSymbol
             Dim acEnvelopeLayerIDs As New Dictionary(Of String, ObjectId)
             Dim acEnvelopeDisplaysIDs As New Dictionary(Of String, ObjectId)
 
-            ' The tests run in envelope, port, symbol, line order, so an entity that passes
+            ' The tests run in envelope, port, symbol, line, text order, so an entity that passes
             ' several tests is filed only under the first one that matches.
             For Each objId As ObjectId In SymbolAndConnID
                 Dim acObjIdPair As IdPair = acIdMap.Item(objId)
@@ -575,10 +579,12 @@ Public Class SubSystemSymbol
                     acSymbolIDs.Add(acObjIdPair.Key.Handle.Value.ToString, acObjIdPair.Value)
                 ElseIf oConnProperty.IsValidConnectionLine(acEnt) Then
                     acLineConnIDs.Add(acObjIdPair.Key.Handle.Value.ToString, acObjIdPair.Value)
+                ElseIf oConnProperty.IsValidConnectionDisplayText(acEnt) Then
+                    acDisplayTextConnIDs.Add(acObjIdPair.Key.Handle.Value.ToString, acObjIdPair.Value)
                 End If
             Next
-            ' Display texts are taken from the plain geometry clones because SubFunction1 sends
-            ' them to the linked group only when they pass the connection text test.
+            ' Envelope display texts, and any connection display texts outside the linked group,
+            ' are taken from the plain geometry clones.
             For Each objId As ObjectId In OtherEntity
                 Dim acObjIdPair As IdPair = OtherEntityacIdMap.Item(objId)
                 Dim acEnt As Entity = CType(oTrans.GetObject(acObjIdPair.Value, _
@@ -629,6 +635,7 @@ Public Class SubSystemSymbol
             oSymbolProperty.ChangeDisplayTextHandleOfEnvelopes(acEnvelopeLayerIDs, acEnvelopeDisplaysIDs)
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -643,14 +650,15 @@ Public Class SubSystemSymbol
                                ByVal PortIdMapping As Dictionary(Of String, ObjectId), _
                                ByVal acTempDoc As Document)
         Dim strEnvHandle As String = String.Empty
-        Dim Position As Integer = 0
-        ' Position is declared outside the loop, so a port without xdata is written with the
-        ' position read for the previous port.
+        Dim Position As Double = 0
+        ' Position is reset for each port, so a port without xdata is written with position 0.
         For i As Integer = 0 To PortIdMapping.Count - 1
+            strEnvHandle = String.Empty
+            Position = 0
             Dim oPortSymbolOID As ObjectId = PortIdMapping.Values(i)
             Dim oPortSymbol As BlockReference = CType(oTrans.GetObject(oPortSymbolOID, OpenMode.ForWrite), _
                                                           BlockReference)
-            Dim PortAlignment As Boolean
+            Dim PortAlignment As Boolean = False
             Dim rb As ResultBuffer = oPortSymbol.GetXDataForApplication("EnvelopeData")
             If Not rb Is Nothing Then
                 Dim rbe As ResultBufferEnumerator = rb.GetEnumerator()
@@ -686,18 +694,18 @@ Public Class SubSystemSymbol
                                     ByVal oEnvelopeID As ObjectId, _
                                     ByVal Positon As String, ByVal PortAlignment As Boolean)
 
-        Dim oTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction()
+        Dim oTrans As Transaction = acTempDoc.Database.TransactionManager.StartTransaction()
         Try
             Dim rb As New ResultBuffer
             ' The 1001 application name must come first in the buffer; rb.AsArray(0) below reads
             ' it back as the name to register.
             rb.Add(New TypedValue(1001, "EnvelopeData"))
             'Envelope Handle
-            rb.Add(New TypedValue(1000, oEnvelopeID.Handle.Value))
+            rb.Add(New TypedValue(1000, oEnvelopeID.Handle.Value.ToString()))
             'port position id
-            rb.Add(New TypedValue(1040, Positon))
+            rb.Add(New TypedValue(1040, Convert.ToDouble(Positon)))
             'port position alignment
-            rb.Add(New TypedValue(1041, PortAlignment))
+            rb.Add(New TypedValue(1041, If(PortAlignment, 1.0, 0.0)))
 
             ' Open the Registered Applications table for write 
             Dim acRegAppTbl As RegAppTable
@@ -715,7 +723,9 @@ Public Class SubSystemSymbol
             End If
             ' Assigning XData replaces only the EnvelopeData entries on the block reference; xdata
             ' under other application names is left as it is.
-            SymbolBlockRef.UpgradeOpen()
+            If Not SymbolBlockRef.IsWriteEnabled Then
+                SymbolBlockRef.UpgradeOpen()
+            End If
             SymbolBlockRef.XData = rb
             oTrans.Commit()
         Catch ex As Exception
