@@ -60,16 +60,16 @@ Public Class FRmCreateImage
         ' AllDirectories makes the count include GIF files in every nested folder, not just the
         ' chosen one.
         Dim fileArray As System.IO.FileInfo() = directoryInfo.GetFiles("*.gif", System.IO.SearchOption.AllDirectories)
-        ' Appends the number to the label's current text instead of replacing it. The designer
-        ' text "Total No. of Files =" is the starting value, so a second browse leaves both
-        ' numbers in the label.
-        Label1.Text = Label1.Text & fileArray.Length
+        ' Rebuilds the label from the designer text "Total No. of Files =" each time, so a
+        ' second browse shows only the new number.
+        Label1.Text = "Total No. of Files =" & fileArray.Length
         Label1.Visible = True
         fileArray = Nothing
 
     End Sub
     ''' <summary>
-    ''' Visits only the immediate subfolders of the chosen folder. Files lying directly in the
+    ''' Visits the subfolders of the chosen folder, going one level further down where a subfolder
+    ''' has children of its own. Files lying directly in the
     ''' chosen folder are not passed on by this loop.
     ''' </summary>
     Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK.Click
@@ -85,10 +85,10 @@ Public Class FRmCreateImage
                 SubDirectoryName = SubDir.Name                              'Getting path and name of subfolders
                 FileInfo(SubDir)
             Else
-                For Each InnerDir As System.IO.DirectoryInfo In directoryInfo.GetDirectories
+                For Each InnerDir As System.IO.DirectoryInfo In SubDir.GetDirectories
                     SubDirectoryPath = InnerDir.FullName
                     SubDirectoryName = InnerDir.Name                              'Getting path and name of subfolders
-                    FileInfo(directoryInfo)
+                    FileInfo(InnerDir)
                 Next
             End If
         Next SubDir
@@ -112,8 +112,8 @@ Public Class FRmCreateImage
         Dim ZeroPt As Autodesk.AutoCAD.Geometry.Point3d = New Autodesk.AutoCAD.Geometry.Point3d(0, 0, 0)
         'Select all entities and move to origin
         Dim objPoint As PromptSelectionResult = acDocEd.SelectAll
-        ' If nothing can be selected, this method neither saves nor closes the drawing, but
-        ' INSBASE is still set to the origin at the end.
+        ' If nothing can be selected, the drawing is closed without saving, and INSBASE is
+        ' still set to the origin at the end.
         If objPoint.Status = PromptStatus.OK Then
             Dim sSet As SelectionSet = objPoint.Value
             Dim aryIds() As ObjectId = objPoint.Value.GetObjectIds()
@@ -149,6 +149,8 @@ Public Class FRmCreateImage
                     acDoc.CloseAndSave(DrawingFilePath)
                 End Try
             End If
+        Else
+            acDoc.CloseAndDiscard()
         End If
         'Setting New Base Point for the available file.
         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("INSBASE", ZeroPt)
@@ -165,56 +167,59 @@ Public Class FRmCreateImage
         Dim acDoc As Autodesk.AutoCAD.ApplicationServices.Document = DocMan.Open(DrawingFilePath, False)
         'required for all the operation in the drawing file
         Dim myLock As DocumentLock = acDoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
-        Dim db As Database = acDoc.Database
-        Dim ed As Editor = acDoc.Editor
-        ' SelectAll gathers entities from the current space of the opened document. Those ids are
-        ' the ones handed to the new block.
-        Dim SelectionStatus = ed.SelectAll
-        If SelectionStatus.Status = PromptStatus.OK Then
+        Try
+            Dim db As Database = acDoc.Database
+            Dim ed As Editor = acDoc.Editor
+            ' SelectAll gathers entities from the current space of the opened document. Those ids are
+            ' the ones handed to the new block.
+            Dim SelectionStatus = ed.SelectAll
+            If SelectionStatus.Status = PromptStatus.OK Then
 
-            Dim entIds As ObjectId() = SelectionStatus.Value.GetObjectIds()
-            Dim entIdColl As ObjectIdCollection = New ObjectIdCollection()
-            For Each entId As ObjectId In entIds
-                entIdColl.Add(entId)
-            Next
-            Dim blkIdCol As ObjectId = ObjectId.Null
-            'Unique Name
-            Dim blockName As String = System.Guid.NewGuid.ToString
-            'Block definition
-            Dim blkDef As BlockTableRecord = New BlockTableRecord()
+                Dim entIds As ObjectId() = SelectionStatus.Value.GetObjectIds()
+                Dim entIdColl As ObjectIdCollection = New ObjectIdCollection()
+                For Each entId As ObjectId In entIds
+                    entIdColl.Add(entId)
+                Next
+                Dim blkIdCol As ObjectId = ObjectId.Null
+                'Unique Name
+                Dim blockName As String = System.Guid.NewGuid.ToString
+                'Block definition
+                Dim blkDef As BlockTableRecord = New BlockTableRecord()
 
-            Using tr As Transaction = db.TransactionManager.StartTransaction()
-                Dim bt As BlockTable = tr.GetObject(db.BlockTableId,
-                                             OpenMode.ForRead)
-                ' This overload also opens model space if it is erased or on a locked layer, so
-                ' the later AppendEntity does not fail for those reasons.
-                Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace),
-                                            OpenMode.ForWrite, True, True)
-                'Create block
-                If Not bt.Has(blockName) Then
-                    ' The block table is opened for read and upgraded only when a new record must
-                    ' actually be added.
-                    bt.UpgradeOpen()
-                    blkDef.Name = blockName
-                    bt.Add(blkDef)
+                Using tr As Transaction = db.TransactionManager.StartTransaction()
+                    Dim bt As BlockTable = tr.GetObject(db.BlockTableId,
+                                                 OpenMode.ForRead)
+                    ' This overload also opens model space if it is erased or on a locked layer, so
+                    ' the later AppendEntity does not fail for those reasons.
+                    Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace),
+                                                OpenMode.ForWrite, True, True)
+                    'Create block
+                    If Not bt.Has(blockName) Then
+                        ' The block table is opened for read and upgraded only when a new record must
+                        ' actually be added.
+                        bt.UpgradeOpen()
+                        blkDef.Name = blockName
+                        bt.Add(blkDef)
 
-                    ' AssumeOwnershipOf moves the selected entities out of model space into the
-                    ' definition, so they reappear only through the reference added below. It runs
-                    ' after bt.Add so the record already belongs to the database.
-                    blkDef.AssumeOwnershipOf(entIdColl)
-                    tr.AddNewlyCreatedDBObject(blkDef, True)
-                End If
-                blkIdCol = bt(blockName)
-                ' New Point3d() is (0,0,0). A new block record's origin is also (0,0,0), so the
-                ' reference shows the content exactly where it was before conversion.
-                Dim blkRef As BlockReference = New BlockReference(New Point3d(), blkIdCol)
-                Dim objId2 As ObjectId = btr.AppendEntity(blkRef)
-                tr.AddNewlyCreatedDBObject(blkRef, True)
-                tr.Commit()
-            End Using
+                        ' AssumeOwnershipOf moves the selected entities out of model space into the
+                        ' definition, so they reappear only through the reference added below. It runs
+                        ' after bt.Add so the record already belongs to the database.
+                        blkDef.AssumeOwnershipOf(entIdColl)
+                        tr.AddNewlyCreatedDBObject(blkDef, True)
+                    End If
+                    blkIdCol = bt(blockName)
+                    ' New Point3d() is (0,0,0). A new block record's origin is also (0,0,0), so the
+                    ' reference shows the content exactly where it was before conversion.
+                    Dim blkRef As BlockReference = New BlockReference(New Point3d(), blkIdCol)
+                    Dim objId2 As ObjectId = btr.AppendEntity(blkRef)
+                    tr.AddNewlyCreatedDBObject(blkRef, True)
+                    tr.Commit()
+                End Using
+            End If
+        Finally
             myLock.Dispose() 'Unlocks the current document
             acDoc.CloseAndSave(DrawingFilePath)
-        End If
+        End Try
     End Sub
     ''' <summary>
     ''' Walks model space and keeps the running union of the visible entities' geometric extents in
@@ -307,50 +312,51 @@ Public Class FRmCreateImage
     ''' switches off layer PORT_SYM. Everything is committed in one transaction at the end.
     ''' </summary>
     Friend Sub ChangeSymbolToNonColor(ByVal CurrentDocs As Document)
-        Using acTrans As Transaction = CurrentDocs.Database.TransactionManager.StartTransaction()
+        Using acDocLock As DocumentLock = CurrentDocs.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
+            Using acTrans As Transaction = CurrentDocs.Database.TransactionManager.StartTransaction()
 
-            Dim acBlkTbl As BlockTable = acTrans.GetObject(CurrentDocs.Database.BlockTableId, OpenMode.ForRead)
-            Dim acDocLock As DocumentLock = CurrentDocs.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
-            Dim acBlkTblRcd As BlockTableRecord = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                Dim acBlkTbl As BlockTable = acTrans.GetObject(CurrentDocs.Database.BlockTableId, OpenMode.ForRead)
+                Dim acBlkTblRcd As BlockTableRecord = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
-            'Set the symbol to Color 7
-            Dim acBlkTblEnum As BlockTableRecordEnumerator = acBlkTblRcd.GetEnumerator()
-            Dim acEnt As Entity
-            While acBlkTblEnum.MoveNext
-                acEnt = acTrans.GetObject(acBlkTblEnum.Current, OpenMode.ForWrite)
-                acEnt.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.None, CType(7, Short))
-                ' Block references also get their attribute references and definition contents
-                ' recoloured through the recursive helper.
-                If TypeOf (acEnt) Is BlockReference Then
-                    ChangeBlockEnityColorToMonoChrome(acTrans, CType(acEnt, BlockReference))
+                'Set the symbol to Color 7
+                Dim acBlkTblEnum As BlockTableRecordEnumerator = acBlkTblRcd.GetEnumerator()
+                Dim acEnt As Entity
+                While acBlkTblEnum.MoveNext
+                    acEnt = acTrans.GetObject(acBlkTblEnum.Current, OpenMode.ForWrite)
+                    acEnt.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.None, CType(7, Short))
+                    ' Block references also get their attribute references and definition contents
+                    ' recoloured through the recursive helper.
+                    If TypeOf (acEnt) Is BlockReference Then
+                        ChangeBlockEnityColorToMonoChrome(acTrans, CType(acEnt, BlockReference))
+                    End If
+                End While
+                If acEnt IsNot Nothing Then
+                    acEnt.Dispose()
                 End If
-            End While
-            If acEnt IsNot Nothing Then
-                acEnt.Dispose()
-            End If
 
-            'Set Port_Sym Layer OFF
-            Dim acLayerTbl As LayerTable
-            acLayerTbl = acTrans.GetObject(CurrentDocs.Database.LayerTableId, OpenMode.ForRead)
+                'Set Port_Sym Layer OFF
+                Dim acLayerTbl As LayerTable
+                acLayerTbl = acTrans.GetObject(CurrentDocs.Database.LayerTableId, OpenMode.ForRead)
 
-            For Each acObjID As ObjectId In acLayerTbl
-                Dim acLayerTblRec As LayerTableRecord
-                acLayerTblRec = acTrans.GetObject(acObjID, OpenMode.ForRead)
-                ' An exact, case-sensitive name comparison. Layers named differently in case are
-                ' left on.
-                If acLayerTblRec.Name = "PORT_SYM" Then
-                    ' Only the matching layer is upgraded for write; the other layers stay
-                    ' read-only.
-                    acLayerTblRec.UpgradeOpen()
-                    ' IsOff hides the layer's entities but does not freeze the layer, so they stay
-                    ' in the database.
-                    acLayerTblRec.IsOff = True
-                    acLayerTblRec.DowngradeOpen()
-                End If
-                acLayerTblRec.Dispose()
-            Next
+                For Each acObjID As ObjectId In acLayerTbl
+                    Dim acLayerTblRec As LayerTableRecord
+                    acLayerTblRec = acTrans.GetObject(acObjID, OpenMode.ForRead)
+                    ' An exact, case-sensitive name comparison. Layers named differently in case are
+                    ' left on.
+                    If acLayerTblRec.Name = "PORT_SYM" Then
+                        ' Only the matching layer is upgraded for write; the other layers stay
+                        ' read-only.
+                        acLayerTblRec.UpgradeOpen()
+                        ' IsOff hides the layer's entities but does not freeze the layer, so they stay
+                        ' in the database.
+                        acLayerTblRec.IsOff = True
+                        acLayerTblRec.DowngradeOpen()
+                    End If
+                    acLayerTblRec.Dispose()
+                Next
 
-            acTrans.Commit()
+                acTrans.Commit()
+            End Using
         End Using
 
     End Sub
@@ -427,8 +433,8 @@ Public Class FRmCreateImage
     End Sub
 
     ''' <summary>
-    ''' Collects each entity's extents into four arrays and trims them to the number of entities
-    ''' visited. It returns the overall width in element 0 and the height in element 1; elements 2
+    ''' Collects each visible entity's extents into four arrays and trims them to the number of
+    ''' entities stored. It returns the overall width in element 0 and the height in element 1; elements 2
     ''' and 3 stay 0. For example, extents (0,0)-(10,5) and (-2,3)-(4,8) give width 12 and height 8.
     ''' </summary>
     Private Function GetBoundingBoxScale(ByVal acDoc As Document) As Double()
@@ -448,14 +454,17 @@ Public Class FRmCreateImage
                 acEnt = acTrans.GetObject(acBlkTblEnum.Current, OpenMode.ForWrite)
                 If (acEnt.Visible = True) Then
                     Dim entBound As Extents3d = acEnt.GeometricExtents
+                    If k > minXBounds.GetUpperBound(0) Then
+                        ReDim Preserve minXBounds(2 * k), minYBounds(2 * k), maxXBounds(2 * k), maxYBounds(2 * k)
+                    End If
                     minXBounds(k) = entBound.MinPoint.X
                     minYBounds(k) = entBound.MinPoint.Y
                     maxXBounds(k) = entBound.MaxPoint.X
                     maxYBounds(k) = entBound.MaxPoint.Y
+                    ' k counts only visible entities, so an invisible one takes no slot in the
+                    ' arrays.
+                    k = k + 1
                 End If
-                ' k counts every entity visited, visible or not, so each entity keeps its own slot
-                ' in the arrays.
-                k = k + 1
             End While
 
             ' Trimming keeps the unused trailing slots, which would be zero, out of the minimum
@@ -463,8 +472,10 @@ Public Class FRmCreateImage
             ReDim Preserve minXBounds(k - 1), minYBounds(k - 1), maxXBounds(k - 1), maxYBounds(k - 1)
 
             Dim objBoundary(3) As Double
-            objBoundary(0) = MaxBoundX(maxXBounds) - MinBoundX(minXBounds)
-            objBoundary(1) = MaxBoundY(maxYBounds) - MinBoundY(minYBounds)
+            If k > 0 Then
+                objBoundary(0) = MaxBoundX(maxXBounds) - MinBoundX(minXBounds)
+                objBoundary(1) = MaxBoundY(maxYBounds) - MinBoundY(minYBounds)
+            End If
             ' The result is set only on success. After an AutoCAD exception the function returns
             ' Nothing, so a caller must check before indexing it.
             GetBoundingBoxScale = objBoundary
