@@ -395,6 +395,17 @@ Public Class ISOBuildingBlocksUserControl
         Dim col As New Collection
 
         Dim attCol As AttributeCollection = oInsertedBlkRef.AttributeCollection
+        IsInsideDict = New System.Collections.Generic.Dictionary(Of String, Boolean)
+        AttribOldLocation = New System.Collections.Generic.Dictionary(Of String, Point3d)
+        Dim gMax As Point3d
+        Dim gMin As Point3d
+        GetBlkrefBestHieght(oInsertedBlkRef, trans, gMax, gMin)
+        For Each ObjID As ObjectId In attCol
+            Dim oAtt As AttributeReference = trans.GetObject(ObjID, OpenMode.ForRead)
+            Dim ap As Point3d = oAtt.Position
+            AttribOldLocation(oAtt.Tag) = ap
+            IsInsideDict(oAtt.Tag) = ap.X >= Math.Min(gMin.X, gMax.X) AndAlso ap.X <= Math.Max(gMin.X, gMax.X) AndAlso ap.Y >= Math.Min(gMin.Y, gMax.Y) AndAlso ap.Y <= Math.Max(gMin.Y, gMax.Y)
+        Next
         Dim oExt As Extents3d = oInsertedBlkRef.GeometryExtentsBestFit
         If angleR <> 0 Then
             Rot = True
