@@ -191,6 +191,7 @@ Public Class SymbolPreview
 
         Dim prPtOpts As New PromptDoubleOptions(vbLf & "Enter Angle: ")
         prPtRes = objEditor.GetDouble(prPtOpts)
+        If prPtRes.Status <> PromptStatus.OK Then Return String.Empty
         Return prPtRes.Value
 
     End Function
@@ -323,81 +324,81 @@ Public Class SymbolPreview
         Try
 
             ' Not added to the database; it exists only to be drawn and is disposed after drawing.
-            Dim blkRef As New BlockReference(InsertPoint, blkTableObjID)
-            blkRef.ScaleFactors = New Scale3d(SymbolScale)
+            Using blkRef As New BlockReference(InsertPoint, blkTableObjID)
+                blkRef.ScaleFactors = New Scale3d(SymbolScale)
 
 
-            Dim p_Max As Point3d = blkRef.GeometryExtentsBestFit().MaxPoint
-            Dim p_Min As Point3d = blkRef.GeometryExtentsBestFit().MinPoint
+                Dim p_Max As Point3d = blkRef.GeometryExtentsBestFit().MaxPoint
+                Dim p_Min As Point3d = blkRef.GeometryExtentsBestFit().MinPoint
 
-            ' Once either rotate flag is set, this branch runs on every frame with the cumulative
-            ' angle, even when Left then Right brings the net angle back to 0.
-            If RotateLeft = True Or RotateRight = True Then
-                ' Center of the best-fit extents with Z forced to 0; extents from (0,0) to (4,2)
-                ' give a pivot of (2,1,0).
-                Dim basePoint As Point3d = New Point3d(p_Min.X + (p_Max.X - p_Min.X) / 2, p_Min.Y + (p_Max.Y - p_Min.Y) / 2, 0)
-                Dim Pos As Point3d = blkRef.Position()
-                Dim RotateBy As Matrix3d = Matrix3d.Rotation(RotationAngle, New Vector3d(0, 0, 1), basePoint)
-                blkRef.TransformBy(RotateBy)
+                ' Once either rotate flag is set, this branch runs on every frame with the cumulative
+                ' angle, even when Left then Right brings the net angle back to 0.
+                If RotateLeft = True Or RotateRight = True Then
+                    ' Center of the best-fit extents with Z forced to 0; extents from (0,0) to (4,2)
+                    ' give a pivot of (2,1,0).
+                    Dim basePoint As Point3d = New Point3d(p_Min.X + (p_Max.X - p_Min.X) / 2, p_Min.Y + (p_Max.Y - p_Min.Y) / 2, 0)
+                    Dim Pos As Point3d = blkRef.Position()
+                    Dim RotateBy As Matrix3d = Matrix3d.Rotation(RotationAngle, New Vector3d(0, 0, 1), basePoint)
+                    blkRef.TransformBy(RotateBy)
 
-                ' Moving the rotated reference back to its old position turns the rotation about
-                ' the center into a rotation about the insertion point, so the symbol stays under
-                ' the cursor.
-                Dim moveby As Matrix3d = Matrix3d.Displacement(blkRef.Position.GetVectorTo(Pos))
-                blkRef.TransformBy(moveby)
+                    ' Moving the rotated reference back to its old position turns the rotation about
+                    ' the center into a rotation about the insertion point, so the symbol stays under
+                    ' the cursor.
+                    Dim moveby As Matrix3d = Matrix3d.Displacement(blkRef.Position.GetVectorTo(Pos))
+                    blkRef.TransformBy(moveby)
 
-                ' Edits the nested text of the block definition in the database, on every frame,
-                ' so that text cancels the preview rotation.
-                RotateSymbolTest(blkRef, RotationAngle)
-            End If
-
-            ' An even count means the flips cancel out, so nothing is mirrored.
-            If countHorz Mod 2 = 0 Then
-            Else
-                If FlipHorz = True Then
-                    Dim pos As Point3d = blkRef.Position
-                    p_Max = blkRef.GeometricExtents.MaxPoint
-                    p_Min = blkRef.GeometricExtents.MinPoint
-                    ' A vertical mirror line through the center X of the current extents; extents
-                    ' with X from 0 to 4 give the line X = 2.
-                    Dim PointS As Point3d = New Point3d(p_Min.X + (p_Max.X - p_Min.X) / 2, p_Max.Y, 0)
-                    Dim PointE As Point3d = New Point3d(p_Min.X + (p_Max.X - p_Min.X) / 2, p_Min.Y, 0)
-                    Dim lMirror As Line3d = New Line3d(PointS, PointE)
-
-                    ' Create the mirroring matrix
-                    Dim mirrorTransformation As Matrix3d = Matrix3d.Mirroring(lMirror)
-                    blkRef.TransformBy(mirrorTransformation)
-                    ' Mirrors text flags inside the block definition so labels are set to mirrored
-                    ' text in step with the geometry.
-                    flipSymbol(blkRef, True)
-                    ' The mirror also reflects the insertion point (X 0 about X 2 becomes 4), so
-                    ' the old position is restored to keep the symbol under the cursor.
-                    blkRef.Position = pos
+                    ' Edits the nested text of the block definition in the database, on every frame,
+                    ' so that text cancels the preview rotation.
+                    RotateSymbolTest(blkRef, RotationAngle)
                 End If
-            End If
 
-            ' Applied after any horizontal mirror, so its extents already include that mirror.
-            If countVert Mod 2 = 0 Then
-            Else
-                If FlipVertical = True Then
-                    Dim pos As Point3d = blkRef.Position
-                    p_Max = blkRef.GeometryExtentsBestFit.MaxPoint
-                    p_Min = blkRef.GeometryExtentsBestFit.MinPoint
-                    ' A horizontal mirror line through the center Y of the current extents.
-                    Dim PointS As Point3d = New Point3d(p_Min.X, p_Min.Y + (p_Max.Y - p_Min.Y) / 2, 0)
-                    Dim PointE As Point3d = New Point3d(p_Max.X, p_Min.Y + (p_Max.Y - p_Min.Y) / 2, 0)
-                    Dim lMirror As Line3d = New Line3d(PointS, PointE)
+                ' An even count means the flips cancel out, so nothing is mirrored.
+                If countHorz Mod 2 = 0 Then
+                Else
+                    If FlipHorz = True Then
+                        Dim pos As Point3d = blkRef.Position
+                        p_Max = blkRef.GeometricExtents.MaxPoint
+                        p_Min = blkRef.GeometricExtents.MinPoint
+                        ' A vertical mirror line through the center X of the current extents; extents
+                        ' with X from 0 to 4 give the line X = 2.
+                        Dim PointS As Point3d = New Point3d(p_Min.X + (p_Max.X - p_Min.X) / 2, p_Max.Y, 0)
+                        Dim PointE As Point3d = New Point3d(p_Min.X + (p_Max.X - p_Min.X) / 2, p_Min.Y, 0)
+                        Dim lMirror As Line3d = New Line3d(PointS, PointE)
 
-                    ' Create the mirroring matrix
-                    Dim mirrorTransformation As Matrix3d = Matrix3d.Mirroring(lMirror)
-                    blkRef.TransformBy(mirrorTransformation)
-                    flipSymbol(blkRef, False)
-                    blkRef.Position = pos
+                        ' Create the mirroring matrix
+                        Dim mirrorTransformation As Matrix3d = Matrix3d.Mirroring(lMirror)
+                        blkRef.TransformBy(mirrorTransformation)
+                        ' Mirrors text flags inside the block definition so labels are set to mirrored
+                        ' text in step with the geometry.
+                        flipSymbol(blkRef, True)
+                        ' The mirror also reflects the insertion point (X 0 about X 2 becomes 4), so
+                        ' the old position is restored to keep the symbol under the cursor.
+                        blkRef.Position = pos
+                    End If
                 End If
-            End If
-            ' Drawn first and then disposed, because the reference is never added to the database.
-            draw.Geometry.Draw(blkRef)
-            blkRef.Dispose()
+
+                ' Applied after any horizontal mirror, so its extents already include that mirror.
+                If countVert Mod 2 = 0 Then
+                Else
+                    If FlipVertical = True Then
+                        Dim pos As Point3d = blkRef.Position
+                        p_Max = blkRef.GeometryExtentsBestFit.MaxPoint
+                        p_Min = blkRef.GeometryExtentsBestFit.MinPoint
+                        ' A horizontal mirror line through the center Y of the current extents.
+                        Dim PointS As Point3d = New Point3d(p_Min.X, p_Min.Y + (p_Max.Y - p_Min.Y) / 2, 0)
+                        Dim PointE As Point3d = New Point3d(p_Max.X, p_Min.Y + (p_Max.Y - p_Min.Y) / 2, 0)
+                        Dim lMirror As Line3d = New Line3d(PointS, PointE)
+
+                        ' Create the mirroring matrix
+                        Dim mirrorTransformation As Matrix3d = Matrix3d.Mirroring(lMirror)
+                        blkRef.TransformBy(mirrorTransformation)
+                        flipSymbol(blkRef, False)
+                        blkRef.Position = pos
+                    End If
+                End If
+                ' Drawn first and then disposed, because the reference is never added to the database.
+                draw.Geometry.Draw(blkRef)
+            End Using
 
         Catch
         End Try
@@ -658,8 +659,8 @@ Public Class SymbolPreview
 
             For Each objId As ObjectId In blk ' Rotate block entities by the specified rotation
                 Dim ent As Entity = acTrans.GetObject(objId, OpenMode.ForWrite)
-                If TypeOf ent Is AttributeReference Then
-                    Dim attRef As AttributeReference = ent
+                If TypeOf ent Is AttributeDefinition Then
+                    Dim attRef As AttributeDefinition = ent
                     ' An attribute tagged ITEM#, in any case, is not rotated at all.
                     If attRef.Tag.ToUpperInvariant <> "ITEM#" Then
                         attRef.TransformBy(rotationTransformation)
