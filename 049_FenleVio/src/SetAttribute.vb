@@ -252,22 +252,23 @@ L0:
                 strTemp = "$STEP0"
                 oPara = oAtt.GetParameter("MachineDepth1")
                 Call oPara.SetStringValue2(IIf(strTemp = "", " ", strTemp), swInConfigurationOpts_e.swAllConfiguration, "")
+            Else
+                strTemp = ""
+                oPara = oAtt.GetParameter("MachineOperation" & iCount)
+                Call oPara.SetStringValue2(IIf(strTemp = "", " ", strTemp), swInConfigurationOpts_e.swAllConfiguration, "")
+
+                strTemp = ""
+                oPara = oAtt.GetParameter("MachineTool" & iCount)
+                Call oPara.SetStringValue2(IIf(strTemp = "", " ", strTemp), swInConfigurationOpts_e.swAllConfiguration, "")
+
+                strTemp = ""
+                oPara = oAtt.GetParameter("MachineDia" & iCount)
+                Call oPara.SetStringValue2(IIf(strTemp = "", " ", strTemp), swInConfigurationOpts_e.swAllConfiguration, "")
+
+                strTemp = ""
+                oPara = oAtt.GetParameter("MachineDepth" & iCount)
+                Call oPara.SetStringValue2(IIf(strTemp = "", " ", strTemp), swInConfigurationOpts_e.swAllConfiguration, "")
             End If
-            strTemp = ""
-            oPara = oAtt.GetParameter("MachineOperation" & iCount)
-            Call oPara.SetStringValue2(IIf(strTemp = "", " ", strTemp), swInConfigurationOpts_e.swAllConfiguration, "")
-
-            strTemp = ""
-            oPara = oAtt.GetParameter("MachineTool" & iCount)
-            Call oPara.SetStringValue2(IIf(strTemp = "", " ", strTemp), swInConfigurationOpts_e.swAllConfiguration, "")
-
-            strTemp = ""
-            oPara = oAtt.GetParameter("MachineDia" & iCount)
-            Call oPara.SetStringValue2(IIf(strTemp = "", " ", strTemp), swInConfigurationOpts_e.swAllConfiguration, "")
-
-            strTemp = ""
-            oPara = oAtt.GetParameter("MachineDepth" & iCount)
-            Call oPara.SetStringValue2(IIf(strTemp = "", " ", strTemp), swInConfigurationOpts_e.swAllConfiguration, "")
         Next iCount
 
         strTemp = ""
