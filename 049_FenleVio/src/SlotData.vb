@@ -605,6 +605,7 @@ Partial Public Class SlotData
          End If
 
          If IsVirtual Then
+            mvarCircle0Depth = Value
             VirtualSlotData.Circle0Depth = Value
             Exit Property
          End If
@@ -693,6 +694,7 @@ L0:      MsgBox(Err.Description, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "MDT
       Set(ByVal Value As String)
          On Error GoTo L0
          If IsVirtual Then
+            mvarCircle0Dia = Value
             VirtualSlotData.Circle0Dia = Value
             Exit Property
          End If
@@ -855,6 +857,10 @@ L0:      MsgBox(Err.Description, MsgBoxStyle.Information, "MDTools")
       Set(ByVal Value As String)
          On Error Resume Next
          mvarFootPrintOEMName = Trim(Value)
+         If IsVirtual Then
+            VirtualSlotData.FootPrintOEMName = mvarFootPrintOEMName
+            Exit Property
+         End If
 
 
          oAttParam = oAttset.GetParameter("FootPrintOEMName")
