@@ -165,7 +165,11 @@ Partial Public Class UnderCutdata
             Catch ex As Exception
             End Try
 
-            ParentCavityID = Trim(oAttParam.GetStringValue)
+            If oAttParam Is Nothing Then
+                ParentCavityID = ""
+            Else
+                ParentCavityID = Trim(oAttParam.GetStringValue)
+            End If
             If Err.Number <> 0 Then
                 Err.Clear()
             End If
@@ -230,7 +234,7 @@ Partial Public Class UnderCutdata
             If mvarFaceLocation = "" Then
                 Dim oface As Face2
                 Dim oFaceNormal As Object
-                If GetCavityFace(oface) = True Then
+                If GetCavityFace(oface) = True AndAlso oface IsNot Nothing Then
                     oFaceNormal = oface.Normal
                     oface = Nothing
 
@@ -351,7 +355,7 @@ Partial Public Class UnderCutdata
                             ' Only the text between the first and second "+" is read as alpha,
                             ' with its quotes removed. For "D1@Sketch3" = 90 + "30" this gives 30.
                             sValues = sEqn.Split("+"c)
-                            If sValues.Length > 0 Then
+                            If sValues.Length > 1 Then
                                 mvarAngleAlpha = sValues(1).Replace("""", "")
                             Else
                                 Dim vData As Object
@@ -395,10 +399,10 @@ Partial Public Class UnderCutdata
                     Exit Property
                 End If
                 mvarAngleAlpha = Trim(Value)
-                If IsVirtual Then
-                    VirtualUnderCutData.AngleAlpha = mvarAngleAlpha
-                    Exit Property
-                End If
+            End If
+            If IsVirtual Then
+                VirtualUnderCutData.AngleAlpha = mvarAngleAlpha
+                Exit Property
             End If
 
             oAttParam = oAttset.GetParameter("AngleAlpha")
@@ -429,7 +433,7 @@ Partial Public Class UnderCutdata
                     If sEqn.Trim <> "" Then
                         Dim sValues() As String
                         sValues = sEqn.Split("+"c)
-                        If sValues.Length > 0 Then
+                        If sValues.Length > 1 Then
                             ' Everything after the first "+" is replaced. With alpha 45,
                             ' "D1@Sketch3" = 90 + "30" becomes "D1@Sketch3" = 90  + "45", and any
                             ' later terms are dropped. The attribute is not rewritten on this
@@ -790,7 +794,7 @@ Partial Public Class UnderCutdata
             If sName <> "" Then
                 If Len(sName) > 1 Then 'This is to handle the case when there are cavities from DB between 8.1 u6 and 8.3
                     'Compatibility logic goes here
-                    If CDbl(Value) <> 0 Then
+                    If IsNumeric(Value) AndAlso CDbl(Value) <> 0 Then
                         nSemiColon = InStr(1, sName, ";")
                         sName = Left(sName, nSemiColon - 1)
                         mvarCircle0Angle = Value
@@ -880,6 +884,7 @@ Partial Public Class UnderCutdata
             If Value = 0 Then Exit Property
 
             If IsVirtual Then
+                mvarCircle0Depth = Value
                 VirtualUnderCutData.Circle0Depth = Value
                 Exit Property
             End If
@@ -963,6 +968,7 @@ ErrVar:
         Set(ByVal Value As String)
             On Error GoTo ErrVar
             If IsVirtual Then
+                mvarCircle0Dia = Value
                 VirtualUnderCutData.Circle0Dia = Value
                 Exit Property
             End If
@@ -1301,6 +1307,7 @@ ErrVar:
             On Error GoTo err_var
 
             If IsVirtual Then
+                mvarOffsetDistance = Value
                 VirtualUnderCutData.Free5 = Value
                 Exit Property
             End If
@@ -1794,7 +1801,7 @@ errvar:
     Public Function SelectCavity(Optional ByVal Mark As Integer = 0) As Boolean
         Dim bRet As Boolean
         ' Append is True, so the cavity is added to the existing selection.
-        bRet = oCavity.Select2(True, 0)
+        bRet = oCavity.Select2(True, Mark)
         SelectCavity = bRet
     End Function
 
