@@ -619,6 +619,7 @@ Module Variables_functions
         Dim oColor As New VESTColorCavity985.Coloring(oApp, Model, LengthUnit)
         If DoColor = True Then
             CObj(oApp).ActiveView.Update()
+            On Error Resume Next
             Err.Clear()
             oColor.DoColorAllCavities(oApp.ToString, True)
             If Err.Number <> 0 Then
@@ -627,6 +628,7 @@ Module Variables_functions
                 MsgBox(Message, MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
                 Err.Clear()
             End If
+            On Error GoTo 0
         End If
         oColor = Nothing
 
@@ -856,7 +858,7 @@ Module Variables_functions
             Return EvaluateToDouble(oCavityData.Circle0Dia)
         End If
         If Math.Round(EvaluateToDouble(oCavityData.GetCircleAngle(12)), 1) <> 90 Then
-            TotalDepth = (EvaluateToDouble(oCavityData.GetCircleDepth(12)) + ((NextStepDia / 2) / Math.Tan((EvaluateToDouble(oCavityData.GetCircleAngle(12)) * Math.PI / 180))))
+            TotalDepth = (EvaluateToDouble(oCavityData.GetCircleDepth(12)) + ((EvaluateToDouble(oCavityData.GetCircleDia(12)) / 2) / Math.Tan((EvaluateToDouble(oCavityData.GetCircleAngle(12)) * Math.PI / 180))))
         Else
             TotalDepth = EvaluateToDouble(oCavityData.GetCircleDepth(12))
         End If
@@ -904,7 +906,6 @@ Module Variables_functions
                     ' measured from the axis. Example: dia 20 ending at depth 10, next dia 10, 45
                     ' degrees gives 10 + 5 / 1 = 15.
                     TotalDepth = StepDepth + ((NextStepDia - PrevDia) / 2 / Math.Tan((EvaluateToDouble(oCavityData.GetCircleAngle(iIndex))) * Math.PI / 180))
-                    If oCavityData.IsSunCavity Then TotalDepth = TotalDepth - EvaluateToDouble(oCavityData.OffsetDistance)
                     If Depth <= TotalDepth Then
                         StepIndex = iIndex
                         IntersectsAtCone = True
@@ -1261,7 +1262,7 @@ Module Variables_functions
                                 MsgBox(sMessagetoUser, MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
                                 Return False
                             ElseIf Math.Round(CurrentDepth, 4) > Math.Round(EvaluateToDouble(ouc.Depth), 4) Then
-                                If CurrentDepth <= Math.Round(EvaluateToDouble(ouc.Depth), 4) + Math.Round(EvaluateToDouble(ouc.Height), 4) Then
+                                If Math.Round(CurrentDepth, 4) < Math.Round(EvaluateToDouble(ouc.Depth), 4) + Math.Round(EvaluateToDouble(ouc.Height), 4) Then
                                     MsgBox(sMessagetoUser, MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
                                     Return False
                                 End If
@@ -1338,10 +1339,10 @@ Module Variables_functions
         oCavityObject.CavityIDMachining = oCavData.CavityIDMachining
         oCavityObject.CavityName = oCavData.CavityName
         oCavityObject.CavityType = oCavData.CavityType
-        If oCavityObject.CavityXDim <> "" Then
+        If oCavData.CavityXDim <> "" Then
             oCavityObject.CavityXDim = oCavData.CavityXDim
         End If
-        If oCavityObject.CavityYDim <> "" Then
+        If oCavData.CavityYDim <> "" Then
             oCavityObject.CavityYDim = oCavData.CavityYDim
         End If
         ' Only circles that have a diameter are copied; the target keeps its own values for the
