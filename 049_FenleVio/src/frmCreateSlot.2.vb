@@ -46,6 +46,7 @@ Partial Class frmCreateSlot
             myInstance = New frmCreateSlot(value, oDocument, nLengthUnit, oSlots)
             Return myInstance
         End If
+        Return myInstance
 
     End Function
 
@@ -66,8 +67,8 @@ Partial Class frmCreateSlot
 #Region "CheckBox functions"
 
     Private Sub chkCavity_CheckStateChanged()
-        ' COM errors here do not stop the handler; execution continues with the next statement.
-        On Error Resume Next
+        ' A COM error here ends the handler before any option is enabled.
+        On Error GoTo CavityPickError
         If chkCavity.CheckState = CheckState.Checked Then
             ' Clears the previous face and connection so they cannot carry over to the new cavity.
             oFaceToInsert = Nothing
@@ -235,6 +236,10 @@ Partial Class frmCreateSlot
 
         End If
 
+        Exit Sub
+CavityPickError:
+        Err.Clear()
+        If Not oApp Is Nothing Then oApp.SetApplySelectionFilter(False)
     End Sub
 
     ''' <summary>
