@@ -92,6 +92,7 @@ Partial Friend Class frmCreateSlot
 
     End Sub
     Private Sub FillSlotListForCavity()
+        Dim objDB As CavityAddOns = Nothing
         Try
             ' The existing table is cleared and reused rather than replaced, so any other
             ' reference to dtSlots sees the new rows.
@@ -101,7 +102,7 @@ Partial Friend Class frmCreateSlot
                 dtSlots = New DataTable
             End If
 
-            Dim objDB As New CavityAddOns(DatabasePath, MDToolsUnitString)
+            objDB = New CavityAddOns(DatabasePath, MDToolsUnitString)
             ' The filled table must have "SlotIndex" and "SlotID" columns, and SlotIndex must
             ' convert to an Integer.
             objDB.GetAllDistinctSlots(dtSlots)
@@ -117,10 +118,14 @@ Partial Friend Class frmCreateSlot
                 ' removed.
                 LstBoxSlots.Enabled = False
             End If
-            ' The connection is closed only when no exception is raised before this line.
+            ' The connection is closed here, or in Finally when an exception is raised first.
             objDB.CloseConn() : objDB = Nothing
         Catch ex As Exception
 
+        Finally
+            If objDB IsNot Nothing Then
+                objDB.CloseConn() : objDB = Nothing
+            End If
         End Try
     End Sub
 
