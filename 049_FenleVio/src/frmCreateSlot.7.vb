@@ -123,7 +123,7 @@ Partial Class frmCreateSlot
 
         oSlotGraphics = New CreateGraphics(oApp, oPartDoc, LengthUnit)
         ' The slot is oriented at 0 degrees when Option0 is checked, otherwise at 90.
-        oSlotGraphics.CreateSlotGraphics(CDbl(TxtSlDia.Text), Slot_depth, CDbl(TxtSlwidth.Text), _
+        oSlotGraphics.CreateSlotGraphics(EvaluateToDouble(TxtSlDia.Text), Slot_depth, EvaluateToDouble(TxtSlwidth.Text), _
                                          CDbl(IIf(Option0.Checked, 0, 90)), CDbl((oCavity.AngleAlpha)), _
                                          CDbl((oCavity.AngleBeta)), _
                                          oPointToInsert, oFaceToInsert, False)
