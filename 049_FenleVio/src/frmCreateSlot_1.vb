@@ -182,9 +182,12 @@ Partial Friend Class frmCreateSlot
                             dtSlotMachiningInfo.Clear()
                         End If
                         Dim oCavAddOns As New CavityAddOns(DatabasePath, MDToolsUnitString)
-                        oCavAddOns.GetSlotsMachiningInfoDataTable(dtSlotMachiningInfo, SlotIndexList)
-                        FillSlotMachiningInformation()
-                        oCavAddOns.CloseConn()
+                        Try
+                            oCavAddOns.GetSlotsMachiningInfoDataTable(dtSlotMachiningInfo, SlotIndexList)
+                            FillSlotMachiningInformation()
+                        Finally
+                            oCavAddOns.CloseConn()
+                        End Try
 
                         'Show slot preview graphics in case of Update Slot and connect to cavity
                         DrawSlotPreviewGraphics(oNewCPointForCavity)
@@ -225,8 +228,10 @@ Partial Friend Class frmCreateSlot
                 Exit Sub
             End If
 
-            ' Each data row is written to the grid row with the same index, so the grid must
-            ' already have at least that many rows.
+            ' Each data row is written to the grid row with the same index. The grid is reset to
+            ' at least seven empty rows first, with enough rows for every data row.
+            DataGridView1.Rows.Clear()
+            DataGridView1.Rows.Add(Max(7, dtSlotMachiningInfo.Rows.Count))
             For i As Integer = 0 To dtSlotMachiningInfo.Rows.Count - 1
                 DataGridView1(0, i).Value = dtSlotMachiningInfo.Rows(i)("MachiningOperation")
                 DataGridView1(1, i).Value = dtSlotMachiningInfo.Rows(i)("MachiningDiameter")
@@ -303,6 +308,8 @@ Partial Friend Class frmCreateSlot
                     ' Without one it cannot be resolved, and the pick is ignored.
                     If ConnectingCavData.IsBulitInUC Then
                         If ConnectingCavData.Free1 = String.Empty Then
+                            oConnectingCavity = Nothing
+                            Model.ClearSelection2(True)
                             Exit Sub
                         End If
                         Dim oLayoutVariables As New LayoutVariables(oApp, Model)
@@ -429,6 +436,9 @@ Partial Friend Class frmCreateSlot
                         ComboConnectingCavity1Port.DroppedDown = True
                         ComboConnectingCavity1Port.Focus()
                     End If
+                Else
+                    oConnectingCavData = Nothing
+                    Exit Sub
                 End If
                 oConnectingCavData = Nothing
             End If
