@@ -175,8 +175,8 @@ Public Class UpdateFunctions
             acTrans.AddNewlyCreatedDBObject(xRec, True)
          End Try
       Catch
-         'Error
-         acTrans.Abort()
+         'Error: passed on, so the caller aborts instead of committing
+         Throw
       End Try
    End Sub
 
