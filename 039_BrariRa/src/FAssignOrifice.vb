@@ -348,7 +348,9 @@ Public Class FAssignOrifice
             ' bottom minus top; if the first non-white pixel is at column 10 and the last at
             ' column 30, x is 9 and the width is 22.
             CropImage = New Rectangle(XLeft, XRight, YBottom - XLeft, YTop - XRight)
-            Return myNewBitmap.Clone(CropImage, myNewBitmap.PixelFormat)
+            Dim CroppedImage As System.Drawing.Bitmap = myNewBitmap.Clone(CropImage, myNewBitmap.PixelFormat)
+            myNewBitmap.Dispose()
+            Return CroppedImage
         Catch ex As Exception
             ' An all-white image makes every scan return 0, which produces a zero-size rectangle;
             ' whenever Clone throws, the untrimmed copy is returned.
