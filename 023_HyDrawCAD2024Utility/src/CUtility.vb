@@ -879,7 +879,7 @@ Public Class CUtility
             path = path & searchArr(index) & "\"
 
         Next
-        If searchArr(searchArr.Length - 1).StartsWith("Custom_") Then
+        If searchArr.Length > 2 AndAlso searchArr(searchArr.Length - 1).StartsWith("Custom_") Then
 
             If searchArr(searchArr.Length - 3).ToUpperInvariant = "CUSTOM" Then
                 Return path
