@@ -108,4 +108,14 @@ Public Class CatalogueTests
         Assert.Empty(reader.GetVESTProductUpdates())
     End Sub
 
+    <Fact>
+    Public Sub VersionWithoutAnUpdatesElementLeavesTheLaterProductsFound()
+        Install("tst90")
+        Install("tsthd24")
+
+        Dim reader As New ReadVESTProducts.ReadVESTProducts(Read(Catalogue().Replace("<Updates /></ProductVersion>", "</ProductVersion>")))
+
+        Assert.Equal({"MDTools", "HyDrawCAD"}, reader.GetVESTProducts())
+    End Sub
+
 End Class
