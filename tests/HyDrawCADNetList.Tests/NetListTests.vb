@@ -171,4 +171,46 @@ Public Class NetListTests
         End Using
         oHost.Stop()
     End Sub
+
+    ''' <summary>A net list made again of the drawing with the free hose replaces the earlier run's error dots,
+    ''' and a hatch of the user's stays visible.</summary>
+    <Fact>
+    Public Sub NetList_MadeAgainReplacesTheErrorDotsAndLeavesHatchesVisible()
+        Dim ErrorDot As String = Path.Combine(My.Application.Info.DirectoryPath, "ErrorDot.dwg")
+        File.Copy(Path.Combine(Path.GetDirectoryName(PlugIn), "ErrorDot.dwg"), ErrorDot, True)
+        Dim oHost As New AcadHost.Host(New StringReader(Envelope & vbLf & vbLf & Envelope & vbLf & vbLf), New StringWriter())
+        oHost.Start({Core, PlugIn}, DrawingPath)
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim oHatch As New Hatch()
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            AddHose(tr, oDoc, 1, -0.8, 3, -0.8)
+            CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oHatch)
+            tr.AddNewlyCreatedDBObject(oHatch, True)
+            tr.Commit()
+        End Using
+        Try
+            Assert.Throws(Of CreateNetException)(Sub() Call New CNetList().CreateNetList(Manifold()))
+            Assert.Throws(Of CreateNetException)(Sub() Call New CNetList().CreateNetList(Manifold()))
+        Finally
+            File.Delete(ErrorDot)
+        End Try
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(3, ModelSpace(oDoc).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).
+                OfType(Of BlockReference)().Count(Function(b) b.Name = "HyDrawNetListErrorDot"))
+            Assert.True(CType(tr.GetObject(oHatch.ObjectId, OpenMode.ForRead), Hatch).Visible)
+        End Using
+        oHost.Stop()
+    End Sub
+
+    ''' <summary>A net renamed with an ampersand, saved into the drawing, is read back under that name.</summary>
+    <Fact>
+    Public Sub NetList_NamedWithAnAmpersandIsReadBackFromTheDrawing()
+        Dim oHost As New AcadHost.Host(New StringReader(Envelope & vbLf & vbLf & Envelope & vbLf & vbLf), New StringWriter())
+        oHost.Start({Core, PlugIn}, DrawingPath)
+        Dim oNets As New CNetList()
+        oNets.CreateNetList(Manifold())("NET-2").NetName = "T&A"
+        oNets.SaveNetInfoInDrawing()
+        Assert.Equal({"NET-1: 1-P, 2-P, 3-B", "T&A: 2-T, 3-A"}, NetStrings(New CNetList().ReadNetList(Manifold())))
+        oHost.Stop()
+    End Sub
 End Class
