@@ -553,7 +553,7 @@ Public Class SaveForm
 
         ' Both sizes are UInteger, so each assignment rounds. For extents of 100 x 30: 390 x 117
         ' after the 3.9 factor, then the width is capped at 256 and the height becomes
-        ' 117*390/256, about 178. For 20 x 5: 78 x 20, then clamped to 116 x 40.
+        ' 117*256/390, about 77. For 20 x 5: 78 x 20, then clamped to 116 x 40.
         newWidth = Math.Abs(max(0) - min(0))
         newHeight = Math.Abs(max(1) - min(1))
         newWidth = (newWidth * 3.9)
@@ -561,7 +561,7 @@ Public Class SaveForm
         ' Only the width decides the scaling. Raising a narrow width to 116 leaves the height
         ' unchanged.
         If (newWidth > 256) Then
-            newHeight = (newHeight * newWidth / 256)
+            newHeight = (newHeight * 256 / newWidth)
             newWidth = 256
 
         ElseIf (newWidth < 116) Then
