@@ -458,7 +458,7 @@ Partial Public Class ManageSubSystem
 
         ' Sizes are drawing units scaled by 3.9, and CUInt plus the implicit conversion back to
         ' UInteger round them to whole pixels. Example: a 100 by 30 extent gives 390 by 117;
-        ' because 390 exceeds 256, height becomes 117*390/256, about 178, and width becomes 256.
+        ' because 390 exceeds 256, height becomes 117*256/390, about 77, and width becomes 256.
         width = CUInt(Math.Abs(maxExtents(0) - minExtents(0)))
         height = CUInt(Math.Abs(maxExtents(1) - minExtents(1)))
 
@@ -467,7 +467,7 @@ Partial Public Class ManageSubSystem
 
 
         If width > 256 Then  ''''''''''''''create image with bounding box ''''''''''''
-            height = CUInt(height * width / 256)
+            height = CUInt(height * 256 / width)
             width = 256
         ElseIf width < 116 Then
             width = 116
