@@ -164,11 +164,11 @@ Partial Public Class ManageSubSystem
                                 End If
                             Loop
 
-                            ' Scales everything about InsertPoint by the rounded inverse of the
-                            ' port scale, so that point stays fixed. Example: a port scale of 2
-                            ' gives a factor of 0.5; a scale of 3 gives 1/3, rounded to 0.3.
+                            ' Scales everything about InsertPoint by the inverse of the port
+                            ' scale, rounded below unit scale, so that point stays fixed. Example:
+                            ' a port scale of 2 gives a factor of 0.5; a scale of 3 gives 1/3.
                             If Not gauDwgScale.Equals(1) Then
-                                Dim gauScale As Matrix3d = Matrix3d.Scaling(Math.Round(1 / gauDwgScale, 1), InsertPoint)
+                                Dim gauScale As Matrix3d = Matrix3d.Scaling(If(gauDwgScale > 1.0, 1.0 / gauDwgScale, Math.Round(1 / gauDwgScale, 1)), InsertPoint)
                                 oEnum = acBlkTblRec.GetEnumerator
                                 Do While oEnum.MoveNext
                                     oEnt = acTrans.GetObject(oEnum.Current, OpenMode.ForWrite)
