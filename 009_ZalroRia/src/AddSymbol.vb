@@ -1881,8 +1881,8 @@ Public Class AddSymbol
 
 
     ''' <summary>
-    ''' Switches off the first layer named ISO_TEX_DES_EU or ISO_TEX_DES_US and then stops, so when
-    ''' both exist only the one met first is turned off.
+    ''' Switches off the layers named ISO_TEX_DES_EU and ISO_TEX_DES_US, both of them when both
+    ''' exist.
     ''' </summary>
     Private Sub ChangeSolinoidLayer(ByVal acTempDoc As Document)
         Dim acTrans As Transaction = acTempDoc.Database.TransactionManager.StartTransaction()
@@ -1899,7 +1899,6 @@ Public Class AddSymbol
                     acLyrTblrecd.IsOff = True
 
                     acLyrTblrecd.DowngradeOpen()
-                    Exit For
                 End If
             Next
             acTrans.Commit()
