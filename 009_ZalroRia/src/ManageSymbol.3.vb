@@ -416,9 +416,8 @@ Partial Public Class ManageSymbol
         End Using
     End Sub
     ''' <summary>
-    ''' Turns off the first layer found with either of the two names. The loop stops at the first
-    ''' match, so when both exist only the one enumerated first is turned off; failures abort the
-    ''' transaction.
+    ''' Turns off the layers with either of the two names, both of them when both exist; failures
+    ''' abort the transaction.
     ''' </summary>
     Private Sub ChangeSolinoidLayer(acTempDoc As Document)
 
@@ -438,7 +437,6 @@ Partial Public Class ManageSymbol
                         acLyrTblRec.UpgradeOpen()
                         acLyrTblRec.IsOff = True
                         acLyrTblRec.DowngradeOpen()
-                        Exit For
                     End If
 
                 Next
