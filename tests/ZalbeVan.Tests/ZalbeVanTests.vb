@@ -148,4 +148,33 @@ Public Class LibraryEditorTests
             HostDialogs.Dialogs.Execute(Line)
         Next
     End Sub
+
+    ''' <summary>ModifyMasterSymbol lists one solenoid row per solenoid ID label: a text carrying another application's
+    ''' extended data is no solenoid.</summary>
+    <Fact>
+    Public Sub MasterEditorListsNoSolenoidForATextOfAnotherApplication()
+        Dim Valve As String = Path.Combine(Copy, "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg")
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Valve, FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim Apps As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForWrite)
+                Dim App As New RegAppTableRecord With {.Name = "NOTE"}
+                Apps.Add(App)
+                tr.AddNewlyCreatedDBObject(App, True)
+                Dim Note As New DBText With {.TextString = "Note", .Position = New Point3d(0, -20, 0), .Height = 2.5}
+                CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord).AppendEntity(Note)
+                tr.AddNewlyCreatedDBObject(Note, True)
+                Note.XData = New ResultBuffer(New TypedValue(1001, "NOTE"), New TypedValue(1000, "x"))
+                tr.Commit()
+            End Using
+            db.SaveAs(Valve, DwgVersion.Current)
+        End Using
+        Dim oHost As AcadHost.Host = StartHost(Valve & vbLf)
+        oHost.Execute("ModifyMasterSymbol")
+        Dim oForm As ZalbeVan.FModifyMaster = Application.OpenForms.OfType(Of ZalbeVan.FModifyMaster).Single()
+        Dim Rows As Integer = CType(oForm.Controls.Find("DataGridViewSolenoid", True)(0), DataGridView).Rows.Count
+        oForm.Close()
+        oHost.Stop()
+        Assert.Equal(0, Rows)
+    End Sub
 End Class
