@@ -1152,13 +1152,13 @@ Friend Class FModifyPort
         ' Duplicates are counted only when the name differs from the original kept in the cell
         ' Tag, ignoring case. The Tag is never updated, so it always holds the name loaded or
         ' inserted.
-        If Not DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value.ToString.ToUpper = DataGridViewPorts.Rows(e.RowIndex).Cells(1).Tag.ToString.ToUpper Then
+        If Not DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value.ToString.ToUpper = Convert.ToString(DataGridViewPorts.Rows(e.RowIndex).Cells(1).Tag).ToUpper Then
             Dim NameCount As Integer = 0
             For nCols As Integer = 0 To Me.DataGridViewPorts.RowCount - 1
                 ' This comparison is exact, case included. The count includes the edited row
                 ' itself, so one other row with the same name makes it 2. Hidden rows of deleted
-                ' ports are counted as well.
-                If DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value = DataGridViewPorts.Rows(nCols).Cells(1).Value.ToString Then
+                ' ports are not counted.
+                If DataGridViewPorts.Rows(nCols).Visible AndAlso DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value = Convert.ToString(DataGridViewPorts.Rows(nCols).Cells(1).Value) Then
                     NameCount = NameCount + 1
                 End If
             Next
