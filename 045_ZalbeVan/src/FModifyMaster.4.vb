@@ -434,8 +434,9 @@ Partial Class FModifyMaster
             Dim nCount As Integer = 0
             For i As Integer = 0 To DataGridViewPorts.RowCount - 1
                 ' The edited row counts itself, so a count above 1 means another row holds the
-                ' same name. Hidden rows are counted too, and this comparison is case-sensitive.
-                If DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value = Convert.ToString(DataGridViewPorts.Rows(i).Cells(1).Value) Then
+                ' same name. Hidden rows of deleted ports are not counted, and this comparison is
+                ' case-sensitive.
+                If DataGridViewPorts.Rows(i).Visible AndAlso DataGridViewPorts.Rows(e.RowIndex).Cells(1).Value = Convert.ToString(DataGridViewPorts.Rows(i).Cells(1).Value) Then
                     nCount += 1
                 End If
             Next
