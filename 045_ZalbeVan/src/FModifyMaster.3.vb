@@ -127,8 +127,10 @@ Partial Friend Class FModifyMaster
             'Check existence of *.dwg file (MModifySymbol.mvrDwgPath) in the data folder
             If File.Exists(mvrDwgPath) = False Then
                 MsgBox(resManager.GetString("DrawingFileNotExistOrUsingEvalVersion"), MsgBoxStyle.OkOnly, msgboxCap)
-                ' Returning here leaves the drawing unopened and the grid unfilled; the form stays
-                ' open with no symbol loaded.
+                ' The form closes with the drawing unopened; acDoc is cleared first, so the close
+                ' leaves the active drawing alone.
+                acDoc = Nothing
+                Me.Close()
                 Exit Sub
             End If
 
@@ -142,6 +144,8 @@ Partial Friend Class FModifyMaster
                 acDoc.SendStringToExecute("_Zoom" & Chr(13) & "_E" & Chr(13), True, False, False)
             Catch exOpenDrawing As Autodesk.AutoCAD.Runtime.Exception
                 MsgBox(resManager.GetString("UnableToOpenDrawing"), MsgBoxStyle.OkOnly, msgboxCap)
+                acDoc = Nothing
+                Me.Close()
                 Exit Sub
             End Try
 
