@@ -528,7 +528,7 @@ Module MModifySymbol
             End Try
             IO.File.Delete(BMPFileName + ".bmp")
 
-            myimage.Save(GifFileFullName)
+            myimage.Save(GifFileFullName, Drawing.Imaging.ImageFormat.Gif)
             myimage.Dispose()
         Catch ex As Exception
 
