@@ -177,4 +177,17 @@ Public Class LibraryEditorTests
         oHost.Stop()
         Assert.Equal(0, Rows)
     End Sub
+
+    ''' <summary>A symbol drawing that can't be opened: the master editors show the message and leave the user's open
+    ''' drawing open when their form is cancelled.</summary>
+    <Theory>
+    <InlineData("ModifyMasterSymbol")>
+    <InlineData("ModifyMasterSubSystem")>
+    Public Sub MasterEditorOnADamagedDrawingLeavesTheOpenDrawingOpen(ByVal Command As String)
+        Dim Valve As String = Path.Combine(Copy, "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg")
+        Dim Damaged As String = Path.Combine(Copy, "Damaged.dwg")
+        File.WriteAllText(Damaged, "not a drawing")
+        Dim Output As String = RunHostProgram("OPEN " & Valve, Command, Damaged, "click cmdCancel", "SAVE")
+        Assert.Contains("Saved " & Valve, Output)
+    End Sub
 End Class
