@@ -190,4 +190,16 @@ Public Class LibraryEditorTests
         Dim Output As String = RunHostProgram("OPEN " & Valve, Command, Damaged, "click cmdCancel", "SAVE")
         Assert.Contains("Saved " & Valve, Output)
     End Sub
+
+    ''' <summary>In LibraryEditPort, clearing both display check boxes blanks the shown port names in the drawing.</summary>
+    <Fact>
+    Public Sub LibraryEditPortDisplayCheckBoxesRewriteTheShownPortNames()
+        Dim Valve As String = Path.Combine(Copy, "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg")
+        Dim oHost As AcadHost.Host = StartHost()
+        For Each Line As String In {"OPEN " & Valve, "LibraryEditPort", "set chkName 0", "set ChkOtherName 0", "SAVE"}
+            oHost.Execute(Line)
+        Next
+        oHost.Stop()
+        Assert.Equal({"", ""}, PortNames(Valve))
+    End Sub
 End Class
