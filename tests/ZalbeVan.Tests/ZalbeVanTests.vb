@@ -202,4 +202,12 @@ Public Class LibraryEditorTests
         oHost.Stop()
         Assert.Equal({"", ""}, PortNames(Valve))
     End Sub
+
+    ''' <summary>The master symbol editor's Save writes its preview as GIF data, as the library's .gif name says.</summary>
+    <Fact>
+    Public Sub MasterSymbolSaveWritesItsPreviewAsAGif()
+        Dim Preview As String = Path.Combine(Copy, "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesgif/RELIEF_VALVE.gif")
+        RunHostProgram("ModifyMasterSymbol", Path.Combine(Copy, "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg"), "click cmdSave")
+        Assert.Equal("GIF8", System.Text.Encoding.ASCII.GetString(File.ReadAllBytes(Preview), 0, 4))
+    End Sub
 End Class
