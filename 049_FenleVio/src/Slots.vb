@@ -841,17 +841,20 @@ Public Class Slots
                                 oApp.SetUserPreferenceToggle(9, CBool(iInputDimValOnCreate))
                             Else
                                 MsgBox(oResManager.GetString("WorkPlaneDoesNotExist"), MsgBoxStyle.Critical, "MDTools")
+                                If DisableUpdateGraphics = False Then RestoreGraphicsUpdate()
                                 Return False
                             End If
 
                             If SetAttribute.AddRefIDToFeature(oApp, swUCSketch, "WORKPLANESKETCHID-" & strComponentID & "-UNDERCUT", cntStrId) Then
                                 If CreateCutRevoleFeature(Model, oRevfeature, swUCSketch) = False Then
+                                    If DisableUpdateGraphics = False Then RestoreGraphicsUpdate()
                                     Return False
                                 End If
 
                                 'NameCavity function is used to name features
                                 If NameCavity(strComponentID, "UNDERCUT", oRevfeature, IsDataFromXML) = False Then
                                     MsgBox(oResManager.GetString("ErrorWhileNamingTheCavityFeature"), MsgBoxStyle.Critical, oResManager.GetString("InsertCavity"))
+                                    If DisableUpdateGraphics = False Then RestoreGraphicsUpdate()
                                     Return False
                                 End If
 
@@ -1000,6 +1003,7 @@ Public Class Slots
 ErrHandler:
         MsgBox(oResManager.GetString("TheFollowingErrorOccuredWhileInsertingTheCavity") + vbNewLine + Err.Description, MsgBoxStyle.Critical, oResManager.GetString("InsertUndercut"))
         Err.Clear()
+        If DisableUpdateGraphics = False Then RestoreGraphicsUpdate()
     End Function
 
     ''' <summary>
@@ -1399,7 +1403,6 @@ ErrHandler:
                     strLengthDimName = swDimension.Name
                 End If
 
-                oUtility = Nothing
                 swPlFace = Nothing
                 oTranform = Nothing
                 swPlMathPt = Nothing
@@ -1485,6 +1488,15 @@ ErrHandler:
                         revfeature.Select2(False, 0)
                         Model.Extension.DeleteSelection2(3)
                     End If
+
+                    oFeatMgr.EnableFeatureTree = True
+                    oFeatMgr.EnableFeatureTreeWindow = True
+                    ModelView.EnableGraphicsUpdate = True
+                    Model.SetDisplayWhenAdded(True)
+                    Model.SetAddToDB(False)
+                    ModelView.SuppressWaitCursorDuringRedraw = True
+                    Model.UnLock()
+                    GoTo ExitFun
                 End If
 
                 swCutAxis = Nothing
@@ -1607,7 +1619,6 @@ ErrHandler:
                 SlotLineTop = Nothing
                 SlotArcLeft = Nothing
                 SlotArcRight = Nothing
-                oUtility = Nothing
                 DrawSlotFeature = True
             Catch ex As Exception
                 MsgBox(oResManager.GetString("TheFollowingErrorOccuredWhileInsertingTheCavity") + vbNewLine + ex.Message, MsgBoxStyle.Critical, oResManager.GetString("InsertSlot"))
@@ -1658,13 +1669,14 @@ ExitFun:
     End Function
 
     ''' <summary>
-    ''' This overload applies only HORIZONTAL and FIXED, through the current selection. Other types
+    ''' This overload applies only HORIZONTAL, VERTICAL and FIXED, through the current selection. Other types
     ''' select the segment and add no relation. It always returns Nothing.
     ''' </summary>
     Private Function AddRelationByType(ByRef swrelationtype As SWConst.swConstraintType_e, ByRef oObject1 As SldWorks.SketchSegment) As SldWorks.SketchRelation
         oObject1.Select(False)
         Select Case swrelationtype
             Case SWConst.swConstraintType_e.swConstraintType_HORIZONTAL : Model.SketchAddConstraints("sgHORIZONTAL2D")
+            Case SWConst.swConstraintType_e.swConstraintType_VERTICAL : Model.SketchAddConstraints("sgVERTICAL2D")
             Case SWConst.swConstraintType_e.swConstraintType_FIXED : Model.SketchAddConstraints("sgFIXED")
         End Select
     End Function
@@ -2056,6 +2068,16 @@ ErrHandler:
 
         CreatePoint = swMathUtil.CreatePoint(coord)
     End Function
+
+    Private Sub RestoreGraphicsUpdate()
+        swfeatmngr.EnableFeatureTree = True
+        swfeatmngr.EnableFeatureTreeWindow = True
+        Model.SetDisplayWhenAdded(True)
+        Model.SetAddToDB(False)
+        oModelview.SuppressWaitCursorDuringRedraw = True
+        Model.UnLock()
+        oModelview.EnableGraphicsUpdate = True
+    End Sub
 
     Private Sub Class_Terminate_Renamed()
 
