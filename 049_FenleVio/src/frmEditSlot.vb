@@ -985,7 +985,7 @@ Partial Public Class frmEditSlot
             oSlotGraphics = New VESTCavityGraphics985.CreateGraphics(oApp, oPartDoc, LengthUnit)
             ' Orientation comes from the option buttons. The tilt comes from the parent cavity's
             ' AngleAlpha and AngleBeta.
-            oSlotGraphics.CreateSlotGraphics(CDbl(TxtSlDia.Text), nSlotDepth, CDbl(TxtSlwidth.Text), IIf(Option0.Checked, 0, 90), pCavityData.AngleAlpha, pCavityData.AngleBeta, oPointToInsert, oFaceToInsert, False)
+            oSlotGraphics.CreateSlotGraphics(EvaluateToDouble(TxtSlDia.Text), nSlotDepth, EvaluateToDouble(TxtSlwidth.Text), IIf(Option0.Checked, 0, 90), pCavityData.AngleAlpha, pCavityData.AngleBeta, oPointToInsert, oFaceToInsert, False)
 
         Catch ex As Exception
         End Try
