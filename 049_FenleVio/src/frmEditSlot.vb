@@ -613,9 +613,12 @@ Partial Public Class frmEditSlot
                         Dim objCavityAddons As New IxmeMex.CavityAddOns(DatabasePath, MDToolsUnitString)
                         ' Machining steps are looked up by the preset's SlotIndex, the list item's
                         ' Key.
-                        objCavityAddons.GetSlotsMachiningInfoDataTable(dtSlotMachiningInfo, CType(selectedSlotIndex, Integer))
-                        FillSlotMachiningInformation()
-                        objCavityAddons.CloseConn()
+                        Try
+                            objCavityAddons.GetSlotsMachiningInfoDataTable(dtSlotMachiningInfo, CType(selectedSlotIndex, Integer))
+                            FillSlotMachiningInformation()
+                        Finally
+                            objCavityAddons.CloseConn()
+                        End Try
                         DrawSlotPreviewGraphics(oPointToInsert)
                         Exit For
                     End If
@@ -642,6 +645,8 @@ Partial Public Class frmEditSlot
             End If
 
             Dim nRow As Integer
+            DataGridView1.Rows.Clear()
+            DataGridView1.Rows.Add(Math.Max(7, dtSlotMachiningInfo.Rows.Count))
             For nRow = 0 To dtSlotMachiningInfo.Rows.Count - 1
                 DataGridView1.Item(0, nRow).Value = dtSlotMachiningInfo.Rows(nRow).Item("MachiningOperation")
                 DataGridView1.Item(1, nRow).Value = dtSlotMachiningInfo.Rows(nRow).Item("MachiningDiameter")
