@@ -676,8 +676,11 @@ Partial Public Class frmEditSlot
             End If
 
             objCavityAddons = New IxmeMex.CavityAddOns(DatabasePath, MDToolsUnitString)
-            objCavityAddons.GetAllDistinctSlots(dtSlots)
-            objCavityAddons.CloseConn()
+            Try
+                objCavityAddons.GetAllDistinctSlots(dtSlots)
+            Finally
+                objCavityAddons.CloseConn()
+            End Try
             If dtSlots.Rows.Count > 0 Then
                 LstBoxSlots.Items.Clear()
                 LstBoxSlots.Enabled = True
