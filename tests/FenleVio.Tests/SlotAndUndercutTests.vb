@@ -188,4 +188,11 @@ Public Class SlotAndUndercutTests
         Assert.Null(CCavityStructure.ReadFromString("no cavity"))
     End Sub
 
+    ''' <summary>One Slots makes a second slot after the first.</summary>
+    <Fact>
+    Public Sub CreateSlot_TwiceFromTheSameSlots()
+        RunHost(MakeCavityPart(), CREATESLOT, "call s CreateSlot", "set chkCavity 1", "select Cut-Revolve", "set TextSFName SL2", "click CmdOK")
+        Assert.Equal("Cut", OpenOutput().FeatureByName("SL2").GetTypeName2())
+    End Sub
+
 End Class
