@@ -1057,15 +1057,21 @@ Module PublicModule
                     ' is True only for subsystems.
                     DBPath = objUtility.SymbolLibraryPath & "\" & _Library.Rows(0)("LibraryName") & "\MenuData\" & _Library.Rows(0)("DataBaseName")
                     objComponentDataLibrary = New TalvaBex.SymbolLibraryData(DBPath)
-                    objComponentDataLibrary.UpdateDateModified(SymbolName, False) 'SET_DATE_MODIFIED_COLUMN_VALUE_IN_LIBARAY_EXPLORER SOM-635
-                    objComponentDataLibrary.UpdateSymbolPropery(SymbolName, ComponentTypeName, ApplicationName, False) 'SOM-595
-                    objComponentDataLibrary.Dispose()
+                    Try
+                        objComponentDataLibrary.UpdateDateModified(SymbolName, False) 'SET_DATE_MODIFIED_COLUMN_VALUE_IN_LIBARAY_EXPLORER SOM-635
+                        objComponentDataLibrary.UpdateSymbolPropery(SymbolName, ComponentTypeName, ApplicationName, False) 'SOM-595
+                    Finally
+                        objComponentDataLibrary.Dispose()
+                    End Try
                 ElseIf LibraryTpe.ToUpperInvariant.Equals("SUBSYSTEM") Then
                     DBPath = objUtility.SubSystemDataPath & "\MenuData\" & _Library.Rows(0)("DataBaseName")
                     objComponentDataLibrary = New TalvaBex.SymbolLibraryData(DBPath)
-                    objComponentDataLibrary.UpdateDateModified(SymbolName, True)
-                    objComponentDataLibrary.UpdateSymbolPropery(SymbolName, ComponentTypeName, ApplicationName, False) 'SOM-595
-                    objComponentDataLibrary.Dispose()
+                    Try
+                        objComponentDataLibrary.UpdateDateModified(SymbolName, True)
+                        objComponentDataLibrary.UpdateSymbolPropery(SymbolName, ComponentTypeName, ApplicationName, False) 'SOM-595
+                    Finally
+                        objComponentDataLibrary.Dispose()
+                    End Try
                 End If
                 objUtility = Nothing
                 objComponentDataLibrary = Nothing
