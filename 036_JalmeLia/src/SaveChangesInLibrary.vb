@@ -87,7 +87,7 @@ Public Class SaveChangesInLibrary
         Dim oNeedToScale As Double = 1
         If Not LibraryType.ToUpperInvariant = "SUBSYSTEM" Then
             If oSettingData.DrawingUnit = Settings.EnumUnitType.Imperial Then
-                ScaleUpEntites(oActiveDocument)
+                If Not ScaleUpEntites(oActiveDocument) Then Exit Function
 
                 oSettingData.DrawingUnit = Settings.EnumUnitType.Metric
                 CUtility.SaveData(oSettingData, oActiveDocument)
@@ -120,7 +120,7 @@ Public Class SaveChangesInLibrary
         oActiveDocument.SendStringToExecute(oCommand, True, False, False)
     End Function
 
-    Private Sub ScaleUpEntites(odoc As Document)
+    Private Function ScaleUpEntites(odoc As Document) As Boolean
         ' Scaling about the origin moves every point's distance from the origin by 25.4, which
         ' keeps geometry consistent with the Insbase scaled in SaveAfterEdit.
         Dim obMatrix As Matrix3d = Matrix3d.Scaling(25.4, New Point3d)
@@ -139,16 +139,17 @@ Public Class SaveChangesInLibrary
                 ent.DowngradeOpen()
             Loop
             oTrans.Commit()
-
+            Return True
         Catch ex As Exception
             ' If any entity fails, the whole transaction is rolled back, so the model is never
             ' left partly scaled.
             oTrans.Abort()
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         Finally
             Call oTrans.Dispose()
             oDocLock.Dispose()
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' A Session command runs in application context, which lets it close the document at the end.
@@ -512,10 +513,12 @@ Public Class SaveChangesInLibrary
             Sset = Nothing
             oMydoc = Nothing
 
-            Dim fs As New FileStream(oImagefileName & ".bmp", FileMode.Open, FileAccess.Read)
-            Dim oimage As Drawing.Image = RemoveWhiteSpaceFromImage(Drawing.Image.FromStream(fs))
-            fs.Close()
-            fs.Dispose()
+            Dim oimage As Drawing.Image = Nothing
+            Using fs As New FileStream(oImagefileName & ".bmp", FileMode.Open, FileAccess.Read)
+                Using oSource As Drawing.Image = Drawing.Image.FromStream(fs)
+                    oimage = RemoveWhiteSpaceFromImage(oSource)
+                End Using
+            End Using
             ' The temporary BMP is deleted after its stream is closed, leaving only the picture at
             ' strGifFilename.
             File.Delete(oImagefileName & ".bmp")
@@ -599,8 +602,8 @@ Public Class SaveChangesInLibrary
                         Try
                             ' Items 1 and 2 of the xdata become PDMODE and PDSIZE. If they are
                             ' missing or not numeric, the settings are simply left as they were.
-                            EditingDocument.Database.Pdmode = CInt(oArray(1).Value)
-                            EditingDocument.Database.Pdsize = CInt(oArray(2).Value)
+                            NewDocument.Database.Pdmode = CInt(oArray(1).Value)
+                            NewDocument.Database.Pdsize = CDbl(oArray(2).Value)
                         Catch ex As Exception
 
                         End Try
@@ -684,7 +687,7 @@ Public Class SaveChangesInLibrary
                                      ByVal viewportTableRec As ViewportTableRecord)
         Dim dwgwidth As Double = SzDoc.Width
         Dim dwgheight As Double = SzDoc.Height
-        Dim centerPt As New Point2d(dwgheight / 2, dwgwidth / 2)
+        Dim centerPt As New Point2d(dwgwidth / 2, dwgheight / 2)
 
         viewportTableRec.Height = dwgheight
         viewportTableRec.Width = dwgheight
