@@ -172,7 +172,7 @@ Partial Public Class AddSymbol
                             ' Position is still taken from the point.
                             Try
                                 oDoc.Database.Pdmode = CInt(XDataSymbol(1).Value)
-                                oDoc.Database.Pdsize = CInt(XDataSymbol(2).Value)
+                                oDoc.Database.Pdsize = CDbl(XDataSymbol(2).Value)
                             Catch ex As Exception
                             End Try
                             GetInsertionPointFromDBPoint = CurrentPoint.Position

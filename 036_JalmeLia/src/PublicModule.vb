@@ -2756,7 +2756,7 @@ Module PublicModule
                                     ' A malformed or short XData list only skips the point-style
                                     ' restore; the position is still read and the marker erased.
                                     oDoc.Database.Pdmode = CType(xDataArray(1).Value, Integer)
-                                    oDoc.Database.Pdsize = CInt(xDataArray(2).Value)
+                                    oDoc.Database.Pdsize = CDbl(xDataArray(2).Value)
                                 Catch ex As Exception
 
                                 End Try
@@ -2828,7 +2828,7 @@ Module PublicModule
                                 Dim xDataArray() As TypedValue = rb.AsArray()
                                 Try
                                     EditingDocument.Database.Pdmode = CType(xDataArray(1).Value, Integer)
-                                    EditingDocument.Database.Pdsize = CInt(xDataArray(2).Value)
+                                    EditingDocument.Database.Pdsize = CDbl(xDataArray(2).Value)
                                 Catch ex As Exception
 
                                 End Try
