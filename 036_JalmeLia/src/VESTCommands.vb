@@ -27,11 +27,12 @@ Public Class VESTCommands
     Public Shared mypalete As LibraryExplorer
 
     ''' <summary>
-    ''' Entry command. Any exception anywhere in the method is swallowed, so a failure leaves the
-    ''' palette as it was and shows no message.
+    ''' Entry command. Any exception anywhere in the method is caught, so a failure leaves the
+    ''' palette as it was, hides the status message and shows the error text.
     ''' </summary>
     <CommandMethod("LibraryExplorer")> _
     Public Shared Sub LoadLibraryExplorer()
+        Dim oStart As HyDrawCAD_CommonFunction.CCommand = Nothing
         Try
             ' One resource manager supplies every localized string and is passed to the explorer
             ' and the settings dialog, so they all use the same language.
@@ -57,7 +58,7 @@ Public Class VESTCommands
                 End If
 
                 'Initilizing The class 
-                Dim oStart As New HyDrawCAD_CommonFunction.CCommand
+                oStart = New HyDrawCAD_CommonFunction.CCommand
                 ' Once the status message is shown it must be hidden on every exit, which is why
                 ' both the failure and the success paths below call HideStausMessage.
                 oStart.ShowStatusMessage(oResManager.GetString("LoadingHyDrawLibraryExplorer"))
@@ -99,7 +100,10 @@ Public Class VESTCommands
             LibraryExplorerPaletteSet.Style = Autodesk.AutoCAD.Windows.PaletteSetStyles.ShowPropertiesMenu Or _
             Autodesk.AutoCAD.Windows.PaletteSetStyles.ShowAutoHideButton Or Autodesk.AutoCAD.Windows.PaletteSetStyles.ShowCloseButton
             ' When a drawing is destroyed, CloseLibraryExplorerPalette decides whether to hide the
-            ' set; this and the handlers below are added on each run of the command.
+            ' set; this and the handlers below are removed and added again on each run of the
+            ' command, so each stays hooked once.
+            RemoveHandler Core.Application.DocumentManager.DocumentDestroyed, _
+                New DocumentDestroyedEventHandler(AddressOf CloseLibraryExplorerPalette)
             AddHandler Core.Application.DocumentManager.DocumentDestroyed, _
                 New DocumentDestroyedEventHandler(AddressOf CloseLibraryExplorerPalette)
             ' For this Dock value with the set not anchored, showing is deferred to AutoCAD's Idle
@@ -114,6 +118,7 @@ Public Class VESTCommands
                     IdleHandler = Sub(sender As Object, e As EventArgs)
                                       Try
                                           LibraryExplorerPaletteSet.Visible = True
+                                          RemoveHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
                                           AddHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
                                       Catch ex As Autodesk.AutoCAD.Runtime.Exception
                                       Finally
@@ -123,15 +128,21 @@ Public Class VESTCommands
                     AddHandler Core.Application.Idle, IdleHandler
                 Else
                     LibraryExplorerPaletteSet.Visible = True
+                    RemoveHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
                     AddHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
                 End If
             Else
                 LibraryExplorerPaletteSet.Visible = True
+                RemoveHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
                 AddHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
             End If
 
         Catch ex As System.Exception
-
+            If Not oStart Is Nothing Then
+                oStart.HideStausMessage()
+                oStart = Nothing
+            End If
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -297,6 +308,7 @@ Public Class VESTCommands
         oComponentData.UpdateTableSize("ComponentFrameSize", "FrameSize", "Text", 100)
         Dim Result As Boolean = oComponentData.UpdatetoCAD2018(oHyDrawConfigUpdator.DataPath)
         If Result = False Then
+            oComponentData.Dispose()
             Return False
         Else
             If Not oComponentData Is Nothing Then
