@@ -93,9 +93,11 @@ Public Class VESTCommands
         ' auto-hide and close buttons.
         ManageSubSystemPaletteSet.Style = PaletteSetStyles.ShowPropertiesMenu Or PaletteSetStyles.ShowAutoHideButton Or PaletteSetStyles.ShowCloseButton
         'Event to close the palleteset after the Autocad session is closed
+        RemoveHandler Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseManageSubSystems
         AddHandler Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseManageSubSystems
 
         'Event to be fired when the second Autocad session occurs.
+        RemoveHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
         AddHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
 
     End Sub
