@@ -297,7 +297,7 @@ Partial Class FModifyMasterSubSys
     ''' Builds the union of the geometric extents of all visible model-space entities; the first
     ''' visible entity seeds the values. Worked example: extents (0,0)-(10,5) and (-2,3)-(4,8) give
     ''' min (-2,0) and max (10,8). With no visible entities the arrays keep their previous values.
-    ''' If any GeometricExtents call throws, the loop stops and the extents gathered so far stay.
+    ''' An entity without valid extents is passed over.
     ''' </summary>
     Private Sub GetBoundingBox()
         Dim acTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction()
@@ -312,8 +312,8 @@ Partial Class FModifyMasterSubSys
             While moveOp.MoveNext()
                 Dim objId As ObjectId = moveOp.Current
                 acObj = acTrans.GetObject(objId, OpenMode.ForRead)
-                If acObj.Visible = True Then
-                    Dim Bounds As Extents3d = acObj.GeometricExtents
+                If acObj.Visible AndAlso acObj.Bounds.HasValue Then
+                    Dim Bounds As Extents3d = acObj.Bounds.Value
 
                     If initialize Then
                         Me.minBoundryExt(0) = Bounds.MinPoint.X
