@@ -902,9 +902,9 @@ Public Class FConvertToHydraw
                 End If
             End While
             If Not ScaleVal.Equals(1.0) Then
-                ' Example: a port scale of 0.5 gives Math.Round(1 / 0.5, 1) = 2.0, which doubles
-                ' the contents about BasePoint.
-                Dim transform As Matrix3d = Matrix3d.Scaling(Math.Round(1 / ScaleVal, 1), BasePoint)
+                ' The inverse scale, rounded to one decimal below unit scale: a port scale of 0.5
+                ' gives 2.0, which doubles the contents about BasePoint, and a scale of 3 gives 1/3.
+                Dim transform As Matrix3d = Matrix3d.Scaling(If(ScaleVal > 1.0, 1.0 / ScaleVal, Math.Round(1 / ScaleVal, 1)), BasePoint)
                 objBlocksEnum = acBlkTblRec.GetEnumerator
                 While objBlocksEnum.MoveNext
                     objEntity = acTrans.GetObject(objBlocksEnum.Current, OpenMode.ForWrite)
