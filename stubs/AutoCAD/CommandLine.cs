@@ -37,6 +37,9 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
         private static void Flush() { if (partial.Length > 0) { queued.Enqueue(partial.ToString()); partial.Clear(); } }
 
+        /// <summary>Drops what an earlier session queued; a new session starts with an empty command line.</summary>
+        internal static void Clear() { queued.Clear(); partial.Clear(); }
+
         internal static bool HasQueued => queued.Count > 0 || partial.Length > 0;
 
         /// <summary>The next typed line, echoed after the prompt; null at the end of the input.</summary>

@@ -83,6 +83,7 @@ namespace AcadHost
         /// <summary>Makes the first document, loads the plug-ins, then announces the document.</summary>
         public void Start(IEnumerable<string> assemblies, string drawing)
         {
+            CommandLine.Clear();
             Document doc;
             try { doc = Application.DocumentManager.Open(drawing, false); }
             catch (System.Exception e)
