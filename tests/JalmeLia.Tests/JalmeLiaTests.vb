@@ -561,4 +561,49 @@ Public Class LibraryExplorerTests
         Assert.Same(oTree, Valves.TreeView)
         oHost.Stop()
     End Sub
+
+    ''' <summary>Ticking "replace symbol" under the library's symbols puts their list in replace mode.</summary>
+    <Fact>
+    Public Sub ReplaceSymbolTickPutsTheSymbolListInReplaceMode()
+        Dim oPalette As LibraryExplorer = NewPalette()
+        Find(Of CheckBox)(oPalette, "ChkReplaceSymbol").Checked = True
+        Assert.True(CBool(CallByName(Find(Of Control)(oPalette, "LSviewMenuSymbol"), "ReplaceSymbol", CallType.Get)))
+    End Sub
+
+    ''' <summary>The replace capture of a valve at (50,20) whose port has a two-point connection line still reads the
+    ''' valve: the replacement goes to its position, with its item number.</summary>
+    <Fact>
+    Public Sub ReplaceCaptureReadsAValveWhosePortHasATwoPointLine()
+        Dim oHost As AcadHost.Host = StartHost("", New StringWriter)
+        Dim oPalette As LibraryExplorer = NewPalette()
+        oPalette.PopulateLibraryExplorer()
+        GetType(LibraryExplorer).GetField("SelectedSymbolName", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, "RELIEF_VALVE.dwg")
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim ValveId As ObjectId = InsertChosenSymbol()
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oValve As BlockReference = CType(tr.GetObject(ValveId, OpenMode.ForWrite), BlockReference)
+            oValve.TransformBy(Matrix3d.Displacement(New Vector3d(50, 20, 0)))
+            Dim oDef As BlockTableRecord = CType(tr.GetObject(oValve.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
+            Dim oPort As BlockReference = oDef.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().First(Function(b) b.Name.ToUpper() = "PORT")
+            Dim At As Point3d = oPort.Position.TransformBy(oValve.BlockTransform)
+            Dim oLine As New Polyline
+            oLine.AddVertexAt(0, New Point2d(At.X, At.Y), 0, 0, 0)
+            oLine.AddVertexAt(1, New Point2d(At.X - 10, At.Y), 0, 0, 0)
+            Dim ms As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            ms.AppendEntity(oLine)
+            tr.AddNewlyCreatedDBObject(oLine, True)
+            Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+            tr.Commit()
+        End Using
+        GetType(LibraryExplorer).GetField("ReplaceSymbolObjectId", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, ValveId)
+        Try
+            Dim Item As Object = GetType(LibraryExplorer).GetMethod("GetReplaceSymbolInfo", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oPalette, Nothing)
+            Assert.False(String.IsNullOrEmpty(CStr(Item)))
+            Assert.Equal(New Point3d(50, 20, 0), CType(Chosen("oldPosition"), Point3d))
+        Finally
+            GetType(LibraryExplorer).GetField("ReplaceSymbolObjectId", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, ObjectId.Null)
+            GetType(LibraryExplorer).GetField("PortText", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, String.Empty)
+            oHost.Stop()
+        End Try
+    End Sub
 End Class
