@@ -611,9 +611,9 @@ Partial Public Class LibraryExplorer
             If curNodeIdsubsys <> TreeViewSubSystem.SelectedNode.Tag Then
                 itemIndxNImagesubsys = Nothing
             End If
-            ' The same DeletePastedSymbolsAfterCut call runs here too, before the subsystem
+            ' The originals of the last subsystem cut paste are removed before the subsystem
             ' collections are replaced.
-            Call DeletePastedSymbolsAfterCut()
+            Call DeletePastedSymbolsAfterCutforsubsys()
             If cutSymbolsubsys = 1 Then
                 If Not itemIndxNImagesubsys Is Nothing Then
                     If itemIndxNImagesubsys.Count > 0 Then
