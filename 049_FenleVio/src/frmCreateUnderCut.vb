@@ -159,11 +159,11 @@ Partial Public Class frmCreateUnderCut
     End Sub
 
     ''' <summary>
-    ''' This is not an event handler; it is called from Load and from the selection notification. On
-    ''' Error Resume Next makes any failure skip to the next line silently.
+    ''' This is not an event handler; it is called from Load and from the selection notification. Any
+    ''' failure ends the method and leaves OK disabled.
     ''' </summary>
     Private Sub chkCavity_CheckStateChanged()
-        On Error Resume Next
+        On Error GoTo PopulateFailed
         ' The cavity always comes from the feature given to the constructor, not from the current
         ' SOLIDWORKS selection.
         oSelectedCavity = ObjFeat
@@ -229,6 +229,10 @@ Partial Public Class frmCreateUnderCut
 
             End If
         End If
+        Exit Sub
+
+PopulateFailed:
+        CmdOK.Enabled = False
 
 
     End Sub
@@ -242,6 +246,7 @@ Partial Public Class frmCreateUnderCut
         Dim i As Int16
         'Get ports data excluding bottom hole
         CmbPort.Items.Clear()
+        BottomPortNumber = 0
         For i = 1 To oCavity.NumberOfPorts
             If oCavity.GetPortDiameter(i).Trim <> "" And oCavity.GetPortDiameter(i).Trim <> "0" _
                 And oCavity.GetPortDiameter(i).Trim <> String.Empty Then
@@ -669,8 +674,8 @@ Partial Public Class frmCreateUnderCut
 
 
                 ' BottomPortNumber is only assigned when a port with a blank or zero diameter is
-                ' found. Otherwise it keeps whatever value it held before.
-                If PortNumber >= BottomPortNumber Then
+                ' found. Otherwise it is 0 and no port is shifted.
+                If BottomPortNumber > 0 AndAlso PortNumber >= BottomPortNumber Then
                     ' The default undercut depth is the port depth minus half the port diameter,
                     ' and its height is the port diameter. Example: depth 20 and diameter 8 give
                     ' depth 16 and height 8.
@@ -807,8 +812,8 @@ Partial Public Class frmCreateUnderCut
 
                             Dim ObjCavitycom As IxmeMex.CavityAddOns = New IxmeMex.CavityAddOns(DatabasePath, MDToolsUnitString)
                             ObjCavitycom.GetUnderCutsMachiningInfo(dtUnderCutMachiningInfo, CStr(oUndercutid))
-                            FillUnderCutMachiningInformation()
                             ObjCavitycom.CloseConn()
+                            FillUnderCutMachiningInformation()
 
                             ReDrawUndercutXSectionPreview()
 
@@ -887,7 +892,7 @@ Partial Public Class frmCreateUnderCut
         ' For CV cavities the deepest port with a non-zero diameter sets the defaults. Example:
         ' ports at depth 10 (diameter 6) and depth 25 (diameter 8) give depth 25 - 4 = 21 and
         ' height 8.
-        If oCavity.CavityType = "CV" Then
+        If oCavity.CavityType.ToUpperInvariant() = "CV" Then
             For i = 1 To oCavity.NumberOfPorts
                 If EvaluateToDouble(oCavity.GetPortDiameter(i)) <> 0 Then
                     If CDbl(oCavity.GetPortDepth(i)) > MaxDictDepth Then
