@@ -442,6 +442,7 @@ Public Class frmEditUnderCut
                     Me.CmdOK.Enabled = True
                     Me.cmbPort.Enabled = True
                     Me.GroupBoxMachInfo.Enabled = True
+                    Me.ProcessSelectedCavity()
                     ' Unchecking stops NewSelectionNotify from loading further picks.
                     chkCavity.CheckState = CheckState.Unchecked
                 End If
@@ -471,24 +472,30 @@ Public Class frmEditUnderCut
             Try
                 ' get the cavity index, port application index and footprint index from the library
                 Dim oLib As CavityLibrary = New IxmeMex.CavityLibrary(DatabasePath, Variables_functions.MDToolsUnitString)
-                StrCavityIndex = oLib.GetLibraryCodeCavityIndexAndFootPrintIndex(Trim(oCavData.CavityName), Trim(oCavData.PortApplicationName))
-                If StrCavityIndex <> "" Then
-                    Dim arr As Array = Split(StrCavityIndex, ";")
-                    If Not arr Is Nothing Then
-                        CavityIndex = CInt(arr(0))
-                        PortApplicationIndex = CInt(arr(1))
-                        FootPrintIndex = CInt(arr(2))
+                Try
+                    StrCavityIndex = oLib.GetLibraryCodeCavityIndexAndFootPrintIndex(Trim(oCavData.CavityName), Trim(oCavData.PortApplicationName))
+                    If StrCavityIndex <> "" Then
+                        Dim arr As Array = Split(StrCavityIndex, ";")
+                        If Not arr Is Nothing Then
+                            CavityIndex = CInt(arr(0))
+                            PortApplicationIndex = CInt(arr(1))
+                            FootPrintIndex = CInt(arr(2))
+                        End If
                     End If
-                End If
-                oLib.CloseConn()
+                Finally
+                    oLib.CloseConn()
+                End Try
             Catch ex As Exception
             End Try
             Try
                 'to retrieve all the undercuts for the cvty/prtapp/ftprint being processed
                 Dim oCADO As CavityAddOns = New IxmeMex.CavityAddOns(DatabasePath, Variables_functions.MDToolsUnitString)
 
-                dtCavityUnderCuts = oCADO.GetCavityUnderCuts(CavityIndex, PortApplicationIndex, bIsDeleted)
-                oCADO.CloseConn()
+                Try
+                    dtCavityUnderCuts = oCADO.GetCavityUnderCuts(CavityIndex, PortApplicationIndex, bIsDeleted)
+                Finally
+                    oCADO.CloseConn()
+                End Try
 
                 If dtCavityUnderCuts.Rows.Count > 0 Then
                     Dim intCount As Integer
@@ -516,6 +523,7 @@ Public Class frmEditUnderCut
     Private Sub GetPortDataExcludingBottom()
         Dim nIter As Integer = 1
         cmbPort.Items.Clear()
+        BottomPortNumber = 0
 
         Dim dYDepth, dYRadius As Double
         Dim nPortIndex As Short = 0
@@ -734,8 +742,10 @@ Public Class frmEditUnderCut
             Dim iPortIndex As Short
             ' An empty NetName means no net was found at this depth and height; the stored net
             ' name is then left as it is.
+            Dim dCavDepth As Double = EvaluateToDouble(TextUCDepth)
+            If oCavData.IsSunCavity Then dCavDepth = dCavDepth + oCavData.GetCircleDepth(oCavData.LSCircleNumber)
             NetName = GetPortNetName(oCavData, EvaluateToDouble(TextUCDepth), EvaluateToDouble(TextUCHeight))
-            iPortIndex = FenleVio.Variables_functions.GetParentCavityPortIndexofUC(oCavData, TextUCDepth, TextUCHeight, 4)
+            iPortIndex = FenleVio.Variables_functions.GetParentCavityPortIndexofUC(oCavData, dCavDepth, EvaluateToDouble(TextUCHeight), 4)
             If Not NetName = "" Then
                 oUnderCutData.Port1NetName = NetName
             End If
@@ -1025,7 +1035,7 @@ Public Class frmEditUnderCut
             ' the port is SelectedIndex + 1, and from there on it is SelectedIndex + 2. Example:
             ' ports 1 to 4 with bottom port 2 give the list 1, 3, 4; index 1 gives nPort 2, which
             ' is at the bottom port, so port 3 is read.
-            If nPort >= BottomPortNumber Then
+            If BottomPortNumber > 0 AndAlso nPort >= BottomPortNumber Then
 
 
                 ' The undercut is placed over the chosen port. Depth is the port depth minus the
@@ -1094,9 +1104,12 @@ Public Class frmEditUnderCut
                             dtUnderCutMachiningInfo.Clear()
                         End If
                         Dim oCavDbObj As CavityAddOns = New IxmeMex.CavityAddOns(DatabasePath, Variables_functions.MDToolsUnitString)
-                        oCavDbObj.GetUnderCutsMachiningInfo(dtUnderCutMachiningInfo, CStr(nUndercutIndex))
-                        Call FillUnderCutMachiningInformation()
-                        oCavDbObj.CloseConn()
+                        Try
+                            oCavDbObj.GetUnderCutsMachiningInfo(dtUnderCutMachiningInfo, CStr(nUndercutIndex))
+                            Call FillUnderCutMachiningInformation()
+                        Finally
+                            oCavDbObj.CloseConn()
+                        End Try
                         'Don't Update The Port Number on Selecting Linked UnderCUt from DropDown
                         IsUpdatePortNumber = False
 
@@ -1284,7 +1297,7 @@ Public Class frmEditUnderCut
 
 
         If ValidateOverlapping Then
-            ValidateUCOverlappingAndMoving(nPortIndex, oCavData)
+            If Not ValidateUCOverlappingAndMoving(nPortIndex, oCavData) Then Return False
 
             ' Overlap with other undercuts on the same port uses the cached collection and skips
             ' this undercut's own ID.
