@@ -298,9 +298,14 @@ Public Class frmPopup
                     Dim bmp As New Bitmap(16, 16)
                     Dim g As Graphics = Graphics.FromImage(bmp)
                     Dim newColor As Color = ColorTranslator.FromOle(ExistingNetColl.Values(t))
-                    g.FillRectangle(New SolidBrush(newColor), 0, 0, 16, 16)
+                    Using br As New SolidBrush(newColor)
+                        g.FillRectangle(br, 0, 0, 16, 16)
+                    End Using
 
-                    g.DrawImage(My.Resources.TransBox1.ToBitmap, 0, 0)
+                    Using ico As System.Drawing.Icon = My.Resources.TransBox1, icoBmp As Bitmap = ico.ToBitmap
+                        g.DrawImage(icoBmp, 0, 0)
+                    End Using
+                    g.Dispose()
                     newColor = Nothing
 
                     ' Each item's image key is "Connection" plus the net name. Any older image
@@ -335,9 +340,14 @@ Public Class frmPopup
                     Dim bmp As New Bitmap(16, 16)
                     Dim g As Graphics = Graphics.FromImage(bmp)
                     Dim newColor As Color = ColorTranslator.FromOle(DefaultNetColl.Values(t))
-                    g.FillRectangle(New SolidBrush(newColor), 0, 0, 16, 16)
+                    Using br As New SolidBrush(newColor)
+                        g.FillRectangle(br, 0, 0, 16, 16)
+                    End Using
 
-                    g.DrawImage(My.Resources.TransBox1.ToBitmap, 0, 0)
+                    Using ico As System.Drawing.Icon = My.Resources.TransBox1, icoBmp As Bitmap = ico.ToBitmap
+                        g.DrawImage(icoBmp, 0, 0)
+                    End Using
+                    g.Dispose()
                     newColor = Nothing
 
                     fullKey = "Connection" & Key
