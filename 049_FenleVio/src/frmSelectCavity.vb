@@ -144,6 +144,7 @@ Public Class frmSelectCavity
                             ' can be made on them.
                             If oCavData.CavityVersion < 2 Then
                                 MsgBox(oResManager.GetString("OldVersionCavity") + vbNewLine + oResManager.GetString("UpdateTheCavitiesBeforeRunningThisCommand"), MsgBoxStyle.Information, "MDTools")
+                                oCavData = Nothing
                                 ' Toggling off and on leaves the button checked, so the next
                                 ' NewSelectionNotify checks the new pick. The round trip also
                                 ' raises CheckedChanged, which refreshes the button's look.
