@@ -313,8 +313,8 @@ Partial Public Class Manifold
 
         If Not SlenderNode Is Nothing Then
             ' Slenderness ratios are taken by position: the first child node gives ratio 1 and the
-            ' second gives ratio 2. Swapping them in the XML swaps the ranges. Both children must
-            ' exist and must be elements with attributes.
+            ' second gives ratio 2. Swapping them in the XML swaps the ranges. The first child must
+            ' exist and must be an element with attributes.
             cNode = SlenderNode.ChildNodes(0)
 
             If Not cNode.Attributes.GetNamedItem("Value") Is Nothing Then
@@ -330,14 +330,16 @@ Partial Public Class Manifold
             ' then applies to diameters above Diameter_GreaterThan and up to
             ' Diameter_LessThanOrEqualTo.
             cNode = SlenderNode.ChildNodes(1)
-            If Not cNode.Attributes.GetNamedItem("Value") Is Nothing Then
-                mvarSlendernessRatio2 = ReadDoubleValueFromXML(cNode.Attributes.GetNamedItem("Value").InnerText)
-            End If
-            If Not cNode.Attributes.GetNamedItem("Diameter_GreaterThan") Is Nothing Then
-                mvarSR2LowerLimit = ReadDoubleValueFromXML(cNode.Attributes.GetNamedItem("Diameter_GreaterThan").InnerText)
-            End If
-            If Not cNode.Attributes.GetNamedItem("Diameter_LessThanOrEqualTo") Is Nothing Then
-                mvarSR2UpperLimit = ReadDoubleValueFromXML(cNode.Attributes.GetNamedItem("Diameter_LessThanOrEqualTo").InnerText)
+            If Not cNode Is Nothing AndAlso Not cNode.Attributes Is Nothing Then
+                If Not cNode.Attributes.GetNamedItem("Value") Is Nothing Then
+                    mvarSlendernessRatio2 = ReadDoubleValueFromXML(cNode.Attributes.GetNamedItem("Value").InnerText)
+                End If
+                If Not cNode.Attributes.GetNamedItem("Diameter_GreaterThan") Is Nothing Then
+                    mvarSR2LowerLimit = ReadDoubleValueFromXML(cNode.Attributes.GetNamedItem("Diameter_GreaterThan").InnerText)
+                End If
+                If Not cNode.Attributes.GetNamedItem("Diameter_LessThanOrEqualTo") Is Nothing Then
+                    mvarSR2UpperLimit = ReadDoubleValueFromXML(cNode.Attributes.GetNamedItem("Diameter_LessThanOrEqualTo").InnerText)
+                End If
             End If
 
         End If
@@ -528,9 +530,9 @@ Partial Public Class Manifold
         Dim FacePropertyNode As XmlNode
         Dim FaceCounter As Short
         Dim KK() As String
-        ' When manifoldProperties is Nothing, this call fails. Control goes to ErrHandler, so
-        ' quote info and project details are not read either.
-        FacePropertiesNode = manifoldProperties.SelectSingleNode("Face_Properties")
+        ' When manifoldProperties is Nothing, this call is skipped and no face properties are
+        ' read.
+        If Not manifoldProperties Is Nothing Then FacePropertiesNode = manifoldProperties.SelectSingleNode("Face_Properties")
         If Not FacePropertiesNode Is Nothing Then
             FacePropertyList = FacePropertiesNode.SelectNodes("Face")
             ' A Count of zero is False, so a Face_Properties node with no Face children sets
@@ -619,7 +621,7 @@ Partial Public Class Manifold
 
 
         'Reading title block information
-        cItem = manifoldProperties.SelectSingleNode("Title_Block_Info")
+        If Not manifoldProperties Is Nothing Then cItem = manifoldProperties.SelectSingleNode("Title_Block_Info")
 
         ' Reached only when no error has occurred since the handler was set. Every title attribute
         ' that is missing is reset to "".
