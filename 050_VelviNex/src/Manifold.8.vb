@@ -719,11 +719,9 @@ Partial Public Class Manifold
                 JJ = 0
                 manifoldXMLElement = objXMLDoc.CreateElement("Net")
                 objNode.AppendChild(manifoldXMLElement)
-                ' On Error Resume Next stays in force from here until the method returns, so any
-                ' later runtime error in this method, for later nets, trees, stampings or
-                ' cross-pilot connections, skips the failing statement and carries on. Only a
-                ' failure while setting Net_Name is copied into StrErrorMessage; others are
-                ' dropped by the Err.Clear near the end.
+                ' On Error Resume Next covers only the Net_Name assignment below. A failure
+                ' there is copied into StrErrorMessage; normal error handling is restored
+                ' right after it, so later runtime errors reach the caller.
                 On Error Resume Next
                 manifoldXMLElement.SetAttribute("Net_Name", aNet.NetName)
                 If Err.Number <> 0 Then
@@ -736,6 +734,7 @@ Partial Public Class Manifold
                     End If
                     Err.Clear()
                 End If
+                On Error GoTo 0
                 manifoldproperty = objXMLDoc.CreateElement("Net_Information")
                 manifoldproperty.SetAttribute("Application", aNet.Application)
                 manifoldproperty.SetAttribute("Comments", aNet.Comments)
@@ -750,7 +749,7 @@ Partial Public Class Manifold
 
                 ' The tree collection is keyed by the trimmed net name. A net with no tree entry
                 ' still gets an empty Flow_Tree element.
-                If TreeNodeColl(Trim$(aNet.NetName)) IsNot Nothing Then
+                If TreeNodeColl.Contains(Trim$(aNet.NetName)) AndAlso TreeNodeColl(Trim$(aNet.NetName)) IsNot Nothing Then
                     ReDim Preserve NetNodeArray(UBound(TreeNodeColl(Trim$(aNet.NetName))))
                     ' The array stored for this net replaces NetNodeArray entirely. Element 0 is
                     ' always treated as the root.
