@@ -328,6 +328,7 @@ Partial Public Class Manifold
                 Dim arrIntData() As String = Split((oIntersectionTable.Item(strCavName)), "VESTFIELDSEPERATORVEST")
                 For k As Integer = LBound(arrIntData) To UBound(arrIntData)
                     strTmpCav = String.Empty
+                    valDia2 = Nothing
                     GetCuttingDepth(CStr(arrIntData(k)), strTmpCav, valDepth1, valDepth2, valOffset)
                     valDia1 = GetCuttingDia(oCCavity, valDepth1)
                     ' If the other cavity holds a record naming this cavity, its depths and offset
