@@ -73,9 +73,9 @@ Public Class OEMserviceError
     End Sub
 
     Private Sub LinkLabel4_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel4.LinkClicked
-        Dim Dialog As New FInternetSetting
-        Dialog.ShowDialog(Me)
-        Dialog = Nothing
+        Using Dialog As New FInternetSetting
+            Dialog.ShowDialog(Me)
+        End Using
     End Sub
 
 End Class
