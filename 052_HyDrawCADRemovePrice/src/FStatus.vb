@@ -76,6 +76,7 @@ Friend Class FStatus
     Dim oDocLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = oDoc.LockDocument(Autodesk.AutoCAD.ApplicationServices.DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
     Dim objModelProperties1 As Hydrawsystem.Properties
     Dim objAllAccessories As HyDrawSystem.Accessories
+    Dim bCommitted As Boolean = False
     ' The inner Try aborts on any exception. Every symbol edited so far shares this one
     ' transaction, so all of those edits are rolled back together.
     Try
@@ -377,8 +378,10 @@ Friend Class FStatus
 
         ' Reached only when every step above finished without an exception.
         oTrans.Commit()
+        bCommitted = True
       Catch ex As Exception
         oTrans.Abort()
+        Label1.Text = ex.Message
       End Try
     Finally
       oDocLock.Dispose()
@@ -386,7 +389,9 @@ Friend Class FStatus
     End Try
     ' Runs after the transaction is closed, using the same IDs, so the parts lists are built from
     ' the values just written.
-    HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdatePartListTableforActiveSystem(SymbolIdColl, True)
+    If bCommitted Then
+      HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdatePartListTableforActiveSystem(SymbolIdColl, True)
+    End If
     ' From here on the dialog is a message box: OK is hidden, and Cancel is relabeled OK and
     ' centered.
     butOk.Visible = False
@@ -398,7 +403,9 @@ Friend Class FStatus
     butCancel.Left = (Me.ClientSize.Width - butCancel.Width) / 2
     butCancel.Text = resManager.GetString("OK")
 
-    Label1.Text = resManager.GetString("PriceDataRemovedSuccessfully")
+    If bCommitted Then
+      Label1.Text = resManager.GetString("PriceDataRemovedSuccessfully")
+    End If
   End Sub
 
    Private Sub FStatus_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
