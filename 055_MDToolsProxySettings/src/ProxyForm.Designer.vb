@@ -155,7 +155,7 @@ Partial Class ProxyForm
         'TxtPort
         '
         Me.TxtPort.Location = New System.Drawing.Point(321, 10)
-        Me.TxtPort.MaxLength = 4
+        Me.TxtPort.MaxLength = 5
         Me.TxtPort.Name = "TxtPort"
         Me.TxtPort.Size = New System.Drawing.Size(70, 20)
         Me.TxtPort.TabIndex = 1
