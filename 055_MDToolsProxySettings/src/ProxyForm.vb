@@ -67,6 +67,8 @@ Public Class ProxyForm
                 sWriter.Close()
             End Using
         Catch ex As Exception
+            MsgBox(ex.Message, , CAPTION)
+            Exit Sub
         End Try
         Me.Close()
     End Sub
