@@ -128,6 +128,11 @@ Public Class FActuationChart
         Dim oUnitIndex As Int16 = 2
         Dim oSetting As Settings = New Settings()
         LoadActuationlistFormats()
+        If (oActuationListSetting Is Nothing OrElse oActuationListSetting.Lists.Formats Is Nothing) Then
+            PanelActuationChart.Enabled = True
+            Me.Close()
+            Exit Sub
+        End If
         ReadActuationChartSettings()
 
         acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -211,8 +216,8 @@ Public Class FActuationChart
     ''' <summary>
     ''' Exchange sort on column 0: every later row is compared with row1 and swapped when row1 ranks
     ''' greater, so row1 ends up holding the smallest remaining value. With rows Clamp, Advance,
-    ''' Retract, the first pass leaves Advance on top. Only cell values are exchanged; the row
-    ''' objects stay in place.
+    ''' Retract, the first pass leaves Advance on top. Cell values and row Tags are exchanged; the
+    ''' row objects stay in place.
     ''' </summary>
     Public Sub SortRowsINAscending()
         Dim Col, row As Integer
@@ -241,6 +246,9 @@ Public Class FActuationChart
                         DataGridSolenoidList.Rows(row1).Cells(col1).Value = DataGridSolenoidList.Rows(row2).Cells(col1).Value
                         DataGridSolenoidList.Rows(row2).Cells(col1).Value = rowValue
                     Next
+                    rowValue = DataGridSolenoidList.Rows(row1).Tag
+                    DataGridSolenoidList.Rows(row1).Tag = DataGridSolenoidList.Rows(row2).Tag
+                    DataGridSolenoidList.Rows(row2).Tag = rowValue
                 End If
             Next
         Next
@@ -273,6 +281,9 @@ Public Class FActuationChart
                         DataGridSolenoidList.Rows(row1).Cells(col1).Value = DataGridSolenoidList.Rows(row2).Cells(col1).Value
                         DataGridSolenoidList.Rows(row2).Cells(col1).Value = rowValue
                     Next
+                    rowValue = DataGridSolenoidList.Rows(row1).Tag
+                    DataGridSolenoidList.Rows(row1).Tag = DataGridSolenoidList.Rows(row2).Tag
+                    DataGridSolenoidList.Rows(row2).Tag = rowValue
                 End If
             Next
         Next
@@ -461,8 +472,8 @@ Public Class FActuationChart
     ''' </summary>
     Private Sub ReadActuationChart()
         FunctionsList = New Collection
-        ' Declared once outside the symbol loop, so a prefix set for one symbol stays in force for
-        ' later symbols whose item ID is empty.
+        ' Declared once outside the symbol loop and cleared for each symbol, so a symbol whose item
+        ' ID is empty gets no prefix.
         Dim Prefix As String = String.Empty
         DataGridSolenoidList.Columns.Clear()
         Dim FunctionColumStyle As New DataGridViewTextBoxColumn
@@ -515,6 +526,7 @@ Public Class FActuationChart
                     Dim ItemNo As String = String.Empty
                     ItemNo = oSymbolProperty.GetItemID(selectedObjId)
                     Dim IssubSystem As Boolean = False
+                    Prefix = String.Empty
                     ' Reads as "ItemNo is not empty and grouping is on". Subsystems get a colon
                     ' separator and single symbols a hyphen, so item "V1" yields "V1:" or "V1-".
                     If (ItemNo = String.Empty = False And UseItemIDGrouping) Then
@@ -777,16 +789,15 @@ Public Class FActuationChart
             End If
         Next
         Dim patSolFunc As String = "^solenoid" + "\d+" + "function"
-        ' The second pass walks the codes from the start; count advances only when a function tag
-        ' is actually renamed.
+        ' The second pass walks the codes from the start; count advances when a function tag is
+        ' renamed or already matches its code.
         count = 0
         For Each attId As ObjectId In oAttCol
             Dim AttRef As AttributeReference = CType(acTrans.GetObject(attId, OpenMode.ForRead), AttributeReference)
             If (solenoidCodeList.Count > 0 AndAlso AttRef.Tag.ToUpperInvariant().Contains("SOLENOID")) And AttRef.Tag.ToUpperInvariant().Contains("FUNCTION") Then
-                ' A tag already equal to its target is left alone and does not advance count. With
-                ' codes "1" and "2" and tags "Solenoid1Function" and "Solenoid2Function", the
-                ' second tag is compared with code "1", its number differs, and it is skipped, so
-                ' nothing changes.
+                ' A tag already equal to its target is left alone but still advances count. With
+                ' codes "1" and "2" and tags "Solenoid1Function" and "Solenoid2Function", both
+                ' tags match their codes and nothing changes.
                 If (AttRef.Tag.Equals("Solenoid" + solenoidCodeList(count) + "Function") = False) Then
                     ' A numbered function tag whose number differs from the pending code, after
                     ' removing the item prefix, is skipped without being paired, so numbered tags
@@ -827,6 +838,11 @@ Public Class FActuationChart
                     count += 1
                     ' Stops once every listed code has been paired, leaving any further function
                     ' attributes unchanged.
+                    If count = solenoidCodeList.Count Then
+                        Exit For
+                    End If
+                Else
+                    count += 1
                     If count = solenoidCodeList.Count Then
                         Exit For
                     End If
@@ -1716,6 +1732,9 @@ Public Class FActuationChart
                     DrawActuationChart = oSolObjId
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
                     acTrans.Abort()
+                    noOfRowsCreated = StartRow
+                    UserCancelled = True
+                    MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
                 End Try
             End Using
         End Using
@@ -1935,6 +1954,9 @@ Public Class FActuationChart
                 DataGridSolenoidList.Rows(selectedIndex).Cells(colSwapIndex).Value = DataGridSolenoidList.Rows(selectedIndex - 1).Cells(colSwapIndex).Value
                 DataGridSolenoidList.Rows(selectedIndex - 1).Cells(colSwapIndex).Value = FirstValue
             Next
+            FirstValue = DataGridSolenoidList.Rows(selectedIndex).Tag
+            DataGridSolenoidList.Rows(selectedIndex).Tag = DataGridSolenoidList.Rows(selectedIndex - 1).Tag
+            DataGridSolenoidList.Rows(selectedIndex - 1).Tag = FirstValue
             DataGridSolenoidList.Rows(0).Selected = False
             DataGridSolenoidList.Rows(selectedIndex - 1).Selected = True
         End If
@@ -1957,6 +1979,9 @@ Public Class FActuationChart
                 DataGridSolenoidList.Rows(selectedIndex).Cells(colSwapIndex).Value = DataGridSolenoidList.Rows(selectedIndex + 1).Cells(colSwapIndex).Value
                 DataGridSolenoidList.Rows(selectedIndex + 1).Cells(colSwapIndex).Value = FirstValue
             Next
+            FirstValue = DataGridSolenoidList.Rows(selectedIndex).Tag
+            DataGridSolenoidList.Rows(selectedIndex).Tag = DataGridSolenoidList.Rows(selectedIndex + 1).Tag
+            DataGridSolenoidList.Rows(selectedIndex + 1).Tag = FirstValue
             DataGridSolenoidList.Rows(0).Selected = False
             DataGridSolenoidList.Rows(selectedIndex + 1).Selected = True
         End If
@@ -2130,8 +2155,8 @@ Public Class FActuationChart
 
     ''' <summary>
     ''' Deserializes the list settings XML from the path CUtility provides into
-    ''' oActuationListSetting, which ReadActuationChartSettings reads next. Only AutoCAD runtime
-    ''' exceptions are caught around the read.
+    ''' oActuationListSetting, which ReadActuationChartSettings reads next. Any exception during the
+    ''' read is reported and the reader is always closed.
     ''' </summary>
     Private Sub LoadActuationlistFormats()
         Dim objCUtility As HyDrawCAD2024_Utility.CUtility = New HyDrawCAD2024_Utility.CUtility()
@@ -2142,10 +2167,14 @@ Public Class FActuationChart
             tempStreamReader = New System.IO.StreamReader(tempFilePath)
             oActuationListSetting = CType(tempXmlSerializer.Deserialize(tempStreamReader), ListSettings)
             tempStreamReader.Close()
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox(resManager.GetString("NoActuationListFormatExistsCreateAPartsListFormatAndTryAgain"), MsgBoxStyle.OkOnly)
             Exit Sub
 
+        Finally
+            If (tempStreamReader IsNot Nothing) Then
+                tempStreamReader.Close()
+            End If
         End Try
         If (oActuationListSetting.Lists.Formats Is Nothing) Then
             MsgBox(resManager.GetString("NoActuationListFormatExistsCreateAPartsListFormatAndTryAgain"), MsgBoxStyle.OkOnly)
