@@ -207,7 +207,7 @@ Public Class FCopyCompProperty
                 ChkLinkCAD.Enabled = False
             End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
-
+            MsgBox(resManager.GetString("ErrorOccurredReadingDrawing"), MsgBoxStyle.OkOnly, MyBase.Text)
         End Try
         ' Item height is the form font height plus 4 pixels, e.g. a 13-pixel font gives 17-pixel
         ' rows; index 0 is passed as wParam.
@@ -524,6 +524,7 @@ Public Class FCopyCompProperty
             Me.Close()
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            MsgBox(resManager.GetString("ErrorOccurredUpdatingDrawing"), MsgBoxStyle.OkOnly, MyBase.Text)
         End Try
 
     End Sub
