@@ -604,7 +604,7 @@ Public Class FMatchConnectionProp
                 '--Update ConnIdentity
                 For Each objID As ObjectId In oBlocktableRecord
 
-                    Dim IobjHyDraw As Entity = CType(tN.GetObject(objID, OpenMode.ForWrite), Entity)
+                    Dim IobjHyDraw As Entity = CType(tN.GetObject(objID, OpenMode.ForRead), Entity)
 
                     If TypeOf IobjHyDraw Is Line Then
 
@@ -631,6 +631,7 @@ Public Class FMatchConnectionProp
                             If oCompHandle.ToUpper = oConnHandle.ToUpper Then
 
                                 If CheckConnType.Checked = True Then
+                                    If Not INewConnector.IsWriteEnabled Then INewConnector.UpgradeOpen()
                                     INewConnector.ColorIndex = ColorIndex
                                     INewConnector.Layer = oLineLayer
                                     INewConnector.Linetype = oLineType
@@ -685,6 +686,7 @@ Public Class FMatchConnectionProp
                             If oCompHandle.ToUpper = oConnHandle.ToUpper Then
 
                                 If CheckConnType.Checked = True Then
+                                    If Not icomp.IsWriteEnabled Then icomp.UpgradeOpen()
                                     icomp.ColorIndex = ColorIndex
                                     icomp.Layer = oLineLayer
                                     icomp.Linetype = oLineType
@@ -709,6 +711,7 @@ Public Class FMatchConnectionProp
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             tN.Abort()
+            MsgBox("Error occurred while updating properties.", MsgBoxStyle.OkOnly, Text)
         Finally
             tN.Dispose()
             accLock.Dispose()
@@ -843,7 +846,7 @@ Public Class FMatchConnectionProp
 
     ''' <summary>
     ''' Creates the named layer when no layer has exactly that name; the comparison is
-    ''' case-sensitive. The colour is split into red, green and blue by GetRGB, and an existing
+    ''' case-sensitive. The colour is applied as a colour index, and an existing
     ''' layer is left unchanged.
     ''' </summary>
     Private Sub CheckLayerExist(ByVal LayerName As String, ByVal LayerColor As Integer, ByVal LayerWeight As Double)
@@ -869,7 +872,7 @@ Public Class FMatchConnectionProp
                 ' read-only.
                 oLayerTable.UpgradeOpen()
 
-                Dim ncolor As Autodesk.AutoCAD.Colors.Color = Autodesk.AutoCAD.Colors.Color.FromRgb(GetRGB(LayerColor, 1), GetRGB(LayerColor, 2), GetRGB(LayerColor, 3))
+                Dim ncolor As Autodesk.AutoCAD.Colors.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, CShort(LayerColor))
                 Dim newLayerTableRecord As New LayerTableRecord With {.Name = LayerName, .Color = ncolor}
 
                 ' If the line weight cannot be set, the layer is still created with its default
