@@ -127,6 +127,7 @@ Public Class AutoStack
         Dim acTrans As Transaction = acdoc.Database.TransactionManager.StartTransaction
         Try
             Dim SymbolCount As Integer = 0
+            SymbolsInfo = Nothing
             For Each id As ObjectId In SelectedSymbolIds
                 Dim oshape As BlockReference = acTrans.GetObject(id, OpenMode.ForRead)
                 ' Only valid symbols that are not port symbols are kept for moving.
@@ -210,7 +211,8 @@ Public Class AutoStack
         SelectedSymbolIds = SymbolIds
         StackSide = StackDirection
         ' The axis is first derived from the side. SetStackOptionsForRestack then sets
-        ' StackHorizontally again from the layout test.
+        ' StackHorizontally from the layout test, so it is derived from the side again before
+        ' stacking.
         If StackSide = EnumStackSide.kTop Or StackSide = EnumStackSide.kBottom Then
             StackHorizontally = False
         ElseIf StackSide = EnumStackSide.kLeft Or StackSide = EnumStackSide.kRight Then
@@ -220,6 +222,8 @@ Public Class AutoStack
         If SelectedSymbolIds Is Nothing Then Exit Sub
         If SelectedSymbolIds.Count = 0 Then Exit Sub
         If SetStackOptionsForRestack() Then
+            StackHorizontally = (StackSide = EnumStackSide.kLeft Or StackSide = EnumStackSide.kRight)
+            SortShapeOnXOrY()
             StackSelectedSymbols()
         End If
     End Sub
@@ -240,6 +244,7 @@ Public Class AutoStack
         Dim acTrans As Transaction = acdoc.Database.TransactionManager.StartTransaction
         Try
             Dim SymbolCount As Integer = 0
+            SymbolsInfo = Nothing
             For Each id As ObjectId In SelectedSymbolIds
                 Dim oshape As BlockReference = acTrans.GetObject(id, OpenMode.ForRead)
                 If oSymProp.IsValidSymbol(oshape) And Not oSymProp.IsPortSymbol(oshape) Then
@@ -342,8 +347,9 @@ Public Class AutoStack
             InsertStackXData(acTrans)
             acTrans.Commit()
         Catch ex As System.Exception
-            ' Any failure rolls back every move and the XData with no message to the user.
+            ' Any failure rolls back every move and the XData, and the user is shown the error.
             acTrans.Abort()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgCaption)
         Finally
             dlock1.Dispose()
             acTrans.Dispose()
@@ -936,6 +942,7 @@ GetOrientation:
                 Return PortPointByFlowLine
             End If
         End If
+        Return Cpoint
     End Function
 
     ''' <summary>
@@ -1039,21 +1046,22 @@ PortNamedonce:
         Dim newP2 As New Point3d(MaxPoint.X, MinPoint.Y, 0)
         ' Copies the line, so the TransformBy below changes only the copy and never the
         ' block-definition entity.
-        Dim olinenew As New Line(oline.StartPoint, oline.EndPoint)
-        olinenew.TransformBy(blkref.BlockTransform)
-        If getcrossingwindow(olinenew, MinPoint, otol) = True Then
-            Return True
-        ElseIf getcrossingwindow(olinenew, MaxPoint, otol) = True Then
-            Return True
-        ElseIf getcrossingwindow(olinenew, newP1, otol) = True Then
-            Return True
+        Using olinenew As New Line(oline.StartPoint, oline.EndPoint)
+            olinenew.TransformBy(blkref.BlockTransform)
+            If getcrossingwindow(olinenew, MinPoint, otol) = True Then
+                Return True
+            ElseIf getcrossingwindow(olinenew, MaxPoint, otol) = True Then
+                Return True
+            ElseIf getcrossingwindow(olinenew, newP1, otol) = True Then
+                Return True
 
-        ElseIf getcrossingwindow(olinenew, newP2, otol) = True Then
-            Return True
+            ElseIf getcrossingwindow(olinenew, newP2, otol) = True Then
+                Return True
 
-        Else
-            Return False
-        End If
+            Else
+                Return False
+            End If
+        End Using
     End Function
 
     ''' <summary>
@@ -1077,6 +1085,7 @@ PortNamedonce:
         Dim oPoints As New Point3dCollection
 
         oline.IntersectWith(oPoly1, Intersect.OnBothOperands, oPoints, dpr1, dpr2)
+        oPoly1.Dispose()
 
         If oPoints.Count > 0 Then
             Return True
@@ -1648,6 +1657,7 @@ PortNamedonce:
                     StackSide = EnumStackSide.kRight
                     StackHorizontally = True
                 End If
+                SortShapeOnXOrY()
                 Return True
             Else
                 Return False
@@ -1699,11 +1709,13 @@ PortNamedonce:
         Dim BlkGeExt As Extents3d = Blkref.GeometryExtentsBestFit
         Dim CenterX As Double = BlkGeExt.MinPoint.X + (BlkGeExt.MaxPoint.X - BlkGeExt.MinPoint.X) / 2
         Dim CenterY As Double = BlkGeExt.MinPoint.Y + (BlkGeExt.MaxPoint.Y - BlkGeExt.MinPoint.Y) / 2
-        ' Both corners start at the centre of the best-fit extents and grow outward, with CenterX
-        ' and CenterY serving as the max accumulators. A definition with nothing qualifying yields
-        ' a zero-size box at that centre.
+        ' Both corners start at the centre of the best-fit extents, are reset to the first
+        ' qualifying entity's extents and then grow outward, with CenterX and CenterY serving as
+        ' the max accumulators. A definition with nothing qualifying yields a zero-size box at
+        ' that centre.
         Dim Xmin As Double = CenterX
         Dim Ymin As Double = CenterY
+        Dim bFirstExt As Boolean = True
         Dim btr As BlockTableRecord = acTrans.GetObject(Blkref.BlockTableRecord, OpenMode.ForWrite)
         Dim bTRenum As BlockTableRecordEnumerator = btr.GetEnumerator
         While bTRenum.MoveNext
@@ -1726,6 +1738,13 @@ PortNamedonce:
                 ' they are compared. For best-fit (0,0)-(20,10) and one entity at (2,1)-(18,9),
                 ' the result is (2,1)-(18,9).
                 dbObjEx.TransformBy(Blkref.BlockTransform)
+                If bFirstExt Then
+                    Xmin = dbObjEx.MinPoint.X
+                    Ymin = dbObjEx.MinPoint.Y
+                    CenterX = dbObjEx.MaxPoint.X
+                    CenterY = dbObjEx.MaxPoint.Y
+                    bFirstExt = False
+                End If
                 If dbObjEx.MinPoint.X <= Xmin Then
                     Xmin = dbObjEx.MinPoint.X
                 End If
@@ -1836,6 +1855,7 @@ PortNamedonce:
             acTrans.Commit()
         Catch ex As System.Exception
             acTrans.Abort()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, msgCaption)
         Finally
             acTrans.Dispose()
         End Try
