@@ -118,7 +118,7 @@ Public Class frmPurgeProperties
     ''' <summary>
     ''' Preset mode: the include flags come from the caller, and ItemsSelected makes Load jump
     ''' straight to the property page. The check boxes on the selection page keep their designer
-    ''' values, and ButtOK still reads chkSystemAccessories.Checked for the parts list.
+    ''' values, and ButtOK passes IncludeSystemAccessories to the parts list.
     ''' </summary>
     Public Sub New(ByVal SymbolsID As ObjectIdCollection, ByVal UpdateComponents As Boolean, ByVal UpdateCompAccessories As Boolean, ByVal UpdateSystemAccessories As Boolean, ByVal UpdateSubItems As Boolean)
         InitializeComponent()
@@ -336,9 +336,9 @@ Public Class frmPurgeProperties
 
     ''' <summary>
     ''' Adds each model property once, matching by InternalName against every item already listed;
-    ''' list items are Objects, so InternalName is resolved by late binding. ModelCode is dropped
-    ''' only once the list has entries. Trace for A, ModelCode, A: A is added to the empty list,
-    ''' ModelCode is skipped because the list now holds one item, and the second A matches item 0
+    ''' list items are Objects, so InternalName is resolved by late binding. ModelCode is always
+    ''' dropped. Trace for A, ModelCode, A: A is added to the empty list,
+    ''' ModelCode is skipped by name, and the second A matches item 0
     ''' and is skipped.
     ''' </summary>
     Private Sub PopulateModelProps(ByVal ModelData As ModelData)
@@ -352,7 +352,9 @@ Public Class frmPurgeProperties
                     End If
                 Next
             Else
-
+                If oProperty.InternalName = "ModelCode" Then
+                    CompareResult = True
+                End If
             End If
             Dim oItemIndex As Integer = 0
             If CompareResult = False Then
@@ -362,17 +364,17 @@ Public Class frmPurgeProperties
 
     End Sub
     ''' <summary>
-    ''' The same de-duplication for design properties, but here ModelCode is dropped only while the
-    ''' list is still empty; after that, only repeated InternalNames are skipped. Trace for
+    ''' The same de-duplication for design properties; ModelCode is dropped whether or not the
+    ''' list is empty, and repeated InternalNames are skipped. Trace for
     ''' ModelCode, B, ModelCode: the first ModelCode is skipped, B is added, and the second
-    ''' ModelCode is added because it does not match B.
+    ''' ModelCode is skipped by name.
     ''' </summary>
     Private Sub PopulateDesignProps(ByVal DesignData As DesignData)
         For Each oProperty As HyDrawSystem.PropertySpec In DesignData
             Dim CompareResult As Boolean = False
             If ChkBoxDesignData.Items.Count > 0 Then
                 For i As Integer = 0 To ChkBoxDesignData.Items.Count - 1
-                    If oProperty.InternalName = ChkBoxDesignData.Items(i).InternalName Then
+                    If oProperty.InternalName = "ModelCode" Or oProperty.InternalName = ChkBoxDesignData.Items(i).InternalName Then
                         CompareResult = True
                         Exit For
                     End If
@@ -390,8 +392,8 @@ Public Class frmPurgeProperties
     ''' <summary>
     ''' Builds selHyDrawSystem from the selected ids inside one transaction. Each item is taken from
     ''' HyDrawObjectsManager.ActiveHydrawSystem by its handle value when it is known there;
-    ''' otherwise it is read from the entity into a new object. The id loop runs only when
-    ''' components or component accessories are included, so with only child items or system
+    ''' otherwise it is read from the entity into a new object. The id loop runs when
+    ''' components, component accessories or child items are included, so with only system
     ''' accessories checked, no selected symbol is collected.
     ''' </summary>
     Private Sub ReadDrawing()
@@ -402,7 +404,7 @@ Public Class frmPurgeProperties
         Using acTrans As Transaction = acdoc.Database.TransactionManager.StartTransaction()
 
             Try
-                If IncludeComponents = True Or IncludeCompAccessories = True Then
+                If IncludeComponents = True Or IncludeCompAccessories = True Or IncludeSubItems = True Then
                     Dim oId As ObjectId
                     Dim oEntity As Entity
                     Dim blkRef As Boolean
@@ -605,14 +607,14 @@ Public Class frmPurgeProperties
                 If HyDrawObjectsManager.IspartListTableAvailable() = True Then
                     lblUpdate.Text = "Updating parts List"
                     CallDoEvents()
-                    HyDrawObjectsManager.UpdatePartListTableforActiveSystem(SelectedSymbolsID, chkSystemAccessories.Checked)
+                    HyDrawObjectsManager.UpdatePartListTableforActiveSystem(SelectedSymbolsID, IncludeSystemAccessories)
                 End If
                 Me.Close()
-            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Catch ex As System.Exception
                 MsgBox(resManager.GetString("FollowingErrorOccurredWhileUpdatingTheDrawing") & Environment.NewLine & ex.Message, MsgBoxStyle.OkOnly, Me.Text)
             End Try
             ' Close does not return from this method, so these two lines always run. After an
-            ' AutoCAD error the form stays open, and the update OK button becomes the way to close
+            ' error the form stays open, and the update OK button becomes the way to close
             ' it.
             buttCancelUpdate.Enabled = False
             butUpdateOK.Enabled = True
@@ -633,8 +635,8 @@ Public Class frmPurgeProperties
 
                 Try
                     ' The order is components, envelopes, port accessories, then system
-                    ' accessories. Each step catches its own exceptions, so the catch below sees
-                    ' only failures outside those steps, such as in Commit.
+                    ' accessories. PurgeComponents passes its failures on; the other steps catch
+                    ' their own exceptions. The catch below aborts and passes the error on.
                     PurgeComponents(acTrans, TotalItemsUpdated, TotalItemsToUpdate)
                     PurgeEnvelope(acTrans, TotalItemsUpdated, TotalItemsToUpdate)
                     PurgeAccessories(acTrans, TotalItemsUpdated, TotalItemsToUpdate)
@@ -651,6 +653,7 @@ Public Class frmPurgeProperties
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
                     acTrans.Abort()
+                    Throw
                 End Try
             End Using
         End Using
@@ -688,7 +691,7 @@ Public Class frmPurgeProperties
     ''' from Symbol.ShapeID and opened for write in the caller's transaction. Model and design
     ''' values are cleared in memory, SaveAllSymbolProperties writes both sets back, and each
     ''' display property is then updated from the cleared data. The Try wraps the whole loop, so an
-    ''' exception on one component skips the rest and the caller still commits.
+    ''' exception on one component skips the rest and is passed on, and the caller aborts.
     ''' </summary>
     Private Sub PurgeComponents(ByVal acTrans As Transaction, ByRef TotalItemsUpdated As Integer, ByVal TotalItemsToUpdate As Integer)
         Try
@@ -777,7 +780,7 @@ Public Class frmPurgeProperties
                 End If
             Next
         Catch ex As System.Exception
-
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -990,7 +993,8 @@ Public Class frmPurgeProperties
     ''' <summary>
     ''' ItemCheck fires before the change is applied, so CheckedItems.Count still holds the old
     ''' count. With two items checked, unchecking one sees 2 and keeps OK enabled. With one checked,
-    ''' unchecking it sees 1 and NewValue Unchecked (0), so OK is disabled. Checking any item sees
+    ''' unchecking it sees 1 and NewValue Unchecked (0), so OK is disabled unless design
+    ''' properties are checked. Checking any item sees
     ''' NewValue Checked (1) and enables OK.
     ''' </summary>
     Private Sub ChkBoxModelData_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles ChkBoxModelData.ItemCheck
@@ -998,7 +1002,7 @@ Public Class frmPurgeProperties
         If ChkBoxModelData.CheckedItems.Count > 1 Then
             ButtOK.Enabled = True
         Else
-            If CType(e.NewValue, System.Int16) = 0 Then
+            If CType(e.NewValue, System.Int16) = 0 And ChkBoxDesignData.CheckedItems.Count = 0 Then
                 ButtOK.Enabled = False
             Else
                 ButtOK.Enabled = True
