@@ -145,6 +145,7 @@ Public Class frmRereshProperties
                 Me.Width = PanelSelection.Width + ChangeDimValueAccordingToDPI(15, Me)
                 Me.Height = PanelSelection.Height + ChangeDimValueAccordingToDPI(40, Me)
             End If
+            g.Dispose()
             If isPurgeProperties = True Then
                 Me.Text = resManager.GetString("PurgeProperties")
                 ' Purge mode relabels the title and the list caption; the rest of the layout and
@@ -169,7 +170,7 @@ Public Class frmRereshProperties
             If isPurgeProperties = True Then
                 Me.Text = resManager.GetString("PurgeProperties")
             End If
-            ButtSelectNext.PerformClick()
+            ButtSelectNext_Click(ButtSelectNext, EventArgs.Empty)
         End If
         ' Row height is the font height plus 4 px scaled by DPI: a 13 px font gives 17 px at 96
         ' DPI and 13 + 5 = 18 px at 120 DPI.
@@ -517,6 +518,7 @@ Public Class frmRereshProperties
             ' An AutoCAD error stops the read; objects already added stay in selHyDrawSystem and
             ' are still listed.
             tr.Abort()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             tr.Dispose()
         End Try
@@ -593,10 +595,10 @@ Public Class frmRereshProperties
             HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdateActiveHyDrawSystem(SelectedSymbolsID, IncludeSystemAccessories)
             oSymbolProperty = Nothing
             selHyDrawSystem = Nothing
-            ' The lines below still run after Close. When a pass raises an AutoCAD error, Close is
+            ' The lines below still run after Close. When a pass raises an error, Close is
             ' skipped and the form stays open with only the OK button active.
             Me.Close()
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox(resManager.GetString("FollowingErrorOccurredWhileUpdatingTheDrawing") & Environment.NewLine & ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         End Try
         buttCancelUpdate.Enabled = False
@@ -631,14 +633,15 @@ Public Class frmRereshProperties
                     Dim objBlkRefFromLayout As BlockReference = CType(tr.GetObject(id, OpenMode.ForWrite), BlockReference)
                     If IncludeComponents = True Or IncludeSubItems = True Then
                         ' The model data is cleared in memory and saved back to the block. Then
-                        ' every display text attached to the block is blanked, not only those of
-                        ' the purged properties.
+                        ' the display texts of the purged properties are blanked.
                         PurgeModelData(selHyDrawSystem.Components(In1).ModelData)
                         oSymbolProperty.SaveModelProperties(objBlkRefFromLayout, selHyDrawSystem.Components(In1).ModelData)
                         Dim dispProp As HyDrawSystem.DisplayProperties = oSymbolProperty.ReadDisplayProperties(objBlkRefFromLayout)
                         Dim dProp As HyDrawSystem.DisplayPropertySpec
                         For Each dProp In dispProp
-                            oSymbolProperty.UpdateDisplayText(objBlkRefFromLayout.ObjectId, dProp.DispalyName, dProp.InternalName, String.Empty)
+                            If IsPropertySelectedToUpdate(dProp.InternalName) = True Then
+                                oSymbolProperty.UpdateDisplayText(objBlkRefFromLayout.ObjectId, dProp.DispalyName, dProp.InternalName, String.Empty)
+                            End If
                         Next
                     End If
                     If IncludeCompAccessories = True Then
@@ -745,6 +748,7 @@ Public Class frmRereshProperties
             ' Only AutoCAD exceptions are caught; other exception types pass on to the caller
             ' after the Finally block has run.
             tr.Abort()
+            Throw
         Finally
             documentLock.Dispose()
             tr.Dispose()
@@ -792,6 +796,7 @@ Public Class frmRereshProperties
         Dim tr As Transaction
         tr = acdoc.Database.TransactionManager.StartTransaction()
         Dim documentLock As DocumentLock = acdoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
+        Dim failure As System.Exception = Nothing
         Try
             For In1 As Integer = 0 To selHyDrawSystem.Components.Count - 1
                 Dim strComponentType As String = selHyDrawSystem.Components(In1).ComponentType.ToString.ToUpperInvariant
@@ -824,13 +829,16 @@ Public Class frmRereshProperties
                     ProgressBarUpdate.Refresh()
                 End If
             Next
-            ' Envelopes are handled only for their accessories. Their own model data is not
-            ' refreshed, and they do not advance the progress count, although the total includes
-            ' them.
-            If IncludeCompAccessories = True Then
-                For In1 As Integer = 0 To selHyDrawSystem.Envelopes.Count - 1
-                    Dim id As ObjectId = acdoc.Database.GetObjectId(False, New Handle(selHyDrawSystem.Envelopes(In1).Symbol.ShapeID), Nothing)
-                    Dim objEnvelopeFromLayout As Entity = CType(tr.GetObject(id, OpenMode.ForWrite), Entity)
+            ' Envelopes refresh their own model data under the component flags and their
+            ' accessories under the accessory flag; each one advances the progress count.
+            For In1 As Integer = 0 To selHyDrawSystem.Envelopes.Count - 1
+                Dim id As ObjectId = acdoc.Database.GetObjectId(False, New Handle(selHyDrawSystem.Envelopes(In1).Symbol.ShapeID), Nothing)
+                Dim objEnvelopeFromLayout As Entity = CType(tr.GetObject(id, OpenMode.ForWrite), Entity)
+                If IncludeComponents = True Or IncludeSubItems = True Then
+                    RefreshModelData(selHyDrawSystem.Envelopes(In1).ModelData, oDataInterface, CurUnit)
+                    oSymbolProperty.SaveEnvelopeModelProperties(objEnvelopeFromLayout, selHyDrawSystem.Envelopes(In1).ModelData)
+                End If
+                If IncludeCompAccessories = True Then
                     If selHyDrawSystem.Envelopes(In1).Accessories.Count > 0 Then
                         For in2 As Integer = 0 To selHyDrawSystem.Envelopes(In1).Accessories.Count - 1
                             Dim acc As Accessory = selHyDrawSystem.Envelopes(In1).Accessories(in2)
@@ -838,8 +846,12 @@ Public Class frmRereshProperties
                         Next
                         oSymbolProperty.SaveEnvelopeAccessories(objEnvelopeFromLayout, selHyDrawSystem.Envelopes(In1).Accessories)
                     End If
-
-                Next
+                End If
+                processedSymbolsCount += 1
+                ProgressBarUpdate.Value = (processedSymbolsCount / totalSymbolsCout) * 100
+                ProgressBarUpdate.Refresh()
+            Next
+            If IncludeCompAccessories = True Then
                 For In1 As Integer = 0 To selHyDrawSystem.Connections.Count - 1
                     Dim id As ObjectId = acdoc.Database.GetObjectId(False, New Handle(selHyDrawSystem.Connections(In1).Symbol.ShapeID), Nothing)
                     Dim objConnectorFromLayout As Entity = CType(tr.GetObject(id, OpenMode.ForWrite), Entity)
@@ -890,9 +902,10 @@ Public Class frmRereshProperties
             End If
 
         Catch ex As System.Exception
-            ' Any exception aborts the whole pass without a message; ButtOK_Click then continues
-            ' as after a normal return.
+            ' Any exception aborts the whole pass and is passed on to ButtOK_Click once the
+            ' library object is released.
             tr.Abort()
+            failure = ex
         Finally
             documentLock.Dispose()
             tr.Dispose()
@@ -900,6 +913,7 @@ Public Class frmRereshProperties
         ' Released after the lock and the transaction, as the last step of the pass.
         oDataInterface.Dispose()
         oDataInterface = Nothing
+        If failure IsNot Nothing Then Throw failure
     End Sub
 
     ''' <summary>
@@ -1022,10 +1036,9 @@ Public Class frmRereshProperties
     End Sub
 
     ''' <summary>
-    ''' Next stays enabled while at least one box is checked. chkSubSystems is read here, but its
-    ''' own changes do not run this handler.
+    ''' Next stays enabled while at least one box is checked, chkSubSystems included.
     ''' </summary>
-    Private Sub chkComponents_CheckedChanged(sender As Object, e As EventArgs) Handles chkComponents.CheckedChanged, chkCompAccessories.CheckedChanged, chkSystemAccessories.CheckedChanged
+    Private Sub chkComponents_CheckedChanged(sender As Object, e As EventArgs) Handles chkComponents.CheckedChanged, chkCompAccessories.CheckedChanged, chkSystemAccessories.CheckedChanged, chkSubSystems.CheckedChanged
         If chkComponents.Checked = True Or chkCompAccessories.Checked = True Or chkSystemAccessories.Checked = True Or chkSubSystems.Checked = True Then
             ButtSelectNext.Enabled = True
         Else
