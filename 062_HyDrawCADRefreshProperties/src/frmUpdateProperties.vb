@@ -81,8 +81,7 @@ Public Class frmUpdateProperties
         Dim ComponentDataTypeChanged As Collection
         Const SelectedColor As Integer = 6936057
         ''' <summary>
-        ''' Modal log dialog shown by BtnErrorLog_Click. It is created in the interactive
-        ''' constructor.
+        ''' Modal log dialog shown by BtnErrorLog_Click. It is created in both constructors.
         ''' </summary>
         Dim ErrorLog As FErrorLog
         ''' <summary>
@@ -175,6 +174,7 @@ Public Class frmUpdateProperties
             oSymbolProperty = New SymbolProperty(acDoc)
             ' Update any text in the form to reflect current language chosen by the user
             resManager.UpdateFromResourceFile(Me.Controls, Me.Text)
+            ErrorLog = New FErrorLog
         End Sub
 
 #End Region
@@ -315,7 +315,7 @@ Public Class frmUpdateProperties
                             'read data for all child elements
                             Dim blReference As BlockTableRecord = objTrans.GetObject(boRef.BlockTableRecord, OpenMode.ForRead)
                             For Each idR As ObjectId In blReference
-                                Dim ent1 As Entity = objTrans.GetObject(idR, OpenMode.ForWrite)
+                                Dim ent1 As Entity = objTrans.GetObject(idR, OpenMode.ForRead)
                                 If oSymbolProperty.IsValidSymbol(ent1) = True Then
                                     If oSymbolProperty.IsPortSymbol(ent1) = True Then
                                         ' It is an  port
@@ -384,6 +384,7 @@ Public Class frmUpdateProperties
                 objTrans.Commit()
             Catch ex As Exception
                 objTrans.Abort()
+                MsgBox(ex.Message, , Me.Text)
             Finally
                 objTrans.Dispose()
             End Try
@@ -476,7 +477,7 @@ Public Class frmUpdateProperties
 
                 UpdateProperty()
                 ' Runs once UpdateProperty returns, whether its transaction was committed or
-                ' aborted, and passes the caller's original selection so the add-in's model of
+                ' aborted by a cancel, and passes the caller's original selection so the add-in's model of
                 ' those symbols is refreshed.
                 HyDrawObjectsManager.UpdateActiveHyDrawSystem(SelectedSymbolsID, True)
                 ComponentUnusedModelProp = Nothing
@@ -544,10 +545,9 @@ Public Class frmUpdateProperties
                     ' Components whose type reads NONE are skipped entirely and do not count
                     ' toward progress.
                     If selHyDrawSystem.Components(cs).ComponentType.ToString.ToUpperInvariant <> "NONE" Then
-                        ' Per-component guard: a failure on one component skips its remaining
-                        ' steps and its progress tick, but the loop and the transaction carry on.
-                        ' The envelope, port and connection loops have no such guard, so a failure
-                        ' there reaches the outer Catch and aborts every change.
+                        ' A failure on one component is passed on to the outer Catch, which
+                        ' aborts every change, as for a failure in the envelope, port and
+                        ' connection loops.
                         Try
                             ' The model stores each symbol's handle as ShapeID. The handle is
                             ' turned back into an ObjectId in this database, and the entity is
@@ -594,6 +594,7 @@ Public Class frmUpdateProperties
                                     ' All accessories of an item are resolved against the
                                     ' application of its first accessory.
                                     ApplicationID = oHydraw.GetApplicationID(selHyDrawSystem.Components(cs).Accessories(0).Application)
+                                    ApplicationName = ""
                                     For ca As Integer = 0 To selHyDrawSystem.Components(cs).Accessories.Count - 1
                                         UpdateAccssoryData(selHyDrawSystem.Components(cs).Accessories(ca), ComponentInterface, CurUnit, ApplicationID)
                                     Next
@@ -614,6 +615,7 @@ Public Class frmUpdateProperties
                             System.Windows.Forms.Application.DoEvents()
                             System.Windows.Forms.Application.DoEvents()
                         Catch ex As Exception
+                            Throw
                         End Try
 
                     End If
@@ -669,6 +671,7 @@ Public Class frmUpdateProperties
                     If IncludeCompAccessories = True Then
                         If selHyDrawSystem.Envelopes(ev).Accessories.Count > 0 Then
                             ApplicationID = oHydraw.GetApplicationID(selHyDrawSystem.Envelopes(ev).Accessories(0).Application)
+                            ApplicationName = ""
                             For ca As Integer = 0 To selHyDrawSystem.Envelopes(ev).Accessories.Count - 1
                                 UpdateAccssoryData(selHyDrawSystem.Envelopes(ev).Accessories(ca), ComponentInterface, CurUnit, ApplicationID)
                             Next
@@ -718,6 +721,7 @@ Public Class frmUpdateProperties
                     If IncludeCompAccessories = True Then
                         If selHyDrawSystem.Ports(cp).Accessories.Count > 0 Then
                             ApplicationID = oHydraw.GetApplicationID(selHyDrawSystem.Ports(cp).Accessories(0).Application)
+                            ApplicationName = ""
                             For ca As Integer = 0 To selHyDrawSystem.Ports(cp).Accessories.Count - 1
                                 UpdateAccssoryData(selHyDrawSystem.Ports(cp).Accessories(ca), ComponentInterface, CurUnit, ApplicationID)
                             Next
@@ -782,6 +786,7 @@ Public Class frmUpdateProperties
                     If IncludeCompAccessories = True Then
                         If selHyDrawSystem.Connections(con).Accessories.Count > 0 Then
                             ApplicationID = oHydraw.GetApplicationID(selHyDrawSystem.Connections(con).Accessories(0).Application)
+                            ApplicationName = ""
                             For ca As Integer = 0 To selHyDrawSystem.Connections(con).Accessories.Count - 1
                                 UpdateAccssoryData(selHyDrawSystem.Connections(con).Accessories(ca), ComponentInterface, CurUnit, ApplicationID)
                             Next
@@ -830,10 +835,10 @@ Public Class frmUpdateProperties
                     objTrans.Commit()
                 End If
             Catch ex As Exception
-                ' Any exception not absorbed per component aborts every change made in this run.
-                ' It is not rethrown, so ButtUpdate_Click carries on normally after this method
-                ' returns.
+                ' Any exception aborts every change made in this run. It is rethrown, so
+                ' ButtUpdate_Click reports it and the form stays open.
                 objTrans.Abort()
+                Throw
 
             Finally
                 ' The lock is released before the transaction is disposed, after the commit or
@@ -1002,6 +1007,7 @@ Public Class frmUpdateProperties
                 ' properties and skip some.
                 If ChkDelUnUsedProp.Checked = True Then
 
+                    ComponentUnusedModelProp = New Collection
                     For im As Integer = 0 To (hydComponent.ModelData.Count) - 1
                         Dim curProp As HyDrawSystem.PropertySpec = hydComponent.ModelData.Item(im)
                         If PropsFromLibrary.PropertyExists(curProp.InternalName) = False Then
@@ -1039,6 +1045,7 @@ Public Class frmUpdateProperties
 
                     ' Design properties follow the same rule and the same two phases, checked
                     ' against the design definitions.
+                    ComponentUnusedDesignProp = New Collection
                     For id As Integer = 0 To (hydComponent.DesignData.Count) - 1
                         Dim curProp As HyDrawSystem.PropertySpec = hydComponent.DesignData.Item(id)
                         If DesignPropsFromLibrary.PropertyExists(curProp.InternalName) = False Then
@@ -1266,6 +1273,7 @@ Public Class frmUpdateProperties
                 ' oConnProp, so the line's own display formats decide what is kept.
                 If ChkDelUnUsedProp.Checked = True Then
 
+                    ComponentUnusedModelProp = New Collection
                     For im As Integer = 0 To (hydConnection.ModelData.Count) - 1
                         Dim curProp As HyDrawSystem.PropertySpec = hydConnection.ModelData.Item(im)
                         If ConnectionPropFromLibraryModel.PropertyExists(curProp.InternalName) = False Then
@@ -1295,6 +1303,7 @@ Public Class frmUpdateProperties
                     End If
 
 
+                    ComponentUnusedDesignProp = New Collection
                     For id As Integer = 0 To (hydConnection.DesignData.Count) - 1
                         Dim curProp As HyDrawSystem.PropertySpec = hydConnection.DesignData.Item(id)
                         If ConnectionPropFromLibraryDesign.PropertyExists(curProp.InternalName) = False Then
@@ -1429,6 +1438,7 @@ Public Class frmUpdateProperties
                 ' library does not define, whatever its value and without a display-link test.
                 If ChkDelUnUsedProp.Checked = True Then
                     Dim RemovedCount As Integer = 0
+                    ComponentUnusedModelProp = New Collection
                     For im As Integer = 0 To (hydAccesory.ModelData.Count) - 1
                         Dim curProp As HyDrawSystem.PropertySpec = hydAccesory.ModelData.Item(im)
                         If DefaultPropsFromLibrary.PropertyExists(curProp.InternalName) = False Then
@@ -1475,10 +1485,10 @@ Public Class frmUpdateProperties
                     If oValue.Contains(".") = True Then
                         Dim sAttValue As String()
                         sAttValue = oValue.Split("."c)
-                        If sAttValue(1).Length > 1 Then InvalidCharFound = True
+                        If sAttValue(1).Length > 2 Then InvalidCharFound = True
 
                     End If
-                    If InvalidCharFound = True Then
+                    If InvalidCharFound = False And IsNumeric(oValue) = True Then
                         Return True
                     End If
                 Catch ex As Exception
@@ -1520,7 +1530,7 @@ Public Class frmUpdateProperties
         ''' Next stays enabled while at least one item kind is checked. For example, unchecking all
         ''' five item boxes disables it unless "Include child items" is still checked.
         ''' </summary>
-        Private Sub chkComponents_CheckedChanged(sender As Object, e As EventArgs) Handles chkComponents.CheckedChanged, chkCompAccessories.CheckedChanged, chkExternalPorts.CheckedChanged, chkSystemAccessories.CheckedChanged, ChkConnLines.CheckedChanged
+        Private Sub chkComponents_CheckedChanged(sender As Object, e As EventArgs) Handles chkComponents.CheckedChanged, chkCompAccessories.CheckedChanged, chkExternalPorts.CheckedChanged, chkSystemAccessories.CheckedChanged, ChkConnLines.CheckedChanged, chkSubSystems.CheckedChanged
             If chkComponents.Checked Or chkCompAccessories.Checked Or chkSystemAccessories.Checked Or chkExternalPorts.Checked Or ChkConnLines.Checked Or chkSubSystems.Checked Then
                 ButtSelectNext.Enabled = True
             Else
