@@ -90,6 +90,8 @@ Public Class HyDrawPropertyManager
             ObjectIntialized = True
 
 
+            RemoveHandler Application.DocumentManager.DocumentDestroyed, AddressOf CloseLibraryExplorerPalette
+            RemoveHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
             AddHandler Application.DocumentManager.DocumentDestroyed, AddressOf CloseLibraryExplorerPalette
             AddHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
         Catch ex As System.Exception
@@ -110,6 +112,7 @@ Public Class HyDrawPropertyManager
             End If
 
             If Application.DocumentManager.MdiActiveDocument Is Nothing = False Then
+                RemoveHandler Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf CommandEndedHandler
                 AddHandler Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf CommandEndedHandler
                 If ObjectIntialized = False Then
                     Dim objDoc As Document = Application.DocumentManager.MdiActiveDocument
