@@ -275,12 +275,17 @@ Partial Public Class PropertyManager
 
                 ' In reference-edit mode, the balloon type is read from the child entity and
                 ' passed explicitly to DrawBalloon, and the child entity is disposed
-                ' afterwards. Outside that mode, the overload without a type is used.
+                ' afterwards. Outside that mode, or when no child entity is read, the overload
+                ' without a type is used.
                 If (oSymbolProperty.IsRefEditMode(oDocument) = True) Then
                     Dim Etnt As Entity = oSymbolProperty.ReadChildDataUsingParentOrigin(oEnt, oDocument)
-                    Dim balloonType As Settings.EnumBalloonType = oSymbolProperty.GetBalloonType(Etnt.Id, False, False)
-                    oSymbolProperty.DrawBalloon(oEnt.Id, balloonType, False)
-                    Etnt.Dispose()
+                    If (Etnt IsNot Nothing) Then
+                        Dim balloonType As Settings.EnumBalloonType = oSymbolProperty.GetBalloonType(Etnt.Id, False, False)
+                        oSymbolProperty.DrawBalloon(oEnt.Id, balloonType, False)
+                        Etnt.Dispose()
+                    Else
+                        oSymbolProperty.DrawBalloon(oEnt.Id, False)
+                    End If
                 Else
                     oSymbolProperty.DrawBalloon(oEnt.Id, False)
                 End If
@@ -311,8 +316,11 @@ Partial Public Class PropertyManager
                 ' shown only for a non-empty value. The last-used ID is saved for every
                 ' envelope, even when the new value is empty.
                 If (oSymbolProperty.IsEnvelope(oEnt)) Then
+                    Dim Etnt As Entity = Nothing
                     If (oSymbolProperty.IsRefEditMode(oDocument) = True) Then
-                        Dim Etnt As Entity = oSymbolProperty.ReadChildDataUsingParentOrigin(oEnt, oDocument)
+                        Etnt = oSymbolProperty.ReadChildDataUsingParentOrigin(oEnt, oDocument)
+                    End If
+                    If (Etnt IsNot Nothing) Then
                         oSymbolProperty.UpdateEnvelopeDisplayTextNew(Etnt.ObjectId, e.PropertyChanged.InternalName, e.PropertyChanged.Value)
                         If (e.PropertyChanged.Value <> String.Empty) Then
                             oSymbolProperty.ShowHideEnvelopeDisplayText(Etnt, e.PropertyChanged, True)
