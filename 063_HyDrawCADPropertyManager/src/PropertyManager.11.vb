@@ -65,8 +65,8 @@ Partial Public Class PropertyManager
 
             Dim Label1 As String = e.ObjectChanged.Symbol.Label
 
-            ' If any step below throws, the rest is skipped with no message, including the screen
-            ' update and the tag refresh.
+            ' If any step below throws, the rest is skipped, including the screen update and the
+            ' tag refresh, and the error message is shown.
             Try
 
                 Dim entity As Autodesk.AutoCAD.DatabaseServices.Entity = GetEntityFromHandle(shapeid)
@@ -140,6 +140,7 @@ Partial Public Class PropertyManager
                 HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdateActiveHyDrawSystem(entity.ObjectId, oSymbolProperty, oConnectionProperty)
 
             Catch ex As Exception
+                MsgBox(ex.Message, vbExclamation, Caption)
             End Try
 
         End Using
@@ -214,6 +215,7 @@ Partial Public Class PropertyManager
                         oTrans.Commit()
                     Catch ex As Exception
                         oTrans.Abort()
+                        MsgBox(ex.Message, vbExclamation, Caption)
                     End Try
 
                 End Using
@@ -388,7 +390,7 @@ Partial Public Class PropertyManager
 
             ' Only model space is visited; entities in layouts keep their highlighting.
             For Each DwgEntityName In oBlockTblRec
-                Dim oEnt As Autodesk.AutoCAD.DatabaseServices.Entity = trans.GetObject(DwgEntityName, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
+                Dim oEnt As Autodesk.AutoCAD.DatabaseServices.Entity = trans.GetObject(DwgEntityName, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite, False, True)
                 oEnt.Unhighlight()
             Next
 
