@@ -366,8 +366,12 @@ Partial Public Class PropertyManager
                                 NewPortId = Nothing
                                 SelectedComp = HyDrawPropertyGrid.SelectedObjects(i)
                                 ChangePortType(SelectedComp, checkedstatus, NewPortId)
-                                NewPortIDcollection.Add(NewPortId)
-                                newobjects(i) = oHydrwSystem.GetItembyID(NewPortId.Handle.Value)
+                                If NewPortId.IsNull = False Then
+                                    NewPortIDcollection.Add(NewPortId)
+                                    newobjects(i) = oHydrwSystem.GetItembyID(NewPortId.Handle.Value)
+                                Else
+                                    newobjects(i) = SelectedComp
+                                End If
                             Next
                             ' The drawing selection is set to all new port IDs together so the
                             ' editor and the grid show the same objects.
