@@ -38,7 +38,7 @@ Partial Public Class PropertyManager
     <CommandMethod("SelectDocuments", CommandFlags.UsePickSet)>
     Public Sub FetchDocument()
 
-        ' Any exception in the flow is caught and dropped, so the command ends without a message.
+        ' Any exception in the flow is caught and its message shown before the command ends.
         Try
 
             oDocument = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -69,33 +69,39 @@ Partial Public Class PropertyManager
                 oTransactionManager = oDocument.TransactionManager
 
                 Dim acTrans As Transaction = oTransactionManager.StartTransaction
-                ' Opened only for reading, and the transaction is disposed rather than committed,
-                ' because the entity is only inspected here.
-                Dim oEntity As Entity = acTrans.GetObject(ids(0), OpenMode.ForRead)
+                Dim oEntity As Entity
+                Try
+                    ' Opened only for reading, and the transaction is disposed rather than committed,
+                    ' because the entity is only inspected here.
+                    oEntity = acTrans.GetObject(ids(0), OpenMode.ForRead)
 
-                ' Connector entities end the command at this point, after the transaction is
-                ' released.
-                If oSymbolProperty.IsHyDrawConnector(oEntity) Then
-                    acTrans.Dispose()
-                    Exit Sub
-                End If
-
-                If oComponent Is Nothing Then
-
-                    ' Ports and other symbols need different object types before ReadData fills
-                    ' them from the entity's stored data.
-                    If oSymbolProperty.IsPortSymbol(oEntity) Then
-                        oComponent = New Port
-                    Else
-                        oComponent = New Component
+                    ' Connector entities end the command at this point, after the transaction is
+                    ' released.
+                    If oSymbolProperty.IsHyDrawConnector(oEntity) Then
+                        acTrans.Dispose()
+                        Exit Sub
                     End If
 
+                    If oComponent Is Nothing Then
 
-                    oSymbolProperty.ReadData(ids(0), oComponent)
+                        ' Ports and other symbols need different object types before ReadData fills
+                        ' them from the entity's stored data.
+                        If oSymbolProperty.IsPortSymbol(oEntity) Then
+                            oComponent = New Port
+                        Else
+                            oComponent = New Component
+                        End If
 
-                End If
 
-                acTrans.Dispose()
+                        oSymbolProperty.ReadData(ids(0), oComponent)
+
+                    End If
+
+                    acTrans.Dispose()
+                Catch
+                    acTrans.Dispose()
+                    Throw
+                End Try
                 ' Set before the form is constructed, which is the same order SelectCavity needs,
                 ' since its constructor reads this shared field.
                 FLinkDocument.SetResourceManager(resManager)
@@ -129,7 +135,7 @@ Partial Public Class PropertyManager
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
