@@ -47,7 +47,9 @@ Partial Public Class PropertyManager
 
         AddHandler oDocsManager.DocumentToBeDeactivated, AddressOf oDocsManager_DocumentToBeDeactivated
 
-        AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf CommandEndedHandlerPropertyManager
+        If Not Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument Is Nothing Then
+            AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf CommandEndedHandlerPropertyManager
+        End If
 
         AddHandler HyDrawObjectsManager.ActiveHyDrawSystemUpdated, AddressOf ActiveHyDrawSystemUpdated
         AddHandler HyDrawObjectsManager.BlockEditingCommandEnded, AddressOf BlockEditingCommandEnded
@@ -162,8 +164,9 @@ Partial Public Class PropertyManager
                     HyDrawPropertyGridSystem.SelectedObject = oHydrwSystem
                     PopulateSelectionList(False)
                 Else
-                    ' No system is registered for this window, so the system grid is filled with
-                    ' whatever oHydrwSystem currently holds, and a status message shows meanwhile.
+                    ' No system is registered for this window, so the drawing's own system is made
+                    ' and read, and the system grid shows it, with a status message meanwhile.
+                    oHydrwSystem = HyDrawObjectsManager.ActiveHydrawSystem
                     Dim Ccmd As New HyDrawCAD_CommonFunction.CCommand
                     Ccmd.ShowStatusMessage(resManager.GetString("Updating") & " " & resManager.GetString("HyDrawPropertyManager"))
                     PopulatePropertyManager()
