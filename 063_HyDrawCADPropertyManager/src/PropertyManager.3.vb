@@ -126,8 +126,9 @@ Partial Public Class PropertyManager
             End If
             oTransaction.Commit()
         Catch ex As Exception
-            ' Any failure ends here with no message, and the grids keep whatever was assigned
-            ' before it.
+            ' Any failure ends here and its message is logged, and the grids keep whatever was
+            ' assigned before it.
+            HyDrawPropertyManager.Log("PM RefreshPropertyManager exception" & ex.Message.ToString)
             oTransaction.Abort()
         Finally
             oTransaction.Dispose()
