@@ -272,6 +272,7 @@ Partial Public Class PropertyManager
                 End If
 
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Critical, Caption)
             End Try
 
         End Using
@@ -280,8 +281,8 @@ Partial Public Class PropertyManager
 
     ''' <summary>
     ''' Rebuilds the component's accessory list in its current order and writes each accessory's
-    ''' displayed item ID back to the entity. Envelope IDs are written from the item ID alone, while
-    ''' other symbols get the assembly-ID prefix under the same rules as the delete handler.
+    ''' displayed item ID back to the entity. Envelope and other symbols get the assembly-ID prefix
+    ''' under the same rules as the delete handler.
     ''' </summary>
     Private Sub UpdateDeletedAccessories(ByVal oEntity As Entity, ByRef SelectedComponent As Object)
 
@@ -314,7 +315,11 @@ Partial Public Class PropertyManager
             SelectedComponent.Accessories.Add(oAccessories(i))
 
             If oSymbolProperty.IsEnvelope(oEntity) Then
-                oSymbolProperty.UpdateEnvelopeAccessoryID(oEntity.ObjectId, oAccessories(i).NameID, oAccessories(i).ItemID.Value, objsettingsutilty.DisplayTextSize, True, i)
+                If Assemblyid <> "" And oAccessories(i).ItemID.Value <> "" Then
+                    oSymbolProperty.UpdateEnvelopeAccessoryID(oEntity.ObjectId, oAccessories(i).NameID, Assemblyid & cMarkLabel & oAccessories(i).ItemID.Value, objsettingsutilty.DisplayTextSize, True, i)
+                Else
+                    oSymbolProperty.UpdateEnvelopeAccessoryID(oEntity.ObjectId, oAccessories(i).NameID, oAccessories(i).ItemID.Value, objsettingsutilty.DisplayTextSize, True, i)
+                End If
             Else
                 If Assemblyid <> "" And oAccessories(i).ItemID.Value <> "" Then
                     oSymbolProperty.UpdateAccessoryItemID(oEntity.Id, oAccessories(i).NameID, Assemblyid & cMarkLabel & oAccessories(i).ItemID.Value)
