@@ -76,8 +76,12 @@ Partial Public Class PropertyManager
                 Else
                     ' Derived numbering: each accessory ID is built from the selected component's
                     ' own item ID plus a separator and a number or letter suffix.
-                    Dim oHandlevalue As String = objComp.Symbol.ShapeID
-                    Dim oComponentEntity As Autodesk.AutoCAD.DatabaseServices.Entity = GetEntityFromHandle(oHandlevalue)
+                    Dim oHandlevalue As String = Nothing
+                    Dim oComponentEntity As Autodesk.AutoCAD.DatabaseServices.Entity = Nothing
+                    If objComp IsNot Nothing Then
+                        oHandlevalue = objComp.Symbol.ShapeID
+                        oComponentEntity = GetEntityFromHandle(oHandlevalue)
+                    End If
                     Dim sComponentID As String
                     Dim isNo1Exist As Boolean = False
                     ' Falls back to a fresh document running number when no component is selected.
@@ -102,8 +106,8 @@ Partial Public Class PropertyManager
                         If sComponentID.EndsWith(oSeparatorString & "1") Then
                             ' An ID that is only the separator and "1" is not cut down; it gets
                             ' "A" appended instead, and isNo1Exist stays False.
-                            If sComponentID.Length > 2 Then
-                                oStringToBeRemove = sComponentID.Remove(sComponentID.Length - 2)
+                            If sComponentID.Length > (oSeparatorString & "1").Length Then
+                                oStringToBeRemove = sComponentID.Remove(sComponentID.Length - (oSeparatorString & "1").Length)
                                 sComponentID = oStringToBeRemove
                                 isNo1Exist = True
                             Else
@@ -159,10 +163,10 @@ Partial Public Class PropertyManager
                                             If oPreviousID.Contains(oSeparatorString) Then
                                                 If oSettingsUtility.NamingStyle = Settings.EnumNamingStyle.BranchBased Then
                                                     ' Branch-based IDs split at the last separator, and
-                                                    ' the taken text includes the separator itself;
+                                                    ' all text after it is taken;
                                                     ' other styles take the two characters after the
                                                     ' first separator.
-                                                    Suffix = oPreviousID.Substring(oPreviousID.LastIndexOf(oSeparatorString))
+                                                    Suffix = oPreviousID.Substring(oPreviousID.LastIndexOf(oSeparatorString) + 1)
                                                 Else
                                                     Suffix = oPreviousID.Substring(oPreviousID.IndexOf(oSeparatorString) + 1, 2)
                                                 End If
