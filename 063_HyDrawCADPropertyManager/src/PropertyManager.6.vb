@@ -120,11 +120,11 @@ Partial Public Class PropertyManager
                         Dim dicModelPropName As New List(Of String)
 
                         ' The inner loop makes at most one useful pass, since both working
-                        ' branches leave it with Exit For. Its other effect is that when the
-                        ' component's model data is empty, the body never runs and nothing is
-                        ' merged.
+                        ' branches leave it with Exit For. Its upper bound is never below zero,
+                        ' so the body still runs once when the component's model data is
+                        ' empty.
                         For Each objpropSpec As HyDrawSystem.PropertySpec In Modeldata
-                            For idx As Integer = 0 To SelectedComp.modeldata.count - 1
+                            For idx As Integer = 0 To Math.Max(SelectedComp.modeldata.count - 1, 0)
                                 If SelectedComp.modeldata.PropertyExists(objpropSpec.InternalName) = False Then
 
 
@@ -454,6 +454,7 @@ Partial Public Class PropertyManager
                     ' before the lock is released.
                     Dim PortLibrary As New FetchPortFromLibrary(SelectedComp, HyDrawPropertyGrid, objsettingsutilty.DrawingUnit)
                     Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(PortLibrary)
+                    PortLibrary.Dispose()
                     PortLibrary = Nothing
 
                 ElseIf TypeOf SelectedComp Is Connection Then
