@@ -89,8 +89,8 @@ Partial Public Class PropertyManager
                     ' empty.
                     If oSymbolProperty.EnvelopeDisplayTextExist(oEntity.Id, e.AccessryChanged.NameID) Then
                         'its already added
-                        oSymbolProperty.ShowHideEnvelopeDisplayText(oEntity.Id, e.AccessryChanged.NameID, True)
                         If oSymbolProperty.IsRefEditMode(oDocument) Then
+                            oSymbolProperty.ShowHideEnvelopeDisplayText(tEntity.Id, e.AccessryChanged.NameID, True)
                             ' When updating, the prefix is dropped if the new item ID is empty, so
                             ' a cleared ID shows blank instead of just "A2.".
                             If AssemblyID <> "" And e.PropertyChanged.Value <> "" Then
@@ -99,6 +99,7 @@ Partial Public Class PropertyManager
                                 oSymbolProperty.UpdateEnvelopeDisplayTextNew(tEntity.Id, e.AccessryChanged.NameID, e.PropertyChanged.Value)
                             End If
                         Else
+                            oSymbolProperty.ShowHideEnvelopeDisplayText(oEntity.Id, e.AccessryChanged.NameID, True)
                             If AssemblyID <> "" And e.PropertyChanged.Value <> "" Then
                                 oSymbolProperty.UpdateEnvelopeDisplayText(oEntity.Id, e.AccessryChanged.NameID, AssemblyID + AsseblyIDSeparator + e.PropertyChanged.Value)
                             Else
