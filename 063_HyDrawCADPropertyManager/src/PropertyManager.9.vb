@@ -78,7 +78,7 @@ Partial Public Class PropertyManager
                         ' separator. For example, new "P3", accessory "1" and separator "-" give
                         ' "P3-1".
                         NewAccItemID = NewItemID + AccValue1 + NewAccItemID
-                    ElseIf ((OldValue <> NewAccItemID) = True And NewAccItemID.Contains(OldValue) = True) Then
+                    ElseIf ((OldValue <> NewAccItemID) = True And NewAccItemID.StartsWith(OldValue) = True) Then
                         NewAccItemID = NewAccItemID.Remove(0, OldAccItemIDCount)
                         NewAccItemID = NewItemID + NewAccItemID
                         ' This happens when the new component ID is empty: "" + "-2" leaves a
@@ -255,12 +255,12 @@ Partial Public Class PropertyManager
                     oConnectionProperty.UpdateDisplayText(oResEntity, e.PropertyChanged.InternalName, e.PropertyChanged.Value)
                 End If
 
-                ' If any step throws, the rest is skipped and the exception is discarded, but the
-                ' Using block still releases the document lock.
+                ' If any step throws, the rest is skipped and the exception is reported on the
+                ' command line, and the Using block still releases the document lock.
                 oDocument.Editor.UpdateScreen()
                 HyDrawCAD_ObjectsManager.HyDrawObjectsManager.UpdateActiveHyDrawSystem(oResEntity.ObjectId, oSymbolProperty, oConnectionProperty)
             Catch ex As Exception
-
+                oDocument.Editor.WriteMessage(vbLf & ex.Message)
             End Try
 
         End Using
