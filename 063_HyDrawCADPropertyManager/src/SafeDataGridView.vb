@@ -5,14 +5,20 @@ Namespace Global.HyDrawCAD_PropertyManager
 Public Class SafeDataGridView
     Inherits DataGridView
 
+    Private repaintRequested As Boolean
+
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
         Try
             ' The Catch takes every exception type, so no painting failure propagates out of
             ' OnPaint.
             MyBase.OnPaint(e)
+            repaintRequested = False
         Catch ex As Exception
-            ' Suppress drawing errors and request a repaint
-            Me.Invalidate()
+            ' Suppress drawing errors and request one repaint until a paint succeeds
+            If Not repaintRequested Then
+                repaintRequested = True
+                Me.Invalidate()
+            End If
         End Try
     End Sub
 End Class
