@@ -104,14 +104,14 @@ Public Class SelectCavity
                 cmbCategory.Items.Add(loc_dt.Rows(i)("Category"))
             Next
 
-            ' Holds once the "all" entry is in the list; if the query throws, the exception is
-            ' swallowed and no selection is made.
+            ' Holds once the "all" entry is in the list; if the query throws, the error is
+            ' reported and no selection is made.
             If cmbCategory.Items.Count > 0 Then
                 cmbCategory.SelectedItem = resManager.GetString("AllCategories")
             End If
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
 
     End Sub
