@@ -290,7 +290,7 @@ Friend Class Form1
                 End Try
             End If
         Else
-            sPathToPdfFile = My.Application.Info.DirectoryPath() + "\MDTools 965 X64\Help\MDTools 965 WhatsNew.pps"
+            sPathToPdfFile = My.Application.Info.DirectoryPath() + "\MDTools 985 X64\Help\MDTools 985 WhatsNew.pps"
             Result = ShellExecute(0, "open", sPathToPdfFile, "", "", 1)
         End If
 
