@@ -41,6 +41,7 @@ Public Class ERPInterfaceService
 
             client.Open()
         Catch ex As Exception
+            If client IsNot Nothing Then client.Abort()
 
             ExceptionOccured = True
             ProcessServiceException(ex)
@@ -59,9 +60,10 @@ Public Class ERPInterfaceService
         Try
 
             'Close communication with Web Server
-            If client.State = ServiceModel.CommunicationState.Opened _
-            Or client.State = ServiceModel.CommunicationState.Created _
-            Or client.State = ServiceModel.CommunicationState.Faulted Then
+            If client.State = ServiceModel.CommunicationState.Faulted Then
+                client.Abort()
+            ElseIf client.State = ServiceModel.CommunicationState.Opened _
+            Or client.State = ServiceModel.CommunicationState.Created Then
                 client.Close()
             End If
 
@@ -90,7 +92,7 @@ Public Class ERPInterfaceService
     End Function
 
     ''' <summary>
-    ''' Returns Nothing when the client cannot be opened.
+    ''' Returns Nothing when the client cannot be opened or the call fails.
     ''' </summary>
     Public Function GetPropertiesList() As HyDrawSystem.PropertySpec()
         Dim oProps As HyDrawSystem.PropertySpec()
@@ -98,21 +100,26 @@ Public Class ERPInterfaceService
         oProps = Nothing
 
         If OpenClient(oExceptionOccured) Then
-            Dim oPropList() As HyDrawCAD_ERPInterface.HyDrawERPInterfaceWebService.HyDrawERPInterfaceWebServiceERPProperty = client.GetPropertiesList()
-            Dim iTotalProps As Integer = oPropList.Count
+            Try
+                Dim oPropList() As HyDrawCAD_ERPInterface.HyDrawERPInterfaceWebService.HyDrawERPInterfaceWebServiceERPProperty = client.GetPropertiesList()
+                Dim iTotalProps As Integer = oPropList.Count
 
-            ' ReDim to Count - 1 sizes the array to exactly Count items. With zero properties this
-            ' gives an empty array, not Nothing.
-            ReDim oProps(iTotalProps - 1)
+                ' ReDim to Count - 1 sizes the array to exactly Count items. With zero properties this
+                ' gives an empty array, not Nothing.
+                ReDim oProps(iTotalProps - 1)
 
-            For ii As Integer = 0 To iTotalProps - 1
-                ' Fields are read directly from the generated type. Each pair becomes one
-                ' PropertySpec, kept in the service's order.
-                Dim sInternalName As String = oPropList(ii).internalNameField
-                Dim sDisplayName As String = oPropList(ii).displayNameField
+                For ii As Integer = 0 To iTotalProps - 1
+                    ' Fields are read directly from the generated type. Each pair becomes one
+                    ' PropertySpec, kept in the service's order.
+                    Dim sInternalName As String = oPropList(ii).internalNameField
+                    Dim sDisplayName As String = oPropList(ii).displayNameField
 
-                oProps(ii) = New HyDrawSystem.PropertySpec(sInternalName, sDisplayName)
-            Next
+                    oProps(ii) = New HyDrawSystem.PropertySpec(sInternalName, sDisplayName)
+                Next
+            Catch ex As Exception
+                oProps = Nothing
+                ProcessServiceException(ex)
+            End Try
 
             CloseClient()
         End If
@@ -244,10 +251,12 @@ Public Class ERPInterfaceService
                 End If
 
             Finally
-                ' A Faulted client is not closed here.
+                ' A Faulted client is aborted rather than closed here.
                 If client.State = ServiceModel.CommunicationState.Created _
                 Or client.State = ServiceModel.CommunicationState.Opened Then
                     client.Close()
+                ElseIf client.State = ServiceModel.CommunicationState.Faulted Then
+                    client.Abort()
                 End If
 
             End Try
