@@ -219,16 +219,18 @@ Public Class FetchFromERP
                 For Each mvarPort As HyDrawSystem.Port In mvarHyDrawSystem.Ports
                     If mvarPort.Accessories.Count > 0 Then
                         For Each mvarAccessory As HyDrawSystem.Accessory In mvarPort.Accessories
-                            Dim ModelCode As String = mvarAccessory.ModelData.Item(SearchKeyPropName).Value
-                            If ModelCode.Trim <> String.Empty Then
-                                If Not colItems.Contains(ModelCode) Then
-                                    Application.DoEvents()
-                                    Application.DoEvents()
-                                    Dim dgvRow As Integer = dgvModelERPData.Rows.Add()
-                                    dgvModelERPData.Rows(dgvRow).Cells(0).Value = ModelCode
-                                    dgvModelERPData.Rows(dgvRow).Cells(0).Tag = ModelCode
+                            If mvarAccessory.ModelData.PropertyExists(SearchKeyPropName) Then
+                                Dim ModelCode As String = mvarAccessory.ModelData.Item(SearchKeyPropName).Value
+                                If ModelCode.Trim <> String.Empty Then
+                                    If Not colItems.Contains(ModelCode) Then
+                                        Application.DoEvents()
+                                        Application.DoEvents()
+                                        Dim dgvRow As Integer = dgvModelERPData.Rows.Add()
+                                        dgvModelERPData.Rows(dgvRow).Cells(0).Value = ModelCode
+                                        dgvModelERPData.Rows(dgvRow).Cells(0).Tag = ModelCode
 
-                                    colItems.Add(ModelCode, ModelCode)
+                                        colItems.Add(ModelCode, ModelCode)
+                                    End If
                                 End If
                             End If
                         Next
@@ -681,21 +683,25 @@ Public Class FetchFromERP
         Dim strPath As String = GetXMLPath(oUtility.ERPPath)
 
         Dim sr As StreamReader = New StreamReader(strPath, System.Text.Encoding.UTF8)
+        Dim xr As System.Xml.XmlReader = Nothing
+        Try
 
-        Dim xmlSettings As New System.Xml.XmlReaderSettings()
-        ' A DOCTYPE in the file makes the read throw, and with no resolver no external resource is
-        ' loaded during parsing.
-        xmlSettings.DtdProcessing = System.Xml.DtdProcessing.Prohibit
-        xmlSettings.XmlResolver = Nothing
-        Dim xr As System.Xml.XmlReader = System.Xml.XmlReader.Create(sr, xmlSettings)
+            Dim xmlSettings As New System.Xml.XmlReaderSettings()
+            ' A DOCTYPE in the file makes the read throw, and with no resolver no external resource is
+            ' loaded during parsing.
+            xmlSettings.DtdProcessing = System.Xml.DtdProcessing.Prohibit
+            xmlSettings.XmlResolver = Nothing
+            xr = System.Xml.XmlReader.Create(sr, xmlSettings)
 
-        Dim oList As ERPPropertiesList = DirectCast(xs.Deserialize(xr), ERPPropertiesList)
+            Dim oList As ERPPropertiesList = DirectCast(xs.Deserialize(xr), ERPPropertiesList)
 
-        xr.Close()
-        sr.Close()
-        xs = Nothing
+            xs = Nothing
 
-        Return oList
+            Return oList
+        Finally
+            If xr IsNot Nothing Then xr.Close()
+            sr.Close()
+        End Try
 
     End Function
 
@@ -811,7 +817,7 @@ Public Class FetchFromERP
                     End If
 
                     ' Update components Accessories also
-                    If IncludeComponentAccessories Then
+                    If IncludeComponentAccessories Or IncludeChildAcc Then
                         If mvarComponent.Accessories.Count > 0 Then
                             For Each mvarAccessory As HyDrawSystem.Accessory In mvarComponent.Accessories
                                 If mvarAccessory.ModelData.PropertyExists(SearchKeyPropName) Then
@@ -1376,7 +1382,7 @@ Public Class FetchFromERP
 
             ' Select * returns every sheet column; the caller then drops those that are not
             ' configured.
-            strQuery = "Select * from [" & PropList.DataSheetName & "$] where " & ModelCodeORPartNumberColumn & " like '" & Replace(ShortenCode, "'", "''") & "'"
+            strQuery = "Select * from [" & PropList.DataSheetName & "$] where [" & ModelCodeORPartNumberColumn & "] like '" & Replace(ShortenCode, "'", "''") & "'"
 
             If strQuery IsNot Nothing Then
                 dt = GetERPInterfaceData.ReadExcel(strQuery)
@@ -1390,7 +1396,7 @@ Public Class FetchFromERP
                     ShortenCode = ShortenCode.Remove(i - 1, 1)
 
                     If ShortenCode <> "" Then
-                        strQuery = "Select * from [" & PropList.DataSheetName & "$] where " & ModelCodeORPartNumberColumn & " like '" & Replace(ShortenCode, "'", "''") & "%'"
+                        strQuery = "Select * from [" & PropList.DataSheetName & "$] where [" & ModelCodeORPartNumberColumn & "] like '" & Replace(ShortenCode, "'", "''") & "%'"
 
                         If strQuery IsNot Nothing Then
                             dt = GetERPInterfaceData.ReadExcel(strQuery)
