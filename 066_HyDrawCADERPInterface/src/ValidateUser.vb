@@ -19,7 +19,7 @@ Public Class ValidateUser
         ' A non-empty saved password fills the box and ticks the checkbox, so the next Login click
         ' saves it again.
         If My.Settings.Password <> String.Empty Then
-            Me.txtPassword.Text = My.Settings.Password
+            Me.txtPassword.Text = UnprotectPassword(My.Settings.Password)
             Me.chkRememeber.Checked = True
         Else
             Me.chkRememeber.Checked = False
@@ -60,7 +60,7 @@ Public Class ValidateUser
         ' The remember choice is written to user settings after every attempt, whether or not
         ' validation succeeded; unticking clears any stored password.
         If Me.chkRememeber.Checked Then
-            My.Settings.Password = Me.txtPassword.Text
+            My.Settings.Password = ProtectPassword(Me.txtPassword.Text)
         Else
             My.Settings.Password = String.Empty
         End If
@@ -93,4 +93,21 @@ Public Class ValidateUser
     Private Sub ValidateUser_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         HyDrawCAD2024_Utility.CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
+
+    Private Shared Function ProtectPassword(ByVal plain As String) As String
+        If String.IsNullOrEmpty(plain) Then Return String.Empty
+        Dim data As Byte() = System.Text.Encoding.UTF8.GetBytes(plain)
+        Return Convert.ToBase64String(System.Security.Cryptography.ProtectedData.Protect(data, Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
+    End Function
+
+    Private Shared Function UnprotectPassword(ByVal stored As String) As String
+        Try
+            Dim data As Byte() = System.Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(stored), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser)
+            Return System.Text.Encoding.UTF8.GetString(data)
+        Catch ex As FormatException
+            Return stored
+        Catch ex As System.Security.Cryptography.CryptographicException
+            Return stored
+        End Try
+    End Function
 End Class
