@@ -376,6 +376,7 @@ Public Class clsERPInterface
             ' Only AutoCAD runtime exceptions are caught here; the abort discards every change
             ' made in this method.
             oTransaction.Abort()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, HyDrawMsgCaption)
         Finally
             acLckDoc.Dispose()
             oTransaction.Dispose()
