@@ -304,6 +304,7 @@ Partial Public Class ComponentData
                         Next
                     End If
                 End If
+                Return True
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return False
