@@ -237,6 +237,8 @@ Partial Public Class ComponentData
                             ' compData. No leaves the method.
                             If MsgBox(oResManager.GetString("ModelProperty") & " " & NewProps & " " & oResManager.GetString("IsNotAvailableForComponentType") & " " & objSelectCompType.SelectedItem & "." & Environment.NewLine & oResManager.GetString("DoYouWantToContinue"), MsgBoxStyle.YesNo, msgCaption) = MsgBoxResult.Yes Then
                             Else
+                                objSelectCompType.Dispose()
+                                objData.Dispose()
                                 Exit Sub
 
                             End If
@@ -244,6 +246,8 @@ Partial Public Class ComponentData
                             If MsgBox(oResManager.GetString("ModelProperties") & " " & NewProps & " " & oResManager.GetString("IsNotAvailableForComponentType") & " " & objSelectCompType.SelectedItem & "." & Environment.NewLine & oResManager.GetString("DoYouWantToContinue"), MsgBoxStyle.YesNo, msgCaption) = MsgBoxResult.Yes Then
 
                             Else
+                                objSelectCompType.Dispose()
+                                objData.Dispose()
                                 Exit Sub
 
                             End If
@@ -254,10 +258,14 @@ Partial Public Class ComponentData
 
                 Else
                     ' Cancelling the type dialog ends the save without writing anything.
+                    objSelectCompType.Dispose()
+                    objData.Dispose()
                     Exit Sub
                 End If
+                objSelectCompType.Dispose()
                 objSelectCompType = Nothing
             Else
+                objData.Dispose()
                 Exit Sub
 
             End If
@@ -383,6 +391,8 @@ Partial Public Class ComponentData
                             If NAvailable = 1 Then
                                 If MsgBox(oResManager.GetString("ModelProperty") & " " & NewProps & " " & oResManager.GetString("IsNotAvailableForComponentType") & " " & objSelectCompType.SelectedItem & "." & Environment.NewLine & oResManager.GetString("DoYouWantToContinue"), MsgBoxStyle.YesNo, msgCaption) = MsgBoxResult.Yes Then
                                 Else
+                                    objSelectCompType.Dispose()
+                                    returnClientHyDraw32BitDataService.CloseConnection_HyDrawGenData()
                                     Exit Sub
 
                                 End If
@@ -390,6 +400,8 @@ Partial Public Class ComponentData
                                 If MsgBox(oResManager.GetString("ModelProperties") & " " & NewProps & " " & oResManager.GetString("IsNotAvailableForComponentType") & " " & objSelectCompType.SelectedItem & "." & Environment.NewLine & oResManager.GetString("DoYouWantToContinue"), MsgBoxStyle.YesNo, msgCaption) = MsgBoxResult.Yes Then
 
                                 Else
+                                    objSelectCompType.Dispose()
+                                    returnClientHyDraw32BitDataService.CloseConnection_HyDrawGenData()
                                     Exit Sub
 
                                 End If
@@ -400,10 +412,14 @@ Partial Public Class ComponentData
 
                     Else
                         ' Cancelling the type dialog ends the save before anything is written.
+                        objSelectCompType.Dispose()
+                        returnClientHyDraw32BitDataService.CloseConnection_HyDrawGenData()
                         Exit Sub
                     End If
+                    objSelectCompType.Dispose()
                     objSelectCompType = Nothing
                 Else
+                    returnClientHyDraw32BitDataService.CloseConnection_HyDrawGenData()
                     Exit Sub
 
                 End If
@@ -439,7 +455,7 @@ Partial Public Class ComponentData
             ' Closes the connection opened on entry, after the symbol link has been written.
             returnClientHyDraw32BitDataService.CloseConnection_HyDrawGenData()
         Catch ex As Exception
-
+            MsgBox(oResManager.GetString("Error") & ex.Message)
         End Try
 
     End Sub
