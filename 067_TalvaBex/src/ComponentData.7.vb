@@ -151,13 +151,13 @@ Partial Public Class ComponentData
     End Function
 
     ''' <summary>
-    ''' Looks up a design property's internal name from its ID. The remote call hands the ID to
-    ''' the service method of the same name as the display-name overload uses.
+    ''' Looks up a design property's internal name from its ID. The remote path first gets the
+    ''' display name for the ID, then uses the same service method as the display-name overload.
     ''' </summary>
     Public Function GetDesignPropertyInternalName(ByVal PropID As Integer) As String
         If UseWCFService() Then
             Try
-                Return returnClientHyDraw32BitDataService.GetDesignPropertyInternalName_displayName(PropID)
+                Return returnClientHyDraw32BitDataService.GetDesignPropertyInternalName_displayName(returnClientHyDraw32BitDataService.GetDesignPropertyDisplayName(PropID))
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return Nothing
