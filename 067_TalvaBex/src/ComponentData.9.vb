@@ -249,15 +249,15 @@ Partial Public Class ComponentData
     End Function
 
     ''' <summary>
-    ''' On the local path this calls the data manager's GetLinkedAccessory, while the service path
-    ''' calls GetLinkedAccessoryofSameComponentType.
+    ''' On the local path this calls the data manager's GetLinkedAccessory, and the service path
+    ''' calls the service's GetLinkedAccessory.
     ''' </summary>
     Public Function GetLinkedAccessory(ByVal modelCodeID As Integer) As DataTable
         Dim dtTable As New DataTable
 
         If UseWCFService() Then
             Try
-                dtTable = returnClientHyDraw32BitDataService.GetLinkedAccessoryofSameComponentType(modelCodeID)
+                dtTable = returnClientHyDraw32BitDataService.GetLinkedAccessory(modelCodeID)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return Nothing
