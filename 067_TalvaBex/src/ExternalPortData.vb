@@ -336,7 +336,7 @@ Public Class ExternalPortData
                     Next
                     ' The result is late-bound Object and compared with True, so it must convert
                     ' to Boolean.
-                    Dim Result As Object = clientHyDraw32BitDataService.IsPortExists(PortSize)
+                    Dim Result As Object = Me.returnClientHyDraw32BitDataService.IsPortExists(PortSize)
                     If Result = True Then
                         ' The user decides whether to overwrite. Yes updates the existing entry;
                         ' No exits and returns False with nothing written.
