@@ -210,6 +210,7 @@ Public Class FAccessory
         If SearchCriteriaSettings Is Nothing Then
             SearchCriteriaSettings = New SearchCriteria
             ReadSearchCriteriaXmlFile(SearchCriteriaSettings)
+            If SearchCriteriaSettings Is Nothing Then SearchCriteriaSettings = New SearchCriteria
         End If
     End Sub
     ''' <summary>
@@ -228,10 +229,11 @@ Public Class FAccessory
             If File.Exists(xmlFile) Then
                 Dim reader As StreamReader = Nothing
                 reader = New StreamReader(xmlFile)
-
-                SearchCriteriaSettings = CType(serializer.Deserialize(reader), SearchCriteria)
-
-                reader.Close()
+                Try
+                    SearchCriteriaSettings = CType(serializer.Deserialize(reader), SearchCriteria)
+                Finally
+                    reader.Close()
+                End Try
             Else
                 SearchCriteriaSettings = Nothing
             End If
@@ -300,7 +302,7 @@ Public Class FAccessory
                     Dim oPropSpec As PropertySpec = oModelData.Item(i)
                     ' Substring test against the comma list, so identifying properties such as
                     ' ModelCode or Description never get a search control.
-                    If Not "ModelCode,BaseModel,Manufaturer,PartNumber,Description".Contains(oPropSpec.InternalName) Then
+                    If Not "ModelCode,BaseModel,Manufacturer,PartNumber,Description".Contains(oPropSpec.InternalName) Then
                         If SearchCriteriaSettings.IsContains(oPropSpec.InternalName) Then
                             ' Index advances only when a control pair was actually added, which
                             ' keeps the generated names consecutive from 2.
@@ -1253,7 +1255,7 @@ Public Class FAccessory
         For index As Integer = 0 To accessoriesData.Count - 1
             Dim accessoryData As Accessory = accessoriesData(index)
             Dim isModelCodeAddedAlready As Boolean = False
-            For count As Integer = 0 To DGVSelected.Rows.Count
+            For count As Integer = 0 To DGVSelected.Rows.Count - 1
                 If DGVSelected.Rows(count).Cells("ModelCode").Value = accessoryData.ModelData.Item("ModelCode").Value Then
                     DGVSelected.Rows(count).Cells("Quantity").Value += 1
                     isModelCodeAddedAlready = True
@@ -1264,8 +1266,8 @@ Public Class FAccessory
             If isModelCodeAddedAlready = False Then
                 Dim DGVRow As New DataGridViewRow
                 DGVRow.Cells("ModelCode").Value = accessoryData.ModelData.Item("ModelCode").Value
-                DGVRow.Cells("ModelCode").Value = accessoryData.ModelData.Item("Manufacturer").Value
-                DGVRow.Cells("ModelCode").Value = accessoryData.ModelData.Item("Description").Value
+                DGVRow.Cells("Manufacturer").Value = accessoryData.ModelData.Item("Manufacturer").Value
+                DGVRow.Cells("Description").Value = accessoryData.ModelData.Item("Description").Value
                 DGVRow.Cells("Quantity").Value = 1
                 DGVRow.Tag = accessoryData.ComponentType
                 DGVSelected.Rows.Add(DGVRow)
@@ -1433,62 +1435,63 @@ Public Class FAccessory
     ''' </summary>
     Public Function SelectComponent(ByRef Accesories As Accessories, Optional ByVal oModelCode As String = "", Optional ByVal applicationType As String = "", Optional ByVal UnitType As Utilities.EnumUnitType = Nothing, Optional ByRef NewAccessories As Accessories = Nothing, Optional ByVal OEMName As String = "") As Boolean
 
-        Dim FAcc As New FAccessory
-        FAcc.drawingCalled = True
-        Dim oData As New HyDrawGenData
-        FAcc.appID = oData.GetApplicationID(applicationType)
-        FAcc.CurrentDwgUnitType = UnitType
-        FAcc.dataComponent = New ComponentData
-        FAcc.strApplication = applicationType
-        oData.Dispose()
-        FAcc.oldAccessories = Accesories
-        oData = Nothing
+        Using FAcc As New FAccessory
+            FAcc.drawingCalled = True
+            Dim oData As New HyDrawGenData
+            FAcc.appID = oData.GetApplicationID(applicationType)
+            FAcc.CurrentDwgUnitType = UnitType
+            FAcc.dataComponent = New ComponentData
+            FAcc.strApplication = applicationType
+            oData.Dispose()
+            FAcc.oldAccessories = Accesories
+            oData = Nothing
 
-        If OEMName IsNot "" Then
-            FAcc.OEMName = OEMName
-            ' Saving OEMCertified makes the new dialog's Load select the OEM library.
-            My.Settings.OEMCertified = True
-            My.Settings.Save()
-            rbLocalComponentData.Checked = False
+            If OEMName IsNot "" Then
+                FAcc.OEMName = OEMName
+                ' Saving OEMCertified makes the new dialog's Load select the OEM library.
+                My.Settings.OEMCertified = True
+                My.Settings.Save()
+                FAcc.rbLocalComponentData.Checked = False
 
-        End If
-        FAcc.modelCodeSel = oModelCode
-        FAcc.isLinkedAccessory = CheckLinkedAccessories(oModelCode, FAcc.dataComponent, FAcc.oAccessoryTable)
-        Autodesk.AutoCAD.Internal.Utils.EnableFloatingWindows(True)
-        If Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.Handle, FAcc) = Windows.Forms.DialogResult.OK Then
-            Autodesk.AutoCAD.Internal.Utils.EnableFloatingWindows(True)
-            If Not FAcc.oDeletedAccessory Is Nothing Then
-
-                'Remove all the accessory which have been deleted by the user from the currently displayed list. 
-                'In order to do this compare the list of Deleted Accessories with ModelCodes of Accessories in the Accessories List.
-                'netry does not matter but quantity matters
-                For i As Integer = Accesories.Count - 1 To 0 Step -1
-                    ' Iterates from the end so that removing an item does not skip the next one;
-                    ' every accessory whose model code is a key of the deleted collection is
-                    ' removed, whatever its quantity.
-                    If FAcc.oDeletedAccessory.Contains(Accesories(i).ModelData.Item("ModelCode").Value.ToString) Then
-                        Accesories.RemoveItem(Accesories(i))
-                    End If
-                Next
             End If
-            Dim index As Integer = 0
+            FAcc.modelCodeSel = oModelCode
+            FAcc.isLinkedAccessory = CheckLinkedAccessories(oModelCode, FAcc.dataComponent, FAcc.oAccessoryTable)
+            Autodesk.AutoCAD.Internal.Utils.EnableFloatingWindows(True)
+            If Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.Handle, FAcc) = Windows.Forms.DialogResult.OK Then
+                Autodesk.AutoCAD.Internal.Utils.EnableFloatingWindows(True)
+                If Not FAcc.oDeletedAccessory Is Nothing Then
 
-            For Each newAccessory As Accessory In FAcc.accessoriesData
+                    'Remove all the accessory which have been deleted by the user from the currently displayed list. 
+                    'In order to do this compare the list of Deleted Accessories with ModelCodes of Accessories in the Accessories List.
+                    'netry does not matter but quantity matters
+                    For i As Integer = Accesories.Count - 1 To 0 Step -1
+                        ' Iterates from the end so that removing an item does not skip the next one;
+                        ' every accessory whose model code is a key of the deleted collection is
+                        ' removed, whatever its quantity.
+                        If FAcc.oDeletedAccessory.Contains(Accesories(i).ModelData.Item("ModelCode").Value.ToString) Then
+                            Accesories.RemoveItem(Accesories(i))
+                        End If
+                    Next
+                End If
+                Dim index As Integer = 0
 
-                ' IDs continue from the current count: with three accessories left, two new ones
-                ' become AccessoryID3 and AccessoryID4.
-                newAccessory.NameID = "AccessoryID" & Accesories.Count
-                Accesories.Add(newAccessory, False)
-                index += 1
-            Next
-            FAcc.oNewAccessory = FAcc.accessoriesData
-            NewAccessories = FAcc.accessoriesData
-            ' Copied to this instance so that GetDeletedAccessories on the caller returns it.
-            Me.oDeletedAccessory = FAcc.oDeletedAccessory
-            Return True
-        Else
-            Return False
-        End If
+                For Each newAccessory As Accessory In FAcc.accessoriesData
+
+                    ' IDs continue from the current count: with three accessories left, two new ones
+                    ' become AccessoryID3 and AccessoryID4.
+                    newAccessory.NameID = "AccessoryID" & Accesories.Count
+                    Accesories.Add(newAccessory, False)
+                    index += 1
+                Next
+                FAcc.oNewAccessory = FAcc.accessoriesData
+                NewAccessories = FAcc.accessoriesData
+                ' Copied to this instance so that GetDeletedAccessories on the caller returns it.
+                Me.oDeletedAccessory = FAcc.oDeletedAccessory
+                Return True
+            Else
+                Return False
+            End If
+        End Using
     End Function
 
     Private Sub ButtSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtSearch.Click
@@ -1499,7 +1502,7 @@ Public Class FAccessory
     ''' Collects the criteria from the dynamic controls, stopping on invalid numeric input, then
     ''' queries the active library and shows the results. The local path converts the entered values
     ''' to stored units before the query and converts the results back to drawing units afterwards;
-    ''' exceptions are swallowed, leaving the previous results in place.
+    ''' an exception shows its message and clears the previous results.
     ''' </summary>
     Private Sub SerachResult()
         Dim searchModelCode As String = String.Empty
@@ -1557,7 +1560,8 @@ Public Class FAccessory
 
             PopulateCompList(tempTable)
         Catch ex As Exception
-
+            DGVAll.Columns.Clear()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         End Try
     End Sub
     ''' <summary>
@@ -2216,6 +2220,8 @@ Public Class FAccessory
                         If Not LinkFilesOEM Is Nothing AndAlso LinkFilesOEM.Count > 0 Then
                             ModelProp = LinkFilesOEM.Keys(0)
                             OEMLinkedData = LinkFilesOEM.Values(0).Item1
+                        Else
+                            Continue For
                         End If
                     Else
                         ModelProp = dataComponent.GetModelProperties(accModelCode, CurrentDwgUnitType)
@@ -2322,6 +2328,10 @@ Public Class FAccessory
     ''' used, because both coordinates are overwritten.
     ''' </summary>
     Private Sub show_checkBox(InitialValue As Boolean)
+        If Me.IncludedCheckBox IsNot Nothing Then
+            DGVLinked.Controls.Remove(Me.IncludedCheckBox)
+            Me.IncludedCheckBox.Dispose()
+        End If
         Me.IncludedCheckBox = New CheckBox
         Dim rect As Rectangle = DGVLinked.GetCellDisplayRectangle(0, -1, True)
 
@@ -2606,6 +2616,7 @@ Public Class FAccessory
 
             System.Windows.Forms.Application.DoEvents()
 
+            If dataComponent IsNot Nothing Then dataComponent.Dispose()
             dataComponent = New ComponentData()
             isLinkedAccessory = CheckLinkedAccessories(modelCodeSel, dataComponent, oAccessoryTable)
 
