@@ -443,7 +443,7 @@ Public Class FComponentSelect
                 ' AddedProperty starts at 1 and is raised after each success. Three added
                 ' properties leave it at 4 and the count at 3.
                 PopulatedPropertyCount = AddedProperty - 1
-                If AddedProperty = 0 Then
+                If PopulatedPropertyCount = 0 Then
                     PanelFirstSearchProperty.Visible = False
                 Else
                     PanelFirstSearchProperty.Visible = True
@@ -1301,15 +1301,14 @@ Public Class FComponentSelect
                     DGVModelProperties.Rows(iRow).Cells(0).Value = My.Resources.Catalog_Alternate
                     DGVModelProperties.Rows(iRow).Cells(0).Tag = tempTable.Rows(iRow).Item("DataSheet").ToString
 
-                    ' ModelCode values must be unique within a result. A repeated code makes Add
-                    ' throw, and the catch below then ends both loops, leaving the remaining icons
-                    ' and Yes/No texts unset.
-                    oDict.Add(tempTable.Rows(iRow).Item("ModelCode").ToString, tempTable.Rows(iRow).Item("DataSheet").ToString)
+                    ' A repeated ModelCode overwrites the earlier entry, so the loops go on for
+                    ' every row.
+                    oDict(tempTable.Rows(iRow).Item("ModelCode").ToString) = tempTable.Rows(iRow).Item("DataSheet").ToString
                 Else
                     'No data sheet link
                     DGVModelProperties.Rows(iRow).Cells(0).Value = My.Resources.Catalog
                     DGVModelProperties.Rows(iRow).Cells(0).Tag = String.Empty
-                    oDict.Add(tempTable.Rows(iRow).Item("ModelCode").ToString, String.Empty)
+                    oDict(tempTable.Rows(iRow).Item("ModelCode").ToString) = String.Empty
                 End If
 
             Next
@@ -1323,9 +1322,11 @@ Public Class FComponentSelect
 
                     DGVModelProperties.Columns(iCol + 1).ValueType = Type.GetType("System.String")
                     For iRow = 0 To tempTable.Rows.Count - 1
-                        ' Boolean columns are shown as the text Yes or No. An empty cell cannot
-                        ' pass CBool and throws into the catch below.
-                        If CBool(tempTable.Rows(iRow).Item(iCol).ToString.Trim) Then
+                        ' Boolean columns are shown as the text Yes or No. An empty cell is left
+                        ' empty.
+                        Dim cellText As String = tempTable.Rows(iRow).Item(iCol).ToString.Trim
+                        If cellText = "" Then
+                        ElseIf CBool(cellText) Then
                             DGVModelProperties.Rows(iRow).Cells(iCol + 1).Value = "Yes"
                         Else
                             DGVModelProperties.Rows(iRow).Cells(iCol + 1).Value = "No"
@@ -1640,14 +1641,14 @@ Public Class FComponentSelect
             ButtSearch.Enabled = False
             System.Windows.Forms.Application.DoEvents()
 
-            ' Any exception from the search is swallowed by the empty catch below. The status
+            ' Any exception from the search is shown to the user by the catch below. The status
             ' label, the Search button and the cursor are then restored in every case that reaches
             ' the end of the method.
             ShowSearchResults()
             System.Windows.Forms.Application.DoEvents()
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         End Try
         StatusLbl.Visible = False
         ButtSearch.Enabled = True
@@ -1757,7 +1758,7 @@ Public Class FComponentSelect
         DataSheet = ocomponentselect.SelectModelDataSheet
         OnLineData = ocomponentselect.rbVESTOnlineData.Checked
 
-        If RbtOEM.Visible Then
+        If ocomponentselect.OEMName IsNot "" Then
             isOEMData = ocomponentselect.RbtOEM.Checked
         End If
 
@@ -1769,7 +1770,9 @@ Public Class FComponentSelect
             End If
         End If
 
-        Return ocomponentselect.oCompdata
+        Dim selectedData As HyDrawSystem.ModelData = ocomponentselect.oCompdata
+        ocomponentselect.Dispose()
+        Return selectedData
     End Function
 
     ''' <summary>
