@@ -9,7 +9,8 @@ Public Class SafeDataGridView
         Try
             MyBase.OnPaint(e)
         Catch ex As Exception
-            Invalidate() ' Triggers a repaint
+            e.Graphics.Clear(BackgroundColor)
+            TextRenderer.DrawText(e.Graphics, ex.Message, Font, ClientRectangle, ForeColor)
         End Try
     End Sub
 End Class
