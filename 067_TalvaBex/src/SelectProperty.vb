@@ -26,12 +26,13 @@ Public Class SelectProperty
     ''' leaves OK disabled, so only -1 is possible.
     ''' </summary>
     Public Function ShowSelectProperty(ByVal Properties() As String) As Integer
-        Dim propertyForm As New SelectProperty()
-        propertyForm.ListBox1.Items.AddRange(Properties)
-        Dim res As DialogResult = propertyForm.ShowDialog()
-        If (res = Windows.Forms.DialogResult.OK) Then
-            Return propertyForm.ListBox1.SelectedIndex
-        End If
+        Using propertyForm As New SelectProperty()
+            propertyForm.ListBox1.Items.AddRange(Properties)
+            Dim res As DialogResult = propertyForm.ShowDialog()
+            If (res = Windows.Forms.DialogResult.OK) Then
+                Return propertyForm.ListBox1.SelectedIndex
+            End If
+        End Using
         Return -1
     End Function
 
