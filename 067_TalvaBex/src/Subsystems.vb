@@ -1006,7 +1006,7 @@ Public Class Subsystems
     Public Function IsCategoryUsed(ByVal CategoryName As String) As Boolean
         If UseWCFService() Then
             Try
-                Return returnClientHyDraw32BitDataService.IsCategoryExist(CategoryName)
+                Return returnClientHyDraw32BitDataService.IsCategoryUsed(CategoryName)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return String.Empty
@@ -1026,7 +1026,7 @@ Public Class Subsystems
                 Return returnClientHyDraw32BitDataService.GetPropertyUnitCategoryID(InternalName)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
-                Return String.Empty
+                Return 0
             End Try
         Else
             Return oSubsystemsData.GetPropertyUnitCategoryID(InternalName)
@@ -1380,6 +1380,7 @@ Public Class Subsystems
                                 strPrimaryUnit = lunitCategory.UnitCategory(property1.UnitCategory).PrimaryUnitMetric
                                 strSecUnit = lunitCategory.UnitCategory(property1.UnitCategory).AlternateUnitMetric
                             End If
+                            primUnitname = String.Empty
                             Try
 
                                 ' primUnitname is assigned before the alternate lookup, so a
