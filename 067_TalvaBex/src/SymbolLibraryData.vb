@@ -123,10 +123,12 @@ Public Class SymbolLibraryData
 
                         Finally
                             ' Close is called only in the Created or Opened state. A Faulted
-                            ' or already Closed channel is left alone here.
+                            ' channel is aborted, and an already Closed one is left alone here.
                             If (clientHyDraw32BitDataService.State = ServiceModel.CommunicationState.Created) Or (clientHyDraw32BitDataService.State = ServiceModel.CommunicationState.Opened) Then
 
                                 clientHyDraw32BitDataService.Close()
+                            ElseIf clientHyDraw32BitDataService.State = ServiceModel.CommunicationState.Faulted Then
+                                clientHyDraw32BitDataService.Abort()
                             End If
                         End Try
 
@@ -192,6 +194,12 @@ Public Class SymbolLibraryData
         ' Rebuild path: reached when the client was Nothing, Faulted, Closed or in any other
         ' state, or after an exception above. A new client is opened and the library is
         ' registered again with the stored path and DataPath.
+        If clientHyDraw32BitDataService IsNot Nothing Then
+            Try
+                clientHyDraw32BitDataService.Abort()
+            Catch ex As Exception
+            End Try
+        End If
         clientHyDraw32BitDataService = Nothing
         clientHyDraw32BitDataService = New Object
         Try
