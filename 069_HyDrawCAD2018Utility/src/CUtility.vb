@@ -401,7 +401,7 @@ Public Class CUtility
     End Property
     Public ReadOnly Property PI() As String
         Get
-            Return 3.14285714285714
+            Return Math.PI
         End Get
     End Property
     Public Property UseMDToolsData() As Boolean
@@ -744,13 +744,15 @@ Public Class CUtility
         Dim Serializer As XmlSerializer = New XmlSerializer(GetType(Settings))
         Dim SettingsFile As String = ObjectUtility.SettingsFile
 
+        Dim SR As StreamReader = Nothing
         Try
-            Dim SR As StreamReader = New StreamReader((SettingsFile))
+            SR = New StreamReader((SettingsFile))
             XMLSetting = CType(Serializer.Deserialize(SR), Settings)
             SR.Close()
             SR = Nothing
             Serializer = Nothing
         Catch
+            If SR IsNot Nothing Then SR.Close()
             XMLSetting = New Settings
         End Try
 
@@ -1160,7 +1162,11 @@ Public Class CUtility
         Try
             XRec = CType(trans.GetObject(DictionaryIn.GetAt(XRecordName), OpenMode.ForRead), Xrecord)
             ReturnData = GetStrFromBuffer(XRec.Data, XRecordName)
+            trans.Commit()
         Catch ex As Exception
+            trans.Abort()
+        Finally
+            trans.Dispose()
         End Try
 
         Return ReturnData
@@ -1315,7 +1321,7 @@ Public Class CUtility
     Public Shared Sub Log(ByVal str As String)
     End Sub
     Public Shared Function ByteArrayToStr(ByVal dBytes() As Byte) As String
-        Dim result As String = New ASCIIEncoding().GetString(dBytes)
+        Dim result As String = New UTF8Encoding().GetString(dBytes)
         Return result
     End Function
     Public Shared Sub SaveLastItemIDUsed(ByVal LastItemIDUsed As String, ByVal Doc As Document)
@@ -1440,11 +1446,11 @@ Public Class CUtility
         End If
         Dim FPartAsc As Integer = Convert.ToInt32(Convert.ToChar(FPart.Substring(FPart.Length - 1)))
         If FPartAsc > 64 And FPartAsc < 90 Then
-            Return Convert.ToChar(FPartAsc + 1)
+            Return FPart.Substring(0, FPart.Length - 1) & Convert.ToChar(FPartAsc + 1)
         ElseIf FPartAsc = 90 Then
             Return FPart & "A"
         ElseIf FPartAsc > 96 And FPartAsc < 122 Then
-            Return Convert.ToChar(FPartAsc + 1)
+            Return FPart.Substring(0, FPart.Length - 1) & Convert.ToChar(FPartAsc + 1)
         ElseIf FPartAsc = 122 Then
             Return FPart & "a"
         End If
