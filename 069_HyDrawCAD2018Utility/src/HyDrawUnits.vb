@@ -11,9 +11,9 @@ Imports HyDrawCAD2018_Utility.CUtility
 ''' constructor loads that file through XmlSerializer. It then prefers a copy stored as an Xrecord
 ''' named HyDrawUnitSettings, held in the extension dictionary of the drawing's named objects
 ''' dictionary, and seeds that copy from the file when it is absent. Saving runs the other way: the
-''' Categories setter writes the file, then copies the file's XML text into the drawing as UTF-8
+''' Categories setter writes the file, then stores the same tree's XML text in the drawing as UTF-8
 ''' chunks of at most 127 bytes between "{" and "}" control strings, which the reader joins and
-''' decodes as ASCII. The nested Units, UnitCategory and Unit classes form the serialized tree, with
+''' decodes as UTF-8. The nested Units, UnitCategory and Unit classes form the serialized tree, with
 ''' linear lookups and symbol repair for display.
 ''' </summary>
 <ComClass(HyDrawUnits.ClassId, HyDrawUnits.InterfaceId, HyDrawUnits.EventsId)>
@@ -170,14 +170,13 @@ Public Class HyDrawUnits
                 End If
             End If
         Next
-        ' ASCII decoding turns every byte above 127 into "?", so a character that takes two bytes
-        ' in UTF-8, such as ° or μ, comes back as "??"; Unit.DisplayName maps those back.
+        ' UTF-8 decoding matches the stored chunks, so characters such as ° or μ come back as
+        ' written.
         If IsNothing(arrByte) = False Then strResult = ByteArrayToStr(arrByte)
         Try
             If XRecordName = "HyDrawUnitSettings" Then
-                ' When the text does not open with an XML declaration, a leading "???" (three
-                ' non-ASCII bytes after decoding) is dropped so the serializer sees XML from the
-                ' first character.
+                ' When the text does not open with an XML declaration, a leading "???" is dropped
+                ' so the serializer sees XML from the first character.
                 If strResult.StartsWith("<?") = False Then
                     If strResult.StartsWith("???") Then strResult = strResult.Remove(0, 3)
                 End If
@@ -187,17 +186,17 @@ Public Class HyDrawUnits
         Return strResult
     End Function
     ''' <summary>
-    ''' Decodes as ASCII, one character per byte, so the string length always equals the byte count.
+    ''' Decodes as UTF-8, the encoding the stored chunks are written in.
     ''' </summary>
     Public Shared Function ByteArrayToStr(ByVal dBytes() As Byte) As String
-        Dim utf As Encoding = New System.Text.ASCIIEncoding
+        Dim utf As Encoding = New System.Text.UTF8Encoding
         Return utf.GetString(dBytes)
     End Function
     ''' <summary>
     ''' Deserializes the drawing's stored settings by writing the text to DocSettings.xml in the
     ''' local settings folder and reading it back with XmlSerializer, overwriting that file on each
-    ''' call. Returns Nothing when nothing is stored, the XML does not deserialize or any step
-    ''' throws, since the outer handler falls through to the default value.
+    ''' call. Returns Nothing when nothing is stored or the XML does not deserialize; any other
+    ''' failure is passed to the caller.
     ''' </summary>
     Private Shared Function GetDocUnitSetting(ByVal Doc As Document) As Units
         Try
@@ -225,6 +224,7 @@ Public Class HyDrawUnits
             End If
             Return DocUnitSetting
         Catch ex As Exception
+            Throw
         End Try
     End Function
     ''' <summary>
@@ -234,14 +234,17 @@ Public Class HyDrawUnits
     Private Sub ResetDocSettings(ByVal acDoc As Document)
         Dim AppUnitSetting As Units = Nothing
         Dim serializer As XmlSerializer = New XmlSerializer(GetType(Units))
+        Dim reader As StreamReader = Nothing
         Try
-            Dim reader As StreamReader = New StreamReader(mvarUnitCategoriesFile)
+            reader = New StreamReader(mvarUnitCategoriesFile)
             AppUnitSetting = New Units()
             AppUnitSetting = CType(serializer.Deserialize(reader), Units)
             reader.Close()
             serializer = Nothing
             reader = Nothing
         Catch ex As Exception
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
         SaveDocUnitSetting(AppUnitSetting, acDoc)
     End Sub
@@ -256,8 +259,9 @@ Public Class HyDrawUnits
         Dim AppUnitSetting As Units = Nothing
         Dim serializer As XmlSerializer = New XmlSerializer(GetType(Units))
         Dim fileName As String = mvarUnitCategoriesFile
+        Dim reader As StreamReader = Nothing
         Try
-            Dim reader As StreamReader = New StreamReader(fileName)
+            reader = New StreamReader(fileName)
             AppUnitSetting = New Units()
             AppUnitSetting = CType(serializer.Deserialize(reader), Units)
             reader.Close()
@@ -266,6 +270,8 @@ Public Class HyDrawUnits
         Catch ex As Exception
             MsgBox(ex.Message)
             mvarUnitCategoriesProp = New Units()
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
         If acDoc Is Nothing Then
@@ -276,6 +282,8 @@ Public Class HyDrawUnits
         Try
             DocUnitSetting = GetDocUnitSetting(acDoc)
         Catch
+            mvarUnitCategoriesProp = AppUnitSetting
+            Exit Sub
         End Try
         ' No stored copy: the drawing is seeded from the settings file, and a failure there is
         ' ignored so the file's tree is still used.
@@ -288,9 +296,9 @@ Public Class HyDrawUnits
             mvarUnitCategoriesProp = AppUnitSetting
         Else
             ' A stored copy whose category at index 1 has no Units array gets its units from the
-            ' file's categories and is written back. This needs at least two stored categories;
-            ' otherwise the index raises an exception to the caller.
-            If DocUnitSetting.UnitCategories(1).Units Is Nothing Then
+            ' file's categories and is written back. A copy with fewer than two stored categories
+            ' is used as it is.
+            If DocUnitSetting.UnitCategories IsNot Nothing AndAlso DocUnitSetting.UnitCategories.Length > 1 AndAlso DocUnitSetting.UnitCategories(1).Units Is Nothing Then
                 UpdateDocUnits(DocUnitSetting, AppUnitSetting)
                 SaveDocUnitSetting(DocUnitSetting, acDoc)
             End If
@@ -320,7 +328,7 @@ Public Class HyDrawUnits
         End Try
     End Sub
     ''' <summary>
-    ''' Writes obj over the settings file and only then copies that file into the drawing, so the
+    ''' Writes obj over the settings file and only then stores obj in the drawing, so the
     ''' drawing receives exactly what was just serialized. Serializer and file errors are not caught
     ''' here.
     ''' </summary>
@@ -335,12 +343,11 @@ Public Class HyDrawUnits
         If acDoc IsNot Nothing Then SaveDocUnitSetting(obj, acDoc)
     End Sub
     ''' <summary>
-    ''' Stores the settings file's XML text in the drawing as a Text item with the file name, a "{"
+    ''' Stores obj as XML text in the drawing as a Text item with the file name, a "{"
     ''' control string, UTF-8 chunks of at most 127 bytes, and "}". PushDbmod and PopDbmod bracket
     ''' the write so the DBMOD state is restored afterwards.
     ''' </summary>
     Private Sub SaveDocUnitSetting(ByVal obj As Units, ByVal Doc As Document)
-        Doc.PushDbmod()
         Dim util As New CUtility
         Dim fileName As String = util.LocalSettingsPath & "\HyDrawUnits.xml"
 
@@ -350,8 +357,14 @@ Public Class HyDrawUnits
         resbuff.Add(New TypedValue(CInt(DxfCode.ControlString), "{"))
         Dim doc2 As New XmlDocument
         ' XmlDocument.Load parses the file, so a missing or malformed file throws to the caller
-        ' before anything is written to the drawing.
+        ' before anything is written to the drawing. The text stored is then obj serialized.
         doc2.Load(fileName)
+        Using ms As New MemoryStream
+            Dim serializer As New XmlSerializer(GetType(Units))
+            serializer.Serialize(ms, obj)
+            ms.Position = 0
+            doc2.Load(ms)
+        End Using
         Dim sXmlString As String = doc2.InnerXml
         Dim myEncoding As New UTF8Encoding
         Dim byteSource() As Byte
@@ -380,6 +393,7 @@ Public Class HyDrawUnits
         resbuff.Add(New TypedValue(CInt(DxfCode.ControlString), "}"))
         ' Writing to the drawing's database needs a document lock when the caller does not already
         ' hold one.
+        Doc.PushDbmod()
         Dim docLock As DocumentLock = Nothing
         docLock = Doc.LockDocument()
         AddToExtDictionary(Doc.Database.NamedObjectsDictionaryId, "HyDrawUnitSettings", resbuff)
