@@ -204,10 +204,10 @@ Public Class Settings
     Private mvarHoseItemPrefix As String = "H"
 
     ''' <summary>
-    ''' The port and connection distances start at 3.15 for inches and 8.0 for millimetres. Each
+    ''' The port and connection distances start at 0.315 for inches and 8.0 for millimetres. Each
     ''' pair is two separately stored values, not one value and its conversion.
     ''' </summary>
-    Private mvarPortDistanceIN As Double = 3.15
+    Private mvarPortDistanceIN As Double = 0.315
     Private mvarPortDistanceMM As Double = 8.0
 
     Private mvarGaugePortPrefix As String = "G"
@@ -226,7 +226,7 @@ Public Class Settings
 
     Private mvarGaugePortSize As String = "#4 SAE"
 
-    Private mvarConnectionDistanceIN As Double = 3.15
+    Private mvarConnectionDistanceIN As Double = 0.315
     Private mvarConnectionDistanceMM As Double = 8.0
 
     ''' <summary>
@@ -906,7 +906,7 @@ Public Class Settings
     End Property
 
     ''' <summary>
-    ''' Selects between the two stored port distances by unit; with the defaults that is 3.15
+    ''' Selects between the two stored port distances by unit; with the defaults that is 0.315
     ''' for imperial and 8.0 for metric.
     ''' </summary>
     Public ReadOnly Property PortDistance As Double
