@@ -1076,6 +1076,7 @@ Public Class FDisplayFormat
         Dim SymbolId As ObjectId
         Dim oEntity As Entity
         Dim oProperties As HyDrawSystem.Properties
+        Dim bIsFirstEntity As Boolean = True
         Dim oTransaction As Transaction = acDoc.Database.TransactionManager.StartTransaction()
         Using oTransaction
             Try
@@ -1097,7 +1098,8 @@ Public Class FDisplayFormat
                             oConnection = Nothing
                         End If
                     End If
-                    If ComProperties.PropertyCount = 0 Then
+                    If bIsFirstEntity Then
+                        bIsFirstEntity = False
                         For Each oitem As HyDrawSystem.PropertySpec In oProperties
                             ComProperties.AddProperty(oitem)
                         Next
