@@ -108,6 +108,9 @@ Public Class FDisplayFormat_Library
         ac = Nothing
 
 
+        If dataComponent IsNot Nothing Then
+            dataComponent.Dispose()
+        End If
         dataComponent = New TalvaBex.ComponentData()
 
         GetApplicationAndComponentType()
@@ -124,7 +127,7 @@ Public Class FDisplayFormat_Library
         LoadDisplayProperty()
 
 
-        If oDisplayPropTable.Rows.Count = 0 Then
+        If oDisplayPropTable Is Nothing OrElse oDisplayPropTable.Rows.Count = 0 Then
             ' Only the wording differs: subsystems and components get separate localized messages,
             ' each followed by CompType.
             If ItmtypeFromLib = ItemCheckedEnum.SubSystems Then
@@ -283,6 +286,7 @@ Public Class FDisplayFormat_Library
             If (myInstance.ItmtypeFromLib = ItemType) And (myInstance.CompFromLibrary = comTyp) Then
                 Return myInstance
             Else
+                myInstance.Close()
                 myInstance = New FDisplayFormat_Library(comTyp, ItemType)
                 Return myInstance
             End If
@@ -445,6 +449,9 @@ Public Class FDisplayFormat_Library
             End If
             ' Degrees: 90 for left, -90 for right, 0 otherwise.
             Dim RotationAngle As Double = RotateProp(acDocEditor)
+            If Double.IsNaN(RotationAngle) Then
+                Return
+            End If
 
             Dim acBlkTbl As BlockTable
             acBlkTbl = acTrans.GetObject(acDoc.Database.BlockTableId, OpenMode.ForRead)
@@ -665,6 +672,9 @@ Public Class FDisplayFormat_Library
         pro_akey.Keywords.Default = ResManager.GetString("No")
 
         Dim prp_akey As PromptResult = ed.GetKeywords(pro_akey)
+        If prp_akey.Status <> PromptStatus.OK Then
+            Return Double.NaN
+        End If
 
         If prp_akey.StringResult.Trim().ToUpperInvariant() = ResManager.GetString("Yes").ToUpperInvariant() Then
             'Direction
@@ -733,7 +743,13 @@ Public Class FDisplayFormat_Library
 
     Private Sub FDisplayFormat_Library_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         ' Clearing the shared reference makes the next GetInstance call build a new form.
-        myInstance = Nothing
+        If myInstance Is Me Then
+            myInstance = Nothing
+        End If
+        If dataComponent IsNot Nothing Then
+            dataComponent.Dispose()
+            dataComponent = Nothing
+        End If
         Me.Finalize()
         Autodesk.AutoCAD.Internal.Utils.PostCommandPrompt()
     End Sub
