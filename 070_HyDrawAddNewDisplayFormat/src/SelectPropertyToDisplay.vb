@@ -139,10 +139,10 @@ Public Class SelectPropertyToDisplay
     ''' Triggers when user Select a property from the listbox.  Updates the last selected property to mvarSelProperty 
     ''' </summary>
     Private Sub lbProperties_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbProperties.SelectedIndexChanged
-        ' Clearing the selection or picking an entry whose text is "None" leaves mvarSelProperty
-        ' at its earlier value.
+        ' Clearing the selection, picking an entry whose text is "None" or picking the localized
+        ' None entry leaves mvarSelProperty at its earlier value.
         If lbProperties.SelectedItem Is Nothing = False Then
-            If lbProperties.SelectedItem.ToString <> "None" Then
+            If lbProperties.SelectedItem.ToString <> "None" AndAlso TypeOf lbProperties.SelectedItem Is HyDrawSystem.PropertySpec Then
                 mvarSelProperty = CType(lbProperties.SelectedItem, HyDrawSystem.PropertySpec)
             End If
         End If
