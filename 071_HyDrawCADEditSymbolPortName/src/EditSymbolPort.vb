@@ -86,8 +86,8 @@ Public Class EditSymbolPort
     End Function
 
     ''' <summary>
-    ''' Does no jump-reference test. A non-null SymbolID goes straight to the dialog, while a null
-    ''' one brings up the same selection prompt as the command.
+    ''' Does no jump-reference test on a supplied ID. A non-null SymbolID goes straight to the dialog,
+    ''' while a null one brings up the same selection prompt and pick test as the command.
     ''' </summary>
     Public Sub EditPortName(ByVal SymbolID As ObjectId)
         Dim LicCheck As New HyDrawCAD2024_LicenseCheck.CLicenseCheck
@@ -109,6 +109,10 @@ Public Class EditSymbolPort
         Else
             If acDoc IsNot Nothing Then
                 If HyDrawCAD_CommonFunction.CCommand.SelectASymbol(acDoc, SymbolID, oResManager.GetString("SelectSymbol"), False) Then
+                    If IsValidJumpingReference(SymbolID) Then
+                        acDoc.Editor.WriteMessage(oResManager.GetString("InvalidSelection") & vbCrLf)
+                        Exit Sub
+                    End If
                     frmEditPortName.SetResourceManager(oResManager)
                     frmEditSymPort = New frmEditPortName(SymbolID)
                     If frmEditSymPort Is Nothing Then Exit Sub
