@@ -74,9 +74,10 @@ Public Class frmEditPortName
         ' SavePortName propagates out of the click handler and the form stays open.
         Try
             'Take User Input
-            Call SavePortName()
-            ' The form closes once SavePortName returns, whatever Boolean it returns.
-            Me.Close()
+            ' The form closes only when SavePortName reports that the edits were written.
+            If SavePortName() Then
+                Me.Close()
+            End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             ' The message joins a localized heading with the AutoCAD error text; the form stays
             ' open so the user can retry or cancel.
@@ -486,8 +487,8 @@ Public Class frmEditPortName
                     Else
                         oattref.TextString = PortName
                     End If
-                Else
-                    ' Any other mode makes the attribute visible again without changing its text.
+                ElseIf IsRevert Then
+                    ' In revert mode any other mode makes the attribute visible again without changing its text.
                     oattref.Visible = True
                 End If
 
@@ -587,7 +588,7 @@ Public Class frmEditPortName
                             Next
                         End If
                         For Each Rw As DataGridViewRow In DataGridViewPorts.Rows
-                            Dim BLkRef As BlockReference = trans.GetObject(Rw.Tag, OpenMode.ForWrite)
+                            Dim BLkRef As BlockReference = trans.GetObject(Rw.Tag, OpenMode.ForWrite, True)
                             ' Visible rows are saved; hidden rows are the ones the user deleted
                             ' and their port block is erased.
                             If Rw.Visible = True Then
@@ -611,7 +612,7 @@ Public Class frmEditPortName
                                         SaveDualPortName(trans, attref, SavedPortName, SavedOtherName)
                                     End If
                                 Next
-                            Else
+                            ElseIf Not BLkRef.IsErased Then
                                 BLkRef.Erase()
                             End If
                         Next
@@ -622,6 +623,7 @@ Public Class frmEditPortName
                         trans.Commit()
                     Catch ex As Autodesk.AutoCAD.Runtime.Exception
                         trans.Abort()
+                        Return False
                     End Try
                 End Using
             End Using
@@ -638,6 +640,8 @@ Public Class frmEditPortName
     ''' </summary>
     Private Sub SaveDualPortName(ByVal otrans As Transaction, ByVal oAttr As AttributeReference, ByVal PortName As String, ByVal OtherName As String)
         oAttr.UpgradeOpen()
+        ' Shown again unless mode 3 hides it below.
+        oAttr.Visible = True
         Dim Display As Double
         If chkName.Checked = True And ChkOtherName.Checked = True Then
             'Display Both name
