@@ -256,6 +256,7 @@ Public Class AlignSymbols
                 ' Only AutoCAD runtime exceptions are caught and roll back. Any other exception
                 ' still runs the Finally block before it propagates.
                 acTrans.Abort()
+                acdoc.Editor.WriteMessage(ex.Message & vbLf)
             Finally
                 ' The document lock is released before the transaction is disposed, in both the
                 ' success and failure paths.
@@ -290,7 +291,7 @@ Public Class AlignSymbols
                 sameYPortIDs.Add(ChkObjId)
                 ' Recording the grouped port here is what keeps the caller's loop from using it as
                 ' a later reference.
-                ProcessedPortIds.Add(ChkObjId, ChkObjId)
+                ProcessedPortIds(ChkObjId) = ChkObjId
             End If
         Next
 
@@ -351,7 +352,7 @@ Public Class AlignSymbols
             ' treat ports as one column.
             If Math.Abs(FirstBlkRef.Position.X - ChkBlkRef.Position.X) <= 0.03 Then
                 sameXPortIDs.Add(ChkObjId)
-                ProcessedPortIds.Add(ChkObjId, ChkObjId)
+                ProcessedPortIds(ChkObjId) = ChkObjId
             End If
         Next
 
@@ -479,6 +480,7 @@ Public Class AlignSymbols
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             tr.Abort()
+            acDoc.Editor.WriteMessage(ex.Message & vbLf)
         Finally
             dl.Dispose()
             tr.Dispose()
@@ -557,6 +559,7 @@ Public Class AlignSymbols
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             tr.Abort()
+            acDoc.Editor.WriteMessage(ex.Message & vbLf)
         Finally
             dl.Dispose()
             tr.Dispose()
