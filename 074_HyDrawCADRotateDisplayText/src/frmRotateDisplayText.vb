@@ -203,12 +203,10 @@ Public Class frmRotateDisplayText
         ' Negative angle turns clockwise, because AutoCAD rotation grows counter-clockwise;
         ' SelectedItem is late bound and may be a DisplayPropertySpec or the added PropertySpec.
         RotateDisplayText(-90, listProperties.SelectedItem.InternalName)
-        butOK.Enabled = True
     End Sub
 
     Private Sub butRotateLeft_Click(sender As Object, e As EventArgs) Handles butRotateLeft.Click
         RotateDisplayText(90, listProperties.SelectedItem.InternalName)
-        butOK.Enabled = True
     End Sub
 
     ''' <summary>
@@ -277,8 +275,9 @@ Public Class frmRotateDisplayText
 
         Catch ex As System.Exception
             ' On any exception the read transaction is aborted and the list keeps whatever was
-            ' added before the failure, with no message shown.
+            ' added before the failure, and the error message is shown.
             oTrans.Abort()
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, Text)
         Finally
             oTrans.Dispose()
         End Try
@@ -380,10 +379,12 @@ Public Class frmRotateDisplayText
             ' Committing only this nested transaction; the change is kept or discarded by how
             ' TopTrans ends.
             oTrans.Commit()
+            butOK.Enabled = True
         Catch ex As System.Exception
-            ' Any failure undoes this one rotation for all selected objects, with no message,
+            ' Any failure undoes this one rotation for all selected objects and shows the error,
             ' while the Finally block still refreshes the screen and releases the lock.
             oTrans.Abort()
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, Text)
         Finally
             acDoc.Editor.UpdateScreen()
             acDocLock.Dispose()
