@@ -121,7 +121,9 @@ Public Class SymbolEditorRibbon
             If EditingMode = "1" Then
                 LblLabel.ContextMenuStrip = ContextMenuStrip1
             Else
+                Dim OldStrip As ContextMenuStrip = LblLabel.ContextMenuStrip
                 LblLabel.ContextMenuStrip = New ContextMenuStrip
+                If OldStrip IsNot Nothing AndAlso OldStrip IsNot ContextMenuStrip1 Then OldStrip.Dispose()
             End If
         End If
     End Sub
