@@ -14,6 +14,7 @@ namespace DalriRio
     class Notification
     {
         static LanleRix.utility outility = null;
+        static OnActivated activationHandler = null;
         /// <summary>
         /// Hides the window and saves IsNotification as true before selecting anything, so the
         /// selections run in notification mode. Returns true if at least one update still had to be
@@ -182,10 +183,11 @@ namespace DalriRio
             toast.Show();
 
             System.Threading.Thread.Sleep(1000);
-            // Every call adds another handler to the shared OnActivated event. One toast click
-            // therefore runs every handler registered so far, each with the window reference it
-            // captured.
-            ToastNotificationManagerCompat.OnActivated += (toastArgs) =>
+            // Each call replaces the previous handler on the shared OnActivated event, so one
+            // toast click runs a single handler with the latest window reference.
+            if (activationHandler != null)
+                ToastNotificationManagerCompat.OnActivated -= activationHandler;
+            activationHandler = (toastArgs) =>
             {
                 string arguments = ToastArguments.Parse(toastArgs.Argument).ToString();
 
@@ -245,8 +247,9 @@ namespace DalriRio
                         oMainWindow.ClickProduct(argsdetail["productname"]);
                     });
                 }
-                System.Threading.Thread.CurrentThread.Abort();
+                return;
             };
+            ToastNotificationManagerCompat.OnActivated += activationHandler;
         }
     }
 }
