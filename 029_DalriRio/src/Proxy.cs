@@ -100,6 +100,8 @@ namespace DalriRio
                     {
                         if ((objSub.State == CommunicationState.Created) || (objSub.State == CommunicationState.Opened))
                             objSub.Close();
+                        else
+                            objSub.Abort();
                     }
 
                     if (IsAuthRequireExp1 == true)
@@ -155,6 +157,8 @@ namespace DalriRio
             }
             catch (Exception ex)
             {
+                if (objSub != null)
+                    objSub.Abort();
                 return null;
             }
 
