@@ -136,6 +136,12 @@ namespace DalriRio
             }
             catch (Exception ex)
             {
+                MessageBox.Show(ex.Message, this.Title);
+                StackPanel btnpanel = GetbtnPanel();
+                btnpanel.Children.Clear();
+                Button btnInstall = GetUpdateBtn("Install", path, Color.FromRgb(46, 184, 123));
+                btnInstall.Click += DownloadSelfUpdate;
+                btnpanel.Children.Add(btnInstall);
             }
         }
 
@@ -150,8 +156,12 @@ namespace DalriRio
         private void client_DownloadFileCompleted(object sender, System.ComponentModel.AsyncCompletedEventArgs e)
         {
             StackPanel btnpanel = GetbtnPanel();
-            if (e.Cancelled == true)
+            if (e.Cancelled == true || e.Error != null)
             {
+                if (e.Error != null)
+                {
+                    MessageBox.Show(e.Error.Message, this.Title);
+                }
                 btnpanel.Children.Clear();
                 Button btnInstall = GetUpdateBtn("Install", path, Color.FromRgb(46, 184, 123));
                 btnInstall.Click += DownloadSelfUpdate;
@@ -389,6 +399,7 @@ namespace DalriRio
                 }
                 catch (Exception ex)
                 {
+                    Dispatcher.Invoke(() => MessageBox.Show(ex.Message, this.Title));
                     return;
                 }
             }
@@ -428,6 +439,7 @@ namespace DalriRio
             }
             catch (Exception ex)
             {
+                Dispatcher.Invoke(() => MessageBox.Show(ex.Message, this.Title));
             }
         }
 
