@@ -628,11 +628,12 @@ namespace DalriRio
 
 
                     bool success = false;
+                    bool owned = false;
                     while (!success)
                     {
                         try
                         {
-                            success = mutex.WaitOne(0);
+                            owned = mutex.WaitOne(0);
                             success = true;
 
                         }
@@ -642,7 +643,10 @@ namespace DalriRio
 
                         }
                     }
-                    mutex.WaitOne();
+                    if (!owned)
+                    {
+                        mutex.WaitOne();
+                    }
                     try
                     {
                         //Work on shared file
