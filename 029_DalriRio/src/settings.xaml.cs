@@ -165,9 +165,9 @@ namespace DalriRio
             lblPassword.IsEnabled = val;
             lblPassword.Foreground = textclr;
             // Enabling or disabling the proxy group switches the auth fields along with it, so the
-            // auth checkbox is set again from the saved flag. The true-then-false toggle makes
+            // auth checkbox is set again from its current state. The true-then-false toggle makes
             // sure its handler runs to re-sync those fields.
-            if (!outility.IsEnableAuth)
+            if (chkEnableAuth.IsChecked != true)
             {
                 chkEnableAuth.IsChecked = true;
                 chkEnableAuth.IsChecked = false;
@@ -268,12 +268,17 @@ namespace DalriRio
                 }
                 try
                 {
-                    // Only numeric form is checked here, so any Int32 value passes.
                     Convert.ToInt32(textPort.Text);
                 }
                 catch
                 {
                     System.Windows.MessageBox.Show("Port Number should be numeric.", this.Title);
+                    textPort.Focus();
+                    return false;
+                }
+                if (Convert.ToInt32(textPort.Text) > 65535 || Convert.ToInt32(textPort.Text) < 1)
+                {
+                    System.Windows.MessageBox.Show("Port Number should be in between 1 to 65535.", this.Title);
                     textPort.Focus();
                     return false;
                 }
@@ -386,6 +391,7 @@ namespace DalriRio
                 textdownloadpath.Text = folderDialog.SelectedPath;
                 
             }
+            folderDialog.Dispose();
         }
 
         /// <summary>
