@@ -31,9 +31,9 @@ namespace VDAInitiator
             myMutex = new Mutex(true, "VDAInitiatorMUTEX", out displayMutex);
             if (displayMutex) // means App is not running from its own instance.
             {
-                // Constructing with initial ownership already takes the lock if it was free, so
-                // the waits below take it again recursively.
-                Mutex sharedFileMutex = new Mutex(true, "VDASharedFileMutex");
+                // Constructing without initial ownership leaves taking the lock to the blocking
+                // wait below.
+                Mutex sharedFileMutex = new Mutex(false, "VDASharedFileMutex");
                 try
                 {
                     //waiting for the Mutext to be available
@@ -45,17 +45,26 @@ namespace VDAInitiator
                             // A zero timeout returns at once; the result is then overwritten, so
                             // the loop ends on the first call that does not throw.
                             result = sharedFileMutex.WaitOne(0);
+                            if (result) sharedFileMutex.ReleaseMutex();
                             result = true; // if no exception, than success
                         }
                         catch (AbandonedMutexException)
                         {
                             // Mutex abandoned by another process, retrying.
+                            sharedFileMutex.ReleaseMutex();
                             result = false;
                         }
                     }
 
                     //now we process the active mutex
-                    sharedFileMutex.WaitOne();
+                    try
+                    {
+                        sharedFileMutex.WaitOne();
+                    }
+                    catch (AbandonedMutexException)
+                    {
+                        // Ownership is granted even when the previous owner was abandoned.
+                    }
 
                     // The inner catch swallows file errors so the finally below still releases the
                     // lock exactly once.
