@@ -103,6 +103,10 @@ Public Class ProxyForm
                 MsgBox("Port should be numeric.", , CAPTION)
                 TxtPort.Focus() : Return False
             End If
+            If CDbl(TxtPort.Text.Trim()) < 1 OrElse CDbl(TxtPort.Text.Trim()) > 65535 Then
+                MsgBox("Port should be in between 1 to 65535.", , CAPTION)
+                TxtPort.Focus() : Return False
+            End If
         End If
         If ChkAuth.Checked Then
             If TxtUserName.Text.Trim <> "" Then
