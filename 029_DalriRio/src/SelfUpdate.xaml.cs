@@ -308,7 +308,7 @@ namespace DalriRio
                 }
                 catch (Exception ex)
                 {
-                    MessageBox.Show(ex.Message, this.Title);
+                    Dispatcher.Invoke(() => MessageBox.Show(ex.Message, this.Title));
                 }
             }
         }
