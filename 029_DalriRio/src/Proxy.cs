@@ -185,6 +185,8 @@ namespace DalriRio
                     {
                     }
                 }
+                else
+                    objSub.Abort();
             }
 
         }
