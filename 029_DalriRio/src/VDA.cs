@@ -639,13 +639,21 @@ namespace DalriRio
                         }
                         catch (AbandonedMutexException)
                         {
+                            mutex.ReleaseMutex();
                             success = false;
 
                         }
                     }
                     if (!owned)
                     {
-                        mutex.WaitOne();
+                        try
+                        {
+                            mutex.WaitOne();
+                        }
+                        catch (AbandonedMutexException)
+                        {
+                            // Ownership is granted even when the previous owner was abandoned.
+                        }
                     }
                     try
                     {
