@@ -47,8 +47,9 @@ Public Class WebServiceConnectionErrorMsgBox
     End Property
 
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        Dim FInternetSettings As New FInternetSetting
-        FInternetSettings.ShowDialog(Me)
+        Using FInternetSettings As New FInternetSetting
+            FInternetSettings.ShowDialog(Me)
+        End Using
     End Sub
 
     Private Sub LinkLabel2_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
