@@ -62,4 +62,18 @@ Public Class ProxyFormTests
         Assert.False(Find(Of TextBox)(form, "TxtHost").Enabled)
         form.Close()
     End Sub
+
+    <Fact>
+    Public Sub SettingsThatCannotBeWritten_KeepTheFormOpen()
+        Dim form = Shown()
+        ' A folder stands where the settings file would go, so the save fails.
+        form.path = configHome
+        Using timer As New Timer With {.Interval = 300}
+            AddHandler timer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot form).ToList().ForEach(Sub(f) f.Close())
+            timer.Start()
+            Find(Of Button)(form, "SaveBtn").PerformClick()
+        End Using
+        Assert.True(form.Visible)
+        form.Close()
+    End Sub
 End Class
