@@ -217,12 +217,12 @@ Public Class ClsCreateConnectoristTable
         Dim popMenuItemPresent As Boolean = False
 
 
-        For Each popitem As PopMenuItem In popMenu.PopMenuItems
+        For Each popitem As PopMenuItem In popMenu.PopMenuItems.Cast(Of PopMenuItem)().ToList()
             If popitem.Name = "Update ConnectorList" Then
                 popMenuItemPresent = True
                 popMenu.PopMenuItems.Remove(popitem)
+                MsgBox("Deleted")
             End If
-            MsgBox("Deleted")
         Next
     End Sub
 
@@ -369,13 +369,11 @@ Public Class ClsCreateConnectoristTable
                         Dim TableType As String = mConnectorListTable.Rows(0).GetCustomData("TableType")
                         myformat = ReadConnectorListFormat(TableType)
 
-                        ' A table without the connector list XData ends the whole command with
-                        ' Exit Sub inside the Using blocks. The transaction is then disposed
-                        ' without Commit, so edits already made to earlier tables are discarded
-                        ' and the shared ids are not cleared.
+                        ' A table without the connector list XData is skipped, and the remaining
+                        ' tables are still processed.
                         Dim oResBuffer As ResultBuffer = mConnectorListTable.GetXDataForApplication(ConXdataAppName)
                         If oResBuffer Is Nothing Then
-                            Exit Sub
+                            Continue For
                         End If
                         Try
                             ' IsErasedRowPresent is passed ByRef to the regeneration helpers,
@@ -448,6 +446,16 @@ Public Class ClsCreateConnectoristTable
                                                         ' custom data, keyed by the upper-cased column name,
                                                         ' for example "LENGTH".
                                                         ovalue = mConnectorListTable.Cells(row, col).GetCustomData(oColumnName.ToUpperInvariant)
+                                                        ' Cells with DATATYPE 3 hold a per-item number that
+                                                        ' is multiplied by the row quantity before
+                                                        ' comparing. Example: stored "2.5" with Qty 4 gives
+                                                        ' "10". An empty stored value is left as it is.
+                                                        If mConnectorListTable.Cells(row, col).GetCustomData("DATATYPE") = 3 Then
+                                                            If ovalue.Trim <> "" Then
+                                                                ovalue = CDbl(ovalue) * Qty
+                                                            End If
+
+                                                        End If
                                                         ' When the format does not show units in the header,
                                                         ' the unit suffix shown in the cell is appended to
                                                         ' the expected value before comparing. The suffix
@@ -458,16 +466,6 @@ Public Class ClsCreateConnectoristTable
                                                             If mConnectorListTable.Cells(row, col).Value.ToString.Contains("(") Then
                                                                 ovalue = ovalue & " " & mConnectorListTable.Cells(row, col).Value.ToString.Remove(0, mConnectorListTable.Cells(row, col).Value.ToString.LastIndexOf("("))
                                                             End If
-                                                        End If
-                                                        ' Cells with DATATYPE 3 hold a per-item number that
-                                                        ' is multiplied by the row quantity before
-                                                        ' comparing. Example: stored "2.5" with Qty 4 gives
-                                                        ' "10". An empty stored value is left as it is.
-                                                        If mConnectorListTable.Cells(row, col).GetCustomData("DATATYPE") = 3 Then
-                                                            If ovalue.Trim <> "" Then
-                                                                ovalue = CDbl(ovalue) * Qty
-                                                            End If
-
                                                         End If
 
 
@@ -603,6 +601,7 @@ Public Class ClsCreateConnectoristTable
                             oResBuff.Add(New TypedValue(1040, True))
                             mConnectorListTable.XData = oResBuff
                         Catch ex As System.Exception
+                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Update Connector List")
                         End Try
                     Next
                     ' One commit covers every table processed in this run, including tables
@@ -761,10 +760,11 @@ Public Class ClsCreateConnectoristTable
                 End Try
                 If Not oConLineOid.IsNull AndAlso Not oConLineOid.IsErased Then
                     If Not mObjects.Contains(oConLineOid) Then
-                        ' The id added is the one returned by FindMatchingHandle, not the id
-                        ' resolved from the handle, while the Contains test above checks the
-                        ' resolved id.
-                        oConLineOid = FindMatchingHandle(oConLineOid)
+                        ' The id added is the one returned by FindMatchingHandle when it finds a
+                        ' linked line, else the id resolved from the handle. The Contains test
+                        ' above checks the resolved id.
+                        Dim oMatchedOid As ObjectId = FindMatchingHandle(oConLineOid)
+                        If Not oMatchedOid.IsNull Then oConLineOid = oMatchedOid
                         mObjects.Add(oConLineOid)
                     End If
                 End If
@@ -817,7 +817,7 @@ Public Class ClsCreateConnectoristTable
                             If tablerow(col).ToString <> "" Then
                                 ' UpperCase in the format upper-cases generated text in the same
                                 ' way the changed-cell path does.
-                                If oFormat.UpperCase Then
+                                If oFormat IsNot Nothing AndAlso oFormat.UpperCase Then
                                     mConnectorListTable.Cells(oRowNo, colindex).Value = tablerow(col).ToString.ToUpperInvariant
                                 Else
                                     mConnectorListTable.Cells(oRowNo, colindex).Value = tablerow(col)
@@ -1096,7 +1096,11 @@ Public Class ClsCreateConnectoristTable
     ''' </summary>
     Private Function GetConnectorListColIndex(ByVal ColName As String, ByVal mConnectorListTable As Table) As Integer
         For index As Integer = 0 To mConnectorListTable.Columns.Count - 1
-            Dim oColumnName As String = mConnectorListTable.Columns.Item(index).GetCustomData("ColumnName")
+            Dim oColumnName As String = ""
+            Try
+                oColumnName = mConnectorListTable.Columns.Item(index).GetCustomData("ColumnName")
+            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            End Try
             If ColName.ToUpperInvariant = oColumnName.ToUpperInvariant Then
                 Return index
             End If
@@ -1111,6 +1115,7 @@ Public Class ClsCreateConnectoristTable
     ''' </summary>
     Private Function GetAlignment(ByVal Format As Formats, ByVal ColName As String) As CellAlignment
         Dim oalignStr As String = String.Empty
+        If Format Is Nothing Then Return CellAlignment.MiddleLeft
         For colcount As Integer = 0 To Format.Columns.Length - 1
             If Format.Columns(colcount).InternalName.ToUpperInvariant = ColName.ToUpperInvariant Then
                 oalignStr = Format.Columns(colcount).ColAlignment
@@ -1190,7 +1195,7 @@ Public Class ClsCreateConnectoristTable
                         Dim colindex As Integer = GetConnectorListColIndex(UpdatedDataTable.Columns(col).ColumnName, mConnectorListTable)
                         If colindex <> -1 Then
                             If tablerow(col).ToString <> "" Then
-                                If oFormat.UpperCase Then
+                                If oFormat IsNot Nothing AndAlso oFormat.UpperCase Then
                                     mConnectorListTable.Cells(rowcount, colindex).Value = tablerow(col).ToString.ToUpperInvariant
                                 Else
                                     mConnectorListTable.Cells(rowcount, colindex).Value = tablerow(col)
@@ -1215,7 +1220,7 @@ Public Class ClsCreateConnectoristTable
     ''' Rebuilds the component accessory rows for the owners named in the current row's Handle. Each
     ''' ";" group is split at "_" and its first part, with "KEY" stripped, is the owner handle; for
     ''' example "KEY451_X" gives 451. Every row whose Handle contains both "ACCESSORY" and that
-    ''' owner's whole "KEY451_" entry is deleted, with oRowNo decremented for each deletion. Fresh rows for the
+    ''' owner's whole "KEY451_" entry is deleted, with oRowNo decremented for each deletion at or above it. Fresh rows for the
     ''' resolved owners are then inserted at oRowNo. oRowNo is ByRef, so the caller resumes from the
     ''' adjusted index.
     ''' </summary>
@@ -1243,7 +1248,7 @@ Public Class ClsCreateConnectoristTable
                             If (mConnectorListTable.Rows(compindex).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY")) And (mConnectorListTable.Rows(compindex).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("KEY" & myhand & "_")) Then
                                 mConnectorListTable.DeleteRows(compindex, 1)
                                 IsErasedRow = True
-                                oRowNo = oRowNo - 1
+                                If compindex <= oRowNo Then oRowNo = oRowNo - 1
                             End If
                         Catch ex As Autodesk.AutoCAD.Runtime.Exception
                         End Try
@@ -1275,7 +1280,7 @@ Public Class ClsCreateConnectoristTable
                         Dim colindex As Integer = GetConnectorListColIndex(UpdatedDataTable.Columns(col).ColumnName, mConnectorListTable)
                         If colindex <> -1 Then
                             If tablerow(col).ToString <> "" Then
-                                If oFormat.UpperCase Then
+                                If oFormat IsNot Nothing AndAlso oFormat.UpperCase Then
                                     mConnectorListTable.Cells(oRowNo, colindex).Value = tablerow(col).ToString.ToUpperInvariant
                                 Else
                                     mConnectorListTable.Cells(oRowNo, colindex).Value = tablerow(col)
