@@ -271,11 +271,9 @@ Public Class ClsCreateHoseListTable
                             Dim acTable As Table = acEntity
 
                             Dim resBuf As ResultBuffer = acTable.GetXDataForApplication(ConXdataAppName)
-                            ' A table without this application's XData ends the command at once.
-                            ' The Using blocks dispose the transaction uncommitted, so edits to
-                            ' tables earlier in the selection are rolled back, and the clearing of
-                            ' the shared selection at the end is skipped.
-                            If resBuf Is Nothing Then Exit Sub
+                            ' A table without this application's XData is skipped, and the
+                            ' remaining tables in the selection are still processed.
+                            If resBuf Is Nothing Then Continue For
 
                             Try
 
@@ -350,6 +348,18 @@ Public Class ClsCreateHoseListTable
                                                             txtValue = CType(acTable.Cells(lngR, lngC).GetCustomData(InternalColumnName.ToUpperInvariant), String)
 
 
+                                                            ' Cells whose DATATYPE data is 3 are multiplied by
+                                                            ' the row quantity, so a stored "2.5" with quantity
+                                                            ' 4 is written as 10; blank values are left as they
+                                                            ' are.
+                                                            If acTable.Cells(lngR, lngC).GetCustomData("DATATYPE") = 3 Then
+                                                                'WeldedAccessoriesinspools
+                                                                If txtValue.Trim <> "" Then
+                                                                    txtValue = (CType(txtValue, Double) * intQuantity)
+                                                                End If
+                                                            End If
+
+
                                                             'measurement unit problem
                                                             If oHoseListFormat IsNot Nothing AndAlso Not oHoseListFormat.HeaderUnit Then
                                                                 ' When units are not shown in the header, the unit
@@ -360,18 +370,6 @@ Public Class ClsCreateHoseListTable
                                                                 If acTable.Cells(lngR, lngC).Value.ToString.Contains("(") Then
                                                                     txtValue += " " & acTable.Cells(lngR, lngC).Value.ToString.Remove(0, acTable.Cells(lngR, lngC).Value.ToString.LastIndexOf("("))
 
-                                                                End If
-                                                            End If
-
-
-                                                            ' Cells whose DATATYPE data is 3 are multiplied by
-                                                            ' the row quantity, so a stored "2.5" with quantity
-                                                            ' 4 is written as 10; blank values are left as they
-                                                            ' are.
-                                                            If acTable.Cells(lngR, lngC).GetCustomData("DATATYPE") = 3 Then
-                                                                'WeldedAccessoriesinspools
-                                                                If txtValue.Trim <> "" Then
-                                                                    txtValue = (CType(txtValue, Double) * intQuantity)
                                                                 End If
                                                             End If
 
@@ -467,7 +465,7 @@ Public Class ClsCreateHoseListTable
                                                             If acTable.Rows(lngR).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY") Then
                                                                 UpdateCompAccessoriesForErased(acTable, oHoseListFormat, acDoc, lngR, blnPropertiesChanged)
                                                                 ' lngR is passed ByRef, and the call decrements it
-                                                                ' for each row it deletes. Adding one cancels the
+                                                                ' for each row it deletes at or above it. Adding one cancels the
                                                                 ' loop's Step -1, so the next pass examines the
                                                                 ' index the call left in lngR.
                                                                 lngR += 1
@@ -621,15 +619,15 @@ Public Class ClsCreateHoseListTable
                     ' Prompt results other than OK and Cancel loop back to the prompt, so only
                     ' those two statuses end the loop.
                     Do While (Not flgSelectionPromptOK And Not flgNotSelected)
-                        Dim myType(0) As TypedValue
+                        Dim myType(1) As TypedValue
                         ' The 1001 entry filters on the registered application name, so only
-                        ' objects with XData under ConXdataAppName can be picked.
+                        ' tables with XData under ConXdataAppName can be picked.
                         myType.SetValue(New TypedValue(1001, ConXdataAppName), 0)
+                        myType.SetValue(New TypedValue(0, "ACAD_TABLE"), 1)
                         Dim myfilter As New SelectionFilter(myType)
-                        Dim pso As New PromptEntityOptions(vbCrLf & (oResManager.GetString("SelectHoselistTable")))
-                        pso.SetRejectMessage(oResManager.GetString("InvalidSelection"))
-                        pso.AddAllowedClass(GetType(Autodesk.AutoCAD.DatabaseServices.Table), True)
-                        Dim selRes As PromptSelectionResult = acdoc.Editor.GetSelection(myfilter)
+                        Dim pso As New PromptSelectionOptions()
+                        pso.MessageForAdding = vbCrLf & (oResManager.GetString("SelectHoselistTable"))
+                        Dim selRes As PromptSelectionResult = acdoc.Editor.GetSelection(pso, myfilter)
 
                         If selRes.Status = PromptStatus.OK Then
                             ' On OK the new ids replace the shared selection. A cancel leaves the
@@ -750,7 +748,7 @@ Public Class ClsCreateHoseListTable
                             ' skipped, leaving those cells of the new row unset.
                             If Not ColNo = -1 Then
                                 If dataRaw(ii).ToString <> "" Then
-                                    If oFormat.UpperCase Then
+                                    If oFormat IsNot Nothing AndAlso oFormat.UpperCase Then
                                         mHoseListTable.Cells(oRowNo, ColNo).Value = dataRaw(ii).ToString.ToUpperInvariant
                                     Else
                                         mHoseListTable.Cells(oRowNo, ColNo).Value = dataRaw(ii)
@@ -802,6 +800,7 @@ Public Class ClsCreateHoseListTable
     Private Function GetAlignment(ByVal Format As Formats, ByVal ColName As String) As CellAlignment
 
         Dim sAlignment As String = String.Empty
+        If Format Is Nothing Then Return CellAlignment.MiddleLeft
         For i As Integer = 0 To Format.Columns.Length - 1
 
             Dim InternalColumnName As String = Format.Columns(i).InternalName
@@ -901,7 +900,7 @@ Public Class ClsCreateHoseListTable
 
                         If Not ColNo = -1 Then
                             If dataRaw(ii).ToString <> "" Then
-                                If oFormat.UpperCase Then
+                                If oFormat IsNot Nothing AndAlso oFormat.UpperCase Then
                                     mHoseListTable.Cells(LastRow, ColNo).Value = dataRaw(ii).ToString.ToUpperInvariant
                                 Else
                                     mHoseListTable.Cells(LastRow, ColNo).Value = dataRaw(ii)
@@ -969,7 +968,7 @@ Public Class ClsCreateHoseListTable
                             If mHoseListTable.Rows(lngR).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY") And mHoseListTable.Rows(lngR).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("KEY" & EntityHandle & "_") Then
                                 mHoseListTable.DeleteRows(lngR, 1)
                                 IsErasedRow = True
-                                oRowNo -= 1
+                                If lngR <= oRowNo Then oRowNo -= 1
                             End If
 
                         Catch ex As Autodesk.AutoCAD.Runtime.Exception
@@ -1013,7 +1012,7 @@ Public Class ClsCreateHoseListTable
 
                         If Not ColNo = -1 Then
                             If dataRaw(ii).ToString <> "" Then
-                                If oFormat.UpperCase Then
+                                If oFormat IsNot Nothing AndAlso oFormat.UpperCase Then
                                     mHoseListTable.Cells(oRowNo, ColNo).Value = dataRaw(ii).ToString.ToUpperInvariant
                                 Else
                                     mHoseListTable.Cells(oRowNo, ColNo).Value = dataRaw(ii)
