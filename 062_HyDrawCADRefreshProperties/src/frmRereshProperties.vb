@@ -673,7 +673,9 @@ Public Class frmRereshProperties
                     Dim dispProp As HyDrawSystem.DisplayProperties = oSymbolProperty.ReadDisplayProperties(objBlkRefFromLayout)
                     Dim dProp As HyDrawSystem.DisplayPropertySpec
                     For Each dProp In dispProp
-                        oSymbolProperty.UpdateEnvelopeDisplayText(objBlkRefFromLayout.ObjectId, dProp.InternalName, String.Empty)
+                        If IsPropertySelectedToUpdate(dProp.InternalName) = True Then
+                            oSymbolProperty.UpdateEnvelopeDisplayText(objBlkRefFromLayout.ObjectId, dProp.InternalName, String.Empty)
+                        End If
                     Next
                 End If
                 If IncludeCompAccessories = True Then
