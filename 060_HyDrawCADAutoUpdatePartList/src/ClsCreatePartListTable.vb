@@ -333,11 +333,9 @@ Public Class ClsCreatePartListTable
                         If TypeOf ent Is Autodesk.AutoCAD.DatabaseServices.Table Then
                             Dim myTable As Autodesk.AutoCAD.DatabaseServices.Table = DirectCast(ent, Autodesk.AutoCAD.DatabaseServices.Table)
                             Dim myTableResBuff As ResultBuffer = myTable.GetXDataForApplication(ConXdataAppName)
-                            ' A selected table without part-list xdata ends the whole command
-                            ' here. Commit is never reached, so disposing the transaction discards
-                            ' edits already made to tables handled earlier in the same run, and
-                            ' the cached selection is not cleared either.
-                            If myTableResBuff Is Nothing Then Return
+                            ' A selected table without part-list xdata is skipped, and the
+                            ' remaining tables are still processed.
+                            If myTableResBuff Is Nothing Then Continue For
                             Try
                                 Dim IsDeletedRow As Boolean = False
                                 Dim IsSystemAccessoriesUpdate As Boolean = False
@@ -405,17 +403,6 @@ Public Class ClsCreatePartListTable
                                                         Try
                                                             strNewValue = CStr(myTable.Cells(i, j).GetCustomData(Colname.ToUpperInvariant))
 
-                                                            ' When the format keeps units in the cells rather
-                                                            ' than in the header, the unit suffix of the old
-                                                            ' text is carried over, taken from the last "(" to
-                                                            ' the end: old "250 (bar)" and stored "300" give
-                                                            ' "300 (bar)". With no format the text is kept as
-                                                            ' stored.
-                                                            If oPartListFormats IsNot Nothing AndAlso oPartListFormats.HeaderUnit = False Then
-                                                                If myTable.Cells(i, j).Value.ToString.Contains("(") Then
-                                                                    strNewValue = strNewValue & " " & myTable.Cells(i, j).Value.ToString.Remove(0, myTable.Cells(i, j).Value.ToString.LastIndexOf("("))
-                                                                End If
-                                                            End If
                                                             ' Cells whose DATATYPE custom data equals 3 hold a
                                                             ' per-unit number that is multiplied by the row
                                                             ' quantity: a stored "2.5" with intQTY 4 becomes 10.
@@ -429,6 +416,17 @@ Public Class ClsCreatePartListTable
 
                                                             End If
 
+                                                            ' When the format keeps units in the cells rather
+                                                            ' than in the header, the unit suffix of the old
+                                                            ' text is carried over, taken from the last "(" to
+                                                            ' the end: old "250 (bar)" and stored "300" give
+                                                            ' "300 (bar)". With no format the text is kept as
+                                                            ' stored.
+                                                            If oPartListFormats IsNot Nothing AndAlso oPartListFormats.HeaderUnit = False Then
+                                                                If myTable.Cells(i, j).Value.ToString.Contains("(") Then
+                                                                    strNewValue = strNewValue & " " & myTable.Cells(i, j).Value.ToString.Remove(0, myTable.Cells(i, j).Value.ToString.LastIndexOf("("))
+                                                                End If
+                                                            End If
                                                             ' The comparison ignores letter case, so a value
                                                             ' that differs from the cell only in case leaves the
                                                             ' cell, its colour and the column alignment
@@ -792,7 +790,7 @@ Public Class ClsCreatePartListTable
                     oObjectIDCollections.Add(ObjID)
 
                     ' Rows are matched on the whole KEY<number>_ entry, so KEY12_ does not
-                    ' match KEY123_. oRowNo drops by one for each deleted row:
+                    ' match KEY123_. oRowNo drops by one for each deleted row at or above it:
                     ' starting at 7 with matches at rows 7 and 5, it ends at 5, which is where the
                     ' new rows will be inserted.
                     For j As Integer = mPartListTable.Rows.Count - 1 To 0 Step -1
@@ -800,7 +798,7 @@ Public Class ClsCreatePartListTable
                             If (mPartListTable.Rows(j).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY")) And (mPartListTable.Rows(j).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("KEY" & strHdl & "_")) Then
                                 mPartListTable.DeleteRows(j, 1)
                                 IsErasedRow = True
-                                oRowNo = oRowNo - 1
+                                If j <= oRowNo Then oRowNo = oRowNo - 1
                             End If
                         Catch ex As Exception
                         End Try
