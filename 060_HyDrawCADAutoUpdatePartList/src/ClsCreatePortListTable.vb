@@ -285,12 +285,10 @@ Public Class ClsCreatePortListTable
                         If TypeOf acEnt Is Table Then
                             Dim mPortListTable As Table = acEnt
                             Dim oResBuffer As ResultBuffer = (mPortListTable).GetXDataForApplication(ConXdataAppName)
-                            ' A table without this application's XData ends the whole command. The
-                            ' Using blocks are left without Commit, so edits already made to
-                            ' earlier tables in this run are rolled back, and the shared selection
-                            ' is not cleared.
+                            ' A table without this application's XData is skipped, and the
+                            ' remaining tables are still processed.
                             If oResBuffer Is Nothing Then
-                                Return
+                                Continue For
                             End If
                             Try
 
@@ -350,18 +348,6 @@ Public Class ClsCreatePortListTable
                                                             ' The expected text is the cell's custom data stored
                                                             ' under the upper-cased column name.
                                                             AAttRotation = CStr(DirectCast(mPortListTable.Cells(rowIndex, column), CellRange).GetCustomData(ACol_Name.ToUpperInvariant))
-                                                            If pFormat IsNot Nothing AndAlso Not pFormat.HeaderUnit Then
-                                                                ' When the header does not carry the unit, the unit
-                                                                ' suffix shown in the cell, taken from its last
-                                                                ' opening parenthesis on, is added to the expected
-                                                                ' text: a stored 30 with cell text 25 (mm) gives 30
-                                                                ' (mm).
-                                                                If mPortListTable.Cells(rowIndex, column).Value.ToString().Contains("(") Then
-                                                                    AAttRotation &= " " & mPortListTable.Cells(rowIndex, column).Value.ToString().Remove(0, mPortListTable.Cells(rowIndex, column).Value.ToString().LastIndexOf("("))
-                                                                End If
-                                                            End If
-
-
                                                             ' DATATYPE 3 marks a per-piece value that is shown
                                                             ' multiplied by the quantity: a stored 2.5 with AQty
                                                             ' 4 gives 10. A value that is not numeric makes CDbl
@@ -370,6 +356,18 @@ Public Class ClsCreatePortListTable
                                                             If DirectCast(mPortListTable.Cells(rowIndex, column), CellRange).GetCustomData("DATATYPE") = 3 Then
                                                                 If Not AAttRotation.Trim() = "" Then
                                                                     AAttRotation = CStr(CDbl(AAttRotation) * AQty)
+                                                                End If
+                                                            End If
+
+
+                                                            If pFormat IsNot Nothing AndAlso Not pFormat.HeaderUnit Then
+                                                                ' When the header does not carry the unit, the unit
+                                                                ' suffix shown in the cell, taken from its last
+                                                                ' opening parenthesis on, is added to the expected
+                                                                ' text: a stored 30 with cell text 25 (mm) gives 30
+                                                                ' (mm).
+                                                                If mPortListTable.Cells(rowIndex, column).Value.ToString().Contains("(") Then
+                                                                    AAttRotation &= " " & mPortListTable.Cells(rowIndex, column).Value.ToString().Remove(0, mPortListTable.Cells(rowIndex, column).Value.ToString().LastIndexOf("("))
                                                                 End If
                                                             End If
 
@@ -939,8 +937,8 @@ Public Class ClsCreatePortListTable
                             If DirectCast(mPortListTable.Rows(index), CellRange).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("ACCESSORY") And DirectCast(mPortListTable.Rows(index), CellRange).GetCustomData("Handle").ToString.ToUpperInvariant.Contains("KEY" & KeyHandle & "_") Then
                                 mPortListTable.DeleteRows(index, 1)
                                 IsErasedRow = True
-                                ' oRowNo is decremented once for each deleted row.
-                                oRowNo -= 1
+                                ' oRowNo is decremented once for each deleted row at or above it.
+                                If index <= oRowNo Then oRowNo -= 1
                             End If
                         Catch ex As Autodesk.AutoCAD.Runtime.Exception
                         End Try
