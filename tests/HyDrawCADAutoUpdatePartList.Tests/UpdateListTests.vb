@@ -339,6 +339,33 @@ Public Class UpdateListTests
         Assert.Equal("L9", Assert.Single(Rows)(3))
     End Sub
 
+    ''' <summary>A hose list's changed row, picked first with a plain table: the table without list data is passed over and the row still rewritten.</summary>
+    <Fact>
+    Public Sub UpdateHoseList_PickedWithAPlainTable_RewritesTheChangedRow()
+        Directory.CreateDirectory(Dir)
+        Dim DrawingPath As String = Path.Combine(Dir, "hoseplain.dwg")
+        Dim Picked As String
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                RegApps(tr, db, "VESTHyDrawHoseList")
+                Dim ms As BlockTableRecord = ModelSpace(tr, db)
+                Dim oTable As Table = AddTable(tr, ms, "VESTHyDrawHoseList", {"Quantity", "Description"}, {New String() {"KEY1_COMP", "1", "OLD"}})
+                oTable.Rows(1).SetCustomData("IsChanged", "True")
+                oTable.Cells(1, 1).SetCustomData("DESCRIPTION", "NEW")
+                oTable.Cells(1, 1).SetCustomData("DATATYPE", 0)
+                Dim oPlain As New Table
+                ms.AppendEntity(oPlain)
+                tr.AddNewlyCreatedDBObject(oPlain, True)
+                Picked = oTable.Handle.ToString() & " " & oPlain.Handle.ToString()
+                tr.Commit()
+            End Using
+            db.SaveAs(DrawingPath, DwgVersion.Current)
+        End Using
+        Dim Output As String = Nothing
+        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath, "VESTHyDrawHoseList", "PICK " & Picked & vbLf & "UpdateHoseList", Output, Sub(oDoc) Return)
+        Assert.Equal({"False", "1", "NEW"}, Assert.Single(Rows).Skip(2))
+    End Sub
+
     ''' <summary>HyDrawConnectorsList is registered and, the licence stand-in refusing, ends at its check before any prompt.</summary>
     <Fact>
     Public Sub HyDrawConnectorsList_StopsAtTheLicenceCheck()
