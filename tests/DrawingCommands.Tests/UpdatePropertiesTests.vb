@@ -35,4 +35,35 @@ Public Class UpdatePropertiesTests
             Assert.Equal("V-10-N", oModel.Item("ModelCode").Value)
         End Using
     End Sub
+
+    ''' <summary>Two valves updated together, the first with the obsolete property empty, the second holding a value in it: only the first drops it.</summary>
+    <Fact>
+    Public Sub Update_KeepsAnObsoletePropertyHoldingAValueAfterAnEmptyOne()
+        Dim Saved As String = Path.Combine(Path.GetTempPath(), "update-" & Guid.NewGuid.ToString("N") & ".dwg")
+        Dim oIds As ObjectIdCollection = ItemIDTests.ThreeValves()
+        Dim oProps As New ObvaRia.SymbolProperty(Application.DocumentManager.MdiActiveDocument)
+        Using tr As Transaction = Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction()
+            For Each Value As String In {"", "12"}
+                Dim oSymbol As Entity = tr.GetObject(oIds(If(Value = "", 0, 1)), OpenMode.ForWrite)
+                Dim oModel As HyDrawSystem.Properties = oProps.ReadModelProperties(oSymbol)
+                oModel.AddProperty(New HyDrawSystem.PropertySpec With {.InternalName = "Obsolete", .Name = "Obsolete", .Value = Value})
+                oProps.SaveModelProperties(oSymbol, oModel)
+            Next
+            tr.Commit()
+        End Using
+        Dim oHost As New AcadHost.Host(New StringReader("SAVE " & Saved & vbLf), New StringWriter())
+        HyDrawCAD_RefreshProperties.frmUpdateProperties.SetResourceManager(New VestLocalization.ResManager)
+        Dim oForm As New HyDrawCAD_RefreshProperties.frmUpdateProperties(New ObjectIdCollection({oIds(0), oIds(1)}))
+        oForm.Show()
+        CType(oForm.Controls.Find("ButtSelectNext", True)(0), Button).PerformClick()
+        CType(oForm.Controls.Find("ButtUpdate", True)(0), Button).PerformClick()
+        oHost.Run()
+        Application.DocumentManager.Open(Saved, False)
+        oProps = New ObvaRia.SymbolProperty(Application.DocumentManager.MdiActiveDocument)
+        Using tr As Transaction = Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction()
+            Dim oModels = {oIds(0), oIds(1)}.Select(Function(i) oProps.ReadModelProperties(tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.GetObjectId(False, i.Handle, 0), OpenMode.ForRead))).ToArray()
+            Assert.Equal({False, True}, oModels.Select(Function(m) m.PropertyExists("Obsolete")))
+            Assert.Equal("12", oModels(1).Item("Obsolete").Value)
+        End Using
+    End Sub
 End Class
