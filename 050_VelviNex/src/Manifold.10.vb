@@ -139,6 +139,7 @@ Partial Public Class Manifold
 				delimitor & cornDia & delimitor & cornDepth & delimitor & bottomDia & delimitor & bottomDepth & delimitor & keepChamfer & delimitor & threadDepth)
 			cnt += 1
 		Next
+		fw.Close()
 
 		' Err keeps the last error raised anywhere above, so one failing cavity makes the whole
 		' export return False, even though the file has already been written.
