@@ -433,6 +433,7 @@ ByVal NetName As String) As Boolean
 
         UnderCutCollection.Add(oUnderCut)
         mvarNumberofUnderCut = mvarNumberofUnderCut + 1
+        Return True
 
 
     End Function
@@ -442,6 +443,7 @@ ByVal NetName As String) As Boolean
 
         SlotCollection.Add(oSlot)
         mvarNumberOfSlot = mvarNumberOfSlot + 1
+        Return True
 
 
     End Function
@@ -450,6 +452,7 @@ ByVal NetName As String) As Boolean
 
         OringCollection.Add(oORing)
         mvarNumberOfOring = mvarNumberOfOring + 1
+        Return True
 
 
     End Function
