@@ -106,11 +106,11 @@ Partial Public Class Manifold
             CirclePosX = Round(CurrentCavX + SpaceToCircle * Math.Cos(SearchRadian), 4)
             CirclePosY = Round(CurrentCavY + SpaceToCircle * Math.Sin(SearchRadian), 4)
             Lx = CirclePosX
-            By = CirclePosY + StampTextHeight
+            By = CirclePosY
             Rx = CirclePosX + StampTextWidth * 2.0#
-            Ty = CirclePosY
+            Ty = CirclePosY + StampTextHeight
 
-            If StampTextIntersectWithOtherEntities(Lx, Rx, Ty, By, CurrentCavFace, AttachedToCavity.CavityID, StampTextIndex) = False Then
+            If StampTextIntersectWithOtherEntities(Lx, Rx, By, Ty, CurrentCavFace, AttachedToCavity.CavityID, StampTextIndex) = False Then
                 GetModelPointFromLocalXY(LocX, LocY, LocZ, Lx, By, CurrentCavFace)
                 Exit Sub
             End If
@@ -198,7 +198,7 @@ Partial Public Class Manifold
                 ElseIf By < 0.0# Then
                     Return True
                 ElseIf Ty > BlockHeight Then
-                    Return False
+                    Return True
                 Else
                     Return False
                 End If
