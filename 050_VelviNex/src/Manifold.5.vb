@@ -1302,6 +1302,7 @@ Partial Public Class Manifold
             ' A stamp is passed to AddEmbossText only when it has a Normal_Vector element. Without
             ' one, the stamp is read but dropped.
             If xmlNodeTemp IsNot Nothing Then
+                vtr = Nothing
                 If (xmlNodeTemp.Attributes.GetNamedItem("X") IsNot Nothing) Then
                     ' An empty component gives 0.
                     If xmlNodeTemp.Attributes.GetNamedItem("X").InnerText = "" Then
