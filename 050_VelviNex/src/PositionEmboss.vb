@@ -1238,7 +1238,7 @@ Public Class PositionEmboss
 
     ''' <summary>
     ''' This must run before any placement. It sets oManifold, which every geometry helper reads,
-    ''' resets stampCount, and rebuilds the face boxes and the envelope list that
+    ''' resets stampCount and the stored labels, and rebuilds the face boxes and the envelope list that
     ''' CheckTextForInterference tests against.
     ''' </summary>
     Private Sub CollectDataFromManifold(ByVal objManifold As Manifold)
@@ -1246,6 +1246,7 @@ Public Class PositionEmboss
 
         oManifold = objManifold
         stampCount = 0
+        collStampText = Nothing
 
         'This modified clearance is used to increase the envelop boundary of the footprint
 
