@@ -891,7 +891,7 @@ Public Class PositionEmboss
             'get data from manifold
             CollectDataFromManifold(objManifold)
         Catch ex As Exception
-
+            Throw
         End Try
 
 
