@@ -347,8 +347,11 @@ Public Class FComponentSelect
             Dim file As String = utility.SearchCriteriaSettingsFile
             Dim fs As System.IO.StreamReader = Nothing
             fs = New System.IO.StreamReader(file)
-            SearchCriteriaSettings = CType(reader.Deserialize(fs), SearchCriteria)
-            fs.Close()
+            Try
+                SearchCriteriaSettings = CType(reader.Deserialize(fs), SearchCriteria)
+            Finally
+                fs.Close()
+            End Try
 
         Catch ex As Exception
 
@@ -423,7 +426,7 @@ Public Class FComponentSelect
                     ' String.Contains makes this a substring test on the comma list. Internal
                     ' names in the list get no control because the fixed boxes above cover them,
                     ' and so does any internal name that is only a fragment of the list.
-                    If "ModelCode,BaseModel,Manufaturer,PartNumber".Contains(oProperty.InternalName) Then
+                    If "ModelCode,BaseModel,Manufacturer,PartNumber".Contains(oProperty.InternalName) Then
                     Else
                         If SearchCriteriaSettings.IsContains(oProperty.InternalName) Then
 
