@@ -245,10 +245,10 @@ Module MDataInterface
             Next
 
             ' Both the normal path and the Catch report the count. After an exception the table
-            ' may be only partly converted, and with a count of 0 nothing is shown.
+            ' may be only partly converted, so the Catch always counts at least one error.
             ShowMessageforUnit(ErrorCount)
         Catch ex As Exception
-            ShowMessageforUnit(ErrorCount)
+            ShowMessageforUnit(ErrorCount + 1)
         End Try
 
     End Sub
@@ -389,10 +389,12 @@ Module MDataInterface
                             Dim ToPropertyName As String = oFPTUnitCollection.Item(PropUnitName).ToString()
 
                             ' The mapped unit name is resolved to its ID in oUnits. When no unit
-                            ' has that name, FromUnitID is not assigned by this step.
+                            ' has that name, the column is skipped.
                             Dim FRowCollection() As DataRow = oUnits.Select("InternalName ='" & ToPropertyName & "'")
                             If FRowCollection.Length > 0 Then
                                 FromUnitID = FRowCollection(0)(0)
+                            Else
+                                Continue For
                             End If
 
                             If (UnitType = HyDrawSystem.Utilities.EnumUnitType.Imperial) Then
@@ -586,7 +588,7 @@ Module MDataInterface
 
             ShowMessageforUnit(ErrorCount)
         Catch ex As Exception
-            ShowMessageforUnit(ErrorCount)
+            ShowMessageforUnit(ErrorCount + 1)
         End Try
     End Sub
 
@@ -723,7 +725,7 @@ Module MDataInterface
             Next
             ShowMessageforUnit(ErrorCount)
         Catch ex As Exception
-            ShowMessageforUnit(ErrorCount)
+            ShowMessageforUnit(ErrorCount + 1)
         End Try
 
     End Sub
@@ -941,14 +943,14 @@ Module MDataInterface
         Return GetRoundOFConvertedValue(oTemp)
     End Function
     ''' <summary>
-    ''' Commas become periods before parsing, then the product is rounded to UnitPrecision and
+    ''' Commas become periods before parsing when the text has no period, then the product is rounded to UnitPrecision and
     ''' rounded again by magnitude. Example: "3,5" with factor 2 and precision 2 gives 3.5 × 2 = 7,
     ''' which is returned as "7". Empty input returns Nothing.
     ''' </summary>
     Function GetConvertedValue(ByVal oValue As String, ByVal ConversionFactor As Double, ByVal UnitPrecision As Integer) As String
         If oValue <> "" Then
-            oValue = oValue.Replace(",", ".")
-            Dim oTemp As Double = Math.Round(Double.Parse(oValue, System.Globalization.CultureInfo.InvariantCulture) * ConversionFactor, UnitPrecision)
+            If Not oValue.Contains(".") Then oValue = oValue.Replace(",", ".")
+            Dim oTemp As Double = Math.Round(Double.Parse(oValue, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture) * ConversionFactor, UnitPrecision)
             GetConvertedValue = GetRoundOFConvertedValue(oTemp)
         Else
         End If
