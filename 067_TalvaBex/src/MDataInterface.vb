@@ -453,7 +453,7 @@ Module MDataInterface
             Next
             ShowMessageforUnit(ErrorCount)
         Catch ex As Exception
-            ShowMessageforUnit(ErrorCount)
+            ShowMessageforUnit(ErrorCount + 1)
         End Try
     End Sub
     ''' <summary>
