@@ -149,8 +149,8 @@ Partial Public Class ComponentData
     Public Function GetAccessories(ByVal ComponentTypeId As Object, ByVal Manufacturer As Object, ByVal ModelCode As String, ByVal SearchCriteria As String(), ByVal ApplicationID As Integer, ByVal UnitType As Integer, ByVal SearchCondition As String(), ByVal AsComponent As Boolean, ByVal ByModelCode As Boolean) As DataTable
         Dim Where() As Object = SearchWhere(ComponentTypeId, Manufacturer, If(ByModelCode, ModelCode, ""), "", "", 0, If(ByModelCode, "", ModelCode))
         Where(0) = CStr(Where(0)) & If(AsComponent, "", " AND c.IsAccessory=1")
-        ' The accessory dialog keeps each added row's ComponentTypeID.
-        Dim oTable As DataTable = ModelTable(ModelColumns.Replace(" FROM ", ", m.ComponentTypeID FROM "), CStr(Where(0)), Where.Skip(1).ToArray)
+        ' The accessory dialog reads each row's type ID as ComponentTypeId; Mono's grid matches column names by case.
+        Dim oTable As DataTable = ModelTable(ModelColumns.Replace("AS componenttypeid", "AS ComponentTypeId"), CStr(Where(0)), Where.Skip(1).ToArray)
         ApplySearchCriteria(oTable, SearchCriteria, SearchCondition)
         Return oTable
     End Function
