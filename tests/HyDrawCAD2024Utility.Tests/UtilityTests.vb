@@ -69,6 +69,19 @@ Public Class UtilityTests
     End Sub
 
     <Fact>
+    Public Sub UnitNamesWithSignsComeBackFromTheDrawing()
+        Dim doc As Document = NewDrawing()
+        Dim units As New HyDrawUnits(doc, False)
+        Dim sFile As String = New CUtility().LocalSettingsPath & "/HyDrawUnits.xml"
+        Dim sText As String = File.ReadAllText(sFile)
+        units.Categories.UnitByInternalName("Length").UnitByInternalName("millimeter").DisplayName = "mm" & ChrW(&HB3)
+        units.SaveCategoryProperty(units.Categories, doc)
+        ' Only the drawing holds the new name now.
+        File.WriteAllText(sFile, sText)
+        Assert.Equal("mm" & ChrW(&HB3), New HyDrawUnits(doc, False).Categories.UnitByInternalName("Length").UnitByInternalName("millimeter").DisplayName)
+    End Sub
+
+    <Fact>
     Public Sub LayerColoursComeBackAfterTheNonColourStyle()
         Dim doc As Document = NewDrawing()
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
