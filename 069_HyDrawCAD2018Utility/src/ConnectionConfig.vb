@@ -32,7 +32,7 @@ Public Class ConnectionConfig
         Dim mvarUtil As New CUtility
 
         ' The path is built once here, and all later reads and saves use it.
-        mvarConnectionLineFile = mvarUtil.LocalSettingsPath & " \ConnectionLineProperty.xml"
+        mvarConnectionLineFile = mvarUtil.LocalSettingsPath & "\ConnectionLineProperty.xml"
         ReadConnectionLineProperty()
 
         mvarUtil = Nothing
@@ -109,8 +109,11 @@ Public Class ConnectionConfig
         Dim ts As New StreamWriter(fileName)
 
         'Serialize the object and write it to the file.      
-        x.Serialize(ts, mvarConnLineProps)
-        ts.Close()
+        Try
+            x.Serialize(ts, mvarConnLineProps)
+        Finally
+            ts.Close()
+        End Try
         ts = Nothing
     End Sub
 
@@ -201,7 +204,7 @@ Public Class ConnectionConfig
                             Return .mvrConnectionTypes(i).ConnectionType
                         End If
                     Next
-                    Return False
+                    Return String.Empty
                 End With
             End Get
         End Property
@@ -355,8 +358,8 @@ Public Class ConnectionConfig
         End Property
 
         ''' <summary>
-        ''' The getter returns a CAD colour index. ByLayer and ByBlock (in any letter case) give
-        ''' 255. Otherwise the stored number is split into three bytes, with byte 1 taken as red,
+        ''' The getter returns a CAD colour index. ByLayer (in any letter case) gives 256 and ByBlock
+        ''' gives 0. Otherwise the stored number is split into three bytes, with byte 1 taken as red,
         ''' and AutoCAD's Color.FromRgb picks the matching index.
         ''' </summary>
         Public Property LineColor() As Integer
@@ -364,8 +367,10 @@ Public Class ConnectionConfig
                 Dim R As Byte
                 Dim G As Byte
                 Dim B As Byte
-                If mvrLineColor.ToUpper = "BYLAYER" Or mvrLineColor.ToUpper = "BYBLOCK" Then
-                    Return 255
+                If mvrLineColor.ToUpper = "BYLAYER" Then
+                    Return 256
+                ElseIf mvrLineColor.ToUpper = "BYBLOCK" Then
+                    Return 0
                 Else
                     R = GetRGB(mvrLineColor, 1)
                     G = GetRGB(mvrLineColor, 2)
