@@ -22,7 +22,7 @@ Public Class ActuationChartTests
     End Sub
 
     ''' <summary>Starts the host with the typed lines and draws the valve with its solenoids.</summary>
-    Private Function Start(ByVal Typed As String) As AcadHost.Host
+    Private Function Start(ByVal Typed As String, Optional ByVal Functions As String() = Nothing) As AcadHost.Host
         Dim oUtility As New HyDrawCAD2024_Utility.CUtility
         oUtility.DataPath = Path.Combine(Library, "Data")
         oUtility.SymbolLibraryPath = Path.Combine(Library, "Symbols")
@@ -37,7 +37,7 @@ Public Class ActuationChartTests
         Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
         Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
             Dim oRef As BlockReference = CType(tr.GetObject(SymbolId, OpenMode.ForWrite), BlockReference)
-            For Each Tag As String() In {"Solenoid1ID=Y1", "Solenoid1Function=Extend", "Solenoid2ID=Y2", "Solenoid2Function=Retract"}.Select(Function(t) t.Split("="c))
+            For Each Tag As String() In If(Functions, {"Solenoid1ID=Y1", "Solenoid1Function=Extend", "Solenoid2ID=Y2", "Solenoid2Function=Retract"}).Select(Function(t) t.Split("="c))
                 Dim oAtt As New AttributeReference With {.Tag = Tag(0), .TextString = Tag(1)}
                 oRef.AttributeCollection.AppendAttribute(oAtt)
                 tr.AddNewlyCreatedDBObject(oAtt, True)
@@ -93,6 +93,36 @@ Public Class ActuationChartTests
             Dim Rows As String() = Enumerable.Range(1, oSheet.Dimension.End.Row).Select(Function(r) String.Join("|", Enumerable.Range(1, oSheet.Dimension.End.Column).Select(Function(c) oSheet.Cells(r, c).Text))).ToArray()
             Assert.Equal({"FUNCTION|Y1|Y2", "EXTEND|ON|OFF", "RETRACT|OFF|ON"}, Rows)
         End Using
+    End Sub
+
+    ''' <summary>Y1 runs Step10 and Y2 Step2, so Load's sort puts Step2 before Step10; renaming Step2 in the function editor
+    ''' renames the row that Y2 checks.</summary>
+    <Fact>
+    Public Sub RenamedFunction_LandsOnItsOwnRowAfterTheSort()
+        Dim oHost As AcadHost.Host = Start("", {"Solenoid1ID=Y1", "Solenoid1Function=Step10", "Solenoid2ID=Y2", "Solenoid2Function=Step2"})
+        Dim oForm As FActuationChart = FActuationChart.GetInstance(Symbols, False)
+        oForm.Show()
+        Using oTimer As New Timer With {.Interval = 100}
+            AddHandler oTimer.Tick, AddressOf RenameStep2
+            oTimer.Start()
+            CType(oForm.Controls.Find("BtnUpdateFunction", True)(0), Button).PerformClick()
+        End Using
+        Dim oGrid As DataGridView = CType(oForm.Controls.Find("DataGridSolenoidList", True)(0), DataGridView)
+        Dim Rows As String() = oGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)))).ToArray()
+        oForm.Close()
+        oHost.Stop()
+        Assert.Equal({"Advance||TRUE", "STEP10|TRUE|"}, Rows)
+    End Sub
+
+    ''' <summary>Picks Step2 in the function editor, types Advance, updates it and presses OK, as a user does.</summary>
+    Private Sub RenameStep2(ByVal sender As Object, ByVal e As EventArgs)
+        CType(sender, Timer).Stop()
+        Dim oEditor As Form = Windows.Forms.Application.OpenForms.OfType(Of UpdateFunctions)().Single()
+        Dim oList As ListBox = CType(oEditor.Controls.Find("LbFunctions", True)(0), ListBox)
+        oList.SelectedIndex = oList.Items.Cast(Of Object)().ToList().FindIndex(Function(f) f.ToString().ToUpperInvariant() = "STEP2")
+        oEditor.Controls.Find("TxtfuncName", True)(0).Text = "Advance"
+        CType(oEditor.Controls.Find("ButtModifyFunc", True)(0), Button).PerformClick()
+        CType(oEditor.Controls.Find("ButtOK", True)(0), Button).PerformClick()
     End Sub
 
     ''' <summary>Types the workbook's path into the save dialog and presses Save, as a user does.</summary>
