@@ -112,6 +112,80 @@ Public Class SymbolEditTests
     End Sub
 
     <Fact>
+    Public Sub EditPortName_OKAfterADeletedPortAndATypeChoiceKeepsTheEdits()
+        Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
+        Dim oSymbol As BlockReference = AddSymbol(oDoc, New Point3d(0, 0, 0))
+        Dim oPorts As New List(Of BlockReference)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(oDoc.Database.BlockTableId, OpenMode.ForWrite)
+            Dim oPortBlock As New BlockTableRecord With {.Name = "PORT"}
+            bt.Add(oPortBlock)
+            tr.AddNewlyCreatedDBObject(oPortBlock, True)
+            For Each sName As String In {"A", "B"}
+                Dim oPort As New BlockReference(New Point3d(0, oPorts.Count, 0), oPortBlock.ObjectId)
+                CType(tr.GetObject(oSymbol.BlockTableRecord, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oPort)
+                tr.AddNewlyCreatedDBObject(oPort, True)
+                Dim oName As New AttributeReference With {.Tag = "PORT_NAME", .TextString = sName, .Height = 1}
+                oPort.AttributeCollection.AppendAttribute(oName)
+                tr.AddNewlyCreatedDBObject(oName, True)
+                oPorts.Add(oPort)
+            Next
+            tr.Commit()
+        End Using
+        HyDrawCAD_EditSymbolPortName.frmEditPortName.SetResourceManager(New VestLocalization.ResManager)
+        Using oForm As New HyDrawCAD_EditSymbolPortName.frmEditPortName(oSymbol.ObjectId)
+            Dim oGrid As DataGridView = oForm.Controls.Find("DataGridViewPorts", True)(0)
+            oForm.Show()
+            ' Port B's row deleted (hidden), a type chosen (which saves at once), then A renamed and OK.
+            oGrid.Rows(1).Visible = False
+            Invoke(oForm, oForm.GetType, "SavePortName")
+            oGrid.Rows(0).Cells(1).Value = "A1"
+            Invoke(oForm, oForm.GetType, "OK_Button_Click", oForm, EventArgs.Empty)
+        End Using
+        Assert.True(oPorts(1).IsErased)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oName As AttributeReference = tr.GetObject(oPorts(0).AttributeCollection(0), OpenMode.ForRead)
+            Assert.Equal("A1", oName.TextString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditPortName_AHiddenPortNameStaysHiddenOnCancelAndShowsWhenANameIsChosen()
+        Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
+        Dim oSymbol As BlockReference = AddSymbol(oDoc, New Point3d(0, 0, 0))
+        Dim oName As New AttributeReference With {.Tag = "PORT_NAME", .TextString = "P", .Height = 1, .Visible = False}
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oRegApps As RegAppTable = tr.GetObject(oDoc.Database.RegAppTableId, OpenMode.ForWrite)
+            Dim oRegApp As New RegAppTableRecord With {.Name = "DualPortName"}
+            oRegApps.Add(oRegApp)
+            tr.AddNewlyCreatedDBObject(oRegApp, True)
+            Dim bt As BlockTable = tr.GetObject(oDoc.Database.BlockTableId, OpenMode.ForWrite)
+            Dim oPortBlock As New BlockTableRecord With {.Name = "PORT"}
+            bt.Add(oPortBlock)
+            tr.AddNewlyCreatedDBObject(oPortBlock, True)
+            Dim oPort As New BlockReference(New Point3d(0, 2, 0), oPortBlock.ObjectId)
+            CType(tr.GetObject(oSymbol.BlockTableRecord, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oPort)
+            tr.AddNewlyCreatedDBObject(oPort, True)
+            oPort.AttributeCollection.AppendAttribute(oName)
+            tr.AddNewlyCreatedDBObject(oName, True)
+            ' Saved with neither name shown (mode 3).
+            oName.XData = New ResultBuffer(New TypedValue(1001, "DualPortName"), New TypedValue(1000, "P"), New TypedValue(1000, ""), New TypedValue(1040, 3.0))
+            tr.Commit()
+        End Using
+        HyDrawCAD_EditSymbolPortName.frmEditPortName.SetResourceManager(New VestLocalization.ResManager)
+        For Each bOK As Boolean In {False, True}
+            Using oForm As New HyDrawCAD_EditSymbolPortName.frmEditPortName(oSymbol.ObjectId)
+                oForm.Show()
+                Assert.False(oName.Visible)
+                CType(oForm.Controls.Find("chkName", True)(0), CheckBox).Checked = True
+                Invoke(oForm, oForm.GetType, If(bOK, "OK_Button_Click", "Cancel_Button_Click"), oForm, EventArgs.Empty)
+            End Using
+        Next
+        Assert.True(oName.Visible)
+        Assert.Equal("P", oName.TextString)
+    End Sub
+
+    <Fact>
     Public Sub AlignSymbolsbyBoundingBox_MovesOnlyAlongTheChosenAxis()
         Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
         Dim oBase As BlockReference = AddSymbol(oDoc, New Point3d(0, 0, 0))
