@@ -174,6 +174,14 @@ Public Class SlotAndUndercutTests
         Assert.Equal({"UC-7", "GROOVE", "?", "GROOVE"}, {"V3-CV_UC", "V5-CV_UC_0"}.SelectMany(Function(s) {Machining(s).CavityIDMachining, Machining(s).GetMachineOperation(1)}))
     End Sub
 
+    ''' <summary>The edit dialog opened without an undercut loads the one then picked in the part.</summary>
+    <Fact>
+    Public Sub EditUnderCut_TakesTheSizesOfAnUndercutPickedInThePart()
+        RunHost(MakeCavityPart(), strCreateUndercut.Concat({"new s2 Slots_NET.Slots $app $doc ""1000""", "call s2 EditUnderCut nothing", "select V3-CV_UC",
+            "set UndercutDiameter 8", "set UndercutHeight 3", "click cmdOK"}).ToArray())
+        Assert.Equal({"8", "16", "3", "4"}, UndercutSizes())
+    End Sub
+
     <Fact>
     Public Sub CavityStructure_KeepsCirclesAndPortsThroughItsStringForm()
         Dim oDoc As ModelDoc2 = New SldWorks().OpenDoc6(MakeCavityPart(), 1, 0, "", 0, 0)
