@@ -745,18 +745,21 @@ PopulateFailed:
 
             Try
                 ObjCavityLibrary = New IxmeMex.CavityLibrary(DatabasePath, MDToolsUnitString)
-                LibraryCode = ObjCavityLibrary.GetLibraryCodeCavityIndexAndFootPrintIndex(Trim(oCavity.CavityName), Trim(oCavity.PortApplicationName))
-                If LibraryCode <> "" Then
-                    ' The library code is "catalog;bore;footprint". If it is empty, the IDs stay 0
-                    ' and the undercut query still runs.
-                    Dim arrayfromtoolid() As String = Split(LibraryCode, ";")
-                    If Not arrayfromtoolid Is Nothing Then
-                        CatalogID = arrayfromtoolid(0)
-                        BoreID = arrayfromtoolid(1)
-                        FootPrintID = arrayfromtoolid(2)
+                Try
+                    LibraryCode = ObjCavityLibrary.GetLibraryCodeCavityIndexAndFootPrintIndex(Trim(oCavity.CavityName), Trim(oCavity.PortApplicationName))
+                    If LibraryCode <> "" Then
+                        ' The library code is "catalog;bore;footprint". If it is empty, the IDs stay 0
+                        ' and the undercut query still runs.
+                        Dim arrayfromtoolid() As String = Split(LibraryCode, ";")
+                        If Not arrayfromtoolid Is Nothing Then
+                            CatalogID = arrayfromtoolid(0)
+                            BoreID = arrayfromtoolid(1)
+                            FootPrintID = arrayfromtoolid(2)
+                        End If
                     End If
-                End If
-                ObjCavityLibrary.CloseConn()
+                Finally
+                    ObjCavityLibrary.CloseConn()
+                End Try
 
 
             Catch ex As Exception
@@ -766,8 +769,11 @@ PopulateFailed:
                 Dim ObjCavitycom As IxmeMex.CavityAddOns
                 ObjCavitycom = New IxmeMex.CavityAddOns(DatabasePath, MDToolsUnitString)
                 ' Any database failure is swallowed and leaves the list empty.
-                dtCavityUnderCuts = ObjCavitycom.GetCavityUnderCuts(CatalogID, BoreID, IsDefaultBore)
-                ObjCavitycom.CloseConn()
+                Try
+                    dtCavityUnderCuts = ObjCavitycom.GetCavityUnderCuts(CatalogID, BoreID, IsDefaultBore)
+                Finally
+                    ObjCavitycom.CloseConn()
+                End Try
 
                 If dtCavityUnderCuts.Rows.Count > 0 Then
                     For count As Integer = 0 To dtCavityUnderCuts.Rows.Count - 1
@@ -811,8 +817,11 @@ PopulateFailed:
                             End If
 
                             Dim ObjCavitycom As IxmeMex.CavityAddOns = New IxmeMex.CavityAddOns(DatabasePath, MDToolsUnitString)
-                            ObjCavitycom.GetUnderCutsMachiningInfo(dtUnderCutMachiningInfo, CStr(oUndercutid))
-                            ObjCavitycom.CloseConn()
+                            Try
+                                ObjCavitycom.GetUnderCutsMachiningInfo(dtUnderCutMachiningInfo, CStr(oUndercutid))
+                            Finally
+                                ObjCavitycom.CloseConn()
+                            End Try
                             FillUnderCutMachiningInformation()
 
                             ReDrawUndercutXSectionPreview()
