@@ -798,7 +798,6 @@ Public Class frmRereshProperties
         Dim tr As Transaction
         tr = acdoc.Database.TransactionManager.StartTransaction()
         Dim documentLock As DocumentLock = acdoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
-        Dim failure As System.Exception = Nothing
         Try
             For In1 As Integer = 0 To selHyDrawSystem.Components.Count - 1
                 Dim strComponentType As String = selHyDrawSystem.Components(In1).ComponentType.ToString.ToUpperInvariant
@@ -907,15 +906,14 @@ Public Class frmRereshProperties
             ' Any exception aborts the whole pass and is passed on to ButtOK_Click once the
             ' library object is released.
             tr.Abort()
-            failure = ex
+            Throw
         Finally
             documentLock.Dispose()
             tr.Dispose()
+            ' Released after the lock and the transaction, as the last step of the pass.
+            oDataInterface.Dispose()
+            oDataInterface = Nothing
         End Try
-        ' Released after the lock and the transaction, as the last step of the pass.
-        oDataInterface.Dispose()
-        oDataInterface = Nothing
-        If failure IsNot Nothing Then Throw failure
     End Sub
 
     ''' <summary>
