@@ -236,12 +236,12 @@ namespace Transformations
                 ((firstDotProduct * dotProduct1_2) - (multiple2 * dotProduct1_1)) /
                 ((dotProduct1_2 * dotProduct1_2) - (dotProduct1_1 * dotProduct2_2));
 
-            // multiplyVectorWithScalar scales the object it receives in place, so the scaled
-            // result is the same instance that the plane's normalVector getter returned.
-            v3 = plane1.normalVector;
+            // multiplyVectorWithScalar scales the object it receives in place, so it is given a
+            // copy of each plane's normal rather than the normal itself.
+            v3 = copyVector(plane1.normalVector);
             resultVector1 = multiplyVectorWithScalar(ref v3, ref multiple1);
 
-            v3 = plane2.normalVector;
+            v3 = copyVector(plane2.normalVector);
             resultVector2 = multiplyVectorWithScalar(ref v3, ref multiple2);
 
             resultVector3 = addTwoVectors(ref resultVector1, ref resultVector2);
@@ -257,6 +257,15 @@ namespace Transformations
             intersectionResult.intersectionResult = pointLine;
 
             return intersectionResult;
+        }
+
+        private Vector3D copyVector(Vector3D vector)
+        {
+            Vector3D copy = new Vector3D();
+            copy.X = vector.X;
+            copy.Y = vector.Y;
+            copy.Z = vector.Z;
+            return copy;
         }
 
         private void initializeVectorWithPoint(ref Vector3D vector, ref Point.Point3D point)
@@ -303,8 +312,8 @@ namespace Transformations
             // (0,0,0) along (0,0,2), t = 5/2 and the point is (0,0,5).
             Multiple = dotProductResult2 / dotProductResult1;
 
-            v2 = line.directionVector;
-            // The line's own direction object is scaled in place by t.
+            v2 = copyVector(line.directionVector);
+            // A copy of the line's direction is scaled in place by t.
             intersectionVector = multiplyVectorWithScalar(ref v2, ref Multiple);
 
             intersectionPoint = new Point.Point3D();
@@ -331,7 +340,7 @@ namespace Transformations
                 Microsoft.VisualBasic.Information.Err().Raise((int)Constants.zeroVector, "GeometryFunctions.getAngleBetweenVectors", oResManager.GetString("Canotfindanglewithazerovector"), null, null);
 
             double sum = getDotProduct(ref vector1, ref vector2);
-            double cosTheta = sum / (lengthVector1 * lengthVector2);
+            double cosTheta = System.Math.Max(-1.0, System.Math.Min(1.0, sum / (lengthVector1 * lengthVector2)));
 
             double angle = ACos(cosTheta);
             return angle;
@@ -346,7 +355,7 @@ namespace Transformations
         {
             double result = 0;
 
-            if (X != 1 && X != -1)
+            if (X > -1 && X < 1)
                 result = (System.Math.Atan(-X / System.Math.Sqrt(-X * X + 1)) + Constants.PI / 2);
             else if (X == 1)
                 result = 0;
