@@ -213,13 +213,18 @@ namespace DalriRio
             Close();
         }
         /// <summary>
-        /// The dialog stays open when validation fails, so the user can correct the focused field.
+        /// The dialog stays open when validation fails, so the user can correct the focused field,
+        /// and when the settings file can't be written.
         /// </summary>
         private void okbtn_Click(object sender, RoutedEventArgs e)
         {
             if (ValidateSettings())
             {
-                SaveSettings();
+                if (!SaveSettings())
+                {
+                    System.Windows.MessageBox.Show("Settings could not be saved.", this.Title);
+                    return;
+                }
                 Close();
             }
         }
@@ -306,7 +311,7 @@ namespace DalriRio
         /// Builds a fresh utility and writes every field the dialog controls before saving the
         /// config once at the end.
         /// </summary>
-        private void SaveSettings()
+        private bool SaveSettings()
         {
             outility = new utility();
             if (chkshowinstallsoft.IsChecked == true)
@@ -376,7 +381,7 @@ namespace DalriRio
                 outility.IsEnableAuth = false;
             }
             outility.UpdateSavePath = textdownloadpath.Text;
-            outility.SaveConfigFile("");
+            return outility.SaveConfigFile("");
         }
         private void btnbrowse_Click(object sender, RoutedEventArgs e)
         {

@@ -179,16 +179,16 @@ namespace LanleRix
         /// <summary>
         /// Save configuration to Configuration XML File
         /// </summary>
-        public void SaveConfigFile(string UserSpecifiedPath = "")
+        public bool SaveConfigFile(string UserSpecifiedPath = "")
         {
             // The whole file is rewritten from VestConfiguration. Any IO or serialization error is
-            // swallowed, so a failed save leaves no sign to the caller.
+            // reported to the caller by returning false.
             try
             {
                 // Create Filestream variable to save config
                 StreamWriter writer;
                 // select path to save config
-                var sPath = ConfigFile.Trim();
+                var sPath = string.IsNullOrWhiteSpace(UserSpecifiedPath) ? ConfigFile.Trim() : UserSpecifiedPath.Trim();
                 // create file writer
                 writer = new StreamWriter(sPath);
                 // Create XMLSerializer to serialize config to XML file
@@ -199,9 +199,11 @@ namespace LanleRix
                 // Release resources
                 serializer = null;
                 writer = null;
+                return true;
             }
             catch (Exception)
             {
+                return false;
             }
         }
         // Class to serialize / deserialize configuration to/from XML file
