@@ -32,6 +32,10 @@ public class GeometryFunctionsTests
         Assert.Equal(5.0, hit.intersectionResult.Z, 9);
         Assert.Equal(0.0, hit.intersectionResult.X, 9);
 
+        var fromThePlane = new Line3D { directionVector = V(0, 0, 2), pointOnLine = new Point.Point3D { Z = 5 } };
+        geometry.getPlaneLineIntersection(ref plane, ref fromThePlane);
+        Assert.True(geometry.getPlaneLineIntersection(ref plane, ref fromThePlane).exists);
+
         var parallel = new Line3D { directionVector = V(1, 0, 0) };
         var miss = geometry.getPlaneLineIntersection(ref plane, ref parallel);
         Assert.False(miss.exists);
@@ -48,6 +52,10 @@ public class GeometryFunctionsTests
 
         Assert.Equal(new[] { 3.0, 0.0, 2.0 }, new[] { line.pointOnLine.X, line.pointOnLine.Y, line.pointOnLine.Z });
         Assert.Equal(new[] { 0.0, 1.0, 0.0 }, new[] { line.directionVector.X, line.directionVector.Y, line.directionVector.Z });
+
+        var floor = MakePlane(V(0, 0, 1), 0, 0, 0);
+        geometry.getPlanePlaneIntersection(ref floor, ref side);
+        Assert.True(geometry.getPlanePlaneIntersection(ref floor, ref side).exists);
 
         var parallel = MakePlane(V(0, 0, 3), 0, 0, 7);
         var none = geometry.getPlanePlaneIntersection(ref top, ref parallel);
@@ -73,6 +81,14 @@ public class GeometryFunctionsTests
         Assert.Equal(0.0, moved.Z, 9);
         var turned = geometry.multiplyVectorWithMatrix(ref point, ref rotation);
         Assert.Equal(Math.PI / 2, geometry.getAngleBetweenVectors(ref point, ref turned), 6);
+    }
+
+    [Fact]
+    public void VectorsAlongTheSameLine_MakeAZeroAngle()
+    {
+        var diagonal = V(1, 1, 1);
+        var longer = V(2, 2, 2);
+        Assert.Equal(0.0, geometry.getAngleBetweenVectors(ref diagonal, ref longer));
     }
 
     [Fact]
