@@ -98,5 +98,18 @@ namespace LanleRix.Tests
             Assert.Contains("<UpdateCheckDuration>21</UpdateCheckDuration>", File.ReadAllText(commonFile));
             Assert.False(File.Exists(userFile));
         }
+
+        [Fact]
+        public void SaveWritesToTheGivenPathAndReportsAFileItCannotWrite()
+        {
+            var settings = new utility();
+            settings.UpdateCheckDuration = 21;
+            var given = Path.Combine(appData, "chosen.xml");
+
+            Assert.True(settings.SaveConfigFile(given));
+            Assert.Contains("<UpdateCheckDuration>21</UpdateCheckDuration>", File.ReadAllText(given));
+            Assert.DoesNotContain("<UpdateCheckDuration>21</UpdateCheckDuration>", File.ReadAllText(userFile));
+            Assert.False(settings.SaveConfigFile(appData));
+        }
     }
 }
