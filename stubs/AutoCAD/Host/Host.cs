@@ -4,7 +4,7 @@
 // prompts; OPEN <file>, SAVE [file], PICK <handles> (the pickfirst set) and QUIT are its own lines,
 // as are set, click, choose and dblclick on the open dialog, form or palette (Dialogs.cs, which also prints message boxes),
 // AutoCAD's MOVE, COPY, ERASE and LINE (BuiltIns.cs),
-// as are ZOOM (no view: a no-op), the block editor's BEDIT, -BEDIT, BCLOSE, BSAVE (Added_BlockEditor.cs) and AutoLISP lines (Lisp.cs).
+// as are ZOOM (no view: a no-op), the block editor's BEDIT, -BEDIT, BCLOSE, BSAVE (BlockEditor.cs) and AutoLISP lines (Lisp.cs).
 //   mono AcadHost.exe --load A.dll [--load B.dll] [--script session.txt] [drawing]
 // Not Autodesk's code.
 using System;
