@@ -45,9 +45,9 @@ Partial Public Class CavityByRevolution
 
         'TR 3048 Assigning the Macro featw=ure variable to class level variable
         strComponentFootprintID = oCavityStruct.ComponentID
-        strCavName = strCavityName 'CAV-CR-2783
+        strCavName = strCavityName
 
-        'CAV-CR-3236-Orifice assignmnet of depth and dia to the circle0 or Circle12 entries in CavityStruct
+        'Orifice assignmnet of depth and dia to the circle0 or Circle12 entries in CavityStruct
         If NewCavityDepth > 0 Then
             ' The orifice override goes to Circle0 only when Circle1Dia and Circle12Dia are both
             ' empty. If Circle12Dia is set, Circle12 is overwritten instead. If only Circle1Dia is
@@ -157,7 +157,6 @@ Partial Public Class CavityByRevolution
 
         '//Adding Note as an Attribute for the Cavity
         System.Windows.Forms.Application.DoEvents()
-        'BUG 4755
         Attname = "Att" & strComponentFootprintID & "-" & oCavityStruct.PortApplicationName
 
         System.Windows.Forms.Application.DoEvents()
@@ -184,7 +183,7 @@ Partial Public Class CavityByRevolution
             'Creating Cavity 
             bErrorCreatingCavity = CreateCavityFromStructureData(oFaceToInsert, oPointToInsert, oCavityStruct,
                                                                     strComponentFootprintID, Attname, oFootPrintStructure, False, Nothing, "", False)
-        End If  'endif for cavity version. cr3335
+        End If  'endif for cavity version.
 
         ' A False result ends the insertion here. Repair, coloring, O-rings, undercuts, envelope
         ' and engraving are all skipped.
@@ -354,7 +353,7 @@ Partial Public Class CavityByRevolution
                 ' 0.6667. Example in mm, with Circle0Dia 20, height 5 and text "P1": the offset is
                 ' 10 + 5 = 15 mm, giving 0.01575 m, and the shift is 5 × 2 × 0.6667 / 2 ≈ 3.33 mm.
                 ' The face side picks the axes and signs.
-                Select Case CommonFunctions.DecideFaceSide(oFaceToInsert) 'CR 3964
+                Select Case CommonFunctions.DecideFaceSide(oFaceToInsert)
                     Case "B"
                         ptY = -utility.ChangeValueInInternalUnit(evaluateCircleDia(oCavityStruct.Circle0Dia) * 0.5 + evaluateCircleDia(EmbossText.TextHeight), LengthUnit) - 0.00075
                         ptX = -utility.ChangeValueInInternalUnit(evaluateCircleDia(EmbossText.TextHeight) * Len(EmbossText.Text) * 0.6667, LengthUnit) / 2

@@ -131,13 +131,13 @@ Partial Public Class CavityByRevolution
         ' Circles 0 to 12 inclusive. A value that is Nothing is skipped, so the structure keeps
         ' whatever it held before.
         For i = 0 To 12
-            If cavity.GetCircleAngle(i) IsNot Nothing Then          'CR28809
+            If cavity.GetCircleAngle(i) IsNot Nothing Then
                 cavityStruct.SetCircleAngle(i, cavity.GetCircleAngle(i))  'Store angle
             End If
-            If cavity.GetCircleDepth(i) IsNot Nothing Then          'CR28809
+            If cavity.GetCircleDepth(i) IsNot Nothing Then
                 cavityStruct.SetCircleDepth(i, cavity.GetCircleDepth(i))  'Store depth
             End If
-            If cavity.GetCircleDia(i) IsNot Nothing Then            'CR28809
+            If cavity.GetCircleDia(i) IsNot Nothing Then
                 cavityStruct.SetCircleDia(i, cavity.GetCircleDia(i))  'Store diameter
             End If
         Next

@@ -71,7 +71,6 @@ Partial Public Class CavityByRevolution
                         sCavityData.SetPortNetName(CShort(i), orificePlugCavity.GetPortNetName(CShort(i)))
                     Next
                 End If
-                'CR-407
                 sCavityData.SetDrillDepth(layoutVariables.GetDrillDepthAccToPrecision(sCavityData.GetDrillDepth(), MOrificePlug.evaluateCircleDia(sCavityData.GetDrillDia()), sCavityData.GetCircleAngle(layoutVariables.GetDrillIndexFromStructure(sCavityData)), nDecimalDepth))
                 ' From here every exit must finish the undo recording. Each failure branch
                 ' below first restores the display flags, then finishes the recording.
@@ -119,7 +118,6 @@ Partial Public Class CavityByRevolution
                     ' version test passes.
                     If (CavityVersion > "5.0") Then
                         If bIsAngled And Not sCavityData.IsFootPrint Then
-                            'FP TP-007324
                             If Not CreateCavityFromStructureData(oface, oPoint, sCavityData, strComponentFootprintID, "Att" & strComponentFootprintID & "-" & sCavityData.PortApplicationName, CavStrucCol, False, Nothing, "", False) Then
                                 partDoc.FeatureManager.EnableFeatureTree = True
                                 partDoc.FeatureManager.EnableFeatureTreeWindow = True
@@ -561,7 +559,6 @@ Partial Public Class CavityByRevolution
 
                 If CavityVersion > "5.0" Then
                     If bIsAngled And Not sCavityData.IsFootPrint Then
-                        'FP TP-007324
                         If Not CreateCavityFromStructureData(oface, oPoint, sCavityData, strComponentFootprintID, "Att" & strComponentFootprintID & "-" & sCavityData.PortApplicationName, CavStrucCol, False, Nothing, "", False) Then
                             partDoc.FeatureManager.EnableFeatureTree = True
                             partDoc.FeatureManager.EnableFeatureTreeWindow = True
@@ -644,7 +641,7 @@ Partial Public Class CavityByRevolution
                                 SetVirtualCavAttribute(swApp, partDoc, swAdvHoleFeat, "FeatureCavityStructure", sCavityData.GetString)
                             End If
 
-                            'FP TP-010918, update undercut circle depth with cut pattern circle depth 
+                            'Update undercut circle depth with cut pattern circle depth 
                             Dim undercuts As Collection
                             undercuts = MOrificePlug.selectedCavityData.GetAllUnderCutsAttachedToCavity
                             If undercuts.Count > 0 Then

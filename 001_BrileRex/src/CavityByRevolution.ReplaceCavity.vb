@@ -459,7 +459,7 @@ Partial Public Class CavityByRevolution
             End If
         Else
 
-            'D#658264 - Deleting An impliedFp also deletes the other impliedCavities that sit on the FP
+            'Deleting An impliedFp also deletes the other impliedCavities that sit on the FP
 
             Try   'Delete Underucts attached to cavity
 
@@ -527,7 +527,7 @@ Partial Public Class CavityByRevolution
         '******************************
         swFace = Ent
         '******************************
-        'D#966224 use swFPEnvAngle after revolve
+        'Use swFPEnvAngle after revolve
         sFPEnvelopeAngle = cCavityStruct.FPEnvelopeAngle
         If selCavityData.IsVirtual Then
 
@@ -608,7 +608,6 @@ Partial Public Class CavityByRevolution
                 CreateAxisPlanes()
                 ' For example, component "C1" with port "P2" gives the shared name "AttC1-P2".
                 sharedName = "Att" & strComponentFootprintID & "-" & cCavityStruct.PortApplicationName
-                'IS#30717
                 Dim eRepCavNamethread As String
                 If cFPStructs IsNot Nothing And cCavityStruct.IsFootPrint Then
                     cCavityStruct.FootPrintID = cCavityStruct.CavityID
@@ -704,7 +703,7 @@ Partial Public Class CavityByRevolution
                 'cavity creation for implied cavity footprint
 
                 Dim cVcavity As New CavityByRevolution(swApp, partDoc, LengthUnit)
-                'FUNTQW-4046- Hole wizard implied cavity from advanced fp shows weird envelope dimesion
+                'Hole wizard implied cavity from advanced fp shows weird envelope dimesion
                 If ReplaceInfo IsNot Nothing AndAlso ReplaceInfo.SelectedFeatMode = ReplacingCavityFootprintInfo.SelectedFeatureMode.AdvancedHole Then
                     ' In AdvancedHole mode only the replaced member's structure shapes the hole.
                     ' The whole footprint structure is used otherwise.
@@ -776,7 +775,7 @@ Partial Public Class CavityByRevolution
                 End If
 
             Else
-                'Changes to handle Free1 Data-Change Request #175439
+                'Changes to handle Free1 Data-Change Request
                 If cCavityStruct.IsFootPrint = True Then
                     objParentFeature = CObj(partDoc).FeatureByName(strComponentFootprintID & "-" & cCavityStruct.PortApplicationName)
                 Else
@@ -787,7 +786,7 @@ Partial Public Class CavityByRevolution
                 If Not objParentFeature Is Nothing Then
                     embossTextData = New CavityData(swApp, objParentFeature, partDoc, LengthUnit)
 
-                    'D#504758 For a general sketch in a component that was embossed, If the component is replaced via anoter cmp the spotface dim is lost. When doing insertSketch should be Created in new component with all Dims
+                    'For a general sketch in a component that was embossed, If the component is replaced via anoter cmp the spotface dim is lost. When doing insertSketch should be Created in new component with all Dims
                     If selCavityData.IsSunCavity And embossTextData.IsSunCavity = False Then
 
                         CopyEngravings(objParentFeature, swFace, cFpcavity)

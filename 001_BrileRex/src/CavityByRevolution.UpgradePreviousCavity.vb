@@ -101,7 +101,6 @@ Partial Public Class CavityByRevolution
 
     End Function
 
-    ' Fix for IR-053032
     Public Function UpgradePrvCavityForConvert(ByRef oCaviyCompID As String, _
                                  ByRef oface As Face2, _
                                  ByRef oPoint As MathPoint, _
@@ -167,7 +166,6 @@ Partial Public Class CavityByRevolution
 
             End Try
 
-            'Fix for IR-053325
             If Not swfeat Is Nothing Then
                 ' A non-empty Free9 is passed to CreateEnvelope as the envelope data. Nothing and
                 ' empty both skip it.
@@ -204,7 +202,7 @@ Partial Public Class CavityByRevolution
                 Next
             End If
 
-            ' Fix for IR-053062 -  If Cavity with angle beta or footprint cavity with ports is failed to convert then
+            ' If Cavity with angle beta or footprint cavity with ports is failed to convert then
             '                      ports will be reordered for all cavity having angle beta or footprint with ports
 
             SkipColoringOnInsert = False
@@ -409,7 +407,6 @@ Partial Public Class CavityByRevolution
             ' ComponentID is set before the envelope is built from the feature.
             oCavityStruct.ComponentID = strComponentFootprintID
             If Not oCavFeat Is Nothing Then
-                'Fix for IR-053325
                 If Not oCavityStruct.Free9 Is Nothing Then
                     If oCavityStruct.Free9 <> String.Empty Then
                         Dim oCreateEnvelope As New CreateEnvelope(swApp, partDoc, LengthUnit)

@@ -148,7 +148,7 @@ Partial Public Class EditCavity
                 Return False
             End If
         End If
-        '-----In some cases,small penetration may be reduced or arise the penetration issue, bug case no-- 9916
+        '-----In some cases,small penetration may be reduced or arise the penetration issue
         '-----for this,we decided that we should calculate dblMaxDepth as considering  free3 value
         '------for calculating dblMaxdepth as considering free3 value,all conditions are kept as previous case as far as possible due to mach time deadline
 
@@ -641,7 +641,7 @@ Partial Public Class EditCavity
 
                 'draft angle
                 If cavityStructure.AngleBeta <> 0.0 Then
-                    '-----added in v10.5, PROA-00465 , for angle offset after sketching
+                    '-----added in v10.5, for angle offset after sketching
                     '----for 90 angle offset limitation
                     objDimension2.Value = (90 - cavityStructure.AngleBeta)
                 End If

@@ -157,7 +157,6 @@ Partial Public Class EditCavity
                 For Each oFeat2 As Feature In vFootPrintCavities
                     If oFeat2.Name.Contains("BHGroup") Then
                         oCavityData2 = New CavityData(swApp, oFeat2)
-                        ' COC-31-268
                         ' if BH1 Group then copy top boss dimensions
                         If oCavityData2.PrepareCavityForRead Then
                             ' The name comparison ignores case.

@@ -2041,7 +2041,6 @@ Public Class frmInsertCavity
             'Make insertion of multiple cavities work correctly.
             If chkMutipleCavity.Checked Then
 
-                'Bug No. : 760
                 'Description : When user selects multiple cavity for insertion instead of one
                 'to insert, the dialog does not disappear after the first cavity insertion; 
                 'the dialog stays until user click OK. This delay dialog close posts errors.

@@ -289,7 +289,7 @@ Public Class frmMirrorCopy
                 oCavityLibraries = oCavityLibrary.GetLibraries(False, 0, False, "BH")
             End If
             If Not oCavityLibraries Is Nothing AndAlso oCavityLibraries.Length > 0 Then
-                Dim nRowIdx As Integer = 0 'Changed from 1 to 0(EN-70)
+                Dim nRowIdx As Integer = 0
                 AllThroughCavitiesByIDList = New List(Of String)
                 'Populate the datagridview
                 For Each cstruct As KeyValuePair(Of CCavityStructure, Integer) In oBHTuple
@@ -529,7 +529,6 @@ Public Class frmMirrorCopy
                 End If
             Next
             If ThroughCavities.Count = 0 Then
-                'EN-1011
                 For Each CavName As String In Cavnames
                     Dim ocav As Cavity = oCavityLibrary.GetSelectedCavity(LibName, CavName, Nothing)
                     Dim stepdiacbore As String = GetLastStepDiameter(ocav, Nothing)
@@ -565,7 +564,7 @@ Public Class frmMirrorCopy
                 oComboxCell.Items.AddRange(ThroughCavityNames.ToArray)
                 Try
                     Dim Width As Int16 = 126
-                    Width = CShort(ThroughCavityNames.Where(Function(item) Not String.IsNullOrEmpty(item)).Max(Function(item) item.Length * 5.38)) 'EN-86
+                    Width = CShort(ThroughCavityNames.Where(Function(item) Not String.IsNullOrEmpty(item)).Max(Function(item) item.Length * 5.38))
                     oComboxCell.DropDownWidth = Math.Abs(Width)
                 Catch ex As Exception
 
@@ -595,7 +594,7 @@ Public Class frmMirrorCopy
             If Not String.IsNullOrWhiteSpace(libname) Then
                 Dim LibNametoCompre As String = libname.Trim.ToUpper
                 If Not LibNamesToAdd Is Nothing AndAlso LibNamesToAdd.Any(Function(name) name.Trim.ToUpper = LibNametoCompre) Then
-                    If oComboxCell.Items.Contains(libname) Then ' EN-70 Issue
+                    If oComboxCell.Items.Contains(libname) Then
                         oComboxCell.Value = libname
                     Else
                         oComboxCell.Value = Nothing
@@ -825,7 +824,7 @@ Public Class frmMirrorCopy
         ElseIf IsNumeric(CavityStruct.ThreadSize1) Then
             Return CavityStruct.ThreadPitch1
         Else
-            ' EN-230 Populate threadsize1 and pitch followed by circle0dia only, if threadsize and pitch collection is nothing
+            ' Populate threadsize1 and pitch followed by circle0dia only, if threadsize and pitch collection is nothing
             'It will populate bolt holes having valid threadinfo either at index 0 or 1
             Dim item = retName(CavityStruct.ThreadSize, CavityStruct.ThreadPitch)
             If item IsNot Nothing Then
@@ -836,7 +835,7 @@ Public Class frmMirrorCopy
             If item IsNot Nothing Then
                 Return item
             Else
-                'EN-303 Shoudn't update threadinfo with threadsize value(eg.0.50) when it starts with M and contains X
+                'Shoudn't update threadinfo with threadsize value(eg.0.50) when it starts with M and contains X
                 If GetThreadInfo(CavityStruct).Trim = String.Empty Then
                     Return "Ø" & CavityStruct.Circle0Dia & " THROUGH"
                 End If
@@ -1316,7 +1315,7 @@ Public Class frmMirrorCopy
 
         cavityStruct.ThreadSize = cavity.ThreadSize1
         cavityStruct.ThreadPitch = cavity.ThreadPitch1
-        'Added thread circle & thread class for thread direction feature(EN-2401)
+        'Added thread circle & thread class for thread direction feature
         cavityStruct.ThreadCircle = cavity.ThreadCircle1
         cavityStruct.ThreadClass = cavity.ThreadClass1
 
@@ -1440,7 +1439,7 @@ Public Class frmMirrorCopy
         End If
 
         'Check for through cav + through with threaded bolt hole
-        If ThroughCavList.Count = 0 Then 'EN-1008
+        If ThroughCavList.Count = 0 Then
             FoundBoth = False
             For Each item As KeyValuePair(Of String, String()) In LibraryMapWithCavNames
                 For Each cav As String In item.Value
@@ -1471,7 +1470,7 @@ Public Class frmMirrorCopy
     ''' </summary>
     Private Function HandleOringValidation() As Boolean
         For Each row As DataGridViewRow In DgvOrings.Rows
-            If row.Cells(2).Value.ToString().ToUpper().Trim() = TextSelect.ToUpper() Then ' EN-1115
+            If row.Cells(2).Value.ToString().ToUpper().Trim() = TextSelect.ToUpper() Then
                 Dim Res = MsgBox(resManager.GetString("ORingsNotSelectedForThePorts") & vbNewLine & resManager.GetString("DoYouWantToContinue"), MsgBoxStyle.YesNo + MsgBoxStyle.Question, "MDTools")
                 If Res = MsgBoxResult.Yes Then
                     Return True
