@@ -139,7 +139,6 @@ Partial Friend Class frmCreateSlot
                             Dim CavTotalDepth As Double = GetCavTotalDepth(oCavity)
                             Dim maxDrillDiaAtCenter As Double = Round(GetMaxDrillDia(CType(oCavity, VESTReadCavityData985.Extensions.classes.CavityData)), nDecimalDia)
 
-                            'Fix for issue 8512
                             If oCavity.IsSunCavity Then
                                 CavTotalDepth = Round(CavTotalDepth - EvaluateToDouble(oCavity.OffsetDistance), nDecimalDepth)
                             End If

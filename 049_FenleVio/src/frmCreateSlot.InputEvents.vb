@@ -6,7 +6,7 @@ Imports VESTCavityStructure985
 Imports VESTVirtualFeature985
 Imports IxmeMex
 Imports System.Runtime.InteropServices
-Imports VestLocalization 'Jira-261
+Imports VestLocalization
 Partial Friend Class frmCreateSlot
     Inherits System.Windows.Forms.Form
 
@@ -240,7 +240,7 @@ Partial Friend Class frmCreateSlot
         If EvaluateToDouble(TxtSlDia.Text) <= 0 Then
             ' A non-numeric or non-positive value evaluates to 0 or less here, the message is
             ' shown, and Cancel keeps focus in the box.
-            MsgBox(resManager.GetString("DiameterShouldBeNumericValueGreaterThanZero"), vbInformation, "MDTools") 'Jira-261
+            MsgBox(resManager.GetString("DiameterShouldBeNumericValueGreaterThanZero"), vbInformation, "MDTools")
            
             eventArgs.Cancel = True
             Exit Sub
@@ -250,7 +250,7 @@ Partial Friend Class frmCreateSlot
             eventArgs.Cancel = True
             Exit Sub
         End If
-        '16114 changes done to fix the error stating control given focus cannot be seen
+        'Changes done to fix the error stating control given focus cannot be seen
         DrawSlotPreviewGraphics(oNewCPointForCavity)
         ' Focus is handed to the control the user moved to once the preview has been redrawn.
         c.Focus()
@@ -293,7 +293,7 @@ Partial Friend Class frmCreateSlot
             Return
         End If
         If EvaluateToDouble(TxtSlDia.Text) <= 0 Then
-            MsgBox(resManager.GetString("DiameterShouldBeNumericValueGreaterThanZero"), vbInformation, "MDTools") 'Jira-261
+            MsgBox(resManager.GetString("DiameterShouldBeNumericValueGreaterThanZero"), vbInformation, "MDTools")
 
             eventArgs.Cancel = True
             TxtSlDia.Focus()
@@ -348,10 +348,9 @@ Partial Friend Class frmCreateSlot
         End If
 
 
-        '22Dec11:I:rewrote evaluation functions for bug 12316
         If EvaluateToDouble(TxtSlwidth.Text) <= 0 Then
             ' Width must evaluate above 0 before the finer ValidateSlotWidth check runs.
-            MsgBox(resManager.GetString("WidthShouldBeGreaterThanZero"), vbInformation, "MDTools") 'Jira-261
+            MsgBox(resManager.GetString("WidthShouldBeGreaterThanZero"), vbInformation, "MDTools")
 
             eventArgs.Cancel = True
             TxtSlwidth.Focus()

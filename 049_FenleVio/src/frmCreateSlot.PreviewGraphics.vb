@@ -43,7 +43,7 @@ Partial Class frmCreateSlot
 
         If oFaceToInsert Is Nothing Then oCavity.GetCavityFace2(oFaceToInsert)
 
-        ' Fix for  MR:6946, CR:5178 : Body throws error for footprint cavity 
+        ' Body throws error for footprint cavity 
         Dim oCenterPt As MathPoint = oNewCavityCenterPt
         ' For a footprint child (FootPrintID differs from CavityID), the offset comes from the
         ' footprint parent's center instead of the given center.
@@ -273,8 +273,8 @@ Partial Class frmCreateSlot
             If scale >= HighScaleFactor Then
                 ' Single to Integer rounds half to even. At scale 1.5, 9 becomes 13.5 and rounds
                 ' to 14, and 18 becomes 27.
-                Dim newX As Integer = oldX * DpiScaleX 'MR:7792, 5858 changed conversion from single to integer
-                Dim newY As Integer = oldY * DpiScaleY 'MR:7792, 5858 changed conversion from single to integer
+                Dim newX As Integer = oldX * DpiScaleX 'changed conversion from single to integer
+                Dim newY As Integer = oldY * DpiScaleY 'changed conversion from single to integer
                 DataGridView2.Location = New Drawing.Point(newX, newY)
                 SetControlBackgroundImage(chkCavity, My.Resources.chkCavity_high)
                 SetControlBackgroundImage(ChkConnecSlotTo, My.Resources.chkCavity_high)

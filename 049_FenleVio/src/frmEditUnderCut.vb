@@ -705,7 +705,7 @@ Public Class frmEditUnderCut
             ' Depth is written only when it differs from the loaded value.
             If Not TextUCDepth = TextUCDepthTag Then
                 Dim dUCDepth As Double = Math.Abs(EvaluateToDouble(TextUCDepth))
-                'defect #16223.check if the old UnderCutDepth is too small (scientific number)
+                'Check if the old UnderCutDepth is too small (scientific number)
                 If Math.Round(dUCDepth, 7) < 2.8E-05 Then
                     If LengthUnit = swLengthUnit_e.swMM Then
                         dUCDepth = 0.000254
@@ -738,7 +738,7 @@ Public Class frmEditUnderCut
 
             oUnderCutData.AngleAlpha = EvaluateToDouble(dMultiUCAlpha)
 
-            'defect 6755, 6756: Find the points of ucCir1 on the face and close to the port
+            'Find the points of ucCir1 on the face and close to the port
             Dim iPortIndex As Short
             ' An empty NetName means no net was found at this depth and height; the stored net
             ' name is then left as it is.
@@ -834,7 +834,7 @@ Public Class frmEditUnderCut
                 oNetColor = Nothing
                 oColoring.ColorAFeature(Model, oSelectedCavity, lDefaultColor)
                 oColoring = Nothing
-            ElseIf iPortIndex <> -1 Then 'Defect 6849: Changing the depth does not recolor the undercut when it is changed back to a net.
+            ElseIf iPortIndex <> -1 Then 'Changing the depth does not recolor the undercut when it is changed back to a net.
                 oNetColor.GetNetColor(NetName, lDefaultColor, oApp, Model)
                 oColoring.ColorAFeature(Model, oSelectedCavity, lDefaultColor)
                 oColoring = Nothing
@@ -1220,7 +1220,7 @@ Public Class frmEditUnderCut
             End If
         End If
 
-        'Here according to defect 2105,2544 we need to correct 
+        'Here we need to correct 
         'the diameter at depth as we measure all dia ats depth from LS whereas in computation we use depths measured from the pickdepth
         dDepthAtUCDepth = Math.Round(GetDiameterAtDepth(oCavData, EvaluateToDouble(TextUCDepth) + EvaluateToDouble(TextUCHeight)), 4)
         If dDepthAtUCDepth = 0 Then
@@ -1543,7 +1543,7 @@ Public Class frmEditUnderCut
         cavityXSectionControl.WorkingAreaColor = &H10000
         cavityXSectionControl.ShowManifoldSurface = True
         cavityXSectionControl.ShowDimensionFromLS = oCavity.IsSunCavity
-        'defect fix for 6574: the newly added undercut does not show the net label in here.
+        'The newly added undercut does not show the net label in here.
         'now passing features data to this method
         cavityXSectionControl.ShowManifoldSurface = True
         cavityXSectionControl.ShowDimensionFromLS = oCavity.IsSunCavity
@@ -1864,7 +1864,7 @@ Public Class frmEditUnderCut
     Private Sub frmEditUnderCut_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         If Not IsTendsToZero(ChangeValAccToDPI(DataGridView1.Height) - DataGridView1.Height) Then
             DataGridView1.BorderStyle = System.Windows.Forms.BorderStyle.None
-            'fix for defect 11816: under the machining table, in 120% view,
+            'Under the machining table, in 120% view,
             'there is a little gap between table (datagridview1) and sequencing table,
             'so after applying the code, it looks missing. this is gap is of 1 pixel and is due to
             'border style. So moving the sequencing table(datagridview2) 1 pixel up.
