@@ -756,13 +756,12 @@ Module Variables_functions
                         Return EvaluateToDouble(oCavityData.GetCircleDia(jIndex))
                     Else
                         If DepthVal <= Depth1 Then
-                            Dim Dist1, Dist2, Diameter As Double
+                            Dim Dist1, Dist2 As Double
                             Dist1 = DepthVal - Depth
                             Dist2 = Height
                             ' Linear interpolation along the cone. With the numbers above, 2 into
                             ' the cone gives 20 - 2 * (2 * 5 / 5) = 16.
-                            Diameter = EvaluateToDouble(oCavityData.GetCircleDia(jIndex)) - (2 * ((Dist1 * DiaDiff) / Dist2))
-                            Return Diameter
+                            Return EvaluateToDouble(oCavityData.GetCircleDia(jIndex)) - (2 * ((Dist1 * DiaDiff) / Dist2))
                         End If
                     End If
                 Catch ex As Exception
@@ -985,8 +984,7 @@ Module Variables_functions
             If oCavData.IsSunCavity Then
                 InsertionDepth = Math.Round(InsertionDepth - (oCavData.OffsetDistance - oCavData.GetCircleDepth(0)), nDecimalDepth)
             End If
-            Dim Depth As Double = GetDiameterAtDepth(oCavData, InsertionDepth, StepIndex, IntersectsAtCone)
-            Return Depth
+            Return GetDiameterAtDepth(oCavData, InsertionDepth, StepIndex, IntersectsAtCone)
         Else
             Return EvaluateToDouble(oCavData.MaxCircle12Dia)
         End If
@@ -1128,11 +1126,9 @@ Module Variables_functions
         End If
     End Function
     Public Function GetDiameterAtDepth(ByVal oCavityData As CavityData, ByVal Depth As Double) As Double
-        Dim Dia As Double
         ' For a sun cavity, Depth is shifted by LSDepth before GetDiaAtDepth is applied.
         If oCavityData.IsSunCavity Then Depth = Depth + oCavityData.LSDepth
-        Dia = GetDiaAtDepth(oCavityData, Depth)
-        Return Dia
+        Return GetDiaAtDepth(oCavityData, Depth)
     End Function
 
     ''' <summary>
@@ -1328,7 +1324,6 @@ Module Variables_functions
     ''' propagates to the caller.
     ''' </summary>
     Public Function PopulateCavityObject(ByRef oCavData As CavityData, ByRef oCavityObject As VelviNex.Cavity) As Boolean
-        Dim return_value As Boolean
 
         If oCavData.AngleAlpha <> "" Then oCavityObject.AngleAlpha = EvaluateToDouble(oCavData.AngleAlpha).ToString
         If oCavData.AngleBeta <> "" Then oCavityObject.AngleBeta = EvaluateToDouble(oCavData.AngleBeta).ToString
@@ -1438,8 +1433,7 @@ Module Variables_functions
         If oCavData.Free6 = "1" Then oCavityObject.IsConstructionPort = True Else oCavityObject.IsConstructionPort = False
         oCavityObject.PlugHeadHeight = oCavData.PlugHeadHeight
         If oCavData.IsSunCavity Then oCavityObject.IsSunCavity = True Else oCavityObject.IsSunCavity = False
-        return_value = True
-        Return return_value
+        Return True
     End Function
 
     ''' <summary>
