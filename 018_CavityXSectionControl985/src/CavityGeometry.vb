@@ -327,7 +327,7 @@ Public Class CavityGeometry
         If Utility.Parse(Me.stepAngles(stepNumber)) = 90 Then   ' If step angle is 90...
             Return 0
         End If
-        Dim coneHeight, stepRadius As Double
+        Dim stepRadius As Double
 
         ' The cone narrows over the shoulder down to the next existing step's diameter. Step 12,
         ' or a step with nothing after it, narrows to a point.
@@ -356,8 +356,7 @@ Public Class CavityGeometry
         End If
         ' Height = radius / tan(angle). Example: diameters 20 and 12 at 45° give radius 4 and
         ' height 4; radius 4 at 30° gives about 6.93.
-        coneHeight = stepRadius / Math.Tan(Math.PI / 180 * Utility.Parse(stepAngles(stepNumber)))
-        Return coneHeight
+        Return stepRadius / Math.Tan(Math.PI / 180 * Utility.Parse(stepAngles(stepNumber)))
     End Function
 
     ''' <summary>
