@@ -142,7 +142,7 @@ Partial Public Class CavityByRevolution
     ''' Dimensions the new cavity's first sketch point against the selected cavity; does nothing
     ''' when no feature has the given name.
     ''' </summary>
-    Private Sub ConstrainCavity(ByVal str_Renamed As String)
+    Private Sub ConstrainCavity(ByVal strFeatureName As String)
         Dim NewCavFeature As Feature
         Dim lngReturnedVal
         Dim Cavdata As CavityData
@@ -154,7 +154,7 @@ Partial Public Class CavityByRevolution
         Dim i As Short
         Dim myMathTrans As MathTransform
         Dim myMathPoint As MathPoint = Nothing
-        NewCavFeature = partDoc.FeatureByName(str_Renamed)
+        NewCavFeature = partDoc.FeatureByName(strFeatureName)
         If Not NewCavFeature Is Nothing Then
 
             Cavdata = New CavityData(swApp, NewCavFeature, partDoc, LengthUnit)

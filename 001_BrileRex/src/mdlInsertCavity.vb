@@ -119,7 +119,7 @@ Module mdlInsertCavity
 
     End Function
 
-    Public Sub CalCulateOffSetAndDepth(ByRef P1 As MathPoint, ByRef P2 As MathPoint, ByRef AxisP1 As MathVector, ByRef Dep As Double, ByRef Of_Renamed As Double)
+    Public Sub CalCulateOffSetAndDepth(ByRef P1 As MathPoint, ByRef P2 As MathPoint, ByRef AxisP1 As MathVector, ByRef Dep As Double, ByRef Offset As Double)
         Const cnProcName As String = "CalCulateOffSetAndDepth"
         Dim d As Double
 
@@ -133,7 +133,7 @@ Module mdlInsertCavity
         ' The offset is the perpendicular distance from the axis line, and Abs keeps the square
         ' root argument from going negative. For example, P1 (0,0), P2 (3,4) and axis (1,0) give d
         ' = 5, Dep = 3 and offset 4. The XY part of the axis is assumed to have length 1.
-        Of_Renamed = Math.Sqrt(Math.Abs(Math.Pow(d, 2) - Math.Pow(Dep, 2)))
+        Offset = Math.Sqrt(Math.Abs(Math.Pow(d, 2) - Math.Pow(Dep, 2)))
     End Sub
 
     Public Sub UpdateConnectingCavities(ByRef swApp As SldWorks, ByRef partDoc As ModelDoc2, ByVal LengthUnit As swLengthUnit_e)
