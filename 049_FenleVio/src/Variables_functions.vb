@@ -49,8 +49,8 @@ Module Variables_functions
     ''' True only when the magnitude is strictly below IsTendsToZeroConst, which serves as the
     ''' tolerance for vector components.
     ''' </summary>
-    Public Function IsTendsToZero(ByVal Val_Renamed As Double) As Boolean
-        If Math.Abs(Val_Renamed) < IsTendsToZeroConst Then
+    Public Function IsTendsToZero(ByVal Value As Double) As Boolean
+        If Math.Abs(Value) < IsTendsToZeroConst Then
             Return True
         Else
             Return False
@@ -775,11 +775,11 @@ Module Variables_functions
     ''' Accepts the same forms as EvaluateToDouble, but leading spaces are ignored and a malformed
     ''' entry gives 0. Example: "1-3/4" gives (1 * 4 + 3) / 4 = 1.75.
     ''' </summary>
-    Public Function evaluateCircleDia(ByVal Val_Renamed As String) As Double
+    Public Function evaluateCircleDia(ByVal Value As String) As Double
         Dim iDia As String
         Dim strDia() As String
         Dim Numerator, Denominator As String
-        Dim sValue As String = LTrim(Val_Renamed)
+        Dim sValue As String = LTrim(Value)
 
         Select Case sValue
             Case ""
