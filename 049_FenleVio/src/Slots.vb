@@ -1077,7 +1077,7 @@ ErrHandler:
             oMathPt = oMathPt.MultiplyTransform(oTranform)
             If oMathPt.ArrayData(0) < 0 Then
                 oSketchFeat.Select2(False, 0)
-                oPartDoc.SketchModifyRotate(0, 0, CDbl(3.14159265358979))
+                oPartDoc.SketchModifyRotate(0, 0, 3.14159265358979)
             End If
         ElseIf io = "Y" Then
 
@@ -1090,7 +1090,7 @@ ErrHandler:
             oMathPt1 = oMathPt1.MultiplyTransform(oTranform)
             If oMathPt1.ArrayData(0) < 0 Then
                 oSketchFeat.Select2(False, 0)
-                oPartDoc.SketchModifyRotate(0, 0, CDbl(3.14159265358979))
+                oPartDoc.SketchModifyRotate(0, 0, 3.14159265358979)
             End If
 
         End If

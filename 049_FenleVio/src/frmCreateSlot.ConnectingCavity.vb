@@ -137,7 +137,7 @@ Partial Friend Class frmCreateSlot
                         If Not oCavity Is Nothing Then
 
                             Dim CavTotalDepth As Double = GetCavTotalDepth(oCavity)
-                            Dim maxDrillDiaAtCenter As Double = Round(GetMaxDrillDia(CType(oCavity, VESTReadCavityData985.Extensions.classes.CavityData)), nDecimalDia)
+                            Dim maxDrillDiaAtCenter As Double = Round(GetMaxDrillDia(oCavity), nDecimalDia)
 
                             If oCavity.IsSunCavity Then
                                 CavTotalDepth = Round(CavTotalDepth - EvaluateToDouble(oCavity.OffsetDistance), nDecimalDepth)

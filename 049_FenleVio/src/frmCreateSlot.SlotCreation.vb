@@ -73,9 +73,9 @@ Partial Friend Class frmCreateSlot
                 If LengthUnit = swLengthUnit_e.swMM Then
                     ' 0.508 mm and 0.02 in are the same clearance. For a 20 mm circle and a 6.35
                     ' mm slot diameter: 20 - 0.508 - 6.35 = 13.142, rounded to 13.14.
-                    GetDefaultSlotDia = System.Math.Round(CDbl(EvaluateToDouble(oCavity.GetCircleDia(i).Trim) - 0.508 - EvaluateToDouble(Me.TxtSlDia.Text)), 2)
+                    GetDefaultSlotDia = System.Math.Round(EvaluateToDouble(oCavity.GetCircleDia(i).Trim) - 0.508 - EvaluateToDouble(Me.TxtSlDia.Text), 2)
                 Else
-                    GetDefaultSlotDia = System.Math.Round(CDbl(EvaluateToDouble(oCavity.GetCircleDia(i).Trim) - 0.02 - EvaluateToDouble(Me.TxtSlDia.Text)), 3)
+                    GetDefaultSlotDia = System.Math.Round(EvaluateToDouble(oCavity.GetCircleDia(i).Trim) - 0.02 - EvaluateToDouble(Me.TxtSlDia.Text), 3)
                 End If
                 Exit For
             End If

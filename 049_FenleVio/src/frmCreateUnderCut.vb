@@ -1366,7 +1366,7 @@ PopulateFailed:
         End If
         NewUCToAttach.Depth = EvaluateToDouble(CStr(CDepth))
 
-        NewUCToAttach.Height = EvaluateToDouble(CStr(TextUCHeight))
+        NewUCToAttach.Height = EvaluateToDouble(TextUCHeight)
         NewUCToAttach.OffsetDistance = EvaluateToDouble(TextUCOffset)
         NewUCToAttach.IsBuiltInCavity = False
         ' Free10 carries the parent port number as text.

@@ -1102,7 +1102,7 @@ Partial Public Class frmEditSlot
             If pCavityData IsNot Nothing Then
 
                 If EvaluateToDouble(Me.TxtSlDia.Text) + nSlotWid > GetMaxDrillDia(pCavityData) Then
-                    MsgBox("Sum of Slot diameter and Slot width can't be greater than " & CDbl(EvaluateToDouble(GetMaxDrillDia(pCavityData))) & ".", MsgBoxStyle.OkOnly, "MDTools")
+                    MsgBox("Sum of Slot diameter and Slot width can't be greater than " & EvaluateToDouble(GetMaxDrillDia(pCavityData)) & ".", MsgBoxStyle.OkOnly, "MDTools")
                     If IsWidthTextBox Then
                         TxtSlwidth.Text = TxtSlwidth.Tag
                     End If
