@@ -285,13 +285,13 @@ Partial Public Class CavityByRevolution
                                 swSketchSegm = ImgArr(inx)
                                 ' Only segments of type 4 are read; the same segments are cast to
                                 ' SketchText further down.
-                                If CType(swSketchSegm, SketchSegment).GetType = 4 Then
+                                If swSketchSegm.GetType = 4 Then
                                     EtyCnt = EtyCnt + 1
                                 End If
                             Next
                             For Each entity As Object In ImgArr
                                 swSketchSegm = entity
-                                If CType(swSketchSegm, SketchSegment).GetType = 4 Then
+                                If swSketchSegm.GetType = 4 Then
                                     Dim coOrdinat As String
                                     Dim obj As Object
 
@@ -331,7 +331,7 @@ Partial Public Class CavityByRevolution
                                                 ' Offsets are only written when the sketch reference
                                                 ' is a face or a datum plane. Otherwise the Diff
                                                 ' fields keep whatever stampinfo already held.
-                                                If CType(sketchSeggg, Entity).GetType = swSelectType_e.swSelFACES Or CType(sketchSeggg, Entity).GetType = swSelectType_e.swSelDATUMPLANES Then
+                                                If sketchSeggg.GetType = swSelectType_e.swSelFACES Or sketchSeggg.GetType = swSelectType_e.swSelDATUMPLANES Then
                                                     Dim objpt As Object
                                                     Dim swsktxt As SolidWorks.Interop.sldworks.SketchText
                                                     swsktxt = CType(swSketchSegm, SketchText)

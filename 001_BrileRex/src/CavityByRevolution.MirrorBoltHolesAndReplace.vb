@@ -341,7 +341,7 @@ Partial Public Class CavityByRevolution
     ''' </summary>
     Private Function GetPreferredCavityForOppsiteFace(ByVal oCounterBoreColl As CCavityStructs, ByVal oCBCavityName As String) As CCavityStructure
         If oCounterBoreColl IsNot Nothing Then
-            Dim oPreferredCav As CCavityStructure = CType(oCounterBoreColl, CCavityStructs). _
+            Dim oPreferredCav As CCavityStructure = oCounterBoreColl. _
             Cast(Of CCavityStructure).FirstOrDefault(Function(s) s.CavityName = oCBCavityName)
 
             Return oPreferredCav
