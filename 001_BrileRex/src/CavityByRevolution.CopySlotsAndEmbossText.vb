@@ -283,15 +283,15 @@ Partial Public Class CavityByRevolution
                             Dim EtyCnt As Short = 0
                             For inx As Object = LBound(ImgArr) To UBound(ImgArr)
                                 swSketchSegm = ImgArr(inx)
-                                ' Only segments of type 4 are read; the same segments are cast to
+                                ' Only text segments are read; the same segments are cast to
                                 ' SketchText further down.
-                                If swSketchSegm.GetType = 4 Then
+                                If swSketchSegm.GetType = swSketchSegments_e.swSketchTEXT Then
                                     EtyCnt = EtyCnt + 1
                                 End If
                             Next
                             For Each entity As Object In ImgArr
                                 swSketchSegm = entity
-                                If swSketchSegm.GetType = 4 Then
+                                If swSketchSegm.GetType = swSketchSegments_e.swSketchTEXT Then
                                     Dim coOrdinat As String
                                     Dim obj As Object
 

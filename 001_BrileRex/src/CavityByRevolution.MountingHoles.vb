@@ -254,8 +254,7 @@ Partial Public Class CavityByRevolution
         ' Wenn kein Solidworks geöffnet, abbrechen
         If swApp IsNot Nothing Then
             If partDoc IsNot Nothing Then
-                ' Type 1 is swDocPART.
-                If Not partDoc.GetType = 1 Then
+                If Not partDoc.GetType = swDocumentTypes_e.swDocPART Then
                     MsgBox(resManager.GetString("APartDocumentShouldBeOpenedForThisCommandToRunProperly"),
                            MsgBoxStyle.Critical, "MDTools")
                     Exit Function
