@@ -326,12 +326,12 @@ Partial Public Class CavityByRevolution
                                             ' VESTPARAM_2 holds the cavity ID the text is attached
                                             ' to. The match ignores case and surrounding spaces.
                                             If CavityData.CavityID.ToUpperInvariant = coOrdinat.Trim.ToUpperInvariant Then
-                                                Dim sketchSeggg As Entity
-                                                sketchSeggg = swSketch.GetReferenceEntity(2)
+                                                Dim oReferenceEntity As Entity
+                                                oReferenceEntity = swSketch.GetReferenceEntity(2)
                                                 ' Offsets are only written when the sketch reference
                                                 ' is a face or a datum plane. Otherwise the Diff
                                                 ' fields keep whatever stampinfo already held.
-                                                If sketchSeggg.GetType = swSelectType_e.swSelFACES Or sketchSeggg.GetType = swSelectType_e.swSelDATUMPLANES Then
+                                                If oReferenceEntity.GetType = swSelectType_e.swSelFACES Or oReferenceEntity.GetType = swSelectType_e.swSelDATUMPLANES Then
                                                     Dim objpt As Object
                                                     Dim swsktxt As SolidWorks.Interop.sldworks.SketchText
                                                     swsktxt = CType(swSketchSegm, SketchText)
