@@ -283,15 +283,15 @@ Partial Public Class CavityByRevolution
                             Dim EtyCnt As Short = 0
                             For inx As Object = LBound(ImgArr) To UBound(ImgArr)
                                 swSketchSegm = ImgArr(inx)
-                                ' Only segments of type 4 are read; the same segments are cast to
+                                ' Only text segments are read; the same segments are cast to
                                 ' SketchText further down.
-                                If CType(swSketchSegm, SketchSegment).GetType = 4 Then
+                                If swSketchSegm.GetType = swSketchSegments_e.swSketchTEXT Then
                                     EtyCnt = EtyCnt + 1
                                 End If
                             Next
                             For Each entity As Object In ImgArr
                                 swSketchSegm = entity
-                                If CType(swSketchSegm, SketchSegment).GetType = 4 Then
+                                If swSketchSegm.GetType = swSketchSegments_e.swSketchTEXT Then
                                     Dim coOrdinat As String
                                     Dim obj As Object
 
@@ -326,12 +326,12 @@ Partial Public Class CavityByRevolution
                                             ' VESTPARAM_2 holds the cavity ID the text is attached
                                             ' to. The match ignores case and surrounding spaces.
                                             If CavityData.CavityID.ToUpperInvariant = coOrdinat.Trim.ToUpperInvariant Then
-                                                Dim sketchSeggg As Entity
-                                                sketchSeggg = swSketch.GetReferenceEntity(2)
+                                                Dim oReferenceEntity As Entity
+                                                oReferenceEntity = swSketch.GetReferenceEntity(2)
                                                 ' Offsets are only written when the sketch reference
                                                 ' is a face or a datum plane. Otherwise the Diff
                                                 ' fields keep whatever stampinfo already held.
-                                                If CType(sketchSeggg, Entity).GetType = swSelectType_e.swSelFACES Or CType(sketchSeggg, Entity).GetType = swSelectType_e.swSelDATUMPLANES Then
+                                                If oReferenceEntity.GetType = swSelectType_e.swSelFACES Or oReferenceEntity.GetType = swSelectType_e.swSelDATUMPLANES Then
                                                     Dim objpt As Object
                                                     Dim swsktxt As SolidWorks.Interop.sldworks.SketchText
                                                     swsktxt = CType(swSketchSegm, SketchText)

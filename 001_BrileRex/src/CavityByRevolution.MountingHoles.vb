@@ -131,13 +131,13 @@ Partial Public Class CavityByRevolution
         ' Circles 0 to 12 inclusive. A value that is Nothing is skipped, so the structure keeps
         ' whatever it held before.
         For i = 0 To 12
-            If cavity.GetCircleAngle(i) IsNot Nothing Then          'CR28809
+            If cavity.GetCircleAngle(i) IsNot Nothing Then
                 cavityStruct.SetCircleAngle(i, cavity.GetCircleAngle(i))  'Store angle
             End If
-            If cavity.GetCircleDepth(i) IsNot Nothing Then          'CR28809
+            If cavity.GetCircleDepth(i) IsNot Nothing Then
                 cavityStruct.SetCircleDepth(i, cavity.GetCircleDepth(i))  'Store depth
             End If
-            If cavity.GetCircleDia(i) IsNot Nothing Then            'CR28809
+            If cavity.GetCircleDia(i) IsNot Nothing Then
                 cavityStruct.SetCircleDia(i, cavity.GetCircleDia(i))  'Store diameter
             End If
         Next
@@ -254,8 +254,7 @@ Partial Public Class CavityByRevolution
         ' Wenn kein Solidworks geöffnet, abbrechen
         If swApp IsNot Nothing Then
             If partDoc IsNot Nothing Then
-                ' Type 1 is swDocPART.
-                If Not partDoc.GetType = 1 Then
+                If Not partDoc.GetType = swDocumentTypes_e.swDocPART Then
                     MsgBox(resManager.GetString("APartDocumentShouldBeOpenedForThisCommandToRunProperly"),
                            MsgBoxStyle.Critical, "MDTools")
                     Exit Function

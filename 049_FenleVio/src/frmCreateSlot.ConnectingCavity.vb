@@ -137,9 +137,8 @@ Partial Friend Class frmCreateSlot
                         If Not oCavity Is Nothing Then
 
                             Dim CavTotalDepth As Double = GetCavTotalDepth(oCavity)
-                            Dim maxDrillDiaAtCenter As Double = Round(GetMaxDrillDia(CType(oCavity, VESTReadCavityData985.Extensions.classes.CavityData)), nDecimalDia)
+                            Dim maxDrillDiaAtCenter As Double = Round(GetMaxDrillDia(oCavity), nDecimalDia)
 
-                            'Fix for issue 8512
                             If oCavity.IsSunCavity Then
                                 CavTotalDepth = Round(CavTotalDepth - EvaluateToDouble(oCavity.OffsetDistance), nDecimalDepth)
                             End If
