@@ -123,7 +123,7 @@ Namespace Global.HyDrawCAD_Connections
         Public Function GetPropValue(ByVal acTrans As Transaction, ByVal oEntity As Entity, ByVal InternalName As String, ByVal SectionName As String) As String
             Dim oSpec As HyDrawSystem.PropertySpec = ReadSection(ReadPropertiesXml(acTrans, oEntity, ConXdataAppName), SectionName, New HyDrawSystem.Properties).Item(InternalName)
             If oSpec Is Nothing Then Return String.Empty
-            Return CStr(oSpec.Value)
+            Return oSpec.Value
         End Function
 
         Public Sub UpadateInternalPropertyValue(ByVal oEntity As Entity, ByVal oSpec As HyDrawSystem.PropertySpec)
@@ -151,7 +151,7 @@ Namespace Global.HyDrawCAD_Connections
         End Sub
 
         Public Sub ChangeConnectionType(ByVal oLineID As ObjectId, ByVal oSpec As HyDrawSystem.PropertySpec)
-            UpadateConnectionType(oLineID, CStr(oSpec.Value))
+            UpadateConnectionType(oLineID, oSpec.Value)
         End Sub
 
         ''' <summary>Stores the line's symbol type, physical connection and application.</summary>
@@ -396,7 +396,7 @@ Namespace Global.HyDrawCAD_Connections
                     Dim oDoc As XDocument = ReadPropertiesXml(acTrans, oEntity, ConXdataAppName)
                     For Each strSection As String In {"InternalProperties", "ModelData", "DesignData"}
                         Dim oSpec As HyDrawSystem.PropertySpec = ReadSection(oDoc, strSection, New HyDrawSystem.Properties).Item(strName)
-                        If oSpec IsNot Nothing Then strValue = CStr(oSpec.Value)
+                        If oSpec IsNot Nothing Then strValue = oSpec.Value
                     Next
                 End Using
                 UpdateDisplayText(oEntity.ObjectId, strName, strValue)

@@ -170,7 +170,7 @@ Namespace Global.HyDrawCAD_Connections
             If oSymbolID.IsNull Then Return ""
             Dim oItem As HyDrawSystem.ComponentBase = HyDrawCAD_ObjectsManager.HyDrawObjectsManager.ActiveHydrawSystem.GetItembyID(oSymbolID.Handle.Value.ToString)
             If oItem Is Nothing OrElse oItem.Symbol.ItemID.Value Is Nothing Then Return ""
-            Return oItem.Symbol.ItemID.Value.ToString
+            Return oItem.Symbol.ItemID.Value
         End Function
 
         ''' <summary>Refreshes every connection line of the active drawing after its settings change.</summary>
