@@ -302,9 +302,9 @@ Namespace Global.HyDrawCAD_ObjectsManager
                             Dim strColumn As String = CustomData(oTable.Columns(j), "ColumnName")
                             Dim oSpec As HyDrawSystem.PropertySpec = If(strColumn Is Nothing, Nothing, ListValue(oItem, strColumn))
                             If oSpec Is Nothing Then Continue For
-                            Dim strValue As String = Convert.ToString(oSpec.Value)
+                            Dim strValue As String = oSpec.Value
                             oTable.Cells(i, j).SetCustomData(strColumn.ToUpperInvariant(), strValue)
-                            oTable.Cells(i, j).SetCustomData("DATATYPE", CInt(oSpec.Datatype))
+                            oTable.Cells(i, j).SetCustomData("DATATYPE", oSpec.Datatype)
                             bChanged = bChanged OrElse Convert.ToString(oTable.Cells(i, j).Value).ToUpperInvariant() <> strValue.ToUpperInvariant()
                         Next
                         If bChanged Then oTable.Rows(i).SetCustomData("IsChanged", "True")
@@ -381,15 +381,15 @@ Namespace Global.HyDrawCAD_ObjectsManager
             Dim strCompID As String = oSymbolProperty.GetItemID(oEntityID)
             For i As Integer = 0 To oComponent.Accessories.Count - 1
                 Dim oAccessory As HyDrawSystem.Accessory = oComponent.Accessories(i)
-                If Convert.ToString(oAccessory.ItemID.Value).Trim() <> String.Empty Then Continue For
+                If oAccessory.ItemID.Value.Trim() <> String.Empty Then Continue For
                 If oSetting.DisplayAccessoryItemIDAsPerComponent Then
                     oAccessory.ItemID.Value = strCompID & Separator(oSetting) & CStr(i + 1)
                 Else
                     oAccessory.ItemID.Value = GetNewItemID(oEntityID, False, "", "", oSetting, oSymbolProperty)
-                    HyDrawCAD2024_Utility.CUtility.SaveLastItemIDUsed(CStr(oAccessory.ItemID.Value), acDoc)
+                    HyDrawCAD2024_Utility.CUtility.SaveLastItemIDUsed(oAccessory.ItemID.Value, acDoc)
                 End If
                 If bAssignLeader AndAlso oSetting.DisplayAccessoryItemID Then
-                    oSymbolProperty.AddAccessoryItemIDText(oEntityID, i, CStr(oAccessory.ItemID.Value), oSetting.ItemIDTextSize, oAccessory.ShowItemID)
+                    oSymbolProperty.AddAccessoryItemIDText(oEntityID, i, oAccessory.ItemID.Value, oSetting.ItemIDTextSize, oAccessory.ShowItemID)
                 End If
             Next
         End Sub
