@@ -84,14 +84,14 @@ Partial Public Class CInsertSymbol
 
                             If oBlkAtrRef.Tag.ToUpperInvariant = SolenoidTagForModification.ToUpperInvariant Then
 
-                                If DirectCast(oBlkAtrRef, DBText).TextString = Propvalue Then
-                                    DirectCast(oBlkAtrRef, DBText).Height = DisplaySolenoidTextSize
+                                If oBlkAtrRef.TextString = Propvalue Then
+                                    oBlkAtrRef.Height = DisplaySolenoidTextSize
                                     oBlkAtrRef.Invisible = Not (show)
                                     IsAttributeModified = True
                                     Exit For
                                 Else
-                                    DirectCast(oBlkAtrRef, DBText).TextString = Propvalue
-                                    DirectCast(oBlkAtrRef, DBText).Height = DisplaySolenoidTextSize
+                                    oBlkAtrRef.TextString = Propvalue
+                                    oBlkAtrRef.Height = DisplaySolenoidTextSize
                                     oBlkAtrRef.Invisible = Not (show)
                                     IsAttributeModified = True
                                     Exit For
@@ -99,7 +99,7 @@ Partial Public Class CInsertSymbol
 
 
                             ElseIf oBlkAtrRef.Tag.ToUpperInvariant = ItemIDTag.ToUpperInvariant Then
-                                PrevASSymbolAttPosition = DirectCast(oBlkAtrRef, DBText).Position
+                                PrevASSymbolAttPosition = oBlkAtrRef.Position
                             End If
                         Next
 
@@ -113,7 +113,7 @@ Partial Public Class CInsertSymbol
                                 NewASDefinition.TextString = Propvalue
                                 Dim ptTransform As Point3d = oPosition.TransformBy(oInsertedBlkRef.BlockTransform)
                                 NewASDefinition.Position = oPosition
-                                Dim attDef As AttributeDefinition = CType(NewASDefinition, AttributeDefinition)
+                                Dim attDef As AttributeDefinition = NewASDefinition
                                 ' The definition lives in block coordinates, so its height is
                                 ' divided by the insert's X scale to appear at the display size.
                                 ' For example, size 2.5 on an insert scaled by 2 stores 1.25 and
@@ -132,8 +132,8 @@ Partial Public Class CInsertSymbol
                                 ' The new definition must be appended to the block record and
                                 ' registered with the transaction before SetAttributeFromBlock can
                                 ' copy it into a reference.
-                                oModelSpace.AppendEntity(CType(NewASDefinition, Entity))
-                                Transaction.AddNewlyCreatedDBObject(CType(NewASDefinition, DBObject), True)
+                                oModelSpace.AppendEntity(NewASDefinition)
+                                Transaction.AddNewlyCreatedDBObject(NewASDefinition, True)
                             End If
                             Dim oAttributeReference As New AttributeReference
                             ' The block transform maps the definition's block-space position,
@@ -334,8 +334,8 @@ Partial Public Class CInsertSymbol
                     ' Blank attributes are skipped, since their extents would not give a usable
                     ' centre point.
                     If attRef.TextString.Trim <> String.Empty Then
-                        Dim ptMax As Point3d = DirectCast(attRef, Entity).GeometricExtents.MaxPoint
-                        Dim ptMin As Point3d = DirectCast(attRef, Entity).GeometricExtents.MinPoint
+                        Dim ptMax As Point3d = attRef.GeometricExtents.MaxPoint
+                        Dim ptMin As Point3d = attRef.GeometricExtents.MinPoint
                         Dim ptMid As New Point3d((ptMin.X + (ptMax.X - ptMin.X) / 2), (ptMin.Y + (ptMax.Y - ptMin.Y) / 2), 0)
                         Dim ptTransform As Point3d = ptMid.TransformBy(ot)
                         Dim ot1 As Matrix3d = Matrix3d.Displacement(ptMid.GetVectorTo(ptTransform))
@@ -467,7 +467,7 @@ Partial Public Class CInsertSymbol
                     If attRef.Tag.ToUpperInvariant = ItemIDTag Or attRef.Tag.Contains("AccessoryID") Then
                         'Item ID is shown Horizontal for all cases defect 3540
                         'This change should not affect rotation of underline by 45 degree
-                        DirectCast(attRef, DBText).Rotation = 0
+                        attRef.Rotation = 0
                     End If
                 Next
 
