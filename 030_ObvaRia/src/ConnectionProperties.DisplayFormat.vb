@@ -83,7 +83,7 @@ Namespace Global.HyDrawCAD_Connections
         Public Sub AddOtherDisplayText(ByVal acTrans As Transaction, ByVal oLine As Polyline, ByVal oSpec As HyDrawSystem.PropertySpec)
             If Not oLine.IsWriteEnabled Then oLine.UpgradeOpen()
             Dim oText As MText = GetOrCreateText(acTrans, oLine, oSpec.InternalName)
-            oText.Contents = If(oSpec.Value, String.Empty).ToString()
+            oText.Contents = If(oSpec.Value, String.Empty)
             oText.Visible = oSpec.Visible
         End Sub
 
