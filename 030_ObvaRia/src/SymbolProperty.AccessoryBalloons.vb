@@ -37,8 +37,7 @@ Partial Public Class SymbolProperty
                         Dim strAccType As String = ""
 
                         Dim insPos As Point3d = GetEnvelopeAttributePosion(oLine, acTrans, strBalloonType, strAccType)
-                        Dim InitMatrix3 = Matrix3d.Displacement(MeTextCenterpoint.GetVectorTo(insPos))
-                        Return InitMatrix3
+                        Return Matrix3d.Displacement(MeTextCenterpoint.GetVectorTo(insPos))
                     End If
                 Next
             End If

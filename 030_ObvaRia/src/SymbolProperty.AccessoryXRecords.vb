@@ -482,9 +482,8 @@ Partial Public Class SymbolProperty
 					XRec = XRecDictionary.GetAt("VESTHyDraw")
 				End If
 				Dim XrecIn As Xrecord = CType(Trans.GetObject(XRec, OpenMode.ForRead), Xrecord)
-				Dim BufferOut As ResultBuffer = XrecIn.Data
 
-				Return BufferOut
+				Return XrecIn.Data
 			Catch
 				Return Nothing
 			Finally

@@ -473,8 +473,7 @@ Partial Public Class SymbolProperty
         ' 50 + 3 = 53, with Z always 0.
         Dim oPosition As AcGeom.Point3d = oEnvelope.GetPoint3dAt(2)
         Dim OffsetX As Double = TextHeight * 0.2
-        Dim textX As AcGeom.Point3d = New AcGeom.Point3d(oPosition.X - OffsetX - (2 * TextWidth), oPosition.Y + (TextHeight * 1.2), 0)
-        Return textX
+        Return New AcGeom.Point3d(oPosition.X - OffsetX - (2 * TextWidth), oPosition.Y + (TextHeight * 1.2), 0)
 
     End Function
 

@@ -291,8 +291,7 @@ Partial Public Class SymbolProperty
     ''' Returns the text SaveDesignNote wrote under the same application name.
     ''' </summary>
     Public Function ReadDesignNote(ByVal oEntity As Entity) As String
-        Dim Note As String = ReadEntityXDataAsString(oEntity, "HyDrawDesignNotes")
-        Return Note
+        Return ReadEntityXDataAsString(oEntity, "HyDrawDesignNotes")
     End Function
 
     ''' <summary>

@@ -307,8 +307,7 @@ Partial Public Class SymbolProperty
         Try
             Dim CurrentSymbol As Entity = CType(acTrans.GetObject(ObjId, OpenMode.ForRead), Entity)
             If Me.IsValidSymbol(CurrentSymbol) Then
-                Dim CompType As String = GetPropertyStoredInXData(CurrentSymbol, "ComponentTypeGroup", False)
-                Return CompType
+                Return GetPropertyStoredInXData(CurrentSymbol, "ComponentTypeGroup", False)
             Else
                 Return String.Empty
             End If
@@ -363,8 +362,7 @@ Partial Public Class SymbolProperty
         Try
             Dim CurrentSymbol As Entity = CType(acTrans.GetObject(ObjId, OpenMode.ForRead), Entity)
             If Me.IsValidSymbol(CurrentSymbol) Then
-                Dim CompType As String = GetPropertyStoredInXData(CurrentSymbol, "ComponentType", False)
-                Return CompType
+                Return GetPropertyStoredInXData(CurrentSymbol, "ComponentType", False)
             Else
                 Return String.Empty
             End If
@@ -396,8 +394,7 @@ Partial Public Class SymbolProperty
     Public Function GetAssemblyID(ByVal oEntity As Entity) As String
         Try
             If Me.IsValidSymbol(oEntity) Then
-                Dim assyID As String = GetPropertyValueFromInternalName(oEntity, strAssyIDIntName, strInternalProperties)
-                Return assyID
+                Return GetPropertyValueFromInternalName(oEntity, strAssyIDIntName, strInternalProperties)
             Else
                 Return String.Empty
             End If
@@ -608,9 +605,8 @@ Partial Public Class SymbolProperty
     Public Function GetLinkedDataInfoasXMLtrings(ByVal ModelCode As String) As String
         If ModelCode.Trim() = String.Empty Then Return String.Empty
         Dim strLinkedData As HyDrawSystem.LinkedData = GetDataLinkedToModel(ModelCode)
-        Dim strXml As String = GetLinkedDataXML(strLinkedData)
 
-        Return strXml
+        Return GetLinkedDataXML(strLinkedData)
     End Function
 
     ''' <summary>

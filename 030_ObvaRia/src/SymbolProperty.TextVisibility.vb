@@ -148,8 +148,7 @@ Partial Public Class SymbolProperty
         Dim PrevEndPos As Point3d = oEnvelope.GetPoint3dAt(2)
         Dim LastItemIDHeight As Double = Text.Height
         Dim ItemIDGap As Double = LastItemIDHeight * 0.2
-        Dim NewItemID_Pos As Point3d = New Point3d(Text.Position.X - (Text.GeometricExtents.MaxPoint.X - PrevEndPos.X + 10 * ItemIDGap), PrevEndPos.Y + LastItemIDHeight * 1.2, 0)
-        Return NewItemID_Pos
+        Return New Point3d(Text.Position.X - (Text.GeometricExtents.MaxPoint.X - PrevEndPos.X + 10 * ItemIDGap), PrevEndPos.Y + LastItemIDHeight * 1.2, 0)
     End Function
 
 
