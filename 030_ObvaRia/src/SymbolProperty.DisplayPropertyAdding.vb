@@ -601,9 +601,9 @@ Partial Public Class SymbolProperty
         syoAcBlTblRec = trans.GetObject(blkref.BlockTableRecord,
                                        OpenMode.ForRead)
 
-        Dim asd As BlockTableRecordEnumerator = syoAcBlTblRec.GetEnumerator()
-        While asd.MoveNext()
-            Dim obj As DBObject = trans.GetObject(asd.Current, OpenMode.ForRead)
+        Dim blkEnum As BlockTableRecordEnumerator = syoAcBlTblRec.GetEnumerator()
+        While blkEnum.MoveNext()
+            Dim obj As DBObject = trans.GetObject(blkEnum.Current, OpenMode.ForRead)
             If TypeOf obj Is BlockReference Then
                 Dim bloRef As BlockReference = DirectCast(obj, BlockReference)
                 Dim strBlockName As String = ""
@@ -618,10 +618,10 @@ Partial Public Class SymbolProperty
                 End If
                 If strBlockName.ToUpperInvariant = "PORT" Then
                     Dim acAtrRef As AttributeReference
-                    Dim acBlkTblRec As AttributeCollection
-                    acBlkTblRec = bloRef.AttributeCollection
-                    For inAtrRf As Integer = 0 To acBlkTblRec.Count - 1
-                        acAtrRef = DirectCast(trans.GetObject(acBlkTblRec.Item(inAtrRf),
+                    Dim acAttCol As AttributeCollection
+                    acAttCol = bloRef.AttributeCollection
+                    For inAtrRf As Integer = 0 To acAttCol.Count - 1
+                        acAtrRef = DirectCast(trans.GetObject(acAttCol.Item(inAtrRf),
                                                    OpenMode.ForRead),
                                      AttributeReference)
                         If acAtrRef.Tag.ToUpperInvariant = "PORT_NAME" Then
