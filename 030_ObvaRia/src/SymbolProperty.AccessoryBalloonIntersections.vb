@@ -74,7 +74,7 @@ Partial Public Class SymbolProperty
             ' handle, which means no balloon frame exists.
             Dim IDBalloonMTextObjID As ObjectId = DrawItemIDBalloon(IDBalloonGeoPos, IDBalloonTextHeight, IDBalloonTextMargin, BalloonType, oEnvelope, True)
             'Now handle Xdata. To add Xdata to ID's mtext in Symbol in Modelspace.
-            AddXdataToBalloon(IDBalloonMTextObjID, oEnvelope.Handle, CType(BalloonType, Settings.EnumBalloonType), AccessryID)
+            AddXdataToBalloon(IDBalloonMTextObjID, oEnvelope.Handle, BalloonType, AccessryID)
 
             ' Must follow drawing and xdata so the repositioned balloon is the fully tagged one.
             ' Nothing is passed because no separate model-space entity applies.
@@ -155,17 +155,17 @@ Partial Public Class SymbolProperty
 
                 If IsRefEditMode(acDocument) Then
                     If Not ParentEntity Is Nothing Then
-                        AddXdataToBalloon(IDBalloonMTextObjID, ParentEntity.Handle, CType(BalloonType, Settings.EnumBalloonType), AccessryID)
+                        AddXdataToBalloon(IDBalloonMTextObjID, ParentEntity.Handle, BalloonType, AccessryID)
                         ' With a parent, the balloon is tied to the parent, and blkRef is passed
                         ' as the last argument so repositioning can also refer to the edited
                         ' block.
                         RePositionBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, ParentEntity, IsSubSys, blkRef)
                     Else
-                        AddXdataToBalloon(IDBalloonMTextObjID, blkRef.Handle, CType(BalloonType, Settings.EnumBalloonType), AccessryID)
+                        AddXdataToBalloon(IDBalloonMTextObjID, blkRef.Handle, BalloonType, AccessryID)
                         RePositionBalloonToAlign(acTrans, IDBalloonSymbolObjId, AccessryID, IDBalloonMTextObjID, blkRef, IsSubSys, ModelSpaceEntity:=Nothing)
                     End If
                 Else
-                    AddXdataToBalloon(IDBalloonMTextObjID, blkRef.Handle, CType(BalloonType, Settings.EnumBalloonType), AccessryID)
+                    AddXdataToBalloon(IDBalloonMTextObjID, blkRef.Handle, BalloonType, AccessryID)
                     ' Or, not OrElse, is used, so every condition is evaluated, including
                     ' IsOpenINBE(). When any one holds, only the overlap check runs; a full
                     ' reposition happens only when none do.
@@ -441,7 +441,7 @@ Partial Public Class SymbolProperty
             GetBalloonGeometryData(IDBalloonSymbolObjId, IDBalloonGeoPos, IDBalloonTextHeight, IDBalloonTextMargin, AccessryID, oSymbol, acTrans)
             Dim IDBalloonMTextObjID As ObjectId = DrawItemIDBalloon(IDBalloonGeoPos, IDBalloonTextHeight, IDBalloonTextMargin, BalloonType, oSymbol, IsSubSys)
             'Now handle Xdata. To add Xdata to ID's mtext in Symbol in Modelspace.
-            AddXdataToBalloon(IDBalloonMTextObjID, oSymbol.Handle, CType(BalloonType, Settings.EnumBalloonType), AccessryID)
+            AddXdataToBalloon(IDBalloonMTextObjID, oSymbol.Handle, BalloonType, AccessryID)
 
             ' This overload always does a full reposition and never the overlap-only adjustment
             ' used for copy, paste and stretch.

@@ -66,7 +66,7 @@ Partial Public Class SymbolProperty
 
                     Dim oattbrefNew As AttributeReference = acTrans.GetObject(acobjId, OpenMode.ForRead)
                     If oattbrefNew.Tag.ToUpperInvariant = strItemIDTag.ToUpperInvariant Then
-                        acAttrRef = CType(oattbrefNew, AttributeReference)
+                        acAttrRef = oattbrefNew
                     End If
                     ' The ITEM# alignment point is the fixed origin used below to tell which
                     ' direction earlier accessory labels were stacked.
