@@ -28,7 +28,7 @@ Partial Public Class CCommand
     ''' 3 and lands at X=-3.
     ''' </summary>
     Public Sub TranslateItemidINBE(ByVal attrdef As Autodesk.AutoCAD.DatabaseServices.AttributeDefinition, ByVal fliphorizontal As Boolean, ByVal basepoint As Point3d)
-        Dim oldpos As Point3d = CType(attrdef, DBText).Position
+        Dim oldpos As Point3d = attrdef.Position
         Dim newpos As Point3d
         Dim oldXlen, oldYlen As Double
         Dim moveM As Matrix3d
@@ -60,7 +60,7 @@ Partial Public Class CCommand
         ' If setting the position throws, the definition stays where it was and nothing is
         ' reported.
         Try
-            CType(attrdef, DBText).Position = CType(attrdef, DBText).Position.TransformBy(moveM)
+            attrdef.Position = attrdef.Position.TransformBy(moveM)
         Catch
         End Try
     End Sub

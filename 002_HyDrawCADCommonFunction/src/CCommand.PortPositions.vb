@@ -341,11 +341,11 @@ Partial Public Class CCommand
                 For i As Integer = 1 To TextLength
                     NewString = NewString + "6"
                 Next
-                DirectCast(AttClone, DBText).TextString = NewString
+                AttClone.TextString = NewString
                 ' Realigns the clone's text so that GeometricExtents reflects the new string at
                 ' the attribute's alignment.
-                DirectCast(AttClone, DBText).AdjustAlignment(blkRef.Database)
-                Dim extend As Extents3d = DirectCast(AttClone, Entity).GeometricExtents
+                AttClone.AdjustAlignment(blkRef.Database)
+                Dim extend As Extents3d = AttClone.GeometricExtents
                 OldBodyWidth = extend.MaxPoint.X - extend.MinPoint.X
                 OldBlnRadius = extend.MaxPoint.Y - extend.MinPoint.Y
                 AttClone.Dispose()

@@ -665,8 +665,8 @@ Partial Public Class CCommand
             Else
                 ' The attribute is used as DBText to read its text, and that one text becomes both
                 ' the display name and the internal name.
-                oPortName = CType(oattref, DBText).TextString  '' when xdata is cleared by others or lost, display back only the number.
-                oPortInternalName = CType(oattref, DBText).TextString
+                oPortName = oattref.TextString  '' when xdata is cleared by others or lost, display back only the number.
+                oPortInternalName = oattref.TextString
             End If
 
         Catch ex As Exception

@@ -248,7 +248,7 @@ Partial Public Class CCommand
         RBuffer.Add(New TypedValue(1001, PropertyName))
         RBuffer.Add(New TypedValue(1040, RotationAngleINDegree))
         RegisterXData(actrans, RBuffer)
-        DirectCast(Attref, DBObject).XData = RBuffer
+        Attref.XData = RBuffer
     End Sub
 
 
@@ -317,20 +317,20 @@ Partial Public Class CCommand
                 ' A blank ITEM# is filled with "1" and ItemIDPresent is cleared; nothing here sets
                 ' it back to True.
                 If attref.Tag.ToUpperInvariant.Equals("ITEM#") Then
-                    If (DirectCast(attref, DBText).TextString.Trim = String.Empty) Then
+                    If (attref.TextString.Trim = String.Empty) Then
                         ItemIDPresent = False
-                        DirectCast(attref, DBText).TextString = "1"
+                        attref.TextString = "1"
                     End If
 
                 End If
                 ' The XData application name is the attribute's own handle value, so each
                 ' attribute keeps its angle under its own name.
-                Dim Rbuf = DirectCast(attref, DBObject).GetXDataForApplication(CType(attref, DBObject).Handle.Value)
+                Dim Rbuf = attref.GetXDataForApplication(attref.Handle.Value)
                 If Rbuf Is Nothing Then
                     ' On first sight the current angle is saved in degrees, so an attribute at π/2
                     ' radians stores 90.
-                    updatedisplayPropertyXdata((180 / Math.PI) * DirectCast(attref, DBText).Rotation, acTrans, attref, CType(attref, DBObject).Handle.Value, RotateYText)
-                    Rbuf = DirectCast(attref, DBObject).GetXDataForApplication(CType(attref, DBObject).Handle.Value)
+                    updatedisplayPropertyXdata((180 / Math.PI) * attref.Rotation, acTrans, attref, attref.Handle.Value, RotateYText)
+                    Rbuf = attref.GetXDataForApplication(attref.Handle.Value)
                 End If
                 Dim s = Rbuf.AsArray
                 ' Item 0 is the application name and item 1 the stored angle in degrees; any
@@ -416,7 +416,7 @@ Partial Public Class CCommand
                     Entity1 = acTrans.GetObject(blkEnum.Current, OpenMode.ForWrite)
                     If oSymbolProperty.IsValidSymbol(Entity1) = True Then
                         Dim RBuf As ResultBuffer = Entity1.GetXDataForApplication("ComponentHandleStr")
-                        Dim CompHandleStr As String = CType(Entity1, DBObject).Handle.Value
+                        Dim CompHandleStr As String = Entity1.Handle.Value
                         If Not RBuf Is Nothing Then
                             ' A buffer holding only the application name clears the values stored
                             ' under that name.
@@ -504,7 +504,7 @@ Partial Public Class CCommand
     ''' origin.
     ''' </summary>
     Private Sub NewOrificeRotate(ByVal oRfBlk As BlockReference, ByVal otrans As Transaction, ByVal RotationAngle As Double)
-        DirectCast(oRfBlk, DBObject).UpgradeOpen()
+        oRfBlk.UpgradeOpen()
         If Not oRfBlk Is Nothing Then
             Dim defaultBlkPos As Point3d = ItemIDBefPos(oRfBlk, otrans)
             Dim Attributes As AttributeCollection = oRfBlk.AttributeCollection
@@ -526,7 +526,7 @@ Partial Public Class CCommand
 
                     End Try
 
-                    DirectCast(Attref, DBObject).UpgradeOpen()
+                    Attref.UpgradeOpen()
                     Dim bl As Point3d = oRfBlk.GeometryExtentsBestFit.MaxPoint
                     Dim Ble As Point3d = oRfBlk.GeometryExtentsBestFit.MinPoint
 
@@ -547,13 +547,13 @@ Partial Public Class CCommand
 
 
                     End If
-                    DirectCast(Attref, DBObject).DowngradeOpen()
+                    Attref.DowngradeOpen()
 
                 End If
 
             Next
             ' The orifice is reopened as an Entity only to pass it to RelocateBalloons.
-            Dim RotatedBlkRef As Entity = otrans.GetObject(DirectCast(oRfBlk, DBObject).ObjectId, OpenMode.ForRead)
+            Dim RotatedBlkRef As Entity = otrans.GetObject(oRfBlk.ObjectId, OpenMode.ForRead)
 
 
             Dim RelocateVector As Matrix3d = Matrix3d.Displacement(defaultBlkPos.GetVectorTo(DefaultItemIDPos))
@@ -561,7 +561,7 @@ Partial Public Class CCommand
             Rbal.RelocateBalloons(RotatedBlkRef, RelocateVector, otrans, False)
             Rbal = Nothing
         End If
-        DirectCast(oRfBlk, DBObject).DowngradeOpen()
+        oRfBlk.DowngradeOpen()
     End Sub
 
     ''' <summary>
