@@ -420,7 +420,7 @@ Partial Public Class HyDrawEventHandler
                                 ' Symbol side: application name, the disc's handle, then flag 0.
                                 ' This is the flag OrificeDiscParentSymbol tests.
                                 XDataBuffer.Add(New TypedValue(1001, "OrificeDisk"))
-                                XDataBuffer.Add(New TypedValue(1000, (CType(objEnt, DBObject)).ObjectId.Handle.Value))
+                                XDataBuffer.Add(New TypedValue(1000, objEnt.ObjectId.Handle.Value))
                                 XDataBuffer.Add(New TypedValue(1040, 0))
                                 SymbolBlkref.UpgradeOpen()
                                 SymbolBlkref.XData = XDataBuffer
