@@ -452,8 +452,7 @@ Partial Public Class PropertyManager
     Private Function GetObjectIDFromHandle(EntityHandleValue As String) As Autodesk.AutoCAD.DatabaseServices.ObjectId
         ' Same handle lookup as GetEntityFromHandle, but it returns only the ObjectId and opens no
         ' transaction.
-        Dim oObjID As Autodesk.AutoCAD.DatabaseServices.ObjectId = oDocument.Database.GetObjectId(False, New Autodesk.AutoCAD.DatabaseServices.Handle(CLng(EntityHandleValue)), 0)
-        Return oObjID
+        Return oDocument.Database.GetObjectId(False, New Autodesk.AutoCAD.DatabaseServices.Handle(CLng(EntityHandleValue)), 0)
     End Function
 
     Public Function GetBallonTypeString(BalloonType As Settings.EnumBalloonType) As String

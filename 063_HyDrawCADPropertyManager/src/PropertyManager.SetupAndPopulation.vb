@@ -360,26 +360,20 @@ Partial Public Class PropertyManager
                 Dim strType As String = oSymbolProperty.GetComponentType(oEntity)
                 If Not oSymbolProperty.IsNoneComponentSymbol(oEntity) Then
                     If (strType.ToUpperInvariant = "PORT") Then
-                        Dim oPort As Port = AddPort(oEntity)
-                        Return oPort
+                        Return AddPort(oEntity)
                     ElseIf (oSymbolProperty.IsEnvelope(oEntity)) Then
-                        Dim env As Envelope = AddEnvelope(oEntity)
-                        Return env
+                        Return AddEnvelope(oEntity)
                     ElseIf (oSymbolProperty.IsHyDrawConnector(oEntity)) Then
-                        Dim conn As Connection = AddConnection(oEntity)
-                        Return conn
+                        Return AddConnection(oEntity)
                     Else
-                        Dim addedComponent As Component = AddComponent(oEntity)
-                        Return addedComponent
+                        Return AddComponent(oEntity)
                     End If
                 End If
             Else
                 If oConnectionProperty.IsValidConnectionLine(oEntity) Then
-                    Dim conn As Connection = AddConnection(oEntity)
-                    Return conn
+                    Return AddConnection(oEntity)
                 ElseIf (oSymbolProperty.IsEnvelope(oEntity)) Then
-                    Dim env As Envelope = AddEnvelope(oEntity)
-                    Return env
+                    Return AddEnvelope(oEntity)
                 End If
 
             End If
