@@ -852,8 +852,7 @@ Public Class ClsEnvelope : Implements Autodesk.AutoCAD.Runtime.IExtensionApplica
         End Function
         Function ByteArrayToStr(ByVal dBytes() As Byte) As String
             Dim UE As New UTF8Encoding
-            Dim Str As String = UE.GetString(dBytes)
-            Return Str
+            Return UE.GetString(dBytes)
         End Function
         ''' <summary>
         ''' For RGBVal from 0 to 16777215 and Num from 1 to 3, returns byte Num-1 counting from the
