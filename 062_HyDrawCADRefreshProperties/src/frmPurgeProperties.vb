@@ -130,7 +130,7 @@ Public Class frmPurgeProperties
         ItemsSelected = True
         resManager.UpdateFromResourceFile(Me.Controls, Me.Text)
     End Sub
-    Private Sub frmRereshProperties_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmPurgeProperties_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         myInstance = Nothing
     End Sub
     ''' <summary>
@@ -160,7 +160,7 @@ Public Class frmPurgeProperties
     ''' pixel margin scaled for DPI, or, in preset mode, the property page reached through a
     ''' simulated Next click.
     ''' </summary>
-    Private Sub frmRereshProperties_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmPurgeProperties_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         If ItemsSelected = False Then
             Me.Width = PanelSelection.Width + ChangeDimValueAccordingToDPI(10, Me)
             Me.Height = PanelSelection.Height + ChangeDimValueAccordingToDPI(40, Me)
@@ -1013,7 +1013,7 @@ Public Class frmPurgeProperties
     ''' <summary>
     ''' Gives the form keyboard focus whenever the pointer enters it.
     ''' </summary>
-    Private Sub frmRereshProperties_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseEnter
+    Private Sub frmPurgeProperties_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseEnter
         Me.Focus()
     End Sub
 
@@ -1065,7 +1065,7 @@ Public Class frmPurgeProperties
     ''' Runs once after the form is first displayed. StartPosition is Manual, so Windows applies no
     ''' placement of its own.
     ''' </summary>
-    Private Sub frmRereshProperties_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+    Private Sub frmPurgeProperties_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
         CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 
