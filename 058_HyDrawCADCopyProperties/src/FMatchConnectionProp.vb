@@ -74,7 +74,7 @@ Public Class FMatchConnectionProp
     ''' <summary>
     ''' Clearing myInstance lets GetInstance build a fresh dialog the next time it is called.
     ''' </summary>
-    Private Sub FCopyCompProperty_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub FMatchConnectionProp_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         myInstance = Nothing
         acDoc = Nothing
         Finalize()
@@ -84,7 +84,7 @@ Public Class FMatchConnectionProp
     ''' Order matters here. acDoc must be set before the helpers below use it, and
     ''' PopulateConnTypeArr must fill ConnTypeArr before PopulateConnTypeList reads it.
     ''' </summary>
-    Private Sub FCopyCompProperty_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FMatchConnectionProp_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Set the document to the active document.
         acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
