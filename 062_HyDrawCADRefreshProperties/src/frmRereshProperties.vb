@@ -982,7 +982,7 @@ Public Class frmRereshProperties
     ''' ItemCheck fires before the state changes, so CheckedItems still holds the old set. With more
     ''' than one checked, at least one remains after any change; otherwise the new value decides.
     ''' </summary>
-    Private Sub CheckedListBox1_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles ChkProperties.ItemCheck
+    Private Sub ChkProperties_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles ChkProperties.ItemCheck
         If ChkProperties.CheckedItems.Count > 1 Then
             ButtOK.Enabled = True
         Else
