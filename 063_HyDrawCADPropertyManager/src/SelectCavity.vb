@@ -143,7 +143,7 @@ Public Class SelectCavity
     End Sub
 
 
-    Private Sub lsbItems_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lsbValues.SelectedIndexChanged
+    Private Sub lsbValues_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lsbValues.SelectedIndexChanged
 
         ' OK stays disabled until a list entry is selected.
         If lsbValues.SelectedItem Is Nothing Then
