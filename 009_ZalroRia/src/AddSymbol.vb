@@ -1848,7 +1848,7 @@ Public Class AddSymbol
 
         End Try
     End Sub
-    'Code added for Function Text not coming in white in symbol snapshot(HYDRA-1295) 
+    'Code added for Function Text not coming in white in symbol snapshot
     Private Function IsSolenoidTextEntity(ByVal blkEntity As DBText) As Boolean
         ' Recognises texts made by AddOrUpdateSolenoidID. A text matches when a registered
         ' application name (group 1001) in its XData contains "ID" or "Function", such as
