@@ -331,7 +331,7 @@ Partial Public Class ManageSubSystem
         AddHandler oDocsManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
         ' Clearing the selection means a later call, such as after a document switch, does not
         ' reuse ids from another drawing.
-        SelectedEntities = Nothing 'to fix document switch WM-381
+        SelectedEntities = Nothing 'to fix document switch
     End Sub
 
     ''' <summary>
