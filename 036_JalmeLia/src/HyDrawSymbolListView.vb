@@ -783,7 +783,7 @@ Public Class HyDrawSymbolListView
 
     End Sub
     ''' <summary>
-    ''' This event is when delete subsystem menu is clicked and delete symbols are from model. TT#1594.
+    ''' This event is when delete subsystem menu is clicked and delete symbols are from model.
     ''' </summary>
     Private Sub RaiseEventListViewExplorerSubSys_Click()
 
@@ -1126,7 +1126,7 @@ Public Class HyDrawSymbolListView
             Else
                 ' Without permission or edit access an empty strip is assigned, so right-clicks
                 ' show no menu in this mode.
-                Me.ListViewExplorer.ContextMenuStrip = New ContextMenuStrip ' to remove unwanted context menu TT#1712
+                Me.ListViewExplorer.ContextMenuStrip = New ContextMenuStrip ' to remove unwanted context menu
             End If
             RaiseEventListViewExplorerSubSys_Click()
         Else
@@ -1239,7 +1239,7 @@ Public Class HyDrawSymbolListView
                     ContextMenuLibrary.Show(Me.ListViewExplorer, MousePointrLocn)
                 End If
             Else
-                Me.ListViewExplorer.ContextMenuStrip = New ContextMenuStrip 'to remove unwanted Context Menu TT#1712
+                Me.ListViewExplorer.ContextMenuStrip = New ContextMenuStrip 'to remove unwanted Context Menu
             End If
         End If
         ' Runs for every mode and every button, so the library-mode notification is always the
@@ -1943,7 +1943,7 @@ Public Class HyDrawSymbolListView
         End If
         AddImagePopulateHandler(False)
 
-        'tt8649 - Allow edit option for both , when the ImagePopulated is set true then editing will be done from data ownwards and will not add imae again , 
+        'Allow edit option for both , when the ImagePopulated is set true then editing will be done from data ownwards and will not add imae again ,
         LibraryExplorer.ImagePopulated = False
         ClearSelectionInDrawing()
 
@@ -2122,12 +2122,10 @@ Public Class HyDrawSymbolListView
     ''' </summary>
     Private Sub ListViewExplorer_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListViewExplorer.GotFocus
 
-        ''Fixed issue related to defect no. 3669 
         Me.ListViewExplorer.AllowDrop = True
 
     End Sub
     Private Sub ListViewExplorer_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListViewExplorer.LostFocus
-        ''Fixed issue related to defect no. 3669 
 
         Me.ListViewExplorer.AllowDrop = False
 
@@ -2138,7 +2136,7 @@ Public Class HyDrawSymbolListView
     ''' changes.
     ''' </summary>
     Private Sub ListViewExplorer_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListViewExplorer.SelectedIndexChanged
-        'Fixed TT8719 so that add new and edit menu will work when any item is selected.
+        'Fixed so that add new and edit menu will work when any item is selected.
         If SearchedFrom.ToUpperInvariant() = "SEARCHCOMPONENT" Then
             If ListViewExplorer.SelectedItems.Count > 0 Then
                 RaiseEvent LinkedSymbolSelected(True)
@@ -2247,7 +2245,7 @@ Public Class HyDrawSymbolListView
     ''' </summary>
     Private Sub UpdateImage(ByVal SelectInDrawing As Boolean, ByVal SelectedDrawing As String, ByVal LibraryType As String, ByVal IsSearched As Boolean)
         Try
-            SetButtonState(True) ' TT8492
+            SetButtonState(True)
             RaiseEvent EditCommandEnded(SelectInDrawing, SelectedDrawing, LibraryType, IsSearched)
         Catch ex As Exception
 

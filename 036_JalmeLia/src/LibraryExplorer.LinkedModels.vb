@@ -156,7 +156,7 @@ Partial Public Class LibraryExplorer
             ' The library folder is taken as the fifth segment from the end of the path; for a
             ' path split into 8 parts, that is index 8 - 5 = 3.
             Dim LibraryNameIndex As Integer = symbolName.Length - 5
-            Dim libraryName = symbolName(LibraryNameIndex)    'Rel:2024 FR3-Changed index symbolName(symbolName.Length - 4) to symbolName(symbolName.Length - 5)
+            Dim libraryName = symbolName(LibraryNameIndex)
             ' Fills Databasename and Librarypath by reference; Librarypath is then made absolute
             ' under oUtility.SymbolLibraryPath.
             GetDatabaseNamebyLibraryName(libraryName, Databasename, Librarypath)
@@ -322,7 +322,7 @@ Partial Public Class LibraryExplorer
         ' Uses the same path layout as LinkedModelsWithSymbol, with the library folder as the
         ' fifth segment from the end.
         Dim LibraryNameIndex As Integer = SymbolName.Length - 5
-        Dim libraryName = SymbolName(LibraryNameIndex)    'Rel:2024 FR3-Changed index symbolName(symbolName.Length - 4) to symbolName(symbolName.Length - 5)
+        Dim libraryName = SymbolName(LibraryNameIndex)
         GetDatabaseNamebyLibraryName(libraryName, Databasename, Librarypath)
         SymbolName1 = oUtility.GetFileName(SymbolFileName)
         Dim SymbolName1Test() As String = SymbolName1.Split(".")
@@ -422,7 +422,7 @@ Partial Public Class LibraryExplorer
         fnproperties = dataComponent.GetPropertiesInsertSymbol(CompType, ApplicationID, HyDrawSystem.Utilities.EnumUnitType.NoUnit, "")
         Dim strsc As New List(Of String)
         If fnproperties.Count > 0 Then
-            'rel:2024 fix(Multiple modelcode change wrong search result issue)
+            'fix(Multiple modelcode change wrong search result issue)
             If SearchCriteriaSettings.DisplayProperty IsNot Nothing Then
                 Dim SearchRecord = 1
                 For y = 0 To fnproperties.Count - 1

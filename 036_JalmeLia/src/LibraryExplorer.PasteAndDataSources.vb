@@ -89,16 +89,13 @@ Partial Public Class LibraryExplorer
                                         ' matches, pasteRow(0) throws and the inner Catch
                                         ' skips this key.
                                         Dim pasteRow As DataRow() = dtAddNew.Select("DrawingName = '" & newFileName.Replace("'", "''") & "'")
-                                        ' VDS-796 Start
                                         Dim ModifiedBy As String = String.Empty
                                         ' Older tables may lack the ModifiedBy column, and
                                         ' then the copy is stored with an empty ModifiedBy.
                                         If dtAddNew.Columns.Contains("ModifiedBy") Then
                                             ModifiedBy = pasteRow(0)("ModifiedBy").ToString()
                                         End If
-                                        'Commit: Bug ID - VDS 983
                                         libSubsystemMenuData.CheckMissingColumnAndInsertNew()
-                                        ' VDS-796 End
                                         If libSubsystemMenuData.AddNewSymbolDataNew(FirstNewImageName, pageId, pasteRow(0)("Path").ToString(),
                                                                                      CInt(pasteRow(0)("ApplicationID").ToString()), CInt(pasteRow(0)("ComponentTypeID").ToString()),
                                                                                      CBool(pasteRow(0)("IsStackable").ToString()),
@@ -446,7 +443,7 @@ Partial Public Class LibraryExplorer
             ' queued events, including other handlers, can run at these points.
             System.Windows.Forms.Application.DoEvents()
 
-            'Ticket# 676, Description - Scope creep, remove Application column.
+            'Remove Application column.
             System.Windows.Forms.Application.DoEvents()
             ' Index 0 requires at least one item in cmbApplication, otherwise setting it
             ' throws.
@@ -472,7 +469,7 @@ Partial Public Class LibraryExplorer
 
             System.Windows.Forms.Application.DoEvents()
 
-            'Ticket# 124, Description - Do not allow user to use node editing from OEM source.
+            'Do not allow user to use node editing from OEM source.
             System.Windows.Forms.Application.DoEvents()
             ' Edit panels are collapsed and editing is disabled, while the context menu for
             ' opening and removing links stays available.
@@ -484,7 +481,7 @@ Partial Public Class LibraryExplorer
                 HyDrawSymbolListView.IsEditEnabled = False
             End If
 
-            'Ticket# 834/1109, Description - Allow model number search
+            'Allow model number search
             IsModelCodeSearch = True
             LblModelCode.Text = resManager.GetString("ModelCode")
 
@@ -569,7 +566,7 @@ Partial Public Class LibraryExplorer
                 SearchAndNavigatorCompType.ClearTextBox()
             End If
 
-            'Ticket# 124, Description - Do not allow user to use node editing from OEM source.
+            'Do not allow user to use node editing from OEM source.
 
             If PanelEditControls.Visible = True Then
                 ExpandedEditModeComponent(False, False)

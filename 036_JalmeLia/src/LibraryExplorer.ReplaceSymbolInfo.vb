@@ -121,7 +121,7 @@ Partial Public Class LibraryExplorer
                         libSubsystemMenuData = Nothing
                         libSubsystemMenuData = GetSubsystemMenuData()
 
-                        ' Issue 94285 Count is not displaying on make config Change
+                        ' Count is not displaying on make config Change
                         Dim oDataTable As DataTable = libSubsystemMenuData.GetPageData(mvrSubsystemFolderID)
                         ' The folder is rebuilt in display order, and the selection flag and
                         ' drawing name are passed on so the edited symbol can be shown as selected
@@ -457,7 +457,6 @@ Partial Public Class LibraryExplorer
     'End: Code piece added for RT#44745 on 26 Mar 2013
 
 
-    'Start :Code Piece Added for Issue 67149
     Private Function GetReplaceSymbolInfo() As String
         ' sItem stays Nothing unless an ITEM# attribute is found. It is still returned if the
         ' capture later fails inside the transaction.
@@ -511,7 +510,6 @@ Partial Public Class LibraryExplorer
                             Dim OriginalHEndWidth As Point3d = blkSymbol.GeometryExtentsBestFit().MinPoint
                             Dim Midpoint As Point3d = New Point3d((OriginalHEndWidth.X + OriginalHStWidth.X) / 2, (OriginalHEndWidth.Y + OriginalHStWidth.Y) / 2, 0)
 
-                            'Issue #82668
                             Dim symbolAttCol As AttributeCollection = blkSymbol.AttributeCollection
                             ' The first attribute tagged ITEM#, ignoring case, supplies the old
                             ' item number and the centre point of that attribute, which are kept
@@ -524,11 +522,10 @@ Partial Public Class LibraryExplorer
                                     Exit For
                                 End If
                             Next
-                            'End Issue #82668
                             IsReplaceIncludedInPartList = oSymbolProperty.GetPropertyValueFromInternalName(blkSymbol, "IncludedinPartsList", "InternalProperties")
                             AcceIDSymbolReplace = oSymbolProperty.GetPropertyValueFromInternalName(blkSymbol, "AssemblyID", "InternalProperties")
 
-                            ' Issue 88683 - Adding the symbol line data to dictionary so we can use it during replace symbol
+                            ' Adding the symbol line data to dictionary so we can use it during replace symbol
                             polyLineList = HyDrawCAD_CommonFunction.CCommand.GetConnectedLines(oActiveDocument, blkSymbol.ObjectId)
 
                             Dim OSymbolDefination As BlockTableRecord = acTrans.GetObject(blkSymbol.BlockTableRecord, OpenMode.ForRead)
@@ -587,7 +584,6 @@ Partial Public Class LibraryExplorer
                                                     PortTopBottomDict.Add(textTag, IsPortTopBottom(Midpoint, OPortMiddelPoint))
                                                 End If
 
-                                                'Start: Issue #66432
                                                 Dim portAlign As String = String.Empty
                                                 ' The alignment is resolved by up to three lookups
                                                 ' in order: the live connection to this port, a
@@ -614,18 +610,17 @@ Partial Public Class LibraryExplorer
 
                                                 End If
 
-                                                ' Issue 94428 - PortText, Pos, PortAlignment and PosTopBottom values are empty if first port of block reference does not have a connected line
+                                                ' PortText, Pos, PortAlignment and PosTopBottom values are empty if first port of block reference does not have a connected line
                                                 If PortText.Trim() = String.Empty AndAlso portAlign <> String.Empty Then
                                                     PortText = textTag
                                                     PortAlignment = portAlign
                                                     Pos = PortLeftRightDict(textTag)
                                                     PosTopBottom = PortTopBottomDict(textTag)
                                                 End If
-                                                'End: Issue #66432
                                             End If
                                         Next
                                     End If
-                                End If                      ''End - Issue 66030:Block Port Rotate
+                                End If
                             End While
 
                             ' This pass runs after the port loop so its "last line wins" values
@@ -641,7 +636,6 @@ Partial Public Class LibraryExplorer
                                 Pos = prevPos
                                 PosTopBottom = prevPosTopBottom
                             End If
-                            ' Issue 94428
                             If PortText.Trim().Equals(String.Empty) AndAlso firstPort <> String.Empty Then
                                 PortText = firstPort
                                 If PortAlignmentDict.ContainsKey(firstPort) Then
@@ -717,8 +711,7 @@ Partial Public Class LibraryExplorer
         End If
 
     End Function
-    'End :Code Piece Added for Issue 67149
-    'Begin: Issue #66432 - check port position to set top or bottom alignment
+    'Check port position to set top or bottom alignment
     Private Function IsPortTopBottom(ByVal Midpoint As Point3d, ByVal Point As Point3d) As String
         Dim TopBottom As String = String.Empty
 
@@ -747,7 +740,6 @@ Partial Public Class LibraryExplorer
 
         Return LeftRight
     End Function
-    'End: Issue #66432 - check port position to set top or bottom alignment
 
     Private Sub LSviewMenuSymbol_SymbolDoubleClick(ByVal imgName As String) Handles LSviewMenuSymbol.SymbolDoubleClick
 

@@ -65,7 +65,7 @@ Module PublicModule
     Public PropertyManagerVisible As Boolean = False
 
     Public OemManufacturerIndex As Integer = 0
-    Public IsOEMAdvSearch As Boolean = False 'TR - 67577 DISABLE OEM ADVSEARCH TOOLSTRIP BTN 202407
+    Public IsOEMAdvSearch As Boolean = False 'DISABLE OEM ADVSEARCH TOOLSTRIP BTN
 
     ''' <summary>
     ''' Grid spacing of half a unit in both axes. It is declared without a type, so under the
@@ -516,7 +516,7 @@ Module PublicModule
     ''' returns Nothing rather than an empty string when no entry matches, so callers must test for
     ''' Nothing.
     ''' </summary>
-    Public Function GetLibraryIDByLibraryName(ByVal strLibraryName As String) As String ''TR-103574 changed data type int to string.
+    Public Function GetLibraryIDByLibraryName(ByVal strLibraryName As String) As String
         Dim x As Integer
 
         For x = 1 To oLibList.GetCount
@@ -888,7 +888,6 @@ Module PublicModule
             Using acTrans
                 Try
                     Dim acBlkTblRecord As BlockTableRecord = acTrans.GetObject(SymbolObjID, OpenMode.ForWrite)
-                    'SOM-181 Empty Symbol Issue Changes
                     acBlkTblRecord.Name = System.Guid.NewGuid().ToString()
                     BlockName = acBlkTblRecord.Name
 
@@ -907,7 +906,7 @@ Module PublicModule
         ChangeBlockEditorColor()
         ChangeSolinoidLayerState(oDocs, True, True)
 
-        '''''''''SOM-642 : SYMBOL OPEN IN BLOCK EDITOR IS NOT PROPER IN CASE OF NESTED EDIT
+        '''''''''SYMBOL OPEN IN BLOCK EDITOR IS NOT PROPER IN CASE OF NESTED EDIT
 
         Dim nestedBlockListCount As Integer = GetNestedBlockListCount(oDocs)
 
@@ -1009,7 +1008,7 @@ Module PublicModule
             ChangeSolenoidNamingAfterEdit(oDocs)
             ChangeBlockEditorColorToOriginalValue()
             If AfterLibraryEdit Then
-                DeleteExtensionData(oDocs) ''SOM-732
+                DeleteExtensionData(oDocs)
                 MakePreviousDocumentCurrent()
 
                 oDocs.CloseAndDiscard()
@@ -1043,7 +1042,7 @@ Module PublicModule
                 If LibraryTpe.ToUpperInvariant.Equals("SUBSYSTEM") Then
                     LibraryExplorer.oLibraryID = objGenData.GetLibraryID("Subsystems") 'SET_DATE_MODIFIED_COLUMN_VALUE_IN_LIBARAY_EXPLORER
                 End If
-                Dim _Library As System.Data.DataTable = objGenData.GetLibraryDetail(LibraryExplorer.oLibraryID) 'SOM-595
+                Dim _Library As System.Data.DataTable = objGenData.GetLibraryDetail(LibraryExplorer.oLibraryID)
                 objGenData.Dispose()
                 objGenData = Nothing
                 Dim objUtility As HyDrawCAD2024_Utility.CUtility = New HyDrawCAD2024_Utility.CUtility()
@@ -1058,8 +1057,8 @@ Module PublicModule
                     DBPath = objUtility.SymbolLibraryPath & "\" & _Library.Rows(0)("LibraryName") & "\MenuData\" & _Library.Rows(0)("DataBaseName")
                     objComponentDataLibrary = New TalvaBex.SymbolLibraryData(DBPath)
                     Try
-                        objComponentDataLibrary.UpdateDateModified(SymbolName, False) 'SET_DATE_MODIFIED_COLUMN_VALUE_IN_LIBARAY_EXPLORER SOM-635
-                        objComponentDataLibrary.UpdateSymbolPropery(SymbolName, ComponentTypeName, ApplicationName, False) 'SOM-595
+                        objComponentDataLibrary.UpdateDateModified(SymbolName, False) 'SET_DATE_MODIFIED_COLUMN_VALUE_IN_LIBARAY_EXPLORER
+                        objComponentDataLibrary.UpdateSymbolPropery(SymbolName, ComponentTypeName, ApplicationName, False)
                     Finally
                         objComponentDataLibrary.Dispose()
                     End Try
@@ -1068,7 +1067,7 @@ Module PublicModule
                     objComponentDataLibrary = New TalvaBex.SymbolLibraryData(DBPath)
                     Try
                         objComponentDataLibrary.UpdateDateModified(SymbolName, True)
-                        objComponentDataLibrary.UpdateSymbolPropery(SymbolName, ComponentTypeName, ApplicationName, False) 'SOM-595
+                        objComponentDataLibrary.UpdateSymbolPropery(SymbolName, ComponentTypeName, ApplicationName, False)
                     Finally
                         objComponentDataLibrary.Dispose()
                     End Try
@@ -1156,8 +1155,8 @@ Module PublicModule
                     If NeedToScale = True Then
                         ScaleDownAllEntites(entites, acTrans)
                         oSettings.DrawingUnit = Settings.EnumUnitType.Imperial
-                        '' TR-83223 Save the Units in the Drawing
-                        CUtility.SaveData(oSettings, odoc) 'TR-83258
+                        '' Save the Units in the Drawing
+                        CUtility.SaveData(oSettings, odoc)
                         AddDrawingUnitXData(odoc, oSettings.DrawingUnit)
                         ' Grid and snap are set to 0.0787 and linetype scale to 0.125. These are
                         ' system variables and a database property of the converted drawing.
@@ -1244,12 +1243,12 @@ Module PublicModule
                     ' then disagree with the geometry.
                     If IsUserCurrentDrawingImperial = True Then
                         oSettings.DrawingUnit = Settings.EnumUnitType.Imperial
-                        ''TR-83223 Save the Units in the Drawing
+                        ''Save the Units in the Drawing
                         CUtility.SaveData(oSettings, odoc)
                     Else
                         oSettings.DrawingUnit = Settings.EnumUnitType.Metric
                         CUtility.SaveData(oSettings, odoc)
-                        ''TR-83223 Save the Units in the Drawing
+                        ''Save the Units in the Drawing
                     End If
 
                     acTrans.Commit()
@@ -1351,7 +1350,7 @@ Module PublicModule
                 ' The document is closed without saving immediately after the strings are queued.
                 ' The previous document is made current only afterwards.
                 doc.CloseAndDiscard()
-                MakePreviousDocumentCurrent() '' TR83258 symbol opacity not set in the drawing
+                MakePreviousDocumentCurrent() '' symbol opacity not set in the drawing
             Else
                 doc.SendStringToExecute(Chr(3) & Chr(3), True, False, False)
                 'BEDIT avoid conflict due to pressing later
@@ -1392,7 +1391,7 @@ Module PublicModule
 
                     ' Only the X components of grid and snap spacing are stored. Restoring applies
                     ' the same value to both axes, so any difference between X and Y is lost.
-                    Dim LTS As Double  ''TR 76359 - Save LTScale
+                    Dim LTS As Double  ''Save LTScale
                     LTS = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("LTSCALE")
 
                     Dim gridSpacing As Point2d = CType(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("GRIDUNIT"), Point2d)
@@ -1412,8 +1411,8 @@ Module PublicModule
                     newData.Add(New TypedValue(DxfCode.ExtendedDataInteger32, CInt(editMode)))
                     newData.Add(New TypedValue(DxfCode.ExtendedDataControlString, gridSpacing.X.ToString()))
                     newData.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, LibraryType))
-                    newData.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, IsSearchedSymbol.ToString())) ''TR-84439
-                    newData.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, LTS.ToString())) ''TR 76359 AND 77367 20250415
+                    newData.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, IsSearchedSymbol.ToString()))
+                    newData.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, LTS.ToString()))
                     newData.Add(New TypedValue(DxfCode.ExtendedDataControlString, GridUnitSpacing.X.ToString()))
 
                     ' Position 7 receives 3, the library-editor value, for master add or edit, and
@@ -1465,7 +1464,7 @@ Module PublicModule
             Using acDocumentLock
                 Try
                     Dim dbObj As DBObject = acTrans.GetObject(oActiveDocument.Database.NamedObjectsDictionaryId, OpenMode.ForRead)
-                    Dim dictionary As DBDictionary = CType(acTrans.GetObject(dbObj.ExtensionDictionary, OpenMode.ForRead), DBDictionary) 'TR 81754 throws an error if the dictionary is empty
+                    Dim dictionary As DBDictionary = CType(acTrans.GetObject(dbObj.ExtensionDictionary, OpenMode.ForRead), DBDictionary) 'throws an error if the dictionary is empty
                     Dim newRecord As Xrecord
                     'delete the whole data entry from Xrecord.
                     Dim newData As New ResultBuffer()
@@ -1511,7 +1510,6 @@ Module PublicModule
                     acBlkTblRec = AcTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
                     Dim btr As New BlockTableRecord()
-                    'SOM-181 Empty Symbol Issue Changes
                     BlkName = System.Guid.NewGuid().ToString()
                     btr.Name = BlkName
                     acBlkTbl.UpgradeOpen()
@@ -1965,7 +1963,7 @@ Module PublicModule
             Dim ApplicationRibbon As RibbonCombo = CType(panel.FindItem("ID_Application"), RibbonCombo)
             Dim CompTypeRibbon As RibbonCombo = CType(panel.FindItem("ID_ComponentType"), RibbonCombo)
 
-            ''TR-83601 setting the component type and application type
+            ''setting the component type and application type
             PopulateComponentType(ApplicationRibbon.Items(0).Text, CompTypeRibbon, LibraryType)
             ' Item 0 of the application combo is taken as the default application, and its
             ' component types are listed by the PopulateComponentType call just above.
@@ -2359,7 +2357,7 @@ Module PublicModule
         Dim UnitSpacing As String = ""
         GetOriginalDrawingUnits(gridSpacing, LTS, UnitSpacing)
         If gridSpacing <> "" AndAlso UnitSpacing <> "" Then
-            SetgridSpacingAndLTS(oDoc, CDbl(gridSpacing), LTS, CDbl(UnitSpacing), "COMPONENT", True) ''TR 76359 AND 77367
+            SetgridSpacingAndLTS(oDoc, CDbl(gridSpacing), LTS, CDbl(UnitSpacing), "COMPONENT", True)
         End If
 
     End Sub
@@ -2392,12 +2390,12 @@ Module PublicModule
                         End If
                         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("GRIDUNIT", gridSpacing)
                         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("SNAPUNIT", gridUnitSpacing)
-                        'SOM-562: Changes to Ensure Original Drawing Units Are Restored After Editing a Symbol in the Symbol Editor When Reopened
+                        'Changes to Ensure Original Drawing Units Are Restored After Editing a Symbol in the Symbol Editor When Reopened
                         oDoc.Database.Ltscale = LTS
                     Else '' Reset DefaultValue
                         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("GRIDUNIT", gridSpacing)
                         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("SNAPUNIT", gridUnitSpacing)
-                        'SOM-562: Changes to Ensure Original Drawing Units Are Restored After Editing a Symbol in the Symbol Editor When Reopened
+                        'Changes to Ensure Original Drawing Units Are Restored After Editing a Symbol in the Symbol Editor When Reopened
                         oDoc.Database.Ltscale = LTS
                     End If
                 End If
@@ -2448,7 +2446,7 @@ Module PublicModule
             Dim ResBuf As ResultBuffer = ReadDocumentXData(EditXRecordName)
             If ResBuf IsNot Nothing Then
                 Dim xDataArray() As TypedValue = ResBuf.AsArray()
-                LibraryType = xDataArray(3).Value.ToString ''TR 76359 AND 77367 CHANGED INDEX FROM 4 TO 3
+                LibraryType = xDataArray(3).Value.ToString
                 EditType = xDataArray(7).Value.ToString
                 Return xDataArray(1).Value.ToString
             End If
@@ -2485,7 +2483,6 @@ Module PublicModule
         End Try
     End Sub
 
-    ''TR 76359 - METHOD UPDATED
     Public Sub GetOriginalDrawingUnits(ByRef GridSpacing As String, ByRef LTS As Double, ByRef UnitSpacing As String)
         ' Returns the grid, linetype-scale and snap values captured at the start of editing
         ' (positions 2, 5 and 6). When there is no record, the ByRef values are left untouched.
@@ -2834,7 +2831,6 @@ Module PublicModule
                                 End Try
                             End If
                             HasInsertPoint = True
-                            ''TR_87179 :ITEM ID CORRUPTED ISSUES
                             '' Update the Insertion Point Delete The Object
                             oldInsertionPt = dbint.Position
                             dbint.UpgradeOpen()
@@ -2847,7 +2843,6 @@ Module PublicModule
                         If HasInsertPoint = False Then
                             ObjIDCol.Add(acBlkTblRecEnum.Current)
                         Else
-                            ''TR_87179 :ITEM ID CORRUPTED ISSUES
                             If InsertionBasePoint <> oldInsertionPt Then
                                 Dim mat As Matrix3d = Matrix3d.Displacement(oldInsertionPt.GetVectorTo(InsertionBasePoint))
                                 acEnt.UpgradeOpen()
@@ -2863,7 +2858,6 @@ Module PublicModule
                 ' nothing is transformed needlessly.
                 If HasInsertPoint Then
 
-                    ''TR_87179 :ITEM ID CORRUPTED ISSUES
                     ''Transform all the entites
                     If InsertionBasePoint <> oldInsertionPt Then
                         Dim mat As Matrix3d = Matrix3d.Displacement(oldInsertionPt.GetVectorTo(InsertionBasePoint))
