@@ -691,8 +691,7 @@ Public Class SaveForm
 
         Try
             Dim cropRect As New Rectangle(left, top, right - left, bottom - top)
-            Dim target As Bitmap = b.Clone(cropRect, b.PixelFormat)
-            Return target
+            Return b.Clone(cropRect, b.PixelFormat)
         Catch
             Return b
         End Try
