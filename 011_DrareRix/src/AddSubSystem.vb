@@ -1495,8 +1495,7 @@ Public Class AddSubSystem
         Try
             ' If Clone throws for the computed rectangle, the uncropped copy is returned instead.
             Dim rTarget As New Rectangle(iLeft, iHeight, iWidth - iLeft, iTop - iHeight)
-            Dim bmpTarget As Bitmap = bmpRemWS.Clone(rTarget, bmpRemWS.PixelFormat)
-            Return bmpTarget
+            Return bmpRemWS.Clone(rTarget, bmpRemWS.PixelFormat)
         Catch ex As Exception
             Return bmpRemWS
         End Try
