@@ -534,8 +534,7 @@ Partial Public Class ManagePort
         End Sub
 
         Public Function GetImageFromIPictureDisp(ByVal objImage As stdole.IPictureDisp) As System.Drawing.Image
-            Dim objPicture As System.Drawing.Image = GetPictureFromIPictureDisp(objImage)
-            Return objPicture
+            Return GetPictureFromIPictureDisp(objImage)
         End Function
     End Class
 
