@@ -107,8 +107,7 @@ Imports System.Drawing
     ''' </summary>
     Public ReadOnly Property GlobalSettingsPath() As String
         Get
-            Dim AllUsersPath As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Northbridge\Hydraw Library Manager 2024"
-            Return AllUsersPath
+            Return Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Northbridge\Hydraw Library Manager 2024"
         End Get
     End Property
 

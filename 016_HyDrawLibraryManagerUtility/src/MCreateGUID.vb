@@ -12,8 +12,7 @@ Module MCreateGUID
     ''' </summary>
     Public Function GetGUID() As String
         Dim guidString As String = System.Guid.NewGuid().ToString()
-        Dim dfdf As String = guidString.ToUpper.Replace("-", String.Empty)
-        Return dfdf
+        Return guidString.ToUpper.Replace("-", String.Empty)
 
 
     End Function
