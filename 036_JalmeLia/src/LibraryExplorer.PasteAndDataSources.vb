@@ -628,8 +628,7 @@ Partial Public Class LibraryExplorer
         End Sub
 
         Public Function GetImageFromIPictureDisp(ByVal objImage As stdole.IPictureDisp) As Image
-            Dim img As Image = AxHost.GetPictureFromIPictureDisp(objImage)
-            Return img
+            Return AxHost.GetPictureFromIPictureDisp(objImage)
         End Function
     End Class
 

@@ -989,8 +989,7 @@ Module PublicModule
         Dim ResBuf As ResultBuffer = ReadDocumentXData(NestedBlockXRecordName)
         If ResBuf IsNot Nothing Then
             Dim xDataArray() As TypedValue = ResBuf.AsArray()
-            Dim count As Integer = xDataArray.Length
-            Return count
+            Return xDataArray.Length
         End If
         Return 0
     End Function
@@ -2342,8 +2341,7 @@ Module PublicModule
     ''' does not affect the result.
     ''' </summary>
     Public Function GetGridSpacingOfDrawing(oDocs As Document) As Point2d
-        Dim gridSpacing As Point2d = CType(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("GRIDUNIT"), Point2d)
-        Return gridSpacing
+        Return CType(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("GRIDUNIT"), Point2d)
     End Function
 
     ''' <summary>
