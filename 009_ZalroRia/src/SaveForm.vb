@@ -576,8 +576,8 @@ Public Class SaveForm
             Using acLyrTbl As SymbolTableEnumerator = layerTable.GetEnumerator
                 Dim layerTableRecord As LayerTableRecord
                 Do While acLyrTbl.MoveNext
-                    Dim vv As ObjectId = acLyrTbl.Current
-                    layerTableRecord = acTrans.GetObject(vv, OpenMode.ForRead)
+                    Dim layerId As ObjectId = acLyrTbl.Current
+                    layerTableRecord = acTrans.GetObject(layerId, OpenMode.ForRead)
                     If layerTableRecord.Name = "ISO_TEX_DES_EU" Or layerTableRecord.Name = "ISO_TEX_DES_US" Then
                         layerTableRecord.UpgradeOpen()
                         layerTableRecord.IsOff = True
