@@ -385,11 +385,11 @@ Public Class SaveForm
                 Dim ScaleFactor As Double
                 Dim oSetting As HyDrawCAD2024_Utility.Settings
                 Try
-                    Dim tt As Double
+                    Dim mmPerInch As Double
                     ' Rounding 25.4 to six places leaves it 25.4.
-                    tt = Math.Round(25.4, 6)
+                    mmPerInch = Math.Round(25.4, 6)
 
-                    Dim m3d As Matrix3d = Matrix3d.Scaling(tt, New Point3d(0, 0, 0))
+                    Dim m3d As Matrix3d = Matrix3d.Scaling(mmPerInch, New Point3d(0, 0, 0))
                     For i As Integer = 0 To selectedIds.Length - 1
                         Dim ent As Entity = DirectCast(trans.GetObject(selectedIds(i), OpenMode.ForWrite), Entity)
                         ent.TransformBy(m3d)
