@@ -1640,13 +1640,13 @@ Public Class HyDrawSymbolListView
         ClearSelectionInDrawing() ' Removes selection of any symbol or subsystem in Drawing.
         AddImagePopulateHandler(True)
         LibraryExplorer.ImagePopulated = False
-        Dim sa As New BuildSymbol
+        Dim oBuildSymbol As New BuildSymbol
         If SearchedFrom.ToUpperInvariant().Equals("PORT") Then
-            sa.LibraryType = "PORT"
+            oBuildSymbol.LibraryType = "PORT"
         Else
-            sa.LibraryType = "COMPONENT"
+            oBuildSymbol.LibraryType = "COMPONENT"
         End If
-        sa.BuildSymbolInNewDoc()
+        oBuildSymbol.BuildSymbolInNewDoc()
 
 
     End Sub
@@ -1742,13 +1742,13 @@ Public Class HyDrawSymbolListView
         LibraryExplorer.ImagePopulated = False ' Adding image populate handler for add symbol
         ClearSelectionInDrawing()
         SetButtonState(False)
-        Dim sa As New AddSymbol(True)
+        Dim oAddSymbol As New AddSymbol(True)
 
 
-        sa.LibraryID = LibraryExplorer.oLibraryID
-        sa.FolderID = LibraryExplorer.mvrSubsystemFolderID
+        oAddSymbol.LibraryID = LibraryExplorer.oLibraryID
+        oAddSymbol.FolderID = LibraryExplorer.mvrSubsystemFolderID
 
-        sa.AddValidSubsystem(False)
+        oAddSymbol.AddValidSubsystem(False)
         SetButtonState(True)
 
     End Sub
@@ -1775,9 +1775,9 @@ Public Class HyDrawSymbolListView
         AddImagePopulateHandler(True)
 
         LibraryExplorer.ImagePopulated = False
-        Dim sa As New BuildSymbol
-        sa.LibraryType = "SUBSYSTEM"
-        sa.BuildSymbolInNewDoc()
+        Dim oBuildSymbol As New BuildSymbol
+        oBuildSymbol.LibraryType = "SUBSYSTEM"
+        oBuildSymbol.BuildSymbolInNewDoc()
     End Sub
 
     ''' <summary>

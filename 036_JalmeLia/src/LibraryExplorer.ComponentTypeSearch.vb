@@ -653,7 +653,7 @@ Partial Public Class LibraryExplorer
                 End If
 
                 Dim grx As Graphics = Graphics.FromImage(folderImage)
-                Dim hdcnn As IntPtr = grx.GetHdc()
+                Dim hdc As IntPtr = grx.GetHdc()
                 grx.ReleaseHdc()
                 grx.Dispose()
 
@@ -670,7 +670,7 @@ Partial Public Class LibraryExplorer
                 End If
 
                 grx = Graphics.FromImage(cTreeNodeImage)
-                hdcnn = grx.GetHdc()
+                hdc = grx.GetHdc()
                 grx.ReleaseHdc()
                 grx.Dispose()
 
