@@ -162,7 +162,6 @@ Partial Public Class LibraryExplorer
         LblHelp.Text = InsertStatusMsg
     End Sub
 
-    'Begin : Code piece added for RT#44745 on 26 Mar 2013
     'Start dragging the symbol
     Private Sub LSviewMenuSymbol_StartDrag() Handles LSviewMenuSymbol.StartDrag
 
@@ -454,7 +453,6 @@ Partial Public Class LibraryExplorer
             End If
         Next
     End Sub
-    'End: Code piece added for RT#44745 on 26 Mar 2013
 
 
     Private Function GetReplaceSymbolInfo() As String
@@ -750,7 +748,6 @@ Partial Public Class LibraryExplorer
         AskForSymbolInsertionPoint = True
         SymbolInsertionPoint = Nothing
 
-        'Begin : Code piece added for RT#44745 on 26 Mar 2013
         'Start dragging the symbol
         If ChkReplaceSymbol.Checked = False Then
             TextSymbolReplace = String.Empty
@@ -759,7 +756,6 @@ Partial Public Class LibraryExplorer
             ' StartDrag does for a drag.
             TextSymbolReplace = GetReplaceSymbolInfo()
         End If
-        'End : Code piece added for RT#44745 on 26 Mar 2013
 
         isLocalDB = RbtLocalDB.Checked
 
