@@ -559,22 +559,22 @@ Partial Public Class ExportToMDTools
     ''' </summary>
     Private Sub addOrificeCavity()
 
-        Dim IssueNum As Integer
-        For IssueNum = 0 To hydSysOrifice.Count - 1
+        Dim OrificeIndex As Integer
+        For OrificeIndex = 0 To hydSysOrifice.Count - 1
 
             Dim blockGUID As String
-            blockGUID = hydSysOrifice(IssueNum).ModelData.Item("CavityGUID").Value
+            blockGUID = hydSysOrifice(OrificeIndex).ModelData.Item("CavityGUID").Value
 
-            Manifold.GetCavityByCavityID(blockGUID).CavityName = hydSysOrifice(IssueNum).ModelData.Item("CavityName").Value
-            Manifold.GetCavityByCavityID(blockGUID).AssemblyEnvelopDimensions = hydSysOrifice(IssueNum).InternalProperties.Item("ComponentOutline").Value
-            Manifold.GetCavityByCavityID(blockGUID).FacePreference = hydSysOrifice(IssueNum).InternalProperties.Item("FaceConstraints").Value
+            Manifold.GetCavityByCavityID(blockGUID).CavityName = hydSysOrifice(OrificeIndex).ModelData.Item("CavityName").Value
+            Manifold.GetCavityByCavityID(blockGUID).AssemblyEnvelopDimensions = hydSysOrifice(OrificeIndex).InternalProperties.Item("ComponentOutline").Value
+            Manifold.GetCavityByCavityID(blockGUID).FacePreference = hydSysOrifice(OrificeIndex).InternalProperties.Item("FaceConstraints").Value
             Manifold.GetCavityByCavityID(blockGUID).IsFootPrint = False
             Manifold.GetCavityByCavityID(blockGUID).Free10 = "ORIFICE PLUG"
 
             ' Footprint Only Properties
             If Manifold.GetCavityByCavityID(blockGUID).IsFootPrint Then
-                Manifold.GetCavityByCavityID(blockGUID).FPEnvelopeAngle = hydSysOrifice(IssueNum).InternalProperties.Item("FPEnvelopeAngle").Value
-                Dim stampingText As String = hydSysOrifice(IssueNum).InternalProperties.Item("StampingText").Value
+                Manifold.GetCavityByCavityID(blockGUID).FPEnvelopeAngle = hydSysOrifice(OrificeIndex).InternalProperties.Item("FPEnvelopeAngle").Value
+                Dim stampingText As String = hydSysOrifice(OrificeIndex).InternalProperties.Item("StampingText").Value
                 If stampingText = String.Empty Then
                     'Do nothing
                 Else
@@ -587,7 +587,7 @@ Partial Public Class ExportToMDTools
                 'Cavity Only Properties
                 Manifold.GetCavityByCavityID(blockGUID).CavityType = "CV"
                 Manifold.GetCavityByCavityID(blockGUID).PortApplicationName = "CV"
-                Dim stampingText As String = hydSysOrifice(IssueNum).InternalProperties.Item("StampingText").Value
+                Dim stampingText As String = hydSysOrifice(OrificeIndex).InternalProperties.Item("StampingText").Value
                 If stampingText = String.Empty Then
                     'Do nothing
                 Else
@@ -609,20 +609,20 @@ Partial Public Class ExportToMDTools
     ''' transaction, so the abort does not undo them.
     ''' </summary>
     Private Sub addComponentCavity()
-        Dim IssueNum As Integer
+        Dim ComponentIndex As Integer
         hydInsertSymb = New SymbolProperty(acDoc)
         ManifoldLists = New ObjectIdCollection
         Dim tm As Autodesk.AutoCAD.DatabaseServices.Transaction = acDoc.Database.TransactionManager.StartTransaction
         Try
 
-            For IssueNum = 0 To hydSysComp.Count - 1
+            For ComponentIndex = 0 To hydSysComp.Count - 1
 
                 Dim blockGUID As String
-                blockGUID = hydSysComp(IssueNum).ModelData.Item("CavityGUID").Value
+                blockGUID = hydSysComp(ComponentIndex).ModelData.Item("CavityGUID").Value
 
                 ' Solenoid valve cavities are marked as not sinkable; all other cavities keep
                 ' their current setting.
-                If isSolenoidValve(hydSysComp(IssueNum).ComponentType) Then
+                If isSolenoidValve(hydSysComp(ComponentIndex).ComponentType) Then
                     Manifold.GetCavityByCavityID(blockGUID).IsSinkable = False
                 End If
 
@@ -630,31 +630,31 @@ Partial Public Class ExportToMDTools
                 ' text is converted with CType, so values such as True or False are expected;
                 ' other text raises an InvalidCastException, which the AutoCAD catch does not
                 ' handle.
-                If hydSysComp(IssueNum).InternalProperties.PropertyExists("UseMaxPortDia") Then
-                    If (hydSysComp(IssueNum).InternalProperties.Item("UseMaxPortDia").Value.Trim() <> String.Empty) Then
-                        Manifold.GetCavityByCavityID(blockGUID).UseMaxPortDiameter = CType(hydSysComp(IssueNum).InternalProperties.Item("UseMaxPortDia").Value, Boolean)
+                If hydSysComp(ComponentIndex).InternalProperties.PropertyExists("UseMaxPortDia") Then
+                    If (hydSysComp(ComponentIndex).InternalProperties.Item("UseMaxPortDia").Value.Trim() <> String.Empty) Then
+                        Manifold.GetCavityByCavityID(blockGUID).UseMaxPortDiameter = CType(hydSysComp(ComponentIndex).InternalProperties.Item("UseMaxPortDia").Value, Boolean)
                     End If
                 End If
 
-                Manifold.GetCavityByCavityID(blockGUID).CavityName = hydSysComp(IssueNum).ModelData.Item("CavityName").Value
-                Manifold.GetCavityByCavityID(blockGUID).AssemblyEnvelopDimensions = hydSysComp(IssueNum).InternalProperties.Item("ComponentOutline").Value
-                Manifold.GetCavityByCavityID(blockGUID).FacePreference = hydSysComp(IssueNum).InternalProperties.Item("FaceConstraints").Value
+                Manifold.GetCavityByCavityID(blockGUID).CavityName = hydSysComp(ComponentIndex).ModelData.Item("CavityName").Value
+                Manifold.GetCavityByCavityID(blockGUID).AssemblyEnvelopDimensions = hydSysComp(ComponentIndex).InternalProperties.Item("ComponentOutline").Value
+                Manifold.GetCavityByCavityID(blockGUID).FacePreference = hydSysComp(ComponentIndex).InternalProperties.Item("FaceConstraints").Value
                 ' A blank IsFootPrint counts as False, and any other text is converted to Boolean.
                 ' The result chooses the footprint branch, which takes the envelope angle, or the
                 ' cavity branch, which sets type CV.
-                If hydSysComp(IssueNum).InternalProperties.Item("IsFootPrint").Value.Trim() = String.Empty Then
+                If hydSysComp(ComponentIndex).InternalProperties.Item("IsFootPrint").Value.Trim() = String.Empty Then
                     Manifold.GetCavityByCavityID(blockGUID).IsFootPrint = False
                 Else
-                    Manifold.GetCavityByCavityID(blockGUID).IsFootPrint = hydSysComp(IssueNum).InternalProperties.Item("IsFootPrint").Value
+                    Manifold.GetCavityByCavityID(blockGUID).IsFootPrint = hydSysComp(ComponentIndex).InternalProperties.Item("IsFootPrint").Value
                 End If
-                Manifold.GetCavityByCavityID(blockGUID).ConstrainedWithEdge1 = hydSysComp(IssueNum).InternalProperties.Item("Constraint_W_Edge1").Value
-                Manifold.GetCavityByCavityID(blockGUID).ConstrainedWithEdge2 = hydSysComp(IssueNum).InternalProperties.Item("Constraint_W_Edge2").Value
+                Manifold.GetCavityByCavityID(blockGUID).ConstrainedWithEdge1 = hydSysComp(ComponentIndex).InternalProperties.Item("Constraint_W_Edge1").Value
+                Manifold.GetCavityByCavityID(blockGUID).ConstrainedWithEdge2 = hydSysComp(ComponentIndex).InternalProperties.Item("Constraint_W_Edge2").Value
 
 
                 ' Footprint Only Properties
                 If Manifold.GetCavityByCavityID(blockGUID).IsFootPrint Then
-                    Manifold.GetCavityByCavityID(blockGUID).FPEnvelopeAngle = hydSysComp(IssueNum).InternalProperties.Item("FPEnvelopeAngle").Value
-                    Dim stampingText As String = hydSysComp(IssueNum).InternalProperties.Item("StampingText").Value
+                    Manifold.GetCavityByCavityID(blockGUID).FPEnvelopeAngle = hydSysComp(ComponentIndex).InternalProperties.Item("FPEnvelopeAngle").Value
+                    Dim stampingText As String = hydSysComp(ComponentIndex).InternalProperties.Item("StampingText").Value
                     If stampingText = String.Empty Then
                         'Do nothing
                     Else
@@ -667,7 +667,7 @@ Partial Public Class ExportToMDTools
                     'Cavity Only Properties
                     Manifold.GetCavityByCavityID(blockGUID).CavityType = "CV"
                     Manifold.GetCavityByCavityID(blockGUID).PortApplicationName = "CV"
-                    Dim stampingText As String = hydSysComp(IssueNum).InternalProperties.Item("StampingText").Value
+                    Dim stampingText As String = hydSysComp(ComponentIndex).InternalProperties.Item("StampingText").Value
                     If stampingText = String.Empty Then
                         'Do nothing
                     Else
@@ -680,7 +680,7 @@ Partial Public Class ExportToMDTools
 
                 ' ShapeID is resolved to its block reference inside tm, and that reference's
                 ' ObjectId is added to ManifoldLists.
-                Dim blockRef As BlockReference = GetEntityFromHandle(tm, hydSysComp(IssueNum).Symbol.ShapeID)
+                Dim blockRef As BlockReference = GetEntityFromHandle(tm, hydSysComp(ComponentIndex).Symbol.ShapeID)
                 ManifoldLists.Add(blockRef.ObjectId)
             Next
             ' Commit runs only after every component has been visited. Finally disposes the
