@@ -180,8 +180,7 @@ Partial Public Class ExportToMDTools
         ' Try. Passing False asks GetObjectId not to create an ID when the handle is not found.
         oObjID = acDoc.Database.GetObjectId(False, New Autodesk.AutoCAD.DatabaseServices.Handle(CLng(EntityHandleValue)), lCritical)
         Try
-            Dim oBlkRef As BlockReference = oTrans.GetObject(oObjID, OpenMode.ForRead)
-            Return oBlkRef
+            Return oTrans.GetObject(oObjID, OpenMode.ForRead)
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
         Finally

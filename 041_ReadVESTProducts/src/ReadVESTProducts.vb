@@ -323,8 +323,7 @@ Public Class ReadVESTProducts
             If Not IO.File.Exists(configFileFullPath) Then Return Nothing
 
             ' A missing HyDrawBuildVersion setting throws, and the function then returns Nothing.
-            Dim prodVrsn = config.AppSettings.Settings("HyDrawBuildVersion").Value
-            Return prodVrsn
+            Return config.AppSettings.Settings("HyDrawBuildVersion").Value
         Catch ex As Exception
             Return Nothing
         End Try
