@@ -65,7 +65,7 @@ Partial Public Class CavityBrowser
         ' record.
         Dim hashCav As New Collection
         Dim OBlk As Acd.BlockReference
-        'Added Transaction instead of PostCommand method to get the symbol name exactly "Substitute Symbols" as per block properties, resolved S1, Duplicate name occurs.
+        'Added Transaction instead of PostCommand method to get the symbol name exactly "Substitute Symbols" as per block properties, so no duplicate name occurs.
         Dim trans As Acd.Transaction = acDoc.Database.TransactionManager.StartTransaction()
 
         ' Created lazily on the first CV/DH cavity that reaches the type lookup, then disposed

@@ -28,7 +28,6 @@ Partial Public Class CavityBrowser
     Dim BrowserLoaded As Boolean = False
     Dim StoredManifoldxml As String = String.Empty
 
-    'HYD-2159
     Dim MountingHole As New PrideLia.Manifold.MountingHole
 
     Dim UseSQlParam As New VESTMDToolsSqlSetting
