@@ -638,7 +638,6 @@ Partial Public Class Manifold
 
         '===========================================================================================
         FootPrintNode = DocumentElement.SelectSingleNode("Drill_Dia_List")
-        '15 oct 2007 VES-2238
         If Not FootPrintNode Is Nothing Then
             TempCavities = FootPrintNode.SelectNodes("Drill")
 
@@ -701,7 +700,6 @@ Partial Public Class Manifold
         End If
 
         FootPrintNode = DocumentElement.SelectSingleNode("Angular_Drill_Dia_List")
-        '15 oct 2007 VES-2238
         If Not FootPrintNode Is Nothing Then
             TempCavities = FootPrintNode.SelectNodes("Drill")
             If TempCavities.Count <> 0 Then
@@ -1087,7 +1085,6 @@ Partial Public Class Manifold
                         Next
                     End If
                     'Added code for error
-                    'Bug. No, 002679
 
                     If Me.TreeNodeColl.Count = 0 Then
                         TreeNodeColl.Add(GenDispNetTreeNode, Trim(TempNet1.NetName))
