@@ -610,7 +610,7 @@ Partial Public Class Cavity
     ''' ID after trimming. The result is never Nothing but may be empty.
     ''' </summary>
     Public Function GetUndercutsAttachedWithThisCavity(oManifold As Manifold, oCavity As Cavity)
-        '-- Ticket #985: Function returns collection of all undercut belongs to given cavity
+        '-- Function returns collection of all undercut belongs to given cavity
         Dim colUndercuts As New Collection
         Dim objUC As CUnderCut = Nothing
         Dim i As Short

@@ -32,7 +32,6 @@ Public Class Net
 
     Dim mvarApplication As String 'local copy
 
-    'JIRA-246 Start
     Dim mvarComments As String 'local copy
     Dim mvarConnectionPriority As String 'local copy
     Dim mvarFlow As Double  'local copy
@@ -40,7 +39,6 @@ Public Class Net
     Dim mvarPressure As String 'local copy
     Dim mvarText As String 'local copy
     Dim mvarKeyValue As String
-    'JIRA-246 End
 
     Public Sub New()
         MyBase.New()
@@ -53,7 +51,6 @@ Public Class Net
         Dim ParentKey As String
     End Structure
 
-    'JIRA-246 Start
     Property Flow() As Double
         Get
             Flow = mvarFlow
@@ -98,7 +95,6 @@ Public Class Net
             mvarConnectionPriority = Value
         End Set
     End Property
-    'JIRA-246 End
     'local copy
     Property Application() As String
         Get
