@@ -175,10 +175,10 @@ Module PublicFunctions
     ''' corners (-1,-0.5), (3,-0.5), (3,1.5) and (-1,1.5). The string ends with a separator.
     ''' </summary>
     Public Function valEnvelopeDimForRectangle(ByVal L As String, ByVal H As String, ByVal xDist As String, ByVal yDist As String) As String
-        Dim str As String = "L" + ";" + CStr(-1 * CDbl(xDist)) + ";" + CStr(-1 * CDbl(yDist)) + ";" + CStr(CStr(CDbl(L) - CDbl(xDist))) + ";" + CStr(-1 * CDbl(yDist)) + ";"
-        str = str + "L" + ";" + CStr(CStr(CDbl(L) - CDbl(xDist))) + ";" + CStr(-1 * CDbl(yDist)) + ";" + CStr(CStr(CDbl(L) - CDbl(xDist))) + ";" + CStr(CStr(CDbl(H) - CDbl(yDist))) + ";"
-        str = str + "L" + ";" + CStr(CStr(CDbl(L) - CDbl(xDist))) + ";" + CStr(CStr(CDbl(H) - CDbl(yDist))) + ";" + CStr(-1 * CDbl(xDist)) + ";" + CStr(CStr(CDbl(H) - CDbl(yDist))) + ";"
-        str = str + "L" + ";" + CStr(-1 * CDbl(xDist)) + ";" + CStr(CStr(CDbl(H) - CDbl(yDist))) + ";" + CStr(-1 * CDbl(xDist)) + ";" + CStr(-1 * CDbl(yDist)) + ";"
+        Dim str As String = "L" + ";" + CStr(-1 * CDbl(xDist)) + ";" + CStr(-1 * CDbl(yDist)) + ";" + CStr(CDbl(L) - CDbl(xDist)) + ";" + CStr(-1 * CDbl(yDist)) + ";"
+        str = str + "L" + ";" + CStr(CDbl(L) - CDbl(xDist)) + ";" + CStr(-1 * CDbl(yDist)) + ";" + CStr(CDbl(L) - CDbl(xDist)) + ";" + CStr(CDbl(H) - CDbl(yDist)) + ";"
+        str = str + "L" + ";" + CStr(CDbl(L) - CDbl(xDist)) + ";" + CStr(CDbl(H) - CDbl(yDist)) + ";" + CStr(-1 * CDbl(xDist)) + ";" + CStr(CDbl(H) - CDbl(yDist)) + ";"
+        str = str + "L" + ";" + CStr(-1 * CDbl(xDist)) + ";" + CStr(CDbl(H) - CDbl(yDist)) + ";" + CStr(-1 * CDbl(xDist)) + ";" + CStr(-1 * CDbl(yDist)) + ";"
 
         Return str
     End Function
