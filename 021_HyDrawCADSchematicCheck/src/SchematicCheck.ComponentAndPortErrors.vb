@@ -251,12 +251,12 @@ Partial Public Class SchematicCheck
 
         Dim ObjID As ObjectId
 
-        Dim jig As Integer
+        Dim Reserved As Integer
 
         Dim Handlevalue As Long = CLng(EntityHandleValue)
-        ' False asks the database not to create an id for a handle it does not hold. jig fills the
+        ' False asks the database not to create an id for a handle it does not hold. Reserved fills the
         ' third, integer argument and is not read afterwards.
-        Dim blkID = oDoc.Database.GetObjectId(False, New Handle(Handlevalue), jig)
+        Dim blkID = oDoc.Database.GetObjectId(False, New Handle(Handlevalue), Reserved)
         ObjID = blkID
         GetObjectIDFromHandle = ObjID
         Return ObjID
@@ -569,24 +569,24 @@ Partial Public Class SchematicCheck
 
         Try
 
-            Dim jig, SelectedStackSide As Integer
+            Dim Reserved, SelectedStackSide As Integer
             Dim i As Integer = 0
 
             Dim acStackBLkID As New ObjectIdCollection
 
-            Dim abc As ResultBuffer = oEntity.GetXDataForApplication("StackData")
-            If Not abc Is Nothing Then
+            Dim StackXData As ResultBuffer = oEntity.GetXDataForApplication("StackData")
+            If Not StackXData Is Nothing Then
 
                 Dim oStackedData As ResultBufferEnumerator
 
-                oStackedData = abc.GetEnumerator
+                oStackedData = StackXData.GetEnumerator
 
                 Do While oStackedData.MoveNext
                     Dim a As TypedValue = oStackedData.Current
 
                     If (a.TypeCode.ToString.Equals("1000")) Then
                         Dim ptHandleValue As Long = CLng(a.Value)
-                        Dim blkID = oDoc.Database.GetObjectId(False, New Handle(ptHandleValue), jig)
+                        Dim blkID = oDoc.Database.GetObjectId(False, New Handle(ptHandleValue), Reserved)
                         acStackBLkID.Add(blkID)
 
                     End If
