@@ -556,7 +556,7 @@ Public Class FInsertTitleBlock
     ''' reaches the caller.
     ''' </summary>
     Private Sub InsertTitleBlockToDrawing(ByVal TitleBlockTemplatePath As String)
-        Dim Emptyankoid As ObjectId
+        Dim InsertedBlockId As ObjectId
         Dim sDb As Database
         sDb = oDocument.Database
         If Not File.Exists(TitleBlockTemplatePath) Then
@@ -574,7 +574,7 @@ Public Class FInsertTitleBlock
 
                 Try
                     ' A failing Insert is ignored, and the model-space clone below still runs.
-                    Emptyankoid = oDocument.Database.Insert("HyDraw Title", acDb, True)
+                    InsertedBlockId = oDocument.Database.Insert("HyDraw Title", acDb, True)
                 Catch ex As Exception
 
                 End Try
