@@ -1359,10 +1359,10 @@ Public Class FShowNetList
                     End If
                     NewTable.InsertRows(index, 0.25, 1)
                     For cellIndex As Integer = 0 To NetListDataGridView.ColumnCount - 2
-                        Dim stria As String
+                        Dim CellText As String
                         If NetListDataGridView.Rows(i).Cells(cellIndex).Value IsNot Nothing Then
-                            stria = NetListDataGridView.Rows(i).Cells(cellIndex).Value.ToString
-                            NewTable.Cells(index, cellIndex).TextString = stria
+                            CellText = NetListDataGridView.Rows(i).Cells(cellIndex).Value.ToString
+                            NewTable.Cells(index, cellIndex).TextString = CellText
                         Else
                             NewTable.Cells(index, cellIndex).TextString = String.Empty
                         End If
@@ -1394,10 +1394,10 @@ Public Class FShowNetList
                     End If
                     NewTable.InsertRows(index, 0.25, 1)
                     For cellIndex As Integer = 0 To NetListDataGridView.ColumnCount - 2
-                        Dim stria As String
+                        Dim CellText As String
                         If NetListDataGridView.Rows(i).Cells(cellIndex).Value IsNot Nothing Then
-                            stria = NetListDataGridView.Rows(i).Cells(cellIndex).Value.ToString
-                            NewTable.Cells(index - 1, cellIndex).TextString = stria
+                            CellText = NetListDataGridView.Rows(i).Cells(cellIndex).Value.ToString
+                            NewTable.Cells(index - 1, cellIndex).TextString = CellText
                         Else
                             NewTable.Cells(index - 1, cellIndex).TextString = String.Empty
                         End If
@@ -1437,10 +1437,10 @@ Public Class FShowNetList
                     End If
 
                     For cellIndex As Integer = 0 To NetListDataGridView.ColumnCount - 2
-                        Dim stria As String
+                        Dim CellText As String
                         If NetListDataGridView.Rows(i).Cells(cellIndex).Value IsNot Nothing Then
-                            stria = NetListDataGridView.Rows(i).Cells(cellIndex).Value.ToString
-                            NewTable.Cells(index, cellIndex).TextString = stria
+                            CellText = NetListDataGridView.Rows(i).Cells(cellIndex).Value.ToString
+                            NewTable.Cells(index, cellIndex).TextString = CellText
                         Else
                             NewTable.Cells(index, cellIndex).TextString = String.Empty
                         End If
@@ -1871,11 +1871,11 @@ Public Class FShowNetList
 
         Dim ofilePath As String
         Dim ofilestream As StreamReader
-        Dim oRdier As XmlSerializer
+        Dim oReader As XmlSerializer
 
         Dim oVAtUtil As New CUtility
 
-        oRdier = New XmlSerializer(GetType(ListSettings))
+        oReader = New XmlSerializer(GetType(ListSettings))
         ofilePath = oVAtUtil.ListsSettingsFile
         ofilestream = Nothing
         Dim lngDefNetListFormat As Integer = 0
@@ -1883,7 +1883,7 @@ Public Class FShowNetList
         Dim oAllNetsListFormat As Formats()
         Try
             ofilestream = New StreamReader(ofilePath)
-            oNetsListSetting = oRdier.Deserialize(ofilestream)
+            oNetsListSetting = oReader.Deserialize(ofilestream)
             ofilestream.Close()
 
         Catch ex As Exception
