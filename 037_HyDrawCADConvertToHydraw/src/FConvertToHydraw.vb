@@ -678,7 +678,7 @@ Public Class FConvertToHydraw
                 db.DeepCloneObjects(ids, itemBlock, acIDMap, False)
 
                 Dim objBlocksEnum As BlockTableRecordEnumerator = acBlkTblRec.GetEnumerator()
-                Dim synMbolProperty As New ObvaRia.SymbolProperty(doc)
+                Dim oSymbolProperty As New ObvaRia.SymbolProperty(doc)
 
                 '..ITEM ID..
                 Dim Item_objIDColl As ObjectIdCollection
@@ -695,7 +695,7 @@ Public Class FConvertToHydraw
                         Dim objEnt As Entity = acTrans.GetObject(objBlocksEnum.Current, OpenMode.ForWrite)
                         If TypeOf objEnt Is BlockReference Then
                             Dim blockRef As BlockReference = objEnt
-                            If synMbolProperty.IsValidSymbol(blockRef) Then
+                            If oSymbolProperty.IsValidSymbol(blockRef) Then
                                 ' Erases the attribute definitions from the nested symbol's own
                                 ' block definition before the explode, so no old attribute
                                 ' definitions reach the new block.
@@ -852,7 +852,7 @@ Public Class FConvertToHydraw
             db.DeepCloneObjects(ids, itemBlock, acIDMap, False)
 
             Dim objBlocksEnum As BlockTableRecordEnumerator = acBlkTblRec.GetEnumerator()
-            Dim synMbolProperty As New ObvaRia.SymbolProperty(doc)
+            Dim oSymbolProperty As New ObvaRia.SymbolProperty(doc)
 
             '..ITEM ID..
             Dim Item_objIDColl As ObjectIdCollection
@@ -873,7 +873,7 @@ Public Class FConvertToHydraw
                     objEntity = acTrans.GetObject(objBlocksEnum.Current, OpenMode.ForWrite)
                     If TypeOf objEntity Is BlockReference Then
                         Dim blockRef As BlockReference = objEntity
-                        If synMbolProperty.IsValidSymbol(blockRef) Then
+                        If oSymbolProperty.IsValidSymbol(blockRef) Then
                             DeleteDisplayText(acTrans, blockRef)
                             blockRef.ScaleFactors = New Scale3d(ScaleVal)
                             blockRef.ExplodeToOwnerSpace()
