@@ -394,17 +394,17 @@ Friend Class fInsertfromBOM
             Return String.Empty
         End If
         Dim sAns As String = String.Empty 'Answer
-        Dim diverend As Integer
-        Dim number As Integer = Math.DivRem(vNumber, 26, diverend)
+        Dim remainder As Integer
+        Dim number As Integer = Math.DivRem(vNumber, 26, remainder)
         If number > 0 Then
-            If diverend = 0 Then
+            If remainder = 0 Then
                 If number > 1 Then
                     sAns = Chr(64 + number - 1) + "Z"
                 Else
                     sAns = "Z"
                 End If
             Else
-                sAns = Chr(64 + number) + Chr(64 + diverend)
+                sAns = Chr(64 + number) + Chr(64 + remainder)
             End If
         Else
             sAns = Chr(64 + vNumber)
