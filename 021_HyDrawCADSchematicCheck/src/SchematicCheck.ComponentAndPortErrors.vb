@@ -420,7 +420,7 @@ Partial Public Class SchematicCheck
         Dim chek_precision As Double = 0.5
 
         If (drgSettig.DrawingUnit = Settings.EnumUnitType.Imperial) Then
-            chek_precision = CDbl(0.5)
+            chek_precision = 0.5
         Else
             chek_precision = 12.7
         End If
@@ -704,7 +704,7 @@ Partial Public Class SchematicCheck
             ' point, rotation and scale, giving the port's position in the drawing.
             Dim RotatedPoint As Point3d = Entity.Position.TransformBy(FirstEntity.BlockTransform)
 
-            If CType(StackSide, Integer) = 1 Or CType(StackSide, Integer) = 2 Then
+            If StackSide = 1 Or StackSide = 2 Then
 
                 'Add condition based on Stacking side
 
@@ -712,7 +712,7 @@ Partial Public Class SchematicCheck
                     Return True
                 End If
 
-            ElseIf CType(StackSide, Integer) = 3 Or CType(StackSide, Integer) = 4 Then
+            ElseIf StackSide = 3 Or StackSide = 4 Then
 
                 If Math.Abs(RotatedPoint.X - MinMaxPt.X) < 0.1 Or Math.Abs(RotatedPoint.X - MinMaxPt2.X) < 0.1 Then
                     Return True
