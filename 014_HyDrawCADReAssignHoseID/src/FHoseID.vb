@@ -956,7 +956,7 @@ Public Class FHoseID
                                 ' GetSuffixChar(1), which is "A". A second grouped hose numbered 5
                                 ' with the dash separator therefore reads 5B-A.
                                 If IsAccerySubIDNumeric = False Then
-                                    CompNo = GetSuffixChar(CInt("1"))
+                                    CompNo = GetSuffixChar(1)
                                 End If
                                 ItemID &= totalSequence(index) & GetSuffixChar(totalSameNoIdenSymbol(index)) & ItemIdSeparator & CompNo
                             Else
@@ -971,7 +971,7 @@ Public Class FHoseID
                             If oHyDwSetting.DisplayItemIDAsNo1 And IsAccessoryPresent(oSymbolObjID) Then
                                 Dim CompNo = "1"
                                 If IsAccerySubIDNumeric = False Then
-                                    CompNo = GetSuffixChar(CInt("1"))
+                                    CompNo = GetSuffixChar(1)
                                 End If
                                 ItemID &= totalSequence(index) & "." & totalSameNoIdenSymbol(index) & ItemIdSeparator & CompNo
                             Else
@@ -986,7 +986,7 @@ Public Class FHoseID
                             If oHyDwSetting.DisplayItemIDAsNo1 And IsAccessoryPresent(oSymbolObjID) Then
                                 Dim CompNo = "1"
                                 If IsAccerySubIDNumeric = False Then
-                                    CompNo = GetSuffixChar(CInt("1"))
+                                    CompNo = GetSuffixChar(1)
                                 End If
                                 ItemID &= totalSequence(index) & "-" & totalSameNoIdenSymbol(index) & ItemIdSeparator & CompNo
                             Else
@@ -1002,7 +1002,7 @@ Public Class FHoseID
                                 If oHyDwSetting.DisplayItemIDAsNo1 And HasAccessory Then
                                     Dim CompNo = "1"
                                     If IsAccerySubIDNumeric = False Then
-                                        CompNo = GetSuffixChar(CInt("1"))
+                                        CompNo = GetSuffixChar(1)
                                     End If
                                     ItemID &= totalSequence(index) & GetSuffixChar(totalSameNoIdenSymbol(index)) & ItemIdSeparator & CompNo
                                 Else
@@ -1019,7 +1019,7 @@ Public Class FHoseID
                                 If oHyDwSetting.DisplayItemIDAsNo1 And HasAccessory Then
                                     Dim CompNo = "1"
                                     If IsAccerySubIDNumeric = False Then
-                                        CompNo = GetSuffixChar(CInt("1"))
+                                        CompNo = GetSuffixChar(1)
                                     End If
                                     ItemID &= totalSequence(index) & "." & totalSameNoIdenSymbol(index) & ItemIdSeparator & CompNo
                                 Else
@@ -1034,7 +1034,7 @@ Public Class FHoseID
                                 If oHyDwSetting.DisplayItemIDAsNo1 And HasAccessory Then
                                     Dim CompNo = "1"
                                     If IsAccerySubIDNumeric = False Then
-                                        CompNo = GetSuffixChar(CInt("1"))
+                                        CompNo = GetSuffixChar(1)
                                     End If
                                     ItemID &= totalSequence(index) & "-" & totalSameNoIdenSymbol(index) & ItemIdSeparator & CompNo
                                 Else
@@ -1082,13 +1082,13 @@ Public Class FHoseID
                         If oHyDwSetting.DisplayItemIDAsNo1 And HasAccessory Then
                             Dim CompNo = "1"
                             If IsAccerySubIDNumeric = False Then
-                                CompNo = GetSuffixChar(CInt("1"))
+                                CompNo = GetSuffixChar(1)
                             End If
                             ItemID &= totalSequence(index) & ItemIdSeparator & CompNo
                         ElseIf oHyDwSetting.DisplayItemIDAsNo1 Then
                             Dim CompNo = "1"
                             If IsAccerySubIDNumeric = False Then
-                                CompNo = GetSuffixChar(CInt("1"))
+                                CompNo = GetSuffixChar(1)
                             End If
                             ItemID &= totalSequence(index) & ItemIdSeparator & CompNo
                         Else
@@ -1216,7 +1216,7 @@ Public Class FHoseID
     ''' </summary>
     Private Function GetSuffixChar(ByVal Index As Integer) As String
         If Index <= 26 Then
-            Return Chr(CInt(64 + Index)).ToString
+            Return Chr(64 + Index).ToString
         Else
             Return "A" & GetSuffixChar(Index - 26)
         End If
