@@ -1298,8 +1298,8 @@ NoVariant:
                 ' validation.
                 If nHeaderRow <= LVBOM.Items.Count Then
 
-                    Dim titleLvi As ListViewItem = LVBOM.Items(CInt(0))
-                    Dim newHeaderLvi As ListViewItem = LVBOM.Items(CInt(nHeaderRow - 1))
+                    Dim titleLvi As ListViewItem = LVBOM.Items(0)
+                    Dim newHeaderLvi As ListViewItem = LVBOM.Items(nHeaderRow - 1)
                     Dim uColumnSubHeaders() As String = Nothing
                     ReDim uColumnSubHeaders(LVBOM.Columns.Count - 1)
                     For i As Integer = 0 To LVBOM.Columns.Count - 1
