@@ -432,6 +432,6 @@ Public Class AvailableOrifice
     ''' Repositions the form through CUtility once it has been displayed.
     ''' </summary>
     Private Sub AvailableOrifice_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
-        CUtility.GetFormLocationAsPerScreen(CType(Me, Form))
+        CUtility.GetFormLocationAsPerScreen(Me)
     End Sub
 End Class

@@ -154,7 +154,7 @@ Public Class InsertOrificeDisk
                                 ' The base port of a port symbol is the one whose PORT_TYPE text
                                 ' is exactly INT, compared case-sensitively; if several match, the
                                 ' last one found wins.
-                                If CType(attref, DBText).TextString = "INT" Then
+                                If attref.TextString = "INT" Then
                                     oConnectedPortObjID = portBlkRef.ObjectId
                                     ' Positions in the definition are relative to the block;
                                     ' transforming by the reference's BlockTransform gives drawing
@@ -356,8 +356,8 @@ Public Class InsertOrificeDisk
                 End If
                 oPortInternalName = ExtName
             Else
-                oPortName = CType(oattref, DBText).TextString
-                oPortInternalName = CType(oattref, DBText).TextString
+                oPortName = oattref.TextString
+                oPortInternalName = oattref.TextString
             End If
 
         Catch e As Autodesk.AutoCAD.Runtime.Exception
@@ -660,13 +660,13 @@ Public Class InsertOrificeDisk
 
             ' The balloon is drawn after all moves, so it follows the disc's final position and
             ' orientation.
-            SymProp.DrawBalloon(trans, CType(newblkref, Entity), DrawingSettings.BalloonType)
+            SymProp.DrawBalloon(trans, newblkref, DrawingSettings.BalloonType)
             'Set the model data
             If Not (odatatable Is Nothing) Then
                 ' Model data is written only when a model code was chosen and the dialog returned
                 ' at least one row.
                 If oModelCode.Trim() <> "" And odatatable.Rows.Count > 0 Then
-                    Dim props As HyDrawSystem.Properties = SymProp.ReadSymbolProperties(CType(newblkref, Entity), "ModelData")
+                    Dim props As HyDrawSystem.Properties = SymProp.ReadSymbolProperties(newblkref, "ModelData")
                     If Not odatatable Is Nothing Then
                         'Get the columns in the rows
                         Dim columns As DataColumnCollection = odatatable.Columns
@@ -702,7 +702,7 @@ Public Class InsertOrificeDisk
 
                     ' The properties are saved back under the ModelData key before UpdateData adds
                     ' accessories, display properties and linked data for the same model code.
-                    SymProp.SaveSymbolProperties(CType(newblkref, Autodesk.AutoCAD.DatabaseServices.Entity), props, "ModelData")
+                    SymProp.SaveSymbolProperties(newblkref, props, "ModelData")
                     'Update The Data 
                     UpdateData(newblkref, oModelCode, DrawingSettings, CompType, "Hydraulics", ComptypeID)
 
