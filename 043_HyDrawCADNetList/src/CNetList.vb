@@ -3084,7 +3084,7 @@ Public Class CNetList
                                                             Dim oAttRef As AttributeReference = acTrans.GetObject(attId, OpenMode.ForRead)
                                                             If oAttRef.Tag.ToUpperInvariant = "PORT_NAME" Then
                                                                 If oAttRef.TextString = NetElement.PortName Then
-                                                                    modeldata = oSymbolproperty.ReadModelProperties(CType(oBlockRef, Entity))
+                                                                    modeldata = oSymbolproperty.ReadModelProperties(oBlockRef)
                                                                     Dim PortOpParamsstr As String = String.Empty
                                                                     Dim RatedPress As Double = 1.0E+14
                                                                     Dim myResultBuffer As Autodesk.AutoCAD.DatabaseServices.ResultBuffer
@@ -3141,8 +3141,8 @@ Public Class CNetList
 
                                     ElseIf NetElement.ComponentType = "Port" Then
                                         Try
-                                            Dim modelentData As HyDrawSystem.Properties = oSymbolproperty.ReadModelProperties(CType(oBlockRef, Entity))
-                                            Dim designentData As HyDrawSystem.Properties = oSymbolproperty.ReadDesignProperties(CType(oBlockRef, Entity))
+                                            Dim modelentData As HyDrawSystem.Properties = oSymbolproperty.ReadModelProperties(oBlockRef)
+                                            Dim designentData As HyDrawSystem.Properties = oSymbolproperty.ReadDesignProperties(oBlockRef)
                                             Dim newPres As Double
                                             Dim PressureforPortCheck As Double = 1.0E+14
 
@@ -3169,7 +3169,7 @@ Public Class CNetList
                                                 End If
                                             End If
 
-                                            oSymbolproperty.SaveDesignProperties(CType(oBlockRef, Entity), designentData)
+                                            oSymbolproperty.SaveDesignProperties(oBlockRef, designentData)
                                         Catch
                                         End Try
                                     End If
