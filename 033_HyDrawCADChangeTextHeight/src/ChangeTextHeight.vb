@@ -489,7 +489,7 @@ Public Class ChangeTextHeight
                     ' The tag comparison is case-insensitive, and the first Item# attribute
                     ' found wins.
                     If blkAttRef.Tag.ToUpper = "ITEM#" Then
-                        Return CType(blkAttRef, DBText).Height
+                        Return blkAttRef.Height
                     End If
                 Next
                 acTrans.Commit()
@@ -514,9 +514,9 @@ Public Class ChangeTextHeight
             Dim blkAttRef As AttributeReference = acTrans.GetObject(objID, OpenMode.ForWrite)
             If blkAttRef.Tag.ToUpper = ItemName.ToUpper Then
                 'Change the text height
-                CType(blkAttRef, DBText).Height = TextHeight
+                blkAttRef.Height = TextHeight
                 'Adjust accordingly
-                CType(blkAttRef, DBText).AdjustAlignment(HostApplicationServices.WorkingDatabase)
+                blkAttRef.AdjustAlignment(HostApplicationServices.WorkingDatabase)
                 ' Returning on the first match means any later attribute with the same tag
                 ' keeps its height. When no tag matches, nothing changes.
                 Return
@@ -540,9 +540,9 @@ Public Class ChangeTextHeight
             If blkAttRef.Tag.ToUpper.Contains("ID".ToUpper) Or blkAttRef.Tag.ToUpper.Contains("Function".ToUpper) Then
                 If Not blkAttRef.Tag.ToUpper.Contains("Accessory".ToUpper) Then
                     'Change the text height
-                    CType(blkAttRef, DBText).Height = TextHeight
+                    blkAttRef.Height = TextHeight
                     'Adjust accordingly
-                    CType(blkAttRef, DBText).AdjustAlignment(HostApplicationServices.WorkingDatabase)
+                    blkAttRef.AdjustAlignment(HostApplicationServices.WorkingDatabase)
                 End If
 
             End If
