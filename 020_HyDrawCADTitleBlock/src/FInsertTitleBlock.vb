@@ -350,26 +350,26 @@ Public Class FInsertTitleBlock
                             oDocument.Editor.Regen()
                         End If
 
-                        titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(DirectCast(attRef, DBText).TextString) & Chr(34)
+                        titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(attRef.TextString) & Chr(34)
                     Else
                         ' With earlier XML, the stored value for this tag replaces the attribute's
                         ' text, with three exceptions. Field attributes keep their text. Tags
                         ' containing SIZE keep the current text through GetexistingValue. A tag
                         ' missing from the XML keeps its text.
-                        Dim oNewTitle As String = GetexistingValue(oXmlDoc, attRef.Tag.ToUpperInvariant, DirectCast(attRef, DBText).TextString)
+                        Dim oNewTitle As String = GetexistingValue(oXmlDoc, attRef.Tag.ToUpperInvariant, attRef.TextString)
                         ' Opened for write because the branches below may assign TextString.
                         attRef.UpgradeOpen()
                         If attRef.HasFields Then
                             oDocument.Editor.Regen()
-                            titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(DirectCast(attRef, DBText).TextString) & Chr(34)
+                            titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(attRef.TextString) & Chr(34)
                         Else
                             If oNewTitle Is Nothing Then
 
-                                titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(DirectCast(attRef, DBText).TextString) & Chr(34)
-                                DirectCast(attRef, DBText).TextString = DirectCast(attRef, DBText).TextString
+                                titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(attRef.TextString) & Chr(34)
+                                attRef.TextString = attRef.TextString
                             Else
                                 titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(oNewTitle) & Chr(34)
-                                DirectCast(attRef, DBText).TextString = oNewTitle
+                                attRef.TextString = oNewTitle
                             End If
 
                         End If
@@ -459,7 +459,7 @@ Public Class FInsertTitleBlock
         Prev_Titleblk_data = New Dictionary(Of Object, Object)
         For Each attRefID As ObjectId In blk.AttributeCollection
             Dim attRef As AttributeReference = acTrans.GetObject(attRefID, OpenMode.ForRead)
-            Prev_Titleblk_data.Add(attRef.Tag, DirectCast(attRef, DBText).TextString)
+            Prev_Titleblk_data.Add(attRef.Tag, attRef.TextString)
         Next
     End Sub
     ''' <summary>
