@@ -266,8 +266,7 @@ Public Class FInsertTitleBlock
     End Function
     Private Function ByteArrayToStr(ByVal dBytes() As Byte) As String
         Dim BToStr As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
-        Dim CEncoding As String = BToStr.GetString(dBytes)
-        Return CEncoding
+        Return BToStr.GetString(dBytes)
     End Function
 
     ''' <summary>

@@ -383,10 +383,8 @@ Module PublicModule
     ''' A default UTF8Encoding replaces invalid byte sequences with U+FFFD rather than throwing.
     ''' </summary>
     Public Function ByteArrayToStr(ByVal dBytes() As Byte) As String
-        Dim strResult As String
         Dim enc As New System.Text.UTF8Encoding
-        strResult = enc.GetString(dBytes)
-        Return strResult
+        Return enc.GetString(dBytes)
     End Function
 
 
