@@ -404,8 +404,7 @@ Partial Public Class FGenerateItem
             End If
         Else
             ' 64 is one below the character code of "A", so 1 maps to "A".
-            Dim Suffix1 As String = Chr(64 + SeqNumber).ToString
-            Return Suffix1
+            Return Chr(64 + SeqNumber).ToString
         End If
     End Function
 
