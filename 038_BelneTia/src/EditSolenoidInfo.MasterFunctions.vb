@@ -77,7 +77,6 @@ Partial Public Class EditSolenoidInfo
         Dim arrayLen As Integer
         Dim startHere As Integer
         Dim i As Integer = 1
-        Dim xmlStr As String = String.Empty
         resBufferEnumerator = myResBuffer.GetEnumerator()
         Do While resBufferEnumerator.MoveNext()
             Dim resbuf As TypedValue = resBufferEnumerator.Current
@@ -100,8 +99,7 @@ Partial Public Class EditSolenoidInfo
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
             End Try
         Loop
-        xmlStr = ByteArrayToStr(destArray)
-        Return xmlStr
+        Return ByteArrayToStr(destArray)
     End Function
 #End Region
 
