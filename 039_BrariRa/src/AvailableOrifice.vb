@@ -353,8 +353,7 @@ Public Class AvailableOrifice
                 _Dwgname = Dn.Replace(".dwg", "")
             End If
             Dim oDTab As DataTable = oSymData.GetSymbolDetailsByDrawingName(_Dwgname)
-            Dim ComTypeID As Integer = CInt(oDTab.Rows(0).Item("ComponentTypeID"))
-            Return ComTypeID
+            Return CInt(oDTab.Rows(0).Item("ComponentTypeID"))
         Catch ex As Exception
             Return Nothing
         End Try
@@ -382,9 +381,7 @@ Public Class AvailableOrifice
                 compIDCollection.Add(CtDTable.Rows(i).Item("ComponentTypeID"))
             Next
             'Get the Dwgname and path for the Orifice component types
-            Dim OrificeDTable As DataTable
-            OrificeDTable = cpData.GetDwgNameandPathbyCompID(compIDCollection)
-            Return OrificeDTable
+            Return cpData.GetDwgNameandPathbyCompID(compIDCollection)
         Catch ex As Exception
             Return Nothing
         End Try

@@ -599,8 +599,7 @@ Public Class FinsertOrificeDisc
             End If
             Dim oResult As DataTable = cpageData.GetSymbolDetailsByDrawingName(cName)
 
-            Dim SelectedComponentTypeID As Integer = CInt(oResult.Rows(0).Item("ComponentTypeID"))
-            Return SelectedComponentTypeID
+            Return CInt(oResult.Rows(0).Item("ComponentTypeID"))
 
         Catch ex As Exception
             Return Nothing
