@@ -1626,9 +1626,7 @@ Public Class FShowNetList
             End If
         Next
 
-        Dim dblWidth As Double
-        dblWidth = txt.GeometricExtents.MaxPoint.X - txt.GeometricExtents.MinPoint.X + (textHeight * 2)
-        Return dblWidth
+        Return txt.GeometricExtents.MaxPoint.X - txt.GeometricExtents.MinPoint.X + (textHeight * 2)
     End Function
     ''' <summary>
     ''' Applies textHeight to the style, so InsertNetList must assign textHeight before calling it.
