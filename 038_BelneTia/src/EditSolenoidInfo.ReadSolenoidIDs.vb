@@ -13,7 +13,7 @@ Partial Class EditSolenoidInfo
     ''' each function attribute, in order, with the next collected id, then renames it and rewrites
     ''' its xdata. The pairing depends entirely on the order of attributes in the collection.
     ''' </summary>
-    Private Sub ChangeTagStringTest(acTrans As Transaction, oAttCol As AttributeCollection)
+    Private Sub ChangeTagStringInTwoPasses(acTrans As Transaction, oAttCol As AttributeCollection)
         Dim strItemID As String = String.Empty
         Dim solenoidIds As New List(Of String)
         Dim strSolenoidId As String = String.Empty
@@ -140,7 +140,7 @@ Partial Class EditSolenoidInfo
         If TypeOf oEntity Is BlockReference Then
             oBlockRef = CType(acTrans.GetObject(oEntity.ObjectId, OpenMode.ForRead), BlockReference)
             oAttCol = oBlockRef.AttributeCollection
-            ChangeTagStringTest(acTrans, oAttCol)
+            ChangeTagStringInTwoPasses(acTrans, oAttCol)
             For Each attId As ObjectId In oAttCol
                 Dim attRef As AttributeReference = CType(acTrans.GetObject(attId, OpenMode.ForRead), AttributeReference)
                 If attRef.Tag.ToUpperInvariant().Contains("SOLENOID") And Not attRef.Tag.ToUpperInvariant().Contains("FUNCTION") Then
@@ -235,7 +235,7 @@ Partial Class EditSolenoidInfo
     End Sub
 
     ''' <summary>
-    ''' Locks the document for writing because ChangeTagStringTest renames tags and rewrites xdata.
+    ''' Locks the document for writing because ChangeTagStringInTwoPasses renames tags and rewrites xdata.
     ''' Renaming and reading share one transaction, which commits on success. An AutoCAD runtime
     ''' exception aborts the transaction and undoes the renames. Other exceptions propagate, and
     ''' disposing the transaction then discards the uncommitted changes.
@@ -264,7 +264,7 @@ Partial Class EditSolenoidInfo
 
     ''' <summary>
     ''' Numbers solenoids by their position, 1 to n, and reads functions under
-    ''' "Solenoid&lt;item&gt;-&lt;n&gt;Function", which is the name ChangeTagStringTest gives in
+    ''' "Solenoid&lt;item&gt;-&lt;n&gt;Function", which is the name ChangeTagStringInTwoPasses gives in
     ''' subsystem mode. The dictionary key and Cells(3).Tag share one label. The label is the count
     ''' when the xdata names are blank; otherwise it is the second value under the Alphabetic style,
     ''' or the first value under any other style.
@@ -279,7 +279,7 @@ Partial Class EditSolenoidInfo
         Dim oAttCol As AttributeCollection = chEntity.AttributeCollection
 
         For Each attId As ObjectId In oAttCol
-            ChangeTagStringTest(acTrans, oAttCol)
+            ChangeTagStringInTwoPasses(acTrans, oAttCol)
             Dim attRef As AttributeReference = CType(acTrans.GetObject(attId, OpenMode.ForRead), AttributeReference)
             ' The ITEM# attribute must come before the solenoid attributes, or their keys and
             ' function tags are built with an empty item id.
