@@ -1874,11 +1874,9 @@ Public Class FConnectorsList
         If ObjectHandle.Trim() = String.Empty Then
             Return Nothing
         End If
-        Dim SymbolId As ObjectId
         Dim ReturnVal As Integer
         Try
-            SymbolId = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.GetObjectId(False, New Handle(CType(ObjectHandle, Long)), ReturnVal)
-            Return SymbolId
+            Return Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.GetObjectId(False, New Handle(CType(ObjectHandle, Long)), ReturnVal)
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Return Nothing
         End Try
