@@ -249,17 +249,12 @@ Partial Public Class SchematicCheck
     ''' </summary>
     Private Function GetObjectIDFromHandle(ByVal EntityHandleValue As String) As ObjectId
 
-        Dim ObjID As ObjectId
-
         Dim Reserved As Integer
 
         Dim Handlevalue As Long = CLng(EntityHandleValue)
         ' False asks the database not to create an id for a handle it does not hold. Reserved fills the
         ' third, integer argument and is not read afterwards.
-        Dim blkID = oDoc.Database.GetObjectId(False, New Handle(Handlevalue), Reserved)
-        ObjID = blkID
-        GetObjectIDFromHandle = ObjID
-        Return ObjID
+        Return oDoc.Database.GetObjectId(False, New Handle(Handlevalue), Reserved)
     End Function
     ''' <summary>
     ''' Reports whether any segment of acPline overlaps a segment of another polyline in objidColl.
