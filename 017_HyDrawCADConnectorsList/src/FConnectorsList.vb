@@ -2010,7 +2010,7 @@ Public Class FConnectorsList
                                                 oSpec.Name = "Label"
                                             Else
                                                 oSpec.InternalName = DataGridConnectorList.Columns(j).Name
-                                                oSpec.Name = DataGridConnectorList.Columns(j).HeaderText.ToString
+                                                oSpec.Name = DataGridConnectorList.Columns(j).HeaderText
                                             End If
                                             oSpec.Value = StrValue
                                             If oCon.DesignData.PropertyExists(oSpec.InternalName) Then
