@@ -559,7 +559,6 @@ Public Class FConvertToHydraw
                         Dim acEnt As Entity = acTrans.GetObject(ObjID, OpenMode.ForRead)
                         If TypeOf acEnt Is Polyline AndAlso Not oSymbolProperty.IsEnvelope(acEnt) Then
                             Dim lineArc As Polyline = acEnt
-                            '..Task-7490
                             lineArc.UpgradeOpen()
                             ''..Modify the Location of the Start Point
                             For Each startPoint As Point3d In ArcVertexCollection.Keys
@@ -600,7 +599,6 @@ Public Class FConvertToHydraw
                                 SinglePline.AddVertexAt(0, New Point2d(SingleLine.StartPoint.X, SingleLine.StartPoint.Y), 0, 0, 0)
                                 SinglePline.AddVertexAt(1, New Point2d(SingleLine.EndPoint.X, SingleLine.EndPoint.Y), 0, 0, 0)
                                 Dim PolyID1 As ObjectId
-                                '..Follow : Task-7490
                                 For Each startPoint As Point3d In ArcVertexCollection.Keys
                                     ''.. If the startpont is equal to start point then compare
                                     If SinglePline.StartPoint.DistanceTo(startPoint) <= 0.01 Then
@@ -611,7 +609,6 @@ Public Class FConvertToHydraw
                                         SinglePline.SetPointAt(SinglePline.NumberOfVertices - 1, New Point2d(ArcVertexCollection.Item(startPoint).X, ArcVertexCollection.Item(startPoint).Y))
                                     End If
                                 Next
-                                '..End Task-7490
                                 PolyID1 = ArcBtrLineTableRec.AppendEntity(SinglePline)
                                 ' The polyline is registered before conversion, so
                                 ' ChangePolylineToConnector works on a database-resident entity.
@@ -688,7 +685,6 @@ Public Class FConvertToHydraw
                     Item_objIDColl.Add(selId)
                 Next
                 Dim objEntity As Entity
-                '..Task-7485
                 If Item_objIDColl.Count = 1 Then
                     Dim ScaleVal As Double = 1.0
                     While objBlocksEnum.MoveNext()
@@ -713,7 +709,6 @@ Public Class FConvertToHydraw
                         Exit While
                     End While
                 End If
-                '..Task-8329
                 Dim objecttype As HyDrawCAD2024_Utility.Settings
                 ' Settings are read from the form's acDoc rather than the doc parameter.
                 objecttype = HyDrawCAD2024_Utility.CUtility.ReadData(acDoc)
@@ -768,7 +763,7 @@ Public Class FConvertToHydraw
                         End If
                     End If
                 End While
-                If itemID.IsNull = True Then '..Task-12018 Adding ItemID to the validated symbol if not existing 
+                If itemID.IsNull = True Then '..Adding ItemID to the validated symbol if not existing
                     ' The item ID goes at the lower-right corner of the box: (3,-1,0) in the
                     ' example above. With no visible entities, both arrays stay at 0 and the point
                     ' is (0,0,0).
@@ -802,7 +797,6 @@ Public Class FConvertToHydraw
                         End While
                     End If
                 End If
-                '..Task-8329
                 acBlkTblRec.Origin = acBlkTblRec.Origin.TransformBy(Matrix3d.Displacement(New Point3d(0.0, 0.0, 0.0).GetVectorTo(BasePoint)))
                 db.DeepCloneObjects(ids, itemBlock, acIDMap, False)
                 acTrans.Commit()
@@ -867,7 +861,6 @@ Public Class FConvertToHydraw
             If objecttype.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.EnumUnitmm Then
                 ScaleVal = 25.4
             End If
-            '..Task-7485
             If Item_objIDColl.Count = 1 Then
                 While objBlocksEnum.MoveNext()
                     objEntity = acTrans.GetObject(objBlocksEnum.Current, OpenMode.ForWrite)
@@ -884,7 +877,6 @@ Public Class FConvertToHydraw
                     Exit While
                 End While
             End If
-            '..End Task-7485
 
             '..Get the Port Block
             objBlocksEnum = acBlkTblRec.GetEnumerator()
@@ -895,7 +887,6 @@ Public Class FConvertToHydraw
                     ' The name comparison is case-insensitive. The first PORT reference found
                     ' supplies the scale. Without one, ScaleVal keeps 1.0 or 25.4 from above.
                     If blkRef.Name.ToUpper = "PORT" Then
-                        '..Task-12018
                         ScaleVal = blkRef.ScaleFactors.X
                         Exit While
                     End If
@@ -940,7 +931,7 @@ Public Class FConvertToHydraw
                     End If
                 End If
             End While
-            If itemID.IsNull = True Then '..Task-12018 Adding ItemID to the validated symbol if not existing 
+            If itemID.IsNull = True Then '..Adding ItemID to the validated symbol if not existing
                 Dim ItemPosition As New Point3d(itemTextPosMax(0), itemtextPosMin(1), 0.0)
                 If InsertItemID(acTrans, doc, ItemPosition, btrid, itemID) Then
                     ' Adds the ID InsertItemID returned, and the loop then also adds the ITEM#
@@ -1066,7 +1057,6 @@ Public Class FConvertToHydraw
     ''' transaction still commits.
     ''' </summary>
     Public Sub UpadateItemIDNew(ByVal oEntityId As ObjectId, ByVal ItemID As String, ByVal Doc As Autodesk.AutoCAD.ApplicationServices.Document) 'CS-1847
-        '..Task-7486
         Using acTrans As Transaction = oEntityId.Database.TransactionManager.StartTransaction
             Try
 
@@ -1334,7 +1324,7 @@ Public Class FConvertToHydraw
 
     Private Sub Btn_ConvertComp_Click(sender As Object, e As EventArgs) Handles Btn_ConvertComp.Click
 
-        '..Enable all button state : Task-4526
+        '..Enable all button state
         GrpCTHConn.Enabled = True
         Btn_SelComp.Enabled = True
         LblSelComp.Enabled = True
@@ -1366,7 +1356,7 @@ Public Class FConvertToHydraw
 
     Private Sub Btn_ConvertCon_Click(sender As Object, e As EventArgs) Handles Btn_ConvertCon.Click
 
-        '..Enable all button state : Task-4526
+        '..Enable all button state
         GrpCTHSymbol.Enabled = True
         Btn_SelCon.Enabled = True
         LblSelCon.Enabled = True
