@@ -1537,7 +1537,7 @@ Public Class CNetList
             mvarNetLists.Item("NET-" & count).AddElement(oElt)
 
             If mvarNetLists.Item("NET-" & count).OldName = String.Empty Then
-                If ConnNetName = String.Empty Then 'TR#19383
+                If ConnNetName = String.Empty Then
                     ' Example: a newly drawn line has no stored name. If the symbol it ends on was
                     ' saved with port "P" in "NET-3", the net's old name becomes "NET-3".
                     ConnNetName = GetPortNetNameFromShape(actrans, oEntID, oPortName)
@@ -1546,7 +1546,7 @@ Public Class CNetList
             End If
 
         Else
-            If ConnNetName = String.Empty Then 'TR#19383
+            If ConnNetName = String.Empty Then
                 ConnNetName = GetPortNetNameFromShape(actrans, oEntID, oPortName)
             End If
             Dim objNet As NetList = mvarNetLists.AddNewNet("NET-" & count, ConnNetName)
