@@ -40,7 +40,7 @@ Partial Public Class FGenerateItem
     Private Sub AssignSystemAccessoriesID()
         'assign same accessory with same id along with also arrange serially (in case of non sequence accessory consider as a same symbol type)
 
-        'assigning the ItemID (Accessory ID) to the System Accessories (Bug No 132)
+        'assigning the ItemID (Accessory ID) to the System Accessories
         Dim oHydAccessries As New HyDrawSystem.Accessories
         oSymbolProperty.ReadSystemAccessory(oHydAccessries)
         Dim oHydAccessory As HyDrawSystem.Accessory
