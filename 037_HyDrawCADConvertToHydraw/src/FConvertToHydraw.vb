@@ -1056,7 +1056,7 @@ Public Class FConvertToHydraw
     ''' Math.Round(26 / 25.4, 1) = 1.0. If no ITEM# attribute exists, nothing changes and the
     ''' transaction still commits.
     ''' </summary>
-    Public Sub UpadateItemIDNew(ByVal oEntityId As ObjectId, ByVal ItemID As String, ByVal Doc As Autodesk.AutoCAD.ApplicationServices.Document) 'CS-1847
+    Public Sub UpadateItemIDNew(ByVal oEntityId As ObjectId, ByVal ItemID As String, ByVal Doc As Autodesk.AutoCAD.ApplicationServices.Document)
         Using acTrans As Transaction = oEntityId.Database.TransactionManager.StartTransaction
             Try
 
