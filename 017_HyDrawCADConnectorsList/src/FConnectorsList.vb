@@ -1874,11 +1874,9 @@ Public Class FConnectorsList
         If ObjectHandle.Trim() = String.Empty Then
             Return Nothing
         End If
-        Dim SymbolId As ObjectId
         Dim ReturnVal As Integer
         Try
-            SymbolId = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.GetObjectId(False, New Handle(CType(ObjectHandle, Long)), ReturnVal)
-            Return SymbolId
+            Return Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.GetObjectId(False, New Handle(CType(ObjectHandle, Long)), ReturnVal)
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Return Nothing
         End Try
@@ -2012,7 +2010,7 @@ Public Class FConnectorsList
                                                 oSpec.Name = "Label"
                                             Else
                                                 oSpec.InternalName = DataGridConnectorList.Columns(j).Name
-                                                oSpec.Name = DataGridConnectorList.Columns(j).HeaderText.ToString
+                                                oSpec.Name = DataGridConnectorList.Columns(j).HeaderText
                                             End If
                                             oSpec.Value = StrValue
                                             If oCon.DesignData.PropertyExists(oSpec.InternalName) Then

@@ -266,8 +266,7 @@ Public Class FInsertTitleBlock
     End Function
     Private Function ByteArrayToStr(ByVal dBytes() As Byte) As String
         Dim BToStr As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
-        Dim CEncoding As String = BToStr.GetString(dBytes)
-        Return CEncoding
+        Return BToStr.GetString(dBytes)
     End Function
 
     ''' <summary>
@@ -350,26 +349,26 @@ Public Class FInsertTitleBlock
                             oDocument.Editor.Regen()
                         End If
 
-                        titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(DirectCast(attRef, DBText).TextString) & Chr(34)
+                        titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(attRef.TextString) & Chr(34)
                     Else
                         ' With earlier XML, the stored value for this tag replaces the attribute's
                         ' text, with three exceptions. Field attributes keep their text. Tags
                         ' containing SIZE keep the current text through GetexistingValue. A tag
                         ' missing from the XML keeps its text.
-                        Dim oNewTitle As String = GetexistingValue(oXmlDoc, attRef.Tag.ToUpperInvariant, DirectCast(attRef, DBText).TextString)
+                        Dim oNewTitle As String = GetexistingValue(oXmlDoc, attRef.Tag.ToUpperInvariant, attRef.TextString)
                         ' Opened for write because the branches below may assign TextString.
                         attRef.UpgradeOpen()
                         If attRef.HasFields Then
                             oDocument.Editor.Regen()
-                            titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(DirectCast(attRef, DBText).TextString) & Chr(34)
+                            titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(attRef.TextString) & Chr(34)
                         Else
                             If oNewTitle Is Nothing Then
 
-                                titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(DirectCast(attRef, DBText).TextString) & Chr(34)
-                                DirectCast(attRef, DBText).TextString = DirectCast(attRef, DBText).TextString
+                                titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(attRef.TextString) & Chr(34)
+                                attRef.TextString = attRef.TextString
                             Else
                                 titlePropertiesString &= " Value = " & Chr(34) & System.Security.SecurityElement.Escape(oNewTitle) & Chr(34)
-                                DirectCast(attRef, DBText).TextString = oNewTitle
+                                attRef.TextString = oNewTitle
                             End If
 
                         End If
@@ -459,7 +458,7 @@ Public Class FInsertTitleBlock
         Prev_Titleblk_data = New Dictionary(Of Object, Object)
         For Each attRefID As ObjectId In blk.AttributeCollection
             Dim attRef As AttributeReference = acTrans.GetObject(attRefID, OpenMode.ForRead)
-            Prev_Titleblk_data.Add(attRef.Tag, DirectCast(attRef, DBText).TextString)
+            Prev_Titleblk_data.Add(attRef.Tag, attRef.TextString)
         Next
     End Sub
     ''' <summary>
@@ -556,7 +555,7 @@ Public Class FInsertTitleBlock
     ''' reaches the caller.
     ''' </summary>
     Private Sub InsertTitleBlockToDrawing(ByVal TitleBlockTemplatePath As String)
-        Dim Emptyankoid As ObjectId
+        Dim InsertedBlockId As ObjectId
         Dim sDb As Database
         sDb = oDocument.Database
         If Not File.Exists(TitleBlockTemplatePath) Then
@@ -574,7 +573,7 @@ Public Class FInsertTitleBlock
 
                 Try
                     ' A failing Insert is ignored, and the model-space clone below still runs.
-                    Emptyankoid = oDocument.Database.Insert("HyDraw Title", acDb, True)
+                    InsertedBlockId = oDocument.Database.Insert("HyDraw Title", acDb, True)
                 Catch ex As Exception
 
                 End Try

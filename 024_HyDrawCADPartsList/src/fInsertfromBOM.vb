@@ -394,17 +394,17 @@ Friend Class fInsertfromBOM
             Return String.Empty
         End If
         Dim sAns As String = String.Empty 'Answer
-        Dim diverend As Integer
-        Dim number As Integer = Math.DivRem(vNumber, 26, diverend)
+        Dim remainder As Integer
+        Dim number As Integer = Math.DivRem(vNumber, 26, remainder)
         If number > 0 Then
-            If diverend = 0 Then
+            If remainder = 0 Then
                 If number > 1 Then
                     sAns = Chr(64 + number - 1) + "Z"
                 Else
                     sAns = "Z"
                 End If
             Else
-                sAns = Chr(64 + number) + Chr(64 + diverend)
+                sAns = Chr(64 + number) + Chr(64 + remainder)
             End If
         Else
             sAns = Chr(64 + vNumber)
@@ -1298,8 +1298,8 @@ NoVariant:
                 ' validation.
                 If nHeaderRow <= LVBOM.Items.Count Then
 
-                    Dim titleLvi As ListViewItem = LVBOM.Items(CInt(0))
-                    Dim newHeaderLvi As ListViewItem = LVBOM.Items(CInt(nHeaderRow - 1))
+                    Dim titleLvi As ListViewItem = LVBOM.Items(0)
+                    Dim newHeaderLvi As ListViewItem = LVBOM.Items(nHeaderRow - 1)
                     Dim uColumnSubHeaders() As String = Nothing
                     ReDim uColumnSubHeaders(LVBOM.Columns.Count - 1)
                     For i As Integer = 0 To LVBOM.Columns.Count - 1

@@ -249,17 +249,12 @@ Partial Public Class SchematicCheck
     ''' </summary>
     Private Function GetObjectIDFromHandle(ByVal EntityHandleValue As String) As ObjectId
 
-        Dim ObjID As ObjectId
-
-        Dim jig As Integer
+        Dim Reserved As Integer
 
         Dim Handlevalue As Long = CLng(EntityHandleValue)
-        ' False asks the database not to create an id for a handle it does not hold. jig fills the
+        ' False asks the database not to create an id for a handle it does not hold. Reserved fills the
         ' third, integer argument and is not read afterwards.
-        Dim blkID = oDoc.Database.GetObjectId(False, New Handle(Handlevalue), jig)
-        ObjID = blkID
-        GetObjectIDFromHandle = ObjID
-        Return ObjID
+        Return oDoc.Database.GetObjectId(False, New Handle(Handlevalue), Reserved)
     End Function
     ''' <summary>
     ''' Reports whether any segment of acPline overlaps a segment of another polyline in objidColl.
@@ -420,7 +415,7 @@ Partial Public Class SchematicCheck
         Dim chek_precision As Double = 0.5
 
         If (drgSettig.DrawingUnit = Settings.EnumUnitType.Imperial) Then
-            chek_precision = CDbl(0.5)
+            chek_precision = 0.5
         Else
             chek_precision = 12.7
         End If
@@ -569,24 +564,24 @@ Partial Public Class SchematicCheck
 
         Try
 
-            Dim jig, SelectedStackSide As Integer
+            Dim Reserved, SelectedStackSide As Integer
             Dim i As Integer = 0
 
             Dim acStackBLkID As New ObjectIdCollection
 
-            Dim abc As ResultBuffer = oEntity.GetXDataForApplication("StackData")
-            If Not abc Is Nothing Then
+            Dim StackXData As ResultBuffer = oEntity.GetXDataForApplication("StackData")
+            If Not StackXData Is Nothing Then
 
                 Dim oStackedData As ResultBufferEnumerator
 
-                oStackedData = abc.GetEnumerator
+                oStackedData = StackXData.GetEnumerator
 
                 Do While oStackedData.MoveNext
                     Dim a As TypedValue = oStackedData.Current
 
                     If (a.TypeCode.ToString.Equals("1000")) Then
                         Dim ptHandleValue As Long = CLng(a.Value)
-                        Dim blkID = oDoc.Database.GetObjectId(False, New Handle(ptHandleValue), jig)
+                        Dim blkID = oDoc.Database.GetObjectId(False, New Handle(ptHandleValue), Reserved)
                         acStackBLkID.Add(blkID)
 
                     End If
@@ -704,7 +699,7 @@ Partial Public Class SchematicCheck
             ' point, rotation and scale, giving the port's position in the drawing.
             Dim RotatedPoint As Point3d = Entity.Position.TransformBy(FirstEntity.BlockTransform)
 
-            If CType(StackSide, Integer) = 1 Or CType(StackSide, Integer) = 2 Then
+            If StackSide = 1 Or StackSide = 2 Then
 
                 'Add condition based on Stacking side
 
@@ -712,7 +707,7 @@ Partial Public Class SchematicCheck
                     Return True
                 End If
 
-            ElseIf CType(StackSide, Integer) = 3 Or CType(StackSide, Integer) = 4 Then
+            ElseIf StackSide = 3 Or StackSide = 4 Then
 
                 If Math.Abs(RotatedPoint.X - MinMaxPt.X) < 0.1 Or Math.Abs(RotatedPoint.X - MinMaxPt2.X) < 0.1 Then
                     Return True
