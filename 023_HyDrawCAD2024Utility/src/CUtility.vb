@@ -884,8 +884,8 @@ Public Class CUtility
             If searchArr(searchArr.Length - 3).ToUpperInvariant = "CUSTOM" Then
                 Return path
             Else
-                path = CStr(path.Replace(searchArr(searchArr.Length - 2) & "\", ""))
-                Return CStr(path & "Custom\" & searchArr(searchArr.Length - 2) & "\")
+                path = path.Replace(searchArr(searchArr.Length - 2) & "\", "")
+                Return path & "Custom\" & searchArr(searchArr.Length - 2) & "\"
             End If
         Else
             Return path
@@ -2041,17 +2041,17 @@ Public Class CUtility
             If Integer.TryParse(SecondPart, SecPartID) Then
                 If SecPartID < 0 Then
                     SecPartID = SecPartID - 1
-                    Return CStr(FirstPart & SecPartID.ToString())
+                    Return FirstPart & SecPartID.ToString()
                 Else
                     SecPartID = SecPartID + 1
-                    Return CStr(FirstPart & SecPartID.ToString().PadLeft(If(SecondPart.StartsWith("0"), SecondPart.Length, 0), "0"c))
+                    Return FirstPart & SecPartID.ToString().PadLeft(If(SecondPart.StartsWith("0"), SecondPart.Length, 0), "0"c)
                 End If
             Else
                 SecPartID = Convert.ToInt32(Convert.ToChar(SecondPart))
 
                 If Not Char.ToUpper(CChar(SecondPart), New CultureInfo("en-US")) = "Z" Then
                     SecPartID = SecPartID + 1
-                    Return CStr(FirstPart & Convert.ToChar(SecPartID))
+                    Return FirstPart & Convert.ToChar(SecPartID)
                 Else
                     SecPartID = SecPartID - 25
                     If FirstPart = String.Empty Then
@@ -2063,7 +2063,7 @@ Public Class CUtility
                     Else
                         FirstPart = ChangeFirstPart(FirstPart)
                     End If
-                    Return CStr(FirstPart & Convert.ToChar(SecPartID))
+                    Return FirstPart & Convert.ToChar(SecPartID)
                 End If
             End If
         End If
@@ -2075,24 +2075,24 @@ Public Class CUtility
             Dim lastByte As Integer = Convert.ToInt32(Convert.ToChar(LastChar))
 
             If lastByte > 64 And lastByte < 90 Then
-                Return CStr(FPart & Convert.ToChar(lastByte + 1))
+                Return FPart & Convert.ToChar(lastByte + 1)
             ElseIf lastByte = 90 Then
 
                 If FPart = String.Empty Then
                     Return "AA"
                 Else
-                    Return CStr(ChangeFirstPart(FPart) & "A")
+                    Return ChangeFirstPart(FPart) & "A"
                 End If
 
             End If
 
             If lastByte > 96 And lastByte < 122 Then
-                Return CStr(FPart & Convert.ToChar(lastByte + 1))
+                Return FPart & Convert.ToChar(lastByte + 1)
             ElseIf lastByte = 122 Then
                 If FPart = String.Empty Then
                     Return "aa"
                 Else
-                    Return CStr(ChangeFirstPart(FPart) & "a")
+                    Return ChangeFirstPart(FPart) & "a"
                 End If
             End If
 
