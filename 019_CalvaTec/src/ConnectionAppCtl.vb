@@ -634,7 +634,7 @@ Public Class ConnectionAppCtl
 
                                 ' Any weight text other than BYLAYER is turned back into a number
                                 ' by its position in the labelled list.
-                                If Not CStr(DGVConnections.Rows(RowNumber).Cells("ConnectionLineWeight").Value.ToString) = "BYLAYER" Then
+                                If Not DGVConnections.Rows(RowNumber).Cells("ConnectionLineWeight").Value.ToString = "BYLAYER" Then
 
                                     oConnData.ConnectionTypes(index).LineWeight = GetLineWeightFromDrpdown(CStr(DGVConnections.Rows(RowNumber).Cells("ConnectionLineWeight").Value))
                                 Else
@@ -1052,7 +1052,7 @@ Public Class ConnectionAppCtl
                             ' scale 1 and a blank read-only ISO cell, the same as non-built-in
                             ' rows at load.
                             Oindex = DGVConnections.Rows.Add()
-                            DGVConnections.Rows(Oindex).Cells("InternalName").Value = CStr(OriginalConnectionData.Rows(RowNumber).Item(8).ToString)
+                            DGVConnections.Rows(Oindex).Cells("InternalName").Value = OriginalConnectionData.Rows(RowNumber).Item(8).ToString
                             DGVConnections.Rows(Oindex).Cells("ConnectionName").Value = OriginalConnectionData.Rows(RowNumber).Item(1)
 
                             If Not TypeOf OriginalConnectionData.Rows(RowNumber).Item(2) Is DBNull Then
