@@ -30,7 +30,7 @@ Partial Public Class SubSystemsData
     End Sub
 
     Private Function Text(ByVal Sql As String, ParamArray Values() As Object) As String
-        Return CStr(If(oConn.Scalar(Sql, Values), String.Empty).ToString)
+        Return If(oConn.Scalar(Sql, Values), String.Empty).ToString
     End Function
 
     Private Function Number(ByVal Sql As String, ParamArray Values() As Object) As Integer
