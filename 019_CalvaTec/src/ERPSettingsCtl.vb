@@ -375,8 +375,7 @@ Public Class ERPSettingsCtl
     Private Function GetXMLPath(ByVal ExcelPath As String) As String
         Dim ExcelPathSplitArray() As String = ExcelPath.Split("\"c, "/"c)
         Dim ExcelFileName As String = ExcelPathSplitArray(ExcelPathSplitArray.Length - 1)
-        Dim XmlPath = ExcelPath.Replace(ExcelFileName, "UpdateFromExcelConfiguration.xml")
-        Return XmlPath
+        Return ExcelPath.Replace(ExcelFileName, "UpdateFromExcelConfiguration.xml")
     End Function
 
     ''' <summary>

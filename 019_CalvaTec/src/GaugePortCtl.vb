@@ -436,8 +436,7 @@ Public Class GaugePortCtl
     ''' at scale 2 gives 12, not 13.
     ''' </summary>
     Private Function ScaleSizeDown(ByVal size As Size, ByVal scale As Single) As Size
-        Dim result = New Size(CInt(size.Width / scale), CInt(size.Height / scale))
-        Return result
+        Return New Size(CInt(size.Width / scale), CInt(size.Height / scale))
     End Function
 
     ''' <summary>
