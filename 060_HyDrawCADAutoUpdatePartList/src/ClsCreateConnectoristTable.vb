@@ -1572,9 +1572,7 @@ Public Class ClsCreateConnectoristTable
         ''' Example: angle π/3 and radius 2 give (cx + 1.732, cy + 1). Z is always 0.
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim Point3d As Point3d
-            Point3d = New Point3d(center.X + radius * Math.Sin(angle), center.Y + radius * Math.Cos(angle), 0.0)
-            Return Point3d
+            Return New Point3d(center.X + radius * Math.Sin(angle), center.Y + radius * Math.Cos(angle), 0.0)
         End Function
         ''' <summary>
         ''' Builds XData for AppName holding the UTF-8 bytes of Str, split into 1004 binary chunks
@@ -1924,9 +1922,7 @@ Public Class ClsCreateConnectoristTable
         ''' cosine.
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim Point3d As Point3d
-            Point3d = New Point3d(center.X + radius * Math.Sin(angle), center.Y + radius * Math.Cos(angle), 0.0)
-            Return Point3d
+            Return New Point3d(center.X + radius * Math.Sin(angle), center.Y + radius * Math.Cos(angle), 0.0)
         End Function
         ''' <summary>
         ''' Packs Str as UTF-8 into 1004 chunks of up to 127 bytes after the AppName entry. An empty
@@ -2264,9 +2260,7 @@ Public Class ClsCreateConnectoristTable
         ''' Point at a radius from the centre, with the angle clockwise from +Y and Z forced to 0.
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim Point3d As Point3d
-            Point3d = New Point3d(center.X + radius * Math.Sin(angle), center.Y + radius * Math.Cos(angle), 0.0)
-            Return Point3d
+            Return New Point3d(center.X + radius * Math.Sin(angle), center.Y + radius * Math.Cos(angle), 0.0)
         End Function
         ''' <summary>
         ''' Splits the UTF-8 bytes of Str into 1004 chunks of at most 127 bytes, after a 1001 entry
@@ -2602,9 +2596,7 @@ Public Class ClsCreateConnectoristTable
         ''' 0.5).
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim Point3d As Point3d
-            Point3d = New Point3d(center.X + radius * Math.Sin(angle), center.Y + radius * Math.Cos(angle), 0.0)
-            Return Point3d
+            Return New Point3d(center.X + radius * Math.Sin(angle), center.Y + radius * Math.Cos(angle), 0.0)
         End Function
         ''' <summary>
         ''' Stores Str as UTF-8 in 1004 chunks of at most 127 bytes after the AppName entry, which

@@ -1399,9 +1399,7 @@ Public Class ClsCreateHoseListTable
         ''' Y from the cosine. Z is forced to 0, so center.Z is not carried over.
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim newPoint As Point3d
-            newPoint = New Point3d(center.X + (radius * (Math.Sin(angle))), center.Y + (radius * (Math.Cos(angle))), 0.0)
-            Return newPoint
+            Return New Point3d(center.X + (radius * (Math.Sin(angle))), center.Y + (radius * (Math.Cos(angle))), 0.0)
         End Function
 
 #Region " XDataString - Long String to XData over multiple Entries & vice versa "

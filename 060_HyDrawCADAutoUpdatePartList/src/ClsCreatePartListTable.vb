@@ -1468,8 +1468,7 @@ Public Class ClsCreatePartListTable
         ''' Y). Z is always 0, whatever the centre's Z.
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim pt As Point3d = New Point3d(center.X + (radius * Math.Sin(angle)), center.Y + (radius * Math.Cos(angle)), 0.0)
-            Return pt
+            Return New Point3d(center.X + (radius * Math.Sin(angle)), center.Y + (radius * Math.Cos(angle)), 0.0)
         End Function
         ''' <summary>
         ''' Same 127-byte chunking into 1004 groups as the outer GetBufferFromString, kept as a
@@ -1809,8 +1808,7 @@ Public Class ClsCreatePartListTable
         ''' Y - radius); the result is always at Z 0.
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim pt As Point3d = New Point3d(center.X + (radius * Math.Sin(angle)), center.Y + (radius * Math.Cos(angle)), 0.0)
-            Return pt
+            Return New Point3d(center.X + (radius * Math.Sin(angle)), center.Y + (radius * Math.Cos(angle)), 0.0)
         End Function
         ''' <summary>
         ''' Splits the UTF-8 bytes into 1004 chunks of 127 bytes plus one shorter tail chunk, behind
@@ -2145,8 +2143,7 @@ Public Class ClsCreatePartListTable
         ''' is fixed at 0.
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim pt As Point3d = New Point3d(center.X + (radius * Math.Sin(angle)), center.Y + (radius * Math.Cos(angle)), 0.0)
-            Return pt
+            Return New Point3d(center.X + (radius * Math.Sin(angle)), center.Y + (radius * Math.Cos(angle)), 0.0)
         End Function
         ''' <summary>
         ''' Same chunking as the other GetBufferFromString members: application name first, then
@@ -2482,8 +2479,7 @@ Public Class ClsCreatePartListTable
         ''' returns about (X + 1.73, Y + 1).
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim pt As Point3d = New Point3d(center.X + (radius * Math.Sin(angle)), center.Y + (radius * Math.Cos(angle)), 0.0)
-            Return pt
+            Return New Point3d(center.X + (radius * Math.Sin(angle)), center.Y + (radius * Math.Cos(angle)), 0.0)
         End Function
         ''' <summary>
         ''' Chunking for xdata: a 1001 application-name group, then 1004 groups of at most 127 UTF-8
