@@ -713,8 +713,7 @@ Public Class FetchFromERP
     Private Function GetXMLPath(ByVal ExcelPath As String) As String
         Dim Vals() As String = ExcelPath.Split("\"c, "/"c)
         Dim ExcelName As String = Vals(Vals.Length - 1)
-        Dim XmlFilePath As String = ExcelPath.Replace(ExcelName, "UpdateFromExcelConfiguration.xml")
-        Return XmlFilePath
+        Return ExcelPath.Replace(ExcelName, "UpdateFromExcelConfiguration.xml")
     End Function
 
     ''' <summary>
