@@ -209,7 +209,7 @@ Module MDataInterface
                             UnitPrecision = PrecisionRow(0).Item("UnitPrecision")
                             Dim UnitCategory As String = oUnitsDetails.Rows(e).Item("InternalName")
                             Dim FromTempUnit As String = String.Empty
-                            'Added for ID# 745 Adding the Temp Properties Conversion to Unit Setting Page
+                            'Temperature properties have a conversion of their own
                             If UnitCategory = "Temperature" Then
                                 Dim Tempunit() As DataRow = oUnits.Select("UnitID ='" & FromUnitID & "'")
                                 FromTempUnit = Tempunit(0)("InternalName")
@@ -374,7 +374,6 @@ Module MDataInterface
                 Dim PropUnitId As Integer = oUnitsDetails.Rows(e)(0)
                 ' The category's internal name is the key into the category-to-unit map.
                 Dim PropUnitName As String = oUnitsDetails.Rows(e)("InternalName")
-                'Modified for 'K' Symbole Issue on 2nd Nov 2012
                 If oUnitDatabase.UnitCategoryExistByID(PropUnitId) = False Then
                     Continue For
                 End If
@@ -416,7 +415,7 @@ Module MDataInterface
 
                                 Dim UnitCategory As String = oUnitsDetails.Rows(e).Item("InternalName")
                                 Dim FromTempUnit As String = String.Empty
-                                'Added for ID# 745 Adding the Temp Properties Conversion to Unit Setting Page
+                                'Temperature properties have a conversion of their own
                                 If UnitCategory = "Temperature" Then
                                     Dim Tempunit() As DataRow = oUnits.Select("UnitID ='" & FromUnitID & "'")
                                     FromTempUnit = Tempunit(0)("InternalName")
@@ -526,7 +525,6 @@ Module MDataInterface
                 ' below.
                 PropUnitId = oUnitsDetails.Rows(e)(0)
 
-                'Modified for 'K' Symbole Issue on 2nd Nov 2012
                 If oUnitDatabase.UnitCategoryExistByID(PropUnitId) = False Then
                     Continue For
                 End If
@@ -556,7 +554,7 @@ Module MDataInterface
                             UnitPrecision = PrecisionRow(0).Item("UnitPrecision")
                             Dim UnitCategory As String = oUnitsDetails.Rows(e).Item("InternalName")
                             Dim FromTempUnit As String = String.Empty
-                            'Added for ID# 745 Adding the Temp Properties Conversion to Unit Setting Page
+                            'Temperature properties have a conversion of their own
                             If UnitCategory = "Temperature" Then
                                 Dim Tempunit() As DataRow = oUnits.Select("UnitID ='" & FromUnitID & "'")
                                 FromTempUnit = Tempunit(0)("InternalName")
@@ -664,7 +662,6 @@ Module MDataInterface
             For e = 0 To oUnitsDetails.Rows.Count - 1
                 PropUnitId = oUnitsDetails.Rows(e)(0)
 
-                'Modified for 'K' Symbole Issue on 2nd Nov 2012
                 If oUnitDatabase.UnitCategoryExistByID(PropUnitId) = False Then
                     Continue For
                 End If
@@ -694,7 +691,7 @@ Module MDataInterface
                             Dim UnitPrecision As Integer = PrecisionRow(0).Item("UnitPrecision")
                             Dim UnitCategory As String = oUnitsDetails.Rows(e).Item("InternalName")
                             Dim FromTempUnit As String = String.Empty
-                            'Added for ID# 745 Adding the Temp Properties Conversion to Unit Setting Page
+                            'Temperature properties have a conversion of their own
                             If UnitCategory = "Temperature" Then
                                 Dim Tempunit() As DataRow = oUnits.Select("UnitID ='" & FromUnitID & "'")
                                 FromTempUnit = Tempunit(0)("InternalName")
