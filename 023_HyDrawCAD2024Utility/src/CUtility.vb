@@ -1611,7 +1611,7 @@ Public Class CUtility
                         super = source.Length()
                         FileCount = FileCount + 1
                     End If
-                    sourceOffset = super + CInt(ByteArr.Length) - 1
+                    sourceOffset = super + ByteArr.Length - 1
                     ReDim Preserve source(sourceOffset)
                     ByteArr.CopyTo(source, super)
 
@@ -1636,7 +1636,7 @@ Public Class CUtility
                         super = source.Length()
                         FileCount = FileCount + 1
                     End If
-                    sourceOffset = super + CInt(ByteArr.Length) - 1
+                    sourceOffset = super + ByteArr.Length - 1
                     ReDim Preserve source(sourceOffset)
                     ByteArr.CopyTo(source, super)
 
@@ -1758,14 +1758,14 @@ Public Class CUtility
 
         Dim loopvar As Integer
         For loopvar = 0 To CInt((source.Length - 1) / 127)
-            If sourceOffset < (CInt(source.Length) - 127) Then
+            If sourceOffset < (source.Length - 127) Then
                 System.Array.Copy(source, sourceOffset, destin, 0, 127)
                 ItemIDBuffer.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, destin))
                 sourceOffset = sourceOffset + 127
             Else
                 If sourceOffset < source.Length Then
                     Dim copyLen As Integer
-                    copyLen = CInt(source.Length) - sourceOffset
+                    copyLen = source.Length - sourceOffset
                     ReDim destin(copyLen - 1)
                     System.Array.Copy(source, sourceOffset, destin, 0, copyLen)
                     ItemIDBuffer.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, destin))
@@ -1947,14 +1947,14 @@ Public Class CUtility
             Buffer.Add(New TypedValue(102, "{"))
             Dim loopvar As Integer
             For loopvar = 0 To CInt((source.Length - 1) / 127)
-                If sourceOffset < (CInt(source.Length) - 127) Then
+                If sourceOffset < (source.Length - 127) Then
                     System.Array.Copy(source, sourceOffset, destin, 0, 127)
                     Buffer.Add(New TypedValue(310, destin))
                     sourceOffset = sourceOffset + 127
                 Else
                     If sourceOffset < source.Length Then
                         Dim copyLen As Integer
-                        copyLen = CInt(source.Length) - sourceOffset
+                        copyLen = source.Length - sourceOffset
                         ReDim destin(copyLen - 1)
                         System.Array.Copy(source, sourceOffset, destin, 0, copyLen)
                         Buffer.Add(New TypedValue(310, destin))
