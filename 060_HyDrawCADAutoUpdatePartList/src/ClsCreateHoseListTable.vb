@@ -1429,14 +1429,14 @@ Public Class ClsCreateHoseListTable
                 ' yields a single chunk from the second branch.
                 If idx < bytes.Length - 127 Then
                     Array.Copy(bytes, idx, newBytes, 0, 127)
-                    result.Add(New TypedValue(CType(1004, Integer), newBytes))
+                    result.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, newBytes))
                     idx += 127
                 Else
                     If idx < bytes.Length Then
                         Dim bytesLeft As Integer = bytes.Length - idx
                         ReDim newBytes(bytesLeft - 1)
                         Array.Copy(bytes, idx, newBytes, 0, bytesLeft)
-                        result.Add(New TypedValue(CType(1004, Integer), newBytes))
+                        result.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, newBytes))
                         ' Moving idx past the end stops any further pass from adding a chunk.
                         idx += 127
                     End If
