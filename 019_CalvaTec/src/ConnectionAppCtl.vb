@@ -140,48 +140,48 @@ Public Class ConnectionAppCtl
                         If Not ConnectionLineType.Items.Contains(acLineTypeTblRec.Name.ToUpperInvariant()) Then
                             If acLineTypeTblRec.Name.ToUpperInvariant() = "BYLAYER" Then
                                 currentX.Width = 0
-                                Dim text1 As String = String.Empty
+                                Dim linePreview As String = String.Empty
 
                                 ' Underscores are added until the text is wider than initialX.
                                 ' Seven underscores measure exactly initialX, so the loop stops
                                 ' after the eighth, and BYLAYER and CONTINUOUS show eight
                                 ' underscores.
                                 While (currentX.Width <= initialX.Width)
-                                    text1 += "_"
-                                    currentX = TextRenderer.MeasureText(text1, myFont)
+                                    linePreview += "_"
+                                    currentX = TextRenderer.MeasureText(linePreview, myFont)
                                 End While
 
-                                ConnectionLineType.Items.Add(text1 + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
-                                LineTypDict.Add(acLineTypeTblRec.Name.ToUpperInvariant(), text1 + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
+                                ConnectionLineType.Items.Add(linePreview + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
+                                LineTypDict.Add(acLineTypeTblRec.Name.ToUpperInvariant(), linePreview + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
                             ElseIf acLineTypeTblRec.Name.ToUpperInvariant() = "Continuous".ToUpperInvariant() Then
                                 currentX.Width = 0
-                                Dim text1 As String = String.Empty
+                                Dim linePreview As String = String.Empty
 
                                 While (currentX.Width <= initialX.Width)
-                                    text1 += "_"
-                                    currentX = TextRenderer.MeasureText(text1, myFont)
+                                    linePreview += "_"
+                                    currentX = TextRenderer.MeasureText(linePreview, myFont)
                                 End While
-                                ConnectionLineType.Items.Add(text1 + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
-                                LineTypDict.Add(acLineTypeTblRec.Name.ToUpperInvariant(), text1 + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
+                                ConnectionLineType.Items.Add(linePreview + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
+                                LineTypDict.Add(acLineTypeTblRec.Name.ToUpperInvariant(), linePreview + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
                             ElseIf acLineTypeTblRec.Name.ToUpperInvariant() = "DASHED" Then
                                 ' The counter starts at 1 and a space is added whenever it is a
                                 ' multiple of 4. This gives three underscores, a space, three
                                 ' underscores and so on, until the text is wider than initialX.
                                 number_of_spaces = 1
                                 currentX.Width = 0
-                                Dim text1 As String = String.Empty
+                                Dim linePreview As String = String.Empty
 
                                 While (currentX.Width <= initialX.Width)
                                     If number_of_spaces Mod 4 = 0 Then
-                                        text1 += " "
+                                        linePreview += " "
                                     Else
-                                        text1 += "_"
+                                        linePreview += "_"
                                     End If
-                                    currentX = TextRenderer.MeasureText(text1, myFont)
+                                    currentX = TextRenderer.MeasureText(linePreview, myFont)
                                     number_of_spaces = number_of_spaces + 1
                                 End While
-                                ConnectionLineType.Items.Add(text1 + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
-                                LineTypDict.Add(acLineTypeTblRec.Name.ToUpperInvariant(), text1 + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
+                                ConnectionLineType.Items.Add(linePreview + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
+                                LineTypDict.Add(acLineTypeTblRec.Name.ToUpperInvariant(), linePreview + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
                             Else
                                 ' Other line types use their description text as the preview.
                                 ' Characters are prepended from its end until the text is wider
@@ -189,20 +189,20 @@ Public Class ConnectionAppCtl
                                 ' shows only its tail and an empty one leaves just the two spaces
                                 ' and the name.
                                 number_of_spaces = acLineTypeTblRec.Comments.Length - 1
-                                Dim text1 As String = String.Empty
+                                Dim linePreview As String = String.Empty
                                 currentX.Width = 0
 
                                 While (currentX.Width <= initialX.Width) AndAlso number_of_spaces >= 0
-                                    text1 = acLineTypeTblRec.Comments(number_of_spaces) + text1
+                                    linePreview = acLineTypeTblRec.Comments(number_of_spaces) + linePreview
                                     number_of_spaces = number_of_spaces - 1
-                                    currentX = TextRenderer.MeasureText(text1, myFont)
+                                    currentX = TextRenderer.MeasureText(linePreview, myFont)
                                 End While
 
-                                ConnectionLineType.Items.Add(text1 + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
+                                ConnectionLineType.Items.Add(linePreview + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
                                 ' The value equals the drop-down item just added, so a lookup from
                                 ' the name and the reverse search from the item text find the same
                                 ' string.
-                                LineTypDict.Add(acLineTypeTblRec.Name.ToUpperInvariant(), text1 + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
+                                LineTypDict.Add(acLineTypeTblRec.Name.ToUpperInvariant(), linePreview + "  " + acLineTypeTblRec.Name.ToUpperInvariant())
                             End If
                         End If
                     End If
