@@ -61,9 +61,7 @@ Partial Public Class ComponentData
 
         If UseWCFService() Then
             Try
-                Dim value As Integer
-                value = returnClientHyDraw32BitDataService.getModelCodeIDbyModelCode(modelCode)
-                Return value
+                Return returnClientHyDraw32BitDataService.getModelCodeIDbyModelCode(modelCode)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return 0
@@ -81,9 +79,7 @@ Partial Public Class ComponentData
 
         If UseWCFService() Then
             Try
-                Dim value As Integer
-                value = returnClientHyDraw32BitDataService.GetPropertyDataTypeID(InternalName)
-                Return value
+                Return returnClientHyDraw32BitDataService.GetPropertyDataTypeID(InternalName)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return 0
@@ -105,9 +101,7 @@ Partial Public Class ComponentData
 
         If UseWCFService() Then
             Try
-                Dim value As Integer
-                value = returnClientHyDraw32BitDataService.GetDesignPropertyDataTypeID(InternalName)
-                Return value
+                Return returnClientHyDraw32BitDataService.GetDesignPropertyDataTypeID(InternalName)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return 0
@@ -125,11 +119,9 @@ Partial Public Class ComponentData
 
         If UseWCFService() Then
             Try
-                Dim value As Integer
                 ' The service exposes this lookup under a name with a _Component suffix, while the
                 ' local manager uses the plain name. Both receive the same internal name.
-                value = returnClientHyDraw32BitDataService.GetPropertyUnitCategoryID_Component(InternalName)
-                Return value
+                Return returnClientHyDraw32BitDataService.GetPropertyUnitCategoryID_Component(InternalName)
             Catch ex As Exception
                 MsgBox(oResManager.GetString("Error") & ex.Message)
                 Return 0
