@@ -1737,9 +1737,7 @@ Public Class CUtility
     End Sub
 
     Public Shared Function GetItemIDStringForISOStyle(ByVal Doc As Document, ByVal XRecordName As String) As String
-        Dim CurrValueStr As String = String.Empty
-        CurrValueStr = ReadSettings(Doc, "ISOItemIDString")
-        Return CurrValueStr
+        Return ReadSettings(Doc, "ISOItemIDString")
     End Function
     Public Shared Sub SaveItemIDStringForISOStyle(ByVal ISOStr As String, ByVal Doc As Document)
         Try
@@ -2184,9 +2182,7 @@ Public Class CUtility
     End Function
     Public Shared Function GetISOPrefix(ByVal Doc As Document) As String
 
-        Dim CurrValueStr As String = String.Empty
-        CurrValueStr = ReadSettings(Doc, "ISOPrefix")
-        Return CurrValueStr
+        Return ReadSettings(Doc, "ISOPrefix")
     End Function
     Public Shared Function GetBalloonTypeIndex(ByVal BalloonTypeString As String) As Settings.EnumBalloonType
         Dim rMan As New ResManager
