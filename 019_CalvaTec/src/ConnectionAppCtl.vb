@@ -786,7 +786,7 @@ Public Class ConnectionAppCtl
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < 16777216 Then
             Return CInt((RGBVal \ (256 ^ (Num - 1)) And &HFF))
         Else
-            Return CInt(GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num))
+            Return GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
         End If
     End Function
 
