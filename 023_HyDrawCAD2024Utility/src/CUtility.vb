@@ -884,8 +884,8 @@ Public Class CUtility
             If searchArr(searchArr.Length - 3).ToUpperInvariant = "CUSTOM" Then
                 Return path
             Else
-                path = CStr(path.Replace(searchArr(searchArr.Length - 2) & "\", ""))
-                Return CStr(path & "Custom\" & searchArr(searchArr.Length - 2) & "\")
+                path = path.Replace(searchArr(searchArr.Length - 2) & "\", "")
+                Return path & "Custom\" & searchArr(searchArr.Length - 2) & "\"
             End If
         Else
             Return path
@@ -1611,7 +1611,7 @@ Public Class CUtility
                         super = source.Length()
                         FileCount = FileCount + 1
                     End If
-                    sourceOffset = super + CInt(ByteArr.Length) - 1
+                    sourceOffset = super + ByteArr.Length - 1
                     ReDim Preserve source(sourceOffset)
                     ByteArr.CopyTo(source, super)
 
@@ -1636,7 +1636,7 @@ Public Class CUtility
                         super = source.Length()
                         FileCount = FileCount + 1
                     End If
-                    sourceOffset = super + CInt(ByteArr.Length) - 1
+                    sourceOffset = super + ByteArr.Length - 1
                     ReDim Preserve source(sourceOffset)
                     ByteArr.CopyTo(source, super)
 
@@ -1737,9 +1737,7 @@ Public Class CUtility
     End Sub
 
     Public Shared Function GetItemIDStringForISOStyle(ByVal Doc As Document, ByVal XRecordName As String) As String
-        Dim CurrValueStr As String = String.Empty
-        CurrValueStr = ReadSettings(Doc, "ISOItemIDString")
-        Return CurrValueStr
+        Return ReadSettings(Doc, "ISOItemIDString")
     End Function
     Public Shared Sub SaveItemIDStringForISOStyle(ByVal ISOStr As String, ByVal Doc As Document)
         Try
@@ -1758,14 +1756,14 @@ Public Class CUtility
 
         Dim loopvar As Integer
         For loopvar = 0 To CInt((source.Length - 1) / 127)
-            If sourceOffset < (CInt(source.Length) - 127) Then
+            If sourceOffset < (source.Length - 127) Then
                 System.Array.Copy(source, sourceOffset, destin, 0, 127)
                 ItemIDBuffer.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, destin))
                 sourceOffset = sourceOffset + 127
             Else
                 If sourceOffset < source.Length Then
                     Dim copyLen As Integer
-                    copyLen = CInt(source.Length) - sourceOffset
+                    copyLen = source.Length - sourceOffset
                     ReDim destin(copyLen - 1)
                     System.Array.Copy(source, sourceOffset, destin, 0, copyLen)
                     ItemIDBuffer.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, destin))
@@ -1947,14 +1945,14 @@ Public Class CUtility
             Buffer.Add(New TypedValue(102, "{"))
             Dim loopvar As Integer
             For loopvar = 0 To CInt((source.Length - 1) / 127)
-                If sourceOffset < (CInt(source.Length) - 127) Then
+                If sourceOffset < (source.Length - 127) Then
                     System.Array.Copy(source, sourceOffset, destin, 0, 127)
                     Buffer.Add(New TypedValue(310, destin))
                     sourceOffset = sourceOffset + 127
                 Else
                     If sourceOffset < source.Length Then
                         Dim copyLen As Integer
-                        copyLen = CInt(source.Length) - sourceOffset
+                        copyLen = source.Length - sourceOffset
                         ReDim destin(copyLen - 1)
                         System.Array.Copy(source, sourceOffset, destin, 0, copyLen)
                         Buffer.Add(New TypedValue(310, destin))
@@ -2041,17 +2039,17 @@ Public Class CUtility
             If Integer.TryParse(SecondPart, SecPartID) Then
                 If SecPartID < 0 Then
                     SecPartID = SecPartID - 1
-                    Return CStr(FirstPart & SecPartID.ToString())
+                    Return FirstPart & SecPartID.ToString()
                 Else
                     SecPartID = SecPartID + 1
-                    Return CStr(FirstPart & SecPartID.ToString().PadLeft(If(SecondPart.StartsWith("0"), SecondPart.Length, 0), "0"c))
+                    Return FirstPart & SecPartID.ToString().PadLeft(If(SecondPart.StartsWith("0"), SecondPart.Length, 0), "0"c)
                 End If
             Else
                 SecPartID = Convert.ToInt32(Convert.ToChar(SecondPart))
 
                 If Not Char.ToUpper(CChar(SecondPart), New CultureInfo("en-US")) = "Z" Then
                     SecPartID = SecPartID + 1
-                    Return CStr(FirstPart & Convert.ToChar(SecPartID))
+                    Return FirstPart & Convert.ToChar(SecPartID)
                 Else
                     SecPartID = SecPartID - 25
                     If FirstPart = String.Empty Then
@@ -2063,7 +2061,7 @@ Public Class CUtility
                     Else
                         FirstPart = ChangeFirstPart(FirstPart)
                     End If
-                    Return CStr(FirstPart & Convert.ToChar(SecPartID))
+                    Return FirstPart & Convert.ToChar(SecPartID)
                 End If
             End If
         End If
@@ -2075,24 +2073,24 @@ Public Class CUtility
             Dim lastByte As Integer = Convert.ToInt32(Convert.ToChar(LastChar))
 
             If lastByte > 64 And lastByte < 90 Then
-                Return CStr(FPart & Convert.ToChar(lastByte + 1))
+                Return FPart & Convert.ToChar(lastByte + 1)
             ElseIf lastByte = 90 Then
 
                 If FPart = String.Empty Then
                     Return "AA"
                 Else
-                    Return CStr(ChangeFirstPart(FPart) & "A")
+                    Return ChangeFirstPart(FPart) & "A"
                 End If
 
             End If
 
             If lastByte > 96 And lastByte < 122 Then
-                Return CStr(FPart & Convert.ToChar(lastByte + 1))
+                Return FPart & Convert.ToChar(lastByte + 1)
             ElseIf lastByte = 122 Then
                 If FPart = String.Empty Then
                     Return "aa"
                 Else
-                    Return CStr(ChangeFirstPart(FPart) & "a")
+                    Return ChangeFirstPart(FPart) & "a"
                 End If
             End If
 
@@ -2184,9 +2182,7 @@ Public Class CUtility
     End Function
     Public Shared Function GetISOPrefix(ByVal Doc As Document) As String
 
-        Dim CurrValueStr As String = String.Empty
-        CurrValueStr = ReadSettings(Doc, "ISOPrefix")
-        Return CurrValueStr
+        Return ReadSettings(Doc, "ISOPrefix")
     End Function
     Public Shared Function GetBalloonTypeIndex(ByVal BalloonTypeString As String) As Settings.EnumBalloonType
         Dim rMan As New ResManager

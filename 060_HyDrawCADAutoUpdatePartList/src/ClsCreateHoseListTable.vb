@@ -1399,9 +1399,7 @@ Public Class ClsCreateHoseListTable
         ''' Y from the cosine. Z is forced to 0, so center.Z is not carried over.
         ''' </summary>
         Private Function PolarPoint(ByVal center As Point3d, ByVal angle As Double, ByVal radius As Double) As Point3d
-            Dim newPoint As Point3d
-            newPoint = New Point3d(center.X + (radius * (Math.Sin(angle))), center.Y + (radius * (Math.Cos(angle))), 0.0)
-            Return newPoint
+            Return New Point3d(center.X + (radius * (Math.Sin(angle))), center.Y + (radius * (Math.Cos(angle))), 0.0)
         End Function
 
 #Region " XDataString - Long String to XData over multiple Entries & vice versa "
@@ -1431,14 +1429,14 @@ Public Class ClsCreateHoseListTable
                 ' yields a single chunk from the second branch.
                 If idx < bytes.Length - 127 Then
                     Array.Copy(bytes, idx, newBytes, 0, 127)
-                    result.Add(New TypedValue(CType(1004, Integer), newBytes))
+                    result.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, newBytes))
                     idx += 127
                 Else
                     If idx < bytes.Length Then
                         Dim bytesLeft As Integer = bytes.Length - idx
                         ReDim newBytes(bytesLeft - 1)
                         Array.Copy(bytes, idx, newBytes, 0, bytesLeft)
-                        result.Add(New TypedValue(CType(1004, Integer), newBytes))
+                        result.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, newBytes))
                         ' Moving idx past the end stops any further pass from adding a chunk.
                         idx += 127
                     End If
