@@ -44,11 +44,11 @@ Public Class QucikManifolds
     Private Sub openNewMailclient()
         ' Builds a mailto URI with a fixed recipient, a subject and an empty body; "?" starts the
         ' query and "&" joins the second parameter.
-        Dim mache As New StringBuilder
-        mache.Append("mailto:helpdesk@designhub.example") '; you can add several addresses
-        mache.Append("?subject=designhub.example Service Error")
-        mache.Append("&body=")
-        Dim toWhere As String = mache.ToString()
+        Dim mailtext As New StringBuilder
+        mailtext.Append("mailto:helpdesk@designhub.example") '; you can add several addresses
+        mailtext.Append("?subject=designhub.example Service Error")
+        mailtext.Append("&body=")
+        Dim toWhere As String = mailtext.ToString()
         ExecuteNewMail(toWhere)
     End Sub
     ''' <summary>

@@ -63,12 +63,12 @@ Public Class WebserviceMessageSecurityException
     ''' </summary>
     Private Sub ExecuteNewMail(ByVal FileName As String)
         Try
-            Dim AnaOpen As New Process
-            AnaOpen.StartInfo.FileName = FileName
-            AnaOpen.StartInfo.UseShellExecute = True
-            AnaOpen.StartInfo.RedirectStandardOutput = False
-            AnaOpen.Start()
-            AnaOpen.Dispose()
+            Dim Proc As New Process
+            Proc.StartInfo.FileName = FileName
+            Proc.StartInfo.UseShellExecute = True
+            Proc.StartInfo.RedirectStandardOutput = False
+            Proc.Start()
+            Proc.Dispose()
         Catch ex As Exception
             MsgBox(resManager.GetString("UnableToOpenMailClient"), MsgBoxStyle.OkOnly, Me.Text)
         End Try

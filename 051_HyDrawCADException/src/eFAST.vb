@@ -40,11 +40,11 @@ Public Class eFAST
     Private Sub openNewMailclient()
         ' The subject goes in a query string after "?", and the body parameter is left empty so
         ' the user writes it.
-        Dim mache As New StringBuilder
-        mache.Append("mailto:helpdesk@configportal.example") '; you can add several addresses
-        mache.Append("?subject=configportal.example Service Error")
-        mache.Append("&body=")
-        Dim toWhere As String = mache.ToString()
+        Dim mailtext As New StringBuilder
+        mailtext.Append("mailto:helpdesk@configportal.example") '; you can add several addresses
+        mailtext.Append("?subject=configportal.example Service Error")
+        mailtext.Append("&body=")
+        Dim toWhere As String = mailtext.ToString()
         ExecuteNewMail(toWhere)
     End Sub
     Private Sub ExecuteNewMail(ByVal FileName As String)
