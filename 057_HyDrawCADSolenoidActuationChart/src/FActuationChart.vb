@@ -407,8 +407,8 @@ Public Class FActuationChart
                                 DataGridSolenoidList.Columns.Insert(GetIndexForNewColumn(str), SolenoidColumStyle)
                                 solColumIndex = DataGridSolenoidList.Columns(str).Index
                             Else
-                                Dim isSse As Boolean = ShowWarning()
-                                If (isSse = False) Then
+                                Dim proceed As Boolean = ShowWarning()
+                                If (proceed = False) Then
                                     showActuationChart = False
                                     Exit Sub
                                 Else
@@ -619,8 +619,8 @@ Public Class FActuationChart
                                     DataGridSolenoidList.Columns.Insert(GetIndexForNewColumn(str), SolenoidColumStyle)
                                     solColumIndex = DataGridSolenoidList.Columns(str).Index
                                 Else
-                                    Dim isSse As Boolean = ShowWarning()
-                                    If (isSse = False) Then
+                                    Dim proceed As Boolean = ShowWarning()
+                                    If (proceed = False) Then
                                         showActuationChart = False
                                         Exit Sub
                                     Else
