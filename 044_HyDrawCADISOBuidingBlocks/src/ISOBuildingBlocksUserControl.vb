@@ -374,37 +374,37 @@ Public Class ISOBuildingBlocksUserControl
             oInsertedBlkRef.TransformBy(displaceMatrix)
 
             For Each id As Autodesk.AutoCAD.DatabaseServices.ObjectId In oAttrollCollnInserted
-                Dim obtex As Autodesk.AutoCAD.DatabaseServices.AttributeReference = CType(trans.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.AttributeReference)
+                Dim oAttRef As Autodesk.AutoCAD.DatabaseServices.AttributeReference = CType(trans.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.AttributeReference)
                 ' Both dictionaries are read with the attribute's exact tag, so every attribute
                 ' tag must be present in both, or the lookup throws.
-                Dim oldloc As Point3d = AttribOldLocation.Item(obtex.Tag)
-                Dim textblock As Boolean = IsInsideDict(obtex.Tag)
+                Dim oldloc As Point3d = AttribOldLocation.Item(oAttRef.Tag)
+                Dim textblock As Boolean = IsInsideDict(oAttRef.Tag)
                 ' Attributes not marked in IsInsideDict are put back at their stored location and
                 ' then given the same corrective move as the block, with rotation 0, so they stay
                 ' level.
                 If textblock = False Then
-                    If obtex.Tag.ToUpperInvariant = ItemIDTag Then
-                        obtex.Rotation = 0
+                    If oAttRef.Tag.ToUpperInvariant = ItemIDTag Then
+                        oAttRef.Rotation = 0
                         Dim BlkName As String
-                        obtex.TransformBy(Matrix3d.Displacement(obtex.Position.GetVectorTo(oldloc)))
-                        obtex.TransformBy(displaceMatrix)
+                        oAttRef.TransformBy(Matrix3d.Displacement(oAttRef.Position.GetVectorTo(oldloc)))
+                        oAttRef.TransformBy(displaceMatrix)
                     Else
 
                         Dim BlkName As String
-                        obtex.TransformBy(Matrix3d.Displacement(obtex.Position.GetVectorTo(oldloc)))
-                        obtex.TransformBy(displaceMatrix)
-                        obtex.Rotation = 0
+                        oAttRef.TransformBy(Matrix3d.Displacement(oAttRef.Position.GetVectorTo(oldloc)))
+                        oAttRef.TransformBy(displaceMatrix)
+                        oAttRef.Rotation = 0
 
 
                     End If
                 Else
                     'The <ITEM#> attribute is not rotated
-                    If obtex.Tag.ToUpperInvariant = ItemIDTag Then
+                    If oAttRef.Tag.ToUpperInvariant = ItemIDTag Then
                         ' Attributes marked in IsInsideDict stay where the rotation put them.
                         ' ITEM# is kept level and every other attribute takes angleR.
-                        obtex.Rotation = 0
+                        oAttRef.Rotation = 0
                     Else
-                        obtex.Rotation = angleR
+                        oAttRef.Rotation = angleR
                     End If
                 End If
             Next
@@ -458,28 +458,28 @@ Public Class ISOBuildingBlocksUserControl
                 oInsertedBlkRef.Position = oInsertedBlkRef.Position.TransformBy(displaceMatrix)
 
                 For Each id As Autodesk.AutoCAD.DatabaseServices.ObjectId In oAttrollCollnInserted
-                    Dim obtex As Autodesk.AutoCAD.DatabaseServices.AttributeReference = CType(trans.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.AttributeReference)
-                    Dim textblock As Boolean = IsInsideDict(obtex.Tag)
+                    Dim oAttRef As Autodesk.AutoCAD.DatabaseServices.AttributeReference = CType(trans.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.AttributeReference)
+                    Dim textblock As Boolean = IsInsideDict(oAttRef.Tag)
                     ' An empty attribute gets placeholder text while its extents are measured and
                     ' mirrored, and it is cleared again afterwards.
-                    If obtex.TextString.Trim = String.Empty Then
-                        obtex.TextString = "ATTRIBUTE"
+                    If oAttRef.TextString.Trim = String.Empty Then
+                        oAttRef.TextString = "ATTRIBUTE"
                     End If
-                    Dim AttribMax As Point3d = obtex.GeometricExtents.MaxPoint
-                    Dim AttribMin As Point3d = obtex.GeometricExtents.MinPoint
+                    Dim AttribMax As Point3d = oAttRef.GeometricExtents.MaxPoint
+                    Dim AttribMin As Point3d = oAttRef.GeometricExtents.MinPoint
                     ' Each attribute is mirrored across a vertical line through its own Position,
                     ' so it flips in place rather than across the block.
-                    Dim AttribMirrorLine As New Line3d(New Point3d(obtex.Position.X, obtex.Position.Y, 0), New Point3d(obtex.Position.X, obtex.Position.Y + (AttribMax.Y - AttribMin.Y), 0))
-                    obtex.TransformBy(Matrix3d.Mirroring(AttribMirrorLine))
+                    Dim AttribMirrorLine As New Line3d(New Point3d(oAttRef.Position.X, oAttRef.Position.Y, 0), New Point3d(oAttRef.Position.X, oAttRef.Position.Y + (AttribMax.Y - AttribMin.Y), 0))
+                    oAttRef.TransformBy(Matrix3d.Mirroring(AttribMirrorLine))
                     ' ITEM# is moved with TransformBy, and every other attribute has only its
                     ' Position reassigned by the same displacement.
-                    If obtex.Tag = ItemIDTag Then
-                        obtex.TransformBy(displaceMatrix)
+                    If oAttRef.Tag = ItemIDTag Then
+                        oAttRef.TransformBy(displaceMatrix)
                     Else
-                        obtex.Position = obtex.Position.TransformBy(displaceMatrix)
+                        oAttRef.Position = oAttRef.Position.TransformBy(displaceMatrix)
                     End If
-                    If obtex.TextString = "ATTRIBUTE" Then
-                        obtex.TextString = String.Empty
+                    If oAttRef.TextString = "ATTRIBUTE" Then
+                        oAttRef.TextString = String.Empty
                     End If
                 Next
             End If
@@ -505,37 +505,37 @@ Public Class ISOBuildingBlocksUserControl
                 oInsertedBlkRef.Position = oInsertedBlkRef.Position.TransformBy(displaceMatrix)
 
                 For Each id As Autodesk.AutoCAD.DatabaseServices.ObjectId In oAttrollCollnInserted
-                    Dim obtex As Autodesk.AutoCAD.DatabaseServices.AttributeReference = CType(trans.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.AttributeReference)
-                    Dim textblock As Boolean = IsInsideDict(obtex.Tag)
-                    If obtex.TextString.Trim = String.Empty Then
-                        obtex.TextString = "ATTRIBUTE"
+                    Dim oAttRef As Autodesk.AutoCAD.DatabaseServices.AttributeReference = CType(trans.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.AttributeReference)
+                    Dim textblock As Boolean = IsInsideDict(oAttRef.Tag)
+                    If oAttRef.TextString.Trim = String.Empty Then
+                        oAttRef.TextString = "ATTRIBUTE"
                     End If
-                    Dim AttribPosition As Point3d = obtex.Position
-                    BlkExtents = obtex.GeometricExtents
-                    Dim AttribMax As Point3d = obtex.GeometricExtents.MaxPoint
-                    Dim AttribMin As Point3d = obtex.GeometricExtents.MinPoint
+                    Dim AttribPosition As Point3d = oAttRef.Position
+                    BlkExtents = oAttRef.GeometricExtents
+                    Dim AttribMax As Point3d = oAttRef.GeometricExtents.MaxPoint
+                    Dim AttribMin As Point3d = oAttRef.GeometricExtents.MinPoint
                     ' Each attribute is mirrored across the bottom edge of its own extents.
                     Dim AttribMirrorLine As New Line3d(New Point3d(AttribMin.X, AttribMin.Y, 0), New Point3d(AttribMax.X, AttribMin.Y, 0))
-                    obtex.TransformBy(Matrix3d.Mirroring(AttribMirrorLine))
+                    oAttRef.TransformBy(Matrix3d.Mirroring(AttribMirrorLine))
                     ' Attributes marked in IsInsideDict move down by block height minus attribute
                     ' height, with both heights taken before the mirror. For example, block Y
                     ' 0..20 and attribute height 3 give a drop of 17. Both branches compute the
                     ' same Y.
                     If textblock Then
-                        If obtex.Tag.ToUpperInvariant = ItemIDTag Then
-                            obtex.TransformBy(Matrix3d.Displacement(obtex.Position.GetVectorTo(New Point3d(obtex.Position.X, obtex.Position.Y - ((StartpntEnt.Y - EndpntEnt.Y) - (AttribMax.Y - AttribMin.Y)), 0))))
+                        If oAttRef.Tag.ToUpperInvariant = ItemIDTag Then
+                            oAttRef.TransformBy(Matrix3d.Displacement(oAttRef.Position.GetVectorTo(New Point3d(oAttRef.Position.X, oAttRef.Position.Y - ((StartpntEnt.Y - EndpntEnt.Y) - (AttribMax.Y - AttribMin.Y)), 0))))
                         Else
-                            obtex.Position = New Point3d(obtex.Position.X, obtex.Position.Y - (StartpntEnt.Y - EndpntEnt.Y) + (AttribMax.Y - AttribMin.Y), 0)
+                            oAttRef.Position = New Point3d(oAttRef.Position.X, oAttRef.Position.Y - (StartpntEnt.Y - EndpntEnt.Y) + (AttribMax.Y - AttribMin.Y), 0)
                         End If
                     Else
                         ' Unmarked attributes go back to their stored location and then take the
                         ' block's corrective move.
-                        Dim oldloc As Point3d = AttribOldLocation.Item(obtex.Tag)
-                        obtex.TransformBy(Matrix3d.Displacement(obtex.Position.GetVectorTo(oldloc)))
-                        obtex.TransformBy(displaceMatrix)
+                        Dim oldloc As Point3d = AttribOldLocation.Item(oAttRef.Tag)
+                        oAttRef.TransformBy(Matrix3d.Displacement(oAttRef.Position.GetVectorTo(oldloc)))
+                        oAttRef.TransformBy(displaceMatrix)
                     End If
-                    If obtex.TextString = "ATTRIBUTE" Then
-                        obtex.TextString = String.Empty
+                    If oAttRef.TextString = "ATTRIBUTE" Then
+                        oAttRef.TextString = String.Empty
                     End If
                 Next
             End If
