@@ -150,27 +150,27 @@ Partial Class FModifyMasterSubSys
     End Sub
     ''' <summary>
     ''' Extents must be computed before any label is placed, because GetTextLocationForSol reads
-    ''' them. Grid row Iii maps to solenoid number Iii + 1, and rows with an empty description are
+    ''' them. Grid row i maps to solenoid number i + 1, and rows with an empty description are
     ''' skipped.
     ''' </summary>
     Private Sub UpdateSolenoid()
         GetBoundingBox()
 
-        For Iii As Integer = 0 To DataGridViewSolenoid.Rows.Count - 1
-            If DataGridViewSolenoid.Rows(Iii).Cells(1).Value <> "" Then
+        For i As Integer = 0 To DataGridViewSolenoid.Rows.Count - 1
+            If DataGridViewSolenoid.Rows(i).Cells(1).Value <> "" Then
                 Dim SUSName, EUSName As String
                 SUSName = String.Empty
                 EUSName = String.Empty
 
                 ' The description cell's Tag is passed as the alignment string. New ID labels get
                 ' empty naming strings and a show flag of True in their XData.
-                Dim idText As Object = AddOrUpdateSolenoidID(Iii + 1, DataGridViewSolenoid.Rows(Iii).Cells(1).Value, True, DataGridViewSolenoid.Rows(Iii).Cells(1).Tag, SUSName, EUSName)
+                Dim idText As Object = AddOrUpdateSolenoidID(i + 1, DataGridViewSolenoid.Rows(i).Cells(1).Value, True, DataGridViewSolenoid.Rows(i).Cells(1).Tag, SUSName, EUSName)
 
-                AddOrUpdateSolenoidFunction(Iii + 1, DataGridViewSolenoid.Rows(Iii).Cells(1).Tag)
+                AddOrUpdateSolenoidFunction(i + 1, DataGridViewSolenoid.Rows(i).Cells(1).Tag)
 
                 ' Records the description just written in the Tag, which the next run then passes
                 ' as the alignment string.
-                If idText IsNot Nothing Then DataGridViewSolenoid.Rows(Iii).Cells(1).Tag = DataGridViewSolenoid.Rows(Iii).Cells(1).Value
+                If idText IsNot Nothing Then DataGridViewSolenoid.Rows(i).Cells(1).Tag = DataGridViewSolenoid.Rows(i).Cells(1).Value
             End If
         Next
     End Sub
