@@ -350,8 +350,7 @@ Public Class CavityAddOns
     Private Function GetDataReader(ByVal sqlCommandText As String) As OleDbDataReader
         Try
             Dim sqlCmd As New OleDbCommand(sqlCommandText, oDatabaseconn)
-            Dim oledbDataReader As OleDbDataReader = sqlCmd.ExecuteReader()
-            Return oledbDataReader
+            Return sqlCmd.ExecuteReader()
         Catch ex As Exception
             Throw New FileNotFoundException("Error while reading data from Cavity Library." + vbCrLf + ex.Message)
         Finally
