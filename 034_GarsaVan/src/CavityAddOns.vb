@@ -319,8 +319,7 @@ Public Class CavityAddOns
             For parameterIndex As Integer = 0 To parameterValues.Length - 1
                 oColumnOrRowCommand.Parameters.AddWithValue("@p" & parameterIndex, parameterValues(parameterIndex))
             Next
-            Dim result As Object = oColumnOrRowCommand.ExecuteScalar
-            Return result
+            Return oColumnOrRowCommand.ExecuteScalar
         Catch ex As Exception
             Return Nothing
         Finally
