@@ -520,8 +520,7 @@ namespace DalriRio
         {
             if (Environment.OSVersion.Platform == PlatformID.Unix)
             {
-                string download = Path.Combine(getHomePath(), "Downloads");
-                return download;
+                return Path.Combine(getHomePath(), "Downloads");
             }
             else
                 return Convert.ToString(Microsoft.Win32.Registry.GetValue(@"HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "{374DE290-123F-4565-9164-39C4925E467B}", string.Empty));

@@ -117,8 +117,7 @@ namespace DalriRio
 
             if (Environment.OSVersion.Platform == PlatformID.Unix)
             {
-                string pathDownload = System.IO.Path.Combine(getHomePath(), "Downloads");
-                return pathDownload;
+                return System.IO.Path.Combine(getHomePath(), "Downloads");
             }
             else
                 return Convert.ToString(Registry.GetValue("HKEY_CURRENT_USER\\Software\\Microsoft\\Windows\\CurrentVersion\\Explorer\\Shell Folders", "{374DE290-123F-4565-9164-39C4925E467B}", String.Empty));
