@@ -577,14 +577,12 @@ Public Class CUtility
     End Function
 
     Public Function IsFileExist(ByVal FilePath As String) As Boolean
-        Dim bolretVal As Boolean = IO.File.Exists(FilePath)
-        Return bolretVal
+        Return IO.File.Exists(FilePath)
     End Function
 
 
     Public Function IsFolderExist(ByVal folderPath As String) As Boolean
-        Dim bolretVal As Boolean = IO.Directory.Exists(folderPath)
-        Return bolretVal
+        Return IO.Directory.Exists(folderPath)
     End Function
 
     Public Function UnqualifyPath(ByVal strPath As String) As String
@@ -627,8 +625,7 @@ Public Class CUtility
             GetFileNameWithOutExt = ""
         Else
             strFileExt = GetFileExt(FileName)
-            Dim retVal As String = Left(FileName, Len(FileName) - Len(strFileExt))
-            Return retVal
+            Return Left(FileName, Len(FileName) - Len(strFileExt))
         End If
     End Function
     Public Function GetFolderPath(ByVal FilePath As String) As String
@@ -685,14 +682,12 @@ Public Class CUtility
         Dim enUS As CultureInfo
         enUS = CultureInfo.CreateSpecificCulture("en-US")
 
-        Dim ConvertedVal As String = strVal.ToString(enUS.NumberFormat)
-        Return ConvertedVal
+        Return strVal.ToString(enUS.NumberFormat)
     End Function
     Public Function ConvertToCurrentLocale(ByVal strVal As String) As Double
         Dim cult As CultureInfo = CultureInfo.CurrentCulture
         Dim Val1 As Double = Val(strVal)
-        Dim Val2 As String = Val1.ToString(cult.NumberFormat)
-        Return Val2
+        Return Val1.ToString(cult.NumberFormat)
     End Function
 #End Region
 #Region "Read data"
