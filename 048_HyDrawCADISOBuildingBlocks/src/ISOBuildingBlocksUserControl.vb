@@ -712,8 +712,7 @@ Public Class ISOBuildingBlocksUserControl
         ' The graphic height converted from millimetres. For example, a 50.8-unit height returns
         ' 2. If the definition holds only text, the result is 0 and both points are the block's
         ' base point.
-        Dim pp As Double = textbox / 25.4
-        Return pp
+        Return textbox / 25.4
     End Function
 #End Region
 #Region "FORM MANAGER Methods"

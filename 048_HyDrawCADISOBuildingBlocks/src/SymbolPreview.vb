@@ -783,8 +783,7 @@ Public Class SymbolPreview
         p_max = ExtentsAfter.MaxPoint
         Dim basepointAfter As Point3d = New Point3d(p_min.X + (p_max.X - p_min.X) / 2, p_min.Y + (p_max.Y - p_min.Y) / 2, 0)
 
-        Dim NewInsertPoint As Point3d = LocationPoint.TransformBy(Matrix3d.Displacement(basepointAfter.GetVectorTo(basepointBefore)))
-        Return NewInsertPoint
+        Return LocationPoint.TransformBy(Matrix3d.Displacement(basepointAfter.GetVectorTo(basepointBefore)))
 
     End Function
 
