@@ -342,8 +342,7 @@ namespace Transformations
             double sum = getDotProduct(ref vector1, ref vector2);
             double cosTheta = System.Math.Max(-1.0, System.Math.Min(1.0, sum / (lengthVector1 * lengthVector2)));
 
-            double angle = ACos(cosTheta);
-            return angle;
+            return ACos(cosTheta);
         }
 
         /// <summary>
