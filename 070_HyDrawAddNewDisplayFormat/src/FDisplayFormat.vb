@@ -1016,8 +1016,7 @@ Public Class FDisplayFormat
     ''' </summary>
     Public Shared Function ByteArrayToStr(ByVal dBytes() As Byte) As String
         Dim Encoder As New System.Text.UTF8Encoding()
-        Dim strValue As String = Encoder.GetString(dBytes)
-        Return strValue
+        Return Encoder.GetString(dBytes)
     End Function
 
     ''' <summary>
