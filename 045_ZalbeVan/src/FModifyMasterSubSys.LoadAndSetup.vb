@@ -114,7 +114,7 @@ Partial Friend Class FModifyMasterSubSys
                 Dim g As Graphics = CurrentForm.CreateGraphics
                 sc = g.DpiX / 96.0F
 
-                ChangeDimValueAccordingToDPI = Value * CDbl(sc)
+                ChangeDimValueAccordingToDPI = Value * sc
                 g.Dispose()
             Else
                 ChangeDimValueAccordingToDPI = Value

@@ -1082,7 +1082,7 @@ Friend Class FModifyPort
                 resBuf = New ResultBuffer
                 resBuf.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, "PortName"))
                 resBuf.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, CStr(oattref.TextString)))
-                resBuf.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, CStr(String.Empty)))
+                resBuf.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, String.Empty))
                 resBuf.Add(New TypedValue(DxfCode.ExtendedDataReal, Display))
 
                 Dim rat As RegAppTable
