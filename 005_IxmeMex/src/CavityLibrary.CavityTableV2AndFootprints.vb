@@ -145,7 +145,7 @@ Partial Public Class CavityLibrary
         End If
 
         If IsDBNull(Str) = False Then
-            If CType(Str, Object).ToString.Trim() = "" Then
+            If Str.ToString.Trim() = "" Then
                 RowObject = DBNull.Value
             Else
                 RowObject = Str
