@@ -469,8 +469,8 @@ Partial Public Class CavityLibrary
                 sTempval = oCavitiesDS.Tables(0).Rows(i).Item("CavityName")
                 CavityIndexWiseCavityTypeCounts = oCavitiesDS.Tables(0).Rows(i).Item("NoOfPorts")
 
-                ReDim Preserve oCavitiesName(CInt(i))
-                oCavitiesName(CInt(i)) = sTempval
+                ReDim Preserve oCavitiesName(i)
+                oCavitiesName(i) = sTempval
             Next i
             oCavitiesDA.Dispose()
             oCavitiesDA = Nothing

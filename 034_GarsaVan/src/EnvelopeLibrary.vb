@@ -191,7 +191,7 @@ Public Class EnvelopeLibrary
         ' Columns are filled by position, name into the second and data into the third, so this
         ' depends on the table's column order.
         newRow.Item(1) = Trim(EnvName)
-        newRow.Item(2) = CStr(EnvData)
+        newRow.Item(2) = EnvData
         oDataEnv.Tables(0).Rows.Add(newRow)
         oDataAdapterEnvelope.Update(oDataEnv)
     End Sub
