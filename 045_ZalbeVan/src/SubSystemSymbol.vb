@@ -109,7 +109,7 @@ Public Class SubSystemSymbol
             acTempDoc = Document.Create("")
             acTempDoc = acDocMgr.Add("Temp")
 
-            Dim bow As Database
+            Dim acTempDb As Database
             Dim oTrans As Transaction
             Dim acDocLock As DocumentLock
 
@@ -144,7 +144,7 @@ Public Class SubSystemSymbol
             Settings.DrawingUnit = Settings.EnumUnitType.Imperial
             CUtility.SaveData(Settings, acTempDoc)
 
-            bow = acTempDoc.Database
+            acTempDb = acTempDoc.Database
             oTrans = acTempDoc.Database.TransactionManager.StartTransaction()
             ' A document that is not active must be locked before its database can be written; the
             ' lock is released in the inner Finally.
@@ -153,9 +153,9 @@ Public Class SubSystemSymbol
             Try
                 ' Writes the plain geometry into the temporary database relative to the picked
                 ' base point.
-                db.Wblock(bow, acEnvObjIds, basepoint, DuplicateRecordCloning.Ignore)
+                db.Wblock(acTempDb, acEnvObjIds, basepoint, DuplicateRecordCloning.Ignore)
 
-                Dim obt As BlockTable = CType(oTrans.GetObject(bow.BlockTableId, OpenMode.ForRead), _
+                Dim obt As BlockTable = CType(oTrans.GetObject(acTempDb.BlockTableId, OpenMode.ForRead), _
                                                 BlockTable)
 
                 Dim acBlkTblRec As BlockTableRecord = _
@@ -166,7 +166,7 @@ Public Class SubSystemSymbol
                 Dim acIdMap As New IdMapping()
                 ' The id map records each source id (Key) against its clone (Value); the
                 ' classification loop and balloon rewrite below depend on these pairs.
-                bow.WblockCloneObjects(acConnObjIds, acBlkTblRec.ObjectId, acIdMap, _
+                acTempDb.WblockCloneObjects(acConnObjIds, acBlkTblRec.ObjectId, acIdMap, _
                 DuplicateRecordCloning.Ignore, False)
 
                 Dim acSymbolIDs As New IdMapping
