@@ -34,8 +34,8 @@ Public Class SubSystemSymbol
     ''' </summary>
     Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
     ''' <summary>
-    ''' Rebound by SubFunction1 to the source document and by SubFunction2 to the temporary
-    ''' document, so a helper call made after SubFunction2 runs against the temporary drawing.
+    ''' Rebound by SplitSelection to the source document and by WriteSubSystemSymbol to the temporary
+    ''' document, so a helper call made after WriteSubSystemSymbol runs against the temporary drawing.
     ''' </summary>
     Dim oSymbolProperty As SymbolProperty
     Dim oConnProperty As ConnectionProperties
@@ -334,7 +334,7 @@ Public Class SubSystemSymbol
 
     End Function
     ''' <summary>
-    ''' Two-stage build: SubFunction1 splits the selection and SubFunction2 writes the files. Any
+    ''' Two-stage build: SplitSelection splits the selection and WriteSubSystemSymbol writes the files. Any
     ''' exception from either stage returns False. An empty selection shows a message and exits
     ''' without a value, which also yields False.
     ''' </summary>
@@ -351,9 +351,9 @@ Public Class SubSystemSymbol
             
             Dim objIdColl As New ObjectIdCollection
             Dim SymbolAndConnID As New ObjectIdCollection
-            SubFunction1(SeletedEntities, objIdColl, SymbolAndConnID)
+            SplitSelection(SeletedEntities, objIdColl, SymbolAndConnID)
 
-            SubFunction2(SymbolName, basepoint, objIdColl, SymbolAndConnID)
+            WriteSubSystemSymbol(SymbolName, basepoint, objIdColl, SymbolAndConnID)
 
             Return True
         Catch ex As Exception
@@ -366,7 +366,7 @@ Public Class SubSystemSymbol
     ''' Erased ids are skipped, and linked entity types are separated from plain geometry just as in
     ''' the single-pass version.
     ''' </summary>
-    Private Sub SubFunction1(ByVal SeletedEntities() As ObjectId, _
+    Private Sub SplitSelection(ByVal SeletedEntities() As ObjectId, _
                              ByRef objIdColl As ObjectIdCollection, _
                              ByRef SymbolAndConnID As ObjectIdCollection)
 
@@ -399,7 +399,7 @@ Public Class SubSystemSymbol
     ''' forced to imperial, and clones both groups into model space. It then relinks the clones,
     ''' measures the drawing, saves the DWG, captures the GIF and discards the document.
     ''' </summary>
-    Public Function SubFunction2(ByVal SymbolName As String, _
+    Public Function WriteSubSystemSymbol(ByVal SymbolName As String, _
                       ByVal basepoint As Point3d, _
                       ByVal objIdColl As ObjectIdCollection, _
                       ByVal SymbolAndConnID As ObjectIdCollection) As Boolean
