@@ -598,9 +598,7 @@ Public Class CUtility
     End Function
 
     Public Function AddQuotes(ByVal strVal As String) As String
-        Dim retVal As String
-        retVal = "'" & Replace(strVal, "'", "''") & "'"
-        Return retVal
+        Return "'" & Replace(strVal, "'", "''") & "'"
     End Function
 
     Public Sub New()
