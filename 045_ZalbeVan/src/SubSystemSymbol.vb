@@ -34,8 +34,8 @@ Public Class SubSystemSymbol
     ''' </summary>
     Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
     ''' <summary>
-    ''' Rebound by SubFunction1 to the source document and by SubFunction2 to the temporary
-    ''' document, so a helper call made after SubFunction2 runs against the temporary drawing.
+    ''' Rebound by SplitSelection to the source document and by WriteSubSystemSymbol to the temporary
+    ''' document, so a helper call made after WriteSubSystemSymbol runs against the temporary drawing.
     ''' </summary>
     Dim oSymbolProperty As SymbolProperty
     Dim oConnProperty As ConnectionProperties
@@ -109,7 +109,7 @@ Public Class SubSystemSymbol
             acTempDoc = Document.Create("")
             acTempDoc = acDocMgr.Add("Temp")
 
-            Dim bow As Database
+            Dim acTempDb As Database
             Dim oTrans As Transaction
             Dim acDocLock As DocumentLock
 
@@ -144,7 +144,7 @@ Public Class SubSystemSymbol
             Settings.DrawingUnit = Settings.EnumUnitType.Imperial
             CUtility.SaveData(Settings, acTempDoc)
 
-            bow = acTempDoc.Database
+            acTempDb = acTempDoc.Database
             oTrans = acTempDoc.Database.TransactionManager.StartTransaction()
             ' A document that is not active must be locked before its database can be written; the
             ' lock is released in the inner Finally.
@@ -153,9 +153,9 @@ Public Class SubSystemSymbol
             Try
                 ' Writes the plain geometry into the temporary database relative to the picked
                 ' base point.
-                db.Wblock(bow, acEnvObjIds, basepoint, DuplicateRecordCloning.Ignore)
+                db.Wblock(acTempDb, acEnvObjIds, basepoint, DuplicateRecordCloning.Ignore)
 
-                Dim obt As BlockTable = CType(oTrans.GetObject(bow.BlockTableId, OpenMode.ForRead), _
+                Dim obt As BlockTable = CType(oTrans.GetObject(acTempDb.BlockTableId, OpenMode.ForRead), _
                                                 BlockTable)
 
                 Dim acBlkTblRec As BlockTableRecord = _
@@ -166,7 +166,7 @@ Public Class SubSystemSymbol
                 Dim acIdMap As New IdMapping()
                 ' The id map records each source id (Key) against its clone (Value); the
                 ' classification loop and balloon rewrite below depend on these pairs.
-                bow.WblockCloneObjects(acConnObjIds, acBlkTblRec.ObjectId, acIdMap, _
+                acTempDb.WblockCloneObjects(acConnObjIds, acBlkTblRec.ObjectId, acIdMap, _
                 DuplicateRecordCloning.Ignore, False)
 
                 Dim acSymbolIDs As New IdMapping
@@ -334,7 +334,7 @@ Public Class SubSystemSymbol
 
     End Function
     ''' <summary>
-    ''' Two-stage build: SubFunction1 splits the selection and SubFunction2 writes the files. Any
+    ''' Two-stage build: SplitSelection splits the selection and WriteSubSystemSymbol writes the files. Any
     ''' exception from either stage returns False. An empty selection shows a message and exits
     ''' without a value, which also yields False.
     ''' </summary>
@@ -351,9 +351,9 @@ Public Class SubSystemSymbol
             
             Dim objIdColl As New ObjectIdCollection
             Dim SymbolAndConnID As New ObjectIdCollection
-            SubFunction1(SeletedEntities, objIdColl, SymbolAndConnID)
+            SplitSelection(SeletedEntities, objIdColl, SymbolAndConnID)
 
-            SubFunction2(SymbolName, basepoint, objIdColl, SymbolAndConnID)
+            WriteSubSystemSymbol(SymbolName, basepoint, objIdColl, SymbolAndConnID)
 
             Return True
         Catch ex As Exception
@@ -366,7 +366,7 @@ Public Class SubSystemSymbol
     ''' Erased ids are skipped, and linked entity types are separated from plain geometry just as in
     ''' the single-pass version.
     ''' </summary>
-    Private Sub SubFunction1(ByVal SeletedEntities() As ObjectId, _
+    Private Sub SplitSelection(ByVal SeletedEntities() As ObjectId, _
                              ByRef objIdColl As ObjectIdCollection, _
                              ByRef SymbolAndConnID As ObjectIdCollection)
 
@@ -399,7 +399,7 @@ Public Class SubSystemSymbol
     ''' forced to imperial, and clones both groups into model space. It then relinks the clones,
     ''' measures the drawing, saves the DWG, captures the GIF and discards the document.
     ''' </summary>
-    Public Function SubFunction2(ByVal SymbolName As String, _
+    Public Function WriteSubSystemSymbol(ByVal SymbolName As String, _
                       ByVal basepoint As Point3d, _
                       ByVal objIdColl As ObjectIdCollection, _
                       ByVal SymbolAndConnID As ObjectIdCollection) As Boolean
