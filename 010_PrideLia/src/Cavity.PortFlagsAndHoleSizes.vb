@@ -78,7 +78,6 @@ Partial Public Class Cavity
         End Set
     End Property
 
-    'E-1344 - 17
     Private mvarStackValve As New StackValve
     ''' <summary>
     ''' Each Cavity creates its own StackValve when it is constructed, so reading this does not need

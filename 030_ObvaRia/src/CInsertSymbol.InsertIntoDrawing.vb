@@ -231,7 +231,7 @@ Partial Public Class CInsertSymbol
                     ' Runs only when neither the symbol nor model space has attribute definitions.
                     ' An item ID text is then added with "?" as its value, sized by
                     ' ItemIDTextSize.
-                    If AttDefAdded = False Then 'B1075 need check AttDef added or not  , as might not add in , _ like as new before
+                    If AttDefAdded = False Then 'need check AttDef added or not  , as might not add in , _ like as new before
                         If oRecMS.HasAttributeDefinitions = False Then
                             Dim dTxtSize As Double = oSetting.ItemIDTextSize
                             AddItemIDTextForExistingSubSystem(blkRef, "?", dTxtSize, IsFactor)
@@ -579,7 +579,6 @@ Partial Public Class CInsertSymbol
             End If
 
         Else
-            'B856 2010-08-20 End
             oItemID = CUtility.GetNewItemID(oDocument)
             If oItemID = "1" Then
                 oItemID = oSetting.CompItemIDStartWith
@@ -615,7 +614,7 @@ Partial Public Class CInsertSymbol
 
                 If SymbProp.GetComponentType(oEntity).ToUpper(oResManager.GetEnCurrentCulture) <> "Port".ToUpper(oResManager.GetEnCurrentCulture) Then
                     If mvrItemID.Trim <> String.Empty Then
-                        CUtility.SaveLastItemIDUsed(oEntity.Id, mvrItemID, oDocument) 'B736
+                        CUtility.SaveLastItemIDUsed(oEntity.Id, mvrItemID, oDocument)
                     Else
                         CUtility.SaveLastItemIDUsed(oEntity.Id, oItemID, oDocument)
                     End If

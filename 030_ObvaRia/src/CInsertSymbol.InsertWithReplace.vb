@@ -293,7 +293,6 @@ Partial Public Class CInsertSymbol
                         If mvrItemID <> String.Empty Then
                             txtHeight = objSettingsObj.ItemIDTextSize
                             symbolProp.ChangeItemIDTextHeight(acBlkRef.ObjectId, txtHeight)
-                            'HDCAD-21
                             symbolProp.UpadateItemID(acBlkRef, mvrItemID)
 
                         End If

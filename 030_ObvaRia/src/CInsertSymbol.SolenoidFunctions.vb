@@ -218,7 +218,6 @@ Partial Public Class CInsertSymbol
                     Dim oInsertedBlkRefInCurrentTrans As BlockReference = Trans.GetObject(oInsertedBlkRef.ObjectId, OpenMode.ForWrite)
                     Dim oBtrInCurrentTrans As BlockTableRecord = Trans.GetObject(oInsertedBlkRefInCurrentTrans.BlockTableRecord, OpenMode.ForWrite)
 
-                    '----------  Bug EA-257	
                     'Solenoid1Function	Free-Spinning
                     'Solenoid1Functions 	Free-Spinning 
 
@@ -255,7 +254,6 @@ Partial Public Class CInsertSymbol
                             attDef.Tag = TagToWriteInDwg 'Tag 
                             attDef.Visible = True
                             attDef.TextString = ValueToWriteInDwg 'Value
-                            '----------  Bug EA-257:end	
                             Dim pointAfterTransform As Point3d = oPosition.TransformBy(oInsertedBlkRef.BlockTransform)
                             ' Position stays in block-definition coordinates, which is where the
                             ' source DBText sat inside the block.

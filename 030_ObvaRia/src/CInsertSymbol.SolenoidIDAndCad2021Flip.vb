@@ -465,7 +465,7 @@ Partial Public Class CInsertSymbol
                     ' ItemIDTag is already upper case, so the uppercased tag compares directly.
                     ' The AccessoryID check is case-sensitive.
                     If attRef.Tag.ToUpperInvariant = ItemIDTag Or attRef.Tag.Contains("AccessoryID") Then
-                        'Item ID is shown Horizontal for all cases defect 3540
+                        'Item ID is shown Horizontal for all cases
                         'This change should not affect rotation of underline by 45 degree
                         attRef.Rotation = 0
                     End If

@@ -20,8 +20,8 @@ Partial Public Class SymbolProperty
     Public Sub AddAccessoryItemIDText(ByVal BlockRefObjID As ObjectId, ByVal AccessoryIndex As Integer, ByVal ItemID As String, ByVal TextHeight As Double, ByVal Show As Boolean)
         ' The tag for index 2 is AccessoryID2; the same tag is what the loop below looks for
         ' to update an existing label.
-        Dim AttributeTag As String = strAccessoryID & AccessoryIndex 'HYDRA-120 itemID showing alignment point issue
-        Dim PreItemIDTag As String = strItemIDTag 'HYDRA-120 --issue 5
+        Dim AttributeTag As String = strAccessoryID & AccessoryIndex 'itemID showing alignment point issue
+        Dim PreItemIDTag As String = strItemIDTag
         ' With AccessoryIndex 3 the reference label is AccessoryID2; with 0 it stays ITEM#.
         If AccessoryIndex > 0 Then PreItemIDTag = strAccessoryID & (AccessoryIndex - 1)
 
@@ -95,7 +95,7 @@ Partial Public Class SymbolProperty
                         oattbrefNew.UpgradeOpen()
                         oattbrefNew.TextString = ItemID
                         oattbrefNew.Height = TextHeight
-                        oattbrefNew.Invisible = Not Show ' #HYDRA-158
+                        oattbrefNew.Invisible = Not Show
                         bExistAccessoryItemID = True
                         oattbrefNew.DowngradeOpen()
                         Exit For
@@ -127,7 +127,6 @@ Partial Public Class SymbolProperty
                 ' positionhor is 1.
                 Dim positionhor As Integer
                 Dim positionver As Integer
-                'HYDRA-120 ItemID 5th acc issue--start
                 If itemidpnt.X > prvitemidpnt.X Then
                     positionhor = 1
                 ElseIf itemidpnt.X < prvitemidpnt.X Then
@@ -142,7 +141,6 @@ Partial Public Class SymbolProperty
                 Else
                     positionver = 0
                 End If
-                'HYDRA-120 ItemID 5th acc issue--end
                 If bExistAccessoryItemID = False Then
                     ' The new label is cloned from the ITEM# reference, so the block must
                     ' carry an ITEM# attribute; if not, acAttrRef is Nothing, the clone
@@ -152,7 +150,7 @@ Partial Public Class SymbolProperty
                     oAttributedef.TextString = ItemID
                     oAttributedef.Height = TextHeight
                     oAttributedef.Tag = AttributeTag
-                    oAttributedef.Invisible = Not Show ' #HYDRA-158
+                    oAttributedef.Invisible = Not Show
                     oAttributedef.Rotation = 0
                     ' Recomputes the text position from the alignment point, so the extents
                     ' read next match the new string and height.
@@ -211,7 +209,6 @@ Partial Public Class SymbolProperty
         ' established direction therefore wins over the corner: TOP|RIGHT with positionhor 2
         ' steps left.
         If ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.kHorizontal Then
-            '- HYDRA-326 update acc id
             If (strQuadrant = "TOP|RIGHT" Or strQuadrant = "BOTTOM|RIGHT") And (positionhor = 0 Or positionhor = 1) Then
                 AlignmentPoint = New Point3d(PrvItemIDPosition.X + prvItemIDWidth + textHalfwidth, PrvItemIDPosition.Y, 0)
             ElseIf (strQuadrant = "TOP|LEFT" Or strQuadrant = "BOTTOM|LEFT") And (positionhor = 0 Or positionhor = 2) Then
@@ -222,7 +219,6 @@ Partial Public Class SymbolProperty
                 AlignmentPoint = New Point3d(PrvItemIDPosition.X - prvItemIDWidth - textHalfwidth, PrvItemIDPosition.Y, 0)
 
             End If
-            '- HYDRA-326 update acc id
         ElseIf ObjSettingsutility.AutoStackAccID = Settings.EnumAutoStackAccessoryID.kVertical Then
             ' Same rule vertically: top corners step up, bottom corners step down, unless
             ' positionver shows the chain already runs the other way. Example: previous at
@@ -252,7 +248,6 @@ Partial Public Class SymbolProperty
         Dim strQuadrant As String
         Dim AlignmentPoint As Point3d = New Point3d(PrvItemIDPosition.X + prvItemIDWidth + textHalfwidth, PrvItemIDPosition.Y, 0)
 
-        'HYDRA-243
         strQuadrant = GetQuadrantForEnvelopeItemID(acTrans, oEntiy.ObjectId, PrvItemIDPosition)
 
         If ObjSettingsutility Is Nothing Then ObjSettingsutility = CUtility.ReadData(oDocument)

@@ -400,7 +400,6 @@ Partial Public Class SymbolProperty
                                 ' envelope, and polylines that pass neither test are skipped.
                                 If IsHyDrawConnector(oEnt) Then
 
-                                    'QC-400
                                     If oConnectionLineData Is Nothing Then
                                         oConnectionLineData = New TalvaBex.ConnectionLineData
                                     End If
@@ -442,7 +441,6 @@ Partial Public Class SymbolProperty
                 oComponentData = Nothing
             End If
 
-            'QC-400
             If oConnectionLineData IsNot Nothing Then
                 oConnectionLineData.Dispose()
                 oComponentData = Nothing

@@ -425,7 +425,6 @@ Partial Public Class SymbolProperty
   ''' <remarks></remarks>
 
   Public Sub SaveSymbolProperties(ByVal oEntity As Entity, ByVal oCompData As HyDrawSystem.Properties, ByVal oNodeName As String)
-    'bug 23337|41878
     Dim DisplayTextSizeWithUnitString As String
     Dim DisplayTextHeight As Double = 0.15
     ''' Read Display Text Height saved in Symbols.hdb Sett ID = 10

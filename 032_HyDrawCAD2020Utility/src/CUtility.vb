@@ -689,7 +689,6 @@ Public Class CUtility
                     IO.File.WriteAllText(LocalSettingPath & "\ProxySettings.dat", My.Resources.ProxySettings)
                 End If
 
-                'JAE-18995
                 If Not CopyFileToLocal("OnlineDataAccessSettings.xml", LocalSettingPath, CommonSettingPath) Then
                     IO.File.WriteAllText(LocalSettingPath & "\OnlineDataAccessSettings.xml", My.Resources.OnlineDataAccessSettings)
                 End If
@@ -699,7 +698,6 @@ Public Class CUtility
         End Get
 
     End Property
-    '9 Dec 2013- BugNo.TFS-2082 and TFS-7416,7418
     Private Function CopyFileToLocal(ByVal FileName As String, ByVal LocalPath As String, ByVal CommonPath As String) As Boolean
         Try
             If Not IO.File.Exists(LocalPath & "\" & FileName) Then
@@ -1377,7 +1375,7 @@ Public Class CUtility
     End Function
 
     Public Shared Sub SaveData(ByVal obj As Settings, ByVal Doc As Autodesk.AutoCAD.ApplicationServices.Document)
-        '' TFS-8333: To save Solenoid Menu option for IsTextInRedLayer and ShowDesignNotation to save in Global Setting File and not to save in Drawing Setting xDoc File. 
+        '' To save Solenoid Menu option for IsTextInRedLayer and ShowDesignNotation to save in Global Setting File and not to save in Drawing Setting xDoc File. 
         Dim _util As New CUtility
         Dim x As XmlSerializer = New XmlSerializer(GetType(Settings))
         Dim myFilePath As String = _util.SettingsFile
@@ -1387,7 +1385,7 @@ Public Class CUtility
         SW.Close()
         x = Nothing
         SW = Nothing
-        'JAE-9658 - Config.xml Need TO Change For PortSymbol 
+        'Config.xml Need TO Change For PortSymbol 
         _util.PortSymbol = obj.PortSymbol
         'Updated Setting File TO Doc
         If Not Doc Is Nothing Then

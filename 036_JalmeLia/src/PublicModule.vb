@@ -3055,7 +3055,7 @@ Module PublicModule
         ' 50) give centre (50, 25), width 100 and height 50. Any failure is ignored.
         Try
 
-            'TC-365: avoid error in Nctools.
+            'Avoid error in Nctools.
             If minBoundExt.Length < 2 OrElse maxBoundExt.Length < 2 Then
                 Exit Sub
             End If

@@ -317,7 +317,6 @@ Partial Public Class ComponentData
         End If
     End Function
     ''' <summary>
-    ''' CP-3572
     ''' Save Accessory Data to Database. This data is saved with respect to appilicatin. The same accessory can have different inline and branch properties.
     ''' The CompData table will have thr row for each entry based on appilicatin. There fore if the accessory exists, then the accessory properities will be updated
     ''' otherwide new entry will be created in CompData with the given accessory properties. 
@@ -410,7 +409,6 @@ Partial Public Class ComponentData
             oAccesryN.NameID = oAccesry.NameID
             oAccesryN.Quantity = oAccesry.Quantity
         Catch
-            'CP-2299
             oAccesryN = oAccesry
         End Try
         ' The service path skips the component-type check below and passes the accessory to
