@@ -37,7 +37,7 @@ Partial Public Class CCommand
             ' DrawingUnit 1 picks the imperial pair and any other value picks metric. For example,
             ' with DrawingUnit 1 and IsPrimaryUnit True, the result is the display name of the
             ' category's PrimaryUnitImperial.
-            If oSettings.DrawingUnit = 1 Then
+            If oSettings.DrawingUnit = Settings.EnumUnitType.kImperial Then
                 PrimaryUnit = oHydrawUnitCat.PrimaryUnitImperial : AlternateUnit = oHydrawUnitCat.AlternateUnitImperial
             Else
                 PrimaryUnit = oHydrawUnitCat.PrimaryUnitMetric : AlternateUnit = oHydrawUnitCat.AlternateUnitMetric

@@ -56,7 +56,7 @@ Partial Public Class CCommand
                     With Objutility
                         Dim bti As Double = 0.1
                         oSymbolLibrary = ObjsettingsUtility
-                        If oSymbolLibrary.DrawingUnit = 0 Then bti = (5 / 2.54)
+                        If oSymbolLibrary.DrawingUnit = Settings.EnumUnitType.kMetric Then bti = (5 / 2.54)
 
                         Dim sLineName As String
                         sLineName = oSymbolLibrary.DefaultPortShapeName & ".dwg"

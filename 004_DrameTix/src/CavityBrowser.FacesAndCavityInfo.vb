@@ -324,7 +324,7 @@ Partial Public Class CavityBrowser
                     ' DrawingUnit 1 selects the imperial primary pressure unit; any other value
                     ' selects the metric one. The label shows that unit's display name, not the
                     ' text stored with the net.
-                    If objSettings.DrawingUnit = 1 Then
+                    If objSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                         strCurrentUnit = objHyDrawUnits.Categories.UnitByInternalName("Pressure").PrimaryUnitImperial
                     Else
                         strCurrentUnit = objHyDrawUnits.Categories.UnitByInternalName("Pressure").PrimaryUnitMetric

@@ -362,7 +362,7 @@ Partial Public Class ManageSubSystem
 
 
                         DrawingSettings = HyDrawCAD2024_Utility.CUtility.ReadData(oActiveDocument)
-                        DrawingSettings.DrawingUnit = 0
+                        DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kMetric
                         ' Writes the settings back with DrawingUnit set to 0.
                         HyDrawCAD2024_Utility.CUtility.SaveData(DrawingSettings, oActiveDocument)
 

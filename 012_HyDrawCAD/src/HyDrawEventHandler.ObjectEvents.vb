@@ -711,7 +711,7 @@ Partial Public Class HyDrawEventHandler
                 ' Scaling happens only when DrawingUnit is 1 and a symbol was edited outside the
                 ' block editor, or a master was edited in the symbol editor. The factor 25.4 turns
                 ' a length of 2 into 50.8.
-                If objsettingsutility.DrawingUnit = 1 Then
+                If objsettingsutility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                     Dim EditType As EditorType = EditorType.None
                     Dim DefBlkName As String = ""
                     Dim EdMode As EditMode = ReadEditModeAndTypeFromXData(EditType, DefBlkName)

@@ -169,10 +169,10 @@ Partial Public Class ListsCtl
         Dim DefaultColumnWidth As Double
         ' The two default widths are the same physical size: 2.5 × 25.4 = 63.5.
         If oMetric = False Then
-            UnitType = 1
+            UnitType = Settings.EnumUnitType.kImperial
             DefaultColumnWidth = 2.5
         Else
-            UnitType = 0
+            UnitType = Settings.EnumUnitType.kMetric
             DefaultColumnWidth = 63.5
         End If
 

@@ -49,7 +49,7 @@ Partial Public Class CInsertSymbol
         With ObjSettingsutility
             ' Only DrawingUnit 1 triggers the millimetre-to-inch factor; any other value keeps
             ' coordinates unchanged.
-            If .DrawingUnit = 1 Then
+            If .DrawingUnit = Settings.EnumUnitType.kImperial Then
                 ScaleFactor = Round((1 / 25.4), 6)
             Else
                 ScaleFactor = 1
@@ -191,7 +191,7 @@ err:
         End With
 
         With ObjSettingsutility
-            If .DrawingUnit = 1 Then
+            If .DrawingUnit = Settings.EnumUnitType.kImperial Then
                 ScaleFactor = Round((1 / 25.4), 6)
             Else
                 ScaleFactor = 1

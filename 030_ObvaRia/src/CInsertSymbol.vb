@@ -434,7 +434,7 @@ Partial Public Class CInsertSymbol
             ' is known after it is read. Example: drawing unit 1 gives Round(1/25.4, 6) = 0.03937.
             ScaleFactor = 1
             If Not IsSubSystem Then
-                If .DrawingUnit = 1 Then
+                If .DrawingUnit = Settings.EnumUnitType.kImperial Then
                     ScaleFactor = System.Math.Round((1 / 25.4), 6)
                 End If
             End If
@@ -478,7 +478,7 @@ Partial Public Class CInsertSymbol
                     ' units keep 1.
                     If IsSubSystem Then
 
-                        If .DrawingUnit = 1 Then
+                        If .DrawingUnit = Settings.EnumUnitType.kImperial Then
                             If DwgUnit = 0 Then
                                 ScaleFactor = System.Math.Round((1 / 25.4), 6)
                             End If
@@ -677,7 +677,7 @@ Partial Public Class CInsertSymbol
                                     Else
                                         xoffset = 5
                                     End If
-                                    If .DrawingUnit = 1 Then
+                                    If .DrawingUnit = Settings.EnumUnitType.kImperial Then
                                         xoffset = xoffset * 0.03937007874015748 ' convert from mm to inch
                                     End If
 
@@ -698,7 +698,7 @@ Partial Public Class CInsertSymbol
                                         Else
                                             xoffset = 5
                                         End If
-                                        If .DrawingUnit = 1 Then
+                                        If .DrawingUnit = Settings.EnumUnitType.kImperial Then
                                             xoffset = xoffset * 0.03937007874015748 ' convert from mm to inch
                                         End If
 

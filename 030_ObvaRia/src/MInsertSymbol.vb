@@ -71,7 +71,7 @@ Module MInsertSymbol
 
                 ' A DrawingUnit of 1 selects the imperial pair. Any other value selects the
                 ' metric pair.
-                If (.DrawingUnit = 1) Then ' Imperial
+                If (.DrawingUnit = Settings.EnumUnitType.kImperial) Then ' Imperial
 
                     strPrimaryUnit = oUnitCategory.PrimaryUnitImperial
 
@@ -131,7 +131,7 @@ Module MInsertSymbol
                 Dim strPrimaryUnit As String
                 Dim strAlternateUnit As String
 
-                If (oUtilitySetting.DrawingUnit = 1) Then ' Imperial
+                If (oUtilitySetting.DrawingUnit = Settings.EnumUnitType.kImperial) Then ' Imperial
 
                     strPrimaryUnit = oUnitCategory.PrimaryUnitImperial
 

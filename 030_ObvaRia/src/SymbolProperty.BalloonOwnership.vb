@@ -490,7 +490,7 @@ Partial Public Class SymbolProperty
         Dim dblExtendlen As Double
         ' The margin added around the text depends only on whether DrawingUnit is 1: then
         ' 0.05, otherwise 1.0. Each shape applies it a different number of times.
-        If (ObjSettingsutility.DrawingUnit = 1) Then
+        If (ObjSettingsutility.DrawingUnit = Settings.EnumUnitType.kImperial) Then
             dblExtendlen = 0.05
         Else
             dblExtendlen = 1.0

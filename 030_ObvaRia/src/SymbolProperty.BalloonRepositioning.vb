@@ -177,7 +177,7 @@ Partial Public Class SymbolProperty
         ' and by 2.5 otherwise. The padding becomes the spacing left between stacked labels;
         ' balloons get none.
         If AccryBalloonObjID.Handle.Value = Nothing Then
-            If ObjSettingsutility.DrawingUnit = 1 Then
+            If ObjSettingsutility.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 Blk_MovedHeight += 0.09
                 Blk_MovedWidth += 0.09
             Else

@@ -139,7 +139,7 @@ Public Class EditSymbol
             ' A DrawingUnit of 1 (inches) has the symbol scaled down by 1/25.4 for the edit; this is
             ' read before CopyDrawingSettingsToEditedDrawing changes DocSettings, so it reflects the
             ' previous drawing.
-            If DocSettings.DrawingUnit = 1 Then
+            If DocSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 bIsDrgUnitMetric = True
             End If
 

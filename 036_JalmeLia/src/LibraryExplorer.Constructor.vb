@@ -354,7 +354,7 @@ Partial Public Class LibraryExplorer
             Dim strFlowUnits As String
             ' A DrawingUnit of 1 selects the imperial primary units; every other value selects
             ' metric.
-            If DrawingSettings.DrawingUnit = 1 Then
+            If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 strPressureUnits = Units.Categories.UnitByInternalName("Pressure").PrimaryUnitImperial
                 strFlowUnits = Units.Categories.UnitByInternalName("Flow").PrimaryUnitImperial
             Else

@@ -395,7 +395,7 @@ Partial Public Class LibraryExplorer
     Private Sub UpdateDesignSearchCriteriaSubSystem()
         Dim dataComponents As TalvaBex.ComponentData = New TalvaBex.ComponentData
         Dim PropertiesInsertSymbol As HyDrawSystem.Properties
-        If DrawingSettings.DrawingUnit = 1 Then
+        If DrawingSettings.DrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
             PropertiesInsertSymbol = dataComponents.GetPropertiesInsertSymbol(CombStackCategory.SelectedItem.ToString.Trim, Applicationid, Utilities.EnumUnitType.Imperial, "")
         Else
             PropertiesInsertSymbol = dataComponents.GetPropertiesInsertSymbol(CombStackCategory.SelectedItem.ToString.Trim, Applicationid, Utilities.EnumUnitType.Metric, "")

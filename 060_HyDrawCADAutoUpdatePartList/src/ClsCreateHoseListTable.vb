@@ -1157,7 +1157,7 @@ Public Class ClsCreateHoseListTable
             ' Offsets depend on the shared oDrawingUnit. A value of 1 doubles ht back to the full
             ' text height and uses offsets of 0.02 and 0.05; any other value keeps half the height
             ' and uses 0.5.
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
 
                 ht *= 2
 
@@ -1322,7 +1322,7 @@ Public Class ClsCreateHoseListTable
             Dim dblOuter As Double
             Dim pnH As Point3d
 
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
 
                 ht *= 2
 
@@ -1365,7 +1365,7 @@ Public Class ClsCreateHoseListTable
 
             ' The bar's other corners are offset by 0.007 when oDrawingUnit is 1, or by 0.1
             ' otherwise, which sets the bar's thickness.
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
 
                 objPnt2 = New Point3d(objPnt.X, objPnt.Y - 0.007, 0)
                 objPnt3 = New Point3d(objPnt1.X + 0.007, objPnt1.Y - 0.007, 0)

@@ -1277,7 +1277,7 @@ Public Class ClsCreatePartListTable
             Dim CircleCenter As Point3d
             Dim TopCenter As Point3d
             Dim BottomCenter As Point3d
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 fontheight = fontheight * 2
                 CircleRadIus = fontheight + 0.02
                 rectHeight = (oExtPoints(0).Y - oExtPoints(2).Y) / 2
@@ -1408,7 +1408,7 @@ Public Class ClsCreatePartListTable
             ' When the drawing unit setting equals 1, fontheight is doubled back to the full text
             ' height and the fixed margins shrink (0.01 on the radius, 0.007 on the band), so a
             ' 0.1 text height gives an inner radius of 0.1 and an outer radius of 0.11.
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 fontheight = fontheight * 2
                 CircleRadIus = fontheight + 0.01
                 rectHeight = (oExtPoints(0).Y - oExtPoints(2).Y) / 2
@@ -1435,7 +1435,7 @@ Public Class ClsCreatePartListTable
             Dim Mypoint3 As Point3d
             Dim Mypoint4 As Point3d
             Dim Mypoint5 As Point3d
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
 
                 Mypoint3 = New Point3d(MyPoint1.X, MyPoint1.Y - 0.007, 0.0)
                 Mypoint4 = New Point3d(MyPoint2.X + 0.007, MyPoint2.Y - 0.007, 0.0)
@@ -1628,7 +1628,7 @@ Public Class ClsCreatePartListTable
             Dim CircleCenter As Point3d
             Dim TopCenter As Point3d
             Dim BottomCenter As Point3d
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 fontheight = fontheight * 2
                 CircleRadIus = fontheight + 0.02
                 rectHeight = (oExtPoints(0).Y - oExtPoints(2).Y) / 2
@@ -1756,7 +1756,7 @@ Public Class ClsCreatePartListTable
             ' Drawing unit 1 switches to the small margins (0.01 and 0.007) and doubles fontheight
             ' to the full text height; any other value keeps half the text height with 0.2 and 0.1
             ' margins.
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 fontheight = fontheight * 2
                 CircleRadIus = fontheight + 0.01
                 rectHeight = (oExtPoints(0).Y - oExtPoints(2).Y) / 2
@@ -1780,7 +1780,7 @@ Public Class ClsCreatePartListTable
             Dim Mypoint3 As Point3d
             Dim Mypoint4 As Point3d
             Dim Mypoint5 As Point3d
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
 
                 Mypoint3 = New Point3d(MyPoint1.X, MyPoint1.Y - 0.007, 0.0)
                 Mypoint4 = New Point3d(MyPoint2.X + 0.007, MyPoint2.Y - 0.007, 0.0)
@@ -1966,7 +1966,7 @@ Public Class ClsCreatePartListTable
             Dim CircleCenter As Point3d
             Dim TopCenter As Point3d
             Dim BottomCenter As Point3d
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 fontheight = fontheight * 2
                 CircleRadIus = fontheight + 0.02
                 rectHeight = (oExtPoints(0).Y - oExtPoints(2).Y) / 2
@@ -2092,7 +2092,7 @@ Public Class ClsCreatePartListTable
             Dim CircleCenter As Point3d
             ' With drawing unit 1 the marker uses the full text height and the small 0.01 and
             ' 0.007 margins; otherwise half the text height with 0.2 and 0.1.
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 fontheight = fontheight * 2
                 CircleRadIus = fontheight + 0.01
                 rectHeight = (oExtPoints(0).Y - oExtPoints(2).Y) / 2
@@ -2116,7 +2116,7 @@ Public Class ClsCreatePartListTable
             Dim Mypoint3 As Point3d
             Dim Mypoint4 As Point3d
             Dim Mypoint5 As Point3d
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
 
                 Mypoint3 = New Point3d(MyPoint1.X, MyPoint1.Y - 0.007, 0.0)
                 Mypoint4 = New Point3d(MyPoint2.X + 0.007, MyPoint2.Y - 0.007, 0.0)
@@ -2302,7 +2302,7 @@ Public Class ClsCreatePartListTable
             Dim CircleCenter As Point3d
             Dim TopCenter As Point3d
             Dim BottomCenter As Point3d
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 fontheight = fontheight * 2
                 CircleRadIus = fontheight + 0.02
                 rectHeight = (oExtPoints(0).Y - oExtPoints(2).Y) / 2
@@ -2427,7 +2427,7 @@ Public Class ClsCreatePartListTable
             Dim CircleCenter As Point3d
             ' The drawing-unit value read here is the one UpdateSetting last copied from the
             ' current drawing's settings, so all four overrules size markers the same way.
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 fontheight = fontheight * 2
                 CircleRadIus = fontheight + 0.01
                 rectHeight = (oExtPoints(0).Y - oExtPoints(2).Y) / 2
@@ -2451,7 +2451,7 @@ Public Class ClsCreatePartListTable
             Dim Mypoint3 As Point3d
             Dim Mypoint4 As Point3d
             Dim Mypoint5 As Point3d
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
 
                 Mypoint3 = New Point3d(MyPoint1.X, MyPoint1.Y - 0.007, 0.0)
                 Mypoint4 = New Point3d(MyPoint2.X + 0.007, MyPoint2.Y - 0.007, 0.0)

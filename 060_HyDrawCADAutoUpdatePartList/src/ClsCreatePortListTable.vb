@@ -1102,7 +1102,7 @@ Public Class ClsCreatePortListTable
 
             wd.SubEntityTraits.Color = 1
             'Get the extents of the cell for which the circle is drawn. Cell extents help in draw the circles relative to the text cells location (just outside the text height)
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 ' With drawing unit 1 the full text height is used and the vertical offsets are
                 ' 0.05; otherwise half the height is used with offsets of 0.5.
                 CellTextHeight = CellTextHeight * 2
@@ -1252,7 +1252,7 @@ Public Class ClsCreatePortListTable
             wd.SubEntityTraits.Color = 1
             'Get the extents of the cell for which the circle is drawn. Cell extents help in draw the circles relative to the text cells location (just outside the text height)
 
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 ' Drawing unit 1 uses the full text height and a margin of 0.01; other units use
                 ' half the height and a margin of 0.2.
                 CellTextHeight = CellTextHeight * 2
@@ -1289,7 +1289,7 @@ Public Class ClsCreatePortListTable
 
             ' Offsets of 0.007 for drawing unit 1, or 0.1 otherwise, shift three corners of the
             ' polygon away from those circle points.
-            If ImpliedSelection.oDrawingUnit = 1 Then
+            If ImpliedSelection.oDrawingUnit = HyDrawCAD2024_Utility.Settings.EnumUnitType.kImperial Then
                 Point1 = New Point3d(PointUp.X, PointUp.Y - 0.007, 0)
                 Point2 = New Point3d(PointDown.X + 0.007, PointDown.Y - 0.007, 0)
                 Point3 = New Point3d(PointUp.X - 0.007, PointUp.Y, 0)

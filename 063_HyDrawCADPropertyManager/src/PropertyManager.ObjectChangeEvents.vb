@@ -53,7 +53,7 @@ Partial Public Class PropertyManager
             ' when DrawingUnit is 1, giving about 0.197.
             Dim dtextsizeactual As Double = objsettingsutilty.DisplayTextSize
             Dim dtextsizeprev As Double = 5
-            If objsettingsutilty.DrawingUnit = 1 Then dtextsizeprev = dtextsizeprev / 25.4
+            If objsettingsutilty.DrawingUnit = Settings.EnumUnitType.kImperial Then dtextsizeprev = dtextsizeprev / 25.4
 
             'show display property display text empty
             Dim DisplayTextString As String = String.Empty

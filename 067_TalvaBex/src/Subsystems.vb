@@ -342,8 +342,8 @@ Public Class Subsystems
 
                                 Dim PrimaryUnits As String
                                 ' Chooses the primary unit the values will be shown in; any
-                                ' UnitType other than 1 takes the metric branch.
-                                If UnitType = 1 Then    'Imperial
+                                ' UnitType other than Imperial takes the metric branch.
+                                If UnitType = EnumUnitType.Imperial Then    'Imperial
                                     PrimaryUnits = lunitCategory.UnitCategory(PropUnitCategoryID).PrimaryUnitImperial
                                 Else            'Metric
                                     PrimaryUnits = lunitCategory.UnitCategory(PropUnitCategoryID).PrimaryUnitMetric
@@ -603,8 +603,8 @@ Public Class Subsystems
         With objhydarwunits
             Dim Category As HyDrawCAD2024_Utility.HyDrawUnits.UnitCategory = .Categories.UnitCategory(CategoryID)
             If Category Is Nothing = False Then
-                ' Any UnitType other than 1 selects the metric primary unit.
-                If UnitType = 1 Then
+                ' Any UnitType other than Imperial selects the metric primary unit.
+                If UnitType = EnumUnitType.Imperial Then
                     unitInternalName = Category.PrimaryUnitImperial
                 Else
                     unitInternalName = Category.PrimaryUnitMetric
@@ -1821,8 +1821,8 @@ Public Class Subsystems
                 If prop1.Datatype = HyDrawSystem.PropertySpec.EnumDataType.StockLength Then
                     If prop1.UnitCategory > 0 Then
                         If oHyDrawGenData.IsUnitCategoryExist(prop1.UnitCategory) Then
-                            ' Any UnitType other than 1 converts from the metric primary unit.
-                            If UnitType = 1 Then
+                            ' Any UnitType other than Imperial converts from the metric primary unit.
+                            If UnitType = EnumUnitType.Imperial Then
                                 PrimaryUnits = lunitCategory.UnitCategory(prop1.UnitCategory).PrimaryUnitImperial
 
                             Else
