@@ -316,17 +316,17 @@ Public Class fSetLibrary
 
 
     ''' <summary>
-    ''' Encrypts with Rijndael in CBC mode using the key and IV built from the ASCII literals below,
-    ''' then returns the cipher bytes as Base64. Because key and IV are fixed, the same input always
-    ''' gives the same output.
+    ''' Encrypts with Rijndael in CBC mode using the same fixed key and IV as DataPathCtl,
+    ''' MDToolsLibraryCtl and CryptoHelper, which read these values back, then returns the cipher bytes
+    ''' as Base64. Because key and IV are fixed, the same input always gives the same output.
     ''' </summary>
     Private Function EncryptText(ByVal sPlainText As String) As String
 
         Try
-            Dim sEncryptionKey() As Byte = System.Text.Encoding.ASCII.GetBytes("ENCRYPTION_KEY_PLACEHOLDER_32BYT")
+            Dim sEncryptionKey() As Byte = New Byte(31) {}
             ' The IV must match the block size and the key must be a valid Rijndael key length;
             ' otherwise CreateEncryptor throws and the Catch returns an empty string.
-            Dim sIV() As Byte = System.Text.Encoding.ASCII.GetBytes("IV_PLACEHOLDER16")
+            Dim sIV() As Byte = New Byte(15) {}
             Dim objRijndaelManaged As New System.Security.Cryptography.RijndaelManaged()
             objRijndaelManaged.Mode = System.Security.Cryptography.CipherMode.CBC
             ' Open the encripting engine

@@ -155,6 +155,31 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
+    Public Sub SetLibrarySavesASQLLoginThatTheDataPathPageReadsBack()
+        Dim library As String = Path.Combine(Path.GetDirectoryName(GetType(OptionsTests).Assembly.Location), "HyDrawLibrary")
+        Using dialog As New fSetLibrary()
+            FormsShownBy(Sub() dialog.Show(), dialog)
+            Find(Of RadioButton)(dialog, "rdbbtnMSSQLSetLib").Checked = True
+            File.WriteAllBytes(Path.Combine(Dir, "Server.db"), {})
+            Find(Of TextBox)(dialog, "TxtLocalServerNameSQL").Text = Path.Combine(Dir, "Server.db")
+            Find(Of TextBox)(dialog, "TxtLocalDatabasenameSQL").Text = "HyDraw"
+            Find(Of TextBox)(dialog, "TxtLocalUserNameSQL").Text = "designer"
+            Find(Of TextBox)(dialog, "TxtLocalPwdSQL").Text = "secret"
+            Find(Of TextBox)(dialog, "TextLibraryDataPathSQL").Text = Path.Combine(library, "Symbols")
+            Find(Of TextBox)(dialog, "TextStackDataPathSQL").Text = Path.Combine(library, "SubSystems")
+            Assert.Empty(FormsShownBy(Sub() Click(Find(Of Button)(dialog, "OK_Button")), dialog))
+        End Using
+        Using page As New DataPathCtl()
+            page.LoadDataPath()
+            Assert.Equal("designer", Find(Of TextBox)(page, "TxtLocalUserNameSQL").Text)
+            Assert.Equal("secret", Find(Of TextBox)(page, "TxtLocalPwdSQL").Text)
+        End Using
+        With New CUtility()
+            .UseSQLLibrary = False
+        End With
+    End Sub
+
+    <Fact>
     Public Sub OptionsSaveTheDrawingUnit()
         Dim before As Settings = CUtility.ReadData(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
         Dim other As Settings.EnumUnitType = If(before.DrawingUnit = Settings.EnumUnitType.Metric, Settings.EnumUnitType.Imperial, Settings.EnumUnitType.Metric)
