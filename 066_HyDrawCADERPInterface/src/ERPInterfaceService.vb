@@ -15,8 +15,6 @@ Imports HyDrawCAD_ERPInterface.HyDrawERPInterfaceWebService
 ''' </summary>
 Public Class ERPInterfaceService
 
-    Const userName = "HyDrawUser"
-    Const passWord = "<service-password>"
     Const MsgCaption = "northwind-erp.example ERP Service"
     Private oResManager As New VestLocalization.ResManager
     ''' <summary>
@@ -36,8 +34,8 @@ Public Class ERPInterfaceService
         Try
             client = HyDrawERPServiceClientConfigurator.GetConfiguredClient
 
-            client.ClientCredentials.UserName.UserName = userName
-            client.ClientCredentials.UserName.Password = passWord
+            client.ClientCredentials.UserName.UserName = HyDrawERPServiceClientConfigurator.GetAppSetting("ServiceUserName")
+            client.ClientCredentials.UserName.Password = HyDrawERPServiceClientConfigurator.GetAppSetting("ServicePassword")
 
             client.Open()
         Catch ex As Exception
@@ -237,8 +235,8 @@ Public Class ERPInterfaceService
 
             Try
 
-                client.ClientCredentials.UserName.UserName = userName
-                client.ClientCredentials.UserName.Password = passWord
+                client.ClientCredentials.UserName.UserName = HyDrawERPServiceClientConfigurator.GetAppSetting("ServiceUserName")
+                client.ClientCredentials.UserName.Password = HyDrawERPServiceClientConfigurator.GetAppSetting("ServicePassword")
                 client.Open()
                 bConnectionSuccess = True
 

@@ -39,6 +39,13 @@ Public Class HyDrawERPServiceClientConfigurator
         configurationFileRead = True
     End Sub
 
+    ''' <summary>
+    ''' The service account is kept in the appSettings of the same .config file as the endpoint.
+    ''' </summary>
+    Friend Shared Function GetAppSetting(ByVal key As String) As String
+        Return ConfigurationManager.OpenExeConfiguration(System.Reflection.Assembly.GetExecutingAssembly().Location).AppSettings.Settings(key).Value
+    End Function
+
     Public Shared Function GetConfiguredClient() As HyDrawERPInterfaceWebService.HyDrawERPInterfaceWebServiceClient
         If (Not configurationFileRead) Then
             ReadConfigurationFile()
