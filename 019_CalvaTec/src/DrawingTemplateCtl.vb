@@ -83,11 +83,9 @@ Public Class DrawingTemplateCtl
 		If FolderBrowserDialog1.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then Return
 
 		' Clearing the text first makes TextChanged fire even when the same folder is picked
-		' again, so the grid is rebuilt and the saved choices are reapplied. For an existing
-		' folder, the PopulateDataGrid call that follows then blanks every file cell.
+		' again, so the grid is rebuilt and the saved choices are reapplied.
 		TxtPath.Text = String.Empty
 		TxtPath.Text = FolderBrowserDialog1.SelectedPath
-		PopulateDataGrid()
 
 	End Sub
 	Private Sub PopulateDataGrid()
@@ -176,8 +174,8 @@ Public Class DrawingTemplateCtl
 
     ''' <summary>
     ''' Parses size@file pairs separated by semicolons and puts each file into the row whose Size
-    ''' cell matches. Pairs with an empty file part, and sizes with no matching row, are skipped.
-    ''' Nothing is applied when the folder gave no .dwt files.
+    ''' cell matches. Pairs whose file is not among the folder's .dwt files, and sizes with no
+    ''' matching row, are skipped. Nothing is applied when the folder gave no .dwt files.
     ''' </summary>
     Private Sub GetValueFromString(ByVal str As String)
         If str Is Nothing Then Exit Sub
@@ -189,7 +187,7 @@ Public Class DrawingTemplateCtl
                 If ColumnFileName.Items.Count <= 0 Then Return
                 For itm As Integer = 0 To stritm.Length - 1
                     Dim strval() As String = stritm(itm).Split("@")
-                    If strval(1) = "" Then Continue For
+                    If Not ColumnFileName.Items.Contains(strval(1)) Then Continue For
                     If DGVTitleSize.Rows.Count > 0 Then
                         For i As Integer = 0 To DGVTitleSize.Rows.Count - 1
                             If DGVTitleSize.Rows(i).Cells(0).Value = strval(0) Then

@@ -465,7 +465,6 @@ Partial Class FSettings
             ' same folder is picked again.
             TxtPath.Text = String.Empty
             TxtPath.Text = FolderBrowserDialog1.SelectedPath
-            PopulateDataGrid()
 
         End If
     End Sub

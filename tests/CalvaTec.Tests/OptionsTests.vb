@@ -135,6 +135,31 @@ Public Class OptionsTests
         Assert.Equal(Not before.UseCommandLine, saved.UseCommandLine)
     End Sub
 
+    ''' <summary>Browse, with the template folder already chosen picked again, keeps the page's saved file choices.</summary>
+    <Fact>
+    Public Sub TemplateBrowseKeepsTheSavedFileChoices()
+        Dim templates As String = Directory.CreateDirectory(Path.Combine(Dir, "Templates")).FullName
+        File.WriteAllText(Path.Combine(templates, "Sheet.dwt"), "")
+        Dim size As String = Nothing
+        SaveThroughOptions(Sub(dialog)
+                               Find(Of TextBox)(dialog, "TxtPath").Text = templates
+                               Dim grid As DataGridView = Find(Of DataGridView)(dialog, "DGVTitleSize")
+                               size = CStr(grid.Rows(0).Cells(0).Value)
+                               grid.Rows(0).Cells(1).Value = "Sheet.dwt"
+                           End Sub)
+        Dim saved As Settings = SaveThroughOptions(Sub(dialog)
+                                                       Dim typed As New StringReader("click OK" & vbLf)
+                                                       HostDialogs.Dialogs.Attach(AddressOf typed.ReadLine, New StringWriter(), Sub(line) Return)
+                                                       Try
+                                                           Click(Find(Of Button)(dialog, "TitleBlockBrowse"))
+                                                       Finally
+                                                           HostDialogs.Dialogs.Detach()
+                                                       End Try
+                                                   End Sub)
+        Assert.Equal(templates, saved.TitleBlockPath)
+        Assert.Equal(size & "@Sheet.dwt", If(saved.DrawingUnit = Settings.EnumUnitType.Imperial, saved.TitleInchSize, saved.TitleMMSize))
+    End Sub
+
     <Fact>
     Public Sub SetLibraryTestsTheLocationAndStoresIt()
         Dim library As String = Path.Combine(Path.GetDirectoryName(GetType(OptionsTests).Assembly.Location), "HyDrawLibrary")
