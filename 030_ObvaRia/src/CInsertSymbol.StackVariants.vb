@@ -363,7 +363,6 @@ err:
                 oTrans.Dispose()
             End Try
             oDatabase.Dispose()
-            oDB.Dispose()
             Trans.Commit()
             Return True
         Catch
