@@ -368,13 +368,11 @@ Partial Public Class SymbolProperty
         Dim XrecId As ObjectId
         Dim resbuffer As ResultBuffer
         Dim Xrec As Xrecord
-        ' The extension dictionary is opened before the Try block, so a failure here is not turned
-        ' into False.
-        oXrecDict = acTrans.GetObject(oEntity.ExtensionDictionary, OpenMode.ForRead)
 
         Try
-            ' GetAt throws when the key is missing. The Catch maps that to a null buffer, and so
-            ' to False.
+            ' Opening a null extension dictionary, or GetAt on a missing key, throws. The Catch
+            ' maps that to a null buffer, and so to False.
+            oXrecDict = acTrans.GetObject(oEntity.ExtensionDictionary, OpenMode.ForRead)
             XrecId = oXrecDict.GetAt("VESTHyDrawEnv")
             Xrec = acTrans.GetObject(XrecId, OpenMode.ForRead)
             oResultBuffer = Xrec.Data

@@ -104,4 +104,16 @@ Public Class SymbolPropertyTests
             Assert.Equal({"20"}, oLabels.Select(Function(a) a.TextString).ToArray())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AnEnvelopeWithoutAnExtensionDictionaryHasNoISODisplayProperty()
+        Dim oDoc As Document = Application.DocumentManager.Open(Nothing, False)
+        Dim oEnvelope As New Polyline
+        oEnvelope.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
+        oEnvelope.AddVertexAt(1, New Point2d(10, 0), 0, 0, 0)
+        Add(oDoc, oEnvelope, Nothing)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Assert.False(New SymbolProperty(oDoc).EnvelopeWithISODisplayProperty(tr, oEnvelope))
+        End Using
+    End Sub
 End Class
