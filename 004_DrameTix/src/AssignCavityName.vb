@@ -111,7 +111,7 @@ Public Class AssignCavityName
         ' never left showing.
         Me.Cursor = Cursors.WaitCursor
         Dim cavityLib As GarsaVan.CavityLibrary = Nothing
-        Dim strList As BindingList(Of String)
+        Dim strList As New BindingList(Of String)
         Dim lstarra() As String ' For MD Tools
         If Not MDToolsMode Then
         Else

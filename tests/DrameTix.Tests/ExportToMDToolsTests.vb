@@ -133,6 +133,16 @@ Public Class ExportToMDToolsTests
         Assert.Equal({"1 CVT-10-2", "2 CVT-10-2", "P1 SAE-6", "P2 SAE-6"}, XElement.Load(oDrawing.XmlPath).Descendants("Footprint").Select(Function(f) f.Attribute("Component_ID").Value & " " & f.Attribute("Footprint_Name").Value).OrderBy(Function(f) f))
     End Sub
 
+    ''' <summary>The cavity dialog for valves outside MDTools mode, its default: it loads with no library to list.</summary>
+    <Fact>
+    Public Sub AssignCavityNameLoadsOutsideMDToolsMode()
+        DrameTix.AssignCavityName.SetResourceManager(New VestLocalization.ResManager)
+        Using oDialog As New DrameTix.AssignCavityName("valves", 4, False, "", "", "", False)
+            oDialog.Show()
+            Assert.Empty(CType(oDialog.Controls.Find("LibNmList", True).Single(), ListBox).Items)
+        End Using
+    End Sub
+
     ''' <summary>Behind the licence check, what HyDrawExportToMDTools shows on the drawing's envelope, then the typed lines of
     ''' a user on it up to the Export button and its save dialog; gives what the session printed.</summary>
     Private Shared Function ExportTyped(ByVal oDrawing As ManifoldDrawing) As String
