@@ -46,7 +46,7 @@ CREATE TABLE CavityTable1 (CavityIndex INTEGER PRIMARY KEY, CavityName TEXT, Cav
   MachineDepth5 TEXT, MachineDia5 TEXT, MachineOperation5 TEXT, MachineTool5 TEXT,
   MachineDepth6 TEXT, MachineDia6 TEXT, MachineOperation6 TEXT, MachineTool6 TEXT,
   MachineDepth7 TEXT, MachineDia7 TEXT, MachineOperation7 TEXT, MachineTool7 TEXT,
-  FootPrintOEMName TEXT, IsFootPrint BIT NOT NULL DEFAULT 0, PlugPort BIT NOT NULL DEFAULT 0, PortApplicationName TEXT, MaxCircle12Dia TEXT,
+  FootPrintOEMName TEXT, IsFootPrint BIT NOT NULL DEFAULT 0, PlugPort TEXT NOT NULL DEFAULT '0', PortApplicationName TEXT, MaxCircle12Dia TEXT,
   IsDimensionedFromThisCav BIT NOT NULL DEFAULT 0, Comments TEXT, FootprintDataTable TEXT, EnvelopeType TEXT);
 CREATE TABLE FootprintTable1 (FootprintIndex INTEGER PRIMARY KEY, CavityIndex INT, CavityType TEXT,
   Circle0Angle TEXT, Circle0Depth TEXT, Circle0Dia TEXT,

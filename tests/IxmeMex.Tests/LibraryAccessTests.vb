@@ -114,4 +114,29 @@ Public Class LibraryAccessTests
             Directory.Delete(folder, True)
         End Try
     End Sub
+    ''' <summary>
+    ''' A library cavity marked as a construction port and saved back keeps the mark, which the library
+    ''' stores in PlugPort as "1" (a copy of the shipped library).
+    ''' </summary>
+    <Fact>
+    Public Sub UpdatingACavityKeepsItsConstructionPortMark()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "vest005-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        For Each libraryFile As String In Directory.GetFiles(Path.Combine(Path.GetDirectoryName(GetType(CavityLibrary).Assembly.Location), "MDToolsLibrary"))
+            File.Copy(libraryFile, Path.Combine(folder, Path.GetFileName(libraryFile)))
+        Next
+        Dim oLibrary As New CavityLibrary(folder, "MM")
+        Try
+            Dim children() As VelviNex.Cavity = Nothing
+            Dim port As VelviNex.Cavity = oLibrary.GetSelectedCavity("Standard", "SAE-6", children)
+            port.IsConstructionPort = True
+            oLibrary.UpdateCavity("Standard", "SAE-6", port)
+            port = oLibrary.GetSelectedCavity("Standard", "SAE-6", children)
+            Assert.True(port.IsConstructionPort)
+            Assert.Equal("1", port.PlugPort)
+        Finally
+            oLibrary.CloseConn()
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class
