@@ -158,10 +158,10 @@ Public Module PublicModule
                 myEnt = myTrans.GetObject(myObjID, OpenMode.ForRead)
                 If TypeOf (myEnt) Is DBText Then
                     Dim myText As DBText = myEnt
-                    ' Every text object is upgraded to write before its layer is tested, including
-                    ' the ones that are kept.
-                    myText.UpgradeOpen()
+                    ' Only a text on one of the two layers is upgraded to write, so a kept text on
+                    ' a locked layer does not abort the scan.
                     If myText.Layer = "ISO_TEX_DES_EU" Or myText.Layer = "ISO_TEX_DES_US" Then
+                        myText.UpgradeOpen()
                         myText.Erase()
                     End If
                 End If

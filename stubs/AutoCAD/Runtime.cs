@@ -45,6 +45,7 @@ namespace Autodesk.AutoCAD.Runtime
         WrongDatabase,
         UserBreak,
         UnknownHandle,
+        OnLockedLayer,
     }
 
     public class Exception : System.Exception

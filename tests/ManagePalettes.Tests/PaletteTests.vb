@@ -189,6 +189,30 @@ Public Class PaletteTests
         Assert.Same(oFolder, oTree.Nodes(0)) ' refused: it would hang below its own grandchild, out of the tree
     End Sub
 
+    ''' <summary>Before a symbol's picture is taken, the texts on the two description layers are erased, while a text
+    ''' on a locked layer of its own stays.</summary>
+    <Fact>
+    Public Sub RemoveTextINLayerEUAndUS_ErasesTheDescriptionTextsBesideATextOnALockedLayer()
+        Dim oHost As AcadHost.Host = StartHost("")
+        Dim oDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim Ids As New List(Of ObjectId)
+        Using tr As Transaction = oDb.TransactionManager.StartTransaction()
+            Dim oLayers As LayerTable = CType(tr.GetObject(oDb.LayerTableId, OpenMode.ForWrite), LayerTable)
+            For Each Name As String In {"Frame", "ISO_TEX_DES_EU"}
+                Dim oLayer As New LayerTableRecord With {.Name = Name, .IsLocked = (Name = "Frame")}
+                oLayers.Add(oLayer)
+                tr.AddNewlyCreatedDBObject(oLayer, True)
+                Dim oText As New DBText With {.TextString = Name, .Layer = Name, .Height = 1}
+                Ids.Add(CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oText))
+                tr.AddNewlyCreatedDBObject(oText, True)
+            Next
+            tr.Commit()
+        End Using
+        ZalroRia.PublicModule.RemoveTextINLayerEUAndUS()
+        oHost.Stop()
+        Assert.Equal({False, True}, Ids.Select(Function(id) id.IsErased).ToArray())
+    End Sub
+
     ''' <summary>FAssignOrifice keeps the disc chosen for a port symbol as the drawing's port shape.</summary>
     <Fact>
     Public Sub AssignOrifice_SavesAPortSymbolsDiscAsThePortShapeOfTheDrawing()

@@ -68,7 +68,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
             IsErased = erasing;
             Database?.RaiseErased(this, erasing);
         }
-        public void UpgradeOpen() { Database?.TransactionManager.Touch(this); IsWriteEnabled = true; }
+        /// <summary>Throws, as AutoCAD does, for an entity on a locked layer.</summary>
+        public void UpgradeOpen()
+        {
+            if (this is Entity e && e.LayerId.Target is LayerTableRecord layer && layer.IsLocked) throw new Runtime.Exception(ErrorStatus.OnLockedLayer);
+            Database?.TransactionManager.Touch(this); IsWriteEnabled = true;
+        }
         public void DowngradeOpen() => IsWriteEnabled = false;
         public bool IsDisposed { get; private set; }
         public void Dispose() { IsDisposed = true; }
