@@ -98,6 +98,32 @@ Public Class PaletteTests
         End Using
     End Sub
 
+    ''' <summary>The first ManageSymbol of a session checks the library's migration: on a library not brought up to
+    ''' date it opens no palette, so the typed double-click inserts nothing.</summary>
+    <Fact>
+    Public Sub ManageSymbol_OpensNoPaletteOnALibraryThatIsNotMigrated()
+        Dim Saved As String = Path.Combine(Dir, "not-migrated.dwg")
+        Dim Bin As String = Path.GetDirectoryName(GetType(PaletteTests).Assembly.Location)
+        Using cn As New SqliteConnection("Data Source=" & Path.Combine(Library, "Data", "HyDrawData.mdb") & ";Pooling=False")
+            cn.Open()
+            Dim oCommand As New SqliteCommand("UPDATE Settings SET Value = @Value WHERE Name = 'DataMigrated'", cn)
+            oCommand.Parameters.AddWithValue("@Value", "0")
+            oCommand.ExecuteNonQuery()
+            Try
+                Using oProcess As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", String.Format("""{0}"" --load ""{1}""", Path.Combine(Bin, "AcadHost.exe"), Path.Combine(Bin, "ZalroRia.dll"))) With {.RedirectStandardInput = True, .RedirectStandardOutput = True, .UseShellExecute = False})
+                    oProcess.StandardInput.Write(String.Join(vbLf, "ManageSymbol", "choose TreeViewComponent Pumps", "dblclick ListViewExplorer #1", "5,5", "SAVE " & Saved, ""))
+                    oProcess.StandardInput.Close()
+                    oProcess.StandardOutput.ReadToEnd()
+                    oProcess.WaitForExit()
+                End Using
+            Finally
+                oCommand.Parameters("@Value").Value = "1"
+                oCommand.ExecuteNonQuery()
+            End Try
+        End Using
+        Assert.DoesNotContain(SavedReferences(Saved), Function(f) f.StartsWith("BlockReference"))
+    End Sub
+
     <Fact>
     Public Sub HyDrawManagePorts_ListsThePortsAndADoubleClickedPortIsInserted()
         Dim Saved As String = Path.Combine(Dir, "port.dwg")
