@@ -61,9 +61,9 @@ Public Module PublicModule
         strDataBaseFilePath = ""
         strLibraryName = ""
         Call GetDatabaseNamebyLibraryName(SelectedLibraryName, strLibraryName, strDataBaseFilePath)
-        ' The path found for the library is read as the XML data file, and the build stops unless
-        ' a file exists there.
-        strXmlFilePath = strDataBaseFilePath
+        ' The path found for the library lies under the symbol library folder and is read as the
+        ' XML data file, and the build stops unless a file exists there.
+        strXmlFilePath = New HyDrawCAD2024_Utility.CUtility().SymbolLibraryPath & strDataBaseFilePath
         If Not IO.File.Exists(strXmlFilePath) Then
             Exit Sub
         End If

@@ -124,6 +124,15 @@ Public Class PaletteTests
         Assert.DoesNotContain(SavedReferences(Saved), Function(f) f.StartsWith("BlockReference"))
     End Sub
 
+    ''' <summary>The default tree of a library is built from the menu data under the symbol library folder.</summary>
+    <Fact>
+    Public Sub PopulateDefaultTreeView_BuildsTheFoldersOfTheLibrarysMenuData()
+        ZalroRia.PublicModule.oLibList = New ZalroRia.CLibraryList
+        Dim oTree As New TreeView
+        ZalroRia.PublicModule.PopulateDefaultTreeView(oTree, "Hydraulic Symbols")
+        Assert.Equal({"Pumps", "Valves", "Actuators", "Hoses"}, oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+    End Sub
+
     <Fact>
     Public Sub HyDrawManagePorts_ListsThePortsAndADoubleClickedPortIsInserted()
         Dim Saved As String = Path.Combine(Dir, "port.dwg")
