@@ -98,6 +98,41 @@ Public Class PaletteTests
         End Using
     End Sub
 
+    ''' <summary>The first ManageSymbol of a session checks the library's migration: on a library not brought up to
+    ''' date it opens no palette, so the typed double-click inserts nothing.</summary>
+    <Fact>
+    Public Sub ManageSymbol_OpensNoPaletteOnALibraryThatIsNotMigrated()
+        Dim Saved As String = Path.Combine(Dir, "not-migrated.dwg")
+        Dim Bin As String = Path.GetDirectoryName(GetType(PaletteTests).Assembly.Location)
+        Using cn As New SqliteConnection("Data Source=" & Path.Combine(Library, "Data", "HyDrawData.mdb") & ";Pooling=False")
+            cn.Open()
+            Dim oCommand As New SqliteCommand("UPDATE Settings SET Value = @Value WHERE Name = 'DataMigrated'", cn)
+            oCommand.Parameters.AddWithValue("@Value", "0")
+            oCommand.ExecuteNonQuery()
+            Try
+                Using oProcess As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", String.Format("""{0}"" --load ""{1}""", Path.Combine(Bin, "AcadHost.exe"), Path.Combine(Bin, "ZalroRia.dll"))) With {.RedirectStandardInput = True, .RedirectStandardOutput = True, .UseShellExecute = False})
+                    oProcess.StandardInput.Write(String.Join(vbLf, "ManageSymbol", "choose TreeViewComponent Pumps", "dblclick ListViewExplorer #1", "5,5", "SAVE " & Saved, ""))
+                    oProcess.StandardInput.Close()
+                    oProcess.StandardOutput.ReadToEnd()
+                    oProcess.WaitForExit()
+                End Using
+            Finally
+                oCommand.Parameters("@Value").Value = "1"
+                oCommand.ExecuteNonQuery()
+            End Try
+        End Using
+        Assert.DoesNotContain(SavedReferences(Saved), Function(f) f.StartsWith("BlockReference"))
+    End Sub
+
+    ''' <summary>The default tree of a library is built from the menu data under the symbol library folder.</summary>
+    <Fact>
+    Public Sub PopulateDefaultTreeView_BuildsTheFoldersOfTheLibrarysMenuData()
+        ZalroRia.PublicModule.oLibList = New ZalroRia.CLibraryList
+        Dim oTree As New TreeView
+        ZalroRia.PublicModule.PopulateDefaultTreeView(oTree, "Hydraulic Symbols")
+        Assert.Equal({"Pumps", "Valves", "Actuators", "Hoses"}, oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+    End Sub
+
     <Fact>
     Public Sub HyDrawManagePorts_ListsThePortsAndADoubleClickedPortIsInserted()
         Dim Saved As String = Path.Combine(Dir, "port.dwg")
@@ -187,6 +222,30 @@ Public Class PaletteTests
         HostDialogs.Dialogs.Detach()
         oHost.Stop()
         Assert.Same(oFolder, oTree.Nodes(0)) ' refused: it would hang below its own grandchild, out of the tree
+    End Sub
+
+    ''' <summary>Before a symbol's picture is taken, the texts on the two description layers are erased, while a text
+    ''' on a locked layer of its own stays.</summary>
+    <Fact>
+    Public Sub RemoveTextINLayerEUAndUS_ErasesTheDescriptionTextsBesideATextOnALockedLayer()
+        Dim oHost As AcadHost.Host = StartHost("")
+        Dim oDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim Ids As New List(Of ObjectId)
+        Using tr As Transaction = oDb.TransactionManager.StartTransaction()
+            Dim oLayers As LayerTable = CType(tr.GetObject(oDb.LayerTableId, OpenMode.ForWrite), LayerTable)
+            For Each Name As String In {"Frame", "ISO_TEX_DES_EU"}
+                Dim oLayer As New LayerTableRecord With {.Name = Name, .IsLocked = (Name = "Frame")}
+                oLayers.Add(oLayer)
+                tr.AddNewlyCreatedDBObject(oLayer, True)
+                Dim oText As New DBText With {.TextString = Name, .Layer = Name, .Height = 1}
+                Ids.Add(CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oText))
+                tr.AddNewlyCreatedDBObject(oText, True)
+            Next
+            tr.Commit()
+        End Using
+        ZalroRia.PublicModule.RemoveTextINLayerEUAndUS()
+        oHost.Stop()
+        Assert.Equal({False, True}, Ids.Select(Function(id) id.IsErased).ToArray())
     End Sub
 
     ''' <summary>FAssignOrifice keeps the disc chosen for a port symbol as the drawing's port shape.</summary>
