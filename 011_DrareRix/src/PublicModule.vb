@@ -77,7 +77,7 @@ Module PublicModule
         ' The path comes back through the ByRef argument; an unknown name gives an empty path,
         ' which File.Exists rejects, so the sub returns quietly.
         GetDatabaseNamebyLibraryName(SelectedLibraryName, LibraryName, DataBasePath)
-        SymbolLibraryPath = DataBasePath
+        SymbolLibraryPath = New HyDrawCAD2024_Utility.CUtility().SymbolLibraryPath & DataBasePath
         If Not IO.File.Exists(SymbolLibraryPath) Then
             oStr = SelectedLibraryName
             Exit Sub

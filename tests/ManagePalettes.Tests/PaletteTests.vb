@@ -131,6 +131,12 @@ Public Class PaletteTests
         Dim oTree As New TreeView
         ZalroRia.PublicModule.PopulateDefaultTreeView(oTree, "Hydraulic Symbols")
         Assert.Equal({"Pumps", "Valves", "Actuators", "Hoses"}, oTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+        ' 011's module of the same name is Friend.
+        Dim oModule As Type = GetType(DrareRix.VESTCommands).Assembly.GetType("DrareRix.PublicModule")
+        oModule.GetField("oLibList").SetValue(Nothing, ZalroRia.PublicModule.oLibList)
+        Dim oSubSystemTree As New TreeView
+        oModule.GetMethod("PopulateDefaultTreeView").Invoke(Nothing, {oSubSystemTree, "Hydraulic Symbols"})
+        Assert.Equal({"Pumps", "Valves", "Actuators", "Hoses"}, oSubSystemTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
     End Sub
 
     <Fact>
