@@ -117,17 +117,18 @@ Public Class XSectionControlCavity
             Dim breakSymbolPoly As New System.Windows.Shapes.Polygon
             Dim i As Double = actualGeometry.GetCylinderHeight(12)
 
-            ' The symbol is centred on the middle of step 12's cylinder. Example: depth 40,
-            ' cylinder 20, shift 0 and scale 2 put the centre at 60, so y1 = 56.5 and y2 = 63.5.
-            Dim y1 As Double = Me.Location.Y + (depthFromTopOfOutermostStep + If(drawPlug, actualGeometry.ShiftDueToPlug, 0) - i / 2) * ScaleFactor - breakSymbolHeight / 2
+            ' The symbol is centred on the middle of step 12's cylinder, mapped through the
+            ' transform. Example: depth 40, cylinder 20, shift 0, scale 2 and no other transform
+            ' put the centre at 60, so y1 = 56.5 and y2 = 63.5.
+            Dim y1 As Double = parentTransform.Transform(New Point(0, depthFromTopOfOutermostStep + If(drawPlug, actualGeometry.ShiftDueToPlug, 0) - i / 2)).Y - breakSymbolHeight / 2
             Dim y2 As Double = y1 + breakSymbolHeight
 
-            Dim x1 As Double = Me.Location.X + -Utility.Parse(actualGeometry.StepDiameter(12)) / 2 * ScaleFactor
-            Dim x2 As Double = Me.Location.X + Utility.Parse(actualGeometry.StepDiameter(12)) / 2 * ScaleFactor
+            Dim x1 As Double = parentTransform.Transform(New Point(-Utility.Parse(actualGeometry.StepDiameter(12)) / 2, 0)).X
+            Dim x2 As Double = parentTransform.Transform(New Point(Utility.Parse(actualGeometry.StepDiameter(12)) / 2, 0)).X
 
             ' Each zigzag leg spans a third of the width, and k is the rise of a leg at
             ' breakSymbolAngle. Example: width 30 gives j = 10 and k ≈ 2.68.
-            Dim j As Double = Utility.Parse(actualGeometry.StepDiameter(12)) * ScaleFactor / 3
+            Dim j As Double = (x2 - x1) / 3
 
             Dim k As Double = j * System.Math.Tan(System.Math.PI * breakSymbolAngle / 180)
 

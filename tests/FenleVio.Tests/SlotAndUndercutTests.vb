@@ -203,4 +203,19 @@ Public Class SlotAndUndercutTests
         Assert.Equal("Cut", OpenOutput().FeatureByName("SL2").GetTypeName2())
     End Sub
 
+    ''' <summary>The undercut dialog's cross-section (018) of a cavity with a 20 mm step 10 deep and a 12 mm step 12 to 40: drawn through a
+    ''' transform moved by (100, 50), its break symbol moves with the steps.</summary>
+    <Fact>
+    Public Sub CrossSection_PutsTheBreakSymbolWhereTheTransformPutsTheSteps()
+        Dim oCavity As New VelviNex.Cavity
+        oCavity.SetCircleDia(0, "20") : oCavity.SetCircleDepth(0, "10") : oCavity.SetCircleAngle(0, "90")
+        oCavity.SetCircleDia(12, "12") : oCavity.SetCircleDepth(12, "40") : oCavity.SetCircleAngle(12, "118")
+        Dim BreakSymbol = Function(oTransform As System.Windows.Media.Matrix)
+                              Dim oSurface As New System.Windows.Controls.Canvas
+                              Call New CavityXSectionControl985.XSectionControlCavity(New CavityXSectionControl985.CavityGeometry(oCavity), False, -1, True).Draw(oSurface, oTransform)
+                              Return CType(oSurface.Children(oSurface.Children.Count - 3), System.Windows.Shapes.Polygon).Points(0)
+                          End Function
+        Assert.Equal(BreakSymbol(System.Windows.Media.Matrix.Identity) + New System.Windows.Vector(100, 50), BreakSymbol(New System.Windows.Media.Matrix(1, 0, 0, 1, 100, 50)))
+    End Sub
+
 End Class
