@@ -476,9 +476,9 @@ partial class Module1 {
     }
 
     internal static unsafe double Distance3D(CEC_GeometricCalculator* a, CPoint3D* Point1, CPoint3D* Point2) {
-        // Root of the summed squares of the lwj and lwl coordinate differences; points differing
-        // by 3 and 4 in those give 5.
-        double b = sqrt((lwj(Point1) - lwj(Point2)) * (lwj(Point1) - lwj(Point2)) + (lwl(Point1) - lwl(Point2)) * (lwl(Point1) - lwl(Point2)));
+        // Root of the summed squares of the lwj, lwl and lwn coordinate differences; points
+        // differing by 3 and 4 in two of those give 5.
+        double b = sqrt((lwj(Point1) - lwj(Point2)) * (lwj(Point1) - lwj(Point2)) + (lwl(Point1) - lwl(Point2)) * (lwl(Point1) - lwl(Point2)) + (lwn(Point1) - lwn(Point2)) * (lwn(Point1) - lwn(Point2)));
         return b;
     }
 
