@@ -29,8 +29,16 @@ Partial Public Class CCommand
 
         ' Let's move each entity in the block by transforming them
         Dim acBlkTblRec As BlockTableRecord = acTrans.GetObject(blkRef.BlockTableRecord(), OpenMode.ForRead)
-        ' The enumerator walks the block definition, so the text edits below change the definition
-        ' shared by every reference to this block.
+        ' The enumerator walks the block definition, so a definition shared with other references
+        ' is first copied under a new name and given to this reference alone; the text edits below
+        ' then leave the other insertions as they are.
+        If acBlkTblRec.GetBlockReferenceIds(True, False).Count > 1 Then
+            Dim tempDb As Database = acDoc.Database.Wblock(acBlkTblRec.ObjectId)
+            blkRef.BlockTableRecord = acDoc.Database.Insert(String.Empty, tempDb, True)
+            acBlkTblRec = acTrans.GetObject(blkRef.BlockTableRecord, OpenMode.ForWrite)
+            acBlkTblRec.Name = System.Guid.NewGuid().ToString
+            tempDb.Dispose()
+        End If
         Dim blkEnum As BlockTableRecordEnumerator = acBlkTblRec.GetEnumerator()
 
         ' Rotating the reference carries all of its geometry and texts around the pivot; the loop

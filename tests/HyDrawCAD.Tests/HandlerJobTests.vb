@@ -110,6 +110,20 @@ Public Class HandlerJobTests
         Assert.Equal(2, StackMembers(Valve1).Length)
     End Sub
 
+    ''' <summary>A valve and its copy share one block definition; the valve is turned as a stack: the copy's port names stay upright.</summary>
+    <Fact>
+    Public Sub RotatingAStackedSymbolLeavesTheTextsOfACopyAlone()
+        Type("COPY", H(Valve1), "", "0,0", "5,0", "")
+        Using tr As Transaction = oDoc.TransactionManager.StartTransaction()
+            Dim Copy As BlockReference = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().Last()
+            Call New HyDrawCAD_CommonFunction.CCommand(oDoc).RotateStackedSymbols(tr, tr.GetObject(Valve1, OpenMode.ForWrite), 90)
+            Dim Other As BlockTableRecord = tr.GetObject(Copy.BlockTableRecord, OpenMode.ForRead)
+            Dim Rotations As Double() = Other.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().
+                SelectMany(Function(r) r.AttributeCollection.Cast(Of ObjectId)()).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), AttributeReference).Rotation).ToArray()
+            Assert.Equal({0.0, 0.0}, Rotations)
+        End Using
+    End Sub
+
     ''' <summary>A connection line listed in a connector list (its row's Handle the line's key) is erased: the row is flagged for UpdateConnectorList.</summary>
     <Fact>
     Public Sub ErasingAConnectionLineFlagsItsConnectorListRow()
