@@ -101,6 +101,8 @@ Partial Public Class ManageSubSystem
                     oDocsManager = Core.Application.DocumentManager
                     ' First tries opening the template by name; if AutoCAD throws, it falls back
                     ' to the copy in the local settings folder, used only if that file exists.
+                    ' Without that file the first failure goes on to the outer catch, which shows
+                    ' it, and the handlers are attached again at the end.
                     acTempDoc = oDocsManager.Add("HyDraw Metric.dwt")
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
                     Dim oUtility As HyDrawCAD2024_Utility.CUtility = New HyDrawCAD2024_Utility.CUtility
@@ -108,6 +110,8 @@ Partial Public Class ManageSubSystem
                     oUtility = Nothing
                     If (System.IO.File.Exists(DWTFileName)) Then
                         acTempDoc = oDocsManager.Add(DWTFileName)
+                    Else
+                        Throw
                     End If
                 End Try
                 Dim uGauSymInsertionObject As ObvaRia.SymbolProperty = New ObvaRia.SymbolProperty(acTempDoc)
