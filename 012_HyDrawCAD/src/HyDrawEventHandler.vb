@@ -499,7 +499,8 @@ Partial Public Class HyDrawEventHandler
 
     ''' <summary>
     ''' Returns the first block reference in model space whose name matches, ignoring case, or
-    ''' Nothing if the block is not defined or has no reference there.
+    ''' Nothing if the block is not defined or has no reference there. The reference was opened in a
+    ''' transaction that ends on return, so a caller opens it again by its ObjectId before use.
     ''' </summary>
     Public Function GetBlockReferenceByName(ByVal blockName As String) As BlockReference
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -555,6 +556,9 @@ Partial Public Class HyDrawEventHandler
 
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim acTr As Transaction = acDoc.Database.TransactionManager.StartTransaction()
+        ' Opened again in this transaction, as GetBlockReferenceByName hands it back closed;
+        ' RecordGraphicsModified below needs it open for write.
+        blockReference = acTr.GetObject(blockReference.ObjectId, OpenMode.ForWrite)
         Dim objbtr As BlockTableRecord = acTr.GetObject(blockReference.BlockTableRecord, OpenMode.ForRead)
         Dim AttributeCollection As Autodesk.AutoCAD.DatabaseServices.AttributeCollection = blockReference.AttributeCollection
 
