@@ -89,7 +89,7 @@ Public Class CUtility
 
     Public ReadOnly Property DispSettingsFile() As String
         Get
-            Return LocalSettingsPath() + " \DisplaySettings.xml"
+            Return LocalSettingsPath() + "\DisplaySettings.xml"
         End Get
     End Property
 
@@ -224,22 +224,22 @@ Public Class CUtility
     End Property
     Public ReadOnly Property ListsSettingsFile() As String
         Get
-            Return LocalSettingsPath() + " \ListsSettings.xml"
+            Return LocalSettingsPath() + "\ListsSettings.xml"
         End Get
     End Property
     Public ReadOnly Property PortsLsitSettingsFile() As String
         Get
-            Return LocalSettingsPath() + " \PortListSettings.xml"
+            Return LocalSettingsPath() + "\PortListSettings.xml"
         End Get
     End Property
     Public ReadOnly Property ConfigFile() As String
         Get
-            Return LocalSettingsPath() + " \Config.xml"
+            Return LocalSettingsPath() + "\Config.xml"
         End Get
     End Property
     Public ReadOnly Property SettingsFile() As String
         Get
-            Return LocalSettingsPath() + " \Settings.xml"
+            Return LocalSettingsPath() + "\Settings.xml"
         End Get
     End Property
     'For Setting License Server info

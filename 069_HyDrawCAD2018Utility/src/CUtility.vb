@@ -94,12 +94,12 @@ Public Class CUtility
     End Property
     Public ReadOnly Property DispSettingsFile() As String
         Get
-            Return LocalSettingsPath + " \DisplaySettings.xml"
+            Return LocalSettingsPath + "\DisplaySettings.xml"
         End Get
     End Property
     Public ReadOnly Property SearchSettingsFile() As String
         Get
-            Return LocalSettingsPath + " \SearchSettings.xml"
+            Return LocalSettingsPath + "\SearchSettings.xml"
         End Get
     End Property
     Public ReadOnly Property GlobalSettingsPath() As String
@@ -247,23 +247,23 @@ Public Class CUtility
 
     Public ReadOnly Property ListsSettingsFile() As String
         Get
-            Return LocalSettingsPath + " \ListsSettings.xml"
+            Return LocalSettingsPath + "\ListsSettings.xml"
         End Get
     End Property
     Public ReadOnly Property PortsLsitSettingsFile() As String
         Get
-            Return LocalSettingsPath + " \PortListSettings.xml"
+            Return LocalSettingsPath + "\PortListSettings.xml"
         End Get
     End Property
     Public ReadOnly Property ConfigFile() As String
         Get
-            Return LocalSettingsPath + " \Config.xml"
+            Return LocalSettingsPath + "\Config.xml"
         End Get
     End Property
 
     Public ReadOnly Property SettingsFile() As String
         Get
-            Return LocalSettingsPath + " \Settings.xml"
+            Return LocalSettingsPath + "\Settings.xml"
         End Get
     End Property
 
