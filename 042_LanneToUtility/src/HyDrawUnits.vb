@@ -502,7 +502,7 @@ Public Class HyDrawUnits
 
     ''' <summary>
     ''' Rebuilds the stored byte stream. Recording starts at a 102 "{" value and stops at a 102 "}"
-    ''' value. Every 310 binary chunk seen while recording is appended in order. Other record names
+    ''' value. Every 310 or 1004 binary chunk seen while recording is appended in order. Other record names
     ''' always yield an empty string.
     ''' </summary>
     Private Shared Function GetUnitStrFromBuffer(myResBuffer As ResultBuffer, XRecordName As String) As String
@@ -526,7 +526,7 @@ Public Class HyDrawUnits
                     End Select
                 End If
 
-                If Record And TVal.TypeCode = 310 Then
+                If Record And (TVal.TypeCode = 310 Or TVal.TypeCode = 1004) Then
                     str = TVal.Value
                     ' The first chunk starts at 0, and each later chunk starts at the current data
                     ' length. For example, chunks of 127 and 46 bytes fill indexes 0..126 and then
@@ -803,13 +803,14 @@ Public Class HyDrawUnits
 
     ''' <summary>
     ''' Encodes the string as UTF-8 and splits it into 127-byte chunks, each added as a 1004 value
-    ''' after a 1001 value that holds AppName. For example, 300 bytes run three passes, giving
+    ''' after a 1001 value that holds AppName and an opening 102 "{" marker. For example, 300 bytes run three passes, giving
     ''' chunks of 127, 127 and 46 bytes. An empty string adds no chunk.
     ''' </summary>
     Friend Shared Function GetBufferFromString(Str As String, AppName As String) As ResultBuffer
         Dim count As Integer
         Dim myBuff As New ResultBuffer()
         myBuff.Add(New TypedValue(1001, AppName))
+        myBuff.Add(New TypedValue(102, "{"))
         'Creamos prrimero la clase de codificación 
         Dim enc = New System.Text.UTF8Encoding
         Dim order(126) As Byte
