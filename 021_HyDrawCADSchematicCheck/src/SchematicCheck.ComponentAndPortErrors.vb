@@ -420,13 +420,13 @@ Partial Public Class SchematicCheck
             chek_precision = 12.7
         End If
 
-        ' A single OpenCloseTransaction covers the whole pass. Any exception aborts it and ends
-        ' the loop, so the remaining symbols go unchecked while the errors found so far stay in
-        ' the dictionaries.
+        ' A single OpenCloseTransaction covers the whole pass. An exception on one symbol is
+        ' written to the command line and the loop goes on with the next symbol.
         Dim oTransAc As OpenCloseTransaction = oDoc.Database.TransactionManager.StartOpenCloseTransaction
         Try
 
             For Each oBlkRef As Entity In BlkRefCollection
+                Try
                 If oSymbolproperty.IsValidSymbol(oBlkRef) = True And oSymbolproperty.IsNoneComponentSymbol(oBlkRef) = False Then
 
 
@@ -519,6 +519,9 @@ Partial Public Class SchematicCheck
                     End If
                     objComp = Nothing
                 End If
+                Catch ex As System.Exception
+                    oDoc.Editor.WriteMessage(ex.Message + vbLf)
+                End Try
 
             Next
 

@@ -63,4 +63,24 @@ Public Class SchematicCheckTests
         Assert.Equal("Hanging connection", oReport.Rows(0).Cells(1).Value)
         oForm.Close()
     End Sub
+
+    ''' <summary>A valve left alone in its stack (its partner restacked elsewhere) fails its own port check; the two
+    ''' valves after it are still checked and reported.</summary>
+    <Fact>
+    Public Sub Run_ChecksTheSymbolsAfterOneThatFails()
+        Dim oIds As ObjectIdCollection = ItemIDTests.ThreeValves()
+        Dim oDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oRegApps As RegAppTable = tr.GetObject(oDoc.Database.RegAppTableId, OpenMode.ForWrite)
+            If Not oRegApps.Has("StackData") Then oRegApps.Add(New RegAppTableRecord With {.Name = "StackData"})
+            tr.GetObject(oIds(0), OpenMode.ForWrite).XData = New ResultBuffer(New TypedValue(1001, "StackData"), New TypedValue(1070, 1), New TypedValue(1000, oIds(0).Handle.Value.ToString()))
+            tr.Commit()
+        End Using
+        BehindTheCheck(GetType(HyDrawCAD_SchematicCheck.SchematicCheckCommand), "ShowSchematicCheck")
+        Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_SchematicCheck.SchematicCheck).Single()
+        CType(oForm.Controls.Find("BtnRun", True)(0), Button).PerformClick()
+        Dim oReport As DataGridView = oForm.Controls.Find("ComponentsUC", True)(0).Controls.Find("ShowReportDatagrid", True)(0)
+        Assert.Equal(2, oReport.Rows.Cast(Of DataGridViewRow)().Count(Function(r) CStr(r.Cells(1).Value & "").StartsWith("Model code missing")))
+        oForm.Close()
+    End Sub
 End Class
