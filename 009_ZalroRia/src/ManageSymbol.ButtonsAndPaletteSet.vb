@@ -170,10 +170,14 @@ Partial Class ManageSymbol
         '' Close the current drawing
         If (Not (oActiveDocument Is Nothing)) Then ' Checks document is closed already then same procedure is skipped.
             ' With no command running, the document is saved to mvrDrawingName and closed in one
-            ' call; otherwise the close is queued as command strings sent to the command line.
+            ' call; otherwise it is saved there at once and the close is queued as command strings
+            ' sent to the command line.
             If oActiveDocument.CommandInProgress = "" Then
                 oActiveDocument.CloseAndSave(mvrDrawingName)
             Else
+                Using oActiveDocument.LockDocument()
+                    oActiveDocument.Database.SaveAs(mvrDrawingName, DwgVersion.Current)
+                End Using
                 oActiveDocument.SendStringToExecute((ChrW(3) & ChrW(3)), True, False, False)
                 oActiveDocument.SendStringToExecute("_CLOSE ", True, False, False)
             End If

@@ -299,14 +299,18 @@ Public Class SaveForm
         RemoveHandler oDocsManager.DocumentDestroyed, AddressOf oDocsManager_DocumentToBeDestroyed
         oActiveDocument = BaseDoc
         If Not oActiveDocument Is Nothing Then
-            ' CloseAndSave runs only when no command is active. Otherwise two Ctrl+C characters
-            ' cancel the running command and a CLOSE is queued; queued strings run later, after
-            ' this method has moved on.
+            ' CloseAndSave runs only when no command is active. Otherwise the drawing is saved to
+            ' the symbol path at once, so the preview and date below read the edit, then two Ctrl+C
+            ' characters cancel the running command and a CLOSE is queued; queued strings run
+            ' later, after this method has moved on.
             If oActiveDocument.CommandInProgress = "" Then
                 CurrentlyProcessing = True
                 oActiveDocument.CloseAndSave(ManageSymbol.mvrDrawingName)
                 ManageSymbol.IsOpenForEdit = True
             Else
+                Using oActiveDocument.LockDocument()
+                    oActiveDocument.Database.SaveAs(ManageSymbol.mvrDrawingName, DwgVersion.Current)
+                End Using
                 oActiveDocument.SendStringToExecute(Chr(3) & Chr(3), True, False, False)
                 oActiveDocument.SendStringToExecute("_CLOSE ", True, False, False)
             End If

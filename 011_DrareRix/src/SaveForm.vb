@@ -289,11 +289,15 @@ Public Class SaveForm
         oActiveDocument = BaseDoc
         If Not oActiveDocument Is Nothing Then
             ' With no command running, the drawing is saved under ManageSubSystem.mvrDrawingName
-            ' and closed directly. Otherwise two Chr(3) characters and _CLOSE are queued through
+            ' and closed directly. Otherwise it is saved there at once, so the preview below reads
+            ' the edit, and two Chr(3) characters and _CLOSE are queued through
             ' SendStringToExecute, which AutoCAD runs later rather than inside this call.
             If oActiveDocument.CommandInProgress = "" Then
                 DocumentExtension.CloseAndSave(oActiveDocument, ManageSubSystem.mvrDrawingName)
             Else
+                Using oActiveDocument.LockDocument()
+                    oActiveDocument.Database.SaveAs(ManageSubSystem.mvrDrawingName, DwgVersion.Current)
+                End Using
                 oActiveDocument.SendStringToExecute(Chr(3) & Chr(3), True, False, False)
                 oActiveDocument.SendStringToExecute("_CLOSE ", True, False, False)
             End If

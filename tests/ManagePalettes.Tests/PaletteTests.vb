@@ -271,4 +271,28 @@ Public Class PaletteTests
         Dim oRead As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oDoc)
         Assert.Equal({"ORIFICE_A.dwg", DiscBefore}, {oRead.OrificePortDiscShapeName, oRead.OrificeDiscShapeName})
     End Sub
+
+    ''' <summary>OK in the save dialog while a command runs in the edited symbol drawing saves the edit to the
+    ''' symbol's file before its picture and date are taken from that file.</summary>
+    <Fact>
+    Public Sub SaveForm_SavesTheEditedSymbolWhileACommandRuns()
+        Dim oHost As AcadHost.Host = StartHost("")
+        Dim Symbol As String = Path.Combine(Dir, "edited.dwg")
+        Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.SaveAs(Symbol, DwgVersion.Current)
+        Dim oEdited As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.Open(Symbol, False)
+        Using tr As Transaction = oEdited.Database.TransactionManager.StartTransaction()
+            Dim oCircle As New Circle(Point3d.Origin, Vector3d.ZAxis, 2)
+            CType(tr.GetObject(oEdited.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oCircle)
+            tr.AddNewlyCreatedDBObject(oCircle, True)
+            tr.Commit()
+        End Using
+        ZalroRia.ManageSymbol.mvrDrawingName = Symbol
+        ZalroRia.ManageSymbol.strGifFilename = Path.ChangeExtension(Symbol, ".gif")
+        GetType(Autodesk.AutoCAD.ApplicationServices.Document).GetProperty("CommandInProgress").SetValue(oEdited, "LINE")
+        Dim oForm As New ZalroRia.SaveForm(oEdited, True)
+        oForm.Show()
+        Handle(oForm, "Btn_SaveChanges_Click", oForm, EventArgs.Empty)
+        oHost.Stop()
+        Assert.Contains("Circle", SavedReferences(Symbol))
+    End Sub
 End Class
