@@ -686,7 +686,7 @@ Partial Public Class ManageSymbol
                 'Add Solenoid ID in dictonary
                 SolDictionary.Add("Solenoid" & counter & "ID", AttRef.TextString)
                 'Add Solenoid Position into collection
-                SolPositionDictionary.Add(AttRef.TextString, AttRef.Position)
+                SolPositionDictionary.Add("Solenoid" & counter & "ID", AttRef.Position)
                 'Find its alignment 
                 GetTextAlignmentPosition(acTrans, blkRef, AttRef, strTopBottom, strLeftRight, strSolenoidID)
                 'Add Solenoid Alignment into collection
@@ -705,7 +705,7 @@ Partial Public Class ManageSymbol
                 'Add Function in dictonary
                 SolDictionary.Add(strKey, strSolenoidID)
                 'Add Function Position into collection
-                SolPositionDictionary.Add(strSolenoidID, AttRef.Position)
+                SolPositionDictionary.Add(strKey, AttRef.Position)
                 'Find its alignment
                 GetTextAlignmentPosition(acTrans, blkRef, AttRef, strTopBottom, strLeftRight, strSolenoidID)
                 ' Stored under the same key as the function text, so text and alignment stay

@@ -56,9 +56,9 @@ Public Class AddSubSystem
     ''' <summary>
     ''' Maps a key such as Solenoid1ID or Solenoid0Function to the text to show.
     ''' ReadSolenoidIDForComponent fills it together with SolAlignmentDictionary, under the same
-    ''' keys, and SolPositionDictionary, keyed by the text. AddSymbolDragDrop later reads keys,
-    ''' values and positions back by index, so all three must receive their entries in the same
-    ''' order with nothing removed in between.
+    ''' keys, and SolPositionDictionary, keyed by the id text or the function key. AddSymbolDragDrop
+    ''' later reads keys, values and positions back by index, so all three must receive their
+    ''' entries in the same order with nothing removed in between.
     ''' </summary>
     Private SolDictionary As New Dictionary(Of String, String)
     Private SolAlignmentDictionary As New Dictionary(Of String, String)
@@ -354,7 +354,7 @@ Public Class AddSubSystem
 
                 SolDictionary.Add(strSolFunction, SolenoidIDText)
 
-                SolPositionDictionary.Add(SolenoidIDText, oAttRef.Position)
+                SolPositionDictionary.Add(strSolFunction, oAttRef.Position)
 
                 GetTextAlignmentPosition(acTrans, blkRef, oAttRef, Alignment_Vertical, Alignment_Horizontal, SolenoidIDText)
                 SolAlignmentDictionary.Add(strSolFunction, Alignment_Horizontal & "|" & Alignment_Vertical)

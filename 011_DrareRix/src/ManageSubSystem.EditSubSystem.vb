@@ -590,8 +590,8 @@ Partial Public Class ManageSubSystem
     ''' Tags containing "SOLENOID" but not "FUNCTION" are stored under keys Solenoid1ID, Solenoid2ID
     ''' and so on, counting from 1. Tags containing "FUNCTION" use keys counting from 0. Example:
     ''' the first function tag gets key "Solenoid0Function", and if it is empty its text becomes
-    ''' "&lt;Solenoid1Function&gt;". Each entry also records the attribute's position, keyed by its
-    ''' text, and its LEFT/RIGHT|TOP/BOTTOM placement.
+    ''' "&lt;Solenoid1Function&gt;". Each entry also records the attribute's position and its
+    ''' LEFT/RIGHT|TOP/BOTTOM placement under the same key.
     ''' </summary>
     Private Sub ReadSolenoidIDForComponent(ByVal acTrans As Transaction, ByVal blkRef As BlockReference)
         Dim IDText As String = String.Empty
@@ -614,9 +614,9 @@ Partial Public Class ManageSubSystem
                 IDText = attRef.TextString
                 SolCount += 1
                 SolDictionary.Add("Solenoid" & SolCount & "ID", attRef.TextString)
-                ' Positions are keyed by the attribute text, so two solenoid attributes with the
-                ' same text make Add throw.
-                SolPositionDictionary.Add(attRef.TextString, attRef.Position)
+                ' The position takes the text's key, so two solenoid attributes with the same text
+                ' each keep their own position.
+                SolPositionDictionary.Add("Solenoid" & SolCount & "ID", attRef.Position)
 
                 ' AttributeReference derives from DBText, so it can be passed as SolShape.
                 Call GetTextAlignmentPosition(acTrans, blkRef, attRef, DiplayCoordinateVertical, DiplayCorordinateHorizontal, IDText)
@@ -631,7 +631,7 @@ Partial Public Class ManageSubSystem
 
                 SolFunctionCount += 1
                 SolDictionary.Add(SolFunctionTag, IDText)
-                SolPositionDictionary.Add(IDText, attRef.Position)
+                SolPositionDictionary.Add(SolFunctionTag, attRef.Position)
 
                 Call GetTextAlignmentPosition(acTrans, blkRef, attRef, DiplayCoordinateVertical, DiplayCorordinateHorizontal, IDText)
                 SolAlignmentDictionary.Add(SolFunctionTag, DiplayCorordinateHorizontal & "|" & DiplayCoordinateVertical)

@@ -295,4 +295,31 @@ Public Class PaletteTests
         oHost.Stop()
         Assert.Contains("Circle", SavedReferences(Symbol))
     End Sub
+
+    ''' <summary>A symbol whose two solenoid IDs are both empty is read with the position of each.</summary>
+    <Fact>
+    Public Sub ManageSubSystems_ReadsTwoSolenoidsOfTheSameText()
+        Dim oHost As AcadHost.Host = StartHost("")
+        oHost.Execute("JalnoVikManageSubSystems")
+        Dim oDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr As Transaction = oDb.TransactionManager.StartTransaction()
+            Dim oBlock As New BlockTableRecord With {.Name = "SOLENOIDS"}
+            CType(tr.GetObject(oDb.BlockTableId, OpenMode.ForWrite), BlockTable).Add(oBlock)
+            tr.AddNewlyCreatedDBObject(oBlock, True)
+            oBlock.AppendEntity(New Circle(Point3d.Origin, Vector3d.ZAxis, 3))
+            Dim oRef As New BlockReference(Point3d.Origin, oBlock.ObjectId)
+            CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oRef)
+            tr.AddNewlyCreatedDBObject(oRef, True)
+            For Each Y As Integer In {-2, 2}
+                Dim oAttribute As New AttributeReference With {.Tag = "Solenoid" & (Y + 4) \ 2 & "ID", .TextString = "", .Position = New Point3d(0, Y, 0), .Height = 1}
+                oRef.AttributeCollection.AppendAttribute(oAttribute)
+                tr.AddNewlyCreatedDBObject(oAttribute, True)
+            Next
+            Handle(DrareRix.VESTCommands.mypalete, "ReadSolenoidIDForComponent", tr, oRef)
+            tr.Commit()
+        End Using
+        oHost.Stop()
+        Dim Positions As Dictionary(Of String, Point3d) = GetType(DrareRix.ManageSubSystem).GetField("SolPositionDictionary", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(DrareRix.VESTCommands.mypalete)
+        Assert.Equal({-2.0, 2.0}, Positions.Values.Select(Function(p) p.Y).ToArray())
+    End Sub
 End Class
