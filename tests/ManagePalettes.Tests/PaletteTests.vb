@@ -271,4 +271,55 @@ Public Class PaletteTests
         Dim oRead As HyDrawCAD2024_Utility.Settings = HyDrawCAD2024_Utility.CUtility.ReadData(oDoc)
         Assert.Equal({"ORIFICE_A.dwg", DiscBefore}, {oRead.OrificePortDiscShapeName, oRead.OrificeDiscShapeName})
     End Sub
+
+    ''' <summary>OK in the save dialog while a command runs in the edited symbol drawing saves the edit to the
+    ''' symbol's file before its picture and date are taken from that file.</summary>
+    <Fact>
+    Public Sub SaveForm_SavesTheEditedSymbolWhileACommandRuns()
+        Dim oHost As AcadHost.Host = StartHost("")
+        Dim Symbol As String = Path.Combine(Dir, "edited.dwg")
+        Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.SaveAs(Symbol, DwgVersion.Current)
+        Dim oEdited As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.Open(Symbol, False)
+        Using tr As Transaction = oEdited.Database.TransactionManager.StartTransaction()
+            Dim oCircle As New Circle(Point3d.Origin, Vector3d.ZAxis, 2)
+            CType(tr.GetObject(oEdited.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oCircle)
+            tr.AddNewlyCreatedDBObject(oCircle, True)
+            tr.Commit()
+        End Using
+        ZalroRia.ManageSymbol.mvrDrawingName = Symbol
+        ZalroRia.ManageSymbol.strGifFilename = Path.ChangeExtension(Symbol, ".gif")
+        GetType(Autodesk.AutoCAD.ApplicationServices.Document).GetProperty("CommandInProgress").SetValue(oEdited, "LINE")
+        Dim oForm As New ZalroRia.SaveForm(oEdited, True)
+        oForm.Show()
+        Handle(oForm, "Btn_SaveChanges_Click", oForm, EventArgs.Empty)
+        oHost.Stop()
+        Assert.Contains("Circle", SavedReferences(Symbol))
+    End Sub
+
+    ''' <summary>A symbol whose two solenoid IDs are both empty is read with the position of each.</summary>
+    <Fact>
+    Public Sub ManageSubSystems_ReadsTwoSolenoidsOfTheSameText()
+        Dim oHost As AcadHost.Host = StartHost("")
+        oHost.Execute("JalnoVikManageSubSystems")
+        Dim oDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr As Transaction = oDb.TransactionManager.StartTransaction()
+            Dim oBlock As New BlockTableRecord With {.Name = "SOLENOIDS"}
+            CType(tr.GetObject(oDb.BlockTableId, OpenMode.ForWrite), BlockTable).Add(oBlock)
+            tr.AddNewlyCreatedDBObject(oBlock, True)
+            oBlock.AppendEntity(New Circle(Point3d.Origin, Vector3d.ZAxis, 3))
+            Dim oRef As New BlockReference(Point3d.Origin, oBlock.ObjectId)
+            CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oRef)
+            tr.AddNewlyCreatedDBObject(oRef, True)
+            For Each Y As Integer In {-2, 2}
+                Dim oAttribute As New AttributeReference With {.Tag = "Solenoid" & (Y + 4) \ 2 & "ID", .TextString = "", .Position = New Point3d(0, Y, 0), .Height = 1}
+                oRef.AttributeCollection.AppendAttribute(oAttribute)
+                tr.AddNewlyCreatedDBObject(oAttribute, True)
+            Next
+            Handle(DrareRix.VESTCommands.mypalete, "ReadSolenoidIDForComponent", tr, oRef)
+            tr.Commit()
+        End Using
+        oHost.Stop()
+        Dim Positions As Dictionary(Of String, Point3d) = GetType(DrareRix.ManageSubSystem).GetField("SolPositionDictionary", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(DrareRix.VESTCommands.mypalete)
+        Assert.Equal({-2.0, 2.0}, Positions.Values.Select(Function(p) p.Y).ToArray())
+    End Sub
 End Class
