@@ -175,14 +175,18 @@ Public Class SaveForm
         oActiveDocument = BaseDoc
         If Not oActiveDocument Is Nothing Then
             ' With no command running, the drawing is saved to ManagePort.mvrDrawingName and
-            ' closed at once. Otherwise two Ctrl+C characters cancel the command and _CLOSE is
-            ' queued; SendStringToExecute is asynchronous, so that close has not happened when the
-            ' next lines run.
+            ' closed at once. Otherwise it is saved there at once, so the preview below reads the
+            ' edit, then two Ctrl+C characters cancel the command and _CLOSE is queued;
+            ' SendStringToExecute is asynchronous, so that close has not happened when the next
+            ' lines run.
             If oActiveDocument.CommandInProgress = "" Then
                 Dim drawingName As String = ManagePort.mvrDrawingName
                 Dim gifName As String = ManagePort.strGifFilename
                 oActiveDocument.CloseAndSave(ManagePort.mvrDrawingName)
             Else
+                Using oActiveDocument.LockDocument()
+                    oActiveDocument.Database.SaveAs(ManagePort.mvrDrawingName, DwgVersion.Current)
+                End Using
                 oActiveDocument.SendStringToExecute(Chr(3) & Chr(3), True, False, False)
                 oActiveDocument.SendStringToExecute("_CLOSE ", True, False, False)
             End If
