@@ -957,7 +957,7 @@ Public Class FDesignNoteList
         'creating hash table to store key for column names and value as alignment of respective column 
         AlignmentHashTable = New Hashtable
 
-        ' One width slot per format column, indexed like selectedColumns. The grid columns
+        ' Width slots, at most one per format column, indexed like the grid's columns. The grid columns
         ' were cleared just before, so the designer's default columns are replaced by the
         ' format's.
         ReDim oArrayofWidth(selectedColumns.Length - 1)
@@ -979,21 +979,21 @@ Public Class FDesignNoteList
                 ' Alignment code 0 means left, 1 centre and anything else right, for both the
                 ' cells and the header.
                 If selectedColumns(CurrentColumnIndex).IntColAlignment = 0 Then
-                    DesinNoteDataGridView.Columns(CurrentColumnIndex).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+                    DesinNoteDataGridView.Columns(j).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 
-                    DesinNoteDataGridView.Columns(CurrentColumnIndex).HeaderCell.Style.Alignment =
+                    DesinNoteDataGridView.Columns(j).HeaderCell.Style.Alignment =
                                                                               DataGridViewContentAlignment.MiddleLeft
                 ElseIf selectedColumns(CurrentColumnIndex).IntColAlignment = 1 Then
-                    DesinNoteDataGridView.Columns(CurrentColumnIndex).DefaultCellStyle.Alignment =
+                    DesinNoteDataGridView.Columns(j).DefaultCellStyle.Alignment =
                                                                       DataGridViewContentAlignment.MiddleCenter
-                    DesinNoteDataGridView.Columns(CurrentColumnIndex).HeaderCell.Style.Alignment =
+                    DesinNoteDataGridView.Columns(j).HeaderCell.Style.Alignment =
                                                   DataGridViewContentAlignment.MiddleCenter
 
                 Else
-                    DesinNoteDataGridView.Columns(CurrentColumnIndex).DefaultCellStyle.Alignment =
+                    DesinNoteDataGridView.Columns(j).DefaultCellStyle.Alignment =
                                                    DataGridViewContentAlignment.MiddleRight
 
-                    DesinNoteDataGridView.Columns(CurrentColumnIndex).HeaderCell.Style.Alignment =
+                    DesinNoteDataGridView.Columns(j).HeaderCell.Style.Alignment =
                                                   DataGridViewContentAlignment.MiddleRight
                 End If
 
@@ -1014,11 +1014,11 @@ Public Class FDesignNoteList
                                        selectedColumns(CurrentColumnIndex).IntColAlignment)
 
                 'Lets load the oArrayofWidth that represents the width of the columns in current units.
-                oArrayofWidth(CurrentColumnIndex) = selectedColumns(CurrentColumnIndex).GetWidthinCurrentUnit(
+                oArrayofWidth(j) = selectedColumns(CurrentColumnIndex).GetWidthinCurrentUnit(
                                                               oSettings.DrawingUnit)
 
                 If DrawingUnit = Settings.EnumDrawingLengthUnit.kMm Then
-                    oArrayofWidth(CurrentColumnIndex) = oArrayofWidth(CurrentColumnIndex)
+                    oArrayofWidth(j) = oArrayofWidth(j)
                 End If
 
             End If

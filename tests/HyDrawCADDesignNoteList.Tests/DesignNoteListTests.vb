@@ -63,6 +63,30 @@ Public Class DesignNoteListTests
         End Using
     End Sub
 
+    ''' <summary>A format whose first column has no internal name (left out of the list): Item ID keeps its own
+    ''' alignment (right) in the list and its own width (1 inch, the drawing's unit) in the table.</summary>
+    <Fact>
+    Public Sub AColumnLeftOutOfTheFormatShiftsNoAlignmentOrWidth()
+        Dim oHost As AcadHost.Host = Start("0,20" & vbLf & "40,0" & vbLf)
+        Dim SettingsFile As String = New HyDrawCAD2024_Utility.CUtility().ListsSettingsFile
+        Dim Given As String = File.ReadAllText(SettingsFile)
+        File.WriteAllText(SettingsFile, Given.Replace("Name=""Item ID"" InternalName=""ItemID"" ColAlignment=""Left""", "Name="""" InternalName="""" /><Column Name=""Item ID"" InternalName=""ItemID"" ColAlignment=""Right"""))
+        Dim oForm As FDesignNoteList = FDesignNoteList.GetInstance(Symbols), Alignment As DataGridViewContentAlignment
+        Try
+            oForm.Show()
+            Alignment = CType(oForm.Controls.Find("DesinNoteDataGridView", True)(0), DataGridView).Columns("ItemID").DefaultCellStyle.Alignment
+            Click(oForm, "ButtInsert")
+        Finally
+            File.WriteAllText(SettingsFile, Given)
+            oHost.Stop()
+        End Try
+        Assert.Equal(DataGridViewContentAlignment.MiddleRight, Alignment)
+        Using tr As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = CType(tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
+            Assert.Equal(1.0, ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Table)().Single().Columns(0).Width)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DesignNoteList_IsExportedToAWorkbook()
         Dim oHost As AcadHost.Host = Start("")
