@@ -588,7 +588,7 @@ Partial Public Class LibraryExplorer
     ''' ToolStripItem.PerformClick has no effect while the item is disabled. It then refreshes the
     ''' search-result state according to whether any item is still selected.
     ''' </summary>
-    Private Sub BtnDeleteSubsysFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSubsysFromSearch.Click, BtnDeleteSubsysFromSearch.MouseDown
+    Private Sub BtnDeleteSubsysFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSubsysFromSearch.Click
 
         If HyDrawSubSysListViewSearch.DeleteSubSysToolStripMenuItem.Enabled = False Then
             HyDrawSubSysListViewSearch.DeleteSubSysToolStripMenuItem.Enabled = True

@@ -25,11 +25,10 @@ Partial Public Class LibraryExplorer
 #Region "Delete Button"
 
     ''' <summary>
-    ''' Handles both Click and MouseDown of the toolbar button and passes the delete on to the
-    ''' symbol list's context menu item, so that one delete routine serves both the toolbar and the
-    ''' menu.
+    ''' Handles Click of the toolbar button and passes the delete on to the symbol list's context
+    ''' menu item, so that one delete routine serves both the toolbar and the menu.
     ''' </summary>
-    Private Sub tsbDeleteSymbol_Click(sender As Object, e As EventArgs) Handles Btn_DeleteSymbol_Component.Click, Btn_DeleteSymbol_Component.MouseDown
+    Private Sub tsbDeleteSymbol_Click(sender As Object, e As EventArgs) Handles Btn_DeleteSymbol_Component.Click
         ' ToolStripItem.PerformClick does nothing on a disabled item, so the menu item is enabled
         ' first to make sure the delete runs.
         If LSviewMenuSymbol.DeleteSymbolToolStripMenuItem.Enabled = False Then
@@ -51,7 +50,7 @@ Partial Public Class LibraryExplorer
     ''' Same flow as the component delete, but for the search results list, and it refreshes that
     ''' list's button states instead.
     ''' </summary>
-    Private Sub BtnDeleteSymbolFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSymbolFromSearch.Click, BtnDeleteSymbolFromSearch.MouseDown
+    Private Sub BtnDeleteSymbolFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSymbolFromSearch.Click
         If LsSearchedSymbol.DeleteSymbolToolStripMenuItem.Enabled = False Then
             LsSearchedSymbol.DeleteSymbolToolStripMenuItem.Enabled = True
         End If

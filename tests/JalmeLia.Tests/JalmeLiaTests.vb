@@ -562,6 +562,36 @@ Public Class LibraryExplorerTests
         oHost.Stop()
     End Sub
 
+    ''' <summary>One click on the delete button (its press, then its click) over a library symbol asks once; No keeps it.</summary>
+    <Fact>
+    Public Sub DeleteButtonClickAsksOnce()
+        Dim oHost As AcadHost.Host = StartHost("", New StringWriter)
+        Dim oPalette As LibraryExplorer = NewPalette()
+        oPalette.PopulateLibraryExplorer()
+        Dim oTree As TreeView = Find(Of TreeView)(oPalette, "TreeViewComponent")
+        Handle(oPalette, "TreeView1_NodeMouseClick", oTree, New TreeNodeMouseClickEventArgs(oTree.Nodes(1).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Check Valves"), MouseButtons.Left, 1, 200, 0))
+        Dim oList As Control = Find(Of Control)(oPalette, "LSviewMenuSymbol")
+        Dim oItems As ListView = CType(oList.GetType().GetProperty("ListViewExplorer", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oList), ListView)
+        Dim Count As Integer = oItems.Items.Count, Asked As Integer
+        oItems.Items(0).Selected = True
+        Dim oButton As ToolStripButton = CType(GetType(LibraryExplorer).GetProperty("Btn_DeleteSymbol_Component", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oPalette), ToolStripButton)
+        oButton.Enabled = True
+        Using Answer As New Timer With {.Interval = 100}
+            AddHandler Answer.Tick, Sub()
+                                        For Each oBox As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToArray()
+                                            Asked += 1
+                                            oBox.Controls.OfType(Of Button)().Single(Function(b) b.Text.Replace("&", "") = "No").PerformClick()
+                                        Next
+                                    End Sub
+            Answer.Start()
+            Dim Press As New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)
+            GetType(ToolStripItem).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oButton, {Press})
+            GetType(ToolStripItem).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oButton, {Press})
+        End Using
+        Assert.Equal({1, Count}, {Asked, oItems.Items.Count})
+        oHost.Stop()
+    End Sub
+
     ''' <summary>Ticking "replace symbol" under the library's symbols puts their list in replace mode.</summary>
     <Fact>
     Public Sub ReplaceSymbolTickPutsTheSymbolListInReplaceMode()
