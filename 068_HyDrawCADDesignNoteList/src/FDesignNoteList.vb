@@ -1252,11 +1252,11 @@ Public Class FDesignNoteList
             ' if the field ends with some numeric let's extract the first part and second part like in this 
             ' example ===> AB123.123
             Dim IntCurrentTextLength As Int64
-            ' Each start offset whose remaining suffix parses as an integer overwrites both
-            ' parts. The values left are those from the last offset in the loop that matched.
+            ' Every suffix that parses as an integer overwrites both parts, so the longest such
+            ' suffix shorter than the whole string wins: "V100" gives "V" and "100".
             For IntCurrentTextLength = 0 To TextLength - 1
-                If IsNumeric(TextToSplit.Substring(IntCurrentTextLength, TextToSplit.Length - IntCurrentTextLength)) Then
-                    SecondPart = TextToSplit.Substring(IntCurrentTextLength, TextToSplit.Length - IntCurrentTextLength)
+                If IsNumeric(TextToSplit.Substring(TextToSplit.Length - IntCurrentTextLength, IntCurrentTextLength)) Then
+                    SecondPart = TextToSplit.Substring(TextToSplit.Length - IntCurrentTextLength, IntCurrentTextLength)
                     FirstPart = TextToSplit.Substring(0, TextToSplit.Length - IntCurrentTextLength)
                 End If
             Next

@@ -87,6 +87,28 @@ Public Class DesignNoteListTests
         End Using
     End Sub
 
+    ''' <summary>Item IDs V100 and V20 are listed in their numbers' order, V20 first.</summary>
+    <Fact>
+    Public Sub ItemIDsAreListedInTheirNumbersOrder()
+        Dim oHost As AcadHost.Host = Start("")
+        Using tr As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            For Index As Integer = 0 To 1
+                For Each AttId As ObjectId In CType(tr.GetObject(Symbols(Index), OpenMode.ForRead), BlockReference).AttributeCollection
+                    Dim oAtt As AttributeReference = CType(tr.GetObject(AttId, OpenMode.ForWrite), AttributeReference)
+                    If oAtt.Tag = "ITEM#" Then oAtt.TextString = {"V100", "V20"}(Index)
+                Next
+            Next
+            tr.Commit()
+        End Using
+        Dim oForm As FDesignNoteList = FDesignNoteList.GetInstance(Symbols)
+        oForm.Show()
+        Dim oGrid As DataGridView = CType(oForm.Controls.Find("DesinNoteDataGridView", True)(0), DataGridView)
+        Dim Listed As String() = oGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("ItemID").Value)).ToArray()
+        oForm.Close()
+        oHost.Stop()
+        Assert.Equal({"V20", "V100"}, Listed)
+    End Sub
+
     <Fact>
     Public Sub DesignNoteList_IsExportedToAWorkbook()
         Dim oHost As AcadHost.Host = Start("")
