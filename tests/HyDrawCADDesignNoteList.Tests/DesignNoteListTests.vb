@@ -63,6 +63,52 @@ Public Class DesignNoteListTests
         End Using
     End Sub
 
+    ''' <summary>A format whose first column has no internal name (left out of the list): Item ID keeps its own
+    ''' alignment (right) in the list and its own width (1 inch, the drawing's unit) in the table.</summary>
+    <Fact>
+    Public Sub AColumnLeftOutOfTheFormatShiftsNoAlignmentOrWidth()
+        Dim oHost As AcadHost.Host = Start("0,20" & vbLf & "40,0" & vbLf)
+        Dim SettingsFile As String = New HyDrawCAD2024_Utility.CUtility().ListsSettingsFile
+        Dim Given As String = File.ReadAllText(SettingsFile)
+        File.WriteAllText(SettingsFile, Given.Replace("Name=""Item ID"" InternalName=""ItemID"" ColAlignment=""Left""", "Name="""" InternalName="""" /><Column Name=""Item ID"" InternalName=""ItemID"" ColAlignment=""Right"""))
+        Dim oForm As FDesignNoteList = FDesignNoteList.GetInstance(Symbols), Alignment As DataGridViewContentAlignment
+        Try
+            oForm.Show()
+            Alignment = CType(oForm.Controls.Find("DesinNoteDataGridView", True)(0), DataGridView).Columns("ItemID").DefaultCellStyle.Alignment
+            Click(oForm, "ButtInsert")
+        Finally
+            File.WriteAllText(SettingsFile, Given)
+            oHost.Stop()
+        End Try
+        Assert.Equal(DataGridViewContentAlignment.MiddleRight, Alignment)
+        Using tr As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = CType(tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
+            Assert.Equal(1.0, ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Table)().Single().Columns(0).Width)
+        End Using
+    End Sub
+
+    ''' <summary>Item IDs V100 and V20 are listed in their numbers' order, V20 first.</summary>
+    <Fact>
+    Public Sub ItemIDsAreListedInTheirNumbersOrder()
+        Dim oHost As AcadHost.Host = Start("")
+        Using tr As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+            For Index As Integer = 0 To 1
+                For Each AttId As ObjectId In CType(tr.GetObject(Symbols(Index), OpenMode.ForRead), BlockReference).AttributeCollection
+                    Dim oAtt As AttributeReference = CType(tr.GetObject(AttId, OpenMode.ForWrite), AttributeReference)
+                    If oAtt.Tag = "ITEM#" Then oAtt.TextString = {"V100", "V20"}(Index)
+                Next
+            Next
+            tr.Commit()
+        End Using
+        Dim oForm As FDesignNoteList = FDesignNoteList.GetInstance(Symbols)
+        oForm.Show()
+        Dim oGrid As DataGridView = CType(oForm.Controls.Find("DesinNoteDataGridView", True)(0), DataGridView)
+        Dim Listed As String() = oGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("ItemID").Value)).ToArray()
+        oForm.Close()
+        oHost.Stop()
+        Assert.Equal({"V20", "V100"}, Listed)
+    End Sub
+
     <Fact>
     Public Sub DesignNoteList_IsExportedToAWorkbook()
         Dim oHost As AcadHost.Host = Start("")
