@@ -392,7 +392,7 @@ Partial Public Class PropertyManager
             End If
         End If
 
-        If oCompData.PropertyExists("Description") Then
+        If oCompData.PropertyExists("CavityName") Then
             If oCompData.Item("CavityName").Value = String.Empty Then
                 If MissingDataNames = String.Empty Then
                     MissingDataNames = resManager.GetString("CavityName")

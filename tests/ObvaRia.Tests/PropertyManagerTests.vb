@@ -11,13 +11,13 @@ Public Class PropertyManagerTests
     Private ReadOnly Drawing As New CommandTests
     Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(PropertyManagerTests).Assembly.Location)
 
-    ''' <summary>Inserts a pump (or another symbol of the library's Pumps folder) of the library model (none: "") into the drawing and saves it; the model's linked accessories are offered and kept.</summary>
-    Private Function InsertPump(ByVal ModelCode As String, Optional ByVal ComponentType As String = "Pump", Optional ByVal Symbol As String = "PUMP_FIXED", Optional ByVal OEM As String = "") As String
+    ''' <summary>Inserts a pump (or another symbol of the library, by default of its Pumps folder) of the library model (none: "") into the drawing and saves it; the model's linked accessories are offered and kept.</summary>
+    Private Function InsertPump(ByVal ModelCode As String, Optional ByVal ComponentType As String = "Pump", Optional ByVal Symbol As String = "PUMP_FIXED", Optional ByVal OEM As String = "", Optional ByVal Folder As String = "Hydraulic Symbols/Symbols/Pumps/Pumpsdwg") As String
         Dim oHost As New AcadHost.Host(New StringReader("SAVE " & Drawing.DrawingPath & vbLf), New StringWriter())
         oHost.Start({Path.Combine(Dir, "ObvaRia.dll")}, Drawing.DrawingPath)
         Dim oInsert As New ObvaRia.CInsertSymbol With {.AskInsertionPoint = False, .InsertPointX = 0, .InsertPointY = 4, .ModelCode = ModelCode,
             .DataLibrary = "Generic", .SymbolType = "Hydraulic", .ComponentType = ComponentType, .DrawingName = Symbol & ".dwg",
-            .DrawingFolderPath = Path.Combine(Dir, "HyDrawLibrary", "Symbols", "Hydraulic Symbols", "Symbols", "Pumps", "Pumpsdwg")}
+            .DrawingFolderPath = Path.Combine(Dir, "HyDrawLibrary", "Symbols", Folder)}
         Dim SymbolId As ObjectId, Message As String = ""
         Dim Answerer As EventHandler = Sub(s, e) Windows.Forms.Application.OpenForms.OfType(Of HyDrawSystem.FLinkedAccessories)().ToList().ForEach(Sub(f) f.DialogResult = DialogResult.OK)
         AddHandler Windows.Forms.Application.Idle, Answerer
@@ -31,6 +31,9 @@ Public Class PropertyManagerTests
         Return SymbolId.Handle.ToString()
     End Function
 
+    ''' <summary>What the host program printed in the last session.</summary>
+    Private Output As String
+
     ''' <summary>Types the lines in the host program on the drawing, as a user does, saves it and opens the saved drawing.</summary>
     Private Function RunSession(ByVal ParamArray Lines As String()) As Document
         Dim Saved As String = Drawing.DrawingPath & ".session.dwg"
@@ -38,7 +41,7 @@ Public Class PropertyManagerTests
         Using oProcess As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", Arguments) With {.RedirectStandardInput = True, .RedirectStandardOutput = True, .UseShellExecute = False})
             oProcess.StandardInput.Write(String.Join(vbLf, Lines) & vbLf & "SAVE " & Saved & vbLf)
             oProcess.StandardInput.Close()
-            Dim Output As String = oProcess.StandardOutput.ReadToEnd()
+            Output = oProcess.StandardOutput.ReadToEnd()
             oProcess.WaitForExit()
             Assert.DoesNotContain("error:", Output)
         End Using
@@ -137,5 +140,22 @@ Public Class PropertyManagerTests
         Dim Pump As String = InsertPump("P-100-A")
         Dim oDoc As Document = RunSession("PropertyManager", "PICK " & Pump, "click Add", "choose DGVLinked Valvco Included", "set DGVLinked 0", "click ButSave")
         Assert.Equal({"P-100-A"}, ReadBack(oDoc, Pump))
+    End Sub
+
+    <Fact>
+    Public Sub SaveToLibraryOfAPortWithoutDescriptionAsksForItsEmptyCavityName()
+        Dim Port As String = InsertPump("", "Port", "00148Circle", Folder:="Miscellaneous Symbols/dwg")
+        Dim oDoc As Document = Application.DocumentManager.Open(Drawing.DrawingPath, False)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oSymbols As New ObvaRia.SymbolProperty(oDoc), oPort As Entity = CommandTests.Read(Of Entity)(tr, oDoc, Port)
+            Dim oModel As HyDrawSystem.Properties = oSymbols.ReadModelProperties(oPort)
+            oModel.RemoveProperty("Description")
+            oSymbols.SaveModelProperties(oPort, oModel)
+            tr.Commit()
+        End Using
+        oDoc.Database.SaveAs(Drawing.DrawingPath, DwgVersion.Current)
+        Dim oPermission As New HyDrawCAD2024_Utility.CUtility With {.IsLocalDataPermission = True, .IsCorporateDataPermission = True}
+        RunSession("PropertyManager", "PICK " & Port, "click btnSave")
+        Assert.Contains("And cavity name.", Output)
     End Sub
 End Class
