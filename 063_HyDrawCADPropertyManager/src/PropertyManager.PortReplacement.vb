@@ -216,8 +216,9 @@ Partial Public Class PropertyManager
     Public Sub UpdateAttributeTextOptions(acTrans As Transaction, ByRef OldSymbol As BlockReference, ByRef NewSymbol As BlockReference)
         Try
             ' ToDictionary throws if OldSymbol has two attributes with the same tag. The empty
-            ' Catch then ends the method and nothing is copied.
-            Dim OldAttrs As Dictionary(Of String, AttributeReference) = OldSymbol.AttributeCollection.Cast(Of ObjectId).ToDictionary(Of String, AttributeReference)(Function(id) CType(acTrans.GetObject(id, OpenMode.ForRead), AttributeReference).Tag, Function(id) CType(acTrans.GetObject(id, OpenMode.ForRead), AttributeReference))
+            ' Catch then ends the method and nothing is copied. OldSymbol is erased by then, so
+            ' its attributes are opened erased.
+            Dim OldAttrs As Dictionary(Of String, AttributeReference) = OldSymbol.AttributeCollection.Cast(Of ObjectId).ToDictionary(Of String, AttributeReference)(Function(id) CType(acTrans.GetObject(id, OpenMode.ForRead, True), AttributeReference).Tag, Function(id) CType(acTrans.GetObject(id, OpenMode.ForRead, True), AttributeReference))
             For Each oldAttributeId As ObjectId In NewSymbol.AttributeCollection
                 Dim oldAttribute As AttributeReference = acTrans.GetObject(oldAttributeId, OpenMode.ForWrite)
                 If OldAttrs.ContainsKey(oldAttribute.Tag) Then

@@ -158,4 +158,30 @@ Public Class PropertyManagerTests
         RunSession("PropertyManager", "PICK " & Port, "click btnSave")
         Assert.Contains("And cavity name.", Output)
     End Sub
+
+    <Fact>
+    Public Sub PluggedPortTakesTheTextStyleOfTheOpenPort()
+        Dim Port As String = InsertPump("", "Port", "00148Circle", Folder:="Miscellaneous Symbols/dwg")
+        ' The plugged variant of the library's port, which the library does not ship.
+        Dim Symbols As String = Path.Combine(Dir, "HyDrawLibrary", "Symbols", "Miscellaneous Symbols", "dwg")
+        File.Copy(Path.Combine(Symbols, "00148Circle.dwg"), Path.Combine(Symbols, "00148CIRCLE1.dwg"), True)
+        Dim oDoc As Document = Application.DocumentManager.Open(Drawing.DrawingPath, False)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oPort As BlockReference = CommandTests.Read(Of BlockReference)(tr, oDoc, Port)
+            CType(tr.GetObject(oPort.AttributeCollection(0), OpenMode.ForWrite), AttributeReference).Height = 0.7
+            tr.Commit()
+        End Using
+        oDoc.Database.SaveAs(Drawing.DrawingPath, DwgVersion.Current)
+        Try
+            oDoc = RunSession("PropertyManager", "PICK " & Port, "click btnPlugged")
+        Finally
+            File.Delete(Path.Combine(Symbols, "00148CIRCLE1.dwg"))
+        End Try
+        ' The plugged port in the open port's place keeps its text's style.
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
+            Dim oPlugged As BlockReference = ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference)().Single(Function(r) Not {Drawing.Valve1, Drawing.Valve2, Port}.Contains(r.Handle.ToString()))
+            Assert.Equal(0.7, CType(tr.GetObject(oPlugged.AttributeCollection(0), OpenMode.ForRead), AttributeReference).Height)
+        End Using
+    End Sub
 End Class

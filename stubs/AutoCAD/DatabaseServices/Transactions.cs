@@ -46,7 +46,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         {
             if (id.IsNull) throw new Runtime.Exception(ErrorStatus.NullObjectId);
             var obj = id.Target ?? throw new Runtime.Exception(ErrorStatus.InvalidInput, "Unknown object id " + id);
-            if (obj.IsErased && !openErased) throw new Runtime.Exception(ErrorStatus.WasErased);
+            // An attribute is erased with the reference that owns it.
+            if ((obj.IsErased || obj is AttributeReference && obj.OwnerId.IsErased) && !openErased) throw new Runtime.Exception(ErrorStatus.WasErased);
             Keep(obj);
             obj.IsWriteEnabled = mode == OpenMode.ForWrite;
             if (obj.IsWriteEnabled) obj.Database?.RaiseOpenedForModify(obj);
