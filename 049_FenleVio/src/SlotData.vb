@@ -288,7 +288,7 @@ Partial Public Class SlotData
 
                   Dim AlphaAngleDimValue As Object
                   AlphaAngleDimValue = oAlphaAngleDim.GetSystemValue3(swInConfigurationOpts_e.swThisConfiguration, "")
-                  mvarAngleAlpha = oUtil.GetValueFromInternalUnitAngle(AlphaAngleDimValue(0), swAngleUnit_e.swRADIANS)
+                  mvarAngleAlpha = oUtil.GetValueFromInternalUnitAngle(AlphaAngleDimValue(0), swAngleUnit_e.swDEGREES)
 
                End If
 

@@ -364,12 +364,12 @@ Partial Public Class UnderCutdata
                                 ' sketch-orientation offset from GetChangeinAlphaValue. That sum
                                 ' is folded into one turn by PositiveAngleValue, converted through
                                 ' oUtil and rounded to one decimal.
-                                mvarAngleAlpha = Math.Round(oUtil.GetValueFromInternalUnitAngle(PositiveAngleValue(vData(0) + GetChangeinAlphaValue(oSelectionSketch, False), False), swAngleUnit_e.swRADIANS), 1).ToString
+                                mvarAngleAlpha = Math.Round(oUtil.GetValueFromInternalUnitAngle(PositiveAngleValue(vData(0) + GetChangeinAlphaValue(oSelectionSketch, False), False), swAngleUnit_e.swDEGREES), 1).ToString
                             End If
                         Else
                             Dim vData As Object
                             vData = oDisp.GetSystemValue3(swInConfigurationOpts_e.swThisConfiguration, "")
-                            mvarAngleAlpha = Math.Round(oUtil.GetValueFromInternalUnitAngle(PositiveAngleValue(vData(0) + GetChangeinAlphaValue(oSelectionSketch, False), False), swAngleUnit_e.swRADIANS), 1).ToString
+                            mvarAngleAlpha = Math.Round(oUtil.GetValueFromInternalUnitAngle(PositiveAngleValue(vData(0) + GetChangeinAlphaValue(oSelectionSketch, False), False), swAngleUnit_e.swDEGREES), 1).ToString
                         End If
                     End If
                     oDisp = Nothing

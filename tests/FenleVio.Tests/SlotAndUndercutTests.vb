@@ -115,6 +115,13 @@ Public Class SlotAndUndercutTests
         Assert.Equal(0.042, DimensionValue(OpenOutput().FeatureByName("Cut-Revolve_SL"), "D1"), 6)
     End Sub
 
+    ''' <summary>SlotData reads the slot's angle dimension in degrees: alpha 0 plus the 90 the edit dialog takes off.</summary>
+    <Fact>
+    Public Sub SlotData_ReadsTheAngleDimensionInDegrees()
+        Dim strOutput As String = RunHost(MakeCavityPart(), CREATESLOT, "call doc FeatureByName Cut-Revolve_SL", "new d SlotData_NET.SlotData $app $result $doc swMM", "call d get_AngleAlpha")
+        Assert.Contains("get_AngleAlpha -> 90" & vbLf, strOutput)
+    End Sub
+
     ''' <summary>
     ''' The add-in's insert (001) of a cavity as the product draws it (its centre sketch on the face): V3-CV, a 20 mm step
     ''' and a 12 mm drill 30 mm deep, its port P of 8 mm at depth 20; then the undercut dialog on it, sizes typed into the
@@ -172,6 +179,15 @@ Public Class SlotAndUndercutTests
         Dim oDoc As ModelDoc2 = OpenOutput()
         Dim Machining = Function(s As String) New CavityData(New SldWorks(), oDoc.FeatureByName(s), oDoc, swLengthUnit_e.swMM)
         Assert.Equal({"UC-7", "GROOVE", "?", "GROOVE"}, {"V3-CV_UC", "V5-CV_UC_0"}.SelectMany(Function(s) {Machining(s).CavityIDMachining, Machining(s).GetMachineOperation(1)}))
+    End Sub
+
+    ''' <summary>An undercut turned 90 degrees keeps its rotation when only its diameter is edited.</summary>
+    <Fact>
+    Public Sub EditUnderCut_KeepsTheRotation()
+        Dim strOutput As String = RunHost(MakeCavityPart(), strCreateUndercut.Select(Function(s) s.Replace("UndercutHeight 5", "UndercutHeight 5" & vbLf & "set cmbRotationAngle 90")).Concat({
+            "new s2 Slots_NET.Slots $app $doc ""1000""", "call s2 EditUnderCut V3-CV_UC", "set UndercutDiameter 8", "click cmdOK", "call doc FeatureByName V3-CV_UC",
+            "new u UnderCutdata_NET.UnderCutdata $app $result $doc swMM", "call u get_AngleAlpha"}).ToArray())
+        Assert.Contains("get_AngleAlpha -> 90" & vbLf, strOutput)
     End Sub
 
     ''' <summary>The edit dialog opened without an undercut loads the one then picked in the part.</summary>
