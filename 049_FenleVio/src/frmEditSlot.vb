@@ -1097,7 +1097,7 @@ Partial Public Class frmEditSlot
     Private Function ValidateSlotWidth(ByVal strSlotWidth As String, Optional ByVal IsWidthTextBox As Boolean = True) As Boolean
         Dim nSlotWid As Double
         If strSlotWidth.Trim = "" Then Exit Function
-        If pCavityData.CavityType.ToUpperInvariant <> "DH".ToUpperInvariant Then
+        If pCavityData IsNot Nothing AndAlso pCavityData.CavityType.ToUpperInvariant <> "DH".ToUpperInvariant Then
             nSlotWid = EvaluateToDouble(strSlotWidth)
             If pCavityData IsNot Nothing Then
 
