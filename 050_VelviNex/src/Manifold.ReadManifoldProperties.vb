@@ -519,9 +519,9 @@ Partial Public Class Manifold
             End If
         End If
 
-        ' From here on, any error jumps to ErrHandler and ends the method silently. Face
-        ' properties read before the failure stay set, and the title block, ReadManifoldQuoteInfo
-        ' and ReadProjectDetails are skipped.
+        ' From here on, any error jumps to ErrHandler, which adds it to StrErrorMessage and ends
+        ' the method. Face properties read before the failure stay set, and the title block,
+        ' ReadManifoldQuoteInfo and ReadProjectDetails are skipped.
         On Error GoTo ErrHandler
 
         'Reading face Properties (Distance1, Distance2, Distance3, Distance4, Free of valves, Free of ports, Flush)
@@ -692,8 +692,13 @@ Partial Public Class Manifold
         Call ReadProjectDetails(root)
         ' Exit Sub keeps the normal path from running into the label below.
         Exit Sub
-' The error is swallowed with no logging or rethrow. Fields assigned before the failure keep their
-' new values, and the rest keep their old ones.
+' The error is added to StrErrorMessage on a line of its own. Fields assigned before the failure
+' keep their new values, and the rest keep their old ones.
 ErrHandler:
+        If StrErrorMessage <> "" Then
+            StrErrorMessage = StrErrorMessage & vbCrLf & Err.Description
+        Else
+            StrErrorMessage = Err.Description
+        End If
     End Sub
 End Class
