@@ -53,21 +53,21 @@ Public Class StackValve
         out = Nothing
     End Function
     ''' <summary>
-    ''' This reads a Cavity, not a StackValve. Empty input and unreadable input both give a new
-    ''' default Cavity, so a caller cannot tell them apart.
+    ''' Reads back the string of GetXMLString. Empty input and unreadable input both give a new
+    ''' empty StackValve, so a caller cannot tell them apart.
     ''' </summary>
-    Public Shared Function ReadFromXMLString(ByVal strXML As String) As Cavity
+    Public Shared Function ReadFromXMLString(ByVal strXML As String) As StackValve
         ' In Visual Basic, comparing with String.Empty is also true when strXML is Nothing, so
         ' Nothing never reaches the serializer.
-        If strXML = String.Empty Then Return New Cavity
+        If strXML = String.Empty Then Return New StackValve
         Try
-            Dim x As Xml.Serialization.XmlSerializer = New Xml.Serialization.XmlSerializer(GetType(Cavity))
+            Dim x As Xml.Serialization.XmlSerializer = New Xml.Serialization.XmlSerializer(GetType(StackValve))
             Dim sr As IO.StringReader = New IO.StringReader(strXML)
-            Return CType(x.Deserialize(sr), Cavity)
+            Return CType(x.Deserialize(sr), StackValve)
         Catch ex As Exception
             ' Any deserialize failure, such as malformed XML or a root element that does not
             ' match, ends here without raising an error.
-            Return New Cavity
+            Return New StackValve
         End Try
     End Function
 End Class
