@@ -392,50 +392,52 @@ Partial Public Class frmEditSlot
         End If
         Dim IsVirtualModel As Boolean = False
         oCavity = New VESTReadCavityData985.Extensions.classes.LayoutVariables(oApp, oApp.ActiveDoc).GetCavityDataWithGUID(oApp, oApp.ActiveDoc, CavityID)
-        IsVirtualModel = oCavity.IsVirtual
-        Dim nPosIndex As Integer = oCavity.GetDrillIndex()
-        Dim nTotLength As Double
-        If nPosIndex = 0 Then
-            nTotLength = 0
-        Else
-            For nindex As Integer = nPosIndex - 1 To 0 Step -1
-                If EvaluateToDouble(oCavity.GetCircleDia(nindex)) > 0 Then
-                    nTotLength = EvaluateToDouble(oCavity.GetCircleDepth(nindex))
-                    If (nindex <> 0) And (nindex <> 12) Then
-                        nTotLength = nTotLength + EvaluateToDouble(oCavity.GetCircleDepth(0))
+        If oCavity IsNot Nothing Then
+            IsVirtualModel = oCavity.IsVirtual
+            Dim nPosIndex As Integer = oCavity.GetDrillIndex()
+            Dim nTotLength As Double
+            If nPosIndex = 0 Then
+                nTotLength = 0
+            Else
+                For nindex As Integer = nPosIndex - 1 To 0 Step -1
+                    If EvaluateToDouble(oCavity.GetCircleDia(nindex)) > 0 Then
+                        nTotLength = EvaluateToDouble(oCavity.GetCircleDepth(nindex))
+                        If (nindex <> 0) And (nindex <> 12) Then
+                            nTotLength = nTotLength + EvaluateToDouble(oCavity.GetCircleDepth(0))
+                        End If
+                        If oCavity.IsSunCavity Then
+                            nTotLength = nTotLength - EvaluateToDouble(oCavity.OffsetDistance)
+                        End If
+                        Dim nCirleCount = 0
+                        Dim nXCordLen As Double = (EvaluateToDouble(oCavity.GetCircleDia(nindex)) - EvaluateToDouble(oCavity.GetCircleDia(nindex + 1))) / 2
+                        Dim nAdditionalLen As Double = IIf(Math.Round(EvaluateToDouble(oCavity.GetCircleAngle(nindex)), 1) = 90, 0, nXCordLen / Math.Tan(EvaluateToDouble(oCavity.GetCircleAngle(nindex)) * Math.PI / 180))
+                        nTotLength = nTotLength + nAdditionalLen
+                        Exit For
                     End If
-                    If oCavity.IsSunCavity Then
-                        nTotLength = nTotLength - EvaluateToDouble(oCavity.OffsetDistance)
-                    End If
-                    Dim nCirleCount = 0
-                    Dim nXCordLen As Double = (EvaluateToDouble(oCavity.GetCircleDia(nindex)) - EvaluateToDouble(oCavity.GetCircleDia(nindex + 1))) / 2
-                    Dim nAdditionalLen As Double = IIf(Math.Round(EvaluateToDouble(oCavity.GetCircleAngle(nindex)), 1) = 90, 0, nXCordLen / Math.Tan(EvaluateToDouble(oCavity.GetCircleAngle(nindex)) * Math.PI / 180))
-                    nTotLength = nTotLength + nAdditionalLen
-                    Exit For
-                End If
 
-            Next
-        End If
-        nTotLength = Math.Round(nTotLength, 3)
-        ' This is the point-angle allowance: half the drill diameter divided by tan of the circle
-        ' angle. An angle that rounds to 90 counts as a flat bottom and adds nothing. Example:
-        ' diameter 10 at 59 degrees gives 5 / tan(59°) ≈ 3.004.
-        Dim nXCordLen1 As Double = EvaluateToDouble(oCavity.GetCircleDia(nPosIndex)) / 2
-        Dim nAdditionalLen1 As Double = IIf(Math.Round(EvaluateToDouble(oCavity.GetCircleAngle(nPosIndex)), 1) = 90, 0, nXCordLen1 / Math.Tan(EvaluateToDouble(oCavity.GetCircleAngle(nPosIndex)) * Math.PI / 180))
-        ' The reachable length is the drill depth plus the tip allowance, less the offset for a
-        ' sun cavity. Example: depth 20 gives 23.004, and with an offset of 2 it gives 21.004.
-        nTotLength = EvaluateToDouble(oCavity.GetDrillDepth()) + nAdditionalLen1
-        If oCavity.IsSunCavity Then
-            nTotLength = nTotLength - EvaluateToDouble(oCavity.OffsetDistance)
-        End If
-        ' The slot must break out of the drill. Input is rejected only when depth is no more than
-        ' the reachable length and width plus diameter is no more than the drill diameter.
-        ' Example: drill 10, width 4, diameter 5 gives 9; with depth 15 against a length of 23.004
-        ' the edit is refused.
-        If Not (EvaluateToDouble(TxtSlDepth.Text) > nTotLength Or (EvaluateToDouble(TxtSlwidth.Text) + EvaluateToDouble(TxtSlDia.Text)) > EvaluateToDouble(oCavity.GetDrillDia)) Then
+                Next
+            End If
+            nTotLength = Math.Round(nTotLength, 3)
+            ' This is the point-angle allowance: half the drill diameter divided by tan of the circle
+            ' angle. An angle that rounds to 90 counts as a flat bottom and adds nothing. Example:
+            ' diameter 10 at 59 degrees gives 5 / tan(59°) ≈ 3.004.
+            Dim nXCordLen1 As Double = EvaluateToDouble(oCavity.GetCircleDia(nPosIndex)) / 2
+            Dim nAdditionalLen1 As Double = IIf(Math.Round(EvaluateToDouble(oCavity.GetCircleAngle(nPosIndex)), 1) = 90, 0, nXCordLen1 / Math.Tan(EvaluateToDouble(oCavity.GetCircleAngle(nPosIndex)) * Math.PI / 180))
+            ' The reachable length is the drill depth plus the tip allowance, less the offset for a
+            ' sun cavity. Example: depth 20 gives 23.004, and with an offset of 2 it gives 21.004.
+            nTotLength = EvaluateToDouble(oCavity.GetDrillDepth()) + nAdditionalLen1
+            If oCavity.IsSunCavity Then
+                nTotLength = nTotLength - EvaluateToDouble(oCavity.OffsetDistance)
+            End If
+            ' The slot must break out of the drill. Input is rejected only when depth is no more than
+            ' the reachable length and width plus diameter is no more than the drill diameter.
+            ' Example: drill 10, width 4, diameter 5 gives 9; with depth 15 against a length of 23.004
+            ' the edit is refused.
+            If Not (EvaluateToDouble(TxtSlDepth.Text) > nTotLength Or (EvaluateToDouble(TxtSlwidth.Text) + EvaluateToDouble(TxtSlDia.Text)) > EvaluateToDouble(oCavity.GetDrillDia)) Then
 
-            MsgBox(resManager.GetString("SlotLiesInsideTheCavityIncreaseSlotWidthOrHeight"), MsgBoxStyle.Information, "MDTools")
-            Exit Sub
+                MsgBox(resManager.GetString("SlotLiesInsideTheCavityIncreaseSlotWidthOrHeight"), MsgBoxStyle.Information, "MDTools")
+                Exit Sub
+            End If
         End If
         oCavity = Nothing
 

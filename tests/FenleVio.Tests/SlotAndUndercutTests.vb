@@ -115,7 +115,7 @@ Public Class SlotAndUndercutTests
         Assert.Equal(0.042, DimensionValue(OpenOutput().FeatureByName("Cut-Revolve_SL"), "D1"), 6)
     End Sub
 
-    ''' <summary>The edit dialog of a slot whose parent cavity ID is empty checks the width box the user leaves without an error.</summary>
+    ''' <summary>The edit dialog of a slot whose parent cavity ID is empty checks the width box the user leaves without an error, and OK applies the edit.</summary>
     <Fact>
     Public Sub EditSlot_OfASlotWithNoParentCavityID()
         RunHost(MakeCavityPart(), CREATESLOT)
@@ -123,7 +123,8 @@ Public Class SlotAndUndercutTests
         Dim oSlotData As New CavityData(Nothing, oDoc.FeatureByName("Cut-Revolve_SL"), oDoc, swLengthUnit_e.swMM) With {.Free1 = ""}
         Dim strPart As String = Path.Combine(strFolder, "noparent.txt")
         oDoc.SaveAs3(strPart, 0, 0)
-        Assert.DoesNotContain("error:", RunHost(strPart, "call s EditSlot", "set chkCavity 1", "select Cut-Revolve_SL", "click TxtSlwidth", "click TxtSlDepth"))
+        Assert.DoesNotContain("error:", RunHost(strPart, "call s EditSlot", "set chkCavity 1", "select Cut-Revolve_SL", "click TxtSlwidth", "click TxtSlDepth", "set TxtSlDepth 30", "click CmdOK"))
+        Assert.Equal(0.03, DimensionValue(OpenOutput().FeatureByName("Cut-Revolve_SL"), "D1"), 6)
     End Sub
 
     ''' <summary>SlotData reads the slot's angle dimension in degrees: alpha 0 plus the 90 the edit dialog takes off.</summary>
