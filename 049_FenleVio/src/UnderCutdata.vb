@@ -444,10 +444,10 @@ Partial Public Class UnderCutdata
                         Else
                             ' The sketch dimension receives alpha plus the orientation offset,
                             ' folded into one turn and rounded to 6 places. The attribute below
-                            ' keeps only the converted alpha, without the offset. A nonzero
+                            ' keeps only alpha in degrees, without the offset. A nonzero
                             ' SetSystemValue3 result leaves the attribute unchanged.
                             If oDisp.SetSystemValue3(Math.Round(PositiveAngleValue(oUtil.ChangeValueInInternalUnitAngle(CDbl(mvarAngleAlpha), swAngleUnit_e.swDEGREES) + GetChangeinAlphaValue(oSelectionSketch, False), False), 6), swInConfigurationOpts_e.swThisConfiguration, "") = 0 Then
-                                bRet = oAttParam.SetStringValue2(sParamName & ";" & Trim(oUtil.ChangeValueInInternalUnitAngle(CDbl(mvarAngleAlpha), swAngleUnit_e.swDEGREES)), swInConfigurationOpts_e.swAllConfiguration, "")
+                                bRet = oAttParam.SetStringValue2(sParamName & ";" & Trim(Str(CDbl(mvarAngleAlpha))), swInConfigurationOpts_e.swAllConfiguration, "")
                             Else
                                 MsgBox(oResManager.GetString("UnableToAssignTheAlphaAngle"), MsgBoxStyle.Critical, oResManager.GetString("CavityData"))
                                 Exit Property
@@ -455,7 +455,7 @@ Partial Public Class UnderCutdata
                         End If
                     Else
                         If oDisp.SetSystemValue3(Math.Round(PositiveAngleValue(oUtil.ChangeValueInInternalUnitAngle(CDbl(mvarAngleAlpha), swAngleUnit_e.swDEGREES) + GetChangeinAlphaValue(oSelectionSketch, False), False), 6), swInConfigurationOpts_e.swThisConfiguration, "") = 0 Then
-                            bRet = oAttParam.SetStringValue2(sParamName & ";" & Trim(oUtil.ChangeValueInInternalUnitAngle(CDbl(mvarAngleAlpha), swAngleUnit_e.swDEGREES)), swInConfigurationOpts_e.swAllConfiguration, "")
+                            bRet = oAttParam.SetStringValue2(sParamName & ";" & Trim(Str(CDbl(mvarAngleAlpha))), swInConfigurationOpts_e.swAllConfiguration, "")
                         Else
                             MsgBox(oResManager.GetString("UnableToAssignTheAlphaAngle"), MsgBoxStyle.Critical, oResManager.GetString("CavityData"))
                             Exit Property

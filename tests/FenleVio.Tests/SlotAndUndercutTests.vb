@@ -193,13 +193,15 @@ Public Class SlotAndUndercutTests
         Assert.Equal({"UC-7", "GROOVE", "?", "GROOVE"}, {"V3-CV_UC", "V5-CV_UC_0"}.SelectMany(Function(s) {Machining(s).CavityIDMachining, Machining(s).GetMachineOperation(1)}))
     End Sub
 
-    ''' <summary>An undercut turned 90 degrees keeps its rotation when only its diameter is edited.</summary>
+    ''' <summary>An undercut turned 90 degrees keeps its rotation, and its attribute the 90 degrees that a copy (001) reads, when only its diameter is edited.</summary>
     <Fact>
     Public Sub EditUnderCut_KeepsTheRotation()
         Dim strOutput As String = RunHost(MakeCavityPart(), strCreateUndercut.Select(Function(s) s.Replace("UndercutHeight 5", "UndercutHeight 5" & vbLf & "set cmbRotationAngle 90")).Concat({
             "new s2 Slots_NET.Slots $app $doc ""1000""", "call s2 EditUnderCut V3-CV_UC", "set UndercutDiameter 8", "click cmdOK", "call doc FeatureByName V3-CV_UC",
             "new u UnderCutdata_NET.UnderCutdata $app $result $doc swMM", "call u get_AngleAlpha"}).ToArray())
         Assert.Contains("get_AngleAlpha -> 90" & vbLf, strOutput)
+        Dim oDoc As ModelDoc2 = OpenOutput()
+        Assert.Equal("90", New CavityData(Nothing, oDoc.FeatureByName("V3-CV_UC"), oDoc, swLengthUnit_e.swMM).AngleAlpha)
     End Sub
 
     ''' <summary>The edit dialog opened without an undercut loads the one then picked in the part.</summary>
