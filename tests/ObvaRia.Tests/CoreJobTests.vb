@@ -92,6 +92,8 @@ Public Class CoreJobTests
     ''' core's DesignNote.dwg where the core looks for it.</summary>
     Private Function SaveNoteFromPalette(ByVal Note As String) As Document
         Dim DesignNote As String = Path.Combine(My.Application.Info.DirectoryPath, "DesignNote.dwg")
+        ' The palette follows a pick at most half a second after its last refresh, which an earlier test may have made.
+        Threading.Thread.Sleep(600)
         File.Copy(Path.Combine(Path.GetDirectoryName(GetType(CoreJobTests).Assembly.Location), "DesignNote.dwg"), DesignNote, True)
         Try
             Return RunAnswering("PropertyManager" & vbLf & "PICK " & Drawing.Valve1 & vbLf & "click btnNote", NoteAnswer(Note))
