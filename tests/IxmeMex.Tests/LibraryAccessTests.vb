@@ -61,17 +61,22 @@ Public Class LibraryAccessTests
             oLibrary.CloseConn()
         End Try
     End Sub
+    ''' <summary>A copy of the shipped library in a new temporary folder.</summary>
+    Private Shared Function CopyOfTheLibrary() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "vest005-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        For Each libraryFile As String In Directory.GetFiles(Path.Combine(Path.GetDirectoryName(GetType(CavityLibrary).Assembly.Location), "MDToolsLibrary"))
+            File.Copy(libraryFile, Path.Combine(folder, Path.GetFileName(libraryFile)))
+        Next
+        Return folder
+    End Function
     ''' <summary>
     ''' Deleting a cavity whose undercut is still linked leaves the undercut and its machining steps in the
     ''' library (a copy of the shipped one).
     ''' </summary>
     <Fact>
     Public Sub DeletingACavityKeepsTheMachiningStepsOfItsLinkedUnderCut()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "vest005-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(folder)
-        For Each libraryFile As String In Directory.GetFiles(Path.Combine(Path.GetDirectoryName(GetType(CavityLibrary).Assembly.Location), "MDToolsLibrary"))
-            File.Copy(libraryFile, Path.Combine(folder, Path.GetFileName(libraryFile)))
-        Next
+        Dim folder As String = CopyOfTheLibrary()
         Dim oAddOns As New CavityAddOns(folder, "MM")
         Dim oLibrary As New CavityLibrary(folder, "MM")
         Try
@@ -92,11 +97,7 @@ Public Class LibraryAccessTests
     ''' </summary>
     <Fact>
     Public Sub FootprintChildWithoutPortNameLetsASiblingBecomeDimensioned()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "vest005-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(folder)
-        For Each libraryFile As String In Directory.GetFiles(Path.Combine(Path.GetDirectoryName(GetType(CavityLibrary).Assembly.Location), "MDToolsLibrary"))
-            File.Copy(libraryFile, Path.Combine(folder, Path.GetFileName(libraryFile)))
-        Next
+        Dim folder As String = CopyOfTheLibrary()
         Dim oLibrary As New CavityLibrary(folder, "MM")
         Try
             Dim children() As VelviNex.Cavity = Nothing
@@ -120,11 +121,7 @@ Public Class LibraryAccessTests
     ''' </summary>
     <Fact>
     Public Sub UpdatingACavityKeepsItsConstructionPortMark()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "vest005-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(folder)
-        For Each libraryFile As String In Directory.GetFiles(Path.Combine(Path.GetDirectoryName(GetType(CavityLibrary).Assembly.Location), "MDToolsLibrary"))
-            File.Copy(libraryFile, Path.Combine(folder, Path.GetFileName(libraryFile)))
-        Next
+        Dim folder As String = CopyOfTheLibrary()
         Dim oLibrary As New CavityLibrary(folder, "MM")
         Try
             Dim children() As VelviNex.Cavity = Nothing
