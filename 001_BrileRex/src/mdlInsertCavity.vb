@@ -673,7 +673,7 @@ Module mdlInsertCavity
             UnqualifyPath = spath
         End If
     End Function
-    Public Sub ShowCoordinateSystemAtPoint(ByVal objSWApp As SldWorks, objSWModel As ModelDoc2, ByVal swFace As Face2, ByVal oCenteP As MathPoint, ByVal objCSystem As VESTCavityGraphics985.CoordinateSystem)
+    Public Sub ShowCoordinateSystemAtPoint(ByVal objSWApp As SldWorks, objSWModel As ModelDoc2, ByVal swFace As Face2, ByVal oCenteP As MathPoint, ByRef objCSystem As VESTCavityGraphics985.CoordinateSystem)
         Try
             ' Any previous triad is cleaned up before a new one is built. Errors are ignored, so a
             ' failure leaves no triad shown.
