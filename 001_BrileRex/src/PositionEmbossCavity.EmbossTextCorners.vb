@@ -161,13 +161,13 @@ Partial Public Class PositionEmbossCavity
                 End If
             Case 180
                 ' With a rectangle outline and ABOVE, the point is placed at once at oPoint plus
-                ' (TextHeight, minus length), and no reverse flag is recorded. Length here and
+                ' (length, minus TextHeight), and no reverse flag is recorded. Length here and
                 ' below is TextHeight times GetTextLength.
                 If oFPBoundingBox.curveType = CurveType.Rectangle AndAlso EmbossPos = EmbossPosition.ABOVE Then
-                    lVector = ReturnVectorTransform(CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight), -CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight) * GetTextLength(oEmboss), 0)
+                    lVector = ReturnVectorTransform(CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight) * GetTextLength(oEmboss), -CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight), 0)
                     EmbossInsertionPoint = CType(oPoint.AddVector(lVector), MathPoint)
                 Else
-                    lVector = ReturnVectorTransform(CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight), CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight) * GetTextLength(oEmboss), 0)
+                    lVector = ReturnVectorTransform(CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight) * GetTextLength(oEmboss), CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight), 0)
                     EmbossInsertionPoint = CType(oPoint.AddVector(lVector), MathPoint)
                     If oFPBoundingBox.curveType = CurveType.Rectangle Then
                         If IsInsideCloseRange(oFPBoundingBox.Rectangle.minPoint.y, oFPBoundingBox.Rectangle.maxPoint.y, EmbossInsertionPoint.ArrayData(1)) AndAlso EmbossPos = EmbossPosition.ABOVE Then
@@ -176,7 +176,7 @@ Partial Public Class PositionEmbossCavity
                             EmbossInsertionPoint = CType(oPoint.AddVector(lVector), MathPoint)
                         ElseIf IsInsideCloseRange(oFPBoundingBox.Rectangle.minPoint.x, oFPBoundingBox.Rectangle.maxPoint.x, EmbossInsertionPoint.ArrayData(0)) AndAlso EmbossPos = EmbossPosition.RIGHT Then
                             ToReverseXTransform = True
-                            lVector = ReturnVectorTransform(-CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight), CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight) * GetTextLength(oEmboss), 0)
+                            lVector = ReturnVectorTransform(-CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight) * GetTextLength(oEmboss), CommonFunctions.EvaluateToDoubleT(oEmboss.TextHeight), 0)
                             EmbossInsertionPoint = CType(oPoint.AddVector(lVector), MathPoint)
                         End If
                     End If
