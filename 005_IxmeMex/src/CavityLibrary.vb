@@ -62,6 +62,7 @@ Partial Public Class CavityLibrary
             Else
                 MsgBox(DataBasePath & strUnit & ex.Message, , "VEST Database Utility")
             End If
+            Throw New FileNotFoundException(ex.Message)
 
         End Try
 

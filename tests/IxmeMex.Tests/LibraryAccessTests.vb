@@ -46,6 +46,13 @@ Public Class LibraryAccessTests
         End Try
     End Sub
 
+    ''' <summary>The cavity library opened on a folder without it shows why and refuses, so its callers stop at their own message.</summary>
+    <Fact>
+    Public Sub CavityLibraryOnAFolderWithoutItIsRefused()
+        HostDialogs.Dialogs.Attach(Function() Nothing, New StringWriter(), Sub(line) Return)
+        Assert.Throws(Of FileNotFoundException)(Function() New CavityLibrary(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")), "MM"))
+    End Sub
+
     ''' <summary>
     ''' 005's own queries on the shipped tooling library: a footprint child's library code, cavity index and
     ''' footprint index (the library name is compared as Access text, its trailing blank ignored), and the
