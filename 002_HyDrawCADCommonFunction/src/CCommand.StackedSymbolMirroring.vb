@@ -78,9 +78,16 @@ Partial Public Class CCommand
                     oSymbolProperty.RelocateBalloons(acBlkRef, FlipTransForMatrix, LocalTrans, False)
 
                     ' The loop below opens this definition's entities ForWrite. Edits to them
-                    ' change the block definition itself, so every reference to the same
-                    ' definition shows them.
+                    ' change the block definition itself, so a definition that other references
+                    ' share is first copied for this reference alone, as MyMirrorstackedSymbol does.
                     Dim acBlkTblRec As BlockTableRecord = CType(LocalTrans.GetObject(acBlkRef.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
+                    If acBlkTblRec.GetBlockReferenceIds(True, False).Count > 1 Then 'We need to make the definition unique
+                        Dim newBlockDef As Database = acDoc.Database.Wblock(acBlkTblRec.ObjectId)
+                        acBlkRef.BlockTableRecord = acDoc.Database.Insert(String.Empty, newBlockDef, True)
+                        acBlkTblRec = LocalTrans.GetObject(acBlkRef.BlockTableRecord, OpenMode.ForWrite)
+                        acBlkTblRec.Name = System.Guid.NewGuid.ToString()
+                        newBlockDef.Dispose()
+                    End If
 
                     'Initial Variable for Block Reference
                     Dim attCol As AttributeCollection = acBlkRef.AttributeCollection

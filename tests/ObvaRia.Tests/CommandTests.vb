@@ -219,6 +219,33 @@ Public Class CommandTests
         End Using
     End Sub
 
+    ''' <summary>Mirroring a symbol in its stack leaves a copy of it (a second reference of its definition) as it was.</summary>
+    <Fact>
+    Public Sub MirrorStackedSymbolLeavesACopyOfTheSymbolAsItWas()
+        Dim oHost As New AcadHost.Host(New StringReader(""), New StringWriter())
+        oHost.Start({PlugIn}, DrawingPath)
+        Try
+            Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim oCopy As BlockReference, Stack As New ObjectIdCollection
+            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+                Dim oValve As BlockReference = Read(Of BlockReference)(tr, oDoc, Valve1)
+                oCopy = New BlockReference(New Point3d(0, 5, 0), oValve.BlockTableRecord)
+                CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oCopy)
+                tr.AddNewlyCreatedDBObject(oCopy, True)
+                Stack.Add(oValve.ObjectId)
+                HyDrawCAD_CommonFunction.CCommand.GetStackSymbolEXtents(tr, Stack)
+                tr.Commit()
+            End Using
+            Call New HyDrawCAD_CommonFunction.CCommand(oDoc).MirrorStackedSymbol(Stack(0), True)
+            Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+                Dim oNames = Ports(tr, oCopy.ObjectId).Select(Function(p) CType(tr.GetObject(p.AttributeCollection(0), OpenMode.ForRead), AttributeReference).Position)
+                Assert.Equal({New Point3d(-9, 1, 0), New Point3d(11, 1, 0)}, oNames.ToArray())
+            End Using
+        Finally
+            oHost.Stop()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub EscAtTheInsertionPointLeavesNoSymbolDefinitionBehind()
         Dim oHost As New AcadHost.Host(New StringReader("^C" & vbLf), New StringWriter())
