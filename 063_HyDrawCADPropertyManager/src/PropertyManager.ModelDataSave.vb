@@ -550,11 +550,11 @@ Partial Public Class PropertyManager
         End Try
     End Sub
     ''' <summary>
-    ''' Keeps the help label in step with keyboard or mouse selection changes in the grid. This
-    ''' handler reads the new selection's descriptor without any guard.
+    ''' Keeps the help label in step with keyboard or mouse selection changes in the grid. A
+    ''' category row has no property descriptor, and the label then keeps its previous text.
     ''' </summary>
     Private Sub HyDrawPropertyGrid_SelectedGridItemChanged(sender As Object, e As SelectedGridItemChangedEventArgs) Handles HyDrawPropertyGrid.SelectedGridItemChanged
-        lblHelp.Text = e.NewSelection.PropertyDescriptor.Description
+        If e.NewSelection.PropertyDescriptor IsNot Nothing Then lblHelp.Text = e.NewSelection.PropertyDescriptor.Description
     End Sub
 
 End Class

@@ -52,6 +52,27 @@ Public Class CoreJobTests
         End Using
     End Sub
 
+    ''' <summary>The controls inside a control, at every depth.</summary>
+    Private Shared Function Inside(ByVal oControl As Control) As IEnumerable(Of Control)
+        Return oControl.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Inside(c)))
+    End Function
+
+    ''' <summary>A click on the heading of the picked symbol's property's category row in the palette is taken as a choice, with no error.</summary>
+    <Fact>
+    Public Sub ACategoryRowChosenInThePropertyManagerIsTaken()
+        Threading.Thread.Sleep(600) ' the palette's half-second follow, as SaveNoteFromPalette waits it out
+        Dim oHost As New AcadHost.Host(New StringReader("PropertyManager" & vbLf & "PICK " & Drawing.Valve1 & vbLf), New StringWriter())
+        oHost.Start({Path.Combine(Path.GetDirectoryName(GetType(CoreJobTests).Assembly.Location), "ObvaRia.dll")}, Drawing.DrawingPath)
+        Try
+            oHost.Run()
+            Dim oGrid As PropertyGrid = Windows.Forms.Application.OpenForms.Cast(Of Form)().SelectMany(AddressOf Inside).OfType(Of HyDrawCAD_PropertyManager.PropertyManager)().SelectMany(AddressOf Inside).OfType(Of PropertyGrid)().First()
+            oGrid.SelectedGridItem = oGrid.SelectedGridItem.Parent
+            Assert.Equal(GridItemType.Category, oGrid.SelectedGridItem.GridItemType)
+        Finally
+            oHost.Stop()
+        End Try
+    End Sub
+
     Private Shared ReadOnly CuixPath As String = CStr(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("MENUNAME")) & ".cuix"
 
     <Fact>
