@@ -359,6 +359,8 @@ err:
                 oTrans.Commit()
             Catch ex As Exception
                 oTrans.Abort()
+                ' Handed on, so the outer Catch aborts the partial insert and returns False.
+                Throw
             Finally
                 oTrans.Dispose()
             End Try
