@@ -469,8 +469,9 @@ Partial Public Class ManageSubSystem
                 End If
             Next
             ' Sorting gives the extremes at each end. Example: X values 10, -4, 30, 2 give MinX -4
-            ' and MaxX 30, so the centre X is 13.
-            If ValidSymbolCount = 0 Then
+            ' and MaxX 30, so the centre X is 13. With no block reference selected the centre stays
+            ' at the origin.
+            If ValidSymbolCount = 0 AndAlso XCoordinateList.Count > 0 Then
                 XCoordinateList.Sort()
                 YCoordinateList.Sort()
 

@@ -211,6 +211,30 @@ Public Class PaletteTests
         Assert.Equal(2, Found.Where(Function(f) f.StartsWith("BlockReference PORT")).Count())
     End Sub
 
+    ''' <summary>A selection of plain entities, no block reference, dropped on the palette is saved as a sub-system.</summary>
+    <Fact>
+    Public Sub ManageSubSystems_ADroppedSelectionOfOnlyPlainEntitiesIsSaved()
+        Dim Drawings As String = Path.Combine(Library, "SubSystems", "Symbols", "001", "001dwg")
+        Dim Before As Integer = Directory.GetFiles(Drawings, "*.dwg").Length
+        Dim oHost As AcadHost.Host = StartHost("")
+        oHost.Execute("JalnoVikManageSubSystems")
+        Dim oPalette As DrareRix.ManageSubSystem = DrareRix.VESTCommands.mypalete
+        Dim oTree As TreeView = Field(Of TreeView)(oPalette, "TreeViewComponent")
+        Handle(oPalette, "TreeView1_NodeMouseClick", oTree, New TreeNodeMouseClickEventArgs(oTree.Nodes(0), MouseButtons.Left, 1, 200, 5))
+        Field(Of ComboBox)(oPalette, "ComboBoxCompType").Text = "Power Unit"
+        Dim oDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim oLine As New Line(New Point3d(0, 0, 0), New Point3d(20, 10, 0))
+        Using tr As Transaction = oDb.TransactionManager.StartTransaction()
+            CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oLine)
+            tr.AddNewlyCreatedDBObject(oLine, True)
+            tr.Commit()
+        End Using
+        oHost.Execute("PICK " & oLine.Handle.ToString())
+        Handle(oPalette, "LblDropSymbol_DragDrop", Field(Of Label)(oPalette, "LblDropSymbol"), Nothing)
+        oHost.Stop()
+        Assert.Equal(Before + 1, Directory.GetFiles(Drawings, "*.dwg").Length)
+    End Sub
+
     <Fact>
     Public Sub ManageSubSystems_AFolderDroppedOnAFolderBelowItsChildStaysWhereItIs()
         Dim oHost As AcadHost.Host = StartHost("")
