@@ -518,6 +518,7 @@ Partial Class FModifyMasterSubSys
                 End If
                 ' Rows that end up with an empty description are passed to ReadSolenoidName.
                 If DataGridViewSolenoid.Rows(i).Cells(1).Value = "" Then ReadSolenoidName(i)
+                DataGridViewSolenoid.Rows(i).Tag = i
             Next
             butAddUpdateSolInfo.Enabled = False
         Else

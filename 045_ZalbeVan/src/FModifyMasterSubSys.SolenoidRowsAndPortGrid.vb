@@ -64,21 +64,19 @@ Partial Friend Class FModifyMasterSubSys
     End Sub
 
     ''' <summary>
-    ''' The drawing names are built from the selected row's current position, not from the ID shown
-    ''' in the row. Rows after the deleted one are not renamed here, so a later delete targets
-    ''' whatever position those rows have then.
+    ''' The drawing names are built from the solenoid number the selected row was created with, kept
+    ''' in its Tag, so a row that has moved up after an earlier delete still names its own solenoid.
     ''' </summary>
     Private Sub butDeleteSol_Click(sender As Object, e As EventArgs) Handles butDeleteSol.Click
         If DataGridViewSolenoid.SelectedRows.Count > 0 Then
             Dim index As Integer = DataGridViewSolenoid.SelectedRows(0).Index
             Dim solName As String = CStr(DataGridViewSolenoid.Rows(index).Cells(1).Value)
-            ' Example: deleting the second row (index 1) builds "Solenoid2ID" and
+            ' Example: deleting the row created second (Tag 1) builds "Solenoid2ID" and
             ' "Solenoid2Function".
-            Dim solNameU As String = "Solenoid" & index + 1 & "ID"
-            Dim solFuncU As String = "Solenoid" & index + 1 & "Function"
+            Dim solNameU As String = "Solenoid" & CInt(DataGridViewSolenoid.Rows(index).Tag) + 1 & "ID"
+            Dim solFuncU As String = "Solenoid" & CInt(DataGridViewSolenoid.Rows(index).Tag) + 1 & "Function"
             DeleteSolenoidNameAndFunction(solNameU, solFuncU)
-            ' The grid row is removed only after the drawing text has been erased, so the index
-            ' used for the names is still the row's own.
+            ' The grid row is removed only after the drawing text has been erased.
             DataGridViewSolenoid.Rows.RemoveAt(index)
         End If
     End Sub
@@ -138,8 +136,9 @@ Partial Friend Class FModifyMasterSubSys
         DataGridViewSolenoid.Rows(index).Cells(0).Value = "Solenoid " & solName
         DataGridViewSolenoid.Rows(index).Cells(1).Value = "S" & (index + 1)
         ' The Tag keeps a copy of the ID as it was first set. Both drawing calls receive this copy
-        ' together with the one-based position.
+        ' together with the one-based position; the row's Tag keeps the index it was created at.
         DataGridViewSolenoid.Rows(index).Cells(1).Tag = DataGridViewSolenoid.Rows(index).Cells(1).Value
+        DataGridViewSolenoid.Rows(index).Tag = index
         AddOrUpdateSolenoidID(index + 1, DataGridViewSolenoid.Rows(index).Cells(1).Value, True, DataGridViewSolenoid.Rows(index).Cells(1).Tag, solName, solName)
         AddOrUpdateSolenoidFunction(index + 1, DataGridViewSolenoid.Rows(index).Cells(1).Tag)
         ' Selecting only the new row makes the delete and update buttons act on it, which is why
