@@ -630,9 +630,13 @@ namespace DalriRio
             StackPanel sp = Getbuttonpanel(curupdateid);
             updateQueue.Dequeue();
             bool iscancelclick = false;
-            if (e.Cancelled)
+            if (e.Cancelled || e.Error != null)
             {
-                //once user cancel the file downloading
+                //once user cancel the file downloading, or the download fails
+                if (e.Error != null)
+                {
+                    MessageBox.Show(e.Error.Message, this.Title);
+                }
                 iscancelclick = true;
                 updatestate[curupdateid] = "update";
                 foreach (string str in updateQueue)
