@@ -743,8 +743,7 @@ Public Class HyDrawUnits
     End Sub
 
     ''' <summary>
-    ''' Writes the local file before updating the drawing. This order matters because
-    ''' SaveDocUnitSetting reads the text it stores back from that same file. With no document, only
+    ''' Writes the local file before updating the drawing, so both hold obj. With no document, only
     ''' the file is written.
     ''' </summary>
     Public Sub SaveCategoryProperty(obj As Units, acDoc As Document)
@@ -769,8 +768,8 @@ Public Class HyDrawUnits
     End Sub
 
     ''' <summary>
-    ''' Stores the current XML text of the local HyDrawUnits.xml in the drawing as the
-    ''' HyDrawUnitSettings Xrecord. A closing 102 "}" marker is appended after the chunks.
+    ''' Stores obj as XML text in the drawing as the HyDrawUnitSettings Xrecord; the local
+    ''' HyDrawUnits.xml must load first. A closing 102 "}" marker is appended after the chunks.
     ''' </summary>
     Private Sub SaveDocUnitSetting(obj As Units, Doc As Document)
         ' PushDbmod and PopDbmod save and restore the drawing's modified state around the write,
@@ -787,6 +786,12 @@ Public Class HyDrawUnits
         ' loads the file.
         docxml.XmlResolver = Nothing
         docxml.Load(unitsPath)
+        Using ms As New MemoryStream
+            Dim x As New XmlSerializer(GetType(Units))
+            x.Serialize(ms, obj)
+            ms.Position = 0
+            docxml.Load(ms)
+        End Using
         Dim myXmlStr As String = docxml.InnerXml
 
         Dim myUnitSettingsBuffer As ResultBuffer = GetBufferFromString(myXmlStr, "HyDrawUnitSettings")
