@@ -959,7 +959,9 @@ Public Class ClsCreateConnectoristTable
                                                 End If
                                             End While
                                             If IsnextConn And jumpingconlineID <> "" Then
+                                                CableLine = acTrans.GetObject(acDoc.Database.GetObjectId(False, New Handle(CLng(jumpingconlineID)), 0), OpenMode.ForRead)
                                                 If CableLine.ObjectId <> oConnection.ObjectId Then
+                                                    CableLineID = CableLine.ObjectId
                                                     Exit For
                                                 End If
                                             End If

@@ -339,6 +339,73 @@ Public Class UpdateListTests
         Assert.Equal("L9", Assert.Single(Rows)(3))
     End Sub
 
+    ''' <summary>
+    ''' A connector list row of two hose lines, the first ending at a jumping reference whose mark another jumping reference
+    ''' carries with the line (same line ID) drawn on from it; the second line is erased: UpdateConnectorList rebuilds the row
+    ''' from the line that continues the first past the jumping references, as it does past a hose.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateConnectorList_RebuildsTheRowFromTheLineContinuedAtAJumpingReference()
+        Directory.CreateDirectory(Dir)
+        Dim DrawingPath As String = Path.Combine(Dir, "connectorjump.dwg")
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.DataPath = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary", "Data")
+        Dim oHost As New AcadHost.Host(New StringReader(""), New StringWriter())
+        oHost.Start({Core}, Nothing)
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim Lines As New List(Of Handle)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            RegApps(tr, oDoc.Database, "JumpingReference", "VESTHyDrawConnectorList")
+            Dim ms As BlockTableRecord = ModelSpace(tr, oDoc.Database)
+            Dim bt As BlockTable = CType(tr.GetObject(oDoc.Database.BlockTableId, OpenMode.ForWrite), BlockTable)
+            Dim oPort As New BlockTableRecord With {.Name = "PORT"}
+            Dim oJump As New BlockTableRecord With {.Name = "JR"}
+            For Each oDef As BlockTableRecord In {oPort, oJump}
+                bt.Add(oDef)
+                tr.AddNewlyCreatedDBObject(oDef, True)
+            Next
+            Dim oPortRef As New BlockReference(Point3d.Origin, oPort.ObjectId)
+            oJump.AppendEntity(oPortRef)
+            tr.AddNewlyCreatedDBObject(oPortRef, True)
+            Dim Jumps As New List(Of BlockReference)
+            For Each X As Double In {20, 80}
+                Dim oRef As New BlockReference(New Point3d(X, 0, 0), oJump.ObjectId)
+                ms.AppendEntity(oRef)
+                tr.AddNewlyCreatedDBObject(oRef, True)
+                Jumps.Add(oRef)
+            Next
+            For Each Ends As Point2d() In {({New Point2d(0, 0), New Point2d(20, 0)}), ({New Point2d(80, 0), New Point2d(100, 0)}), ({New Point2d(0, 10), New Point2d(20, 10)})}
+                Dim oLine As New Polyline
+                oLine.AddVertexAt(0, Ends(0), 0, 0, 0)
+                oLine.AddVertexAt(1, Ends(1), 0, 0, 0)
+                ms.AppendEntity(oLine)
+                tr.AddNewlyCreatedDBObject(oLine, True)
+                Lines.Add(oLine.Handle)
+            Next
+            ' Mark, sheet, grid, circuit type, block name, the line's handle, alignment.
+            For i As Integer = 0 To 1
+                Jumps(i).XData = New ResultBuffer(New TypedValue(1001, "JumpingReference"), New TypedValue(1000, "A"), New TypedValue(1000, ""), New TypedValue(1000, ""),
+                    New TypedValue(1000, ""), New TypedValue(1000, "JR"), New TypedValue(1000, Lines(i).Value.ToString()), New TypedValue(1000, ""))
+            Next
+            For i As Integer = 0 To 2
+                Dim oLine As Polyline = CType(tr.GetObject(Id(oDoc, Lines(i).ToString()), OpenMode.ForWrite), Polyline)
+                Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+                Call New HyDrawCAD_Connections.ConnectionProperties(oDoc).UpadateInternalPropertyValue(oLine, New HyDrawSystem.PropertySpec("ItemID", "Item ID", If(i < 2, "H1", "H2")))
+            Next
+            Dim oTable As Table = AddTable(tr, ms, "VESTHyDrawConnectorList", {"LineID"}, {New String() {"KEY" & Lines(0).Value & ",KEY" & Lines(2).Value, "H1"}})
+            oTable.Rows(0).SetCustomData("TableType", "HoseConnectorList")
+            oTable.Rows(1).SetCustomData("IsChanged", "False")
+            oTable.Rows(1).SetCustomData("IsErased", "True")
+            tr.Commit()
+        End Using
+        oDoc.Database.SaveAs(DrawingPath, DwgVersion.Current)
+        oHost.Stop()
+        Dim Output As String = Nothing
+        Dim Rows As List(Of String()) = RunAndReadRows(DrawingPath, "VESTHyDrawConnectorList", "UpdateConnectorList" & vbLf & "ALL" & vbLf, Output,
+            Sub(oActive) EraseItem(oActive, Lines(2).ToString()))
+        Assert.Equal("KEY" & Lines(1).Value, Assert.Single(Rows)(0))
+    End Sub
+
     ''' <summary>A hose list's changed row, picked first with a plain table: the table without list data is passed over and the row still rewritten.</summary>
     <Fact>
     Public Sub UpdateHoseList_PickedWithAPlainTable_RewritesTheChangedRow()
