@@ -542,16 +542,18 @@ Partial Public Class CavityBrowser
     ''' <summary>
     ''' Returns one byte of a 24-bit value, with Num 1, 2 or 3 picking the lowest, middle or highest
     ''' byte. Example: RGBVal = 1193046 and Num = 2 gives 1193046 \ 256 = 4660, and 4660 And 255 =
-    ''' 52. A value outside 0 to 16777215 is retried with only its low 24 bits.
+    ''' 52. A value outside 0 to 16777215 is retried with only its low 24 bits; a Num outside 1 to 3
+    ''' picks no byte and gives 0.
     ''' </summary>
     Private Function GetRGB(ByRef RGBVal As Integer, ByRef Num As Short) As Integer
         'Either color is passed or brightness component is passed
         If Num > 0 And Num < 4 And RGBVal > -1 And RGBVal < 16777216 Then
             'Shift by 256 to arrive at the RBG R-256*B-256*256*G
             Return CInt((RGBVal \ Math.Pow(256, Num - 1)) And 255)
-        Else
+        ElseIf Num > 0 And Num < 4 Then
             Return GetRGB(((RGBVal Mod 16777216) + 16777216) Mod 16777216, Num)
         End If 'End of Range If/Else
+        Return 0
     End Function
 
     ''' <summary>
