@@ -1141,6 +1141,8 @@ Partial Public Class frmCheckDesign4Schematic
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim strFilename As String
         Try
+            ' The report is offered under the drawing's name, without its extension, in the save dialog.
+            strFilename = IO.Path.ChangeExtension(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Name, Nothing)
             Dim Length As Integer = strFilename.Length
             ' UCase on both sides makes the ".ipt" check case-insensitive.
             If UCase(Microsoft.VisualBasic.Right(strFilename, 4)) = UCase(".ipt") Then
@@ -1149,8 +1151,10 @@ Partial Public Class frmCheckDesign4Schematic
 
             strFilename = strFilename.Substring(0, Length)
             strFilename = strFilename & "_Schematic_Check_Report.wri"
+            CommonDialog1Save.FileName = strFilename
+            If CommonDialog1Save.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
-            DummyRTBox.SaveFile(strFilename, RichTextBoxStreamType.RichText)
+            DummyRTBox.SaveFile(CommonDialog1Save.FileName, RichTextBoxStreamType.RichText)
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, DIALOGBOXCAPTION)
