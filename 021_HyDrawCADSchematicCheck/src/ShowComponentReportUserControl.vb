@@ -254,27 +254,27 @@ Public Class ShowComponentReportUserControl
     ''' </summary>
     Private Sub HighlightConnection(ByVal ent As Entity, ByVal ed As Editor)
         Dim oDoc As Document = AcadApplication.DocumentManager.MdiActiveDocument
-        Dim oDocLock As DocumentLock = oDoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
+        Using oDocLock As DocumentLock = oDoc.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
 
-        ent.UpgradeOpen()
-        ent.Highlight()
-        HighlightedConnectionId = ent.ObjectId
-        If oSymbol.IsEnvelope(ent) Then
-            ' A weight of 0 is not saved, so the previously saved value stays in use.
-            If ent.LineWeight <> 0 Then
-                EnvLineweight = ent.LineWeight
+            ent.UpgradeOpen()
+            ent.Highlight()
+            HighlightedConnectionId = ent.ObjectId
+            If oSymbol.IsEnvelope(ent) Then
+                ' A weight of 0 is not saved, so the previously saved value stays in use.
+                If ent.LineWeight <> 0 Then
+                    EnvLineweight = ent.LineWeight
+                End If
+            Else
+                If ent.LineWeight <> 0 Then
+                    EntLineweight = ent.LineWeight
+                End If
             End If
-        Else
-            If ent.LineWeight <> 0 Then
-                EntLineweight = ent.LineWeight
-            End If
-        End If
-        ' LineWeight is measured in hundredths of a millimetre, so 50 draws the connection at 0.50
-        ' mm.
-        ent.LineWeight = 50
-        ent.DowngradeOpen()
-        ed.UpdateScreen()
-        oDocLock.Dispose()
+            ' LineWeight is measured in hundredths of a millimetre, so 50 draws the connection at 0.50
+            ' mm.
+            ent.LineWeight = 50
+            ent.DowngradeOpen()
+            ed.UpdateScreen()
+        End Using
     End Sub
     ''' <summary>
     ''' Returns True when the first label should sort after the second. Both labels are split into a

@@ -64,6 +64,40 @@ Public Class SchematicCheckTests
         oForm.Close()
     End Sub
 
+    ''' <summary>With Zoom on, choosing a loose connection on a locked layer zooms to it; thickening it fails on the layer,
+    ''' and the drawing's lock is still released.</summary>
+    <Fact>
+    Public Sub ChoosingAConnectionOnALockedLayerReleasesTheDrawing()
+        ItemIDTests.ThreeValves()
+        Dim oDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oLayer As New LayerTableRecord With {.Name = "Locked", .IsLocked = True}
+            CType(tr.GetObject(oDoc.Database.LayerTableId, OpenMode.ForWrite), LayerTable).Add(oLayer)
+            tr.AddNewlyCreatedDBObject(oLayer, True)
+            Dim oLine As New Polyline
+            oLine.AddVertexAt(0, New Point2d(0, 5), 0, 0, 0)
+            oLine.AddVertexAt(1, New Point2d(2, 5), 0, 0, 0)
+            CType(tr.GetObject(oDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oLine)
+            tr.AddNewlyCreatedDBObject(oLine, True)
+            Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+            oLine.Layer = "Locked"
+            tr.Commit()
+        End Using
+        BehindTheCheck(GetType(HyDrawCAD_SchematicCheck.SchematicCheckCommand), "ShowSchematicCheck")
+        Dim oForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of HyDrawCAD_SchematicCheck.SchematicCheck).Single()
+        Dim oZoom As CheckBox = oForm.Controls.Find("chkZoom", True)(0)
+        oZoom.Checked = True
+        Try
+            CType(oForm.Controls.Find("BtnRun", True)(0), Button).PerformClick()
+            Dim oReport As DataGridView = oForm.Controls.Find("ConUC", True)(0).Controls.Find("ShowReportDatagrid", True)(0)
+            oReport.CurrentCell = oReport.Rows(0).Cells(1)
+            Assert.Equal(0, CInt(GetType(Autodesk.AutoCAD.ApplicationServices.Document).GetField("LockCount", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oDoc)))
+        Finally
+            oZoom.Checked = False
+            oForm.Close()
+        End Try
+    End Sub
+
     ''' <summary>A valve left alone in its stack (its partner restacked elsewhere) fails its own port check; the two
     ''' valves after it are still checked and reported.</summary>
     <Fact>
