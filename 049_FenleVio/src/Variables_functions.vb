@@ -1089,9 +1089,10 @@ Module Variables_functions
 
     ''' <summary>
     ''' Any existing system is cleaned up, and a new one is built on swFace with its origin at
-    ''' oCenteP. Errors are swallowed, so a failure shows nothing.
+    ''' oCenteP and handed back in objCSystem, so the next call cleans it up. Errors are swallowed,
+    ''' so a failure shows nothing.
     ''' </summary>
-    Public Sub ShowCoordinateSystemAtPoint(ByVal objSWApp As SldWorks, ByVal objSWModel As ModelDoc2, ByVal swFace As Face2, ByVal oCenteP As MathPoint, ByVal objCSystem As CoordinateSystem)
+    Public Sub ShowCoordinateSystemAtPoint(ByVal objSWApp As SldWorks, ByVal objSWModel As ModelDoc2, ByVal swFace As Face2, ByVal oCenteP As MathPoint, ByRef objCSystem As CoordinateSystem)
         Try
             'Creating New instance of CoordinateSystem with passed location and Drawing the CSYS
             If Not (objCSystem Is Nothing) Then
