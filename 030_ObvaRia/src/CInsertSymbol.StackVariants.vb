@@ -201,8 +201,8 @@ err:
         ' It is disposed explicitly after the inner block instead of through Using.
         Dim oDatabase As New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
         Dim oDB As Database = oDocument.Database
+        Dim oDocumentLock As DocumentLock = oDocument.LockDocument()
         Dim Trans As Transaction = oDB.TransactionManager.StartTransaction()
-        Dim oDocumentLock As DocumentLock
         Try
             'Open the Block table for read
             Dim acBlkTbl As BlockTable
@@ -213,8 +213,6 @@ err:
             Dim acBlkTblRec As BlockTableRecord
             acBlkTblRec = DirectCast(Trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), _
                                                      OpenMode.ForWrite), BlockTableRecord)
-
-            oDocumentLock = oDocument.LockDocument()
 
             'Provide a unique name to the drawing with block being inserted.
             mvarInsertedBlockName = System.Guid.NewGuid.ToString
