@@ -176,8 +176,9 @@ Partial Public Class PropertyManager
                     acTrans.Commit()
                 Catch ex As Exception
                     ' Any failure rolls back the insert, the erase and every update together, and
-                    ' no message is shown.
+                    ' no message is shown; the caller gets the old port's ID back below.
                     acTrans.Abort()
+                    NewPortID = ObjectId.Null
                 End Try
             End Using
         End If
