@@ -160,8 +160,9 @@ Partial Friend Class FModifyMaster
 
         Dim ChildX As Double
         Dim ChildY As Double
-        ' The label's width factor is used as the search radius around its insertion point.
-        Dim SolMaxWidth As Double = ForSolShape.WidthFactor
+        ' The label's size (the diagonal of its extents) is used as the search radius around its
+        ' insertion point.
+        Dim SolMaxWidth As Double = ForSolShape.GeometricExtents.MinPoint.DistanceTo(ForSolShape.GeometricExtents.MaxPoint)
 
         Using acDocLock As DocumentLock = acDoc.LockDocument()
             acTrans = acDoc.Database.TransactionManager.StartTransaction
@@ -180,8 +181,9 @@ Partial Friend Class FModifyMaster
                                 ChildX = acText.Position.X
                                 ChildY = acText.Position.Y
                                 ' Straight-line distance must be strictly below the radius: a
-                                ' label at (10,20) with width factor 1 and a candidate at
-                                ' (10.6,20.8) gives sqrt(0.36+0.64) = 1.0, which does not match.
+                                ' label at (10,20) whose extents measure 1.0 across and a
+                                ' candidate at (10.6,20.8) give sqrt(0.36+0.64) = 1.0, which does
+                                ' not match.
                                 If Math.Abs(Math.Sqrt((ItmX - ChildX) * (ItmX - ChildX) + (ItmY - ChildY) * (ItmY - ChildY))) < SolMaxWidth Then
                                     Return acText.TextString
                                 End If

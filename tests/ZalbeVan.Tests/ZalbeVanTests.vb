@@ -178,6 +178,47 @@ Public Class LibraryEditorTests
         Assert.Equal(0, Rows)
     End Sub
 
+    ''' <summary>A solenoid whose ID label has no ID yet is listed by its name label, tagged with the name on the other
+    ''' naming layer beside it (two units off), not with the other solenoid's far away.</summary>
+    <Theory>
+    <InlineData("ModifyMasterSymbol", "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg")>
+    Public Sub MasterEditorTagsASolenoidNameWithItsOtherNameBesideIt(ByVal Command As String, ByVal Drawing As String)
+        Dim Symbol As String = Path.Combine(Copy, Drawing)
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Symbol, FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim Apps As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForWrite)
+                Dim App As New RegAppTableRecord With {.Name = "Solenoid1ID"}
+                Apps.Add(App)
+                tr.AddNewlyCreatedDBObject(App, True)
+                Dim Layers As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForWrite)
+                For Each Name As String In {"ISO_TEX_DES_US", "ISO_TEX_DES_EU"}
+                    Dim Layer As New LayerTableRecord With {.Name = Name}
+                    Layers.Add(Layer)
+                    tr.AddNewlyCreatedDBObject(Layer, True)
+                Next
+                Dim Space As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                Dim Id As New DBText With {.Position = New Point3d(-20, 10, 0), .Height = 2.5}
+                For Each Label As DBText In {Id, New DBText With {.TextString = "A", .Layer = "ISO_TEX_DES_US", .Position = New Point3d(-20, 5, 0), .Height = 2.5},
+                                             New DBText With {.TextString = "Y1", .Layer = "ISO_TEX_DES_EU", .Position = New Point3d(-18, 5, 0), .Height = 2.5},
+                                             New DBText With {.TextString = "Y2", .Layer = "ISO_TEX_DES_EU", .Position = New Point3d(20, 5, 0), .Height = 2.5}}
+                    Space.AppendEntity(Label)
+                    tr.AddNewlyCreatedDBObject(Label, True)
+                Next
+                Id.XData = New ResultBuffer(New TypedValue(1001, "Solenoid1ID"), New TypedValue(1071, 1))
+                tr.Commit()
+            End Using
+            db.SaveAs(Symbol, DwgVersion.Current)
+        End Using
+        Dim oHost As AcadHost.Host = StartHost(Symbol & vbLf)
+        oHost.Execute(Command)
+        Dim oForm As Form = Application.OpenForms.Cast(Of Form).Last()
+        Dim Tag As Object = CType(oForm.Controls.Find("DataGridViewSolenoid", True)(0), DataGridView).Rows(0).Cells(0).Tag
+        oForm.Close()
+        oHost.Stop()
+        Assert.Equal("A|Y1", Tag)
+    End Sub
+
     ''' <summary>A symbol drawing that can't be opened: the master editors show the message and leave the user's open
     ''' drawing open when their form is cancelled.</summary>
     <Theory>
