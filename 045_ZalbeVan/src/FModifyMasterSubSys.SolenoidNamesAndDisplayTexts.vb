@@ -221,9 +221,9 @@ Partial Friend Class FModifyMasterSubSys
     ''' <summary>
     ''' Finds the partner label on the opposite layer: ISO_TEX_DES_EU when the style is 0, otherwise
     ''' ISO_TEX_DES_US. The partner must lie closer to ForSolShape's insertion point than
-    ''' ForSolShape's width factor, and the first such text in model-space order wins. This runs its
-    ''' own transaction while ReadSolenoidName's transaction is still open. It falls back to
-    ''' ForSolShape's own text.
+    ''' ForSolShape's size (the diagonal of its extents), and the first such text in model-space
+    ''' order wins. This runs its own transaction while ReadSolenoidName's transaction is still
+    ''' open. It falls back to ForSolShape's own text.
     ''' </summary>
     Private Function GetEquivalentSolenoidName(ByVal ForSolShape As DBText) As String
 
@@ -234,9 +234,9 @@ Partial Friend Class FModifyMasterSubSys
         Dim TempY As Double
 
         Dim Distance As Double
-        ' The search radius equals the text's WidthFactor, so a factor of 1.0 accepts partners
-        ' less than 1 drawing unit away.
-        Dim ToCheckDist As Double = ForSolShape.WidthFactor
+        ' The search radius equals the text's size, the diagonal of its extents, so a partner
+        ' beside the label is accepted.
+        Dim ToCheckDist As Double = ForSolShape.GeometricExtents.MinPoint.DistanceTo(ForSolShape.GeometricExtents.MaxPoint)
 
         Using oDocLock As DocumentLock = acDoc.LockDocument()
             Using acT As Transaction = acDoc.Database.TransactionManager.StartTransaction
@@ -270,8 +270,8 @@ Partial Friend Class FModifyMasterSubSys
 
                                     ' Plain XY distance; Z is ignored. Example: ForSolShape at
                                     ' (0,0) and a candidate at (0.3,0.4) give 0.5, which is
-                                    ' accepted when the width factor is 1.0 because the test is
-                                    ' strictly less than.
+                                    ' accepted when the text's extents measure 1.0 across because
+                                    ' the test is strictly less than.
                                     Distance = Math.Abs(Math.Sqrt(((ToCheckX - TempX) * (ToCheckX - TempX)) + ((ToCheckY - TempY) * (ToCheckY - TempY))))
 
                                     If Distance < ToCheckDist Then
