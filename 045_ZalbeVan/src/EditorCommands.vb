@@ -108,6 +108,9 @@ Partial Class FModifyMaster
             If oSymbolDoc.CommandInProgress = "" Then
                 oSymbolDoc.CloseAndSave(mvrDwgPath)
             Else
+                Using oSymbolDoc.LockDocument()
+                    oSymbolDoc.Database.SaveAs(mvrDwgPath, Autodesk.AutoCAD.DatabaseServices.DwgVersion.Current)
+                End Using
                 oSymbolDoc.SendStringToExecute(Chr(3) & Chr(3), True, False, False)
                 oSymbolDoc.SendStringToExecute("_CLOSE ", True, False, False)
             End If
@@ -146,6 +149,9 @@ Partial Class FModifyMasterSubSys
             If oSymbolDoc.CommandInProgress = "" Then
                 oSymbolDoc.CloseAndSave(mvrDwgPath)
             Else
+                Using oSymbolDoc.LockDocument()
+                    oSymbolDoc.Database.SaveAs(mvrDwgPath, Autodesk.AutoCAD.DatabaseServices.DwgVersion.Current)
+                End Using
                 oSymbolDoc.SendStringToExecute(Chr(3) & Chr(3), True, False, False)
                 oSymbolDoc.SendStringToExecute("_CLOSE ", True, False, False)
             End If

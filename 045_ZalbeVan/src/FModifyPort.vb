@@ -309,13 +309,16 @@ Friend Class FModifyPort
     'To Save The Computed Value In "DWG".
     Private Sub cmdSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSave.Click
 
-        ' When no command is running, the drawing is saved to mvrDwgPath and closed. Otherwise two
-        ' Chr(3) characters are queued to cancel the running command, followed by a _CLOSE
-        ' command.
+        ' When no command is running, the drawing is saved to mvrDwgPath and closed. Otherwise it
+        ' is saved there at once, then two Chr(3) characters are queued to cancel the running
+        ' command, followed by a _CLOSE command.
         If acDoc IsNot Nothing Then
             If acDoc.CommandInProgress = "" Then
                 acDoc.CloseAndSave(mvrDwgPath)
             Else
+                Using acDoc.LockDocument()
+                    acDoc.Database.SaveAs(mvrDwgPath, DwgVersion.Current)
+                End Using
                 acDoc.SendStringToExecute(Chr(3) & Chr(3), True, False, False)
                 acDoc.SendStringToExecute("_CLOSE ", True, False, False)
             End If

@@ -136,6 +136,28 @@ Public Class LibraryEditorTests
         Assert.Equal({"A", "C"}, PortNames(Port))
     End Sub
 
+    ''' <summary>Save in FModifyPort while a command runs in the port drawing saves the renamed ports to its file before
+    ''' the drawing's close is queued.</summary>
+    <Fact>
+    Public Sub FModifyPortSaveWhileACommandRunsSavesTheRenamedPorts()
+        Dim Port As String = Path.Combine(Copy, "Symbols/Miscellaneous Symbols/dwg/00148Circle.dwg")
+        Dim oHost As AcadHost.Host = StartHost()
+        Dim Edit As Action = Sub()
+                                 ZalbeVan.MModifySymbol.mvrDwgPath = Port
+                                 ZalbeVan.MModifySymbol.mvrrGIFPath = Port.Replace("dwg", "gif")
+                                 ZalbeVan.FModifyPort.SetResourceManager(New VestLocalization.ResManager)
+                                 Call New ZalbeVan.FModifyPort().Show()
+                             End Sub
+        Edit()
+        HostDialogs.Dialogs.Execute("choose DataGridViewPorts #1 NewName")
+        HostDialogs.Dialogs.Execute("set DataGridViewPorts A")
+        Dim oPortDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        GetType(Autodesk.AutoCAD.ApplicationServices.Document).GetProperty("CommandInProgress").SetValue(oPortDoc, "LINE")
+        HostDialogs.Dialogs.Execute("click cmdSave")
+        oHost.Stop()
+        Assert.Contains("A", PortNames(Port))
+    End Sub
+
     ''' <summary>What EditPortSymbol does once the licence passes, the lines typed in FModifyPort, and its Save. (A method
     ''' of its own: the editor's module takes the active document when first used, so the host starts first.)</summary>
     Private Shared Sub EditAndSavePort(ByVal Port As String, ParamArray Typed As String())
