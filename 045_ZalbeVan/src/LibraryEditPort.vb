@@ -524,8 +524,9 @@ Public Class LibraryEditPort
                             ' More than one direct reference to this definition means the symbol
                             ' was copied. The definition is written out to a separate database,
                             ' inserted back as a new block record, and given a fresh GUID as its
-                            ' name.
-                            If IdColl.Count > 1 Then
+                            ' name. A symbol drawing of the library (edit mode) is no design: its
+                            ' several PORT references share their definition, and none is copied.
+                            If Not EditMode AndAlso IdColl.Count > 1 Then
 
                                 Dim oDb As Database = acDoc.Database.Wblock(oBlkRecord.ObjectId)
                                 Dim oBlockId As ObjectId = acDoc.Database.Insert(String.Empty, oDb, True)

@@ -109,7 +109,7 @@ Public Class LibraryEditorTests
     End Function
 
     ''' <summary>LibraryEditPort in an open symbol drawing lists the drawing's ports by name; a name typed in its grid
-    ''' and Save rename that port, and the drawing saved holds the new name.</summary>
+    ''' and Save rename that port, and the drawing saved holds the new name and no block definition but its ports' one.</summary>
     <Fact>
     Public Sub LibraryEditPortRenamesAPortOfTheDrawing()
         Dim Valve As String = Path.Combine(Copy, "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg")
@@ -119,6 +119,12 @@ Public Class LibraryEditorTests
         Next
         oHost.Stop()
         Assert.Equal({"PIN", "T"}, PortNames(Valve))
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Valve, FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Assert.Equal({"*Model_Space", "*Paper_Space", "PORT"}, CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable).Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), BlockTableRecord).Name))
+            End Using
+        End Using
     End Sub
 
     ''' <summary>EditPortSymbol stops at ExternalPort's licence check (refused here): no form. Behind it, FModifyPort
