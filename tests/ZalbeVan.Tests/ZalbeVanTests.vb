@@ -109,7 +109,7 @@ Public Class LibraryEditorTests
     End Function
 
     ''' <summary>LibraryEditPort in an open symbol drawing lists the drawing's ports by name; a name typed in its grid
-    ''' and Save rename that port, and the drawing saved holds the new name.</summary>
+    ''' and Save rename that port, and the drawing saved holds the new name and no block definition but its ports' one.</summary>
     <Fact>
     Public Sub LibraryEditPortRenamesAPortOfTheDrawing()
         Dim Valve As String = Path.Combine(Copy, "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg")
@@ -119,6 +119,12 @@ Public Class LibraryEditorTests
         Next
         oHost.Stop()
         Assert.Equal({"PIN", "T"}, PortNames(Valve))
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Valve, FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Assert.Equal({"*Model_Space", "*Paper_Space", "PORT"}, CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable).Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), BlockTableRecord).Name))
+            End Using
+        End Using
     End Sub
 
     ''' <summary>EditPortSymbol stops at ExternalPort's licence check (refused here): no form. Behind it, FModifyPort
@@ -134,6 +140,28 @@ Public Class LibraryEditorTests
         EditAndSavePort(Port, "choose DataGridViewPorts B NewName", "set DataGridViewPorts C")
         oHost.Stop()
         Assert.Equal({"A", "C"}, PortNames(Port))
+    End Sub
+
+    ''' <summary>Save in FModifyPort while a command runs in the port drawing saves the renamed ports to its file before
+    ''' the drawing's close is queued.</summary>
+    <Fact>
+    Public Sub FModifyPortSaveWhileACommandRunsSavesTheRenamedPorts()
+        Dim Port As String = Path.Combine(Copy, "Symbols/Miscellaneous Symbols/dwg/00148Circle.dwg")
+        Dim oHost As AcadHost.Host = StartHost()
+        Dim Edit As Action = Sub()
+                                 ZalbeVan.MModifySymbol.mvrDwgPath = Port
+                                 ZalbeVan.MModifySymbol.mvrrGIFPath = Port.Replace("dwg", "gif")
+                                 ZalbeVan.FModifyPort.SetResourceManager(New VestLocalization.ResManager)
+                                 Call New ZalbeVan.FModifyPort().Show()
+                             End Sub
+        Edit()
+        HostDialogs.Dialogs.Execute("choose DataGridViewPorts #1 NewName")
+        HostDialogs.Dialogs.Execute("set DataGridViewPorts A")
+        Dim oPortDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        GetType(Autodesk.AutoCAD.ApplicationServices.Document).GetProperty("CommandInProgress").SetValue(oPortDoc, "LINE")
+        HostDialogs.Dialogs.Execute("click cmdSave")
+        oHost.Stop()
+        Assert.Contains("A", PortNames(Port))
     End Sub
 
     ''' <summary>What EditPortSymbol does once the licence passes, the lines typed in FModifyPort, and its Save. (A method
@@ -176,6 +204,47 @@ Public Class LibraryEditorTests
         oForm.Close()
         oHost.Stop()
         Assert.Equal(0, Rows)
+    End Sub
+
+    ''' <summary>A solenoid whose ID label has no ID yet is listed by its name label, tagged with the name on the other
+    ''' naming layer beside it (two units off), not with the other solenoid's far away.</summary>
+    <Theory>
+    <InlineData("ModifyMasterSymbol", "Symbols/Hydraulic Symbols/Symbols/Valves/Valvesdwg/RELIEF_VALVE.dwg")>
+    Public Sub MasterEditorTagsASolenoidNameWithItsOtherNameBesideIt(ByVal Command As String, ByVal Drawing As String)
+        Dim Symbol As String = Path.Combine(Copy, Drawing)
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Symbol, FileShare.Read, True, "")
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim Apps As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForWrite)
+                Dim App As New RegAppTableRecord With {.Name = "Solenoid1ID"}
+                Apps.Add(App)
+                tr.AddNewlyCreatedDBObject(App, True)
+                Dim Layers As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForWrite)
+                For Each Name As String In {"ISO_TEX_DES_US", "ISO_TEX_DES_EU"}
+                    Dim Layer As New LayerTableRecord With {.Name = Name}
+                    Layers.Add(Layer)
+                    tr.AddNewlyCreatedDBObject(Layer, True)
+                Next
+                Dim Space As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                Dim Id As New DBText With {.Position = New Point3d(-20, 10, 0), .Height = 2.5}
+                For Each Label As DBText In {Id, New DBText With {.TextString = "A", .Layer = "ISO_TEX_DES_US", .Position = New Point3d(-20, 5, 0), .Height = 2.5},
+                                             New DBText With {.TextString = "Y1", .Layer = "ISO_TEX_DES_EU", .Position = New Point3d(-18, 5, 0), .Height = 2.5},
+                                             New DBText With {.TextString = "Y2", .Layer = "ISO_TEX_DES_EU", .Position = New Point3d(20, 5, 0), .Height = 2.5}}
+                    Space.AppendEntity(Label)
+                    tr.AddNewlyCreatedDBObject(Label, True)
+                Next
+                Id.XData = New ResultBuffer(New TypedValue(1001, "Solenoid1ID"), New TypedValue(1071, 1))
+                tr.Commit()
+            End Using
+            db.SaveAs(Symbol, DwgVersion.Current)
+        End Using
+        Dim oHost As AcadHost.Host = StartHost(Symbol & vbLf)
+        oHost.Execute(Command)
+        Dim oForm As Form = Application.OpenForms.Cast(Of Form).Last()
+        Dim Tag As Object = CType(oForm.Controls.Find("DataGridViewSolenoid", True)(0), DataGridView).Rows(0).Cells(0).Tag
+        oForm.Close()
+        oHost.Stop()
+        Assert.Equal("A|Y1", Tag)
     End Sub
 
     ''' <summary>A symbol drawing that can't be opened: the master editors show the message and leave the user's open
