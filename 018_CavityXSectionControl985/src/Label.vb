@@ -3,8 +3,8 @@ Imports System.Windows.Controls
 Imports System.Windows.Media
 
 ''' <summary>
-''' A fixed, disabled, borderless text box placed at a transformed point. Draw overwrites the stored
-''' position with its transformed value, so drawing again transforms it twice.
+''' A fixed, disabled, borderless text box placed at a transformed point. Draw keeps the stored
+''' position, so each draw places the label from it.
 ''' </summary>
 Public Class Label
     Inherits Shape
@@ -21,15 +21,15 @@ Public Class Label
         labeltextBox.Foreground = Brushes.Black
 
         Call ApplyLocalTransform(parentTransform)
-        position = parentTransform.Transform(Me.position)
+        Dim drawnPosition As Point = parentTransform.Transform(Me.position)
 
         If _ShowRightAligned Then
             ' Moves the label 23 px left in canvas pixels, after transformation, so the offset
             ' does not scale.
-            position.X -= 23
+            drawnPosition.X -= 23
         End If
 
-        labeltextBox.RenderTransform = New TranslateTransform(position.X, position.Y)
+        labeltextBox.RenderTransform = New TranslateTransform(drawnPosition.X, drawnPosition.Y)
         drawingSurface.Children.Add(labeltextBox)
 
 

@@ -248,4 +248,20 @@ Public Class SlotAndUndercutTests
         Assert.Equal(BreakSymbol(System.Windows.Media.Matrix.Identity) + New System.Windows.Vector(100, 50), BreakSymbol(New System.Windows.Media.Matrix(1, 0, 0, 1, 100, 50)))
     End Sub
 
+    ''' <summary>The LS label of the undercut dialog's cross-section (a sun cavity's) stands at the same place each time the section is drawn.</summary>
+    <Fact>
+    Public Sub CrossSection_PutsTheLSLabelAtItsPlaceAtEachDraw()
+        Dim oCavity As New VelviNex.Cavity
+        oCavity.SetCircleDia(0, "20") : oCavity.SetCircleDepth(0, "10") : oCavity.SetCircleAngle(0, "90")
+        oCavity.SetCircleDia(12, "12") : oCavity.SetCircleDepth(12, "40") : oCavity.SetCircleAngle(12, "118")
+        Dim oSection As New CavityXSectionControl985.XSectionControlCavity(New CavityXSectionControl985.CavityGeometry(oCavity), False, 0, False)
+        Dim LabelPlace = Function()
+                             Dim oSurface As New System.Windows.Controls.Canvas
+                             oSection.Draw(oSurface, New System.Windows.Media.Matrix(2, 0, 0, 2, 100, 50))
+                             Dim oPlace = CType(oSurface.Children.OfType(Of System.Windows.Controls.TextBox)().Single(Function(t) t.Text = "LS").RenderTransform, System.Windows.Media.TranslateTransform)
+                             Return New System.Windows.Point(oPlace.X, oPlace.Y)
+                         End Function
+        Assert.Equal(LabelPlace(), LabelPlace())
+    End Sub
+
 End Class
