@@ -2127,9 +2127,8 @@ namespace DalriRio
                 bool noneedtocheckthenext = true;
                 foreach (KeyValuePair<string, string> keyValuePair2 in ss)
                 {
-                    string[] data = keyValuePair2.Value.Split(new[] { '(', ')' },
-                                       StringSplitOptions.RemoveEmptyEntries);
-                    Dictionary<string, string> updateinformation = data.Select(item => item.Split('=')).ToDictionary(s => s[0], s => s[1]);
+                    string[] data = Regex.Split(keyValuePair2.Value.Substring(1, keyValuePair2.Value.Length - 2), @"\)\((?=\w+=)");
+                    Dictionary<string, string> updateinformation = data.Select(item => item.Split(new[] { '=' }, 2)).ToDictionary(s => s[0], s => s[1]);
                     if (markedremove)
                     {
                         UpdatesDict[keyValuePair.Key].Remove(keyValuePair2.Key);
@@ -2160,9 +2159,8 @@ namespace DalriRio
                 }
                 foreach (KeyValuePair<string, string> keyValuePair2 in UpdatesDictiitem)
                 {
-                    string[] data = keyValuePair2.Value.Split(new[] { '(', ')' },
-                                       StringSplitOptions.RemoveEmptyEntries);
-                    Dictionary<string, string> updateinformation = data.Select(item => item.Split('=')).ToDictionary(s => s[0], s => s[1]);
+                    string[] data = Regex.Split(keyValuePair2.Value.Substring(1, keyValuePair2.Value.Length - 2), @"\)\((?=\w+=)");
+                    Dictionary<string, string> updateinformation = data.Select(item => item.Split(new[] { '=' }, 2)).ToDictionary(s => s[0], s => s[1]);
                     if (noneedtocheckthenext)
                     {
                         if (IsHydraw)
@@ -2728,9 +2726,8 @@ namespace DalriRio
                 foreach (KeyValuePair<string, string> item2 in item.Value)
                 {
                     bool isinstall = false;
-                    string[] data = item2.Value.Split(new[] { '(', ')' },
-                                        StringSplitOptions.RemoveEmptyEntries);
-                    Dictionary<string, string> updateinformation = data.Select(item1 => item1.Split('=')).ToDictionary(s => s[0], s => s[1]);
+                    string[] data = Regex.Split(item2.Value.Substring(1, item2.Value.Length - 2), @"\)\((?=\w+=)");
+                    Dictionary<string, string> updateinformation = data.Select(item1 => item1.Split(new[] { '=' }, 2)).ToDictionary(s => s[0], s => s[1]);
                     if (this.updatestate.Keys.Contains(updateinformation["UpdateID"])&&this.updatestate[updateinformation["UpdateID"]] == "installSuccess")
                     {
                         if (this.checkfromhydrawList)
@@ -2768,9 +2765,8 @@ namespace DalriRio
                     foreach (KeyValuePair<string, string> item2 in items)
                 {
                     bool isinstall = false;
-                    string[] data = item2.Value.Split(new[] { '(', ')' },
-                                           StringSplitOptions.RemoveEmptyEntries);
-                    Dictionary<string, string> updateinformation = data.Select(item1 => item1.Split('=')).ToDictionary(s => s[0], s => s[1]);
+                    string[] data = Regex.Split(item2.Value.Substring(1, item2.Value.Length - 2), @"\)\((?=\w+=)");
+                    Dictionary<string, string> updateinformation = data.Select(item1 => item1.Split(new[] { '=' }, 2)).ToDictionary(s => s[0], s => s[1]);
                         if (!(this.WELRITOProducts.Contains(oproduct.ToLowerInvariant())))
                         {
                             if (System.IO.File.Exists(this.topath + "\\" + item2.Key + ".exe"))

@@ -3,6 +3,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 using System.Windows;
 
 namespace DalriRio
@@ -40,13 +41,12 @@ namespace DalriRio
                         var latestupdateindex = item1.Value.Reverse();
                         foreach (var item11 in latestupdateindex)
                         {
-                            var comment = item11.Value.Split(new[] { '(', ')' }, StringSplitOptions.RemoveEmptyEntries);
+                            var comment = Regex.Split(item11.Value.Substring(1, item11.Value.Length - 2), @"\)\((?=\w+=)");
                             // Each value is expected to look like "(UpdateID=7)(Comment=text)":
-                            // splitting on the parentheses gives "UpdateID=7" and "Comment=text",
-                            // and each becomes one key/value pair. A part without '=' or a key
-                            // that appears twice throws here, and a value is cut at its second
-                            // '='.
-                            var commentwithUpdateid = comment.Select(part => part.Split('=')).ToDictionary(s => s[0], s => s[1]);
+                            // splitting between ")(" and the next "Key=" gives "UpdateID=7" and
+                            // "Comment=text", and each becomes one key/value pair at its first '=',
+                            // so a value may hold parentheses and '='.
+                            var commentwithUpdateid = comment.Select(part => part.Split(new[] { '=' }, 2)).ToDictionary(s => s[0], s => s[1]);
                             // An update counts as downloaded when "<topath>\<update key>.exe"
                             // exists. Download mode picks updates whose file is missing, and
                             // install mode picks those whose file is present.
@@ -88,8 +88,8 @@ namespace DalriRio
                         var latestupdateindex = item1.Value.Reverse();
                         foreach (var item11 in latestupdateindex)
                         {
-                            var comment = item11.Value.Split(new[] { '(', ')' }, StringSplitOptions.RemoveEmptyEntries);
-                            var commentwithUpdateid = comment.Select(part => part.Split('=')).ToDictionary(s => s[0], s => s[1]);
+                            var comment = Regex.Split(item11.Value.Substring(1, item11.Value.Length - 2), @"\)\((?=\w+=)");
+                            var commentwithUpdateid = comment.Select(part => part.Split(new[] { '=' }, 2)).ToDictionary(s => s[0], s => s[1]);
                             if (File.Exists(oMainWindow.topath + "\\" + item11.Key + ".exe"))
                             {
                                 var updateid = commentwithUpdateid["UpdateID"];
@@ -120,8 +120,8 @@ namespace DalriRio
                         var latestupdateindex = item1.Value.Reverse();
                         foreach (var item11 in latestupdateindex)
                         {
-                            var comment = item11.Value.Split(new[] { '(', ')' }, StringSplitOptions.RemoveEmptyEntries);
-                            var commentwithUpdateid = comment.Select(part => part.Split('=')).ToDictionary(s => s[0], s => s[1]);
+                            var comment = Regex.Split(item11.Value.Substring(1, item11.Value.Length - 2), @"\)\((?=\w+=)");
+                            var commentwithUpdateid = comment.Select(part => part.Split(new[] { '=' }, 2)).ToDictionary(s => s[0], s => s[1]);
                             string updatename = oMainWindow.GetUpdateNameWithOutDash(item11.Key);
                             var scomment = commentwithUpdateid["Comment"];
                             string updateid = commentwithUpdateid["UpdateID"];

@@ -10,6 +10,7 @@ using System.IO.Compression;
 using System.Windows.Documents;
 using System.Windows.Media;
 using System.Linq;
+using System.Text.RegularExpressions;
 using System.ComponentModel;
 using System.Windows.Threading;
 
@@ -89,8 +90,8 @@ namespace DalriRio
             {
                 foreach (var Item in UpdateName.Value)
                 {
-                    string[] splits = Item.Value.Split(new[] { '(', ')' }, StringSplitOptions.RemoveEmptyEntries);
-                    Dictionary<string, string> info_dict = splits.Select(item => item.Split('='))
+                    string[] splits = Regex.Split(Item.Value.Substring(1, Item.Value.Length - 2), @"\)\((?=\w+=)");
+                    Dictionary<string, string> info_dict = splits.Select(item => item.Split(new[] { '=' }, 2))
                                 .ToDictionary(s => s[0], s => s[1]);
                     info_dict["UpdateName"] = Item.Key;
                     return info_dict;
