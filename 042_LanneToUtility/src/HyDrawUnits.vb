@@ -674,9 +674,9 @@ Public Class HyDrawUnits
 
         Catch ex As System.Exception
             ' A missing or unreadable local file is reported to the user instead of stopping
-            ' construction.
+            ' construction, and an empty set of categories is used in its place.
             MsgBox(ex.Message)
-            mvarUnitCategoriesProp = New Units
+            tempUnits = New Units With {.UnitCategories = New UnitCategory() {}}
         End Try
 
         If acDoc Is Nothing Then
