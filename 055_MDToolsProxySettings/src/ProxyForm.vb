@@ -156,13 +156,12 @@ Public Class ProxyForm
                 IsProxyAuth = True
             End If
             str = ConvertBinaryToHex(strArray(2))
-            strArray = str.Split(";"c)
+            strArray = str.Split(New Char() {";"c}, 4)
 
             host = strArray(0)
             port = strArray(1)
             username = strArray(2)
-            strArray = strArray(3).Split("*"c)
-            password = strArray(0)
+            password = strArray(3).Substring(0, strArray(3).LastIndexOf("*"c))
             IsProxyConnection = IsProxyConn
             IsAuthRequired = IsProxyAuth
             Return True

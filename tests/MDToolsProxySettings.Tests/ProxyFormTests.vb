@@ -53,6 +53,19 @@ Public Class ProxyFormTests
     End Sub
 
     <Fact>
+    Public Sub APasswordHoldingTheSeparators_IsFetchedBackWhole()
+        Dim form = Shown()
+        Find(Of CheckBox)(form, "ChkAuth").Checked = True
+        Find(Of TextBox)(form, "TxtUserName").Text = "user"
+        Find(Of TextBox)(form, "TxtPwd").Text = "p;a*ss"
+        Find(Of Button)(form, "SaveBtn").PerformClick()
+
+        Dim host As String = "", port As String = "", user As String = "", pwd As String = ""
+        Assert.True(New ProxyForm().FetchProxysettings(host, port, user, pwd, False, False))
+        Assert.Equal({"user", "p;a*ss"}, {user, pwd})
+    End Sub
+
+    <Fact>
     Public Sub NewEmptySettingsFile_IsNotFetched_AndTheFormShowsADirectConnection()
         Dim form = Shown()
         Assert.True(File.Exists(form.path))
