@@ -169,8 +169,9 @@ Public Class HyDrawDataServiceClientConfigurator
         ' assembly-qualified name; otherwise only the calling assembly and mscorlib are searched
         ' and Nothing comes back, which makes CreateInstance throw. The type needs a public
         ' parameterless constructor and must derive from X509CertificateValidator for the implicit
-        ' conversion to succeed. WCF consults it only when the validation mode is Custom.
-        defaultClientCredentialBehaviour.ServiceCertificate.Authentication.CustomCertificateValidator = Activator.CreateInstance(customClientValidatorType)
+        ' conversion to succeed. WCF consults it only when the validation mode is Custom, so only
+        ' then is it made; other modes name no type.
+        If x509RecipientCertificateClientElement.Authentication.CertificateValidationMode = Security.X509CertificateValidationMode.Custom Then defaultClientCredentialBehaviour.ServiceCertificate.Authentication.CustomCertificateValidator = Activator.CreateInstance(customClientValidatorType)
 
         'Remove Existing ServiceCredentials (If Found one)
         For i As Integer = client.ChannelFactory.Endpoint.Behaviors.Count - 1 To 0 Step -1
@@ -285,8 +286,9 @@ Public Class HyDrawDataServiceClientConfigurator
         'Assign a Custom Certificate Validator (X509CertificateValidator)
         Dim customClientValidatorType As Type = Type.GetType(x509RecipientCertificateClientElement.Authentication.CustomCertificateValidatorType)
         ' Subject to the same requirements as in GetConfiguredClient: a resolvable type name, a
-        ' public parameterless constructor and derivation from X509CertificateValidator.
-        defaultClientCredentialBehaviour.ServiceCertificate.Authentication.CustomCertificateValidator = Activator.CreateInstance(customClientValidatorType)
+        ' public parameterless constructor and derivation from X509CertificateValidator, made only
+        ' for the Custom validation mode.
+        If x509RecipientCertificateClientElement.Authentication.CertificateValidationMode = Security.X509CertificateValidationMode.Custom Then defaultClientCredentialBehaviour.ServiceCertificate.Authentication.CustomCertificateValidator = Activator.CreateInstance(customClientValidatorType)
 
         'Remove Existing ServiceCredentials (If Found one)
         For i As Integer = client.ChannelFactory.Endpoint.Behaviors.Count - 1 To 0 Step -1

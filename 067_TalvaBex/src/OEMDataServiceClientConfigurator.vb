@@ -56,7 +56,7 @@ Public Class OEMDataServiceClientConfigurator
             serviceCertificate = serviceModelGroup.Behaviors.EndpointBehaviors(0).Item(0).ElementInformation.Properties("serviceCertificate").Value
             clientCredentials.ServiceCertificate.Authentication.CertificateValidationMode = serviceCertificate.Authentication.CertificateValidationMode
             Dim validatorType As Type = Type.GetType(serviceCertificate.Authentication.CustomCertificateValidatorType)
-            clientCredentials.ServiceCertificate.Authentication.CustomCertificateValidator = CType(Activator.CreateInstance(validatorType), X509CertificateValidator)
+            If serviceCertificate.Authentication.CertificateValidationMode = Security.X509CertificateValidationMode.Custom Then clientCredentials.ServiceCertificate.Authentication.CustomCertificateValidator = CType(Activator.CreateInstance(validatorType), X509CertificateValidator)
 
             For k As Integer = client.ChannelFactory.Endpoint.Behaviors.Count - 1 To 0 Step -1
                 If (TypeOf ((CType(client.ChannelFactory.Endpoint.Behaviors, System.Collections.ObjectModel.Collection(Of System.ServiceModel.Description.IEndpointBehavior)))(k)) Is ClientCredentials) Then

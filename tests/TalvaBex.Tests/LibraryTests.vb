@@ -149,4 +149,25 @@ Public Class LibraryTests
         Assert.Equal({"P-100-A", "P-100-B", "P-200-A"}, Listed.OrderBy(Function(s) s).ToArray)
         Assert.Equal("P-200-A", oModel.GetPropertyByInternalName("ModelCode").Value)
     End Sub
+
+    ''' <summary>TalvaBex.dll.config with the usual chain-trust check of the service certificate and no custom validator
+    ''' type (read in a domain of its own, beside a copy of the assembly) still gives the data service client.</summary>
+    <Fact>
+    Public Sub AChainTrustConfigurationGivesTheDataServiceClient()
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), "talvabex-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Folder)
+        For Each sFile As String In Directory.GetFiles(Path.GetDirectoryName(Built))
+            File.Copy(sFile, Path.Combine(Folder, Path.GetFileName(sFile)))
+        Next
+        Dim sConfig As String = Path.Combine(Folder, "TalvaBex.dll.config")
+        File.WriteAllText(sConfig, File.ReadAllText(sConfig).Replace("certificateValidationMode=""Custom"" customCertificateValidatorType=""TalvaBex.MyX509Validator, TalvaBex""", "certificateValidationMode=""ChainTrust"""))
+        Dim oDomain As AppDomain = AppDomain.CreateDomain("chaintrust", Nothing, New AppDomainSetup With {.ApplicationBase = Folder})
+        oDomain.DoCallBack(AddressOf ConfigureClient)
+        Assert.True(CBool(oDomain.GetData("client")))
+        Directory.Delete(Folder, True)
+    End Sub
+
+    Private Shared Sub ConfigureClient()
+        AppDomain.CurrentDomain.SetData("client", HyDrawDataServiceClientConfigurator.GetConfiguredClient() IsNot Nothing)
+    End Sub
 End Class
