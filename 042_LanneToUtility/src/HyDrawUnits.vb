@@ -704,9 +704,10 @@ Public Class HyDrawUnits
         Else
 
             ' Checks only the second category. When it has no unit list, the unit lists are copied
-            ' from the local settings by InternalName and written back to the drawing. This
-            ' requires at least two categories.
-            If DocUnits.UnitCategories(1).Units Is Nothing Then
+            ' from the local settings by InternalName and written back to the drawing. A stored
+            ' copy with fewer than two categories (as a drawing seeded while the local file did
+            ' not read holds) is used as it is.
+            If DocUnits.UnitCategories IsNot Nothing AndAlso DocUnits.UnitCategories.Length > 1 AndAlso DocUnits.UnitCategories(1).Units Is Nothing Then
                 UpdateDocUnits(DocUnits, tempUnits)
                 SaveDocUnitSetting(DocUnits, acDoc)
             End If
