@@ -157,8 +157,8 @@ Public Class frmPurgeProperties
     End Function
     ''' <summary>
     ''' Sizes the form to whichever page is shown first. That is the selection panel plus a 10 by 40
-    ''' pixel margin scaled for DPI, or, in preset mode, the property page reached through a
-    ''' simulated Next click.
+    ''' pixel margin scaled for DPI, or, in preset mode, the property page reached by calling the
+    ''' Next handler directly, since a button of a form not yet shown takes no click.
     ''' </summary>
     Private Sub frmPurgeProperties_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         If ItemsSelected = False Then
@@ -170,11 +170,11 @@ Public Class frmPurgeProperties
             Me.AcceptButton = ButtSelectNext
         Else
             Me.Text = resManager.GetString("PurgeProperties")
-            ButtSelectNext.PerformClick()
+            ButtSelectNext_Click(ButtSelectNext, EventArgs.Empty)
         End If
         ' The row height is the font height plus 4 scaled pixels, for example 13 + 4 = 17 at 96
         ' DPI; only the model list gets these rows. Setting Sorted also orders any items already
-        ' added by the preset-mode Next click.
+        ' added by the preset-mode Next handler.
         Dim itemHeight As Integer
         itemHeight = Me.Font.Height + ChangeDimValueAccordingToDPI(4, Me)
         SendMessageByNum(ChkBoxModelData.Handle, lB_SETITEMHEIGHT, IntPtr.Zero, itemHeight)
