@@ -62,12 +62,9 @@ Partial Public Class EditSolenoidInfo
 
         '' update final, to be safe
         If attRef.IsMTextAttribute Then
-            ' Refreshes the embedded MText from the attribute's current settings before database
-            ' defaults are applied.
+            ' Refreshes the embedded MText from the attribute's current settings.
             attRef.UpdateMTextAttribute()
         End If
-        ' Database defaults are applied last, after every property above has been set.
-        attRef.SetDatabaseDefaults(Me.acDoc.Database)
         '' update XData
         If updateTextString Then
             ' The XData application name is the tag as it stands after any rename, so a label

@@ -459,10 +459,6 @@ Partial Public Class EditSolenoidInfo
                         Dim attRef = DirectCast(actrans.GetObject(objID, OpenMode.ForWrite), AttributeReference)
                         If attRef.Tag.ToUpperInvariant = functionName.ToUpperInvariant Then
                             attRef.TextString = SolenoidFunctionTextRight
-                            ' SetDatabaseDefaults resets properties such as layer and color to the
-                            ' database's current values. That is why the MText flag, height and
-                            ' visibility are set after it.
-                            attRef.SetDatabaseDefaults(acDoc.Database)
                             attRef.IsMTextAttribute = True
                             ' The multiline text is rebuilt from TextString, which holds only the
                             ' shown function names.

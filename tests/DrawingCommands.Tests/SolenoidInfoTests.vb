@@ -27,4 +27,26 @@ Public Class SolenoidInfoTests
         Assert.DoesNotContain("Error", Output.ToString())
         Assert.Equal({"Edit Solenoid Information"}, Shown.ToArray())
     End Sub
+
+    ''' <summary>A solenoid's function label written again keeps its own layer and colour.</summary>
+    <Fact>
+    Public Sub UpdatingAFunctionLabelKeepsItsLayerAndColour()
+        Dim oIds As ObjectIdCollection = ItemIDTests.ThreeValves()
+        Dim oDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        BelneTia.EditSolenoidInfo.SetResourceManager(New VestLocalization.ResManager)
+        Dim oForm As New BelneTia.EditSolenoidInfo(oIds(0), oDoc)
+        Dim oLabel As New AttributeReference With {.Tag = "Solenoid1Function", .TextString = "Extend", .Height = 2.5, .ColorIndex = 3}
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oLayers As LayerTable = tr.GetObject(oDoc.Database.LayerTableId, OpenMode.ForWrite)
+            Dim oLayer As New LayerTableRecord With {.Name = "ISO_TEX_DES"}
+            oLayers.Add(oLayer)
+            tr.AddNewlyCreatedDBObject(oLayer, True)
+            oLabel.Layer = "ISO_TEX_DES"
+            CType(tr.GetObject(oIds(0), OpenMode.ForWrite), BlockReference).AttributeCollection.AppendAttribute(oLabel)
+            tr.AddNewlyCreatedDBObject(oLabel, True)
+            GetType(BelneTia.EditSolenoidInfo).GetMethod("UpdateAttributeReference", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oForm, {oLabel, True, "", "Retract", "Retract", "", 2.5})
+            tr.Commit()
+        End Using
+        Assert.Equal({"Retract", "ISO_TEX_DES", "3"}, {oLabel.TextString, oLabel.Layer, oLabel.ColorIndex.ToString()})
+    End Sub
 End Class
