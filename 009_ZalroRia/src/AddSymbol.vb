@@ -200,7 +200,7 @@ Public Class AddSymbol
     ''' Copies solenoid data from a valid symbol's attributes before the block is exploded. Tags are
     ''' compared in upper case. A tag containing SOLENOID but not FUNCTION is an id, keyed
     ''' "Solenoid1ID", "Solenoid2ID" and so on. Any tag containing FUNCTION is a function text keyed
-    ''' from 0: the first is "Solenoid0Function", and if empty it is stored with the placeholder
+    ''' from 1 as well: the first is "Solenoid1Function", and if empty it is stored with the placeholder
     ''' "&lt;Solenoid1Function&gt;". Each entry also gets a position and a side pair from
     ''' GetTextAlignmentPosition.
     ''' </summary>
@@ -227,7 +227,7 @@ Public Class AddSymbol
 
                 SolAlignmentDictionary.Add("Solenoid" & IDCount & "ID", horizontalAlignment & "|" & verticalAlignment)
             ElseIf acattRef.Tag.ToUpper.Contains("FUNCTION") Then
-                Dim strFunction As String = "Solenoid" & FunctionCount & "Function"
+                Dim strFunction As String = "Solenoid" & FunctionCount + 1 & "Function"
 
                 ' An empty function text gets a placeholder, so it still has a visible string
                 ' when it is re-created as text.

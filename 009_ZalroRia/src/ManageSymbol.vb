@@ -692,10 +692,9 @@ Partial Public Class ManageSymbol
                 'Add Solenoid Alignment into collection
                 SolAlignmentDictionary.Add("Solenoid" & counter & "ID", strLeftRight & "|" & strTopBottom)
             ElseIf AttRef.Tag.ToUpper.Contains("FUNCTION") Then
-                ' Function keys start at 0, while the placeholder text uses the next number, so
-                ' the first empty function is stored under "Solenoid0Function" with the text
-                ' "<Solenoid1Function>".
-                Dim strKey As String = "Solenoid" & funcCounter & "Function"
+                ' Function keys start at 1, as the ids do, so the first empty function is stored
+                ' under "Solenoid1Function" with the text "<Solenoid1Function>".
+                Dim strKey As String = "Solenoid" & funcCounter + 1 & "Function"
                 If AttRef.TextString Is Nothing Or AttRef.TextString = String.Empty Then
                     strSolenoidID = "<Solenoid" & funcCounter + 1 & "Function" & ">"
                 Else
