@@ -515,10 +515,10 @@ End Function
 			LoadSearchCriteriaSettings()
 
 		Catch ex As Exception
-
+			MsgBox(ex.Message, MsgBoxStyle.Critical, msgCaption)
 		End Try
-		' Set even when a load step throws, because the catch ends the remaining loads silently
-		' before this line.
+		' Set even when a load step throws; the catch has told the user why the remaining loads
+		' were skipped.
 		IsCompledLoaded = True
 
 	End Sub
