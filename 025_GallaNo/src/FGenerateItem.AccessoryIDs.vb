@@ -14,8 +14,8 @@ Partial Public Class FGenerateItem
     ''' so that a run of consecutive entries with the same model code shares one number and receives
     ''' suffixes 1, 2, 3. Then it visits each distinct symbol or envelope once, writes the new IDs
     ''' into its accessories, rewrites or adds the label texts and redraws the balloons. Every
-    ''' exception is swallowed by the outer Catch, so symbols already written stay changed when a
-    ''' later one fails.
+    ''' exception ends at the outer Catch, which shows it; symbols already written stay changed when
+    ''' a later one fails.
     ''' </summary>
     Private Sub AssignAccessoryID(ByVal ItemIDSeparator As String, ByVal IsAccerySubIDNumeric As Boolean, ByVal InputPrifix As String)
         ' Number of matched entries, which is also the next free index for ReDim Preserve; it
@@ -523,6 +523,7 @@ Partial Public Class FGenerateItem
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
