@@ -794,15 +794,14 @@ Imports System.Drawing
             ' that final Substring throws and the decoder's catch returns what it has decoded so
             ' far.
             results = ConvertBinaryToHex(fields(2))
-            fields = results.Split(New Char() {";"c})
+            fields = results.Split(New Char() {";"c}, 4)
             host = fields(0)
             port = fields(1)
             username = fields(2)
-            ' Only the text before the asterisk becomes the password. For these values to read
-            ' back unchanged, host, port and user name must contain no semicolon and the password
-            ' no semicolon or asterisk.
-            fields = fields(3).Split(New Char() {"*"c})
-            password = fields(0)
+            ' The password is the rest of the text up to the closing asterisk, so it may hold
+            ' semicolons and asterisks. For the other values to read back unchanged, host, port
+            ' and user name must contain no semicolon.
+            password = fields(3).Substring(0, fields(3).LastIndexOf("*"c))
             RValue = True
         Catch ex As Exception
             RValue = False
@@ -830,7 +829,7 @@ Imports System.Drawing
             tmpString &= 0 & ";"
         End If
 
-        ' The asterisk marks the end of the password, and ReadProxySettings splits on it.
+        ' The asterisk marks the end of the password, and ReadProxySettings reads up to the last one.
         Dim DataString As String = (Host) & ";" & (Port) & ";" & (UserName) & ";" & (Password) & "*"
 
         Dim ConDatapair As String = String.Empty

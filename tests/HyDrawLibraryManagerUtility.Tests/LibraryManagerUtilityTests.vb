@@ -28,6 +28,15 @@ Public Class LibraryManagerUtilityTests
         Assert.True(isProxy And isAuth)
     End Sub
 
+    <Fact>
+    Public Sub APasswordHoldingTheSeparatorsIsReadBackWhole()
+        Dim util As New CUtility
+        util.SaveConnectionSettings(True, True, "proxy.local", "3128", "user", "p;a*ss")
+        Dim host As String = "", port As String = "", userName As String = "", password As String = ""
+        Assert.True(util.ReadProxySettings(host, port, userName, password, False, False))
+        Assert.Equal({"user", "p;a*ss"}, {userName, password})
+    End Sub
+
     <Theory>
     <InlineData("", "1")>
     <InlineData("7", "8")>
