@@ -28,8 +28,8 @@ Public Class HyDrawUnits
     Public Const EventsId = "F2CF3625-09B5-4BFA-927C-6EB5B24D8625"
 
     ''' <summary>
-    ''' The tree returned by Categories. ReadCategoryProperty replaces it wholesale, and it can end
-    ''' up Nothing when the settings file could not be read.
+    ''' The tree returned by Categories. ReadCategoryProperty replaces it wholesale, and it holds
+    ''' no categories when the settings file could not be read and the drawing stores none.
     ''' </summary>
     Dim mvarUnitCategoriesProp As Units
     ''' <summary>
@@ -251,8 +251,8 @@ Public Class HyDrawUnits
     ''' <summary>
     ''' Chooses the tree to expose: the settings file alone when acDoc is Nothing; otherwise the
     ''' drawing's stored copy, falling back to the file and seeding the drawing from it when none is
-    ''' stored. A file error is shown in a message box and loading continues with AppUnitSetting
-    ''' left Nothing or empty.
+    ''' stored. A file error is shown in a message box and loading continues with an AppUnitSetting
+    ''' of no categories.
     ''' </summary>
     Public Sub ReadCategoryProperty(ByVal acDoc As Document)
         Dim DocUnitSetting As Units = Nothing
@@ -269,7 +269,7 @@ Public Class HyDrawUnits
             reader = Nothing
         Catch ex As Exception
             MsgBox(ex.Message)
-            mvarUnitCategoriesProp = New Units()
+            AppUnitSetting = New Units With {.UnitCategories = New UnitCategory() {}}
         Finally
             If reader IsNot Nothing Then reader.Close()
         End Try

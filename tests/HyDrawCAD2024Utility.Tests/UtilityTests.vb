@@ -82,6 +82,25 @@ Public Class UtilityTests
     End Sub
 
     <Fact>
+    Public Sub AnUnreadableUnitsFileGivesNoCategories()
+        Dim sFile As String = New CUtility().LocalSettingsPath & "/HyDrawUnits.xml"
+        Dim sText As String = File.ReadAllText(sFile)
+        File.WriteAllText(sFile, "not xml")
+        Dim oClose As EventHandler = Sub()
+                                         For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm").ToArray
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler System.Windows.Forms.Application.Idle, oClose
+        Try
+            Assert.Empty(New HyDrawUnits(NewDrawing(), False).CateroryList)
+        Finally
+            RemoveHandler System.Windows.Forms.Application.Idle, oClose
+            File.WriteAllText(sFile, sText)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LayerColoursComeBackAfterTheNonColourStyle()
         Dim doc As Document = NewDrawing()
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
