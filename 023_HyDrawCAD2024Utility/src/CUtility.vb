@@ -1279,12 +1279,11 @@ Public Class CUtility
                 IsProxyConnection = True
             End If
             Value = ConvertBinaryToHex(Values(2))
-            Values = Value.Split(";")
+            Values = Value.Split(New Char() {";"c}, 4)
             host = Values(0)
             port = Values(1)
             username = Values(2)
-            Values = Values(3).Split("*")
-            password = Values(0)
+            password = Values(3).Substring(0, Values(3).LastIndexOf("*"c))
             Return True
         Catch ex As Exception
             Return False

@@ -101,6 +101,15 @@ Public Class UtilityTests
     End Sub
 
     <Fact>
+    Public Sub APasswordHoldingTheSeparatorsIsReadBackWhole()
+        Dim util As New CUtility
+        util.SaveConnectionSettings(True, True, "proxy.local", "3128", "user", "p;a*ss")
+        Dim host As String = "", port As String = "", userName As String = "", password As String = ""
+        Assert.True(util.ReadProxySettings(host, port, userName, password, False, False))
+        Assert.Equal({"user", "p;a*ss"}, {userName, password})
+    End Sub
+
+    <Fact>
     Public Sub LayerColoursComeBackAfterTheNonColourStyle()
         Dim doc As Document = NewDrawing()
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
