@@ -960,12 +960,11 @@ Public Class CUtility
                 IsProxyConnection = True
             End If
 
-            Array = ConvertBinaryToHex(Array(2)).Split(";")
+            Array = ConvertBinaryToHex(Array(2)).Split(New Char() {";"c}, 4)
             host = Array(0)
             port = Array(1)
             username = Array(2)
-            Array = Array(3).Split("*")
-            password = Array(0)
+            password = Array(3).Substring(0, Array(3).LastIndexOf("*"c))
             Return True
         Catch ex As Exception
             Return False
