@@ -1530,13 +1530,12 @@ Public Class CUtility
                 IsProxyConnection = True
             End If
 
-            strArray = ConvertBinaryToHex(strArray(2)).Split(CType(";", Char()))
+            strArray = ConvertBinaryToHex(strArray(2)).Split(CType(";", Char()), 4)
 
             host = strArray(0)
             port = strArray(1)
             username = strArray(2)
-            strArray = strArray(3).Split(CType("*", Char()))
-            password = strArray(0)
+            password = strArray(3).Substring(0, strArray(3).LastIndexOf("*"c))
 
             ReadProxySettings = True
         Catch ex As Exception

@@ -923,13 +923,11 @@ Public Class CUtility
 
             txt = ConvertBinaryToHex(values(2))
             values = _
-                txt.Split(";")
+                txt.Split(New Char() {";"c}, 4)
             host = values(0)
             port = values(1)
             username = values(2)
-            values = _
-                values(3).Split("*")
-            password = values(0)
+            password = values(3).Substring(0, values(3).LastIndexOf("*"c))
             Return True
         Catch ex As Exception
             Return False
