@@ -156,10 +156,10 @@ Partial Public Class EditSolenoidInfo
         Dim dBasePtY As Double = ForSolShape.Position.Y
         Dim dTempPtX As Double
         Dim dTempPtY As Double
-        ' The label's WidthFactor serves as the match radius. With WidthFactor 1.0, a label at
-        ' (0,0) and another at (0.6,0.8) are exactly 1.0 apart, which is not less than 1.0, so
-        ' they do not match.
-        Dim dSolLabelMaxDistanceFromThisSymbol As Double = ForSolShape.WidthFactor
+        ' The label's size (the diagonal of its extents) serves as the match radius. With extents
+        ' 1.0 across, a label at (0,0) and another at (0.6,0.8) are exactly 1.0 apart, which is
+        ' not less than 1.0, so they do not match.
+        Dim dSolLabelMaxDistanceFromThisSymbol As Double = ForSolShape.GeometricExtents.MinPoint.DistanceTo(ForSolShape.GeometricExtents.MaxPoint)
 
         Using acDoc.LockDocument()
             Using acTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction()

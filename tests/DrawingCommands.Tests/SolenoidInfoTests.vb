@@ -49,4 +49,25 @@ Public Class SolenoidInfoTests
         End Using
         Assert.Equal({"Retract", "ISO_TEX_DES", "3"}, {oLabel.TextString, oLabel.Layer, oLabel.ColorIndex.ToString()})
     End Sub
+
+    ''' <summary>A solenoid's name label is listed with the other style's name beside it (two units off).</summary>
+    <Fact>
+    Public Sub ReadsTheOtherStylesNameBesideASolenoidLabel()
+        Dim oIds As ObjectIdCollection = ItemIDTests.ThreeValves()
+        Dim oDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            Dim oBlock As BlockTableRecord = tr.GetObject(CType(tr.GetObject(oIds(0), OpenMode.ForRead), BlockReference).BlockTableRecord, OpenMode.ForWrite)
+            For Each oLabel As DBText In {New DBText With {.TextString = "A", .Layer = "ISO_TEX_DES_US", .Position = New Autodesk.AutoCAD.Geometry.Point3d(-20, 5, 0), .Height = 2.5},
+                                          New DBText With {.TextString = "Y1", .Layer = "ISO_TEX_DES_EU", .Position = New Autodesk.AutoCAD.Geometry.Point3d(-18, 5, 0), .Height = 2.5}}
+                oBlock.AppendEntity(oLabel)
+                tr.AddNewlyCreatedDBObject(oLabel, True)
+            Next
+            tr.Commit()
+        End Using
+        BelneTia.EditSolenoidInfo.SetResourceManager(New VestLocalization.ResManager)
+        Dim oForm As New BelneTia.EditSolenoidInfo(oIds(0), oDoc)
+        Assert.True(GetType(BelneTia.EditSolenoidInfo).GetMethod("LoadSolenoidInfo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oForm, Nothing))
+        Dim oRow As DataGridViewRow = CType(oForm.Controls.Find("DGVSolenoidName", True)(0), DataGridView).Rows(0)
+        Assert.Equal("A|Y1", oRow.Cells(0).Tag & "|" & oRow.Cells(1).Tag)
+    End Sub
 End Class
