@@ -54,7 +54,7 @@ Public Class AddSubSystem
     ''' </summary>
     Dim SelectedEntities() As Autodesk.AutoCAD.DatabaseServices.ObjectId
     ''' <summary>
-    ''' Maps a key such as Solenoid1ID or Solenoid0Function to the text to show.
+    ''' Maps a key such as Solenoid1ID or Solenoid1Function to the text to show.
     ''' ReadSolenoidIDForComponent fills it together with SolAlignmentDictionary, under the same
     ''' keys, and SolPositionDictionary, keyed by the id text or the function key. AddSymbolDragDrop
     ''' later reads keys, values and positions back by index, so all three must receive their
@@ -305,7 +305,7 @@ Public Class AddSubSystem
         ' free text after the symbol is exploded. Tags containing SOLENOID but not FUNCTION become
         ' Solenoid1ID, Solenoid2ID and so on, while FUNCTION tags use a separate counter. Take IDs
         ' Y1 and Y2 and two function attributes, the first empty. They produce Solenoid1ID for Y1,
-        ' Solenoid2ID for Y2, Solenoid0Function for <Solenoid1Function>, and Solenoid1Function for
+        ' Solenoid2ID for Y2, Solenoid1Function for <Solenoid1Function>, and Solenoid2Function for
         ' the second text.
         Dim SolenoidIDText As String = String.Empty
         Dim SolenoidIDCount As Integer = 0
@@ -337,10 +337,9 @@ Public Class AddSubSystem
                 SolAlignmentDictionary.Add("Solenoid" & SolenoidIDCount & "ID", Alignment_Horizontal & "|" & Alignment_Vertical)
 
             ElseIf oAttRef.Tag.ToUpper.Contains("FUNCTION") Then
-                ' The key uses the counter before it is incremented, so function keys start at
-                ' Solenoid0Function while the placeholder for an empty value uses the counter plus
-                ' one.
-                Dim strSolFunction As String = "Solenoid" & SolenoidFunctionCount & "Function"
+                ' The key and the placeholder for an empty value both use the counter plus one, so
+                ' function keys start at Solenoid1Function, as the ids do.
+                Dim strSolFunction As String = "Solenoid" & SolenoidFunctionCount + 1 & "Function"
                 ' An empty function value is replaced by a placeholder in angle brackets. The
                 ' recreated text then has something to display and its own entry in the position
                 ' dictionary.

@@ -588,8 +588,8 @@ Partial Public Class ManageSubSystem
 
     ''' <summary>
     ''' Tags containing "SOLENOID" but not "FUNCTION" are stored under keys Solenoid1ID, Solenoid2ID
-    ''' and so on, counting from 1. Tags containing "FUNCTION" use keys counting from 0. Example:
-    ''' the first function tag gets key "Solenoid0Function", and if it is empty its text becomes
+    ''' and so on, counting from 1. Tags containing "FUNCTION" use keys counting from 1 as well.
+    ''' Example: the first function tag gets key "Solenoid1Function", and if it is empty its text becomes
     ''' "&lt;Solenoid1Function&gt;". Each entry also records the attribute's position and its
     ''' LEFT/RIGHT|TOP/BOTTOM placement under the same key.
     ''' </summary>
@@ -622,7 +622,7 @@ Partial Public Class ManageSubSystem
                 Call GetTextAlignmentPosition(acTrans, blkRef, attRef, DiplayCoordinateVertical, DiplayCorordinateHorizontal, IDText)
                 SolAlignmentDictionary.Add("Solenoid" & SolCount & "ID", DiplayCorordinateHorizontal & "|" & DiplayCoordinateVertical)
             ElseIf attRef.Tag.ToUpper.Contains("FUNCTION") = True Then
-                Dim SolFunctionTag As String = "Solenoid" & SolFunctionCount & "Function"
+                Dim SolFunctionTag As String = "Solenoid" & SolFunctionCount + 1 & "Function"
                 If (attRef.TextString Is Nothing) Or attRef.TextString = String.Empty Then
                     IDText = "<Solenoid" & SolFunctionCount + 1 & "Function" & ">"
                 Else

@@ -373,4 +373,32 @@ Public Class PaletteTests
         Dim Read As Dictionary(Of String, String) = GetType(ZalroRia.ManageSymbol).GetField("SolDictionary", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(ZalroRia.VESTCommands.mypalete)
         Assert.Equal({"Solenoid1ID", "Solenoid1Function"}, Read.Keys.ToArray())
     End Sub
+
+    ''' <summary>A symbol's solenoid function is read into a new sub-system under the number of its solenoid's ID.</summary>
+    <Fact>
+    Public Sub AddSubSystem_ReadsAFunctionUnderItsSolenoidsNumber()
+        Dim oHost As AcadHost.Host = StartHost("")
+        oHost.Execute("JalnoVikManageSubSystems")
+        Dim oAdd As DrareRix.AddSubSystem = Field(Of DrareRix.AddSubSystem)(DrareRix.VESTCommands.mypalete, "AddFormObj")
+        Dim oDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr As Transaction = oDb.TransactionManager.StartTransaction()
+            Dim oBlock As New BlockTableRecord With {.Name = "SOLENOID_VALVE"}
+            CType(tr.GetObject(oDb.BlockTableId, OpenMode.ForWrite), BlockTable).Add(oBlock)
+            tr.AddNewlyCreatedDBObject(oBlock, True)
+            oBlock.AppendEntity(New Circle(Point3d.Origin, Vector3d.ZAxis, 3))
+            Dim oRef As New BlockReference(Point3d.Origin, oBlock.ObjectId)
+            CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oRef)
+            tr.AddNewlyCreatedDBObject(oRef, True)
+            For Each Tag As String In {"Solenoid1ID", "Solenoid1Function"}
+                Dim oAttribute As New AttributeReference With {.Tag = Tag, .TextString = "Y1", .Position = New Point3d(5, 0, 0), .Height = 1}
+                oRef.AttributeCollection.AppendAttribute(oAttribute)
+                tr.AddNewlyCreatedDBObject(oAttribute, True)
+            Next
+            Handle(oAdd, "ReadSolenoidIDForComponent", tr, oRef)
+            tr.Commit()
+        End Using
+        oHost.Stop()
+        Dim Read As Dictionary(Of String, String) = GetType(DrareRix.AddSubSystem).GetField("SolDictionary", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oAdd)
+        Assert.Equal({"Solenoid1ID", "Solenoid1Function"}, Read.Keys.ToArray())
+    End Sub
 End Class
