@@ -135,7 +135,10 @@ Partial Public Class ManageSubSystem
                             ' its scale is reset to 1. It is then exploded into model space and
                             ' the reference erased, so the saved symbol holds the block's own
                             ' geometry. Only the first model space entity is examined, because of
-                            ' the Exit Do.
+                            ' the Exit Do. The solenoid entries of an earlier drop are cleared first.
+                            SolDictionary.Clear()
+                            SolAlignmentDictionary.Clear()
+                            SolPositionDictionary.Clear()
                             If IDCollection.Count = 1 Then
                                 Do While oEnum.MoveNext
                                     oEnt = acTrans.GetObject(oEnum.Current, OpenMode.ForWrite)

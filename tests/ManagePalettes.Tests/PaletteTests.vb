@@ -235,6 +235,51 @@ Public Class PaletteTests
         Assert.Equal(Before + 1, Directory.GetFiles(Drawings, "*.dwg").Length)
     End Sub
 
+    ''' <summary>A symbol with a solenoid, then a line, dropped on the palette in one session: the line's sub-system
+    ''' gets no label of the symbol's solenoid.</summary>
+    <Fact>
+    Public Sub ManageSubSystems_ASecondDropGetsNoSolenoidOfTheFirst()
+        Dim Drawings As String = Path.Combine(Library, "SubSystems", "Symbols", "001", "001dwg")
+        Dim oHost As AcadHost.Host = StartHost("")
+        oHost.Execute("JalnoVikManageSubSystems")
+        Dim oPalette As DrareRix.ManageSubSystem = DrareRix.VESTCommands.mypalete
+        Dim oTree As TreeView = Field(Of TreeView)(oPalette, "TreeViewComponent")
+        Handle(oPalette, "TreeView1_NodeMouseClick", oTree, New TreeNodeMouseClickEventArgs(oTree.Nodes(0), MouseButtons.Left, 1, 200, 5))
+        Field(Of ComboBox)(oPalette, "ComboBoxCompType").Text = "Power Unit"
+        Dim oDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim oRef As BlockReference, oLine As New Line(New Point3d(0, 0, 0), New Point3d(20, 10, 0))
+        Using tr As Transaction = oDb.TransactionManager.StartTransaction()
+            Dim oRegApp As New RegAppTableRecord With {.Name = "VESTHyDraw"}
+            CType(tr.GetObject(oDb.RegAppTableId, OpenMode.ForWrite), RegAppTable).Add(oRegApp)
+            tr.AddNewlyCreatedDBObject(oRegApp, True)
+            Dim oBlock As New BlockTableRecord With {.Name = "SOLENOID_VALVE"}
+            CType(tr.GetObject(oDb.BlockTableId, OpenMode.ForWrite), BlockTable).Add(oBlock)
+            tr.AddNewlyCreatedDBObject(oBlock, True)
+            oBlock.AppendEntity(New Circle(Point3d.Origin, Vector3d.ZAxis, 3))
+            oRef = New BlockReference(Point3d.Origin, oBlock.ObjectId)
+            Dim ms As BlockTableRecord = CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            ms.AppendEntity(oRef)
+            tr.AddNewlyCreatedDBObject(oRef, True)
+            ms.AppendEntity(oLine)
+            tr.AddNewlyCreatedDBObject(oLine, True)
+            Dim oAttribute As New AttributeReference With {.Tag = "Solenoid1ID", .TextString = "Y1", .Position = New Point3d(5, 0, 0), .Height = 1}
+            oRef.AttributeCollection.AppendAttribute(oAttribute)
+            tr.AddNewlyCreatedDBObject(oAttribute, True)
+            oRef.XData = New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), "VESTHyDraw"),
+                New TypedValue(1004, Text.Encoding.UTF8.GetBytes("<Properties><Property InternalName=""ComponentType"" Value=""Valve"" /></Properties>")))
+            tr.Commit()
+        End Using
+        Dim Saved As New List(Of String)
+        For Each Dropped As Entity In {oRef, oLine}
+            Dim Before As String() = Directory.GetFiles(Drawings, "*.dwg")
+            oHost.Execute("PICK " & Dropped.Handle.ToString())
+            Handle(oPalette, "LblDropSymbol_DragDrop", Field(Of Label)(oPalette, "LblDropSymbol"), Nothing)
+            Saved.Add(Directory.GetFiles(Drawings, "*.dwg").Except(Before).Single())
+        Next
+        oHost.Stop()
+        Assert.Equal({True, False}, Saved.Select(Function(s) SavedReferences(s).Contains("DBText")).ToArray())
+    End Sub
+
     <Fact>
     Public Sub ManageSubSystems_AFolderDroppedOnAFolderBelowItsChildStaysWhereItIs()
         Dim oHost As AcadHost.Host = StartHost("")
