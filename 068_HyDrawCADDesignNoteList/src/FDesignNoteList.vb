@@ -1455,7 +1455,8 @@ Public Class FDesignNoteList
     ''' <remarks></remarks>
     Private Sub ButtUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtUp.Click
         ' With no selected row, the current row is selected first so Up acts on the row that
-        ' has focus.
+        ' has focus; with no current row either (as the dialog opens), Up does nothing.
+        If DesinNoteDataGridView.SelectedRows.Count = 0 AndAlso DesinNoteDataGridView.CurrentRow Is Nothing Then Exit Sub
         If DesinNoteDataGridView.SelectedRows.Count = 0 Then DesinNoteDataGridView.CurrentRow.Selected = True
 
         Dim index As Integer = DesinNoteDataGridView.SelectedRows(0).Index

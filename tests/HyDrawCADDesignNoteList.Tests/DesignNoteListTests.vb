@@ -109,6 +109,22 @@ Public Class DesignNoteListTests
         Assert.Equal({"V20", "V100"}, Listed)
     End Sub
 
+    ''' <summary>Up pressed as the list opens, with no row selected: nothing moves and nothing fails.</summary>
+    <Fact>
+    Public Sub UpWithNoRowSelectedLeavesTheListAsItIs()
+        Dim oHost As AcadHost.Host = Start("")
+        Dim oForm As FDesignNoteList = FDesignNoteList.GetInstance(Symbols), Listed As String()
+        Try
+            oForm.Show()
+            Click(oForm, "ButtUp")
+            Listed = CType(oForm.Controls.Find("DesinNoteDataGridView", True)(0), DataGridView).Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("ItemID").Value)).ToArray()
+        Finally
+            oForm.Close()
+            oHost.Stop()
+        End Try
+        Assert.Equal({"1", "2"}, Listed)
+    End Sub
+
     <Fact>
     Public Sub DesignNoteList_IsExportedToAWorkbook()
         Dim oHost As AcadHost.Host = Start("")
