@@ -1014,10 +1014,24 @@ Public Class FConnectorsList
         End If
         Dim index As Integer = DataGridConnectorList.SelectedRows(0).Index
         Dim value As String
+        ' The edit marks (row and cell Tags, the cell colour) and the ReadOnly flags move with the
+        ' values, so Update still writes an edited row to its own connector.
+        Dim mark As Object = DataGridConnectorList.Rows(index).Tag
+        DataGridConnectorList.Rows(index).Tag = DataGridConnectorList.Rows(index - 1).Tag
+        DataGridConnectorList.Rows(index - 1).Tag = mark
         For col As Integer = 0 To DataGridConnectorList.Columns.Count - 1
             value = DataGridConnectorList.Rows(index).Cells(col).Value
             DataGridConnectorList.Rows(index).Cells(col).Value = DataGridConnectorList.Rows(index - 1).Cells(col).Value
             DataGridConnectorList.Rows(index - 1).Cells(col).Value = value
+            mark = DataGridConnectorList.Rows(index).Cells(col).Tag
+            DataGridConnectorList.Rows(index).Cells(col).Tag = DataGridConnectorList.Rows(index - 1).Cells(col).Tag
+            DataGridConnectorList.Rows(index - 1).Cells(col).Tag = mark
+            mark = DataGridConnectorList.Rows(index).Cells(col).Style
+            DataGridConnectorList.Rows(index).Cells(col).Style = DataGridConnectorList.Rows(index - 1).Cells(col).Style
+            DataGridConnectorList.Rows(index - 1).Cells(col).Style = mark
+            mark = DataGridConnectorList.Rows(index).Cells(col).ReadOnly
+            DataGridConnectorList.Rows(index).Cells(col).ReadOnly = DataGridConnectorList.Rows(index - 1).Cells(col).ReadOnly
+            DataGridConnectorList.Rows(index - 1).Cells(col).ReadOnly = mark
         Next
         DataGridConnectorList.Rows(index).Selected = False
         DataGridConnectorList.Rows(index - 1).Selected = True
@@ -1033,10 +1047,24 @@ Public Class FConnectorsList
         ' Stops on the last row, where there is no row below to swap with.
         If index >= DataGridConnectorList.Rows.Count - 1 Then Exit Sub
         Dim value As String
+        ' The edit marks (row and cell Tags, the cell colour) and the ReadOnly flags move with the
+        ' values, so Update still writes an edited row to its own connector.
+        Dim mark As Object = DataGridConnectorList.Rows(index).Tag
+        DataGridConnectorList.Rows(index).Tag = DataGridConnectorList.Rows(index + 1).Tag
+        DataGridConnectorList.Rows(index + 1).Tag = mark
         For col As Integer = 0 To DataGridConnectorList.Columns.Count - 1
             value = DataGridConnectorList.Rows(index).Cells(col).Value
             DataGridConnectorList.Rows(index).Cells(col).Value = DataGridConnectorList.Rows(index + 1).Cells(col).Value
             DataGridConnectorList.Rows(index + 1).Cells(col).Value = value
+            mark = DataGridConnectorList.Rows(index).Cells(col).Tag
+            DataGridConnectorList.Rows(index).Cells(col).Tag = DataGridConnectorList.Rows(index + 1).Cells(col).Tag
+            DataGridConnectorList.Rows(index + 1).Cells(col).Tag = mark
+            mark = DataGridConnectorList.Rows(index).Cells(col).Style
+            DataGridConnectorList.Rows(index).Cells(col).Style = DataGridConnectorList.Rows(index + 1).Cells(col).Style
+            DataGridConnectorList.Rows(index + 1).Cells(col).Style = mark
+            mark = DataGridConnectorList.Rows(index).Cells(col).ReadOnly
+            DataGridConnectorList.Rows(index).Cells(col).ReadOnly = DataGridConnectorList.Rows(index + 1).Cells(col).ReadOnly
+            DataGridConnectorList.Rows(index + 1).Cells(col).ReadOnly = mark
         Next
         DataGridConnectorList.Rows(index).Selected = False
         DataGridConnectorList.Rows(index + 1).Selected = True

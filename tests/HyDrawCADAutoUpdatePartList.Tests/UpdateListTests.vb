@@ -339,6 +339,58 @@ Public Class UpdateListTests
         Assert.Equal("L9", Assert.Single(Rows)(3))
     End Sub
 
+    ''' <summary>The connector list dialog on hose lines L1 and L2: L2's empty cut length is typed in, then its row
+    ''' moved up before Update: the typed length reaches L2 and L1 keeps none.</summary>
+    <Fact>
+    Public Sub ConnectorListDialog_UpdateWritesTheEditOfARowMovedUp()
+        Directory.CreateDirectory(Dir)
+        Dim DrawingPath As String = Path.Combine(Dir, "connectormove.dwg")
+        Dim oUtility As New HyDrawCAD2024_Utility.CUtility
+        oUtility.DataPath = Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawLibrary", "Data")
+        Dim oHost As New AcadHost.Host(New StringReader(""), New StringWriter())
+        oHost.Start({Core}, Nothing)
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim Lines As New List(Of String)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            For Each Y As Double In {0, 10}
+                Dim oLine As New Polyline
+                oLine.AddVertexAt(0, New Point2d(0, Y), 0, 0, 0)
+                oLine.AddVertexAt(1, New Point2d(20, Y), 0, 0, 0)
+                ModelSpace(tr, oDoc.Database).AppendEntity(oLine)
+                tr.AddNewlyCreatedDBObject(oLine, True)
+                Call New HyDrawCAD_Connections.CreateConnection().ChangePolylineToConnector(oDoc, tr, oLine, "Hose", "Hydraulic")
+                Call New HyDrawCAD_Connections.ConnectionProperties(oDoc).UpadateInternalPropertyValue(oLine, New HyDrawSystem.PropertySpec("ItemID", "Item ID", "L" & (Lines.Count + 1)))
+                Dim oModel As New HyDrawSystem.Properties
+                oModel.AddProperty(New HyDrawSystem.PropertySpec("CutLength", "Cut length", ""))
+                Call New ObvaRia.SymbolProperty(oDoc).SaveSymbolProperties(oLine, oModel, "ModelData")
+                Lines.Add(oLine.Handle.ToString())
+            Next
+            tr.Commit()
+        End Using
+        oDoc.Database.SaveAs(DrawingPath, DwgVersion.Current)
+        oHost.Stop()
+        oHost = New AcadHost.Host(New StringReader(String.Join(vbLf, "set RbtnHose 1", "click ButtNext", "choose DataGridConnectorList L2 CutLength", "set DataGridConnectorList 500",
+            "choose DataGridConnectorList L1 LineID", "choose DataGridConnectorList L2 LineID", "click ButtUp", "click BtnUpdate", "")), New StringWriter())
+        oHost.Start({Core, Path.Combine(Path.GetDirectoryName(PlugIn), "HyDrawCADConnectorsList.dll")}, DrawingPath)
+        oDoc = Application.DocumentManager.MdiActiveDocument
+        HyDrawCAD_ConnectorsList.FConnectorsList.SetResourceManager(New VestLocalization.ResManager)
+        HyDrawCAD_ConnectorsList.FConnectorsList.GetInstance(New ObjectIdCollection(Lines.Select(Function(h) Id(oDoc, h)).ToArray())).Show()
+        ' Update's question is answered Yes, its default button, as the host does.
+        HostDialogs.Dialogs.Attach(Function() Nothing, New StringWriter(), Sub(Line) Return)
+        oHost.Run()
+        HostDialogs.Dialogs.Detach()
+        oHost.Stop()
+        Dim CutLengths As New List(Of String)
+        Using tr As Transaction = oDoc.Database.TransactionManager.StartTransaction()
+            For Each Handle As String In Lines
+                Dim oCon As New HyDrawSystem.Connection
+                Call New HyDrawCAD_Connections.ConnectionProperties(oDoc).ReadData(CType(tr.GetObject(Id(oDoc, Handle), OpenMode.ForRead), Polyline), oCon)
+                CutLengths.Add(CStr(oCon.ModelData.Item("CutLength").Value))
+            Next
+        End Using
+        Assert.Equal({"", "500"}, CutLengths)
+    End Sub
+
     ''' <summary>
     ''' A connector list row of two hose lines, the first ending at a jumping reference whose mark another jumping reference
     ''' carries with the line (same line ID) drawn on from it; the second line is erased: UpdateConnectorList rebuilds the row
