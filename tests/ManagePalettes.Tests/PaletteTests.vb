@@ -41,6 +41,23 @@ Public Class PaletteTests
         Return CType(Owner.GetType().GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Owner), T)
     End Function
 
+    ''' <summary>A block reference of a circle in model space, with an attribute of text Y1 for each tag.</summary>
+    Private Shared Function SolenoidValve(ByVal tr As Transaction, ByVal oDb As Database, ParamArray Tags As String()) As BlockReference
+        Dim oBlock As New BlockTableRecord With {.Name = "SOLENOID_VALVE"}
+        CType(tr.GetObject(oDb.BlockTableId, OpenMode.ForWrite), BlockTable).Add(oBlock)
+        tr.AddNewlyCreatedDBObject(oBlock, True)
+        oBlock.AppendEntity(New Circle(Point3d.Origin, Vector3d.ZAxis, 3))
+        Dim oRef As New BlockReference(Point3d.Origin, oBlock.ObjectId)
+        CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oRef)
+        tr.AddNewlyCreatedDBObject(oRef, True)
+        For Each Tag As String In Tags
+            Dim oAttribute As New AttributeReference With {.Tag = Tag, .TextString = "Y1", .Position = New Point3d(5, 0, 0), .Height = 1}
+            oRef.AttributeCollection.AppendAttribute(oAttribute)
+            tr.AddNewlyCreatedDBObject(oAttribute, True)
+        Next
+        Return oRef
+    End Function
+
     ''' <summary>Calls one of a palette's own event handlers.</summary>
     Private Shared Sub Handle(ByVal Owner As Object, ByVal Name As String, ParamArray Args As Object())
         Owner.GetType().GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Owner, Args)
@@ -252,19 +269,9 @@ Public Class PaletteTests
             Dim oRegApp As New RegAppTableRecord With {.Name = "VESTHyDraw"}
             CType(tr.GetObject(oDb.RegAppTableId, OpenMode.ForWrite), RegAppTable).Add(oRegApp)
             tr.AddNewlyCreatedDBObject(oRegApp, True)
-            Dim oBlock As New BlockTableRecord With {.Name = "SOLENOID_VALVE"}
-            CType(tr.GetObject(oDb.BlockTableId, OpenMode.ForWrite), BlockTable).Add(oBlock)
-            tr.AddNewlyCreatedDBObject(oBlock, True)
-            oBlock.AppendEntity(New Circle(Point3d.Origin, Vector3d.ZAxis, 3))
-            oRef = New BlockReference(Point3d.Origin, oBlock.ObjectId)
-            Dim ms As BlockTableRecord = CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
-            ms.AppendEntity(oRef)
-            tr.AddNewlyCreatedDBObject(oRef, True)
-            ms.AppendEntity(oLine)
+            oRef = SolenoidValve(tr, oDb, "Solenoid1ID")
+            CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oLine)
             tr.AddNewlyCreatedDBObject(oLine, True)
-            Dim oAttribute As New AttributeReference With {.Tag = "Solenoid1ID", .TextString = "Y1", .Position = New Point3d(5, 0, 0), .Height = 1}
-            oRef.AttributeCollection.AppendAttribute(oAttribute)
-            tr.AddNewlyCreatedDBObject(oAttribute, True)
             oRef.XData = New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), "VESTHyDraw"),
                 New TypedValue(1004, Text.Encoding.UTF8.GetBytes("<Properties><Property InternalName=""ComponentType"" Value=""Valve"" /></Properties>")))
             tr.Commit()
@@ -399,18 +406,7 @@ Public Class PaletteTests
         oHost.Execute("ManageSymbol")
         Dim oDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
         Using tr As Transaction = oDb.TransactionManager.StartTransaction()
-            Dim oBlock As New BlockTableRecord With {.Name = "SOLENOID_VALVE"}
-            CType(tr.GetObject(oDb.BlockTableId, OpenMode.ForWrite), BlockTable).Add(oBlock)
-            tr.AddNewlyCreatedDBObject(oBlock, True)
-            oBlock.AppendEntity(New Circle(Point3d.Origin, Vector3d.ZAxis, 3))
-            Dim oRef As New BlockReference(Point3d.Origin, oBlock.ObjectId)
-            CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oRef)
-            tr.AddNewlyCreatedDBObject(oRef, True)
-            For Each Tag As String In {"Solenoid1ID", "Solenoid1Function"}
-                Dim oAttribute As New AttributeReference With {.Tag = Tag, .TextString = "Y1", .Position = New Point3d(5, 0, 0), .Height = 1}
-                oRef.AttributeCollection.AppendAttribute(oAttribute)
-                tr.AddNewlyCreatedDBObject(oAttribute, True)
-            Next
+            Dim oRef As BlockReference = SolenoidValve(tr, oDb, "Solenoid1ID", "Solenoid1Function")
             Handle(ZalroRia.VESTCommands.mypalete, "ReadSolenoidIDForComponent", tr, oRef)
             tr.Commit()
         End Using
@@ -427,18 +423,7 @@ Public Class PaletteTests
         Dim oAdd As DrareRix.AddSubSystem = Field(Of DrareRix.AddSubSystem)(DrareRix.VESTCommands.mypalete, "AddFormObj")
         Dim oDb As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
         Using tr As Transaction = oDb.TransactionManager.StartTransaction()
-            Dim oBlock As New BlockTableRecord With {.Name = "SOLENOID_VALVE"}
-            CType(tr.GetObject(oDb.BlockTableId, OpenMode.ForWrite), BlockTable).Add(oBlock)
-            tr.AddNewlyCreatedDBObject(oBlock, True)
-            oBlock.AppendEntity(New Circle(Point3d.Origin, Vector3d.ZAxis, 3))
-            Dim oRef As New BlockReference(Point3d.Origin, oBlock.ObjectId)
-            CType(tr.GetObject(oDb.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(oRef)
-            tr.AddNewlyCreatedDBObject(oRef, True)
-            For Each Tag As String In {"Solenoid1ID", "Solenoid1Function"}
-                Dim oAttribute As New AttributeReference With {.Tag = Tag, .TextString = "Y1", .Position = New Point3d(5, 0, 0), .Height = 1}
-                oRef.AttributeCollection.AppendAttribute(oAttribute)
-                tr.AddNewlyCreatedDBObject(oAttribute, True)
-            Next
+            Dim oRef As BlockReference = SolenoidValve(tr, oDb, "Solenoid1ID", "Solenoid1Function")
             Handle(oAdd, "ReadSolenoidIDForComponent", tr, oRef)
             tr.Commit()
         End Using
